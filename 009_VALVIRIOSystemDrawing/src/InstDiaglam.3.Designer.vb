@@ -1,0 +1,49 @@
+Partial Class InstDiaglam
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents _orientationCombo As System.Windows.Forms.ComboBox
+    Friend WithEvents _outFrameCheck As System.Windows.Forms.CheckBox
+    Friend WithEvents _outLegendCheck As System.Windows.Forms.CheckBox
+    Friend WithEvents _dispGridCheck As System.Windows.Forms.CheckBox
+    Friend WithEvents _tabContextMenuStrip As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents _addDiagramMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _deleteDiagramMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator4 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents _changeTabNameMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _TabNameTextBox As System.Windows.Forms.ToolStripTextBox
+    Friend WithEvents _editContextMenuStrip As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents _cutMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _copyMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _pasteMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _deleteMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _editContextMenuSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents _addDecorationMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _adjustCheck As System.Windows.Forms.CheckBox
+    Friend WithEvents _bgPosRight As System.Windows.Forms.Button
+    Friend WithEvents _bgPosLeft As System.Windows.Forms.Button
+    Friend WithEvents _bgPosDown As System.Windows.Forms.Button
+    Friend WithEvents _bgPosUpBtn As System.Windows.Forms.Button
+    Friend WithEvents _bgSizedownBtn As System.Windows.Forms.Button
+    Friend WithEvents _bgSizeupBtn As System.Windows.Forms.Button
+    Friend WithEvents _fontUpBtn As System.Windows.Forms.Button
+    Friend WithEvents _fontDownBtn As System.Windows.Forms.Button
+    Friend WithEvents _undoButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents _redoButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents _legendBtn As System.Windows.Forms.Button
+    Friend WithEvents _legendGroup As System.Windows.Forms.GroupBox
+    Friend WithEvents _legendCombo As System.Windows.Forms.ComboBox
+    Friend WithEvents _clipBCopyBtn As System.Windows.Forms.ToolStripButton
+    Friend WithEvents _clipBPasteBtn As System.Windows.Forms.ToolStripButton
+    Friend WithEvents _clipBSep As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents _templateTabPage As System.Windows.Forms.TabPage
+    Friend WithEvents _imgTempGroup As GroupBox
+    Friend WithEvents _deleteImageTmpBtn As Button
+    Friend WithEvents _addImageTempBtn As Button
+    Friend WithEvents _imageTempViewer As ImageTempViewer
+    Friend WithEvents _rotationMenuSeparator As ToolStripSeparator
+    Friend WithEvents _rotationMenuItem As ToolStripMenuItem
+    Friend WithEvents _RotationDefaultMenuItem As ToolStripMenuItem
+    Friend WithEvents _RotationLeftMenuItem As ToolStripMenuItem
+    Friend WithEvents _RotationLeft15MenuItem As ToolStripMenuItem
+    Friend WithEvents _RotationLeft30MenuItem As ToolStripMenuItem
+End Class

@@ -1,0 +1,51 @@
+Partial Class MainWindow
+    Inherits MultiLanguageUtility.BaseMainWindow
+
+    Friend WithEvents _appMenu_WeatherData As C1.Win.C1Ribbon.RibbonMenu
+    Friend WithEvents _weatherDataImportButton As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _weatherDataExportButton As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents RibbonSeparator18 As C1.Win.C1Ribbon.RibbonSeparator
+    Friend WithEvents _customPanel As System.Windows.Forms.Panel
+    Friend WithEvents _customLabel As System.Windows.Forms.Label
+    Friend WithEvents _callCustomButton As System.Windows.Forms.Button
+    Friend WithEvents _autoWiringRibbonToggleButton As C1.Win.C1Ribbon.RibbonToggleButton
+    Friend WithEvents _clearWireRibbonButton As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _smodeBtn As System.Windows.Forms.Button
+    Friend WithEvents _pmodeBtn As System.Windows.Forms.Button
+    Friend WithEvents _addDecorationMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _wiringPanel As System.Windows.Forms.Panel
+    Friend WithEvents _wireAddNameLabel As System.Windows.Forms.Label
+    Friend WithEvents _wiringLabel As System.Windows.Forms.Label
+    Friend WithEvents _wireAddNameCheck As System.Windows.Forms.CheckBox
+    Friend WithEvents _wiringEnterCheck As System.Windows.Forms.CheckBox
+    Friend WithEvents _ouAutoBtn As System.Windows.Forms.Button
+    Friend WithEvents _instDiagRbnGroup As C1.Win.C1Ribbon.RibbonGroup
+    Friend WithEvents _instDiagRbnBtn As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _showWiringBetweenOUs As C1.Win.C1Ribbon.RibbonCheckBox
+    Friend WithEvents _tccPositionMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _tccPosRigntItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _tccPosLeftItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _tccPosTopItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _tccPosBottomItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _showSensibleCheck As C1.Win.C1Ribbon.RibbonCheckBox
+    Friend WithEvents _dispPipingGroup As C1.Win.C1Ribbon.RibbonGroup
+    Friend WithEvents _dispOtherGroup As C1.Win.C1Ribbon.RibbonGroup
+    Friend WithEvents RibbonSeparator8 As C1.Win.C1Ribbon.RibbonSeparator
+    Friend WithEvents RibbonSeparator17 As C1.Win.C1Ribbon.RibbonSeparator
+    Friend WithEvents _powerPanel As System.Windows.Forms.Panel
+    Friend WithEvents _powerLabel As System.Windows.Forms.Label
+    Friend WithEvents _powerEnterCheck As System.Windows.Forms.CheckBox
+    Private WithEvents RibbonLabel1 As C1.Win.C1Ribbon.RibbonLabel
+    Friend WithEvents _powerWiringRibbonGroup As C1.Win.C1Ribbon.RibbonGroup
+    Friend WithEvents _powerWiringViewRibbonToggleButton As C1.Win.C1Ribbon.RibbonToggleButton
+    Friend WithEvents _autoPowerWiringRibbonToggleButton As C1.Win.C1Ribbon.RibbonToggleButton
+    Friend WithEvents _clearPowerWireRibbonButton As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _addCircuitBreakerMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Private WithEvents _ribbonTab_Display As C1.Win.C1Ribbon.RibbonTab
+    Friend WithEvents _addPowerDecorationMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _enterWiringModeMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _enterPowerWiringModeMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _toolStripSeparator4 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents _fsbatterymenu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _fssvBTMenu As System.Windows.Forms.ToolStripMenuItem
+End Class

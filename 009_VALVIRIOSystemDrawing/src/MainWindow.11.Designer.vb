@@ -1,0 +1,4 @@
+Partial Public Class MainWindow
+    Inherits MultiLanguageUtility.BaseMainWindow
+
+End Class

@@ -1,0 +1,51 @@
+Partial Class MainWindow
+    Inherits MultiLanguageUtility.BaseMainWindow
+
+    Friend WithEvents _c1Ribbon As C1.Win.C1Ribbon.C1Ribbon
+    Friend WithEvents RibbonBottomToolBar1 As C1.Win.C1Ribbon.RibbonBottomToolBar
+    Friend WithEvents RibbonConfigToolBar1 As C1.Win.C1Ribbon.RibbonConfigToolBar
+    Friend WithEvents _ribbonGroup_Property As C1.Win.C1Ribbon.RibbonGroup
+    Friend WithEvents RibbonTopToolBar1 As C1.Win.C1Ribbon.RibbonTopToolBar
+    Friend WithEvents RibbonGroup2 As C1.Win.C1Ribbon.RibbonGroup
+    Friend WithEvents _dispCapacityGroup As C1.Win.C1Ribbon.RibbonGroup
+    Friend WithEvents RibbonGroup5 As C1.Win.C1Ribbon.RibbonGroup
+    Friend WithEvents _appMenu_Save As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _appMenu_SaveAs As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _appMenu_Open As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _appMenu_Close As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _appMenu_Recent As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _appMenu_Quit As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents RibbonSeparator1 As C1.Win.C1Ribbon.RibbonSeparator
+    Friend WithEvents RibbonSeparator2 As C1.Win.C1Ribbon.RibbonSeparator
+    Friend WithEvents RibbonSeparator3 As C1.Win.C1Ribbon.RibbonSeparator
+    Friend WithEvents RibbonSeparator4 As C1.Win.C1Ribbon.RibbonSeparator
+    Friend WithEvents RibbonSeparator5 As C1.Win.C1Ribbon.RibbonSeparator
+    Friend WithEvents RibbonSeparator6 As C1.Win.C1Ribbon.RibbonSeparator
+    Friend WithEvents _ribbonButton_Project As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _systemRibbonButton As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _systemRibbonGroup As C1.Win.C1Ribbon.RibbonGroup
+    Friend WithEvents _systemAddRibbonButton As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _systemCopyRibbonButton As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _editorsRibbonGroup As C1.Win.C1Ribbon.RibbonGroup
+    Friend WithEvents _editListRibbonButton As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _designRibbonButton As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _editRibbonGroup As C1.Win.C1Ribbon.RibbonGroup
+    Friend WithEvents _cutRibbonButton As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _copyRibbonButton As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _pasteRibbonButton As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _undoRibbonButton As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _redoRibbonButton As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _pipingRibbonGroup As C1.Win.C1Ribbon.RibbonGroup
+    Friend WithEvents _pipeViewRibbonToggleButton As C1.Win.C1Ribbon.RibbonToggleButton
+    Friend WithEvents RibbonGroup11 As C1.Win.C1Ribbon.RibbonGroup
+    Friend WithEvents _zoomInRibbonButton As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _zoomOutRibbonButton As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _fitPageRibbonButton As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _printRibbonButton As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _excelOutputRibbonButton As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _pdfOutputRibbonButton As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _autoCADExportRibbonButton As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _showEquivalentLengthRibbonCheckBox As C1.Win.C1Ribbon.RibbonCheckBox
+    Friend WithEvents _showCorrectedCapacitiesRibbonCheckBox As C1.Win.C1Ribbon.RibbonCheckBox
+    Friend WithEvents RibbonSeparator7 As C1.Win.C1Ribbon.RibbonSeparator
+End Class

@@ -1,0 +1,56 @@
+Partial Class MainWindow
+    Inherits MultiLanguageUtility.BaseMainWindow
+
+    Friend WithEvents _pasteMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _deleteMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Protected WithEvents _ribbonMenu_File As C1.Win.C1Ribbon.RibbonApplicationMenu
+	Friend WithEvents C1CommandHolder1 As C1.Win.C1Command.C1CommandHolder
+    Private WithEvents RibbonQat1 As C1.Win.C1Ribbon.RibbonQat
+    Private WithEvents _ribbonTab_Home As C1.Win.C1Ribbon.RibbonTab
+    Private WithEvents _ribbonTab_Output As C1.Win.C1Ribbon.RibbonTab
+    Private WithEvents _ribbonTab_Option As C1.Win.C1Ribbon.RibbonTab
+    Private WithEvents _ribbonTab_Help As C1.Win.C1Ribbon.RibbonTab
+    Private WithEvents _zoomLabel As C1.Win.C1Ribbon.RibbonLabel
+    Friend WithEvents _startPanel As System.Windows.Forms.Panel
+	Friend WithEvents Label7 As System.Windows.Forms.Label
+	Friend WithEvents Label6 As System.Windows.Forms.Label
+	Friend WithEvents Label5 As System.Windows.Forms.Label
+	Friend WithEvents Label4 As System.Windows.Forms.Label
+	Friend WithEvents LinkLabel13 As System.Windows.Forms.LinkLabel
+	Friend WithEvents LinkLabel12 As System.Windows.Forms.LinkLabel
+	Friend WithEvents LinkLabel11 As System.Windows.Forms.LinkLabel
+	Friend WithEvents LinkLabel10 As System.Windows.Forms.LinkLabel
+	Friend WithEvents LinkLabel9 As System.Windows.Forms.LinkLabel
+	Friend WithEvents LinkLabel8 As System.Windows.Forms.LinkLabel
+	Friend WithEvents LinkLabel7 As System.Windows.Forms.LinkLabel
+	Friend WithEvents LinkLabel6 As System.Windows.Forms.LinkLabel
+	Friend WithEvents LinkLabel5 As System.Windows.Forms.LinkLabel
+	Friend WithEvents LinkLabel4 As System.Windows.Forms.LinkLabel
+	Friend WithEvents Label3 As System.Windows.Forms.Label
+	Friend WithEvents _startDragAndDropModeLinkLabel As System.Windows.Forms.LinkLabel
+	Friend WithEvents _startDesignModeLinkLabel As System.Windows.Forms.LinkLabel
+    Friend WithEvents _startQuotationModeLinkLabel As System.Windows.Forms.LinkLabel
+	Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents _productNameLabel As System.Windows.Forms.Label
+    Friend WithEvents _enterPipingModeMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _toolStripSeparator2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents _deleteAllPipesOnThisSystemMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _deleteAllUnconnectedPipesOnThisSystemMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _cutMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _autoTubingForHeaderBranchMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _autoTubingForMultiFlowSelectorMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _toolStripSeparator3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents _setGroupControlMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _releaseGroupControlMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _addSystemQuotationMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _deleteRibbonButton As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _currentRibbonButton As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _rotatedMultiFlowSelectorMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _settingMenu As C1.Win.C1Ribbon.RibbonMenu
+    Friend WithEvents _appSettingButton As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _clientButton As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _pricingButton As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _newProjectMenu As C1.Win.C1Ribbon.RibbonMenu
+    Friend WithEvents _newQuotation As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _newDesign As C1.Win.C1Ribbon.RibbonButton
+End Class

@@ -1,0 +1,53 @@
+Partial Class MainWindow
+    Inherits MultiLanguageUtility.BaseMainWindow
+
+    Private WithEvents _zoomTrackBar As C1.Win.C1Ribbon.RibbonTrackBar
+    Friend WithEvents _removeFromTCCLink1LeftMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _autoSaveTimer As System.Windows.Forms.Timer
+    Friend WithEvents _pipngPanel As System.Windows.Forms.Panel
+    Friend WithEvents _pipngLabel As System.Windows.Forms.Label
+    Friend WithEvents _ribbonSizeChanger_Down As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _accessoriesToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Private WithEvents _filePathLabel As C1.Win.C1Ribbon.RibbonLabel
+    Friend WithEvents _roomToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _roomLoadTabPage As C1.Win.C1Command.C1DockingTabPage
+    Friend WithEvents _loadPanel As System.Windows.Forms.Panel
+    Friend WithEvents _loadTempFlexGrid As C1.Win.C1FlexGrid.C1FlexGrid
+    Friend WithEvents RibbonSeparator16 As C1.Win.C1Ribbon.RibbonSeparator
+    Friend WithEvents _importMenu As C1.Win.C1Ribbon.RibbonMenu
+    Friend WithEvents _importMenu_importButton As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _settingOfRelayIFAddressToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _removeFromTCCLink2RightMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _controllersTabPage As C1.Win.C1Command.C1DockingTabPage
+    Friend WithEvents _controllersListView As System.Windows.Forms.ListView
+    Friend WithEvents _heatExchangerTabPage As C1.Win.C1Command.C1DockingTabPage
+    Friend WithEvents _heatExchangerListView As System.Windows.Forms.ListView
+    Friend WithEvents _c1DockingManager As C1.Win.C1Command.C1DockingManager
+    Friend WithEvents _accessoriesTabPage As C1.Win.C1Command.C1DockingTabPage
+    Friend WithEvents _accessoriesFlexGrid As C1.Win.C1FlexGrid.C1FlexGrid
+    Friend WithEvents _removeRecentAllLinkLabel As System.Windows.Forms.LinkLabel
+    Friend WithEvents _recentRemoveContextMenuStrip As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents _recentRemoveToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _userRegist1RibbonButton As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _ERVKitC1DockingTabPage As C1.Win.C1Command.C1DockingTabPage
+    Friend WithEvents _ervKitTabPage As C1.Win.C1Command.C1DockingTabPage
+    Friend WithEvents _ervKitListView As System.Windows.Forms.ListView
+    Friend WithEvents _proxyButton As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _spcRibbonButton As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _isometricViewC1DockingTabPage As C1.Win.C1Command.C1DockingTabPage
+    Friend WithEvents _isometricViewTabPage As C1.Win.C1Command.C1DockingTabPage
+    Friend WithEvents _wiringRibbonGroup As C1.Win.C1Ribbon.RibbonGroup
+    Friend WithEvents RibbonSeparator10 As C1.Win.C1Ribbon.RibbonSeparator
+    Friend WithEvents _submittalMenu As C1.Win.C1Ribbon.RibbonMenu
+    Friend WithEvents _submittalImportButton As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _submittalExportButton As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _informationRibbonButton As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _dxDetailStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents _systemPanel As System.Windows.Forms.Panel
+    Friend WithEvents _floorC1CommandDock As C1.Win.C1Command.C1CommandDock
+    Friend WithEvents _floorC1DockingTab As C1.Win.C1Command.C1DockingTab
+    Friend WithEvents _floorC1DockingTabPage As C1.Win.C1Command.C1DockingTabPage
+    Friend WithEvents _floorPanel As System.Windows.Forms.Panel
+    Friend WithEvents _floorTempFlexGrid As C1.Win.C1FlexGrid.C1FlexGrid
+    Friend WithEvents _backgroundImageRibbonGroup As C1.Win.C1Ribbon.RibbonGroup
+End Class

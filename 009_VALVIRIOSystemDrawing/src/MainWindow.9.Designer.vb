@@ -1,0 +1,53 @@
+Partial Class MainWindow
+    Inherits MultiLanguageUtility.BaseMainWindow
+
+    Friend WithEvents _debugRibbonButton As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _backGroundImageExportButton As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _changeOrientationMenuItem As ToolStripMenuItem
+    Friend WithEvents _sortButtonPanel As Panel
+    Friend WithEvents _memoryInfoTimer As Timer
+    Private WithEvents _memoryInfoProgressBar As C1.Win.C1Ribbon.RibbonProgressBar
+    Private WithEvents _memoryInfoLabel As C1.Win.C1Ribbon.RibbonLabel
+    Friend WithEvents _slantingpipngLabel As Label
+    Friend WithEvents _pipingSlantCheck As CheckBox
+    Friend WithEvents _pipingNormalCheck As CheckBox
+    Friend WithEvents _modelMenuItem As ToolStripMenuItem
+    Friend WithEvents _deleteRiserToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents _deleteUpRiserToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents _deleteDownRiserToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents _restoreToThroughRiserToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents _switchFsSeriesToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents _callIMSButton As Button
+    Friend WithEvents _adjustBgRibbonCheckBox As C1.Win.C1Ribbon.RibbonCheckBox
+    Friend WithEvents _bgScaleUpButton As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _bgScaleDownButton As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _bgLeftButton As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _bgUpButton As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _bgDownButton As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _bgRightButton As C1.Win.C1Ribbon.RibbonButton
+    Private WithEvents _bgDummyLabel2 As C1.Win.C1Ribbon.RibbonLabel
+    Private WithEvents _bgDummyLabel3 As C1.Win.C1Ribbon.RibbonLabel
+    Private WithEvents _bgDummyLabel4 As C1.Win.C1Ribbon.RibbonLabel
+    Private WithEvents _bgDummyLabel5 As C1.Win.C1Ribbon.RibbonLabel
+    Private WithEvents _bgDummyLabel6 As C1.Win.C1Ribbon.RibbonLabel
+    Private WithEvents _bgDummyLabel1 As C1.Win.C1Ribbon.RibbonLabel
+    Friend WithEvents _IMSLabel As Label
+    Friend WithEvents _mailRibbonButton As C1.Win.C1Ribbon.RibbonButton
+    Friend WithEvents _pipeDiameterEditPanel As Panel
+    Friend WithEvents _diameterEditTableLayoutPanel As TableLayoutPanel
+    Friend WithEvents _preSizeDiaEditLabel As Label
+    Friend WithEvents _machDiaEditLabel As Label
+    Public WithEvents _gazDiaEditPictureBox As PictureBox
+    Public WithEvents _liqDiaEditPictureBox As PictureBox
+    Friend WithEvents _gazDiaEditCombo As ComboBox
+    Friend WithEvents _liqDiaEditCombo As ComboBox
+    Friend WithEvents _gpDiaEditLabel As Label
+    Friend WithEvents _lpDiaEditLabel As Label
+    Friend WithEvents _xDialogLabel As Label
+    Friend WithEvents _editPipeDiameter As ToolStripMenuItem
+    Friend WithEvents _japanOnlySeparator As C1.Win.C1Ribbon.RibbonSeparator
+    Friend WithEvents _showBranchNameCheck As C1.Win.C1Ribbon.RibbonCheckBox
+    Friend WithEvents _showPipeLengthCheck As C1.Win.C1Ribbon.RibbonCheckBox
+    Friend WithEvents _topViewCheck As C1.Win.C1Ribbon.RibbonCheckBox
+    Friend WithEvents _wireVisCheck As C1.Win.C1Ribbon.RibbonCheckBox
+End Class

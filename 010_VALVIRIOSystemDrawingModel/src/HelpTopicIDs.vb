@@ -1,0 +1,119 @@
+Imports System.ComponentModel
+
+''' <summary>
+''' ヘルプトピック番号
+''' </summary>
+''' <remarks></remarks>
+Public Enum HelpTopicIDs
+    ''' <summary>
+    ''' none is 0. 取扱説明 is pinned at 475, and every later member counts up by one from it, so
+    ''' 起動方法 is 476 and 物件ファイル is 477. Inserting, removing or reordering a member renumbers
+    ''' every topic after it, so new topics belong at the end. Several members share one
+    ''' Description text, for example 作図グリッドについて appears three times and 各種情報 three times. The
+    ''' text therefore cannot identify a topic; use the member itself.
+    ''' </summary>
+    none
+    <Description("取扱説明")> 取扱説明 = 475
+    <Description("起動方法")> 起動方法
+    <Description("物件ファイル")> 物件ファイル
+    <Description("新規ファイル")> 物件ファイル_新規ファイル
+    <Description("既存ファイル")> 物件ファイル_既存ファイル
+    <Description("画面構成")> 画面構成
+    <Description("タイトルバー")> 画面構成_タイトルバー
+    <Description("メニューバー")> 画面構成_メニューバー
+    <Description("ツールバー")> 画面構成_ツールバー
+    <Description("ツールボックス")> 画面構成_ツールボックス
+    <Description("作図グリッド")> 画面構成_作図グリッド
+    <Description("各種情報")> 画面構成_各種情報
+    <Description("エラーリスト")> 画面構成_エラーリスト
+    <Description("ステータスバー")> 画面構成_ステータスバー
+    <Description("メニュー")> メニュー
+    <Description("ファイル")> メニュー_ファイル
+    <Description("編集")> メニュー_編集
+    <Description("表示")> メニュー_表示
+    <Description("ツール")> メニュー_ツール
+    <Description("ヘルプ")> メニュー_ヘルプ
+    <Description("ツールバー")> ツールバー
+    <Description("ツールボックス")> ツールボックス
+    <Description("作図グリッド")> 作図グリッド
+    <Description("作図グリッドについて")> 作図グリッドについて_冷媒配管系統図
+    <Description("作図グリッドについて")> 作図グリッドについて_操作配管系統図
+    <Description("作図グリッドについて")> 作図グリッドについて_電源配線系統図
+    <Description("拡大縮小スクロールについて")> 拡大縮小スクロールについて
+    <Description("各種情報")> 拡大縮小スクロールについて_各種情報
+    <Description("エラーリスト")> 拡大縮小スクロールについて_エラーリスト
+    <Description("系統図の設定")> 系統図の設定
+    <Description("系統の設定")> 系統図の設定_系統の設定
+    <Description("系統の表示について")> 系統図の設定_系統の表示について
+    <Description("系統のプロパティ")> 系統図の設定_系統のプロパティ
+    <Description("系統の編集")> 系統図の設定_系統の編集
+    <Description("室外機の設定")> 室外機の設定
+    <Description("室外機のプロパティ")> 室外機の設定_室外機のプロパティ
+    <Description("室外機のコピー")> 室外機の設定_室外機のコピー
+    <Description("室外機の移動")> 室外機の設定_室外機の移動
+    <Description("室外機の再設置")> 室外機の設定_室外機の再設置
+    <Description("室外機の一括編集")> 室外機の設定_室外機の一括編集
+    <Description("氷蓄熱ユニットの設定")> 氷蓄熱ユニットの設定
+    <Description("室内機の設定")> 室内機の設定
+    <Description("室内機設定")> 室内機の設定_室内機設定
+    <Description("室内機のコピー")> 室内機の設定_室内機のコピー
+    <Description("室内機の移動")> 室内機の設定_室内機の移動
+    <Description("室内機の一括編集")> 室内機の設定_室内機の一括編集
+    <Description("系統図の作成")> 系統図の作成
+    <Description("冷媒配管系統図")> 冷媒配管系統図
+    <Description("自動配管")> 冷媒配管系統図_自動配管
+    <Description("配管経路の作成")> 冷媒配管系統図_配管経路の作成
+    <Description("配管の一括削除")> 冷媒配管系統図_配管の一括削除
+    <Description("継手類の設定")> 継手類の設定
+    <Description("ヘッダー配管の設定")> 継手類の設定_ヘッダー配管の設定
+    <Description("電磁弁の設定")> 継手類の設定_電磁弁の設定
+    <Description("ボールバルブの設定")> 継手類の設定_ボールバルブの設定
+    <Description("ガス管弁キットの設定")> 継手類の設定_ガス管弁キットの設定
+    <Description("高低差入力")> 冷媒配管系統図_高低差入力
+    <Description("配管長入力")> 冷媒配管系統図_配管長入力
+    <Description("各種情報")> 冷媒配管系統図_各種情報
+    <Description("冷媒配管長・据付高低差")> 各種情報_冷媒配管長据付高低差
+    <Description("配管のサイズ")> 各種情報_配管サイズ
+    <Description("継手類")> 各種情報_継手類
+    <Description("配管のサイズアップ")> 各種情報_配管のサイズアップ
+    <Description("操作配線系統図")> 操作配線系統図
+    <Description("自動配線")> 操作配線系統図_自動配線
+    <Description("操作配線の作成")> 操作配線系統図_操作配線の作成
+    <Description("操作配線の一括削除")> 操作配線系統図_操作配線の一括削除
+    <Description("コントローラ類の設定")> 操作配線系統図_コントローラ類の設定
+    <Description("コントローラ類のアドレス設定")> 操作配線系統図_コントローラ類のアドレス設定
+    <Description("グループ制御の設定")> 操作配線系統図_グループ制御の設定
+    <Description("電源配線系統図")> 電源配線系統図
+    <Description("自動配線")> 電源配線系統図_自動配線
+    <Description("電源配線の作成")> 電源配線系統図_電源配線の作成
+    <Description("電源配線の一括削除")> 電源配線系統図_電源配線の一括削除
+    <Description("一覧編集")> 一覧編集
+    <Description("系統")> 一覧編集_系統
+    <Description("室外機")> 一覧編集_室外機
+    <Description("室内機")> 一覧編集_室内機
+    <Description("実能力計算結果確認")> 実能力計算結果確認
+    <Description("系統")> 実能力計算結果確認_系統
+    <Description("系統内容")> 実能力計算結果確認_系統内容
+    <Description("リンク")> リンク
+    <Description("リンクの設定")> リンク_リンクの設定
+    <Description("リンク系統一覧")> リンク_リンク系統一覧
+    <Description("コメント")> コメント
+    <Description("プロパティ")> コメント_プロパティ
+    <Description("コメントの移動")> コメント_コメントの移動
+    <Description("コメントの削除")> コメント_コメントの削除
+    <Description("インポートとエクスポート")> インポートとエクスポート
+    <Description("エクスポート")> エクスポート
+    <Description("テキスト")> エクスポート_テキスト
+    <Description("DXF")> エクスポート_DXF
+    <Description("インポート")> インポート
+    <Description("環境設定")> 環境設定
+    <Description("環境設定")> 環境設定_環境設定
+    <Description("環境設定の全般")> 環境設定_環境設定の全般
+    <Description("環境設定のその他")> 環境設定_環境設定のその他
+    <Description("印刷")> 印刷
+    <Description("印刷")> 印刷_印刷
+    <Description("系統図印刷項目の編集")> 印刷_系統図印刷項目の編集
+    <Description("印刷プレビュー")> 印刷_印刷プレビュー
+    <Description("その他の画面")> その他の画面
+    <Description("バージョン情報")> バージョン情報
+End Enum

@@ -1,0 +1,56 @@
+Partial Public Class IndoorUnitProperty
+    Inherits DialogBaseBase
+
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents _roomComboBox As System.Windows.Forms.ComboBox
+    Friend WithEvents _locatRoomsButton As System.Windows.Forms.Button
+    Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
+    Friend WithEvents _iuNameTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents _fanSpeedComboBox As System.Windows.Forms.ComboBox
+    Friend WithEvents _typeComboBox As System.Windows.Forms.ComboBox
+    Friend WithEvents _modelComboBox As System.Windows.Forms.ComboBox
+    Friend WithEvents _controlsGroupBox As System.Windows.Forms.GroupBox
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents _groupLabel As System.Windows.Forms.Label
+    Friend WithEvents _ctlFollowerRadioButton As System.Windows.Forms.RadioButton
+    Friend WithEvents _ctlHeaderRadioButton As System.Windows.Forms.RadioButton
+    Friend WithEvents _ctlIndividualRadioButton As System.Windows.Forms.RadioButton
+    Friend WithEvents _scheduleComboBox As System.Windows.Forms.ComboBox
+    Friend WithEvents _groupInfoButton As System.Windows.Forms.Button
+    Friend WithEvents _scheduleCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents _requireGroupBox As System.Windows.Forms.GroupBox
+    Friend WithEvents _excludeAutoSizeCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents _reqHeatLabel As System.Windows.Forms.Label
+    Friend WithEvents _reqSensabel As System.Windows.Forms.Label
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents _requiredHeatingNumericUpDown As System.Windows.Forms.NumericUpDown
+    Friend WithEvents _requiredSebsibleNumericUpDown As System.Windows.Forms.NumericUpDown
+    Friend WithEvents _requiredCoolingNumericUpDown As System.Windows.Forms.NumericUpDown
+    Friend WithEvents _designCondiGroupBox As System.Windows.Forms.GroupBox
+    Friend WithEvents _rhLabel As System.Windows.Forms.Label
+    Friend WithEvents _coolWBLabel As System.Windows.Forms.Label
+    Friend WithEvents _coolDBLabel As System.Windows.Forms.Label
+    Friend WithEvents _heatDBLabel As System.Windows.Forms.Label
+    Friend WithEvents _rhCoolingUpDown As System.Windows.Forms.NumericUpDown
+    Friend WithEvents _wbCoolingUpDown As System.Windows.Forms.NumericUpDown
+    Friend WithEvents _dbHeatingUpDown As System.Windows.Forms.NumericUpDown
+    Friend WithEvents _pipeLengthGroupBox As System.Windows.Forms.GroupBox
+    Friend WithEvents Label51 As System.Windows.Forms.Label
+    Friend WithEvents _lengthLabel2 As System.Windows.Forms.Label
+    Friend WithEvents _lengthLabel1 As System.Windows.Forms.Label
+    Friend WithEvents Label33 As System.Windows.Forms.Label
+    Friend WithEvents Label21 As System.Windows.Forms.Label
+    Friend WithEvents Label20 As System.Windows.Forms.Label
+    Friend WithEvents Label19 As System.Windows.Forms.Label
+    Friend WithEvents Label18 As System.Windows.Forms.Label
+    Friend WithEvents _equivalentLengthUpDown As System.Windows.Forms.NumericUpDown
+    Friend WithEvents _bendCountLongUpDown As System.Windows.Forms.NumericUpDown
+    Friend WithEvents _bendCountNormalUpDown As System.Windows.Forms.NumericUpDown
+    Friend WithEvents _equivalentRatioUpDown As System.Windows.Forms.NumericUpDown
+End Class

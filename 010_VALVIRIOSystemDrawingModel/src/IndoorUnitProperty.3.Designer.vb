@@ -1,0 +1,66 @@
+Partial Public Class IndoorUnitProperty
+    Inherits DialogBaseBase
+
+    Friend WithEvents _pipeLengthNumUpDown As System.Windows.Forms.NumericUpDown
+    Friend WithEvents _ratioAutoButton As System.Windows.Forms.Button
+    Friend WithEvents _elevationGroupBox As System.Windows.Forms.GroupBox
+    Friend WithEvents _infoGroupBox As System.Windows.Forms.GroupBox
+    Friend WithEvents _capacityLabel12 As System.Windows.Forms.Label
+    Friend WithEvents _capacityLabel11 As System.Windows.Forms.Label
+    Friend WithEvents _capacityLabel10 As System.Windows.Forms.Label
+    Friend WithEvents _capacityLabel9 As System.Windows.Forms.Label
+    Friend WithEvents _capacityLabel8 As System.Windows.Forms.Label
+    Friend WithEvents _capacityLabel6 As System.Windows.Forms.Label
+    Friend WithEvents _capacityLabel5 As System.Windows.Forms.Label
+    Friend WithEvents _capacityLabel4 As System.Windows.Forms.Label
+    Friend WithEvents Label36 As System.Windows.Forms.Label
+    Friend WithEvents Label35 As System.Windows.Forms.Label
+    Friend WithEvents Label34 As System.Windows.Forms.Label
+    Friend WithEvents Label30 As System.Windows.Forms.Label
+    Friend WithEvents Label29 As System.Windows.Forms.Label
+    Friend WithEvents Label28 As System.Windows.Forms.Label
+    Friend WithEvents _capabillitySensLabel As System.Windows.Forms.Label
+    Friend WithEvents _capabilityCoolLabel As System.Windows.Forms.Label
+    Friend WithEvents _capabilityHeatLabel As System.Windows.Forms.Label
+    Friend WithEvents Label24 As System.Windows.Forms.Label
+    Friend WithEvents Label23 As System.Windows.Forms.Label
+    Friend WithEvents _capaCodeTitleLabel As System.Windows.Forms.Label
+    Friend WithEvents _pmvKitGroupBox As System.Windows.Forms.GroupBox
+    Friend WithEvents _lengthLabel4 As System.Windows.Forms.Label
+    Friend WithEvents _lengthLabel3 As System.Windows.Forms.Label
+    Friend WithEvents _pmvLengthLabel1 As System.Windows.Forms.Label
+    Friend WithEvents _pmvElevationLabel1 As System.Windows.Forms.Label
+    Friend WithEvents _pmvKitConnectCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents _pmvKitPipeNumericUpDown As System.Windows.Forms.NumericUpDown
+    Friend WithEvents _pmvKitElevationNumericUpDown As System.Windows.Forms.NumericUpDown
+    Friend WithEvents _panelComboBox As System.Windows.Forms.ComboBox
+    Friend WithEvents _okButton As System.Windows.Forms.Button
+    Friend WithEvents _cancelButton As System.Windows.Forms.Button
+    Friend WithEvents _indoorUnitImagePictureBox As System.Windows.Forms.PictureBox
+    Friend WithEvents _correctedHeatingLabel As System.Windows.Forms.Label
+    Friend WithEvents _correctedSensibleLabel As System.Windows.Forms.Label
+    Friend WithEvents _correctedCoolingLabel As System.Windows.Forms.Label
+    Friend WithEvents _heatingCapabillityLabel As System.Windows.Forms.Label
+    Friend WithEvents _sensibleCapabillityLabel As System.Windows.Forms.Label
+    Friend WithEvents _coolingCapabillityLabel As System.Windows.Forms.Label
+    Friend WithEvents _ratedHeatingLabel As System.Windows.Forms.Label
+    Friend WithEvents _ratedSensibleLabel As System.Windows.Forms.Label
+    Friend WithEvents _ratedCoolingLabel As System.Windows.Forms.Label
+    Friend WithEvents _capacityCodeLabel As System.Windows.Forms.Label
+    Friend WithEvents _coolingErrLabel As System.Windows.Forms.Label
+    Friend WithEvents _sensibleErrLabel As System.Windows.Forms.Label
+    Friend WithEvents _heatingErrLabel As System.Windows.Forms.Label
+    Friend WithEvents _groupComboBox As System.Windows.Forms.ComboBox
+    Friend WithEvents _fanSpeedButton As System.Windows.Forms.Button
+    Friend WithEvents _lengthLabel5 As System.Windows.Forms.Label
+    Friend WithEvents _elevationNumericUpDown As System.Windows.Forms.NumericUpDown
+    Friend WithEvents _debugActualCapacityButton As System.Windows.Forms.Button
+    Friend WithEvents _bottomPanel As System.Windows.Forms.Panel
+    Friend WithEvents _pmvElevationLabel2 As System.Windows.Forms.Label
+    Friend WithEvents _pmvLengthLabel2 As System.Windows.Forms.Label
+    Friend WithEvents _capacityLabel3 As System.Windows.Forms.Label
+    Friend WithEvents _capacityLabel2 As System.Windows.Forms.Label
+    Friend WithEvents _capacityLabel1 As System.Windows.Forms.Label
+    Friend WithEvents _dbCoolingUpDown As System.Windows.Forms.NumericUpDown
+
+End Class
