@@ -77,7 +77,8 @@ namespace Belnedex.ExBook.EC
             Top = 1,        // 上罫線
             Bottom,         // 下罫線
             Left,           // 左罫線
-            Right           // 右罫線
+            Right,          // 右罫線
+            All             // 上下左右の罫線
         }
 
         // 改ページ列情報
@@ -1136,6 +1137,13 @@ namespace Belnedex.ExBook.EC
                     {
                         this.XlBook.Pos(colIndex, rowIndex).Attr.LineLeft(GetBorderStyle(line), color);
                     }
+                    break;
+
+                case Borders.All:
+                    this.SetLineStyle(rowIndex, colIndex, Borders.Top, line, color);
+                    this.SetLineStyle(rowIndex, colIndex, Borders.Bottom, line, color);
+                    this.SetLineStyle(rowIndex, colIndex, Borders.Left, line, color);
+                    this.SetLineStyle(rowIndex, colIndex, Borders.Right, line, color);
                     break;
 
                 default:

@@ -930,7 +930,7 @@ Public MustInherit Class ReportSheet
             For i As Integer = 0 To exSheet.PageCols - 1 Step 1
                 ' The double line goes under the last row before the boundary; when nothing was
                 ' padded, that is row - 1.
-                exSheet.Cell(row + addRowCnt - 1, i).Attr.LineBottom(ExcelCreator6.xlBorderStyle.xlBorderDouble, Color.Black)
+                exSheet.Cell(row + addRowCnt - 1, i).Attr.LineBottom(ExcelCreator6.xlBorderStyle.xlLineDouble, Color.Black)
             Next
         End If
 

@@ -209,7 +209,7 @@ Public Class ReportSheetOf_03
                     Dim attr As XlsCellAttr = exSheet.XlBook.Pos(indexSidePageCol, indexRow + OffsetRow, indexSpaceCol, indexRow + OffsetRow + 1).Attr
                     attr.FontColor() = Color.Red
                     attr.FontStyle() = xlFontStyle.fsBold
-                    attr.LineBottom(xlBorderStyle.lsNormal, Color.Black)
+                    attr.LineBottom(xlBorderStyle.xlLineThin, Color.Black)
                     Call exSheet.JointCell(indexSidePageCol, indexRow + OffsetRow, indexSubCol, indexRow + OffsetRow + 1)
 
                 Else
@@ -217,7 +217,7 @@ Public Class ReportSheetOf_03
                     Dim attr As XlsCellAttr = exSheet.XlBook.Pos(indexSubCol, indexRow + OffsetRow, indexSpaceCol, indexRow + OffsetRow + 1).Attr
                     attr.FontColor() = Color.Black
                     attr.FontStyle() = xlFontStyle.fsNormal
-                    attr.LineBottom(xlBorderStyle.lsNormal, Color.Black)
+                    attr.LineBottom(xlBorderStyle.xlLineThin, Color.Black)
 
                     Call exSheet.JointCell(indexSidePageCol, indexRow + OffsetRow, indexSidePageCol, indexRow + OffsetRow + 1)
                     Call exSheet.JointCell(indexSubCol, indexRow + OffsetRow, indexSubCol, indexRow + OffsetRow + 1)

@@ -242,28 +242,28 @@ Public Class ReportSheetOf_04
 
                         If i = 0 Then
                             '第２行省略可能です。
-                            exSheet.SetLineStyle(valueRow, valueCol, ExSheet.Borders.TopLine, ExSheet.BorderStyles.NullLine, Color.Black)
+                            exSheet.SetLineStyle(valueRow, valueCol, ExSheet.Borders.Top, ExSheet.BorderStyles.Thin, Color.Black)
                         End If
 
                         '第1，3行省略可能です。
-                        exSheet.SetLineStyle(valueRow, valueCol, ExSheet.Borders.LeftLine, ExSheet.BorderStyles.NullLine, Color.Black)
-                        exSheet.SetLineStyle(valueRow, valueCol, ExSheet.Borders.RightLine, ExSheet.BorderStyles.NullLine, Color.Black)
+                        exSheet.SetLineStyle(valueRow, valueCol, ExSheet.Borders.Left, ExSheet.BorderStyles.Thin, Color.Black)
+                        exSheet.SetLineStyle(valueRow, valueCol, ExSheet.Borders.Right, ExSheet.BorderStyles.Thin, Color.Black)
 
                         If i = rowCnt - 1 Then
                             '最終行下線を描画します。
-                            exSheet.SetLineStyle(valueRow, valueCol, ExSheet.Borders.BottomLine, ExSheet.BorderStyles.NullLine, Color.Black)
+                            exSheet.SetLineStyle(valueRow, valueCol, ExSheet.Borders.Bottom, ExSheet.BorderStyles.Thin, Color.Black)
                         End If
                     Next
                 Else
                     For i As Integer = 0 To 2
                         If i = 0 Then
-                            exSheet.SetLineStyle(valueStartRow + i, valueCol, ExSheet.Borders.TopLine, ExSheet.BorderStyles.NullLine, Color.Black)
+                            exSheet.SetLineStyle(valueStartRow + i, valueCol, ExSheet.Borders.Top, ExSheet.BorderStyles.Thin, Color.Black)
                         End If
 
-                        exSheet.SetLineStyle(valueStartRow + i, valueCol, ExSheet.Borders.LeftLine, ExSheet.BorderStyles.NullLine, Color.Black)
-                        exSheet.SetLineStyle(valueStartRow + i, valueCol, ExSheet.Borders.RightLine, ExSheet.BorderStyles.NullLine, Color.Black)
+                        exSheet.SetLineStyle(valueStartRow + i, valueCol, ExSheet.Borders.Left, ExSheet.BorderStyles.Thin, Color.Black)
+                        exSheet.SetLineStyle(valueStartRow + i, valueCol, ExSheet.Borders.Right, ExSheet.BorderStyles.Thin, Color.Black)
                         If i = 2 Then
-                            exSheet.SetLineStyle(valueStartRow + i, valueCol, ExSheet.Borders.BottomLine, ExSheet.BorderStyles.NullLine, Color.Black)
+                            exSheet.SetLineStyle(valueStartRow + i, valueCol, ExSheet.Borders.Bottom, ExSheet.BorderStyles.Thin, Color.Black)
                         End If
                     Next
                 End If
@@ -534,7 +534,7 @@ Public Class ReportSheetOf_04
 
         Dim period As String = "."
 
-        If Me._root.Language = LanguageResources.J Then
+        If Me._root.Language = LanguageResources.Japanese Then
             period = "。"
         End If
 

@@ -765,7 +765,7 @@ Public Class ReportSheetOf_05
                     exSheet.SetValue(Ckey.TotalRefrigerantChargeAmountRemarks, offsets(outputOffset), 0, trcaItemValue.remarks)
                     Dim c As Integer = exSheet.GetCol(Ckey.TotalRefrigerantChargeAmountRemarks)
                     Dim r As Integer = exSheet.GetRow(Ckey.TotalRefrigerantChargeAmountRemarks) + offsets(outputOffset)
-                    exSheet.XlBook.Pos(c, r, c, r).Attr.FontStyle = xlFontStyle.Bold
+                    exSheet.XlBook.Pos(c, r, c, r).Attr.FontStyle = xlFontStyle.fsBold
                     exSheet.XlBook.Pos(c, r).Attr.Fit = True
                 End If
 
@@ -838,7 +838,7 @@ Public Class ReportSheetOf_05
                     exSheet.SetValue(Ckey.TotalRefrigerantChargeAmountRemarks, offsets(outputOffset), 0, trcaItemValue.remarks)
                     Dim c As Integer = exSheet.GetCol(Ckey.TotalRefrigerantChargeAmountRemarks)
                     Dim r As Integer = exSheet.GetRow(Ckey.TotalRefrigerantChargeAmountRemarks) + offsets(outputOffset)
-                    exSheet.XlBook.Pos(c, r, c, r).Attr.FontStyle = xlFontStyle.Bold
+                    exSheet.XlBook.Pos(c, r, c, r).Attr.FontStyle = xlFontStyle.fsBold
                     exSheet.XlBook.Pos(c, r).Attr.Fit = True
                 End If
 
@@ -868,7 +868,7 @@ Public Class ReportSheetOf_05
         Dim cls As Integer = exSheet.GetCol(Ckey.TotalRefrigerantChargeAmountRefrigerant)
         Dim cle As Integer = exSheet.GetCol(Ckey.TotalRefrigerantChargeAmountAmount)
         Dim row As Integer = exSheet.GetRow(Ckey.TotalRefrigerantChargeAmountAmount) + offset
-        exSheet.XlBook.Pos(cls, row, cle, row).Attr.FontStyle = xlFontStyle.Bold
+        exSheet.XlBook.Pos(cls, row, cle, row).Attr.FontStyle = xlFontStyle.fsBold
         exSheet.XlBook.Pos(cls, row, cls, row).Attr.PosHorz = xlPosHorz.Right
     End Sub
 

@@ -934,7 +934,7 @@ Public Class ReportSheetOf_08
                     If Mode = Modes.Output Then
                         Dim colFrom As Integer = exSheet.GetCol(Ckey.FloorInformationFloor)
                         Dim colTo As Integer = exSheet.GetCol(Ckey.FloorInformationCoolingRH)
-                        exSheet.XlBook.Pos(colFrom, curRow, colTo, curRow).Attr.LineBottom(ExcelCreator6.xlBorderStyle.xbsThin, Color.LightGray)
+                        exSheet.XlBook.Pos(colFrom, curRow, colTo, curRow).Attr.LineBottom(ExcelCreator6.xlBorderStyle.xlLineThin, Color.LightGray)
                     End If
                 End If
             Next
@@ -1115,7 +1115,7 @@ Public Class ReportSheetOf_08
                 exSheet.SetValue(Ckey.SE_Areab, offsets(ctr), 0, rpRiValue.Areab)
                 exSheet.SetValue(Ckey.SE_Areac, offsets(ctr), 0, rpRiValue.Areac)
 
-                exSheet.XlBook.Pos(excelCol, excelRow + offsets(ctr), ec_endX, excelRow + offsets(ctr)).Attr.LineBottom(ExcelCreator6.xlBorderStyle.xbsThin, Color.LightGray)
+                exSheet.XlBook.Pos(excelCol, excelRow + offsets(ctr), ec_endX, excelRow + offsets(ctr)).Attr.LineBottom(ExcelCreator6.xlBorderStyle.xlLineThin, Color.LightGray)
 
                 ctr += 1
 
@@ -1138,7 +1138,7 @@ Public Class ReportSheetOf_08
                 exSheet.SetValue(Ckey.SE2_SafetyEquipment, offsets(ctr), 0, rpRiValue.SafetyEquipment)
                 exSheet.SetValue(Ckey.SE2_SafetyMeasurement, offsets(ctr), 0, rpRiValue.SafetyMeasurement)
 
-                exSheet.XlBook.Pos(excelCol, excelRow + offsets(ctr), ec_endX, excelRow + offsets(ctr)).Attr.LineBottom(ExcelCreator6.xlBorderStyle.xbsThin, Color.LightGray)
+                exSheet.XlBook.Pos(excelCol, excelRow + offsets(ctr), ec_endX, excelRow + offsets(ctr)).Attr.LineBottom(ExcelCreator6.xlBorderStyle.xlLineThin, Color.LightGray)
 
                 ctr += 1
             Next
@@ -1203,7 +1203,7 @@ Public Class ReportSheetOf_08
 
                 End If
                 '行罫線
-                exSheet.XlBook.Pos(excelCol, excelRow + offsets(ctr - 1), ec_endX, excelRow + offsets(ctr - 1)).Attr.LineBottom(ExcelCreator6.xlBorderStyle.xbsThin, Color.LightGray)
+                exSheet.XlBook.Pos(excelCol, excelRow + offsets(ctr - 1), ec_endX, excelRow + offsets(ctr - 1)).Attr.LineBottom(ExcelCreator6.xlBorderStyle.xlLineThin, Color.LightGray)
 
             Next
         End If
@@ -1350,7 +1350,7 @@ Public Class ReportSheetOf_08
                     If Mode = Modes.Output Then
                         Dim colF As Integer = exSheet.GetCol(Ckey.FloorInformationFloor)
                         Dim colT As Integer = exSheet.GetCol(Ckey.FloorInformationCoolingRH)
-                        exSheet.XlBook.Pos(colF, absRowDtl + (offsetDtl - 1), colT, absRowDtl + (offsetDtl - 1)).Attr.LineBottom(ExcelCreator6.xlBorderStyle.xbsNone, Color.LightGray)
+                        exSheet.XlBook.Pos(colF, absRowDtl + (offsetDtl - 1), colT, absRowDtl + (offsetDtl - 1)).Attr.LineBottom(ExcelCreator6.xlBorderStyle.xlLineNone, Color.LightGray)
                         Dim mergeCKeys As New List(Of Integer) From {Ckey.FloorInformationFloor,
                                                                      Ckey.FloorInformationRoomName,
                                                                      Ckey.FloorInformationIndoorUnitsName,
@@ -1377,7 +1377,7 @@ Public Class ReportSheetOf_08
                     ' blanked for rows after the second start there too.
                     Dim colF As Integer = exSheet.GetCol(Ckey.FloorInformationCoolingDB) - 2
                     Dim colT As Integer = exSheet.GetCol(Ckey.FloorInformationCoolingRH)
-                    exSheet.XlBook.Pos(colF, absRowDtl, colT, absRowDtl).Attr.LineBottom(ExcelCreator6.xlBorderStyle.xbsThin, Color.LightGray)
+                    exSheet.XlBook.Pos(colF, absRowDtl, colT, absRowDtl).Attr.LineBottom(ExcelCreator6.xlBorderStyle.xlLineThin, Color.LightGray)
 
                 End If
 
@@ -1391,7 +1391,7 @@ Public Class ReportSheetOf_08
 
                     Dim colF As Integer = exSheet.GetCol(Ckey.FloorInformationFloor)
                     Dim colT As Integer = exSheet.GetCol(Ckey.FloorInformationCoolingRH)
-                    exSheet.XlBook.Pos(colF, absRowDtl, colT, absRowDtl).Attr.LineBottom(ExcelCreator6.xlBorderStyle.xbsNone, Color.LightGray)
+                    exSheet.XlBook.Pos(colF, absRowDtl, colT, absRowDtl).Attr.LineBottom(ExcelCreator6.xlBorderStyle.xlLineNone, Color.LightGray)
 
                     Dim mergeCols As New List(Of Integer) From {exSheet.GetCol(Ckey.FloorInformationCoolingDB) - 2,
                                                                 exSheet.GetCol(Ckey.FloorInformationCoolingDB),
@@ -1425,7 +1425,7 @@ Public Class ReportSheetOf_08
         If Mode = Modes.Output Then
             Dim colF As Integer = exSheet.GetCol(Ckey.FloorInformationRoomName)
             Dim colT As Integer = exSheet.GetCol(Ckey.FloorInformationCoolingRH)
-            exSheet.XlBook.Pos(colF, absRowDtl - 1, colT, absRowDtl - 1).Attr.LineBottom(ExcelCreator6.xlBorderStyle.xbsThin, Color.LightGray)
+            exSheet.XlBook.Pos(colF, absRowDtl - 1, colT, absRowDtl - 1).Attr.LineBottom(ExcelCreator6.xlBorderStyle.xlLineThin, Color.LightGray)
 
         End If
         Return retOffset
@@ -1507,8 +1507,8 @@ Public Class ReportSheetOf_08
                 If ctr > 2 Then
                     ec_endX = exSheet.GetCol(Ckey.RoomDetailsCoolingRH)
                 End If
-                exSheet.XlBook.Pos(ec_startX, absRowDtl - 1, ec_endX, absRowDtl - 1).Attr.LineBottom(ExcelCreator6.xlBorderStyle.xbsNone, Color.LightGray)
-                exSheet.XlBook.Pos(ec_startX, absRowDtl, ec_endX, absRowDtl).Attr.LineTop(ExcelCreator6.xlBorderStyle.xbsNone, Color.LightGray)
+                exSheet.XlBook.Pos(ec_startX, absRowDtl - 1, ec_endX, absRowDtl - 1).Attr.LineBottom(ExcelCreator6.xlBorderStyle.xlLineNone, Color.LightGray)
+                exSheet.XlBook.Pos(ec_startX, absRowDtl, ec_endX, absRowDtl).Attr.LineTop(ExcelCreator6.xlBorderStyle.xlLineNone, Color.LightGray)
 
                 ' These are fixed sheet column numbers, not cell keys. They move with nothing
                 ' else, so they must be kept in step with the sheet layout by hand.

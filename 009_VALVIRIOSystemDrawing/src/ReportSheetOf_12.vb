@@ -628,10 +628,10 @@ Public Class ReportSheetOf_12
     End Sub
 
     Private Sub SetLegendFrame(exSheet As ExSheet, sx As Integer, sy As Integer, ex As Integer, ey As Integer)
-        exSheet.XlBook.Pos(sx, sy, ex, sy).Attr.LineTop(xlBorderStyle.xlThin, Color.Black)
-        exSheet.XlBook.Pos(sx, sy, sx, ey).Attr.LineLeft(xlBorderStyle.xlThin, Color.Black)
-        exSheet.XlBook.Pos(ex, sy, ex, ey).Attr.LineRight(xlBorderStyle.xlThin, Color.Black)
-        exSheet.XlBook.Pos(sx, ey, ex, ey).Attr.LineBottom(xlBorderStyle.xlThin, Color.Black)
+        exSheet.XlBook.Pos(sx, sy, ex, sy).Attr.LineTop(xlBorderStyle.xlLineThin, Color.Black)
+        exSheet.XlBook.Pos(sx, sy, sx, ey).Attr.LineLeft(xlBorderStyle.xlLineThin, Color.Black)
+        exSheet.XlBook.Pos(ex, sy, ex, ey).Attr.LineRight(xlBorderStyle.xlLineThin, Color.Black)
+        exSheet.XlBook.Pos(sx, ey, ex, ey).Attr.LineBottom(xlBorderStyle.xlLineThin, Color.Black)
     End Sub
 
     ''' <summary>
@@ -674,7 +674,7 @@ Public Class ReportSheetOf_12
     ''' </summary>
     Private Sub SetStyleCell(exSheet As ExSheet)
         For Each p As Point In Me._BoldCells
-            exSheet.Cell(p.Y, p.X).Attr.FontStyle = xlFontStyle.xlBold
+            exSheet.Cell(p.Y, p.X).Attr.FontStyle = xlFontStyle.fsBold
         Next
         Me._BoldCells = New List(Of Point)
         For Each item As KeyValuePair(Of Point, Color) In Me._ColorCells

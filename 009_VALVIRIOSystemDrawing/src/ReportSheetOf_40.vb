@@ -335,10 +335,10 @@ Public Class ReportSheetOf_40
             ' gets no bottom line, so the block's outer edges stay as they were. A single row gets
             ' neither line.
             If ix > 0 Then
-                attr.LineTop(xlBorderStyle.bsThin, Color.Black)
+                attr.LineTop(xlBorderStyle.xlLineThin, Color.Black)
             End If
             If ix < detailOffsets.Count - 1 Then
-                attr.LineBottom(xlBorderStyle.bsThin, Color.Black)
+                attr.LineBottom(xlBorderStyle.xlLineThin, Color.Black)
             End If
 
             ix += 1
@@ -405,10 +405,10 @@ Public Class ReportSheetOf_40
             ' row.
             Dim attr = exSheet.XlBook.Pos(zeroC, zeroR + detailOffsets(ix), maxC, zeroR + detailOffsets(ix)).Attr
             If ix > 0 Then
-                attr.LineTop(xlBorderStyle.bsThin, Color.Black)
+                attr.LineTop(xlBorderStyle.xlLineThin, Color.Black)
             End If
             If ix < detailOffsets.Count - 1 Then
-                attr.LineBottom(xlBorderStyle.bsThin, Color.Black)
+                attr.LineBottom(xlBorderStyle.xlLineThin, Color.Black)
             End If
 
             ix += 1

@@ -911,7 +911,7 @@ Public Class ReportSheetOf_41
             ' bottom line. With nothing written, this is the row above the detail row.
             For ic As Integer = 0 To Me._dtlColCnt
                 .SetLineStyle(Me._dtlRow + Me._offsetRow - 1, ic, Belnedex.ExBook.EC.ExSheet.Borders.Bottom,
-                            Belnedex.ExBook.EC.ExSheet.BorderStyles.TypeContinuousThin, System.Drawing.Color.Black)
+                            Belnedex.ExBook.EC.ExSheet.BorderStyles.Thin, System.Drawing.Color.Black)
             Next
             ' This must stay the last step. Row deletion and border drawing above use the
             ' detail column range before any column is removed.
@@ -952,7 +952,7 @@ Public Class ReportSheetOf_41
             If firstLoop Then
                 For idx As Integer = 0 To Me._dtlColCnt
                     .SetLineStyle(Me._dtlRow + offsetRow, idx, Belnedex.ExBook.EC.ExSheet.Borders.Top,
-                                      Belnedex.ExBook.EC.ExSheet.BorderStyles.TypeContinuousThin, System.Drawing.Color.Black)
+                                      Belnedex.ExBook.EC.ExSheet.BorderStyles.Thin, System.Drawing.Color.Black)
                 Next
                 firstLoop = False
             End If
@@ -1829,7 +1829,7 @@ Public Class ReportSheetOf_41
 
         For i As Integer = 1 To setRow
             exSheet.SetLineStyle(i, colIndex, borders,
-                                      Belnedex.ExBook.EC.ExSheet.BorderStyles.TypeContinuousThin, System.Drawing.Color.Black)
+                                      Belnedex.ExBook.EC.ExSheet.BorderStyles.Thin, System.Drawing.Color.Black)
         Next
     End Sub
 

@@ -1395,7 +1395,7 @@ Public Class ReportSheetOf_09 : Inherits ReportSheet
     ''' </summary>
     Private Sub SetStyleCell(exSheet As Belnedex.ExBook.EC.ExSheet)
         For Each c In _BoldCells
-            exSheet.Cell(c.Y, c.X).Attr.FontStyle = xlFontStyle.xlFontBold
+            exSheet.Cell(c.Y, c.X).Attr.FontStyle = xlFontStyle.fsBold
         Next
         _BoldCells = New List(Of Point)
 

@@ -460,7 +460,7 @@ Public Class ReportSheetOf_14 : Inherits ReportSheet
 
     Private Sub SetStyleCell(exSheet As ExSheet)
         For Each pt As Point In _BoldCells
-            exSheet.Cell(pt.Y, pt.X).Attr.FontStyle = ExcelCreator6.xlFontStyle.Bold
+            exSheet.Cell(pt.Y, pt.X).Attr.FontStyle = ExcelCreator6.xlFontStyle.fsBold
         Next
         _BoldCells = New List(Of Point)
 
