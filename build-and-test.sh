@@ -1,14 +1,16 @@
 #!/usr/bin/env bash
-# Builds every project of VALVIRIO.sln, then runs each test assembly under Mono (and Xvfb where there is no display).
+# Builds every project of VALVIRIO.sln, then runs each test assembly under Mono (under one Xvfb where there is no display).
 set -euo pipefail
 cd "$(dirname "$0")"
-dotnet build VALVIRIO.sln -nologo -v:q -clp:ErrorsOnly
+if [ "${1:-}" != "--tests-only" ]; then
+  dotnet build VALVIRIO.sln -nologo -v:q -clp:ErrorsOnly
+  [ -n "${DISPLAY:-}" ] || exec xvfb-run -a -s "-screen 0 1280x1024x24" "$0" --tests-only
+fi
 export MONO_IOMAP=all
 runner=$(ls "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
-run() { if [ -n "${DISPLAY:-}" ]; then "$@"; else xvfb-run -a -s "-screen 0 1280x1024x24" "$@"; fi; }
 passed=0; failed=0; status=0
 for dll in tests/*/bin/Debug/*.Tests.dll; do
-  out=$(run mono "$runner" "$dll" -noshadow -parallel none 2>&1) || status=1
+  out=$(mono "$runner" "$dll" -noshadow -parallel none 2>&1) || status=1
   echo "$out"
   line=$(echo "$out" | grep -E 'Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+' | tail -1)
   t=$(echo "$line" | sed -E 's/.*Total: ([0-9]+).*/\1/'); f=$(echo "$line" | sed -E 's/.*Failed: ([0-9]+).*/\1/')

@@ -67,7 +67,7 @@ Public Class ExcelToResourceUtility
             Dim savePath As String = "Resouce.resx"
             'resx作成
             Try
-                Using res As New ResXResourceWriter(String.Format("{0}/{1}", forderPath.Trim("/"c), savePath))
+                Using res As New ResXResourceWriter(IO.Path.Combine(forderPath, savePath))
                     For Each key As String In resourceList.Keys
                         For Each resKv In resourceList(key)
                             res.AddResource(resKv.Key, resKv.Value)

@@ -248,7 +248,7 @@ Public Class ResourceUtility
     Public Sub WriteLanguageFile(Optional dataFilePath As String = "")
         Dim filePath As String = ""
         If dataFilePath IsNot Nothing AndAlso dataFilePath <> "" Then
-            filePath = dataFilePath & "\" & _LANG_FILENAME
+            filePath = IO.Path.Combine(dataFilePath, _LANG_FILENAME)
         Else
             filePath = _LANG_FILENAME
         End If
@@ -271,7 +271,7 @@ Public Class ResourceUtility
         Dim enumName As String = defaultValue
         Dim filePath As String = ""
         If dataFilePath IsNot Nothing AndAlso dataFilePath <> "" Then
-            filePath = dataFilePath & "\" & _LANG_FILENAME
+            filePath = IO.Path.Combine(dataFilePath, _LANG_FILENAME)
         Else
             filePath = _LANG_FILENAME
         End If
@@ -292,7 +292,7 @@ Public Class ResourceUtility
     Public Sub WriteDataTypeFile(Optional dataFilePath As String = "")
         Dim filePath As String = ""
         If dataFilePath IsNot Nothing AndAlso dataFilePath <> "" Then
-            filePath = dataFilePath & "\" & _DATATYPE_FILENAME
+            filePath = IO.Path.Combine(dataFilePath, _DATATYPE_FILENAME)
         Else
             filePath = _DATATYPE_FILENAME
         End If
@@ -315,7 +315,7 @@ Public Class ResourceUtility
         Dim enumId As DataType = defaultValue
         Dim filePath As String = ""
         If dataFilePath IsNot Nothing AndAlso dataFilePath <> "" Then
-            filePath = dataFilePath & "\" & _DATATYPE_FILENAME
+            filePath = IO.Path.Combine(dataFilePath, _DATATYPE_FILENAME)
         Else
             filePath = _DATATYPE_FILENAME
         End If
@@ -368,6 +368,8 @@ Public Class ResourceUtility
         Turkish
         Indonesia
         Vietnamese
+        Thai
+        Korean
     End Enum
     Public Enum FirstRegions
         None = -1

@@ -122,7 +122,7 @@ Public Class Root
         ' The same language string is parsed into two enums. Each one falls back to en
         ' independently when parsing fails.
         If [Enum].TryParse(Of MultiLanguageUtility.ResourceUtility.LanguageResources)(str, _language) = False Then
-            _language = MultiLanguageUtility.ResourceUtility.LanguageResources.en
+            _language = MultiLanguageUtility.ResourceUtility.LanguageResources.English
         End If
         l.LoadLanguageResource(_language)
 

@@ -304,11 +304,11 @@ Partial Public Class Application_Option
             End If
         End If
 
-        ' Only a master maintainer writes the data type. It is Work unless the test radio is
+        ' Only a master maintainer writes the data type. It is Production unless the test radio is
         ' checked.
         If _isMasterMaintener = True Then
             Dim dType As ResourceUtility.DataType
-            dType = ResourceUtility.DataType.Work
+            dType = ResourceUtility.DataType.Production
             If _testDataRadioButton.Checked = True Then
                 dType = ResourceUtility.DataType.Test
             End If

@@ -174,7 +174,7 @@ Partial Class Application_Option
         For Each languageName As String In [Enum].GetNames(GetType(MultiLanguageUtility.ResourceUtility.LanguageResources))
             Dim displayName As String = languageName
             Dim language As MultiLanguageUtility.ResourceUtility.LanguageResources = MultiLanguageUtility.ResourceUtility.GetInstance().ConvertStringToResourceEnum(languageName)
-            If language = MultiLanguageUtility.ResourceUtility.LanguageResources.Indonesian Then
+            If language = MultiLanguageUtility.ResourceUtility.LanguageResources.Indonesia Then
                 displayName = "Bahasa Indonesia"
             End If
             Select Case language
@@ -189,7 +189,7 @@ Partial Class Application_Option
                      MultiLanguageUtility.ResourceUtility.LanguageResources.Turkish,
                      MultiLanguageUtility.ResourceUtility.LanguageResources.Thai,
                      MultiLanguageUtility.ResourceUtility.LanguageResources.Vietnamese,
-                     MultiLanguageUtility.ResourceUtility.LanguageResources.Indonesian,
+                     MultiLanguageUtility.ResourceUtility.LanguageResources.Indonesia,
                      MultiLanguageUtility.ResourceUtility.LanguageResources.Korean
                 Case Else
                     Continue For

@@ -237,7 +237,7 @@ Partial Public Class TubingSystemErrorCheck
               ' Japanese output names the manager's model number and the JP link name, while
               ' other languages use "BMS" and the FC link name.
               Select Case _langUty.GetLanguageResource
-                Case MultiLanguageUtility.ResourceUtility.LanguageResources.ja
+                Case MultiLanguageUtility.ResourceUtility.LanguageResources.Japanese
                   errSubMessage = String.Format(errSubMessage, considerationCentralContollersImage.Master.ModelNumber, OldTCCLinkComMethod_JP, def1)
                 Case Else
                   errSubMessage = String.Format(errSubMessage, "BMS", OldTCCLinkComMethod_FC, def1)
