@@ -197,9 +197,9 @@ Public Class SdoDivideImage
 	''' </summary>
 	Public Sub DrawImage(ByVal device As SdoDevice, ByVal wps As SdoPointCollection, ByVal imageZoomQuality As ImageZoomQuality, ByVal imageAttr As ImageAttributes)
 		Dim destPs As Point() = New Point(2) {}
-		destPs(0) = device.GetDevicePoint(wps(3))
-		destPs(1) = device.GetDevicePoint(wps(2))
-		destPs(2) = device.GetDevicePoint(wps(0))
+		destPs(0) = device.GetDevicePoint(wps.Item(3))
+		destPs(1) = device.GetDevicePoint(wps.Item(2))
+		destPs(2) = device.GetDevicePoint(wps.Item(0))
 		Me.DrawImage(device.Graph, destPs, imageZoomQuality, imageAttr)
 	End Sub
 

@@ -134,7 +134,7 @@ Public Class SdoEllipseShape
                         ' Appending the first point closes the outline. WorkDatas must hold at
                         ' least one point here.
                         Dim ps As New SdoPointCollection(.WorkDatas)
-                        ps.Add(.WorkDatas(0))
+                        ps.Add(.WorkDatas.Item(0))
                         device.DrawLines(pen.Pen, ps)
                     End If
                 End If
@@ -160,7 +160,7 @@ Public Class SdoEllipseShape
             device.DrawEllipse(d.DrawPen, wp.X, wp.Y, wp.X + Width, wp.Y + Height)
         Else
             Dim ps As New SdoPointCollection(WorkDatas)
-            ps.Add(WorkDatas(0))
+            ps.Add(WorkDatas.Item(0))
 
             device.DrawLines(d.DrawPenOfBase, ps)
             device.DrawLines(d.DrawPen, ps)
@@ -186,7 +186,7 @@ Public Class SdoEllipseShape
                 wp.X + Width + offsetX, wp.Y + Height + offsetY)
         Else
             Dim ps As New SdoPointCollection(WorkDatas)
-            ps.Add(WorkDatas(0))
+            ps.Add(WorkDatas.Item(0))
             ps.Offset(offsetX, offsetY)
 
             device.DrawLines(d.DrawPen, ps)

@@ -307,15 +307,15 @@ Public Class SdoImageShape
                 ' At angle 0, WorkDatas(0) and WorkDatas(2) are opposite corners, as built by
                 ' RefreshBefore.
                 If imageShape.Angle = 0 Then
-                    device.DrawRectangle(pen.Pen, imageShape.WorkDatas(0), imageShape.WorkDatas(2))
+                    device.DrawRectangle(pen.Pen, imageShape.WorkDatas.Item(0), imageShape.WorkDatas.Item(2))
                 Else
                     ' When rotated, the outline is drawn edge by edge, and the last line
                     ' closes it back to the first point.
                     If imageShape.WorkDatas.Count > 0 Then
                         For i As Integer = 0 To imageShape.WorkDatas.Count - 2
-                            device.DrawLine(pen.Pen, imageShape.WorkDatas(i), imageShape.WorkDatas(i + 1))
+                            device.DrawLine(pen.Pen, imageShape.WorkDatas.Item(i), imageShape.WorkDatas.Item(i + 1))
                         Next
-                        device.DrawLine(pen.Pen, imageShape.WorkDatas(imageShape.WorkDatas.Count - 1), imageShape.WorkDatas(0))
+                        device.DrawLine(pen.Pen, imageShape.WorkDatas.Item(imageShape.WorkDatas.Count - 1), imageShape.WorkDatas.Item(0))
                     End If
                 End If
 
@@ -453,10 +453,10 @@ Public Class SdoImageShape
             imageZoomQuality As ImageZoomQuality, _
             imageAttr As ImageAttributes)
 
-        Dim leftTop As Point = device.GetDevicePoint(destWps(0))
-        Dim rightTop As Point = device.GetDevicePoint(destWps(1))
-        Dim rightBottom As Point = device.GetDevicePoint(destWps(2))
-        Dim leftBottom As Point = device.GetDevicePoint(destWps(3))
+        Dim leftTop As Point = device.GetDevicePoint(destWps.Item(0))
+        Dim rightTop As Point = device.GetDevicePoint(destWps.Item(1))
+        Dim rightBottom As Point = device.GetDevicePoint(destWps.Item(2))
+        Dim leftBottom As Point = device.GetDevicePoint(destWps.Item(3))
 
         Dim destPs(2) As Point
 
@@ -560,12 +560,12 @@ Public Class SdoImageShape
                 Dim destWps As SdoPointCollection = WorkDatas.Clone()
 
                 For i As Integer = 0 To destWps.Count - 1
-                    destWps(i).Offset(offsetX, offsetY)
+                    destWps.Item(i).Offset(offsetX, offsetY)
                 Next
 
                 ' The added closing point does not matter to DrawImage, which reads only the
                 ' first four points.
-                destWps.Add(destWps(0))
+                destWps.Add(destWps.Item(0))
 
                 If _image IsNot Nothing Then
                     Me.DrawImage(d.Device, destWps, _

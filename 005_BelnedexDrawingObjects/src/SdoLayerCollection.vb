@@ -622,7 +622,7 @@ Public Class SdoLayerCollection
     ''' <param name="text">項目名</param>
     ''' <param name="background">背景レイヤー・フラグ</param>
     ''' <returns>レイヤー／無い場合はNothing</returns>
-    Public Function ItemOfText(ByVal text As String, ByVal background As Boolean) As SdoLayer
+    Public Overloads Function ItemOfText(ByVal text As String, ByVal background As Boolean) As SdoLayer
         Dim layer As SdoLayer = Nothing
         Dim e As IEnumerator(Of SdoLayer) = Nothing
         Try

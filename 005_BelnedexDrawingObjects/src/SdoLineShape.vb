@@ -46,7 +46,7 @@ Public Class SdoLineShape
     Public Overrides Sub StandardDrawShape(ByVal shape As SdoShape, ByVal d As SdoShapeDrawArgs)
 
         ' --- 線無しの場合、処理を終える ---
-        If shape.LineDraw() = False Then
+        If shape.LineDraw = False Then
             Return
         End If
 

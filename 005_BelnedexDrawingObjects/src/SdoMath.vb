@@ -3,6 +3,10 @@
 ''' </summary>
 Public Class SdoMath
 
+    ''' <summary>45度と360度をラジアンで表した値</summary>
+    Public Const Degrees45 As Double = Math.PI / 4.0
+    Public Const Degrees360 As Double = Math.PI * 2.0
+
     ''' <summary>
     ''' ラジアン角度を度数法に変換する。
     ''' </summary>

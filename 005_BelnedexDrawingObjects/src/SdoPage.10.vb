@@ -3,19 +3,8 @@ Imports System.Windows.Forms
 Partial Public NotInheritable Class SdoPage
     Implements IDisposable
 
-    <NonSerialized()> _
-    Private _handScrolling As Boolean
-    <NonSerialized()> _
-    Private _mouseMoveLocation As SdoPoint              'マウスの移動したワールド座標
 
-    ''' <summary>アクションパラメータ</summary>
-    <NonSerialized()> _
-    Private _actionMode As SdoActionModes
 
-    <NonSerialized()> _
-    Private _actionMouseDownLocation As SdoPoint        'マウスを押したワールド座標
-    <NonSerialized()> _
-    Private _actionMouseMoveLocation As SdoPoint        'マウスの移動したワールド座標
 
 
 #Region "ウィンドウ操作"
@@ -236,7 +225,7 @@ Partial Public NotInheritable Class SdoPage
                         If args.Cancel Then Exit Sub
                         ' Closing onto the first vertex is only tried when no other snap was found
                         ' and at least three vertices exist.
-                        If (args.SearchFoundPointDatas.SnapType = SdoSnapTypes.なし) AndAlso
+                        If (args.SearchFoundPointDatas.SnapType = SdoSnapTypes.None) AndAlso
                                 (_activeActionShape IsNot Nothing) AndAlso
                                 (_activeActionShape.Vertexes.Count >= 3) Then
                             Dim hitTestRegion As New SdoRectRegion(
@@ -469,11 +458,11 @@ Partial Public NotInheritable Class SdoPage
                             size = SdoTools.RoundAngleDegrees(WW + WW2)
                         End If
 
-                        Dim pts As SdoPointCollection =
+                        Dim arcPts As SdoPointCollection =
                             SdoTools.CreateArcPoints(ptS, radiusValue, eshft, spos,
                             shape.CircleDivMinCount, shape.CircleDivMaxLineLength)
                         Try
-                            device.DrawLines(pen, pts)
+                            device.DrawLines(pen, arcPts)
                             device.DrawLine(pen, shape.Center, _actionMouseMoveLocation)
 
                             ' "F" & "1" is format F1: one decimal place, with the current

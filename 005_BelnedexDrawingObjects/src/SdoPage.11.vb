@@ -9,51 +9,10 @@ Imports System.Windows.Forms
 Partial Public NotInheritable Class SdoPage
     Implements IDisposable
 
-    <NonSerialized()> _
-    Private _gridVisible As Boolean
-    <NonSerialized()> _
-    Private _gridHorizonInterval As Double
-    <NonSerialized()> _
-    Private _gridVerticalInterval As Double
 
 #Region "マウス処理用"
-    <NonSerialized()> _
-    Private _actionMode As SdoActionModes
 
-    ''' <summary>マウスダウン時の座標。</summary>
-    <NonSerialized()> _
-    Private _actionMouseDownLocation As SdoPoint
-    ''' <summary>ドラッグ時のマウス最終座標。</summary>
-    <NonSerialized()> _
-    Private _actionMouseMoveLocation As SdoPoint
 
-    ''' <summary>貼り付け時に図形がマウスをポイントする時の基点。</summary>
-    <NonSerialized()> _
-    Private _pasteShapesPin As SdoPoint
-    ''' <summary>貼り付け時のX軸上の複数コピー配置アクティブフラグ。</summary>
-    <NonSerialized()> _
-    Private _pasteShapesExtensionOperationX As Boolean
-    ''' <summary>貼り付け時のY軸上の複数コピー配置アクティブフラグ。</summary>
-    <NonSerialized()> _
-    Private _pasteShapesExtensionOperationY As Boolean
-    ''' <summary>貼り付け時のX方向複数コピー配置間隔。</summary>
-    <NonSerialized()> _
-    Private _pasteShapesIntervalX As Double
-    ''' <summary>貼り付け時のY方向複数コピー配置間隔。</summary>
-    <NonSerialized()> _
-    Private _pasteShapesIntervalY As Double
-    ''' <summary>貼り付け時のX軸上のコピー数量。</summary>
-    <NonSerialized()> _
-    Private _pasteShapesCountX As Integer
-    ''' <summary>貼り付け時のY軸上のコピー数量。</summary>
-    <NonSerialized()> _
-    Private _pasteShapesCountY As Integer
-    ''' <summary>貼り付け時のx軸上の１ステップあたりの移動距離。</summary>
-    <NonSerialized()> _
-    Private _pasteShapesStepX As Double
-    ''' <summary>貼り付け時のy軸上の1ステップあたりの移動距離。</summary>
-    <NonSerialized()> _
-    Private _pasteShapesStepY As Double
 #End Region
 
 #Region "マウスアクション処理"
@@ -279,7 +238,7 @@ Partial Public NotInheritable Class SdoPage
                 ' This is reached only in the 円弧2 mode while the end handle is dragged.
                 ' Vertexes(1) is the angle origin, so _activeActionShape needs at least two
                 ' vertexes here.
-                Dim cp As SdoPoint = _activeActionShape.Vertexes(1)
+                Dim cp As SdoPoint = _activeActionShape.Vertexes.Item(1)
 
                 If SearchAngleSnapLine(cp, _
                                         .SearchPrevPoint, _

@@ -3,12 +3,6 @@ Imports System.Windows.Forms
 Partial Public NotInheritable Class SdoPage
 
 #Region "フィールド"
-    <NonSerialized()> Private _actionMouseDownLocation As SdoPoint
-    <NonSerialized()> Private _pasteShapesPin As SdoPoint
-    <NonSerialized()> Private _pasteShapesCountX As Integer
-    <NonSerialized()> Private _pasteShapesCountY As Integer
-    <NonSerialized()> Private _pasteShapesStepX As Double
-    <NonSerialized()> Private _pasteShapesStepY As Double
 #End Region
 
 #Region "メソッド"
@@ -104,7 +98,7 @@ Partial Public NotInheritable Class SdoPage
                 undoBuffer.AddLayer(SdoUndoActionTypes.Add, layer)
             Next
             For Each shape In e2.ShapeList
-                undoBuffer.AddShape(SdoUndoActionTypes.Add, shape.Key)
+                undoBuffer.AddShape(SdoUndoActionTypes.Add, shape.Key, False)
             Next
         Else
             For Each layer In pasteLayerList
@@ -438,16 +432,16 @@ Partial Public NotInheritable Class SdoPage
                     undoBuffer.AddLayer(SdoUndoActionTypes.Add, layer2)
                 Next
                 For Each shape In e2.ShapeList
-                    undoBuffer.AddShape(SdoUndoActionTypes.Add, shape.Key)
+                    undoBuffer.AddShape(SdoUndoActionTypes.Add, shape.Key, False)
                 Next
                 For Each shape In groupChildList
                     ' The children and the group are recorded as Edit before SetGroup changes
                     ' them, so undo restores their ungrouped state.
-                    undoBuffer.AddShape(SdoUndoActionTypes.Edit, shape.Key)
+                    undoBuffer.AddShape(SdoUndoActionTypes.Edit, shape.Key, False)
 
                 Next
 
-                undoBuffer.AddShape(SdoUndoActionTypes.Edit, group.Key)
+                undoBuffer.AddShape(SdoUndoActionTypes.Edit, group.Key, False)
 
 
                 If undoBuffer.Count <> 0 Then
@@ -500,9 +494,9 @@ Partial Public NotInheritable Class SdoPage
             For Each shape In e2.ShapeList
 
                 For Each Key In shape.ChildShapeKeys
-                    undoBuffer.AddShape(SdoUndoActionTypes.Edit, Key)
+                    undoBuffer.AddShape(SdoUndoActionTypes.Edit, Key, False)
                 Next
-                undoBuffer.AddShape(SdoUndoActionTypes.Edit, shape.Key)
+                undoBuffer.AddShape(SdoUndoActionTypes.Edit, shape.Key, False)
 
 
                 _selection.Remove(shape)
@@ -523,7 +517,7 @@ Partial Public NotInheritable Class SdoPage
                 ' applies items in reverse, so it first brings the group back with no children,
                 ' and then the Edit entries restore the children's parent keys and the group's
                 ' child list.
-                undoBuffer.AddShape(SdoUndoActionTypes.Delete, shape.Key)
+                undoBuffer.AddShape(SdoUndoActionTypes.Delete, shape.Key, False)
 
 
                 _shapes.Remove(shape, True)
@@ -816,7 +810,7 @@ Partial Public NotInheritable Class SdoPage
                             Dim orgShape = _shapes(shapeKey)
 
                             '現行の状態を
-                            Dim backBack = orgShape.Serialize()
+                            Dim backBack = orgShape.Serialize(False)
                             Dim preShapeKey = _shapes.PreviousKey(shapeKey)
 
                             Dim backShape = SdoShape.FromSerializeData(item.ShapeSerializeDatas)

@@ -49,93 +49,28 @@ Partial Public NotInheritable Class SdoPage
 	''' The executable file name and the product version joined by a dot, for example
 	''' "Editor.exe.1.2.0.0".
 	''' </summary>
-	Private _applicationID As String = Path.GetFileName(Application.ExecutablePath) & "." & Application.ProductVersion
+	Private _applicationID As String = IO.Path.GetFileName(Application.ExecutablePath) & "." & Application.ProductVersion
 
 #Region " Windowのコントロール構成 "
 
-	Private WindowPictureBoxFocus As Boolean = False
-	Private _windowScrollbarVisible As Boolean = True
 
 #End Region
 
 #Region " Dibデバイス定義 "
 
-	Private _isFrontDeviceActive As Boolean = False
-	Private _lineWidthDraw As Boolean = True
-	Private _lineWidthEdgeDraw As Boolean = False
-	Private _paper As Paper = SdoConstants.Papers(SdoPaperKeys.A4)
 	Private _paperScale As Double = 50
-	Private _paperOrientation As SdoPaperOrientations = SdoPaperOrientations.Landscape
-	Private _paperMarginPixel As PointF = SdoConstants.PaperMarginPixel
-	Private _paperOriginalSize As SizeF = SdoConstants.Papers(SdoPaperKeys.Original).GetSize(SdoPaperOrientations.Landscape)
-	Private _paperVisible As Boolean = True
-	Private _paperHeaderText As String = ""
-	Private _paperAnchor As AnchorStyles = AnchorStyles.None
-	Private _gridVisible As Boolean = False
-	Private _gridHorizonInterval As Double = 1000
-	Private _gridVerticalInterval As Double = 1000
-	Private _gridLineColor As Color = Color.FromArgb(204, 204, 204)
-	Private _gridLineStyle As DashStyle = DashStyle.Dot
-	Private _gridLineWidth As Double = 0
-	Private _gridStartingPointType As GridStartingPointTypes = GridStartingPointTypes.Zero
 
-	Private _zoom As Double = 100.0 ' 描画倍率
 
 #End Region
 
 #Region " 操作状態 "
 
-	Private _operationMode As SdoOperationModes = SdoOperationModes.Shape
-	Private _prePperationMode As SdoOperationModes = SdoOperationModes.Shape
-	Private _operationModeOfMouseDownTime As SdoOperationModes = SdoOperationModes.Shape
-	Private _handScrolling As Boolean = False
-	Private _areaZooming As Boolean = False
-	Private _mouseDownLocation As SdoPoint = New SdoPoint(0, 0)
-	Private _mouseDownShapeReleaseSelection As Boolean = False
-	Private _mouseMoveLocation As SdoPoint = New SdoPoint(0, 0)
-	Private _mouseDoubleClicked As Boolean = False
-	Private _actionMode As SdoActionModes = SdoActionModes.選択
-	Private _actionModeEnabled As Boolean = True
-	Private _actionModeOfMouseDownTime As SdoActionModes = SdoActionModes.選択
-	Private _isActionModeContinue As Boolean = True
-	Private _actionModeContinue As Boolean = False
-	Private _actionMouseDownButton As MouseButtons = MouseButtons.None
-	Private _actionMouseDownLocation As SdoPoint = New SdoPoint(0, 0)
-	Private _actionMouseMoveLocation As SdoPoint = New SdoPoint(0, 0)
-	Private _actionMouseMoveLineTipConnectionInfoDic As New Dictionary(Of SdoShape, SdoLineTipConnectionInfo())
-	Private _actionSearchPointEnabled As Boolean = True
-	Private _actionSelectionMouseDownd As Boolean = False
-	Private _actionSelectionMouseDowndCursor As Cursor = Cursors.SizeAll
-	Private _actionSelectionMouseMoving As Boolean = False
-	Private _actionSelectionMouseMoved As Boolean = False
-	Private _pasteShapesPin As SdoPoint = New SdoPoint(0, 0)
-	Private _pasteShapesExtensionOperationX As Boolean = False
-	Private _pasteShapesExtensionOperationY As Boolean = False
-	Private _pasteShapesIntervalX As Double = 0
-	Private _pasteShapesIntervalY As Double = 0
-	Private _pasteShapesCountX As Integer = 0
-	Private _pasteShapesCountY As Integer = 0
-	Private _pasteShapesStepX As Double = 0
-	Private _pasteShapesStepY As Double = 0
 
 #End Region
 
 #Region " SdoLayer級図形データ管理プロパティ定義 "
 #End Region
 
-	Private _windowEnterFocus As Boolean = True
-	''' <summary>
-	''' -1 means there is no active layer. The constructor replaces it with the general layer's
-	''' key.
-	''' </summary>
-	Private _activeLayerKey As Integer = -1
-	Private _activeRegionFindLayerKeys As New List(Of Integer)    ' 範囲指定で図形を選択するときのアクティブレイヤキー一覧
-	''' <summary>
-	''' These start out pointing at this class's own selection handlers.
-	''' </summary>
-	Private _activeActionMouseDownSelection As ActionMouseSelectionDelegate = AddressOf ActionMouseDownSelection
-	Private _activeActionMouseMoveSelection As ActionMouseSelectionDelegate = AddressOf ActionMouseMoveSelection
-	Private _activeActionMouseUpSelection As ActionMouseSelectionDelegate = AddressOf ActionMouseUpSelection
 	Private _saved As Boolean = False
 	Private _allowShapeCopy As Boolean = True
 	Private _allowShapeControlCopy As Boolean = True
@@ -150,7 +85,6 @@ Partial Public NotInheritable Class SdoPage
 	Private DrawArc2_isRightRotation As Boolean = False
 	Private DrawArc2_lineLength As Double = 0
 	Private _isDisposed As Boolean = False
-	Public IsHandScrollEnabled As Boolean = True
 
 #Region " コンストラクタ・破棄 "
 

@@ -41,10 +41,10 @@ Partial Public NotInheritable Class SdoPage
         End Set
     End Property
 
-    ''' <summary>用紙サイズ（mm単位）/用紙がSdoPaperKeys.Customの時はカスタム用紙サイズを返す</summary>
+    ''' <summary>用紙サイズ（mm単位）/用紙がSdoPaperKeys.Originalの時はカスタム用紙サイズを返す</summary>
     Public ReadOnly Property PaperSize() As Size
         Get
-            If _paper.Key = SdoPaperKeys.Custom Then
+            If _paper.Key = SdoPaperKeys.Original Then
                 Return _paperOriginalSize
             End If
             Return _paper.GetSize(_paperOrientation)
@@ -169,7 +169,7 @@ Partial Public NotInheritable Class SdoPage
         Dim foundPapersizeTmp As PaperSize = Nothing
         ' Matches by numeric equality between SdoPaperKeys and PaperKind values. A1 and Custom are
         ' never matched this way and fall through to the size search.
-        If _paper.Key <> SdoPaperKeys.A1 AndAlso _paper.Key <> SdoPaperKeys.Custom Then
+        If _paper.Key <> SdoPaperKeys.A1 AndAlso _paper.Key <> SdoPaperKeys.Original Then
             For Each paperSizeItem As PaperSize In paperSizes
                 If CInt(paperSizeItem.Kind) = CInt(_paper.Key) Then
                     foundPapersizeTmp = paperSizeItem

@@ -16,21 +16,6 @@ Partial Public NotInheritable Class SdoPage
 #End Region
 
 #Region "アクション選択図形データセット"
-
-  ''' <summary>
-  ''' [Transient]アクション中の現在の基準座標を設定します。
-  ''' </summary>
-  <NonSerialized()> Private _actionMouseMoveLocation As SdoPoint
-
-  ''' <summary>
-  ''' [Transient]線分類先端点の接続状態記録情報を設定します。
-  ''' </summary>
-  <NonSerialized()> Private _actionMouseMoveLineTipConnectionInfoDic As Dictionary(Of SdoShape, SdoLineTipConnectionInfo())
-
-  ''' <summary>
-  ''' [Transient]貼り付け開始時の基準座標を設定します。
-  ''' </summary>
-  <NonSerialized()> Private _pasteShapesPin As SdoPoint
 #End Region
 
 #Region "メソッド"
@@ -627,7 +612,7 @@ SkipAddFunctionPoints:
           ' Connect point marks are drawn in a second pass so they end up above the other snap
           ' marks.
           For i As Integer = 0 To searchFoundPoints.Count - 1
-            If searchFoundPoints(i) IsNot Nothing AndAlso searchFoundPoints(i).SnapType <> SdoSnapTypes.無し AndAlso _
+            If searchFoundPoints(i) IsNot Nothing AndAlso searchFoundPoints(i).SnapType <> SdoSnapTypes.None AndAlso _
               searchFoundPoints(i).SnapType <> SdoSnapTypes.接続点 Then
               DrawSearchPointSnapMark(searchPoints(i), searchFoundPoints(i))
             End If

@@ -401,7 +401,7 @@ Partial Public NotInheritable Class SdoPage
   End Sub
 
   Public Sub AdjustScrollBarPos()
-    Dim paperSize As Size = Me(_backDevice)
+    Dim paperSize As Size = Me.PaperDeviceSize(_backDevice)
     Dim offsetX As Integer = 0
     Dim offsetY As Integer = 0
     ' The range covers the paper plus its margin. Y runs upward, so vertically it spans from

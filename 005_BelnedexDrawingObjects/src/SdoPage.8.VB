@@ -1,30 +1,8 @@
 Partial Public NotInheritable Class SdoPage
     Implements IDisposable
-    <NonSerialized()> _
-    Private _mouseDownLocation As SdoPoint
-    <NonSerialized()> _
-    Private _mouseDownShapeReleaseSelection As Boolean
-    <NonSerialized()> _
-    Private _mouseMoveLocation As SdoPoint
 
-    <NonSerialized()> _
-    Private _actionMode As SdoActionModes
-    <NonSerialized()> _
-    Private _actionModeOfMouseDownTime As SdoActionModes
-    <NonSerialized()> _
-    Private _actionModeContinue As Boolean
 
-    <NonSerialized()> _
-    Private _actionMouseDownLocation As SdoPoint
-    <NonSerialized()> _
-    Private _actionMouseMoveLocation As SdoPoint
 
-    <NonSerialized()> _
-    Private _actionMouseMoveLineTipConnectionInfoDic As Dictionary(Of SdoShape, SdoLineTipConnectionInfo())
-    <NonSerialized()> _
-    Private _actionSelectionMouseDowndCursor As Cursor
-    <NonSerialized()> _
-    Private _actionSelectionMouseMoved As Boolean
 
 #Region "選択アクション"
     Private Sub ActionMouseDownSelection(ByVal e As MouseEventArgs)
@@ -316,7 +294,7 @@ Partial Public NotInheritable Class SdoPage
                 If _mouseDownShapeEditHandle.HandleType = 0 OrElse _mouseDownShapeEditHandle.HandleType = SdoShapeEditHandleTypes.移動 Then
                     If isCopyShape = True Then
                         Dim copyShapes As SdoShapeList = _selection.GetAllSelectedShapeList()
-                        CopyShapes(copyShapes, offsetPoint, 1, True, _actionMouseMoveLineTipConnectionInfoDic)
+                        Me.CopyShapes(copyShapes, offsetPoint, 1, True, _actionMouseMoveLineTipConnectionInfoDic)
                     Else
                         If _shapes.StartingPointShapeKeys.Count <> 0 Then
                             Dim locationBasePoint = _shapes.Item(_shapes.StartingPointShapeKeys(0)).Center

@@ -7,29 +7,11 @@ Partial Public NotInheritable Class SdoPage
 
 #Region "フィールド"
 
-    ''' <summary>マウスダウン時のクライアント座標</summary>
-    <NonSerialized()>
-    Private _mouseDownLocation As SdoPoint
 
 
-    ''' <summary>制御操作の操作種別</summary>
-    <NonSerialized()>
-    Private _actionMode As SdoActionModes
 
-    ''' <summary>制御操作を継続するかのフラグ</summary>
-    <NonSerialized()>
-    Private _actionModeContinue As Boolean
 
-    ''' <summary>制御操作中のマウスの現在位置</summary>
-    <NonSerialized()>
-    Private _actionMouseMoveLocation As SdoPoint
 
-    ''' <summary>貼り付け操作における軸線に沿った貼り付け数</summary>
-    <NonSerialized()>
-    Private _pasteShapesCountX As Integer
-    ''' <summary>貼り付け操作における座軸線に沿った貼り付け数</summary>
-    <NonSerialized()>
-    Private _pasteShapesCountY As Integer
 
 #End Region
 
@@ -761,7 +743,7 @@ Exit_Function:
     ''' <param name="e">実行操作種別</param>
     Private Sub ActionMouseDownConnectPoint(ByVal e As Windows.Forms.MouseEventArgs)
         ' This requires at least one selected shape and acts only on the first.
-        Dim activeShape As SdoShape = _selection.Item(0)
+        Dim activeShape As SdoShape = _selection.ItemAt(0)
         Dim functionPointIndex As Integer = 0
         'スナップ許容範囲を算出
         Dim search As SdoRectRegion = CreateSearchRect(_actionMouseMoveLocation, SdoConstants.HitTestFunctionPointMarginPixel)
@@ -769,7 +751,7 @@ Exit_Function:
         'クリック位置に接続機能点が存在するか検索
         Dim keyFound As Boolean = activeShape.SearchFunctionPoint(_actionMouseMoveLocation, _
                                                                     search, _
-                                                                    SdoFunctionPointTypes.ConnectionPoint, _
+                                                                    SdoFunctionPointTypes.ConnectPoint, _
                                                                     False, _
                                                                     False, _
                                                                     functionPointIndex, _
@@ -789,7 +771,7 @@ Exit_Function:
                 Dim undoBuffer As SdoUndoBuffer = _undoBuffers.Create()
                 undoBuffer.AddShape(SdoUndoActionTypes.Edit, activeShape.Key, True, False)
                 _undoBuffers.Add(undoBuffer)
-                activeShape.FunctionPoints.Add(SdoFunctionPointTypes.ConnectionPoint, _
+                activeShape.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, _
                                                 _actionMouseMoveLocation.X, _
                                                 _actionMouseMoveLocation.Y, _
                                                 0, _
@@ -830,7 +812,7 @@ Exit_Function:
     ''' </summary>
     ''' <param name="e">実行操作種別</param>
     Private Sub ActionMouseDownLocationPoint(ByVal e As Windows.Forms.MouseEventArgs)
-        Dim activeShape As SdoShape = _selection.Item(0)
+        Dim activeShape As SdoShape = _selection.ItemAt(0)
         Dim functionPointIndex As Integer = 0
         'スナップ許容範囲を算出
         Dim search As SdoRectRegion = CreateSearchRect(_actionMouseMoveLocation, SdoConstants.HitTestFunctionPointMarginPixel)

@@ -30,7 +30,7 @@ Partial Public NotInheritable Class SdoPage
     <NonSerialized()>
     Private WithEvents _windowPictureBox As WindowPictureBox
     <NonSerialized()>
-    Public WindowPictureBoxFocus As Boolean
+    Public WindowPictureBoxFocus As Boolean = False
     <NonSerialized()>
     Private WithEvents _windowVScrollBar As System.Windows.Forms.VScrollBar
     <NonSerialized()>
@@ -44,13 +44,13 @@ Partial Public NotInheritable Class SdoPage
     <NonSerialized()>
     Private WithEvents _autoScrollTimer As System.Windows.Forms.Timer
     <NonSerialized()>
-    Private _windowScrollbarVisible As Boolean
+    Private _windowScrollbarVisible As Boolean = True
     <NonSerialized()>
     Private _backDevice As SdoDevice
     <NonSerialized()>
     Private _frontDevice As SdoDevice
     <NonSerialized()>
-    Private _isFrontDeviceActive As Boolean
+    Private _isFrontDeviceActive As Boolean = False
 
     <NonSerialized()>
     Private _screenDrawArgs As SdoShapeDrawArgs
@@ -60,52 +60,52 @@ Partial Public NotInheritable Class SdoPage
     Private _mouseActionDrawArgs As SdoMouseActionDrawArgs
 
     <NonSerialized()>
-    Private _lineWidthDraw As Boolean
+    Private _lineWidthDraw As Boolean = True
     <NonSerialized()>
-    Private _lineWidthEdgeDraw As Boolean
+    Private _lineWidthEdgeDraw As Boolean = False
 
     <NonSerialized()>
-    Private _paper As SdoPaper
+    Private _paper As SdoPaper = SdoConstants.Papers(SdoPaperKeys.A4)
     <NonSerialized()>
-    Private _paperOrientation As SdoPaperOrientations
+    Private _paperOrientation As SdoPaperOrientations = SdoPaperOrientations.Landscape
     <NonSerialized()>
-    Private _paperMarginPixel As Point
+    Private _paperMarginPixel As Point = SdoConstants.PaperMarginPixel
     <NonSerialized()>
-    Private _paperOriginalSize As Size
+    Private _paperOriginalSize As Size = SdoConstants.Papers(SdoPaperKeys.Original).GetSize(SdoPaperOrientations.Landscape)
     <NonSerialized()>
-    Private _paperVisible As Boolean
+    Private _paperVisible As Boolean = True
     <NonSerialized()>
-    Private _paperHeaderText As String
+    Private _paperHeaderText As String = ""
     <NonSerialized()>
-    Private _paperAnchor As System.Windows.Forms.AnchorStyles
+    Private _paperAnchor As System.Windows.Forms.AnchorStyles = AnchorStyles.None
 
     <NonSerialized()>
-    Private _gridVisible As Boolean
+    Private _gridVisible As Boolean = False
     <NonSerialized()>
-    Private _gridHorizonInterval As Double
+    Private _gridHorizonInterval As Double = 1000
     <NonSerialized()>
-    Private _gridVerticalInterval As Double
+    Private _gridVerticalInterval As Double = 1000
     <NonSerialized()>
-    Private _gridLineColor As Color
+    Private _gridLineColor As Color = Color.FromArgb(204, 204, 204)
     <NonSerialized()>
-    Private _gridLineStyle As System.Drawing.Drawing2D.DashStyle
+    Private _gridLineStyle As System.Drawing.Drawing2D.DashStyle = System.Drawing.Drawing2D.DashStyle.Dot
     <NonSerialized()>
-    Private _gridLineWidth As Double
+    Private _gridLineWidth As Double = 0
     <NonSerialized()>
-    Private _gridStartingPointType As GridStartingPointTypes
+    Private _gridStartingPointType As GridStartingPointTypes = GridStartingPointTypes.Zero
 
     <NonSerialized()>
-    Private _zoom As Double
+    Private _zoom As Double = 100.0 ' 描画倍率
     <NonSerialized()>
-    Private _operationMode As SdoOperationModes
+    Private _operationMode As SdoOperationModes = SdoOperationModes.Shape
     <NonSerialized()>
-    Private _prePperationMode As SdoOperationModes
+    Private _prePperationMode As SdoOperationModes = SdoOperationModes.Shape
     <NonSerialized()>
-    Private _operationModeOfMouseDownTime As SdoOperationModes
+    Private _operationModeOfMouseDownTime As SdoOperationModes = SdoOperationModes.Shape
     <NonSerialized()>
-    Private _handScrolling As Boolean
+    Private _handScrolling As Boolean = False
     <NonSerialized()>
-    Private _areaZooming As Boolean
+    Private _areaZooming As Boolean = False
     <NonSerialized()>
     Private _areaZoomFirstLocation As SdoPoint
 
@@ -118,12 +118,13 @@ Partial Public NotInheritable Class SdoPage
 
     <NonSerialized()>
     Private _mouseDownEventArgs As System.Windows.Forms.MouseEventArgs
+    ''' <summary>マウスダウン時のクライアント座標</summary>
     <NonSerialized()>
-    Private _mouseDownLocation As SdoPoint
+    Private _mouseDownLocation As SdoPoint = New SdoPoint(0, 0)
     <NonSerialized()>
     Private _mouseDownShape As SdoShape
     <NonSerialized()>
-    Private _mouseDownShapeReleaseSelection As Boolean
+    Private _mouseDownShapeReleaseSelection As Boolean = False
     <NonSerialized()>
     Private _mouseDownShapeEditHandle As SdoShapeEditHandle
     <NonSerialized()>
@@ -136,62 +137,82 @@ Partial Public NotInheritable Class SdoPage
     <NonSerialized()>
     Private _mouseMoveEventArgs As System.Windows.Forms.MouseEventArgs
     <NonSerialized()>
-    Private _mouseMoveLocation As SdoPoint
+    Private _mouseMoveLocation As SdoPoint = New SdoPoint(0, 0)
     <NonSerialized()>
-    Private _mouseDoubleClicked As Boolean
+    Private _mouseDoubleClicked As Boolean = False
 
+    ''' <summary>制御操作の操作種別</summary>
     <NonSerialized()>
-    Private _actionMode As SdoActionModes
+    Private _actionMode As SdoActionModes = SdoActionModes.選択
     <NonSerialized()>
-    Private _actionModeEnabled As Boolean
+    Private _actionModeEnabled As Boolean = True
     <NonSerialized()>
-    Private _actionModeOfMouseDownTime As SdoActionModes
+    Private _actionModeOfMouseDownTime As SdoActionModes = SdoActionModes.選択
     <NonSerialized()>
-    Private _isActionModeContinue As Boolean
+    Private _isActionModeContinue As Boolean = True
+    ''' <summary>制御操作を継続するかのフラグ</summary>
     <NonSerialized()>
-    Private _actionModeContinue As Boolean
+    Private _actionModeContinue As Boolean = False
     <NonSerialized()>
-    Private _actionMouseDownButton As System.Windows.Forms.MouseButtons
+    Private _actionMouseDownButton As System.Windows.Forms.MouseButtons = MouseButtons.None
+    ''' <summary>マウスダウン時の座標。</summary>
     <NonSerialized()>
-    Private _actionMouseDownLocation As SdoPoint
+    Private _actionMouseDownLocation As SdoPoint = New SdoPoint(0, 0)
+    ''' <summary>
+    ''' [Transient]アクション中の現在の基準座標を設定します。
+    ''' </summary>
     <NonSerialized()>
-    Private _actionMouseMoveLocation As SdoPoint
+    Private _actionMouseMoveLocation As SdoPoint = New SdoPoint(0, 0)
+    ''' <summary>
+    ''' [Transient]線分類先端点の接続状態記録情報を設定します。
+    ''' </summary>
     <NonSerialized()>
-    Private _actionMouseMoveLineTipConnectionInfoDic As Dictionary(Of SdoShape, SdoLineTipConnectionInfo())
+    Private _actionMouseMoveLineTipConnectionInfoDic As New Dictionary(Of SdoShape, SdoLineTipConnectionInfo())
     <NonSerialized()>
     Private _actionMouseMovedFunctionPointFoundInfo As SdoLineTipConnectionInfo
     <NonSerialized()>
     Private _actionMouseSaveCursor As Cursor
     <NonSerialized()>
-    Private _actionSearchPointEnabled As Boolean
+    Private _actionSearchPointEnabled As Boolean = True
 
     <NonSerialized()>
-    Private _actionSelectionMouseDownd As Boolean
+    Private _actionSelectionMouseDownd As Boolean = False
     <NonSerialized()>
-    Private _actionSelectionMouseDowndCursor As System.Windows.Forms.Cursor
+    Private _actionSelectionMouseDowndCursor As System.Windows.Forms.Cursor = Cursors.SizeAll
     <NonSerialized()>
-    Private _actionSelectionMouseMoving As Boolean
+    Private _actionSelectionMouseMoving As Boolean = False
     <NonSerialized()>
-    Private _actionSelectionMouseMoved As Boolean
+    Private _actionSelectionMouseMoved As Boolean = False
 
+    ''' <summary>
+    ''' [Transient]貼り付け開始時の基準座標を設定します。
+    ''' </summary>
     <NonSerialized()>
-    Private _pasteShapesPin As SdoPoint
+    Private _pasteShapesPin As SdoPoint = New SdoPoint(0, 0)
+    ''' <summary>貼り付け時のX軸上の複数コピー配置アクティブフラグ。</summary>
     <NonSerialized()>
-    Private _pasteShapesExtensionOperationX As Boolean
+    Private _pasteShapesExtensionOperationX As Boolean = False
+    ''' <summary>貼り付け時のY軸上の複数コピー配置アクティブフラグ。</summary>
     <NonSerialized()>
-    Private _pasteShapesExtensionOperationY As Boolean
+    Private _pasteShapesExtensionOperationY As Boolean = False
+    ''' <summary>貼り付け時のX方向複数コピー配置間隔。</summary>
     <NonSerialized()>
-    Private _pasteShapesIntervalX As Double
+    Private _pasteShapesIntervalX As Double = 0
+    ''' <summary>貼り付け時のY方向複数コピー配置間隔。</summary>
     <NonSerialized()>
-    Private _pasteShapesIntervalY As Double
+    Private _pasteShapesIntervalY As Double = 0
+    ''' <summary>貼り付け操作における軸線に沿った貼り付け数</summary>
     <NonSerialized()>
-    Private _pasteShapesCountX As Integer
+    Private _pasteShapesCountX As Integer = 0
+    ''' <summary>貼り付け操作における座軸線に沿った貼り付け数</summary>
     <NonSerialized()>
-    Private _pasteShapesCountY As Integer
+    Private _pasteShapesCountY As Integer = 0
+    ''' <summary>貼り付け時のx軸上の１ステップあたりの移動距離。</summary>
     <NonSerialized()>
-    Private _pasteShapesStepX As Double
+    Private _pasteShapesStepX As Double = 0
+    ''' <summary>貼り付け時のy軸上の1ステップあたりの移動距離。</summary>
     <NonSerialized()>
-    Private _pasteShapesStepY As Double
+    Private _pasteShapesStepY As Double = 0
 
     ''' <summary>
     ''' Both collections are serialized with the page, so their types and every shape they hold
@@ -207,7 +228,7 @@ Partial Public NotInheritable Class SdoPage
     Private _undoBuffers As SdoUndoBufferCollection
 
     <NonSerialized()>
-    Private _windowEnterFocus As Boolean
+    Private _windowEnterFocus As Boolean = True
     <NonSerialized()>
     Private _tag As Object
     ''' <summary>
@@ -216,10 +237,14 @@ Partial Public NotInheritable Class SdoPage
     <NonSerialized()>
     Private _backgroundPage As SdoPage
 
+    ''' <summary>
+    ''' -1 means there is no active layer. The constructor replaces it with the general layer's
+    ''' key.
+    ''' </summary>
     <NonSerialized()>
-    Private _activeLayerKey As Integer
+    Private _activeLayerKey As Integer = -1
     <NonSerialized()>
-    Private _activeRegionFindLayerKeys As List(Of Integer)
+    Private _activeRegionFindLayerKeys As New List(Of Integer)    ' 範囲指定で図形を選択するときのアクティブレイヤキー一覧
 
     <NonSerialized()>
     Private _selection As SdoShapeSelection
@@ -247,12 +272,15 @@ Partial Public NotInheritable Class SdoPage
     Private _defaultScreenImageZoomQuality As ImageZoomQuality
     <NonSerialized()>
     Private _textFontCacheDic As Dictionary(Of String, Font)
+    ''' <summary>
+    ''' These start out pointing at this class's own selection handlers.
+    ''' </summary>
     <NonSerialized()>
-    Private _activeActionMouseDownSelection As ActionMouseSelectionDelegate
+    Private _activeActionMouseDownSelection As ActionMouseSelectionDelegate = AddressOf ActionMouseDownSelection
     <NonSerialized()>
-    Private _activeActionMouseMoveSelection As ActionMouseSelectionDelegate
+    Private _activeActionMouseMoveSelection As ActionMouseSelectionDelegate = AddressOf ActionMouseMoveSelection
     <NonSerialized()>
-    Private _activeActionMouseUpSelection As ActionMouseSelectionDelegate
+    Private _activeActionMouseUpSelection As ActionMouseSelectionDelegate = AddressOf ActionMouseUpSelection
 
     ''' <summary>
     ''' Shared fields belong to no instance and are never written by serialization. This version
@@ -272,7 +300,7 @@ Partial Public NotInheritable Class SdoPage
     <NonSerialized()>
     Public Shared ReadOnly ActionModeItems As SdoActionModeItemCollection = New SdoActionModeItemCollection
 
-    Private _IsHandScrollEnabled As Boolean
+    Private _IsHandScrollEnabled As Boolean = True
 #End Region
 
 #Region "Event"

@@ -571,7 +571,7 @@ Partial Public NotInheritable Class SdoPage
 
 				' A brightness of 0.5 or more counts as bright paper: white paper gives 1.0
 				' (Bright) and black gives 0.0 (Dark).
-				.PaperColorRightDarkMode = If(paperColor.GetBrightness >= 0.5F, SdoColorRightDarkModes.Bright, SdoColorRightDarkModes.Dark)
+				.PaperColorRightDarkMode = If(paperColor.GetBrightness >= 0.5F, SdoColorRightDarkModes.Light, SdoColorRightDarkModes.Dark)
 
 				' 標準イメージ拡大率品質が設定されている場合
 				If _defaultScreenImageZoomQuality IsNot Nothing Then
@@ -1031,9 +1031,9 @@ Partial Public NotInheritable Class SdoPage
 			' アクションモードをリスタートする。
 			Me.ActionModeRestart()
 
-			' AutoScroll is off only for None.
+			' AutoScroll is off only for 選択.
 			Select Case actionMode
-				Case SdoActionModes.None
+				Case SdoActionModes.選択
 					AutoScroll = False
 				Case Else
 					AutoScroll = True
@@ -1080,7 +1080,7 @@ Partial Public NotInheritable Class SdoPage
 		Dim isEnabled As Boolean = False
 
 		Select Case actionMode
-			Case SdoActionModes.None
+			Case SdoActionModes.選択
 				isEnabled = True
 			Case SdoActionModes.貼り付け
 				isEnabled = True
@@ -1219,8 +1219,8 @@ Partial Public NotInheritable Class SdoPage
 
 	Public Function IsActionOperating() As Boolean
 		Dim ret As Boolean = False
-		If _actionMode <> SdoActionModes.None Then
-			' This is True only outside None, and only with an active shape or at least one
+		If _actionMode <> SdoActionModes.選択 Then
+			' This is True only outside 選択, and only with an active shape or at least one
 			' action shape.
 			If _activeActionShape IsNot Nothing OrElse _activeActionShapes.Count <> 0 Then
 				ret = True

@@ -28,7 +28,6 @@ Public Structure SdoPoint
     End Sub
 
     Public Sub New(ByVal parent As XmlElement)
-        MyBase.New()
         LoadXml(parent)
     End Sub
 
@@ -38,7 +37,6 @@ Public Structure SdoPoint
     ''' are ignored.
     ''' </summary>
     Public Sub New(ByVal text As String)
-        MyBase.New()
         If text.Length = 0 Then
             Exit Sub
         End If
@@ -48,15 +46,16 @@ Public Structure SdoPoint
     End Sub
 
     Public Sub New(ByVal bytes As Byte(), ByRef startIndex As Integer)
-        MyBase.New()
         Me.FromBytes(bytes, startIndex)
     End Sub
 
+#If WPF Then
     Public Sub New(ByVal p As System.Windows.Point)
         MyBase.New()
         Me.X = p.X
         Me.Y = p.Y
     End Sub
+#End If
 
     Public Function IsZero() As Boolean
         Return SdoPoint.IsZero(Me)
@@ -240,9 +239,11 @@ Public Structure SdoPoint
         Utilities.XmlTools.WriteAttribute(writer, "Y", Me.Y)
     End Sub
 
+#If WPF Then
     Public Function ToMediaPoint() As System.Windows.Point
         Return New System.Windows.Point(Me.X, Me.Y)
     End Function
+#End If
 
     ''' <summary>
     ''' Orders by X, then Y, using exact comparison without the 0.0001 tolerance. Two points

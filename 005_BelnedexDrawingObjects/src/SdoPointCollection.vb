@@ -44,6 +44,7 @@ Public Class SdoPointCollection
         Me.FromBytes(bytes, startIndex)
     End Sub
 
+#If WPF Then
     Public Sub New(ByVal ps As Media.PointCollection)
         Me.New(ps, False)
     End Sub
@@ -66,6 +67,7 @@ Public Class SdoPointCollection
             Next inx
         End If
     End Sub
+#End If
 
     Public Function Clone() As SdoPointCollection
         Return New SdoPointCollection(Me)
@@ -603,6 +605,7 @@ Public Class SdoPointCollection
         Next i
     End Sub
 
+#If WPF Then
     Public Function ToMediaPoints() As Point()
         Return Me.ToMediaPoints(False)
     End Function
@@ -650,5 +653,6 @@ Public Class SdoPointCollection
         End If
         Return ret
     End Function
+#End If
 
 End Class

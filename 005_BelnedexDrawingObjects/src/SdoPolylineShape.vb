@@ -141,7 +141,7 @@ Public Class SdoPolylineShape
 
         ' Corners are rounded only when a corner type is set and there are at least three
         ' vertices; with two vertices there is no inner vertex.
-        If (VertexCornerType = SdoShapeCornerTypes.なし OrElse Me.Vertexes.Count < 3) Then
+        If (VertexCornerType = SdoVertexCornerTypes.角 OrElse Me.Vertexes.Count < 3) Then
 
             ' 角なしの場合
             Me.WorkDatas.Import(Me.Vertexes)
@@ -164,7 +164,7 @@ Public Class SdoPolylineShape
                 If iBefore < 0 Then
 
                     ' --- 前座標インデックスオーバー ---
-                    If Me.Closed() = True Then
+                    If Me.Closed = True Then
 
                         ' 閉じた図形の場合
                         iBefore = Me.Vertexes.Count - 1
@@ -172,7 +172,7 @@ Public Class SdoPolylineShape
                 ElseIf iNext > Me.Vertexes.Count - 1 Then
 
                     ' --- 次座標インデックスオーバー ---
-                    If Me.Closed() = True Then
+                    If Me.Closed = True Then
 
                         ' 閉じた図形の場合
                         iNext = 0

@@ -14,19 +14,6 @@ Imports Belnedex.DrawingObjects.BaseCollections
 
 Partial Public NotInheritable Class SdoPage
 
-#Region "Undo/Redo(Partial)"
-
-	Private Class UndoOrderInfo
-		Public Shape As SdoShape = Nothing
-		Public ShapePrevKey As Integer = -1
-		Public Sub New(shape As SdoShape, shapePrevKey As Integer)
-			Me.Shape = shape
-			Me.ShapePrevKey = shapePrevKey
-		End Sub
-	End Class
-
-#End Region
-
 #Region "図形処理(Partial))"
 
 

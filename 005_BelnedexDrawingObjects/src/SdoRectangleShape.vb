@@ -50,7 +50,7 @@ Public Class SdoRectangleShape
             ' --- 図形領域作成 ---
             Dim area As Region = Nothing
 
-            If d.FillDraw = True AndAlso shape.FillDraw() = True Then
+            If d.FillDraw = True AndAlso shape.FillDraw = True Then
 
                 ' 塗り描画有無の場合
 
@@ -96,7 +96,7 @@ Public Class SdoRectangleShape
                 area.Dispose()
             End If
 
-            If .LineDraw() = True Then
+            If .LineDraw = True Then
 
                 Dim drawPens As SdoDrawPen = .CreateDrawPen(d)
 

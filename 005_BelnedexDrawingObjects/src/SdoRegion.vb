@@ -234,6 +234,7 @@ Imports System.Windows.Media
 
 #Region "内部処理"
 
+#If WPF Then
     Public Function ToMediaGeometry() As Windows.Media.Geometry
         Return ToMediaGeometry(False)
     End Function
@@ -409,6 +410,7 @@ Imports System.Windows.Media
         Return result.ToArray()
 
     End Function
+#End If
 
 #End Region
 

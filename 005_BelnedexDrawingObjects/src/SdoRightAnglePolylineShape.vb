@@ -57,7 +57,7 @@
             Return
         End If
 
-        Dim device As SdoDevice = d.Device()
+        Dim device As SdoDevice = d.Device
         Dim drawVertexes As New SdoPointCollection(Vertexes)
 
         Dim vertexeIndex As Integer = 0
@@ -157,7 +157,7 @@
     ''' <history>
     '''      1999.09.03     作成
     ''' </history>
-    Public Shared Sub MoveVertexePoint(ByVal vertexes As SdoPointCollection, _
+    Public Overloads Shared Sub MoveVertexePoint(ByVal vertexes As SdoPointCollection, _
                                        ByVal vertexeIndex As Integer, ByVal newPoint As SdoPoint)
 
         Dim Tbehind As Boolean = vertexes.Item(0).IdenticalX(vertexes.Item(1).X)

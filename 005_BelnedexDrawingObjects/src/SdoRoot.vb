@@ -146,7 +146,7 @@ Public Class SdoRoot
        Public Event ActivePageChanged As ActivePageChangedEventHandler
        Public Delegate Sub ActivePageChangedEventHandler(sender As Object, e As EventArgs)
 
-	Private _isGdiScreemDrawingSupported As Boolean = True
+	Private _isGdiScreemDrawingSupported As Boolean = (Environment.OSVersion.Platform = PlatformID.Win32NT)
 	Public Property IsGdiScreemDrawingSupported() As Boolean
 		Get
 			Return Me._isGdiScreemDrawingSupported

@@ -609,7 +609,7 @@ Imports System.Xml
   ''' <remarks></remarks>
   Public Sub ClearLineTipConnectedInfo(ByVal tipType As SdoLineTipConnectionInfo.TipTypes)
     ' Any value other than Start clears the end connection.
-    If tipType = SdoLineTipConnectionInfo.TipTypes.Start Then
+    If tipType = SdoLineTipConnectionInfo.TipTypes.始点 Then
       Me.LineStartTipConnectionInfo = Nothing
     Else
       Me.LineEndTipConnectionInfo = Nothing
@@ -633,7 +633,7 @@ Imports System.Xml
        connectedFunctionPointIndex < connectedShape.FunctionPoints.Count Then
       'FunctionPoint位置
       Dim fp As Belnedex.DrawingObjects.SdoPoint = connectedShape.FunctionPoints.Item(connectedFunctionPointIndex).Location
-      If tipType = SdoLineTipConnectionInfo.TipTypes.Start Then
+      If tipType = SdoLineTipConnectionInfo.TipTypes.始点 Then
         If Me.LineStartTipConnectionInfo Is Nothing Then
           '存在しない
           Me.LineStartTipConnectionInfo = New SdoLineTipConnectionInfo(connectedShape.Key, connectedFunctionPointIndex)

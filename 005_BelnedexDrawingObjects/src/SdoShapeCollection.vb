@@ -1638,7 +1638,7 @@ Public Class SdoShapeCollection
                         If Not divideLine.Invalid(0) OrElse _
                            Not divideLine.Invalid(1) Then
                             Dim IntersectPoint As New SdoPoint()
-                            If SdoTools.GetLineIntersectPoint(p0, p1, divideLine.Points(0), divideLine.Points(1), IntersectPoint) Then
+                            If SdoTools.GetLineIntersectPoint(p0, p1, divideLine.Point(0), divideLine.Point(1), IntersectPoint) Then
                                 ' The smallest crossing Y belongs to the line nearest the inner
                                 ' point along the ray.
                                 If IntersectPoint.Y < NearLineIntersectPoint.Y OrElse NearWorkDivideLineIndex = -1 Then
@@ -1799,14 +1799,14 @@ Public Class SdoShapeCollection
             '線分は無効ではない
             If Not BaseLine.Invalid(0) OrElse _
             Not BaseLine.Invalid(1) Then
-                If SdoTools.PointInRect(RectBase, BaseLine.Points(0).X, BaseLine.Points(0).Y) AndAlso _
-                SdoTools.PointInRect(RectBase, BaseLine.Points(1).X, BaseLine.Points(1).Y) Then
+                If SdoTools.PointInRect(RectBase, BaseLine.Point(0).X, BaseLine.Point(0).Y) AndAlso _
+                SdoTools.PointInRect(RectBase, BaseLine.Point(1).X, BaseLine.Point(1).Y) Then
                     ' Starting index0 at the last vertex makes the first tested edge the closing
                     ' edge, from the last vertex back to the first.
                     Dim region_point_index0 As Integer = vertexes.Count - 1
                     Dim region_point_index1 As Integer
                     For region_point_index1 = 0 To vertexes.Count - 1
-                        If SdoTools.LineContactLine(vertexes.Item(region_point_index0), vertexes.Item(region_point_index1), BaseLine.Points(0), BaseLine.Points(1)) Then
+                        If SdoTools.LineContactLine(vertexes.Item(region_point_index0), vertexes.Item(region_point_index1), BaseLine.Point(0), BaseLine.Point(1)) Then
                             Exit For
                         End If
                         region_point_index0 = region_point_index1
@@ -1814,7 +1814,7 @@ Public Class SdoShapeCollection
 
                     '外枠に接しない線分が外枠の内側にある
                     If region_point_index1 > vertexes.Count - 1 Then
-                        If SdoTools.PointInPolygon(vertexes, BaseLine.Points(0).X, BaseLine.Points(0).Y) Then
+                        If SdoTools.PointInPolygon(vertexes, BaseLine.Point(0).X, BaseLine.Point(0).Y) Then
                             '領域を形成する座標リスト作成
                             If FindRegionVertexes(workLines, lineVertexIndexes, i, regionLines) Then
                                 Dim regionAreas(1) As Double
@@ -1924,7 +1924,7 @@ Public Class SdoShapeCollection
         For workPolygonIndex = 1 To 0 Step -1
             '始点の端点が無効になっていない
             If Not workLineList.Item(startWorkLineIndex).Invalid(workPolygonIndex) Then
-                Dim vertexBase As SdoPoint = workLineList.Item(startWorkLineIndex).Points(workPolygonIndex) '始まり
+                Dim vertexBase As SdoPoint = workLineList.Item(startWorkLineIndex).Point(workPolygonIndex) '始まり
                 Dim workBaseLine As SdoRegionDivideLine = workLineList.Item(startWorkLineIndex)
                 Dim workNextPointIndex As Integer = If(workPolygonIndex = 0, 1, 0) '行き先
 
@@ -1947,7 +1947,7 @@ Public Class SdoShapeCollection
                     End If
 
                     '追加
-                    Dim nextVertex As SdoPoint = workBaseLine.Points(workNextPointIndex)
+                    Dim nextVertex As SdoPoint = workBaseLine.Point(workNextPointIndex)
                     regionVertex.Add(nextVertex)
 
                     ' This angle points back along the edge just walked, and every candidate below
@@ -2004,7 +2004,7 @@ Public Class SdoShapeCollection
                     For intSortLinesIndex As Integer = intMaxSortLinesIndex + 1 To sortLineIndexes.Count - 1
                         Dim baseLine As SdoRegionDivideLine = sortLineIndexes.Item(intSortLinesIndex).DivideLine
                         Dim baseLineIndex As Integer = sortLineIndexes.Item(intSortLinesIndex).PointIndex
-                        Dim point As SdoPoint = baseLine.Points(baseLineIndex)
+                        Dim point As SdoPoint = baseLine.Point(baseLineIndex)
 
                         If point.Identical(nearVertex) Then
                             If baseLineIndex = 0 Then
@@ -2023,7 +2023,7 @@ Public Class SdoShapeCollection
                             If baseLine Is previousLine Then
                                 length = 0
                             Else
-                                Dim destPoint As SdoPoint = baseLine.Points(baseLineIndex)
+                                Dim destPoint As SdoPoint = baseLine.Point(baseLineIndex)
                                 length = SdoTools.GetLineAngle(nearVertex, destPoint) - BaseLineAngle
                                 If length < 0 Then
                                     length = length + Math.PI * 2
@@ -2716,7 +2716,7 @@ Public Class SdoShapeCollection
     ''' <param name="hitPoint">選択点</param>
     ''' <returns>検出した図形オブジェクト 検出できない場合Nothingを返します。</returns>
     Public Function Search(ByVal hitPoint As SdoPoint) As SdoShape
-        Return Search(hitPoint, Nothing, Utilities.SdoConstants.HitTestShapeMarginMM)
+        Return Search(hitPoint, Nothing, SdoConstants.HitTestShapeMarginMM)
     End Function
     ''' <summary>
     ''' 図形を検索します。
@@ -2725,7 +2725,7 @@ Public Class SdoShapeCollection
     ''' <param name="startItem">検索基準図形 指定した場合該当する図形の次の配列順序のものから検索をかける(Previous方向)</param>
     ''' <returns>検出した図形オブジェクト 検出できない場合Nothingを返します。</returns>
     Public Function Search(ByVal hitPoint As SdoPoint, ByVal startItem As SdoShape) As SdoShape
-        Return Search(hitPoint, startItem, Utilities.SdoConstants.HitTestShapeMarginMM)
+        Return Search(hitPoint, startItem, SdoConstants.HitTestShapeMarginMM)
     End Function
     ''' <summary>
     ''' 図形を検索します。
@@ -2831,8 +2831,8 @@ Public Class SdoShapeCollection
         End Select
 
         '検索範囲を作成する
-        Dim rangeX As Double = _page.ScreenDevice.GetWorldWidth(Utilities.SdoConstants.HitTestIntersectPointMarginPixel)
-        Dim rangeY As Double = _page.ScreenDevice.GetWorldHeight(Utilities.SdoConstants.HitTestIntersectPointMarginPixel)
+        Dim rangeX As Double = _page.ScreenDevice.GetWorldWidth(SdoConstants.HitTestIntersectPointMarginPixel)
+        Dim rangeY As Double = _page.ScreenDevice.GetWorldHeight(SdoConstants.HitTestIntersectPointMarginPixel)
         Dim searchRect As New SdoRectRegion(searchPoint.X - rangeX, searchPoint.Y - rangeY, searchPoint.X + rangeX, searchPoint.Y + rangeY)
 
         '検索範囲にある線分のみを対象にする
@@ -3030,15 +3030,15 @@ Public Class SdoShapeCollection
                                 ' starting at (x-3, y-3), and the outline starts at (x-4, y-4)
                                 ' with width and height 8.
                                 g.FillRectangle(brush, _
-                                devPoint.X - Utilities.SdoConstants.ShapeConnectPointHarfPixel, _
-                                devPoint.Y - Utilities.SdoConstants.ShapeConnectPointHarfPixel, _
-                                Utilities.SdoConstants.ShapeConnectPointHarfPixel * 2 + 1, _
-                                Utilities.SdoConstants.ShapeConnectPointHarfPixel * 2 + 1)
+                                devPoint.X - SdoConstants.ShapeConnectPointHarfPixel, _
+                                devPoint.Y - SdoConstants.ShapeConnectPointHarfPixel, _
+                                SdoConstants.ShapeConnectPointHarfPixel * 2 + 1, _
+                                SdoConstants.ShapeConnectPointHarfPixel * 2 + 1)
                                 g.DrawRectangle(pen, _
-                                devPoint.X - Utilities.SdoConstants.ShapeConnectPointHarfPixel - 1, _
-                                devPoint.Y - Utilities.SdoConstants.ShapeConnectPointHarfPixel - 1, _
-                                Utilities.SdoConstants.ShapeConnectPointHarfPixel * 2 + 2, _
-                                Utilities.SdoConstants.ShapeConnectPointHarfPixel * 2 + 2)
+                                devPoint.X - SdoConstants.ShapeConnectPointHarfPixel - 1, _
+                                devPoint.Y - SdoConstants.ShapeConnectPointHarfPixel - 1, _
+                                SdoConstants.ShapeConnectPointHarfPixel * 2 + 2, _
+                                SdoConstants.ShapeConnectPointHarfPixel * 2 + 2)
                                 brush.Dispose()
 
                             End If

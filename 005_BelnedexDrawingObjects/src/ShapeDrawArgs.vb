@@ -692,14 +692,14 @@ Public Class SdoDrawPen
 		' does not.
 		If drawColor.ToArgb() = Color.Black.ToArgb() Then
 			Dim mode As SdoColorRightDarkModes = d.PaperColorRightDarkMode
-			' Dark mode turns pure black into white, and Right mode turns pure white into
+			' Dark mode turns pure black into white, and Light mode turns pure white into
 			' black. Any other colour or mode leaves drawColor unchanged.
 			If mode = SdoColorRightDarkModes.Dark Then
 				drawColor = Color.White
 			End If
 		ElseIf drawColor.ToArgb() = Color.White.ToArgb() Then
 			Dim mode As SdoColorRightDarkModes = d.PaperColorRightDarkMode
-			If mode = SdoColorRightDarkModes.Right Then
+			If mode = SdoColorRightDarkModes.Light Then
 				drawColor = Color.Black
 			End If
 		End If

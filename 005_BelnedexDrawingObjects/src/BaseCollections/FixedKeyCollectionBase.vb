@@ -1,4 +1,5 @@
 Imports System.Xml
+Imports System.Collections.ObjectModel
 Imports Belnedex.DrawingObjects.Utilities.XmlTools
 
 Namespace BaseCollections
@@ -352,7 +353,7 @@ Namespace BaseCollections
         ''' comment or text node fails the loop's cast. Each Add raises Changed and leaves the
         ''' collection unsaved.
         ''' </summary>
-        Public Overridable Sub LoadXml(parent As XmlElement, args As Utilities.SdoReadXmlIOArgs)
+        Public Overridable Sub LoadXml(parent As XmlElement, args As SdoReadXmlIOArgs)
             Me.Clear()
             For Each element As XmlElement In parent.ChildNodes
                 If element.Name = "Item" Then
@@ -368,7 +369,7 @@ Namespace BaseCollections
         ''' Each item is wrapped in an "Item" element in list order, which matches what LoadXml
         ''' looks for.
         ''' </summary>
-        Public Overridable Sub WriteXml(writer As XmlWriter, args As Utilities.SdoWriteXmlIOArgs)
+        Public Overridable Sub WriteXml(writer As XmlWriter, args As SdoWriteXmlIOArgs)
             For Each item As TItem In Me
                 writer.WriteStartElement("Item")
                 item.WriteXml(writer, args)

@@ -135,7 +135,7 @@ Namespace BaseCollections
         ''' This overwrites the key, so it must run before the item is added to a collection that
         ''' indexes it by key.
         ''' </summary>
-        Public Overridable Sub LoadXml(parent As XmlElement, args As Utilities.SdoReadXmlIOArgs)
+        Public Overridable Sub LoadXml(parent As XmlElement, args As SdoReadXmlIOArgs)
             Me._key = ConvertStringToTKey(Utilities.XmlTools.GetAttributeValueString(parent, "Key"))
         End Sub
         ''' <summary>
@@ -143,14 +143,14 @@ Namespace BaseCollections
         ''' once element content has started. Derived classes extend the two overridable parts, not
         ''' this method.
         ''' </summary>
-        Public Sub WriteXml(writer As XmlWriter, args As Utilities.SdoWriteXmlIOArgs)
+        Public Sub WriteXml(writer As XmlWriter, args As SdoWriteXmlIOArgs)
             WriteXmlAttribute(writer, args)
             WriteXmlElement(writer, args)
         End Sub
-        Public Overridable Sub WriteXmlAttribute(writer As XmlWriter, args As Utilities.SdoWriteXmlIOArgs)
+        Public Overridable Sub WriteXmlAttribute(writer As XmlWriter, args As SdoWriteXmlIOArgs)
             Utilities.XmlTools.WriteAttribute(writer, "Key", ConvertTKeyToString(Me._key))
         End Sub
-        Public Overridable Sub WriteXmlElement(writer As XmlWriter, args As Utilities.SdoWriteXmlIOArgs)
+        Public Overridable Sub WriteXmlElement(writer As XmlWriter, args As SdoWriteXmlIOArgs)
         End Sub
         ''' <summary>
         ''' By default TKey must hold an Int32 value, such as an enum based on Integer. For example,

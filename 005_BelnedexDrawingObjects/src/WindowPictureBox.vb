@@ -1,0 +1,13 @@
+Imports System.Windows.Forms
+
+''' <summary>
+''' The page's drawing area. The page paints it from its devices and reads keys from it, so it
+''' must be able to take the focus, which a plain PictureBox cannot.
+''' </summary>
+Public Class WindowPictureBox
+    Inherits PictureBox
+    Public Sub New()
+        Me.SetStyle(ControlStyles.Selectable, True)
+        Me.TabStop = True
+    End Sub
+End Class

@@ -1,0 +1,181 @@
+Imports System.IO
+Imports System.Text
+Imports System.Xml
+
+Public Class DrawingObjectsTests
+
+    ' A page shown on a form, with a line and a rectangle on it.
+    Private Shared Function NewPage(form As Form) As SdoPage
+        Dim page As New SdoPage(New SdoRoot())
+        form.Size = New Size(400, 300)
+        page.OwnerContainer = form
+        page.Activate()
+        page.Shapes.AddLine(0, 0, 100, 50)
+        page.Shapes.AddRectangle(New SdoPoint(10, 10), New SdoPoint(60, 40))
+        Return page
+    End Function
+
+    Private Shared Function Xml(page As SdoPage) As String
+        Dim sb As New StringBuilder()
+        Using w = XmlWriter.Create(sb)
+            w.WriteStartElement("Page")
+            page.WriteXml(w, New SdoWriteXmlIOArgs(Path.GetTempPath()))
+            w.WriteEndElement()
+        End Using
+        Return sb.ToString()
+    End Function
+
+    ' What the page's window shows, painted through its own Paint handler.
+    Private Shared Function Shot(page As SdoPage) As Bitmap
+        Application.DoEvents()
+        Dim box = page.WindowClient
+        Dim bmp As New Bitmap(box.Width, box.Height)
+        box.DrawToBitmap(bmp, New Rectangle(0, 0, box.Width, box.Height))
+        Return bmp
+    End Function
+
+    Private Shared Function Pixels(bmp As Bitmap) As IEnumerable(Of Integer)
+        Return From x In Enumerable.Range(0, bmp.Width) From y In Enumerable.Range(0, bmp.Height) Select bmp.GetPixel(x, y).ToArgb()
+    End Function
+
+    <Fact>
+    Public Sub PageOnControl_AddsDrawsAndSelectsShapes()
+        Using form As New Form()
+            Dim page = NewPage(form)
+            form.Show()
+            page.Draw()
+            Dim drawn = Shot(page)
+            Dim mid = page.ScreenDevice.GetDevicePoint(New SdoPoint(50, 25))
+            Assert.Equal(Color.Black.ToArgb(), drawn.GetPixel(mid.X, mid.Y).ToArgb())
+            page.SelectAll()
+            Assert.Equal(2, page.Selection.Count)
+            Assert.True(page.CanCopy())
+            Assert.NotEqual(Pixels(drawn), Pixels(Shot(page)))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub WriteXmlThenLoadXml_GivesTheSameShapes()
+        Using form As New Form()
+            Dim page = NewPage(form)
+            page.Layers.Add(5, "Walls")
+            Dim text = Xml(page)
+            Dim doc As New XmlDocument()
+            doc.LoadXml(text)
+            Dim page2 As New SdoPage(page.Root)
+            page2.LoadXml(doc.DocumentElement, New SdoReadXmlIOArgs(Path.GetTempPath()))
+            Dim shapes = Function(p As SdoPage) p.Shapes.Cast(Of SdoShape).Select(Function(sh) String.Join(",",
+                sh.ShapeType, sh.Key, sh.Vertexes.GetRectRegion().X1, sh.Vertexes.GetRectRegion().Y2, sh.Vertexes.GetRectRegion().X2))
+            Assert.Equal(shapes(page), shapes(page2))
+            Assert.Equal("Walls", page2.Layers(5).Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DxfImport_LoadsLinesOnTheirLayer()
+        Dim file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".dxf")
+        IO.File.WriteAllText(file, String.Join(vbCrLf, {
+            "0", "SECTION", "2", "TABLES", "0", "TABLE", "2", "LAYER",
+            "0", "LAYER", "2", "WALL", "70", "0", "62", "1", "6", "CONTINUOUS",
+            "0", "LAYER", "2", "OFF", "70", "0", "62", "-1", "6", "CONTINUOUS",
+            "0", "ENDTAB", "0", "ENDSEC",
+            "0", "SECTION", "2", "ENTITIES",
+            "0", "LINE", "8", "WALL", "10", "0", "20", "0", "11", "100", "21", "50",
+            "0", "LINE", "8", "OFF", "10", "0", "20", "0", "11", "9", "21", "9",
+            "0", "ENDSEC", "0", "EOF", ""}))
+        Dim stream As New DirectDXFStream()
+        Assert.True(stream.LoadFile(file, Nothing))
+        Dim page As New SdoPage(New SdoRoot())
+        Assert.Equal(1, New DirectDXFforPage().Load(page, Nothing, "", -1, stream, False, 0.0, 0.0))
+        Dim line = page.Shapes.Cast(Of SdoShape).Single()
+        Assert.Equal("WALL", line.Layer.Text)
+        Assert.Equal(100.0, line.Vertexes.Item(1).X)
+        Assert.Equal(50.0, line.Vertexes.Item(1).Y)
+    End Sub
+
+    <Fact>
+    Public Sub CopyThenPaste_AddsTheSelectedShapes()
+        Using form As New Form()
+            Dim page = NewPage(form)
+            page.Shapes.Cast(Of SdoShape).First().Select()
+            page.Copy()
+            Assert.True(page.CanPaste())
+            Assert.True(page.Paste())
+            Assert.Equal(SdoActionModes.貼り付け, page.ActionMode)
+            ' The copy lands where the user clicks.
+            Dim click As New MouseEventArgs(MouseButtons.Left, 1, 200, 150, 0)
+            page._windowPictureBox_MouseMove(Nothing, click)
+            page._windowPictureBox_MouseDown(Nothing, click)
+            page._windowPictureBox_MouseUp(Nothing, click)
+            Assert.Equal(3, page.Shapes.Count)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DeleteUndoRedo_RestoresAndRemovesTheShape()
+        Using form As New Form()
+            Dim page = NewPage(form)
+            Assert.False(page.CanUndo())
+            page.Shapes.Cast(Of SdoShape).First().Select()
+            page.Delete()
+            Assert.Equal(1, page.Shapes.Count)
+            page.Undo()
+            Assert.Equal(2, page.Shapes.Count)
+            Assert.True(page.CanRedo())
+            page.Redo()
+            Assert.Equal(1, page.Shapes.Count)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub GroupAndUnGroup_AreUndoneStepByStep()
+        Using form As New Form()
+            Dim page = NewPage(form)
+            page.SelectAll()
+            page.SetGroup()
+            Dim group = page.Shapes.Cast(Of SdoShape).Single(Function(sh) sh.ShapeType = SdoShapeTypes.グループ)
+            Assert.Equal(2, group.ChildShapeKeys.Count)
+            page.UnGroup()
+            Assert.Equal(2, page.Shapes.Count)
+            page.Undo()
+            Assert.Equal(2, page.Shapes.Cast(Of SdoShape).Count(Function(sh) sh.ParentShapeKey <> -1))
+            page.Undo()
+            Assert.Equal(2, page.Shapes.Count)
+            Assert.All(page.Shapes.Cast(Of SdoShape), Sub(sh) Assert.Equal(-1, sh.ParentShapeKey))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PaperWorldSize_FollowsPaperOrientationAndCustomSize()
+        Dim page As New SdoPage(New SdoRoot())
+        Assert.Equal(New SdoSize(297 * 50, 210 * 50), page.PaperWorldSize)
+        page.PaperOrientation = SdoPaperOrientations.Portrait
+        Assert.Equal(New Size(210, 297), page.PaperSize)
+        page.PaperKey = SdoPaperKeys.Original
+        page.PaperOriginalSize = New Size(100, 40)
+        Assert.Equal(New Size(100, 40), page.PaperSize)
+        page.PaperOrientation = SdoPaperOrientations.Landscape
+        Assert.Equal(New Size(40, 100), page.PaperSize)
+    End Sub
+
+    <Fact>
+    Public Sub DrawToPrintSurface_PaintsTheShapes()
+        Dim page As New SdoPage(New SdoRoot())
+        page.Shapes.AddLine(0, 0, 100, 100)
+        Using bmp As New Bitmap(100, 100), g = Graphics.FromImage(bmp)
+            g.Clear(Color.White)
+            Dim device As New SdoDevice(New SdoDeviceSurface(g, New SizeF(100, 100)), False)
+            device.ViewWorldSize = New SdoSize(100, 100)
+            device.ViewWorldLeftTop = New SdoPoint(0, 100)
+            Dim args As New SdoShapeDrawArgs(device)
+            args.PrintMode = True
+            args.PaperColorRightDarkMode = SdoColorRightDarkModes.Light
+            args.PaperDraw = False
+            args.GridDraw = False
+            page.Draw(args)
+            Assert.NotEqual(Color.White.ToArgb(), bmp.GetPixel(50, 50).ToArgb())
+            Assert.Equal(Color.White.ToArgb(), bmp.GetPixel(20, 20).ToArgb())
+        End Using
+    End Sub
+
+End Class
