@@ -4,7 +4,6 @@ Imports System.Runtime.InteropServices
 Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
 Imports Teigha.Colors
-Imports Teigha.GraphicsInterface
 Imports Belnedex.DrawingObjects
 
 Public Module CadPageConverter

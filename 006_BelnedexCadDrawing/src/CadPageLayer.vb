@@ -118,7 +118,7 @@ Public Class CadPageLayer
                     If ColorIndex >= 0 Then
                         layer.Color = Teigha.Colors.Color.FromColorIndex(ColorMethod.None, CShort(ColorIndex))
                     ElseIf Color.IsEmpty Then
-                        layer.Color = Teigha.Colors.Color.FromColorIndex(ColorMethod.None, ColorIndexes.White)
+                        layer.Color = Teigha.Colors.Color.FromColorIndex(ColorMethod.None, ColorIndexes.BlackOrWhite)
                     Else
                         layer.Color = Teigha.Colors.Color.FromColor(Color)
                     End If

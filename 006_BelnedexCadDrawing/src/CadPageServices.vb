@@ -20,8 +20,8 @@ Public NotInheritable Class CadPageServices : Implements IDisposable
 
 
     Private Shared _commonSurfaceSize As Size = New Size()
-    Private Shared _commonSurfaceBmp As IntPtr = IntPtr.Zero
-    Private Shared _commonSurfaceBmpPre As IntPtr = IntPtr.Zero
+    Private Shared _commonSurfaceBmp As Bitmap = Nothing
+    Private Shared _commonSurfaceGraphics As Graphics = Nothing
     Private Shared _commonSurfaceDc As IntPtr = IntPtr.Zero
 
 
@@ -106,6 +106,15 @@ Public NotInheritable Class CadPageServices : Implements IDisposable
     End Property
 
     ''' <summary>
+    ''' 共通Surfaceのビットマップを返します
+    ''' </summary>
+    Public Shared ReadOnly Property CommonSurfaceBitmap As Bitmap
+        Get
+            Return _commonSurfaceBmp
+        End Get
+    End Property
+
+    ''' <summary>
     ''' 共通Surfaceを作成します
     ''' </summary>
     ''' <param name="surfaceSize">サーフェスサイズ</param>
@@ -116,15 +125,11 @@ Public NotInheritable Class CadPageServices : Implements IDisposable
         DisposeCommonSurface()
 
         '作成
-        Dim mpBmp = New Bitmap(surfaceSize.Width, surfaceSize.Height)
-        ' GetHbitmap returns a separate GDI bitmap that the caller must delete, so the managed
-        ' Bitmap can be disposed right away.
-        _commonSurfaceBmp = mpBmp.GetHbitmap()
-        mpBmp.Dispose()
-        _commonSurfaceDc = Gdi32.CreateCompatibleDC(IntPtr.Zero)
-        ' The object previously selected into the DC is kept so it can be selected back before
-        ' the DC and bitmap are deleted.
-        _commonSurfaceBmpPre = Gdi32.SelectObject(_commonSurfaceDc, _commonSurfaceBmp)
+        ' The surface is a managed bitmap; the device context of a Graphics on it is what the
+        ' CAD device draws into, and CommonSurfaceBitmap is what the shapes copy from.
+        _commonSurfaceBmp = New Bitmap(surfaceSize.Width, surfaceSize.Height)
+        _commonSurfaceGraphics = Graphics.FromImage(_commonSurfaceBmp)
+        _commonSurfaceDc = _commonSurfaceGraphics.GetHdc()
 
         _commonSurfaceSize = surfaceSize
     End Sub
@@ -134,14 +139,12 @@ Public NotInheritable Class CadPageServices : Implements IDisposable
     ''' </summary>
     Private Shared Sub DisposeCommonSurface()
         If _commonSurfaceDc <> IntPtr.Zero Then
-            ' The order matters. The bitmap is selected out first, then the DC is deleted,
-            ' then the bitmap, which GDI will not free while it is selected.
-            Gdi32.SelectObject(_commonSurfaceDc, _commonSurfaceBmpPre)
-            Gdi32.DeleteDC(_commonSurfaceDc)
-            Gdi32.DeleteObject(_commonSurfaceBmp)
+            ' Disposing the Graphics gives back its device context; the bitmap goes after it.
+            _commonSurfaceGraphics.Dispose()
+            _commonSurfaceBmp.Dispose()
 
-            _commonSurfaceBmp = IntPtr.Zero
-            _commonSurfaceBmpPre = IntPtr.Zero
+            _commonSurfaceBmp = Nothing
+            _commonSurfaceGraphics = Nothing
             _commonSurfaceDc = IntPtr.Zero
             ' Resetting the size lets the next CreateCommonSurface call build a new surface
             ' even at the old size.
@@ -167,7 +170,7 @@ Public NotInheritable Class CadPageServices : Implements IDisposable
         Dim shape As SdoShape = Nothing
 
         Select Case shapeType
-            Case SdoShapeTypes.PageShape
+            Case SdoShapeTypes.CADページ
                 shape = New CadPageShape(shapes, key, layerKey, Color.White)
             Case Else
                 shape = SdoShapeCollection.CreateShapeStandard(shapes, shapeType, key, layerKey)

@@ -1,6 +1,6 @@
 Imports System.Runtime.InteropServices
 Imports System.Drawing.Drawing2D
-Imports Belnedex.Utilities
+Imports Belnedex.DrawingObjects.Utilities
 Imports Belnedex.DrawingObjects
 Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
@@ -35,13 +35,13 @@ Public Class CadPageShape
 
     Public Overrides ReadOnly Property ShapeType() As SdoShapeTypes
         Get
-            Return SdoShapeTypes.CadPage
+            Return SdoShapeTypes.CADページ
         End Get
     End Property
 
     Public Overrides ReadOnly Property ShapeDimension() As SdoShapeDimensions
         Get
-            Return SdoShapeDimensions.Dimension2
+            Return SdoShapeDimensions.次元2
         End Get
     End Property
 
@@ -257,7 +257,7 @@ Public Class CadPageShape
                         gsView.Invalidate(New Rectangle(0, 0, surfaceSize.Width, surfaceSize.Height))
                         page1.DoInvalidate = False
                     End If
-                    ' Renders the drawing into the common surface DC, which BitBlt then copies
+                    ' Renders the drawing into the common surface DC, whose bitmap is then copied
                     ' onto the editor's graphics.
                     CType(page1.GraphicsPage.LayoutHelper, Teigha.GraphicsSystem.ImpDevice).Update()
 
@@ -280,13 +280,9 @@ Public Class CadPageShape
                     ' negative.
                     Dim srcW As Integer = br3 - tl4 + 1
                     Dim srcH As Integer = br3Y - tl4Y + 1
-                    ' While the HDC is held, the Graphics object must not be drawn on until
-                    ' ReleaseHdc.
-                    Dim hDc As IntPtr = device.Graph.GetHdc
                     ' Source and destination use the same coordinates because the common
                     ' surface was sized to this device surface at the top of the draw.
-                    Gdi32.BitBlt(hDc, tl4, tl4Y, srcW, srcH, page1.SurfaceDc, tl3, tl3Y, Gdi32.Rops.SRCCOPY)
-                    device.Graph.ReleaseHdc(hDc)
+                    device.Graph.DrawImage(CadPageServices.CommonSurfaceBitmap, New Rectangle(tl4, tl4Y, srcW, srcH), New Rectangle(tl3, tl3Y, srcW, srcH), GraphicsUnit.Pixel)
                 End If
             End If
 
@@ -559,7 +555,7 @@ Public Class CadPageShape
 
         Me.Width = _pageData.Database.Extmax.X - _pageData.Database.Extmin.X
         Me.Height = _pageData.Database.Extmax.Y - _pageData.Database.Extmin.Y
-        Me.PinTypeDirect = SdoShapePinTypes.Center
+        Me.PinTypeDirect = SdoShapePinTypes.CenterMiddle
         Dim p As SdoPoint = New SdoPoint(_pageData.Database.Extmin.X, _pageData.Database.Extmin.Y)
         p.Offset(offset2)
         p.Offset(Me.Width / 2, Me.Height / 2)

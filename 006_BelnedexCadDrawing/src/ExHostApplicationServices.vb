@@ -232,7 +232,7 @@ Public Class ExHostApplicationServices
 						pcfgFileName = ""
 					Else
 						sLook = String.Format("{0}\{1}", pcfgFileName.Substring(0, nSemiPos), sLocalFile)
-						If File.Exists(sLook) Then
+						If IO.File.Exists(sLook) Then
 							Return sLook
 						Else
 							pcfgFileName = pcfgFileName.Substring(nSemiPos + 1, pcfgFileName.Length - nSemiPos - 1)
@@ -252,9 +252,9 @@ Public Class ExHostApplicationServices
 					If sAcadPath.Length > 0 Then
 						'Look in the Fonts directory then the Support Directory
 						pcfgFileName = [String].Format("{0}\Fonts\{1}", sAcadPath, sLocalFile)
-						If File.Exists(pcfgFileName) Then
+						If IO.File.Exists(pcfgFileName) Then
 							pcfgFileName = [String].Format("{0}\Support\{1}", sAcadPath, sLocalFile)
-							If File.Exists(pcfgFileName) Then
+							If IO.File.Exists(pcfgFileName) Then
 								pcfgFileName = ""
 							End If
 						End If

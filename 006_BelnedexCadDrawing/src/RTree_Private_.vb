@@ -207,7 +207,6 @@ Friend Structure RTreeBounds
     ''' 8).
     ''' </summary>
     Public Sub New(x1 As Double, y1 As Double, x2 As Double, y2 As Double)
-        MyBase.New()
         If x1 <= x2 Then
             MinX = x1
             MaxX = x2
@@ -225,7 +224,6 @@ Friend Structure RTreeBounds
         Refresh()
     End Sub
     Public Sub New(bounds As RTreeBounds)
-        MyBase.New()
         MinX = bounds.MinX
         MinY = bounds.MinY
         MaxX = bounds.MaxX

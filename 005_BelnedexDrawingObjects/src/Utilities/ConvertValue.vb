@@ -2,11 +2,27 @@ Namespace Utilities
   ''' <summary>
   ''' 各種の値を変換するクラスです。
   ''' </summary>
-  Friend Class ConvertValue
+  Public Class ConvertValue
 
     ' ===================================================================================================
     ' 値の変換
     ' ===================================================================================================
+
+    ''' <summary>
+    ''' 指定の桁で切り上げます。
+    ''' </summary>
+    Public Shared Function RoundUp(ByVal d As Double, ByVal digits As Integer) As Double
+      Dim Base As Double = Math.Pow(10, digits)
+      Return Math.Ceiling(d * Base) / Base
+    End Function
+
+    ''' <summary>
+    ''' 指定の桁で切り捨てます。
+    ''' </summary>
+    Public Shared Function RoundDown(ByVal d As Double, ByVal digits As Integer) As Double
+      Dim Base As Double = Math.Pow(10, digits)
+      Return Math.Floor(d * Base) / Base
+    End Function
 
     ''' <summary>
     ''' 指定の値を変換します。　変換出来ない場合 0 を返します。

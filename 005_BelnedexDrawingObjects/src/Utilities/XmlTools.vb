@@ -12,7 +12,7 @@ Namespace Utilities
 	''' <summary>
 	''' Xml関連の機能を提供します。
 	''' </summary>
-	Friend Class XmlTools
+	Public Class XmlTools
 
 		''' <summary>
 		''' 属性を追加します。

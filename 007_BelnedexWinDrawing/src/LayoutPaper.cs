@@ -1,0 +1,10 @@
+using Teigha.GraphicsSystem;
+
+namespace Belnedex.Win.Drawing {
+    /// <summary>
+    /// Paper drawing extension registered for layouts while a DrawingPage is open; it keeps the
+    /// default paper drawing.
+    /// </summary>
+    public class LayoutPaper : LayoutPaperPE {
+    }
+}
