@@ -132,7 +132,9 @@ namespace C1.Win.C1FlexGrid
         {
             switch (ed)
             {
-                case NumericUpDown nud: nud.Validate(); return nud.Value;
+                case NumericUpDown nud:
+                    if (decimal.TryParse(nud.Text, NumberStyles.Any, CultureInfo.CurrentCulture, out var typed)) return Math.Max(nud.Minimum, Math.Min(nud.Maximum, typed));
+                    return nud.Value;
                 case ComboBox cb when _editMap != null:
                     foreach (DictionaryEntry kv in _editMap) if (Equals(kv.Value?.ToString(), cb.Text)) return kv.Key;
                     return GetData(_editRow, _editCol);

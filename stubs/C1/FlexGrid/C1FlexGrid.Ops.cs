@@ -453,7 +453,7 @@ namespace C1.Win.C1FlexGrid
                 var s = (string)e.Attribute("Style"); if (s != null) rc.Style = Styles[s];
                 var sf = (string)e.Attribute("StyleFixed"); if (sf != null) rc.StyleFixed = Styles[sf];
                 if (rc is Row r && e.Attribute("Level") != null) { r._isNode = true; r._level = (int)e.Attribute("Level"); r._collapsed = (bool?)e.Attribute("Collapsed") ?? false; }
-                if (rc is Column c && e.Attribute("Caption") != null) c.Caption = (string)e.Attribute("Caption");
+                if (rc is Column c && e.Attribute("Caption") != null) c.StoredCaption = (string)e.Attribute("Caption");
             }
         }
 

@@ -18,7 +18,7 @@ namespace C1.Win.C1FlexGrid
     public enum EditFlags
     {
         None = 0, AutoSearch = 1, CycleOnDoubleClick = 2, MultiCheck = 4, UseMnemonic = 8,
-        ExitOnLeftRightKeys = 16, DelayedCommit = 32, UseNumericEditor = 64, All = 127, AllEditMask = 255
+        ExitOnLeftRightKeys = 16, DelayedCommit = 32, UseNumericEditor = 64, EditOnRequest = 128, All = 255, AllEditMask = 255
     }
     [Flags]
     public enum FileFlags { None = 0, IncludeFixedCells = 1, VisibleOnly = 2, SelectedRowsOnly = 4, AsDisplayed = 8, SaveMergedRanges = 16, NoFreezing = 32, OpenXml = 64, IncludeMergedRanges = 16 }

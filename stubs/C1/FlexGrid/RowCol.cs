@@ -124,16 +124,16 @@ namespace C1.Win.C1FlexGrid
         {
             get
             {
-                if (Grid != null && Grid.Rows.Fixed > 0 && _index >= 0) return Grid.GetData(0, _index)?.ToString() ?? "";
+                if (Grid != null && Grid.Rows.Fixed > 0 && Grid.Rows.Count > 0 && _index >= 0) return Grid.GetData(0, _index)?.ToString() ?? "";
                 return _caption ?? "";
             }
             set
             {
                 _caption = value;
-                if (Grid != null && Grid.Rows.Fixed > 0 && _index >= 0) Grid.SetData(0, _index, value);
+                if (Grid != null && Grid.Rows.Fixed > 0 && Grid.Rows.Count > 0 && _index >= 0) Grid.SetData(0, _index, value);
             }
         }
-        internal string StoredCaption => _caption;
+        internal string StoredCaption { get => _caption; set => _caption = value; }
 
         public object this[int row] { get => Grid.GetData(row, _index); set => Grid.SetData(row, _index, value); }
         public void Move(int index) => Grid.Cols.Move(_index, index);

@@ -141,13 +141,13 @@ namespace C1.Win.C1Ribbon
 
     public class RibbonCheckBox : RibbonItem
     {
-        public RibbonCheckBox() : base(new ToolStripControlHost(new CheckBox { AutoSize = true, BackColor = Color.Transparent }))
+        public RibbonCheckBox() : base(new ToolStripControlHost(new CheckBox { AutoSize = true }))
         {
             Box.CheckedChanged += (s, e) => CheckedChanged?.Invoke(this, e);
         }
         CheckBox Box => (CheckBox)((ToolStripControlHost)Host).Control;
         public bool Checked { get => Box.Checked; set => Box.Checked = value; }
-        public override string Text { get => Box.Text; set => Box.Text = value; }
+        public override string Text { get => Box.Text; set { Box.Text = value; Host.AutoSize = false; Host.Size = Box.PreferredSize; } }
         public event EventHandler CheckedChanged;
     }
 
