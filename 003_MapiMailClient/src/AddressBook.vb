@@ -1,5 +1,5 @@
 Imports VALVIRIO.SystemDrawing.Model
-Imports MapiClient
+Imports MapiMailClient.MapiClient
 
 Public Class AddressBook
     Inherits VALVIRIO.SystemDrawing.Model.DialogBaseBase

@@ -111,7 +111,7 @@ Public Class MapiClient
             If accountList.Count > 0 Then
                 ' Whenever Outlook reports any account, the first one becomes the sender,
                 ' replacing the address passed to the constructor.
-                MyMailAddress = accountList(0)
+                Me.MyMailAddress = accountList(0)
             End If
 
         Catch err As Exception
@@ -120,9 +120,9 @@ Public Class MapiClient
         Finally
             ' outlookApp and mapiNameSpace stay live for NewMail and are released only in
             ' Terminate.
-            If contact IsNot Nothing Then Marshal.ReleaseComObject(contact)
-            If personalFolder IsNot Nothing Then Marshal.ReleaseComObject(personalFolder)
-            If Not accounts Is Nothing Then
+            If contact IsNot Nothing AndAlso Marshal.IsComObject(contact) Then Marshal.ReleaseComObject(contact)
+            If personalFolder IsNot Nothing AndAlso Marshal.IsComObject(personalFolder) Then Marshal.ReleaseComObject(personalFolder)
+            If Not accounts Is Nothing AndAlso Marshal.IsComObject(accounts) Then
                 Marshal.ReleaseComObject(accounts)
                 accounts = Nothing
             End If

@@ -1,4 +1,4 @@
-Imports MapiClient
+Imports MapiMailClient.MapiClient
 Imports MultiLanguageUtility
 Imports VALVIRIO.SystemDrawing.Model
 
