@@ -237,7 +237,7 @@ namespace ST.Common.ToolsHelper
         // Create and setup a Rijndael cryptography container
         private static SymmetricAlgorithm CreateRijndael(string password, byte[] salt)
         {
-            PasswordDeriveBytes deriveBytes = new PasswordDeriveBytes(password, salt, "HASH_NAME_PLACEHOLDER", 1000);
+            PasswordDeriveBytes deriveBytes = new PasswordDeriveBytes(password, salt, "SHA256", 1000);
             SymmetricAlgorithm rijndael = Rijndael.Create();
             rijndael.KeySize = 256;
             rijndael.Key = deriveBytes.GetBytes(32);

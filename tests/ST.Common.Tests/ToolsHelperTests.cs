@@ -1,0 +1,70 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Net;
+using System.Text;
+using System.Threading;
+using ST.Common.ToolsHelper;
+using Xunit;
+
+namespace ST.Common.Tests
+{
+    public class ToolsHelperTests
+    {
+        private static string TempFile(string text)
+        {
+            string path = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"));
+            File.WriteAllText(path, text);
+            return path;
+        }
+
+        [Fact]
+        public void EncryptedFileDecryptsOnlyWithItsPassword()
+        {
+            string plain = TempFile("air conditioning project data");
+            string secret = plain + ".enc", back = plain + ".dec";
+            FileSecretHelper.EncryptFile(plain, secret, "pw");
+            Assert.NotEqual(File.ReadAllBytes(plain), File.ReadAllBytes(secret));
+            FileSecretHelper.DecryptFile(secret, back, "pw");
+            Assert.Equal("air conditioning project data", File.ReadAllText(back));
+            Assert.ThrowsAny<Exception>(() => FileSecretHelper.DecryptFile(secret, back + "2", "other"));
+        }
+
+        [Theory]
+        [InlineData("downloaded master data", null)]
+        [InlineData("tiny", "Downloaded data is too small.")]
+        public void DownloadWritesTheFileOrReportsAnError(string content, string expectedError)
+        {
+            string dest = TempFile("") + ".copy";
+            var done = new ManualResetEvent(false);
+            string error = null;
+            var helper = new DownLoadFileHelper<int>("http://localhost:18640/data", dest);
+            helper.DownloadCompleted = tag => done.Set();
+            helper.DownloadError = (tag, message) => { error = message; done.Set(); };
+            using (var listener = new HttpListener())
+            {
+                listener.Prefixes.Add("http://localhost:18640/");
+                listener.Start();
+                helper.StartDownload();
+                HttpListenerContext context = listener.GetContext();
+                byte[] body = Encoding.UTF8.GetBytes(content);
+                context.Response.OutputStream.Write(body, 0, body.Length);
+                context.Response.Close();
+                Assert.True(done.WaitOne(10000));
+            }
+            Assert.Equal(expectedError, error);
+            Assert.Equal(expectedError == null, File.Exists(dest) && File.ReadAllText(dest) == content);
+        }
+
+        [Fact]
+        public void AnimationStepsFromStartToEndThenCompletes()
+        {
+            var values = new List<double>();
+            var done = new ManualResetEvent(false);
+            var animation = new DoubleAnimation(0, 90, 120, value => values.Add(value)) { Completed = () => done.Set() };
+            animation.BeginAnimation();
+            Assert.True(done.WaitOne(5000));
+            Assert.Equal(new double[] { 0, 30, 60, 90 }, values);
+        }
+    }
+}
