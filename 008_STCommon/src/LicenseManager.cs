@@ -243,6 +243,19 @@ namespace ST.Common
         }
 
         /// <summary>
+        /// Sends the user's registration; on acceptance the server's answer becomes the saved registration.
+        /// </summary>
+        public void TryServerUserRegist(ref string errorMessage, ProductManage productManage, object registData)
+        {
+            JObject answer = CallServer("UserRegist", registData, productManage, out errorMessage);
+            if (answer != null)
+            {
+                JsonConvert.PopulateObject(answer["userconfig"].ToString(), UserConfig);
+                SaveUserConfig();
+            }
+        }
+
+        /// <summary>
         /// Returns the server's answer when it accepts ({"result":"OK",...}); otherwise null with
         /// the reason in errorMessage.
         /// </summary>
