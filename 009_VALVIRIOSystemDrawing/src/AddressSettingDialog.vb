@@ -235,7 +235,6 @@ Partial Public Class AddressSettingDialog
     ''' </summary>
     Friend WithEvents _cancelButton As System.Windows.Forms.Button
     Friend WithEvents _autoAddressButton As System.Windows.Forms.Button
-    Friend WithEvents _mainGrid As C1.Win.C1FlexGrid.C1FlexGrid
     ''' <summary>
     ''' Visible is False in the designer, so code must show this button before it can be used.
     ''' </summary>

@@ -118,7 +118,6 @@ Partial Public Class DesignDialog
     Friend WithEvents _ouNameLabel As System.Windows.Forms.Label
 
 #Region " プライベートフィールド宣言 "
-    Private _documentCopy As Model.Document
     Private _iuList As List(Of Model.IndoorUnit)
     Private _setDefaultTempIuList As List(Of Integer)
     Private _gridRedraw As Boolean
@@ -131,23 +130,14 @@ Partial Public Class DesignDialog
     Private _operationModeList As System.Collections.Generic.Dictionary(Of Integer, GML.OperationModeKeys)
 
     'オプション設定で持っていた値
-    Private _maximumBuildingDiversity As Decimal               '最大同時使用率
-    Private _pMVKitSeries As GML.PmvSeriesKey              'PMVキットシリーズ
-    Private _equivalentLengthRatio As Decimal
 
-    Private _indoorunitAutoSize As Boolean                       '室内機台数による自動設定
-    Private _loadSharing As Boolean                              'OU容量按分
     Private _cancelGroupList As List(Of String)                  '斡旋されたグループリスト（ヒートエクスチェンジ）
-    Private _isCancelGroupHeatExchange As Boolean                '室内機台数によるグループ変更でキャンセルしたかフラグ（ヒートエクスチェンジ）
-    Private _isCancelGroupERVkit As Boolean                '室内機台数によるグループ変更でキャンセルしたかフラグ（PMVキット）
     '設計対象のアクティブシステムキー
     Private _activeSystemKey As Integer
 
     Private _processMode As ProcessMode
 
-    Private _SelectedTreeNode As TreeNode
 
-    Private _templateFileName As String
 
     ''' <summary>
     ''' Being a Const, this value is compiled into each place that uses it within the assembly.

@@ -108,7 +108,7 @@ Partial Public Class InstDiagSdoTool
 
         ' These are instrument images on the Block layer.
         Dim Texts = From row As SdoShape In selections Where
-                row.ShapeType = SdoShapeTypes.Image AndAlso
+                row.ShapeType = SdoShapeTypes.イメージ AndAlso
                     row.LayerKey = InstDiagramConst.LayerKeys.Block AndAlso
                     row.Tag IsNot Nothing AndAlso
                     GlobalModule.GetObjectType(row.Tag) = ObjectTypeKeys.Instrument
@@ -116,7 +116,7 @@ Partial Public Class InstDiagSdoTool
             Dim isFind As Boolean = False
             For Each text As SdoShape In Texts
                 Dim ret = From row As SdoShape In selections Where
-                row.ShapeType = SdoShapeTypes.Text AndAlso
+                row.ShapeType = SdoShapeTypes.テキスト AndAlso
                     row.LayerKey = InstDiagramConst.LayerKeys.Block AndAlso
                     row.Tag Is text
 
@@ -129,7 +129,7 @@ Partial Public Class InstDiagSdoTool
             Next
             If isFind = False Then
                 Dim imgShapes = From row As SdoShape In selections Where
-                row.ShapeType = SdoShapeTypes.Text AndAlso
+                row.ShapeType = SdoShapeTypes.テキスト AndAlso
                     row.LayerKey = InstDiagramConst.LayerKeys.Block AndAlso
                     row.Tag Is Nothing
                 If imgShapes IsNot Nothing Then
@@ -166,7 +166,7 @@ Partial Public Class InstDiagSdoTool
         If shape Is Nothing Then Return -1
         ' Both the .NET type and ShapeType must say text. One without the other is rejected.
         If TypeOf shape Is SdoTextShape = False Then Return -1
-        If shape.ShapeType <> SdoShapeTypes.Text Then Return -1
+        If shape.ShapeType <> SdoShapeTypes.テキスト Then Return -1
         'テキスト図形のタグが不正の場合、戻り値：-1を返す
         If shape.Tag Is Nothing Then Return -1
         If TypeOf shape.Tag Is SdoImageShape = False Then Return -1
@@ -195,7 +195,7 @@ Partial Public Class InstDiagSdoTool
     Private Sub SdoPage_ShapeAdding(sender As Object, e As Belnedex.DrawingObjects.SdoCancelShapesEventArgs) Handles _sdoActivePage.ShapeAdding
         ' Pastes are handed off before the checks below, so the undo/redo and missing-diagram
         ' cancels do not apply to them.
-        If Me._sdoActivePage.ActionMode = SdoActionModes.SdoShapePasting Then
+        If Me._sdoActivePage.ActionMode = SdoActionModes.貼り付け Then
             SdoPage_ShapePasting(sender, e)
             Return
         End If
@@ -214,7 +214,7 @@ Partial Public Class InstDiagSdoTool
         End If
         '追加する図形の位置をチェック
         For Each shape As SdoShape In e.ShapeList
-            If shape.ShapeType = SdoShapeTypes.Text Then
+            If shape.ShapeType = SdoShapeTypes.テキスト Then
                 Dim cursorRegion As New SdoRectRegion(shape.RectRegion.X1, shape.RectRegion.Y1, shape.RectRegion.X1, shape.RectRegion.Y1)
                 ' A True result cancels the whole add, including shapes in the list that were
                 ' already checked.
@@ -235,7 +235,7 @@ Partial Public Class InstDiagSdoTool
         Dim appendShapes As New List(Of SdoShape)
         For Each shape As SdoShape In e.ShapeList
             Select Case shape.ShapeType
-                Case SdoShapeTypes.LeaderPolyline, SdoShapeTypes.PrimaryBranchLine    '配線（信号線）
+                Case SdoShapeTypes.直角ポリライン, SdoShapeTypes.直角ポリライン    '配線（信号線）
                     If _instDiaglam.ActiveInstrumentDiagram IsNot Nothing Then
 
                         Dim WireKindStr As String = String.Empty
@@ -297,7 +297,7 @@ Partial Public Class InstDiagSdoTool
                             Case GlobalModule.WireKinds.Pipe
                                 WireKindColor = Color.DarkBlue
                                 Dim pLine As SdoPolylineShape = SetAttrPolyLine(shape, WireKindColor)
-                                pLine.VertexCornerType = SdoVertexCornerTypes.Line
+                                pLine.VertexCornerType = SdoVertexCornerTypes.角
                                 pLine.VertexCornerRadius = 10
                                 pLine.LineWidth = 3
                                 pLine.Refresh()
@@ -311,7 +311,7 @@ Partial Public Class InstDiagSdoTool
                         ' for this line. It goes on the Wire layer in the line's colour.
                         If String.IsNullOrEmpty(WireKindStr) = False Then
                             Dim strPos As New SdoPoint
-                            Dim shapePinType As SdoShapePinTypes = SdoShapePinTypes.Center
+                            Dim shapePinType As SdoShapePinTypes = SdoShapePinTypes.CenterMiddle
                             getTextPos(shape, strPos, shapePinType)
                             Dim txt As SdoTextShape = addText(strPos, WireKindStr, WireKindColor, shapePinType, InstDiagramConst.LayerKeys.Wire)
                             ' Labels are collected here and added to e.ShapeList after the loop.
@@ -322,25 +322,25 @@ Partial Public Class InstDiagSdoTool
 
                     End If
 
-                Case SdoShapeTypes.ConnectorPolyline   '配線
+                Case SdoShapeTypes.線分   '配線
                     ' Plain connector lines are tagged with WireKinds.Line rather than the current
                     ' wire kind.
                     shape.Tag = GlobalModule.WireKinds.Line
                     Me.AddUniqueCollection(_instDiaglam.ActiveInstrumentDiagram.Lines, shape)
-                Case SdoShapeTypes.Curve
+                Case SdoShapeTypes.スプライン
                         Me.AddUniqueCollection(_instDiaglam.ActiveInstrumentDiagram.Curves, shape)
-                    Case SdoShapeTypes.Rectangle
+                    Case SdoShapeTypes.長方形
                         Me.AddUniqueCollection(_instDiaglam.ActiveInstrumentDiagram.Squares, shape)
-                    Case SdoShapeTypes.Oval
+                    Case SdoShapeTypes.円
                         Me.AddUniqueCollection(_instDiaglam.ActiveInstrumentDiagram.Circles, shape)
-                    Case SdoShapeTypes.Trapezoid
+                    Case SdoShapeTypes.楕円
                         Me.AddUniqueCollection(_instDiaglam.ActiveInstrumentDiagram.Rounds, shape)
-                    Case SdoShapeTypes.Text
+                    Case SdoShapeTypes.テキスト
                         Dim txtShape As SdoTextShape = TryCast(shape, SdoTextShape)
                         If txtShape IsNot Nothing Then
                             ' These defaults are set before the dialog opens on the shape.
-                            txtShape.PinType = SdoShapePinTypes.Topleft
-                            txtShape.TextHAligin = SdoTextHAlignTypes.Left
+                            txtShape.PinType = SdoShapePinTypes.LeftTop
+                            txtShape.TextHAligin = SdoTextHAlignTypes.左揃え
                             txtShape.TextFontName = "Arial"
                             txtShape.TextFontHeight = 10
                             txtShape.TextColor = Color.Black
@@ -370,15 +370,15 @@ Partial Public Class InstDiagSdoTool
                             Me._sdoActivePage.Draw()
 
                         End If
-                    Case SdoShapeTypes.Image
+                    Case SdoShapeTypes.イメージ
                         Me.AddUniqueCollection(_instDiaglam.ActiveInstrumentDiagram.Images, shape)
-                    Case SdoShapeTypes.GroupItem
+                    Case SdoShapeTypes.グループ
 
-                    Case SdoShapeTypes.Group
+                    Case SdoShapeTypes.グループ
 
-                    Case SdoShapeTypes.Arc
+                    Case SdoShapeTypes.円弧
 
-                    Case SdoShapeTypes.GroupCollection
+                    Case SdoShapeTypes.グループ
 
                 End Select
             Next

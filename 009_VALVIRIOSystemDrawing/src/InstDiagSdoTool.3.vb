@@ -32,14 +32,14 @@ Partial Public Class InstDiagSdoTool
         ' Non-image shapes go first and image shapes last, so a deleted comment text still
         ' finds its comment and owner before deleting that owner removes the comment. Union
         ' also drops any shape listed twice.
-        Dim shapes2Proc = e.ShapeList.Where(Function(row) row.ShapeType <> SdoShapeTypes.ImageShape) _
-                           .Union(e.ShapeList.Where(Function(row) row.ShapeType = SdoShapeTypes.ImageShape))
+        Dim shapes2Proc = e.ShapeList.Where(Function(row) row.ShapeType <> SdoShapeTypes.イメージ) _
+                           .Union(e.ShapeList.Where(Function(row) row.ShapeType = SdoShapeTypes.イメージ))
         Dim instDiagram As InstrumentDiagram = Me._instDiaglam.ActiveInstrumentDiagram
 
         For Each shpDel As SdoShape In shapes2Proc
             Select Case shpDel.ShapeType
 
-                Case SdoShapeTypes.GroupShape
+                Case SdoShapeTypes.グループ
                     Select Case shpDel.LayerKey
                         Case 20
                             ' Matches are collected first because removing from SysItems while
@@ -75,7 +75,7 @@ Partial Public Class InstDiagSdoTool
                             Continue For
                     End Select
 
-                Case SdoShapeTypes.ImageShape
+                Case SdoShapeTypes.イメージ
                     If shpDel.LayerKey = 30 Then
                         Dim delComments As New List(Of InstDiagComment)
                         Dim foundComments = instDiagram.CtrlComments.Where(Function(cmt) cmt.OwnerShape Is shpDel)
@@ -94,7 +94,7 @@ Partial Public Class InstDiagSdoTool
                                     ' Skips a text already queued in the undo buffer, so it is
                                     ' not recorded twice.
                                     If e.UndoBuffer.Where(Function(ubf) ubf Is txSdo).Any = True Then Continue For
-                                    e.UndoBuffer.AddShape(Belnedex.DrawingObjects.SdoUndoActionTypes.DeleteShape,
+                                    e.UndoBuffer.AddShape(Belnedex.DrawingObjects.SdoUndoActionTypes.Delete,
                                                           txSdo.Key, False, False)
                                 End If
                                 SafelyRemoveCollection(_sdoActivePage.Shapes, txSdo)
@@ -116,7 +116,7 @@ Partial Public Class InstDiagSdoTool
                         SafelyRemoveCollection(instDiagram.Images, shpDel)
                     End If
 
-                Case SdoShapeTypes.PolyLine, SdoShapeTypes.ElectronicWire
+                Case SdoShapeTypes.ポリライン, SdoShapeTypes.直角ポリライン
                     Dim isProcessLine As Boolean = False
                     ' A line is treated as a wire if it is on layer 40 or its tag is a
                     ' WireKinds value.
@@ -155,7 +155,7 @@ Partial Public Class InstDiagSdoTool
                             SafelyRemoveCollection(instDiagram.UserDecoShapes, shp)
                     End Select
 
-                Case SdoShapeTypes.TextShape
+                Case SdoShapeTypes.テキスト
                     Dim txtShp As SdoTextShape = CType(shpDel, SdoTextShape)
                     SafelyRemoveCollection(instDiagram.Texts, txtShp)
 
@@ -189,15 +189,15 @@ Partial Public Class InstDiagSdoTool
                     ' Rounds and multilines in Curves.
                     If shpDel.LayerKey = 50 Then
                         Select Case shpDel.ShapeType
-                            Case SdoShapeTypes.Line
+                            Case SdoShapeTypes.線分
                                 SafelyRemoveCollection(instDiagram.Lines, shpDel)
-                            Case SdoShapeTypes.MultiLine
+                            Case SdoShapeTypes.スプライン
                                 SafelyRemoveCollection(instDiagram.Curves, shpDel)
-                            Case SdoShapeTypes.Square
+                            Case SdoShapeTypes.長方形
                                 SafelyRemoveCollection(instDiagram.Squares, shpDel)
-                            Case SdoShapeTypes.Circle
+                            Case SdoShapeTypes.円
                                 SafelyRemoveCollection(instDiagram.Circles, shpDel)
-                            Case SdoShapeTypes.Ellipse
+                            Case SdoShapeTypes.楕円
                                 SafelyRemoveCollection(instDiagram.Rounds, shpDel)
                         End Select
                     End If
@@ -266,14 +266,14 @@ Partial Public Class InstDiagSdoTool
             ' Holding Ctrl while moving turns snapping off.
             If (Control.ModifierKeys And Keys.Control) <> Keys.Control Then
                 Select Case shp.ShapeType
-                    Case SdoShapeTypes.ImageShape
+                    Case SdoShapeTypes.イメージ
                         If TypeOf shp.Tag Is ShapeTagItem Then
                             If CType(shp.Tag, ShapeTagItem).KeyGroup = ObjectTypeKeys.InstDiagSdoIdfKey20 Then
                                 adjust = True
                                 shpPos = shp.Pin
                             End If
                         End If
-                    Case SdoShapeTypes.GroupShape
+                    Case SdoShapeTypes.グループ
                         If TypeOf shp.Tag Is SysItem Then
                             If CType(shp.Tag, SysItem).FunctionPoints.Any Then
                                 adjust = True
@@ -301,7 +301,7 @@ Partial Public Class InstDiagSdoTool
         For Each shp As SdoShape In e.ShapeList
             Select Case shp.ShapeType
 
-                Case SdoShapeTypes.TextShape
+                Case SdoShapeTypes.テキスト
                     Dim txt2BeSet As SdoImageShape = Nothing
                     If GetImgKeyFromTxShpTag(shp, txt2BeSet) > -1 Then
                         ' A comment text moved without its owner image gets its comment tag
@@ -312,7 +312,7 @@ Partial Public Class InstDiagSdoTool
                         End If
                     End If
 
-                Case SdoShapeTypes.ImageShape
+                Case SdoShapeTypes.イメージ
                     If GetObjectType(shp.Tag) = ObjectTypeKeys.InstDiagSdoIdfKey20 Then
                         Dim foundComments As New List(Of InstDiagComment)
                         foundComments.AddRange(_instDiaglam.ActiveInstrumentDiagram.CtrlComments.Where(Function(
@@ -360,7 +360,7 @@ Partial Public Class InstDiagSdoTool
                     ' exists.
                     If e.UndoBuffer Is Nothing = False Then
                         e.ShapeList.Add(textShp)
-                        e.UndoBuffer.AddShape(SdoUndoActionTypes.MoveShape, textShp.Key, False, False)
+                        e.UndoBuffer.AddShape(SdoUndoActionTypes.Edit, textShp.Key, False, False)
                     End If
                 Next
             End If
@@ -398,7 +398,7 @@ Partial Public Class InstDiagSdoTool
             Where(Function(rcd) GetImgKeyFromTxShpTag(rcd, Nothing) > -1)
         For Each shp As SdoShape In _sdoActivePage.Shapes.Selection
             Select Case shp.ShapeType
-                Case SdoShapeTypes.ImageShape
+                Case SdoShapeTypes.イメージ
                     Dim ctrlShp As SdoImageShape = TryCast(shp, SdoImageShape)
                     ' Selecting a layer-30 central controller also selects its comment texts.
                     If shp.LayerKey = 30 AndAlso ctrlShp IsNot Nothing AndAlso

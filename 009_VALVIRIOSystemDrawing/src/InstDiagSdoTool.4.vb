@@ -147,7 +147,7 @@ Partial Public Class InstDiagSdoTool
             For Each mv In From msp As SdoShape In _sdoActivePage.Shapes.Selection
                             Where msp.ParentShape Is Nothing
                 mvSp.Add(mv)
-                undoAction.AddShape(SdoUndoActionTypes.Move, mv.Key, True, False)
+                undoAction.AddShape(SdoUndoActionTypes.Edit, mv.Key, True, False)
             Next
 
             ' Undo集合に追加
@@ -181,7 +181,7 @@ Partial Public Class InstDiagSdoTool
 
             ' 選択された図形を取得
             Dim selectedShape = _sdoActivePage.Selection.ItemAt(0)
-            If _sdoActivePage.Selection.ItemAt(0).ShapeType <> SdoShapeTypes.Text Then
+            If _sdoActivePage.Selection.ItemAt(0).ShapeType <> SdoShapeTypes.テキスト Then
                 Return
             End If
 
@@ -250,7 +250,7 @@ Partial Public Class InstDiagSdoTool
 
         ' DrawModeCustomShapeUniqueNameをClear
         _sdoActivePage.OperationModeCustomShapeUniqueName = ""
-        _sdoActivePage.ActionMode = SdoActionModes.None
+        _sdoActivePage.ActionMode = SdoActionModes.選択
 
         If _windowClientForDrop IsNot Nothing Then
             _windowClientForDrop.AllowDrop = False
@@ -312,7 +312,7 @@ Partial Public Class InstDiagSdoTool
             _sdoActivePage.OperationModeCustomShapeUniqueName = "ToolBoxInput"
 
             ' マウス入力モードを設定
-            _sdoActivePage.ActionMode = SdoActionModes.ShapeOperations
+            _sdoActivePage.ActionMode = SdoActionModes.選択
 
             ' Drop対象のコントロール
             _windowClientForDrop = _sdoActivePage.WindowClient
@@ -448,7 +448,7 @@ Partial Public Class InstDiagSdoTool
                 _guideShape = _sdoActivePage.Shapes.AddImage(pt, DirectCast(dragObj, Image), 100)
             End If
             ' Locked so the guide itself cannot be picked, resized or moved.
-            _guideShape.PinType = SdoShapePinTypes.Disable
+            _guideShape.PinType = SdoShapePinTypes.CenterMiddle
             _guideShape.SizeLocked = True
             _guideShape.MoveLocked = True
             _guideShape.Refresh()
@@ -595,7 +595,7 @@ Partial Public Class InstDiagSdoTool
                 ' A ruler line is moved so that its first function point sits at 0,0. The
                 ' offset below then puts that point on the paste point. For example, a point
                 ' at 30,40 is shifted by -30,-40 and then by 500,300, ending at 500,300.
-                If sp.ShapeType = SdoShapeTypes.RulerLine AndAlso sp.FunctionPoints.Any Then
+                If sp.ShapeType = SdoShapeTypes.グループ AndAlso sp.FunctionPoints.Any Then
                     sp.Pin = New SdoPoint(0, 0)
                     sp.MoveOffset(-sp.FunctionPoints.First.Location.X, -sp.FunctionPoints.First.Location.Y)
                 End If

@@ -31,7 +31,7 @@ Partial Public Class InstDiagSdoTool
 
             ' With the cc pin type, this first function point sits at the shape centre.
             Dim pt = New SdoPoint(shape.Pin.X, shape.Pin.Y)
-            Dim ctrlSubPtFnPt = New SdoFunctionPoint(SdoFunctionPointTypes.ctrlSubPt, pt)
+            Dim ctrlSubPtFnPt = New SdoFunctionPoint(SdoFunctionPointTypes.ConnectPoint, pt)
             shape.FunctionPoints.Add(ctrlSubPtFnPt)
 
             '　ローカル参照伝送ユニット追加
@@ -43,8 +43,8 @@ Partial Public Class InstDiagSdoTool
                 Dim latchY = shape.Pin.Y - Math.Floor(shape.Height / 2) + 7
                 Dim latchCw As New SdoPoint(shape.Pin.X - w + 14, latchY)
                 Dim latchCcw As New SdoPoint(shape.Pin.X + w - 14, latchY)
-                Dim latchCwFnPt = New SdoFunctionPoint(SdoFunctionPointTypes.ctrlSubPt, latchCw)
-                Dim latchCcwFnPt = New SdoFunctionPoint(SdoFunctionPointTypes.ctrlSubPt, latchCcw)
+                Dim latchCwFnPt = New SdoFunctionPoint(SdoFunctionPointTypes.ConnectPoint, latchCw)
+                Dim latchCcwFnPt = New SdoFunctionPoint(SdoFunctionPointTypes.ConnectPoint, latchCcw)
                 shape.FunctionPoints.Add(latchCwFnPt)
                 shape.FunctionPoints.Add(latchCcwFnPt)
             End If
@@ -97,7 +97,7 @@ Partial Public Class InstDiagSdoTool
                                         Optional imageKey As String = "") As SdoImageShape
 
         Dim shape As SdoImageShape = shapes.AddImage(pt, size, image, -1)
-        shape.PinType = SdoShapePinTypes.cc
+        shape.PinType = SdoShapePinTypes.CenterMiddle
         shape.LayerKey = layerKey
         ' The size is fixed from the zoom calculation, so the shape cannot be resized on the page.
         shape.SizeLocked = True
@@ -191,8 +191,8 @@ Partial Public Class InstDiagSdoTool
     ''' </summary>
     Private Function addLegendTextSgape(shapes As SdoShapeCollection, pt As SdoPoint, text As InstDiaglam.LegendTextInfo, fontHeight As Single) As SdoTextShape
         Dim textShape As SdoTextShape = shapes.AddText(pt, text.Value, 80)
-        textShape.PinType = SdoShapePinTypes.ul
-        textShape.TextHAligin = SdoTextHAlignTypes.AlignLeft
+        textShape.PinType = SdoShapePinTypes.LeftTop
+        textShape.TextHAligin = SdoTextHAlignTypes.左揃え
         textShape.TextFontName = "Arial"
         ' A cell FontHeight of 0 falls back to the legend-wide height, and Color.Empty falls back
         ' to black.
@@ -238,7 +238,7 @@ Partial Public Class InstDiagSdoTool
         ' Pictures keep their native pixel size and stay resizable with a locked aspect ratio.
         ' Controller images, by contrast, are size-locked.
         Dim imageShape As SdoShape = shapes.AddImage(New SdoPoint(0, 0), New SdoSize(img.Size), img, -1)
-        imageShape.PinType = SdoShapePinTypes.cc
+        imageShape.PinType = SdoShapePinTypes.CenterMiddle
         ' The shape layer and the active layer below must stay the same value.
         imageShape.LayerKey = 10
         imageShape.AspectLocked = True
@@ -264,7 +264,7 @@ Partial Public Class InstDiagSdoTool
         Dim layer As InstDiagramConst.LayerKeys = InstDiagramConst.LayerKeys.Grid
 
         Dim text As SdoTextShape = shapes.AddText(New SdoPoint(0, 0), textTemp.Caption, layer)
-        text.PinType = SdoShapePinTypes.cc
+        text.PinType = SdoShapePinTypes.CenterMiddle
         text.TextHAligin = textTemp.TextAlign
         text.TextFontName = textTemp.UseFont.Name
         text.TextFontBold = textTemp.UseFont.Bold

@@ -42,9 +42,9 @@ Partial Public Class InstDiagSdoTool
 
             ' 元に戻す際に消せなかったコントローラを取得
             Dim ctrlShapes = MySdoPage.Shapes.
-                Where(Function(row) row.ShapeType = SdoShapeTypes.Controller OrElse
-                        row.ShapeType = SdoShapeTypes.ControllerConnector OrElse
-                        row.ShapeType = SdoShapeTypes.Instrument)
+                Where(Function(row) row.ShapeType = SdoShapeTypes.イメージ OrElse
+                        row.ShapeType = SdoShapeTypes.イメージ OrElse
+                        row.ShapeType = SdoShapeTypes.グループ)
             If ctrlShapes.Any Then
 
                 deletedShapes.AddRange(ctrlShapes.ToList)
@@ -189,7 +189,7 @@ Partial Public Class InstDiagSdoTool
 
             'undoバッファに追加
             If IsExistShapes(MySdoPage.Shapes, shape) Then
-                e.UndoBuffer.AddShape(SdoUndoActionTypes.Deleted, shape.Key, False, False)
+                e.UndoBuffer.AddShape(SdoUndoActionTypes.Delete, shape.Key, False, False)
                 ret = True
             End If
 
@@ -248,7 +248,7 @@ Partial Public Class InstDiagSdoTool
 
             ' Events wait while the page is changed, and the previous mode and cursor are restored
             ' in Finally.
-            Me.MySdoPage.ActionMode = SdoActionModes.EventPending
+            Me.MySdoPage.ActionMode = SdoActionModes.選択
             Try
                 Cursor.Current = Cursors.WaitCursor
 
@@ -298,7 +298,7 @@ Partial Public Class InstDiagSdoTool
             Dim currentCursor = Cursor.Current
             _isUndoProcessing = True
 
-            Me.MySdoPage.ActionMode = SdoActionModes.EventPending
+            Me.MySdoPage.ActionMode = SdoActionModes.選択
             Try
                 Cursor.Current = Cursors.WaitCursor
 

@@ -42,7 +42,7 @@ Partial Public Class InstDiagSdoTool
 
             Select Case Me._sdoWrapperActionMode
                 Case InstDiagramConst.SdoWrapperActionModeKeys.Normal
-                    Me._sdoActivePage.ActionMode = SdoActionModes.Select
+                    Me._sdoActivePage.ActionMode = SdoActionModes.選択
                     Me._sdoActivePage.WindowEnterFocus = True
                     SdoConstants.DefaultCursor = Cursors.Default
                     RaiseEvent RefreshStatusMessage("")
@@ -78,7 +78,7 @@ Partial Public Class InstDiagSdoTool
         sdo.AllowSnaps.RightAngleAwayConnectionPoint = True
     End Sub
     Public Sub InitializeSdoPage(ByVal sdoPage As SdoPage, Optional ByVal initializeBackground As Boolean = True)
-        sdoPage.PaperKey = SdoPaperKeys.User
+        sdoPage.PaperKey = SdoPaperKeys.Original
         sdoPage.PaperScale = 1.0
         sdoPage.PaperAnchor = AnchorStyles.Top Or AnchorStyles.Bottom Or AnchorStyles.Right Or AnchorStyles.Left
         sdoPage.IsRAPolylineMoveEndpointsAddVertexesMode = True
@@ -115,7 +115,7 @@ Partial Public Class InstDiagSdoTool
             Dim stepSize As Double = interval
             ' The upper bound is inclusive, so the closing edge line at minx or miny is drawn too.
             For j As Double = 0.0 To limit Step stepSize
-                Dim s As SdoLineShape = DirectCast(page.Shapes.Add(SdoShapeTypes.Line, key, -1), SdoLineShape)
+                Dim s As SdoLineShape = DirectCast(page.Shapes.Add(SdoShapeTypes.線分, key, -1), SdoLineShape)
                 s.LayerKey = LAYER_KEY
                 s.Closed = False
                 s.LineColor = GlobalModule.SpgDrawingConfig.GridColor
@@ -273,7 +273,7 @@ Partial Public Class InstDiagSdoTool
     Private Function addText(p As SdoPoint, text As String, textColor As Drawing.Color, pinType As SdoShapePinTypes, layer As InstDiagramConst.LayerKeys) As SdoTextShape
         Dim newShp = _sdoActivePage.Shapes.AddText(p, text, layer)
         newShp.PinType = pinType
-        newShp.TextHAligin = SdoTextHAlignTypes.Center
+        newShp.TextHAligin = SdoTextHAlignTypes.中央揃え
         newShp.TextFontName = "Arial"
         newShp.TextFontHeight = 20
         newShp.TextColor = Color.Black

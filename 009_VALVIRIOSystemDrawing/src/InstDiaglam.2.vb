@@ -323,7 +323,7 @@ Partial Public Class InstDiaglam
                 ' The menu opens only when no operation or action mode is running and the left
                 ' button is not currently held down. Control.MouseButtons reads the live button
                 ' state.
-                If (_sdoActivePage.OperationMode = SdoOperationModes.None And _sdoActivePage.ActionMode = SdoActionModes.None) _
+                If (_sdoActivePage.OperationMode = SdoOperationModes.Shape And _sdoActivePage.ActionMode = SdoActionModes.選択) _
                     AndAlso (System.Windows.Forms.Control.MouseButtons And MouseButtons.Left) = 0 Then
                     _editContextMenuStrip.Show(_sdoActivePage.Window, e.Location.X, e.Location.Y)
                 End If
@@ -364,7 +364,7 @@ Partial Public Class InstDiaglam
                 End Select
             Else
                 Select Case target.ShapeType
-                    Case SdoShapeTypes.Thumbnail
+                    Case SdoShapeTypes.イメージ
                         countimage += 1
                     Case Else
                         countother += 1

@@ -52,7 +52,7 @@ Partial Public Class InstDiaglam
 		' any angle changes.
 		For Each shp In Me._sdoActivePage.Shapes.Selection.Where(Function(msp) msp.ParentShape Is Nothing)
 			selectedShapes.Add(shp)
-			shapeUndoBuff.AddShape(SdoUndoActionTypes.RotateShape, shp.Key, True, False)
+			shapeUndoBuff.AddShape(SdoUndoActionTypes.Edit, shp.Key, True, False)
 		Next
 		Me._sdoActivePage.UndoBuffers.Add(shapeUndoBuff)
 
@@ -92,7 +92,7 @@ Partial Public Class InstDiaglam
 		' front and 1 sends them to the back.
 		For Each shp In Me._sdoActivePage.Shapes.Selection.Where(Function(msp) msp.ParentShape Is Nothing)
 			selectedShapes.Add(shp)
-			shapeUndoBuff.AddShape(SdoUndoActionTypes.RotateShape, shp.Key, True, False)
+			shapeUndoBuff.AddShape(SdoUndoActionTypes.Edit, shp.Key, True, False)
 		Next
 		Me._sdoActivePage.UndoBuffers.Add(shapeUndoBuff)
 

@@ -8,7 +8,6 @@ Imports VALVIRIO.SystemDrawing.Model
 Partial Public Class InstDiaglam
     Inherits System.Windows.Forms.Form
 
-    Private WithEvents ActivePage As SdoPage
 
 #Region "変数"
 
@@ -53,7 +52,7 @@ Partial Public Class InstDiaglam
         instDiag.BackImagePath = _loadFilePath
         instDiag.BackImageLocation = New Point(CInt(NumericUpDown_BGPosX.Value), CInt(NumericUpDown_BGPosY.Value))
         instDiag.BackImageScale = CInt(NumericUpDown_BGScale.Value)
-        instDiag.SdoPage.ActionMode = SdoActionModes.Move
+        instDiag.SdoPage.ActionMode = SdoActionModes.選択
     End Sub
 
     ''' <summary>
@@ -122,7 +121,7 @@ Partial Public Class InstDiaglam
                     Dim ctrls As IEnumerable(Of SdoShape) = _
                         tItem.SdoPage.Shapes.Where( _
                             Function(row As SdoShape) row.LayerKey = 30 AndAlso _
-                                                     row.ShapeType = SdoShapeTypes.ImportExcelFile AndAlso _
+                                                     row.ShapeType = SdoShapeTypes.イメージ AndAlso _
                                                      Not row.Tag Is Nothing AndAlso TypeOf row.Tag Is FixedCentralController)
                     For Each q As SdoImageShape In ctrls
 

@@ -30,12 +30,12 @@ Partial Public Class InstDiaglam
             If vent IsNot Nothing Then
                 GetfuncPointObj = True
                 ' Get ventilator functionpoint
-                fPoints.Add(New SdoFunctionPoint(SdoFunctionPointTypes.Follower, vent.Shape.Pin))
+                fPoints.Add(New SdoFunctionPoint(SdoFunctionPointTypes.LocationPoint, vent.Shape.Pin))
             End If
             If erv IsNot Nothing Then
                 GetfuncPointObj = True
                 ' Get erv functionpoint
-                fPoints.Add(New SdoFunctionPoint(SdoFunctionPointTypes.Follower, erv.Shape.Pin))
+                fPoints.Add(New SdoFunctionPoint(SdoFunctionPointTypes.LocationPoint, erv.Shape.Pin))
             End If
 
             ' The ventilator system is wired only when a ventilator or ERV kit was passed.
@@ -70,7 +70,7 @@ Partial Public Class InstDiaglam
             If flr Is Nothing Then
                 ' The point is added even when no unit has a shape, so its location can stay
                 ' Nothing.
-                Dim point As New SdoFunctionPoint(SdoFunctionPointTypes.Follower, Nothing)
+                Dim point As New SdoFunctionPoint(SdoFunctionPointTypes.LocationPoint, Nothing)
                 If ts.isLargePAC Then
                     If ts.IndoorUnits.Any Then
                         'Hot Fix 202478 未放製冷主機也已出現管線自動連接
@@ -88,7 +88,7 @@ Partial Public Class InstDiaglam
                 ' The floor start is the first outdoor unit if it sits on this floor, otherwise
                 ' the chosen riser.
                 If ts.OutdoorUnits.First.FloorKey = flr.Key Then
-                    Dim point As New SdoFunctionPoint(SdoFunctionPointTypes.Follower, ts.OutdoorUnits.First.Shape.Pin)
+                    Dim point As New SdoFunctionPoint(SdoFunctionPointTypes.LocationPoint, ts.OutdoorUnits.First.Shape.Pin)
                     fPoints.Add(point)
                 Else
                     ' Double.MaxValue marks "no riser found yet" because 0 is a valid coordinate.
@@ -104,7 +104,7 @@ Partial Public Class InstDiaglam
                     ' qualified, so no start point is added.
                     If singRiserPointLeft.X <> Double.MaxValue Then
                         ' Add singRiserPoint Left more than point 
-                        fPoints.Add(New SdoFunctionPoint(SdoFunctionPointTypes.Follower, singRiserPointLeft))
+                        fPoints.Add(New SdoFunctionPoint(SdoFunctionPointTypes.LocationPoint, singRiserPointLeft))
                     End If
                 End If
             End If

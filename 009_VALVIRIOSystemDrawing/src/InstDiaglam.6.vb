@@ -27,11 +27,11 @@ Partial Public Class InstDiaglam
                 ' U3/U4 control wire lines and texts are identified only by their colour. They are
                 ' never copied from a control wiring layer.
                 If co = True Then
-                    If shp.ShapeType = SdoShapeTypes.Text Then
+                    If shp.ShapeType = SdoShapeTypes.テキスト Then
                         If CType(shp, SdoTextShape).TextColor = SpgDrawingConfig.ControlWire_U3U4 Then
                             Continue For
                         End If
-                    ElseIf shp.ShapeType = SdoShapeTypes.Line Then
+                    ElseIf shp.ShapeType = SdoShapeTypes.線分 Then
                         If shp.LineColor = SpgDrawingConfig.ControlWire_U3U4 Then
                             Continue For
                         End If
@@ -56,7 +56,7 @@ Partial Public Class InstDiaglam
                         If shp.FunctionPoints.Count = 1 Then
                             If shp.FunctionPoints.First.Location.Identical(shp.Pin) = False Then
                                 nsShp.FunctionPoints.Clear()
-                                nsShp.FunctionPoints.Add(New SdoFunctionPoint(SdoFunctionPointTypes.Pin, shp.Pin))
+                                nsShp.FunctionPoints.Add(New SdoFunctionPoint(SdoFunctionPointTypes.LocationPoint, shp.Pin))
                             End If
                         End If
                 End Select
@@ -178,11 +178,11 @@ Partial Public Class InstDiaglam
                             Dim co As Boolean = shp.LayerKey Mod 1000 = InstDiagramLayerKeys.ControlWiring
 
                             If co = True Then
-                                If shp.ShapeType = SdoShapeTypes.Text Then
+                                If shp.ShapeType = SdoShapeTypes.テキスト Then
                                     If CType(shp, SdoTextShape).TextColor = SpgDrawingConfig.ControlWire_U3U4 Then
                                         Continue For
                                     End If
-                                ElseIf shp.ShapeType = SdoShapeTypes.Line Then
+                                ElseIf shp.ShapeType = SdoShapeTypes.線分 Then
                                     If shp.LineColor = SpgDrawingConfig.ControlWire_U3U4 Then
                                         Continue For
                                     End If
@@ -293,11 +293,11 @@ Partial Public Class InstDiaglam
                             Dim co As Boolean = shp.LayerKey Mod 1000 = InstDiagramLayerKeys.ControlWiring
 
                             If co = True Then
-                                If shp.ShapeType = SdoShapeTypes.Text Then
+                                If shp.ShapeType = SdoShapeTypes.テキスト Then
                                     If CType(shp, SdoTextShape).TextColor = SpgDrawingConfig.ControlWire_U3U4 Then
                                         Continue For
                                     End If
-                                ElseIf shp.ShapeType = SdoShapeTypes.Line Then
+                                ElseIf shp.ShapeType = SdoShapeTypes.線分 Then
                                     If shp.LineColor = SpgDrawingConfig.ControlWire_U3U4 Then
                                         Continue For
                                     End If
@@ -360,12 +360,12 @@ Partial Public Class InstDiaglam
 
             ' The layer is set before the mode, so the first line drawn lands on the Wire layer.
             _sdoActivePage.ActiveLayerKey = InstDiagramLayoutComponentTypeKey.Wire
-            SetActionMode(SdoActionModes.AddPointShapeLine)
+            SetActionMode(SdoActionModes.直角ポリライン)
 
             setWireKind(CType(sender, CheckBox))
 
         Else
-            SetActionMode(SdoActionModes.None)
+            SetActionMode(SdoActionModes.選択)
         End If
 
     End Sub
@@ -443,7 +443,7 @@ Partial Public Class InstDiaglam
             SetActionMode(mode)
 
         Else
-            SetActionMode(SdoActionModes.None)
+            SetActionMode(SdoActionModes.選択)
         End If
     End Sub
 
@@ -467,10 +467,10 @@ Partial Public Class InstDiaglam
             _eventCancel = False
 
             _sdoActivePage.ActiveLayerKey = InstDiagramLayoutComponentTypeKey.Wire
-            SetActionMode(SdoActionModes.AddPointShapeLine)
+            SetActionMode(SdoActionModes.直角ポリライン)
             WireKind = WireKinds.GasPipe
         Else
-            SetActionMode(SdoActionModes.None)
+            SetActionMode(SdoActionModes.選択)
         End If
 
     End Sub

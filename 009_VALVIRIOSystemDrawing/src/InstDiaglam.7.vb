@@ -43,27 +43,27 @@ Partial Public Class InstDiaglam
     ''' active at mouse-down. _eventCancel is set so handlers that test it ignore these unchecks.
     ''' </summary>
     Private Sub SdoPage_ModeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _sdoActivePage.ActionModeChanged
-        If _sdoActivePage.ActionMode <> SdoActionModes.None Then Return
+        If _sdoActivePage.ActionMode <> SdoActionModes.選択 Then Return
 
         _sdoActivePage.ActiveLayerKey = 0
         Me._eventCancel = True
         Select Case _sdoActivePage.ActionModeOfMouseDownTime
-            Case SdoActionModes.CreateTableShape
+            Case SdoActionModes.直角ポリライン
                 _rs485Check.Checked = False
                 _uhCheck.Checked = False
                 _uvCheck.Checked = False
                 _abCheck.Checked = False
-            Case SdoActionModes.DrawLines
+            Case SdoActionModes.単線
                 _lineCheck.Checked = False
-            Case SdoActionModes.DrawBezierRect
+            Case SdoActionModes.スプライン
                 _curveCheck.Checked = False
-            Case SdoActionModes.DrawRect
+            Case SdoActionModes.長方形
                 _squareCheck.Checked = False
-            Case SdoActionModes.DrawEllipse
+            Case SdoActionModes.円
                 _circleCheck.Checked = False
-            Case SdoActionModes.DrawRoundRect
+            Case SdoActionModes.楕円
                 _roundCheck.Checked = False
-            Case SdoActionModes.InputTexts
+            Case SdoActionModes.テキスト
                 _textCheck.Checked = False
         End Select
         Me._eventCancel = False
@@ -517,7 +517,7 @@ Partial Public Class InstDiaglam
             For Each sp In data.SdoPage.Shapes
                 ' The brightness is applied to the first custom shape on _layerKey only. The page
                 ' is then marked unsaved.
-                If sp.LayerKey = _layerKey AndAlso sp.ShapeType = SdoShapeTypes.CustomShape Then
+                If sp.LayerKey = _layerKey AndAlso sp.ShapeType = SdoShapeTypes.イメージ Then
                     Dim img = DirectCast(sp, SdoImageShape)
                     BackGroundDialog.SetDevideImage(img.DivideImage, _divideImage, backObjs(0).Brightness)
                     img.Refresh()

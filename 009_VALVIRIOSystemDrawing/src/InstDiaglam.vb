@@ -285,20 +285,8 @@ Partial Public Class InstDiaglam
 #End Region
 
 #Region "ドラッグ・中フラグ"
-    ''' <summary>
-    ''' ブランチドラッグ中
-    ''' </summary>
-    Private brunchDropStart As Boolean
 
-    ''' <summary>
-    ''' レジェンドドラッグ中
-    ''' </summary>
-    Private legendDropStart As Boolean
 
-    ''' <summary>
-    ''' テキストドラッグ中
-    ''' </summary>
-    Private textTempDropStart As Boolean
 
 #End Region
 

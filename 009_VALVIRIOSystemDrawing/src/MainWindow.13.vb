@@ -14,11 +14,6 @@ Imports VALVIRIO.SystemDrawing.Model.GlobalModule
 Partial Public Class MainWindow
     Inherits MultiLanguageUtility.BaseMainWindow
 
-    ''' <summary>
-    ''' While True, the display-option handlers return at once, so setting the check boxes from code
-    ''' neither writes back to the document nor redraws.
-    ''' </summary>
-    Private _loadDispOpt As Boolean
 
 #If Not ControlerV160 Then
     ''' <summary>
@@ -290,18 +285,6 @@ Partial Public Class MainWindow
 
 #Region " Windows フォーム デザイナで生成されたコード "
 
-    Friend WithEvents _showEquivalentLengthRibbonCheckBox As RibbonCheckBox
-    Friend WithEvents _showCorrectedCapacitiesRibbonCheckBox As RibbonCheckBox
-    Friend WithEvents _showRatedCapacitiesRibbonCheckBox As RibbonCheckBox
-    Friend WithEvents _showCapabilitiesRibbonCheckBox As RibbonCheckBox
-    Friend WithEvents _showRequiredCapacitiesRibbonCheckBox As RibbonCheckBox
-    Friend WithEvents _showGridLinesRibbonCheckBox As RibbonCheckBox
-    Friend WithEvents _showBackgroundImagesRibbonCheckBox As RibbonCheckBox
-    Friend WithEvents _showBranchNameCheck As RibbonCheckBox
-    Friend WithEvents _showPipeLengthCheck As RibbonCheckBox
-    Friend WithEvents _topViewCheck As RibbonCheckBox
-    Friend WithEvents _showWiringBetweenOUs As RibbonCheckBox
-    Friend WithEvents _showSensibleCheck As RibbonCheckBox
 
 #End Region
 
@@ -311,10 +294,7 @@ Partial Public Class MainWindow
     ''' </summary>
     Protected WithEvents _activeSystem As VALVIRIO.SystemDrawing.Model.TubingSystem
 
-    Protected WithEvents _sdoWrapper As SPGDSSdoWrapper
 
-    Protected WithEvents _activeDocument As VALVIRIO.SystemDrawing.Model.Document
 
-    Protected WithEvents _sdoActivePage As Belnedex.DrawingObjects.SdoPage
 
 End Class

@@ -10,7 +10,6 @@ Partial Public Class MainWindow
 #End Region
 
 #Region "Property"
-    Protected Overridable Property _activeSystem As TubingSystem
 #End Region
 
 #Region "Error List Method"
@@ -576,5 +575,4 @@ Partial Public Class MainWindow
 #End Region
 
 
-    Protected Overridable Property _sdoActivePage As Belnedex.DrawingObjects.SdoPage
 End Class

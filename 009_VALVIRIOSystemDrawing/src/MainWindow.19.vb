@@ -65,15 +65,15 @@ Partial Public Class MainWindow
                         End If
                         sdoShape.Height = 30
                         '格rod描画
-                        sdoP.Shape.FunctionPoints.Add(SdoFunctionPointTypes.Line,
+                        sdoP.Shape.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint,
                                                              sdoP.Shape.Pin.X - sdoP.Shape.Width / 2, sdoP.Shape.Pin.Y + l, 0,
                                                              False, False)
-                        sdoP.Shape.FunctionPoints.Add(SdoFunctionPointTypes.Line,
+                        sdoP.Shape.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint,
                                                              sdoP.Shape.Pin.X + sdoP.Shape.Width / 2, sdoP.Shape.Pin.Y + l, 0,
                                                              False, False)
                         '枝rod描画
                         For i As Integer = 0 To sdoP.Master.BranchCount - 1 Step 1
-                            sdoP.Shape.FunctionPoints.Add(SdoFunctionPointTypes.Line,
+                            sdoP.Shape.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint,
                                                                  sdoP.Shape.Pin.X - sdoP.Shape.Width / 2 + (i + 1) * 10,
                                                                  sdoP.Shape.Pin.Y - sdoP.Shape.Height / 2, 0,
                                                                  False, False)
@@ -95,15 +95,15 @@ Partial Public Class MainWindow
                         End If
                         sdoShape.Height = 30
                         '格rod描画
-                        sdoP.Shape.FunctionPoints.Add(SdoFunctionPointTypes.Line,
+                        sdoP.Shape.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint,
                                                              sdoP.Shape.Pin.X + sdoP.Shape.Width / 2, sdoP.Shape.Pin.Y - l, 0,
                                                              False, False)
-                        sdoP.Shape.FunctionPoints.Add(SdoFunctionPointTypes.Line,
+                        sdoP.Shape.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint,
                                                              sdoP.Shape.Pin.X - sdoP.Shape.Width / 2, sdoP.Shape.Pin.Y - l, 0,
                                                              False, False)
                         '枝rod描画
                         For i As Integer = 0 To sdoP.Master.BranchCount - 1 Step 1
-                            sdoP.Shape.FunctionPoints.Add(SdoFunctionPointTypes.Line,
+                            sdoP.Shape.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint,
                                                                  sdoP.Shape.Pin.X + sdoP.Shape.Width / 2 - (i + 1) * 10,
                                                                  sdoP.Shape.Pin.Y + sdoP.Shape.Height / 2, 0,
                                                                  False, False)
@@ -125,15 +125,15 @@ Partial Public Class MainWindow
                         End If
                         sdoShape.Width = 30
                         '格rod描画
-                        sdoP.Shape.FunctionPoints.Add(SdoFunctionPointTypes.Line,
+                        sdoP.Shape.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint,
                                                              sdoP.Shape.Pin.X + l, sdoP.Shape.Pin.Y + sdoP.Shape.Height / 2, 0,
                                                              False, False)
-                        sdoP.Shape.FunctionPoints.Add(SdoFunctionPointTypes.Line,
+                        sdoP.Shape.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint,
                                                              sdoP.Shape.Pin.X + l, sdoP.Shape.Pin.Y - sdoP.Shape.Height / 2, 0,
                                                              False, False)
                         '枝rod描画
                         For i As Integer = 0 To sdoP.Master.BranchCount - 1 Step 1
-                            sdoP.Shape.FunctionPoints.Add(SdoFunctionPointTypes.Line,
+                            sdoP.Shape.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint,
                                                                  sdoP.Shape.Pin.X - sdoP.Shape.Width / 2,
                                                                  sdoP.Shape.Pin.Y + sdoP.Shape.Height / 2 - (i + 1) * 10,
                                                                  0, False, False)
@@ -155,15 +155,15 @@ Partial Public Class MainWindow
                         End If
                         sdoShape.Width = 30
                         '格rod描画
-                        sdoP.Shape.FunctionPoints.Add(SdoFunctionPointTypes.Line,
+                        sdoP.Shape.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint,
                                                              sdoP.Shape.Pin.X - l, sdoP.Shape.Pin.Y - sdoP.Shape.Height / 2, 0,
                                                              False, False)
-                        sdoP.Shape.FunctionPoints.Add(SdoFunctionPointTypes.Line,
+                        sdoP.Shape.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint,
                                                              sdoP.Shape.Pin.X - l, sdoP.Shape.Pin.Y + sdoP.Shape.Height / 2, 0,
                                                              False, False)
                         '枝rod描画
                         For i As Integer = 0 To sdoP.Master.BranchCount - 1 Step 1
-                            sdoP.Shape.FunctionPoints.Add(SdoFunctionPointTypes.Line,
+                            sdoP.Shape.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint,
                                                                  sdoP.Shape.Pin.X + sdoP.Shape.Width / 2,
                                                                  sdoP.Shape.Pin.Y - sdoP.Shape.Height / 2 + (i + 1) * 10,
                                                                  0, False, False)
@@ -187,7 +187,7 @@ Partial Public Class MainWindow
                 For Each flowSelector In _activeSystem.FlowSelectors
                     If flowSelector.NameText IsNot Nothing Then
                         Dim sdoCommnetShape As SdoTextShape = flowSelector.NameText.Shape
-                        sdoCommnetShape.TextHAligin = SdoTextHAlignTypes.Center
+                        sdoCommnetShape.TextHAligin = SdoTextHAlignTypes.中央揃え
                         If sdoCommnetShape.TextFontName <> fontName OrElse sdoCommnetShape.TextFontHeight <> fontHeight OrElse
                            sdoCommnetShape.TextColor <> fontColor OrElse sdoCommnetShape.TextFontStyle <> fontStyle Then
                             '値を取得する
@@ -225,7 +225,7 @@ Partial Public Class MainWindow
                 sdoP.NameText = commentObj
 
 
-                sdoText.TextHAligin = SdoTextHAlignTypes.Left
+                sdoText.TextHAligin = SdoTextHAlignTypes.左揃え
                 sdoText.TextFontName = fontName
                 sdoText.TextFontHeight = fontHeight
                 sdoText.TextColor = fontColor
@@ -237,19 +237,19 @@ Partial Public Class MainWindow
                         ' The label's right end sits 5 in from the part's right edge, on the
                         ' main-rod side. Width 50, height 30 and pin (100, 100) give (120, 115).
                         sdoText.Pin = New SdoPoint(CommentPin.X - l1 + sdoP.Shape.Width / 2, CommentPin.Y + sdoP.Shape.Height / 2)
-                        sdoText.PinType = SdoShapePinTypes.Cent_Right
+                        sdoText.PinType = SdoShapePinTypes.RightMiddle
 
                     Case FlowSelectorDirectionKeys.Bottom
                         sdoText.Pin = New SdoPoint(CommentPin.X + l1 - sdoP.Shape.Width / 2, CommentPin.Y - sdoP.Shape.Height / 2)
-                        sdoText.PinType = SdoShapePinTypes.Cent_Left
+                        sdoText.PinType = SdoShapePinTypes.LeftMiddle
 
                     Case FlowSelectorDirectionKeys.Left
                         sdoText.Pin = New SdoPoint(CommentPin.X + sdoP.Shape.Width / 2, CommentPin.Y - l1 - sdoP.Shape.Height / 2)
-                        sdoText.PinType = SdoShapePinTypes.Cent_Right
+                        sdoText.PinType = SdoShapePinTypes.RightMiddle
 
                     Case FlowSelectorDirectionKeys.Right
                         sdoText.Pin = New SdoPoint(CommentPin.X - sdoP.Shape.Width / 2, CommentPin.Y - l1 - sdoP.Shape.Height / 2)
-                        sdoText.PinType = SdoShapePinTypes.Cent_Top
+                        sdoText.PinType = SdoShapePinTypes.CenterTop
 
                 End Select
                 ' Set after the final pin so that it records the placed position.
@@ -273,7 +273,7 @@ Partial Public Class MainWindow
 
 
                     ' 暫定対処として色を決定する
-                    roomNameSdoText.TextHAligin = SdoTextHAlignTypes.Left
+                    roomNameSdoText.TextHAligin = SdoTextHAlignTypes.左揃え
                     roomNameSdoText.TextFontName = fontName
                     roomNameSdoText.TextFontHeight = fontHeight
                     ' Room labels are always red. Only the font name, height and style come from
@@ -288,19 +288,19 @@ Partial Public Class MainWindow
                             ' Same x as the name label, but on the branch edge: (120, 85) for the
                             ' example above.
                             roomNameSdoText.Pin = New SdoPoint(CommentPin.X - l1 + sdoP.Shape.Width / 2, CommentPin.Y - sdoP.Shape.Height / 2)
-                            roomNameSdoText.PinType = SdoShapePinTypes.Cent_Right
+                            roomNameSdoText.PinType = SdoShapePinTypes.RightMiddle
 
                         Case FlowSelectorDirectionKeys.Bottom
                             roomNameSdoText.Pin = New SdoPoint(CommentPin.X + l1 - sdoP.Shape.Width / 2, CommentPin.Y + sdoP.Shape.Height / 2)
-                            roomNameSdoText.PinType = SdoShapePinTypes.Cent_Left
+                            roomNameSdoText.PinType = SdoShapePinTypes.LeftMiddle
 
                         Case FlowSelectorDirectionKeys.Left
                             roomNameSdoText.Pin = New SdoPoint(CommentPin.X - l2 - sdoP.Shape.Width / 2, CommentPin.Y - l1 - sdoP.Shape.Height / 2)
-                            roomNameSdoText.PinType = SdoShapePinTypes.Cent_Right
+                            roomNameSdoText.PinType = SdoShapePinTypes.RightMiddle
 
                         Case FlowSelectorDirectionKeys.Right
                             roomNameSdoText.Pin = New SdoPoint(CommentPin.X - sdoP.Shape.Width / 2, CommentPin.Y - l1 + sdoP.Shape.Height / 2)
-                            roomNameSdoText.PinType = SdoShapePinTypes.Cent_Top
+                            roomNameSdoText.PinType = SdoShapePinTypes.CenterTop
 
                     End Select
                     sdoP.RoomNameText.InitialPoint = roomNameSdoText.Pin

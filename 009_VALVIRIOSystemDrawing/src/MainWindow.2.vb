@@ -35,7 +35,6 @@ Partial Public Class MainWindow
     'It can be modified using the Windows Form Designer.  
     'Do not modify it using the code editor.
 
-    Protected WithEvents _activeSystem As TubingSystem
     Protected WithEvents _activeDocument As Document
 
 #End Region
@@ -48,7 +47,7 @@ Partial Public Class MainWindow
     ''' The Teigha service is always created, but the isometric page and its toolbox exist only
     ''' outside simple mode; in simple mode both stay Nothing.
     ''' </summary>
-    Private Sub MainWindowIsometricView_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub MainWindowIsometricView_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         _teighaService = New TeighaServices
         If Not RootConstants.IsSimpleMode Then
             _isometricPage = New IsometricDrawingPage(_isometricViewC1DockingTabPage)
@@ -99,7 +98,7 @@ Partial Public Class MainWindow
     ''' then dispose the Teigha service. Each field is set to Nothing afterwards, so a later pass
     ''' skips it.
     ''' </summary>
-    Private Sub me_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs)
+    Private Sub me_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         If _isometricPage IsNot Nothing Then
             If _isometricPage IsNot Nothing Then
                 _isometricPage.Dispose()

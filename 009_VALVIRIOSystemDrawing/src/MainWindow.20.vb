@@ -424,7 +424,7 @@ Partial Public Class MainWindow
         Dim sdo As Belnedex.DrawingObjects.SdoShape = Nothing
         ' The last matching shape in the selection is the one used.
         For Each sd As Belnedex.DrawingObjects.SdoShape In _sdoActivePage.Selection
-            If sd.ShapeType = Belnedex.DrawingObjects.SdoShapeTypes.IndoorUnit AndAlso GetObjectType(sd.Tag) = ObjectTypeKeys.IndoorUnit Then
+            If sd.ShapeType = Belnedex.DrawingObjects.SdoShapeTypes.イメージ AndAlso GetObjectType(sd.Tag) = ObjectTypeKeys.IndoorUnit Then
                 sdo = sd
             End If
         Next

@@ -27,9 +27,9 @@ Partial Public Class MainWindow
 
         For Each shape As SdoShape In Me._sdoActivePage.Selection
 
-            If shape.ShapeType = SdoShapeTypes.Markup Then
+            If shape.ShapeType = SdoShapeTypes.イメージ Then
                 Obj = shape.Tag
-            ElseIf shape.ShapeType = SdoShapeTypes.Comment Then
+            ElseIf shape.ShapeType = SdoShapeTypes.イメージ Then
                 Dim heat As Comment = CType(shape.Tag, Comment)
 
                 If heat IsNot Nothing AndAlso heat.OwnerObject IsNot Nothing Then
@@ -631,7 +631,7 @@ Partial Public Class MainWindow
 
                         ' The type change does not go through RemoveRiser, so it is recorded in
                         ' the undo buffer as a shape modification.
-                        undo.AddShape(SdoUndoActionTypes.itypModifyShape, upperFloorRiser.Shape.Key, False, False)
+                        undo.AddShape(SdoUndoActionTypes.Edit, upperFloorRiser.Shape.Key, False, False)
                     Else
                         upperFloorRiser.LowerFloorRiserKey = 0
                         riser.UpperFloorRiserKey = 0
@@ -644,7 +644,7 @@ Partial Public Class MainWindow
                 If riser.Type = RISER_TYPE_ENUM.UpLowConnection Then
                     riser.Type = RISER_TYPE_ENUM._Low
 
-                    undo.AddShape(SdoUndoActionTypes.itypModifyShape, riser.Shape.Key, False, False)
+                    undo.AddShape(SdoUndoActionTypes.Edit, riser.Shape.Key, False, False)
                 Else
                     Me._activeSystem.Risers.RemoveRiser(riser, undo)
                 End If

@@ -57,7 +57,7 @@ Partial Public Class MainWindow
 
                         uppRiser.Type = RISER_TYPE_ENUM.LOWER_RISER
                         uppRiser.UpperFloorRiserKey = 0
-                        buffer.AddShape(SdoUndoActionTypes.Modify, uppRiser.Shape.Key, False, False)
+                        buffer.AddShape(SdoUndoActionTypes.Edit, uppRiser.Shape.Key, False, False)
 
                     Else
 
@@ -76,7 +76,7 @@ Partial Public Class MainWindow
                     ' A through riser falls back to NORMAL instead of being removed. Any other
                     ' type is removed, and the removal goes into the same undo buffer.
                     targetRiser.Type = RISER_TYPE_ENUM.NORMAL
-                    buffer.AddShape(SdoUndoActionTypes.Modify, targetRiser.Shape.Key, False, False)
+                    buffer.AddShape(SdoUndoActionTypes.Edit, targetRiser.Shape.Key, False, False)
 
                 Else
 
@@ -202,11 +202,11 @@ Partial Public Class MainWindow
 
             If ObjectTypeKeys.GasHorizontalHeader = currentObjectType Then
 
-                buffer.AddShape(SdoUndoActionTypes.Modify, proxy.Key, True, False)
+                buffer.AddShape(SdoUndoActionTypes.Edit, proxy.Key, True, False)
 
                 '最前面の矢印・折れ線の前面へ移動する
-                Dim sdo_lArrowShape As SdoShape = _sdoActivePage.Shapes.GetTopMostDrawShape(SdoShapeTypes.Arrow)
-                Dim sdo_lPolyLineShape As SdoShape = _sdoActivePage.Shapes.GetTopMostDrawShape(SdoShapeTypes.Polyline)
+                Dim sdo_lArrowShape As SdoShape = _sdoActivePage.Shapes.GetTopMostDrawShape(SdoShapeTypes.線分)
+                Dim sdo_lPolyLineShape As SdoShape = _sdoActivePage.Shapes.GetTopMostDrawShape(SdoShapeTypes.ポリライン)
 
                 ' The header goes in front of whichever of the two topmost shapes has the greater
                 ' z-order position.
@@ -232,7 +232,7 @@ Partial Public Class MainWindow
 
         For Each proxy As SdoShape In _sdoActivePage.Shapes.Selection
 
-            If proxy.ShapeType <> SdoShapeTypes.Polyline Then Continue For
+            If proxy.ShapeType <> SdoShapeTypes.ポリライン Then Continue For
             If proxy.Tag Is Nothing Then Continue For
             If Not TypeOf (proxy.Tag) Is ControlWire Then Continue For
 
@@ -398,7 +398,7 @@ Partial Public Class MainWindow
 
         For Each proxy As SdoShape In _sdoActivePage.Shapes.Selection
 
-            If proxy.ShapeType <> SdoShapeTypes.Polyline Then Continue For
+            If proxy.ShapeType <> SdoShapeTypes.ポリライン Then Continue For
             If proxy.Tag Is Nothing Then Continue For
             If Not TypeOf (proxy.Tag) Is PowerWire Then Continue For
 

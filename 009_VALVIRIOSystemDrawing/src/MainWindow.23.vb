@@ -106,7 +106,7 @@ Partial Public Class MainWindow
             Dim lConnectPin() As SdoPoint = TubingSystem.CircuitBreakerData.GetBoxConnectPins(lBoxPin, lStartPin, lEndPin)
             ' The Modify entry is added while the shape still holds its original two vertexes,
             ' ahead of the rewrite below.
-            lUndoBuffer.AddShape(SdoUndoActionTypes.Modify, shape.Key, False, False)
+            lUndoBuffer.AddShape(SdoUndoActionTypes.Edit, shape.Key, False, False)
             shape.Vertexes.Clear()
             shape.Vertexes.Add(lConnectPin(0))
             shape.Vertexes.Add(lStartPin)

@@ -173,7 +173,7 @@ Partial Public Class MainWindow
     End Sub
 
     ''' <summary>Handles the Activated event.</summary>
-    Private Sub MainWindow_Activated(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub MainWindow_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
         If (_initializeActivated) Then
             ' The flag is cleared before loading. If OpenDocument shows a dialog and the
             ' window is activated again, the command-line file is not opened a second time.
@@ -197,7 +197,7 @@ Partial Public Class MainWindow
     End Sub
 
     ''' <summary>Handles the DragDrop event.</summary>
-    Private Sub MainWindow_DragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs)
+    Private Sub MainWindow_DragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles Me.DragDrop
         If (e.Data.GetDataPresent(DataFormats.FileDrop)) Then
             Dim FileDrop() As String = CType(e.Data.GetData(DataFormats.FileDrop), String())
             ' Only the first dropped file is opened, and any others are ignored.
@@ -223,7 +223,7 @@ Partial Public Class MainWindow
     End Sub
 
     ''' <summary>Handles the DragEnter event.</summary>
-    Private Sub MainWindow_DragEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs)
+    Private Sub MainWindow_DragEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles Me.DragEnter
         If (e.Data.GetDataPresent(DataFormats.FileDrop)) Then
             ' Only file drops get the Copy effect. Any other data keeps the default None
             ' effect, so DragDrop is not raised for it.
@@ -232,12 +232,12 @@ Partial Public Class MainWindow
     End Sub
 
     ''' <summary>Handles the FormClosed event.</summary>
-    Private Sub MainWindow_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs)
+    Private Sub MainWindow_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         _root.AppConfig.SetFormBounds(Me)
     End Sub
 
     ''' <summary>Handles the FormClosing event.</summary>
-    Private Sub MainWindow_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs)
+    Private Sub MainWindow_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If (DocumentCloseValidation()) Then
             Try
                 ' Clearing the clipboard can throw when another process holds it open. The

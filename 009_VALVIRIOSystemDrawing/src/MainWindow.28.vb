@@ -75,7 +75,7 @@ Partial Public Class MainWindow
             _sdoWrapper.SetRefreshFlg_All(True)
             _sdoWrapper.AfterEditProcedure(False)
             _sdoActivePage.Draw()
-            _sdoActivePage.ActionMode = SdoActionModes.None
+            _sdoActivePage.ActionMode = SdoActionModes.選択
         End If
     End Sub
 
@@ -95,7 +95,7 @@ Partial Public Class MainWindow
         Select Case _sdoActivePage.ActionMode
             ' The range depends on the declared order of SdoActionModes. Reordering the enum
             ' changes which modes show function points.
-            Case SdoActionModes.AddArc, SdoActionModes.AddArcSlant To SdoActionModes.AddArcNormal
+            Case SdoActionModes.円弧, SdoActionModes.ポリライン To SdoActionModes.直角ポリライン
                 flg = True
         End Select
 
@@ -110,17 +110,17 @@ Partial Public Class MainWindow
         ' for, so the checks follow the current mode.
         If _pipeViewRibbonToggleButton.Pressed Then
             If _pipingNormalCheck.Checked AndAlso
-               Not _sdoActivePage.ActionMode = SdoActionModes.AddArcNormal Then _pipingNormalCheck.Checked = False
+               Not _sdoActivePage.ActionMode = SdoActionModes.直角ポリライン Then _pipingNormalCheck.Checked = False
             If _pipingSlantCheck.Checked AndAlso
-               Not _sdoActivePage.ActionMode = SdoActionModes.AddArcSlant Then _pipingSlantCheck.Checked = False
+               Not _sdoActivePage.ActionMode = SdoActionModes.ポリライン Then _pipingSlantCheck.Checked = False
         End If
         If _wireViewRibbonToggleButton.Pressed Then
             If _wiringEnterCheck.Checked AndAlso
-               Not _sdoActivePage.ActionMode = SdoActionModes.AddArcSlant Then _wiringEnterCheck.Checked = False
-            If _wireAddNameCheck.Checked AndAlso Not _sdoActivePage.ActionMode = SdoActionModes.None Then _wireAddNameCheck.Checked = False
+               Not _sdoActivePage.ActionMode = SdoActionModes.ポリライン Then _wiringEnterCheck.Checked = False
+            If _wireAddNameCheck.Checked AndAlso Not _sdoActivePage.ActionMode = SdoActionModes.選択 Then _wireAddNameCheck.Checked = False
         End If
         If _powerWiringViewRibbonToggleButton.Pressed AndAlso _powerEnterCheck.Checked AndAlso _
-            Not _sdoActivePage.ActionMode = SdoActionModes.AddArcSlant Then _powerEnterCheck.Checked = False
+            Not _sdoActivePage.ActionMode = SdoActionModes.ポリライン Then _powerEnterCheck.Checked = False
 
         Dim mode As SdoActionModes = _sdoActivePage.ActionMode
         If _activeSystem IsNot Nothing Then
@@ -128,14 +128,14 @@ Partial Public Class MainWindow
                 If _sdoWrapper.InputMode = GlobalModule.InputModeTypes.Pipe Then
                     ' In pipe mode with an arc mode, IMS pipe marks are created. The jump skips
                     ' deleting them but still goes through the large PAC check below.
-                    If mode = SdoActionModes.AddArcNormal OrElse mode = SdoActionModes.AddArcSlant Then
+                    If mode = SdoActionModes.直角ポリライン OrElse mode = SdoActionModes.ポリライン Then
                         _sdoWrapper.CreateIMSPipesMark(_sdoActivePage)
                         GoTo LABEL_UPDATEINPUTTYPEBUTTON
                     End If
                 End If
                 ' Marks are deleted only when the mode returns to None. Other modes leave existing
                 ' marks in place.
-                If _sdoActivePage.ActionMode = SdoActionModes.None Then
+                If _sdoActivePage.ActionMode = SdoActionModes.選択 Then
                     _sdoWrapper.DeleteIMSPipesMark()
                 End If
             End If
@@ -144,12 +144,12 @@ LABEL_UPDATEINPUTTYPEBUTTON:
             ' the button update.
             If Not _activeSystem.isLargePAC Then GoTo LABEL_UPDATEINPUTTYPEBUTTON_ACTUALLY
             If _sdoWrapper.InputMode = GlobalModule.InputModeTypes.Pipe Then
-                If mode = SdoActionModes.AddArcNormal OrElse mode = SdoActionModes.AddArcSlant Then
+                If mode = SdoActionModes.直角ポリライン OrElse mode = SdoActionModes.ポリライン Then
                     _sdoWrapper.CreateLargePAC_PipeMarks(_sdoActivePage)
                     GoTo LABEL_UPDATEINPUTTYPEBUTTON_ACTUALLY
                 End If
             End If
-            If _sdoActivePage.ActionMode = SdoActionModes.None Then
+            If _sdoActivePage.ActionMode = SdoActionModes.選択 Then
                 _sdoWrapper.DeleteLargePAC_PipeMarks()
             End If
         End If
@@ -669,7 +669,7 @@ LABEL_UPDATEINPUTTYPEBUTTON_ACTUALLY:
         Me.RefreshDocumentFileAccessHistries()
     End Sub
 
-    Private Sub MainWindow_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub MainWindow_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         LoadFileAccessHistries()
         RefreshDocumentFileAccessHistries()
         ' The ribbon starts minimized here; Shown expands it again after a file is loaded.
@@ -677,7 +677,7 @@ LABEL_UPDATEINPUTTYPEBUTTON_ACTUALLY:
         _c1Ribbon.Minimized = True
     End Sub
 
-    Private Sub MainWindow_Shown(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub MainWindow_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
 
         UpdateInfomationDisplay(_startPanel, Label5, Label6, Label7)
 
@@ -730,7 +730,7 @@ LABEL_UPDATEINPUTTYPEBUTTON_ACTUALLY:
             _mainPanel.ResumeLayout()
             _startPanel.ResumeLayout()
 
-            ribbonIconControl(CType(_activeSystem.OperationMode, OperationModeEnum))
+            ribbonIconControl(CType(_activeSystem.OperationMode, OperationModeKeys))
             ' The view handler that runs matches whichever toggle is pressed after the display
             ' options are loaded.
             If _pipeViewRibbonToggleButton.Pressed Then

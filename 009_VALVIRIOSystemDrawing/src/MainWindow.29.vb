@@ -326,7 +326,7 @@ Partial Public Class MainWindow
 #End Region
 
 
-    Private Sub MainWindow_ResizeEnd(sender As Object, e As EventArgs)
+    Private Sub MainWindow_ResizeEnd(sender As Object, e As EventArgs) Handles Me.ResizeEnd
         If Me._sdoActivePage IsNot Nothing Then
             _sdoActivePage.Draw()
         End If

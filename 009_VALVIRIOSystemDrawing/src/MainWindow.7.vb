@@ -118,6 +118,7 @@ Partial Public Class MainWindow
 
         'MainWindowへ渡されたコマンドライン引数保存
         Me._commandLineArgs = commandLineArgs
+        _initializeActivated = True
 
         'アプリケーション共通処理の初期化
         _sdoWrapper = New SPGDSSdoWrapper(_root)

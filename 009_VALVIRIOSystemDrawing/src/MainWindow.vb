@@ -88,8 +88,6 @@ Partial Public Class MainWindow
     ''' </summary>
     Private _isRefreshTabPages As Boolean
     Private _errorListC1DockingTabAutoHiding As Boolean
-    Private _systemInformationC1DockingTabAutoHiding As Boolean
-    Private _AutoHidingChangeFlag As Boolean
 
 #End Region
 
@@ -103,10 +101,10 @@ Partial Public Class MainWindow
 #Region " Tab ContextMenuStrip "
 
     ''' <summary>
-    ''' Nothing until constructed. Its indexer throws KeyNotFoundException for a missing key, and
+    ''' Its indexer throws KeyNotFoundException for a missing key, and
     ''' Add throws ArgumentException on a duplicate key.
     ''' </summary>
-    Private contextMenuItemsText As Dictionary(Of String, String)
+    Private contextMenuItemsText As New Dictionary(Of String, String)
     Private _isCancelOpenFileDesignMode As Boolean
 
 #End Region
@@ -175,6 +173,13 @@ Partial Public Class MainWindow
     ''' </summary>
     ''' <remarks></remarks>
     Private _bootLoadStatus As Integer
+
+    ''' <summary>
+    ''' The value of _bootLoadStatus once a file opened at start-up has loaded.
+    ''' </summary>
+    Private Enum BootStatus
+        LoadAfter = 3
+    End Enum
 
 #Region "ImageList"
     ''' <summary>
@@ -273,32 +278,32 @@ Partial Public Class MainWindow
     ''' Gets Max count of the file access history.
     ''' </summary>
     ''' <remarks></remarks>
-    Protected ReadOnly _fileAccessHistryMaxCount As Integer
+    Protected ReadOnly _fileAccessHistryMaxCount As Integer = _histryFileShowCount
 
     ''' <summary>
     ''' Gets the file access history.
     ''' </summary>
     ''' <remarks></remarks>
-    Protected _fileAccessHistries As List(Of String)
+    Protected _fileAccessHistries As New List(Of String)
 
     ''' <summary>
     ''' Gets History's LinkLabel
     ''' </summary>
     ''' <remarks></remarks>
-    Private _histryFileNameLinkLabels As List(Of Label)
+    Private _histryFileNameLinkLabels As New List(Of Label)
 
 
     ''' <summary>
     ''' Gets History's remove LinkLabel
     ''' </summary>
     ''' <remarks></remarks>
-    Private _histryFileNameLinkRemoveLabels As List(Of Label)
+    Private _histryFileNameLinkRemoveLabels As New List(Of Label)
 
     ''' <summary>
     ''' Gets History's Panel
     ''' </summary>
     ''' <remarks></remarks>
-    Private _histryFileNamePanels As List(Of Panel)
+    Private _histryFileNamePanels As New List(Of Panel)
 
     ''' <summary>
     ''' Gets History's show Count

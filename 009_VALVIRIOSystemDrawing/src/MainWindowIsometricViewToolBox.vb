@@ -1070,7 +1070,7 @@ Public Class MainWindowIsometricViewToolBox
                 IO.File.Delete(fn)
             End If
             ' Written as DXF in the R2000 file version.
-            _isometricPage.DrawingPage.SaveFile(fn, Belnedex.Win.Drawing.DrawingPage.FileFormats.DXF, Belnedex.Win.Drawing.DrawingPage.FileVersions.R2000, False)
+            _isometricPage.DrawingPage.SaveFile(fn, Belnedex.Win.Drawing.DrawingPage.FileFormats.DXF, Belnedex.Win.Drawing.DrawingPage.FileVersions.AC2000, False)
             _isometricPage.OpenFile(fn)
 
             ' Enabled drawing page
@@ -1234,7 +1234,7 @@ Public Class MainWindowIsometricViewToolBox
                 If IO.File.Exists(fn) Then
                     IO.File.Delete(fn)
                 End If
-                _isometricPage.DrawingPage.SaveFile(fn, Belnedex.Win.Drawing.DrawingPage.FileFormats.DXF, Belnedex.Win.Drawing.DrawingPage.FileVersions.R2000, False)
+                _isometricPage.DrawingPage.SaveFile(fn, Belnedex.Win.Drawing.DrawingPage.FileFormats.DXF, Belnedex.Win.Drawing.DrawingPage.FileVersions.AC2000, False)
                 _isometricPage.OpenFile(fn)
 
 

@@ -56,7 +56,7 @@ Partial Public Class PrintDialog
         Dim backupProfile As OutputProfile = Nothing
         Dim selectedIndex As Integer = -1
 
-        If _OutputFrom = OutputFrom.Dialog Then
+        If _OutputFrom = OutputFrom.FromElse Then
             profiles = New OutputProfiles()
             nowProfile = profiles.Add()
             backupProfile = New OutputProfiles().Add()
@@ -101,7 +101,7 @@ Partial Public Class PrintDialog
         ' This restore runs only on the Dialog path, in reverse of the setup above.
         ' ResetNowSetting runs before the copy is removed. The selected index is put back before
         ' the option panel is redrawn.
-        If _OutputFrom = OutputFrom.Dialog Then
+        If _OutputFrom = OutputFrom.FromElse Then
             ResetNowSetting(dummyList, nowProfile)
             printItemSelectList.Parent.Controls.Remove(dummyList)
             printItemList.SelectedIndex = selectedIndex

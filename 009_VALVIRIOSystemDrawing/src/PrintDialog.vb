@@ -125,7 +125,6 @@ Partial Public Class PrintDialog
     ''' </summary>
     Private Const _defaultPaperKind As PaperKind = PaperKind.A4
     Private _isCheckUseRootNode As Boolean
-    Private ReadOnly _outdoorIndoorProfileItemCnt As Integer
     ''' <summary>
     ''' The extension includes the leading dot, so it is appended directly: a title of "Plan" gives
     ''' "Plan.xlsx". A Public Const is copied into any assembly that uses it, so a change here needs

@@ -417,10 +417,10 @@ Partial Public Class PrintDialog
 
                     ' Shapes with a negative key and locked text shapes are dropped from the
                     ' output page.
-                    If shape.Key < 0 OrElse (shape.MoveLocked AndAlso shape.ShapeType = SdoShapeTypes.Text) Then
+                    If shape.Key < 0 OrElse (shape.MoveLocked AndAlso shape.ShapeType = SdoShapeTypes.テキスト) Then
                         removeList.Add(shape.Key)
 
-                    ElseIf Not _outputMode = GlobalModule.OutputMode.Excel AndAlso shape.ShapeType = SdoShapeTypes.Text Then
+                    ElseIf Not _outputMode = GlobalModule.OutputMode.Excel AndAlso shape.ShapeType = SdoShapeTypes.テキスト Then
                         Dim textShape As SdoTextShape = CType(shape, SdoTextShape)
                         If textShape.Tag IsNot Nothing AndAlso TypeOf textShape.Tag Is Comment Then
                             textShape.FillColor = SpgDrawingConfig.PaperColor
@@ -451,7 +451,7 @@ Partial Public Class PrintDialog
                 Dim page As SdoPage = rpt.OutputSdoPage
                 If page IsNot Nothing Then
                     For Each sho As SdoShape In page.Shapes
-                        If sho.ShapeType = SdoShapeTypes.Image Then
+                        If sho.ShapeType = SdoShapeTypes.イメージ Then
                             Dim img As Image = CType(sho, SdoImageShape).Image
                             ' Only images whose Tag path lies under the temporary image folder are
                             ' disposed. Other images are left alone.

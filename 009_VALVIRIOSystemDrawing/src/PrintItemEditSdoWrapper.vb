@@ -54,7 +54,7 @@ Friend Class PrintItemEditSdoWrapper
                 ' blocks.
                 For i As Double = 0 To htmp Step g_interver
                     If (lineType = 0) Or ((lineType = 1) And (i Mod 200 > 0)) Then
-                        Dim line As Belnedex.DrawingObjects.SdoLineShape = CType(page.Shapes.Add(Belnedex.DrawingObjects.SdoShapeTypes.LineShape, key, -1), Belnedex.DrawingObjects.SdoLineShape)
+                        Dim line As Belnedex.DrawingObjects.SdoLineShape = CType(page.Shapes.Add(Belnedex.DrawingObjects.SdoShapeTypes.線分, key, -1), Belnedex.DrawingObjects.SdoLineShape)
                         line.LayerKey = ReservedLayerKeys.FrameData
                         line.Closed = False
                         line.LineColor = If(lineType = 0, SpgDrawingConfig.GridColor, SpgDrawingConfig.GridLightColor)
@@ -97,7 +97,7 @@ Friend Class PrintItemEditSdoWrapper
     Private Sub _sdoActivePage_MouseDown(ByVal sender As Object, ByVal e As Belnedex.DrawingObjects.SdoMouseEventArgs) Handles _sdoActivePage.MouseDown
         Select Case e.Button
             Case Windows.Forms.MouseButtons.Right
-                If Me._sdoActivePage.OperationMode = Belnedex.DrawingObjects.SdoOperationModes.Selection And Me._sdoActivePage.ActionMode = Belnedex.DrawingObjects.SdoActionModes.None Then
+                If Me._sdoActivePage.OperationMode = Belnedex.DrawingObjects.SdoOperationModes.Shape And Me._sdoActivePage.ActionMode = Belnedex.DrawingObjects.SdoActionModes.選択 Then
                     ' The menu is skipped while the left button is also held.
                     If (Control.MouseButtons And System.Windows.Forms.MouseButtons.Left) = 0 Then
                         RaiseEvent ShowPopupMenu(e.Location)
@@ -111,7 +111,7 @@ Friend Class PrintItemEditSdoWrapper
     Private Sub _sdoActivePage_ShapeAdded(ByVal sender As Object, ByVal e As Belnedex.DrawingObjects.SdoShapesEventArgs) Handles _sdoActivePage.ShapeAdded
         ' Clearing the action mode lets the next right-click open the menu, which requires
         ' ActionMode None.
-        Me._sdoActivePage.ActionMode = Belnedex.DrawingObjects.SdoActionModes.None
+        Me._sdoActivePage.ActionMode = Belnedex.DrawingObjects.SdoActionModes.選択
 
         Dim rectRegion As Belnedex.DrawingObjects.SdoRectRegion = New Belnedex.DrawingObjects.SdoRectRegion
         ' Item(0) requires a non-empty list. The loop widens this region to the union of all
@@ -179,11 +179,11 @@ Friend Class PrintItemEditSdoWrapper
         Dim referPoint As New Belnedex.DrawingObjects.SdoPoint
         For Each shape As Belnedex.DrawingObjects.SdoShape In e.ShapeList
             Select Case shape.ShapeType
-                Case Belnedex.DrawingObjects.SdoShapeTypes.GroupShape
+                Case Belnedex.DrawingObjects.SdoShapeTypes.グループ
                     If shape.ChildShapeKeys.Count > 0 Then
                         For i As Integer = 0 To shape.ChildShapeKeys.Count - 1
                             Dim childShape As Belnedex.DrawingObjects.SdoShape = _sdoActivePage.Shapes(shape.ChildShapeKeys(i))
-                            If childShape.ShapeType = Belnedex.DrawingObjects.SdoShapeTypes.AntiArrow Then
+                            If childShape.ShapeType = Belnedex.DrawingObjects.SdoShapeTypes.イメージ Then
                                 Select Case GetObjectType(childShape.Tag)
                                     Case ObjectTypeKeys.Symbol, ObjectTypeKeys.Arrow, ObjectTypeKeys.OriginSheet
                                         ' Offset of the pin from the centre of its 200-unit block.
@@ -197,7 +197,7 @@ Friend Class PrintItemEditSdoWrapper
                             End If
                         Next
                     End If
-                Case Belnedex.DrawingObjects.SdoShapeTypes.AntiArrow
+                Case Belnedex.DrawingObjects.SdoShapeTypes.イメージ
                     If TypeOf shape.Tag Is ShapeTagItem Then
                     Else
                         Select Case GetObjectType(shape.Tag)
@@ -216,14 +216,14 @@ Friend Class PrintItemEditSdoWrapper
                 shape.Refresh()
             Else
                 Select Case shape.ShapeType
-                    Case Belnedex.DrawingObjects.SdoShapeTypes.LineShape, Belnedex.DrawingObjects.SdoShapeTypes.BrokenLine
+                    Case Belnedex.DrawingObjects.SdoShapeTypes.線分, Belnedex.DrawingObjects.SdoShapeTypes.ポリライン
                         ' Offset of the first vertex from the nearest multiple of 10. Example: X
                         ' 23 gives (28 \ 10) * 10 = 20, an offset of 3, so the pin moves back by
                         ' 3.
                         Dim referPoint1 As New Belnedex.DrawingObjects.SdoPoint(shape.Vertexes.Item(0).X - (CLng(shape.Vertexes.Item(0).X + 5) \ 10) * 10, shape.Vertexes.Item(0).Y - (CLng(shape.Vertexes.Item(0).Y + 5) \ 10) * 10)
                         shape.Pin = New Belnedex.DrawingObjects.SdoPoint(shape.Pin.X - referPoint1.X, shape.Pin.Y - referPoint1.Y)
                         shape.Refresh()
-                    Case Belnedex.DrawingObjects.SdoShapeTypes.AntiArrow
+                    Case Belnedex.DrawingObjects.SdoShapeTypes.イメージ
                         If TypeOf shape.Tag Is ShapeTagItem Then
                             Select Case CType(shape.Tag, ShapeTagItem).ItemType
                                 ' These item types stay where they were dropped.

@@ -49,19 +49,10 @@ Partial Public Class ProjectQuotationDialog
     ''' </summary>
     Private _customItemDatas As List(Of CustomItemsValue)
 
-    Private _priceFormat As String
-    Private _lengthFormat As String
-    Private _weightFormat As String
-    Private _diameterFormat As String
 
-    Private _scrollBarWidth As Integer
-    Private _currencyDecimal As Integer
 
-    Private _lengthUnit As GlobalModule.PhysicalUnit
 
-    Private _captionUnitText As String
 
-    Private _preMarkUp As Decimal
 
     'Form Overrides dispose to clean up the component list.
     <System.Diagnostics.DebuggerNonUserCode()> _

@@ -1207,7 +1207,7 @@ Public MustInherit Class ReportSheet
         Dim args As New DrawingObj.SdoShapeDrawArgs(device)
         args.ShapeColor = Color.Empty
         args.LineWidthDraw = True
-        args.PaperColorRightDarkMode = DrawingObj.SdoColorRightDarkModes.RightDarkModes0
+        args.PaperColorRightDarkMode = DrawingObj.SdoColorRightDarkModes.Light
         args.GridDraw = False
         args.PrintMode = True
         args.PaperDraw = False

@@ -989,7 +989,7 @@ Public Class ReportSheetOf_12
         shape.TextFontName = VALVIRIO.SystemDrawing.Model.GlobalModule.SpgConstants.ReportFont
         shape.Text = If(value IsNot Nothing AndAlso value.Length > 0, value, " ")
         shape.TextFontHeight = 9
-        shape.PinType = SdoShapePinTypes.pntLeftTop
+        shape.PinType = SdoShapePinTypes.LeftTop
         shape.Pin = New SdoPoint(x, y)
         If Not IsNothing(color) AndAlso Not color.Equals(Color.Black) Then
             shape.TextColor = color
@@ -1005,7 +1005,7 @@ Public Class ReportSheetOf_12
         shape.TextFontName = VALVIRIO.SystemDrawing.Model.GlobalModule.SpgConstants.ReportFont
         shape.Text = If(value IsNot Nothing AndAlso value.Length > 0, value, " ")
         shape.TextFontHeight = fontSize
-        shape.PinType = SdoShapePinTypes.pntLeftTop
+        shape.PinType = SdoShapePinTypes.LeftTop
         shape.Pin = New SdoPoint(x, y)
         shape.Refresh()
         Return shape
@@ -1017,7 +1017,7 @@ Public Class ReportSheetOf_12
         shape.Text = value
         shape.TextFontHeight = 9
         shape.TextFontBold = True
-        shape.PinType = SdoShapePinTypes.pntLeftTop
+        shape.PinType = SdoShapePinTypes.LeftTop
         shape.Pin = New SdoPoint(x, y)
         If Not IsNothing(color) AndAlso Not color.Equals(Color.Black) Then
             shape.TextColor = color
@@ -1032,7 +1032,7 @@ Public Class ReportSheetOf_12
     ''' </summary>
     Private Function SetLegendImage(page As SdoPage, x As Double, y As Double, width As Double, height As Double, image As Image) As SdoShape
         Dim shape As SdoImageShape = page.Shapes.AddImage(New SdoPoint(0, 0), image)
-        shape.PinType = SdoShapePinTypes.pntLeftTop
+        shape.PinType = SdoShapePinTypes.LeftTop
         shape.Pin = New SdoPoint(x, y)
         Dim imgRatio As Double = CDbl(image.Width) / CDbl(image.Height)
         If (width / imgRatio <= height) Then

@@ -157,7 +157,7 @@ Public Class ReportSheetOf_25
         ' are left as they are.
         For Each s As SdoShape In diagram.Shapes
 
-            If s.ShapeType = SdoShapeTypes.GroupShape Then
+            If s.ShapeType = SdoShapeTypes.グループ Then
 
                 For Each childKey As Integer In s.ChildShapeKeys
 
@@ -165,7 +165,7 @@ Public Class ReportSheetOf_25
 
                     Select Case shape.ShapeType
 
-                        Case SdoShapeTypes.TextBox
+                        Case SdoShapeTypes.テキスト
 
                             Dim ts2 As SdoTextShape = shape
 

@@ -225,7 +225,7 @@ Public Class ReportSheetOf_29
             End If
             ' The page is saved as DXF and reopened, so the bitmap comes from the reloaded
             ' drawing.
-            ipage.DrawingPage.SaveFile(tmpPath, DRAWDLL.DrawingPage.FileFormats.FileFormatIDrawingDXF, DRAWDLL.DrawingPage.FileVersions.FileVersionIDrawingDXF_02010, False)
+            ipage.DrawingPage.SaveFile(tmpPath, DRAWDLL.DrawingPage.FileFormats.DXF, DRAWDLL.DrawingPage.FileVersions.AC2010, False)
             ipage.OpenFile(tmpPath)
             ipage.DrawingPage.Invalidate()
 

@@ -217,13 +217,13 @@ Partial Public Class SPGDSSdoWrapper
                         If Not e.ShapeList.Contains(tb.Shape) Then
                             Dim bd As SdoPointCollection = New SdoPointCollection()
                             bd.Import(tb.Shape.Vertexes)
-                            If tb.Shape.ShapeType = SdoShapeTypes.SdoRightAnglePolyline Then
+                            If tb.Shape.ShapeType = SdoShapeTypes.直角ポリライン Then
                                 If tb.StartConnectedShapeKey = TargetTube.Key Then
                                     SdoRightAnglePolylineShape.MoveVertexePoint(bd, tb.StartConnectedFunctionPointIndex, fl)
                                 ElseIf tb.EndConnectedShapeKey = TargetTube.Key Then
                                     SdoRightAnglePolylineShape.MoveVertexePoint(bd, tb.EndConnectedFunctionPointIndex, fl)
                                 End If
-                            ElseIf tb.Shape.ShapeType = SdoShapeTypes.SdoLine Then
+                            ElseIf tb.Shape.ShapeType = SdoShapeTypes.線分 Then
                                 If tb.StartConnectedShapeKey = TargetTube.Key Then
                                     SdoLineShape.MoveVertexePoint(bd, tb.StartConnectedFunctionPointIndex, fl)
                                 ElseIf tb.EndConnectedShapeKey = TargetTube.Key Then
@@ -254,7 +254,7 @@ Partial Public Class SPGDSSdoWrapper
                                         ' Right-angle polylines are tested with
                                         ' SdoTools.LineOverlap; every other shape type falls
                                         ' through to Tube.LineOverlap.
-                                        If ConnectedTubeShapeTypes(c) = SdoShapeTypes.SdoRightAnglePolyline AndAlso SdoTools.LineOverlap(line2.P1, line2.P2, line1.P1, line1.P2) Then
+                                        If ConnectedTubeShapeTypes(c) = SdoShapeTypes.直角ポリライン AndAlso SdoTools.LineOverlap(line2.P1, line2.P2, line1.P1, line1.P2) Then
                                             isntvalid = True
                                             Exit For
                                         ElseIf Tube.LineOverlap(line2.P1, line2.P2, line1.P1, line1.P2) Then
@@ -319,13 +319,13 @@ Partial Public Class SPGDSSdoWrapper
                         If Not e.ShapeList.Contains(tb.Shape) Then
                             Dim bd As SdoPointCollection = New SdoPointCollection()
                             bd.Import(tb.Shape.Vertexes)
-                            If tb.Shape.ShapeType = SdoShapeTypes.SdoRightAnglePolyline Then
+                            If tb.Shape.ShapeType = SdoShapeTypes.直角ポリライン Then
                                 If tb.StartConnectedShapeKey = OyaTubeShapeKey Then
                                     SdoRightAnglePolylineShape.MoveVertexePoint(bd, tb.StartConnectedFunctionPointIndex, fl)
                                 ElseIf tb.EndConnectedShapeKey = OyaTubeShapeKey Then
                                     SdoRightAnglePolylineShape.MoveVertexePoint(bd, tb.EndConnectedFunctionPointIndex, fl)
                                 End If
-                            ElseIf tb.Shape.ShapeType = SdoShapeTypes.SdoLine Then
+                            ElseIf tb.Shape.ShapeType = SdoShapeTypes.線分 Then
                                 If tb.StartConnectedShapeKey = OyaTubeShapeKey Then
                                     SdoLineShape.MoveVertexePoint(bd, tb.StartConnectedFunctionPointIndex, fl)
                                 ElseIf tb.EndConnectedShapeKey = OyaTubeShapeKey Then
@@ -358,13 +358,13 @@ Partial Public Class SPGDSSdoWrapper
                         If Not e.ShapeList.Contains(tb.Shape) Then
                             Dim bd As SdoPointCollection = New SdoPointCollection()
                             bd.Import(tb.Shape.Vertexes)
-                            If tb.Shape.ShapeType = SdoShapeTypes.SdoRightAnglePolyline Then
+                            If tb.Shape.ShapeType = SdoShapeTypes.直角ポリライン Then
                                 If tb.StartConnectedShapeKey = OyaTubeShapeKey Then
                                     SdoRightAnglePolylineShape.MoveVertexePoint(bd, tb.StartConnectedFunctionPointIndex, fl)
                                 ElseIf tb.EndConnectedShapeKey = OyaTubeShapeKey Then
                                     SdoRightAnglePolylineShape.MoveVertexePoint(bd, tb.EndConnectedFunctionPointIndex, fl)
                                 End If
-                            ElseIf tb.Shape.ShapeType = SdoShapeTypes.SdoLine Then
+                            ElseIf tb.Shape.ShapeType = SdoShapeTypes.線分 Then
                                 If tb.StartConnectedShapeKey = OyaTubeShapeKey Then
                                     SdoLineShape.MoveVertexePoint(bd, tb.StartConnectedFunctionPointIndex, fl)
                                 ElseIf tb.EndConnectedShapeKey = OyaTubeShapeKey Then
@@ -395,13 +395,13 @@ Partial Public Class SPGDSSdoWrapper
                         If Not e.ShapeList.Contains(tb.Shape) Then
                             Dim bd As SdoPointCollection = New SdoPointCollection()
                             bd.Import(tb.Shape.Vertexes)
-                            If tb.Shape.ShapeType = SdoShapeTypes.SdoRightAnglePolyline Then
+                            If tb.Shape.ShapeType = SdoShapeTypes.直角ポリライン Then
                                 If tb.StartConnectedShapeKey = OyaTubeShapeKey Then
                                     SdoRightAnglePolylineShape.MoveVertexePoint(bd, tb.StartConnectedFunctionPointIndex, fl)
                                 ElseIf tb.EndConnectedShapeKey = OyaTubeShapeKey Then
                                     SdoRightAnglePolylineShape.MoveVertexePoint(bd, tb.EndConnectedFunctionPointIndex, fl)
                                 End If
-                            ElseIf tb.Shape.ShapeType = SdoShapeTypes.SdoLine Then
+                            ElseIf tb.Shape.ShapeType = SdoShapeTypes.線分 Then
                                 If tb.StartConnectedShapeKey = OyaTubeShapeKey Then
                                     SdoLineShape.MoveVertexePoint(bd, tb.StartConnectedFunctionPointIndex, fl)
                                 ElseIf tb.EndConnectedShapeKey = OyaTubeShapeKey Then
@@ -428,7 +428,7 @@ Partial Public Class SPGDSSdoWrapper
                                 For Each line2 As SdoLine In ShapeLines2
                                     If Not line1.P1.Identical(line2.P2) Then
 
-                                        If ConnectedTubeShapeTypes(c) = SdoShapeTypes.SdoRightAnglePolyline AndAlso SdoTools.LineOverlap(line2.P1, line2.P2, line1.P1, line1.P2) Then
+                                        If ConnectedTubeShapeTypes(c) = SdoShapeTypes.直角ポリライン AndAlso SdoTools.LineOverlap(line2.P1, line2.P2, line1.P1, line1.P2) Then
                                             isntvalid = True
                                             Exit For
                                         ElseIf Tube.LineOverlap(line2.P1, line2.P2, line1.P1, line1.P2) Then

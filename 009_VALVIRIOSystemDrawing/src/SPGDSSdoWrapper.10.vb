@@ -13,7 +13,7 @@ Partial Public Class SPGDSSdoWrapper
     '      : e       (I)　　発生イベントの引数
     'RET   : なし
     '=========================================================================
-    Private Sub _sdoActivePage_ShapeMoving(sender As Object, e As SdoOffsetCancelShapesEventArgs)
+    Private Sub _sdoActivePage_ShapeMoving(sender As Object, e As SdoOffsetCancelShapesEventArgs) Handles _sdoActivePage.ShapeMoving
         ' Risers handle the move first, even when a later check on this page cancels it.
         If _activeSystem IsNot Nothing AndAlso _activeSystem.Risers IsNot Nothing Then
             _activeSystem.Risers.ShapeMoving(sender, e, _clickPosition, _clickShapePin)
@@ -123,9 +123,9 @@ Partial Public Class SPGDSSdoWrapper
                     Case ObjectTypeKeys.FlowSelector
 
                         Dim pinPoint As SdoPoint = targetShape.Pin
-                        Dim coShape As SdoShape = _activeSystem.SearchSdoShapeEx(_sdoActivePage, pinPoint, GlobalModule.ReservedLayerKeys.TubeLine, SdoShapeTypes.Unknown, Nothing, 1)
-                        Dim coShape2 As SdoShape = _activeSystem.SearchSdoShapeEx(_sdoActivePage, pinPoint, GlobalModule.ReservedLayerKeys.ControlWireU3U4, SdoShapeTypes.Symbol, Nothing, 1)
-                        Dim coShape3 As SdoShape = _activeSystem.SearchSdoShapeEx(_sdoActivePage, pinPoint, GlobalModule.ReservedLayerKeys.ControlWireCoreU3U4, SdoShapeTypes.Symbol, Nothing, 1)
+                        Dim coShape As SdoShape = _activeSystem.SearchSdoShapeEx(_sdoActivePage, pinPoint, GlobalModule.ReservedLayerKeys.TubeLine, SdoShapeTypes.None, Nothing, 1)
+                        Dim coShape2 As SdoShape = _activeSystem.SearchSdoShapeEx(_sdoActivePage, pinPoint, GlobalModule.ReservedLayerKeys.ControlWireU3U4, SdoShapeTypes.イメージ, Nothing, 1)
+                        Dim coShape3 As SdoShape = _activeSystem.SearchSdoShapeEx(_sdoActivePage, pinPoint, GlobalModule.ReservedLayerKeys.ControlWireCoreU3U4, SdoShapeTypes.イメージ, Nothing, 1)
 
                         'ペア選択がある場合ペア相手が一緒に移動されているとき
                         '異常終了が発生するため回避する処理追加
@@ -138,7 +138,7 @@ Partial Public Class SPGDSSdoWrapper
                         ' symbol falls within this selector's rectangle, as judged by RectInRect.
                         ' When Master is Nothing this test is skipped.
                         If fs.Master IsNot Nothing AndAlso fs.Master.IsMulti Then
-                            Dim listMulti = From item In _sdoActivePage.Shapes Where item.ShapeType = SdoShapeTypes.Symbol AndAlso (item.LayerKey = GlobalModule.ReservedLayerKeys.ControlWireU3U4 OrElse item.LayerKey = GlobalModule.ReservedLayerKeys.ControlWireCoreU3U4)
+                            Dim listMulti = From item In _sdoActivePage.Shapes Where item.ShapeType = SdoShapeTypes.イメージ AndAlso (item.LayerKey = GlobalModule.ReservedLayerKeys.ControlWireU3U4 OrElse item.LayerKey = GlobalModule.ReservedLayerKeys.ControlWireCoreU3U4)
                             If listMulti.Any Then
                                 For Each shape In listMulti
                                     If Not shape Is targetShape AndAlso SdoTools.RectInRect(targetShape.RectRegion, shape.RectRegion) Then
@@ -270,7 +270,7 @@ Partial Public Class SPGDSSdoWrapper
                         Dim existOthers As Boolean = False
                         ' Header joints are refused when any other U3U4 or core U3U4 symbol falls
                         ' within their rectangle.
-                        Dim listMulti = From sdoPg In _sdoActivePage.Shapes Where sdoPg.ShapeType = SdoShapeTypes.Symbol AndAlso (sdoPg.LayerKey = GlobalModule.ReservedLayerKeys.ControlWireU3U4 OrElse sdoPg.LayerKey = GlobalModule.ReservedLayerKeys.ControlWireCoreU3U4)
+                        Dim listMulti = From sdoPg In _sdoActivePage.Shapes Where sdoPg.ShapeType = SdoShapeTypes.イメージ AndAlso (sdoPg.LayerKey = GlobalModule.ReservedLayerKeys.ControlWireU3U4 OrElse sdoPg.LayerKey = GlobalModule.ReservedLayerKeys.ControlWireCoreU3U4)
                         If listMulti.Any Then
                             For Each shape In listMulti
                                 If Not shape Is targetShape AndAlso SdoTools.RectInRect(targetShape.RectRegion, shape.RectRegion) Then
@@ -287,9 +287,9 @@ Partial Public Class SPGDSSdoWrapper
                         End If
                     Case ObjectTypeKeys.ShutoffValve
                         Dim pinPoint As SdoPoint = targetShape.Pin
-                        Dim coShape As SdoShape = _activeSystem.SearchSdoShapeEx(_sdoActivePage, pinPoint, GlobalModule.ReservedLayerKeys.TubeLine, SdoShapeTypes.Unknown, Nothing, 1)
-                        Dim coShape2 As SdoShape = _activeSystem.SearchSdoShapeEx(_sdoActivePage, pinPoint, GlobalModule.ReservedLayerKeys.ControlWireU3U4, SdoShapeTypes.Symbol, Nothing, 1)
-                        Dim coShape3 As SdoShape = _activeSystem.SearchSdoShapeEx(_sdoActivePage, pinPoint, GlobalModule.ReservedLayerKeys.ControlWireCoreU3U4, SdoShapeTypes.Symbol, Nothing, 1)
+                        Dim coShape As SdoShape = _activeSystem.SearchSdoShapeEx(_sdoActivePage, pinPoint, GlobalModule.ReservedLayerKeys.TubeLine, SdoShapeTypes.None, Nothing, 1)
+                        Dim coShape2 As SdoShape = _activeSystem.SearchSdoShapeEx(_sdoActivePage, pinPoint, GlobalModule.ReservedLayerKeys.ControlWireU3U4, SdoShapeTypes.イメージ, Nothing, 1)
+                        Dim coShape3 As SdoShape = _activeSystem.SearchSdoShapeEx(_sdoActivePage, pinPoint, GlobalModule.ReservedLayerKeys.ControlWireCoreU3U4, SdoShapeTypes.イメージ, Nothing, 1)
 
                         Dim selectError As Boolean = False
 
@@ -734,7 +734,7 @@ Partial Public Class SPGDSSdoWrapper
             Dim dragPin As SdoPoint = Nothing
             For Each targetShape As SdoShape In e.ShapeList
                 Select Case targetShape.ShapeType
-                    Case SdoShapeTypes.Symbol
+                    Case SdoShapeTypes.イメージ
                         If Not TypeOf targetShape.Tag Is GlobalModule.ShapeTagItem Then
                             Dim sdoType As ObjectTypeKeys = GetObjectType(targetShape.Tag)
                             Select Case sdoType
@@ -771,7 +771,7 @@ Partial Public Class SPGDSSdoWrapper
                                     End If
                             End Select
                         End If
-                    Case SdoShapeTypes.Text
+                    Case SdoShapeTypes.テキスト
                         ' A circuit breaker text sets the shared offset from GetCorrectedPoint,
                         ' without Exit For.
                         If targetShape.Tag IsNot Nothing AndAlso TypeOf targetShape.Tag Is TubingSystem.CircuitBreakerData Then
@@ -797,7 +797,7 @@ Partial Public Class SPGDSSdoWrapper
                 Else
 
                     Select Case targetShape.ShapeType
-                        Case SdoShapeTypes.Line, SdoShapeTypes.RightAnglePolyline, SdoShapeTypes.ArcAnglePolyline
+                        Case SdoShapeTypes.線分, SdoShapeTypes.直角ポリライン, SdoShapeTypes.ポリライン
                             If targetShape.LayerKey <> GlobalModule.ReservedLayerKeys.ControlWireU1U2 Then
                                 ' Only vertex 0 is rounded, to the nearest 10. The whole line is
                                 ' then shifted by that difference, so the other vertices keep
@@ -814,7 +814,7 @@ Partial Public Class SPGDSSdoWrapper
                                 End If
                             End If
 
-                        Case SdoShapeTypes.Symbol
+                        Case SdoShapeTypes.イメージ
                             'サイズテキストを元に戻します
                             If TypeOf targetShape.Tag Is GlobalModule.ShapeTagItem Then
                                 Dim eraseCondition As ObjectTypeKeys = CType(targetShape.Tag, GlobalModule.ShapeTagItem).ItemType
@@ -848,13 +848,13 @@ Partial Public Class SPGDSSdoWrapper
 
                 '関連する画像(吹き出しの要素等)を取得する
                 Select Case targetShape.ShapeType
-                    Case SdoShapeTypes.Line, SdoShapeTypes.RightAnglePolyline, SdoShapeTypes.ArcAnglePolyline
+                    Case SdoShapeTypes.線分, SdoShapeTypes.直角ポリライン, SdoShapeTypes.ポリライン
                         ' Tube lines get SizeTextResetFlg here as well, because the assignment in
                         ' the snapping branch is skipped when linkModeFlag is set.
                         If targetShape.LayerKey <> GlobalModule.ReservedLayerKeys.ControlWireU1U2 AndAlso targetShape.LayerKey = GlobalModule.ReservedLayerKeys.TubeLine AndAlso TypeOf targetShape.Tag Is Tube Then
                             CType(targetShape.Tag, Tube).SizeTextResetFlg = True
                         End If
-                    Case SdoShapeTypes.Comment
+                    Case SdoShapeTypes.イメージ
                         Dim ownerComment As Comment = TryCast(targetShape.Tag, Comment)
                         If ownerComment IsNot Nothing Then
                             Dim imageshapeFromComnt As SdoShape = Nothing
@@ -875,7 +875,7 @@ Partial Public Class SPGDSSdoWrapper
                             retImageShapes.Add(targetShape)
 
                         End If
-                    Case SdoShapeTypes.TextBlock
+                    Case SdoShapeTypes.テキスト
                         Dim retComment As Comment = TryCast(targetShape.Tag, Comment)
                         If retComment IsNot Nothing Then
                             Dim imageshapeFromComnt As SdoShape = Nothing
@@ -927,13 +927,13 @@ Partial Public Class SPGDSSdoWrapper
                                         If Not tmpTube Is Nothing AndAlso Not tmpTube.Shape Is Nothing AndAlso Not e.ShapeList.Contains(tmpTube.Shape) Then
                                             Dim points As New SdoPointCollection
                                             points.Import(CType(tmpTube.Shape, SdoShape).Vertexes)
-                                            If tmpTube.Shape.ShapeType = SdoShapeTypes.RightAnglePolyline Then
+                                            If tmpTube.Shape.ShapeType = SdoShapeTypes.直角ポリライン Then
                                                 If tmpTube.StartConnectedShapeKey = shape.Key Then
                                                     SdoRightAnglePolylineShape.MoveVertexePoint(points, tmpTube.StartConnectedFunctionPointIndex, shape.Pin)
                                                 ElseIf tmpTube.EndConnectedShapeKey = shape.Key Then
                                                     SdoRightAnglePolylineShape.MoveVertexePoint(points, tmpTube.EndConnectedFunctionPointIndex, shape.Pin)
                                                 End If
-                                            ElseIf tmpTube.Shape.ShapeType = SdoShapeTypes.Line Then
+                                            ElseIf tmpTube.Shape.ShapeType = SdoShapeTypes.線分 Then
                                                 If tmpTube.StartConnectedShapeKey = shape.Key Then
                                                     SdoLineShape.MoveVertexePoint(points, tmpTube.StartConnectedFunctionPointIndex, shape.Pin)
                                                 ElseIf tmpTube.EndConnectedShapeKey = shape.Key Then
@@ -956,13 +956,13 @@ Partial Public Class SPGDSSdoWrapper
                                         If Not tmpTube Is Nothing AndAlso Not tmpTube.Shape Is Nothing AndAlso Not e.ShapeList.Contains(tmpTube.Shape) Then
                                             Dim points As New SdoPointCollection
                                             points.Import(CType(tmpTube.Shape, SdoShape).Vertexes)
-                                            If tmpTube.Shape.ShapeType = SdoShapeTypes.RightAnglePolyline Then
+                                            If tmpTube.Shape.ShapeType = SdoShapeTypes.直角ポリライン Then
                                                 If tmpTube.StartConnectedShapeKey = shape.Key Then
                                                     SdoRightAnglePolylineShape.MoveVertexePoint(points, tmpTube.StartConnectedFunctionPointIndex, shape.Pin)
                                                 ElseIf tmpTube.EndConnectedShapeKey = shape.Key Then
                                                     SdoRightAnglePolylineShape.MoveVertexePoint(points, tmpTube.EndConnectedFunctionPointIndex, shape.Pin)
                                                 End If
-                                            ElseIf tmpTube.Shape.ShapeType = SdoShapeTypes.Line Then
+                                            ElseIf tmpTube.Shape.ShapeType = SdoShapeTypes.線分 Then
                                                 If tmpTube.StartConnectedShapeKey = shape.Key Then
                                                     SdoLineShape.MoveVertexePoint(points, tmpTube.StartConnectedFunctionPointIndex, shape.Pin)
                                                 ElseIf tmpTube.EndConnectedShapeKey = shape.Key Then

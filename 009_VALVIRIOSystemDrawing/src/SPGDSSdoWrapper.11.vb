@@ -15,7 +15,6 @@ Imports VALVIRIO.SystemDrawing.Convert2D
 
 Partial Public Class SPGDSSdoWrapper : Inherits SdoWrapperBase
 
-    Public Event ShapeSelected As ShapeSelectedEventHandler
 
     Private _selectSdoImageShapePin As SdoPoint
 

@@ -67,9 +67,9 @@ Partial Public Class SPGDSSdoWrapper : Inherits SdoWrapperBase
                 ' action is overwritten instead of adding a second entry.
                 Dim savedUndo As Belnedex.DrawingObjects.SdoUndoBufferItem = undo.Where(Function(x) x.Shape Is saShape).FirstOrDefault
                 If savedUndo IsNot Nothing Then
-                    savedUndo.Action = Belnedex.DrawingObjects.SdoUndoActionTypes.MoveObject
+                    savedUndo.Action = Belnedex.DrawingObjects.SdoUndoActionTypes.Edit
                 Else
-                    undo.AddShape(Belnedex.DrawingObjects.SdoUndoActionTypes.MoveObject, saShape.Key, False, False)
+                    undo.AddShape(Belnedex.DrawingObjects.SdoUndoActionTypes.Edit, saShape.Key, False, False)
                 End If
             End If
 

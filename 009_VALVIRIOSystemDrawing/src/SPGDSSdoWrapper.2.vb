@@ -53,7 +53,7 @@ Partial Public Class SPGDSSdoWrapper
                 Do
                     isRemovePiping = False
                     For Each shape In _sdoActivePage.Selection
-                        If shape.ShapeType = SdoShapeTypes.sdoImageShape Then
+                        If shape.ShapeType = SdoShapeTypes.イメージ Then
                             Select Case GlobalModule.GetObjectType(shape.Tag)
                                 Case ObjectTypeKeys.OUTDOOR_UNIT
                                 Case ObjectTypeKeys.INDOOR_UNIT
@@ -82,7 +82,7 @@ Partial Public Class SPGDSSdoWrapper
 
                 '選択タイプが全て同一なら、objtypeは同一のタイプ
                 For Each shape In _sdoActivePage.Selection
-                    If shape.ShapeType = SdoShapeTypes.sdoImageShape Then
+                    If shape.ShapeType = SdoShapeTypes.イメージ Then
                         ' A shape that stands for a unit group of more than one unit is
                         ' treated like a mixed selection, so no dialog is shown for it.
                         If _activeSystem.GetShapeGroupUnitList(shape).Count > 1 Then

@@ -10,17 +10,7 @@ Partial Public Class SPGDSSdoWrapper
     Inherits SdoWrapperBase
 
 #Region " Member "
-    ''' <summary>
-    ''' 再編成処理が成功したかのフラグ
-    ''' </summary>
-    ''' <remarks></remarks>
-    Private _refreshResult As Boolean
 
-    ''' <summary>
-    ''' 再編成処理でエラーリストを更新しようか決めるフラグ
-    ''' </summary>
-    ''' <remarks></remarks>
-    Private _refreshErrorList As Boolean
 #End Region
 
 #Region "TCCリンク"

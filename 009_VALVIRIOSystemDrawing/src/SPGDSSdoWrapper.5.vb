@@ -44,7 +44,7 @@ Partial Public Class SPGDSSdoWrapper
                         ' excludes it by reference.
                         If nNearShape.Key <> Shape.Key Then
                             Select Case nNearShape.ShapeType
-                                Case SdoShapeTypes.Polyline
+                                Case SdoShapeTypes.ポリライン
                                     For vi As Integer = 0 To nNearShape.Vertexes.Count - 1
                                         Dim PolylinePoint As SdoPoint = nNearShape.Vertexes.Item(vi)
                                         If PolylinePoint.Identical(SdoPoint) Then
@@ -56,7 +56,7 @@ Partial Public Class SPGDSSdoWrapper
                                     ' corner. They are used only when the end is not already
                                     ' connected.
                                     If TypeOf nNearShape.Tag Is Tube Then
-                                        If nNearShape.Vertexes.Count > 2 AndAlso nNearShape.VertexCornerType = SdoVertexCornerTypes.Round Then
+                                        If nNearShape.Vertexes.Count > 2 AndAlso nNearShape.VertexCornerType = SdoVertexCornerTypes.丸 Then
                                             CornerShape.Add(nNearShape)
                                         End If
                                     End If
@@ -91,7 +91,7 @@ Partial Public Class SPGDSSdoWrapper
                                                                    New SdoPoint(pnt2.X + radaus, pnt2.Y + radaus))
                                     If SdoTools.PointInRect(pointarea, SdoPoint) Then
                                         nSdoPolylineShape.Vertexes.Item(nSdoPoint) = pnt2
-                                        If Shape.ShapeType = SdoShapeTypes.Polyline Then
+                                        If Shape.ShapeType = SdoShapeTypes.ポリライン Then
                                             ' Align the neighbour vertex so the end segment stays
                                             ' horizontal or vertical. The angle is taken from the
                                             ' end's position before snapping. A neighbour straight
@@ -142,7 +142,7 @@ Partial Public Class SPGDSSdoWrapper
                                     ' Zero-length segments are skipped, so duplicate consecutive
                                     ' vertexes never count as an overlap.
                                     If Not SourceLine.P1.Identical(SourceLine.P2) Then
-                                        If nSdoPolylineShape2.ShapeType = SdoShapeTypes.Polyline AndAlso SdoTools.LineOverlap(nLine.P1, nLine.P2, SourceLine.P1, SourceLine.P2) Then
+                                        If nSdoPolylineShape2.ShapeType = SdoShapeTypes.ポリライン AndAlso SdoTools.LineOverlap(nLine.P1, nLine.P2, SourceLine.P1, SourceLine.P2) Then
                                             ' For a polyline the result of
                                             ' ProccessOverlapLineVertex decides the overlap. When
                                             ' it returns False, the search goes on.
@@ -218,7 +218,7 @@ Partial Public Class SPGDSSdoWrapper
                                 ' For a polyline, SdoTools.LineOverlap is tried first and
                                 ' Tube.LineOverlap second. Other shape types use only
                                 ' Tube.LineOverlap.
-                                If shapetype = SdoShapeTypes.Polyline AndAlso SdoTools.LineOverlap(nLine.P1, nLine.P2, SourceLine.P1, SourceLine.P2) Then
+                                If shapetype = SdoShapeTypes.ポリライン AndAlso SdoTools.LineOverlap(nLine.P1, nLine.P2, SourceLine.P1, SourceLine.P2) Then
                                     isOverlap = True
                                     Exit For
                                 Else

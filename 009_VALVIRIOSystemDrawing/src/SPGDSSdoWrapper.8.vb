@@ -102,7 +102,7 @@ Partial Public Class SPGDSSdoWrapper
                                 _guideShape = _sdoActivePage.Shapes.AddImage(newPt, guideImg, 109)
                                 _guideShape.Width = 40
                                 _guideShape.Height = 40
-                                _guideShape.PinType = SdoShapePinTypes.CenterCenter
+                                _guideShape.PinType = SdoShapePinTypes.CenterMiddle
                                 _guideShape.SizeLocked = True
                                 _guideShape.MoveLocked = True
                                 _guideShape.Refresh()
@@ -212,7 +212,7 @@ Partial Public Class SPGDSSdoWrapper
                         _guideShape = _sdoActivePage.Shapes.AddImage(newWorldPt, guideImg, 109)
                         _guideShape.Width = 40
                         _guideShape.Height = 40
-                        _guideShape.PinType = SdoShapePinTypes.CenterCenter
+                        _guideShape.PinType = SdoShapePinTypes.CenterMiddle
                         _guideShape.SizeLocked = True
                         _guideShape.MoveLocked = True
                         _guideShape.Refresh()
@@ -234,7 +234,7 @@ Partial Public Class SPGDSSdoWrapper
                         _guideShape = _sdoActivePage.Shapes.AddImage(indoorUnitObj.Shape.Pin, guideImg, 109)
                         _guideShape.Width = indoorUnitObj.Shape.Width
                         _guideShape.Height = indoorUnitObj.Shape.Height
-                        _guideShape.PinType = SdoShapePinTypes.CenterCenter
+                        _guideShape.PinType = SdoShapePinTypes.CenterMiddle
                         _guideShape.SizeLocked = True
                         _guideShape.MoveLocked = True
                         _guideShape.Refresh()
@@ -277,7 +277,7 @@ Partial Public Class SPGDSSdoWrapper
                         _guideShape = _sdoActivePage.Shapes.AddImage(noConnectPt, guideImg, 109)
                         _guideShape.Width = 20
                         _guideShape.Height = 20
-                        _guideShape.PinType = SdoShapePinTypes.CenterCenter
+                        _guideShape.PinType = SdoShapePinTypes.CenterMiddle
                         _guideShape.SizeLocked = True
                         _guideShape.MoveLocked = True
                         _guideShape.Refresh()
@@ -431,7 +431,7 @@ Partial Public Class SPGDSSdoWrapper
             _guideShape = _sdoActivePage.Shapes.AddImage(GetCorrectedPoint(worldPt, Nothing), guideImg, 109)
             _guideShape.Width = 20
             _guideShape.Height = 20
-            _guideShape.PinType = SdoShapePinTypes.CenterCenter
+            _guideShape.PinType = SdoShapePinTypes.CenterMiddle
             _guideShape.SizeLocked = True
             _guideShape.MoveLocked = True
             _guideShape.Refresh()

@@ -20,7 +20,7 @@ Partial Public Class SPGDSSdoWrapper
     ''' or remove them from it, and it removes model objects from _activeSystem before the shapes
     ''' leave the page. A cancel after model changes have been made does not restore those changes.
     ''' </summary>
-    Private Sub _sdoActivePage_ShapeDeleting(ByVal sender As Object, ByVal e As SdoCancelShapesEventArgs)
+    Private Sub _sdoActivePage_ShapeDeleting(ByVal sender As Object, ByVal e As SdoCancelShapesEventArgs) Handles _sdoActivePage.ShapeDeleting
 
         'To be removed
         If _activeSystem.isLargePAC Then
@@ -143,10 +143,10 @@ Partial Public Class SPGDSSdoWrapper
                             ' Control wiring is cleared and every set, curve, line and polyline
                             ' shape is removed from the page directly, not through e.ShapeList.
                             _activeSystem.ClearControlWiringObjects(0, True)
-                            _activeSystem.SdoPage.Shapes.RemoveAll(SdoShapeTypes.[Set])
-                            _activeSystem.SdoPage.Shapes.RemoveAll(SdoShapeTypes.MultipleCurve)
-                            _activeSystem.SdoPage.Shapes.RemoveAll(SdoShapeTypes.Line)
-                            _activeSystem.SdoPage.Shapes.RemoveAll(SdoShapeTypes.Polyline)
+                            _activeSystem.SdoPage.Shapes.RemoveAll(SdoShapeTypes.[円弧])
+                            _activeSystem.SdoPage.Shapes.RemoveAll(SdoShapeTypes.スプライン)
+                            _activeSystem.SdoPage.Shapes.RemoveAll(SdoShapeTypes.線分)
+                            _activeSystem.SdoPage.Shapes.RemoveAll(SdoShapeTypes.ポリライン)
                             _activeSystem.Drawing.RefreshInformationLayer(False, False)
                             ' This flag lets the CCM and Airflow checks below go ahead even when
                             ' the selection itself contains no wiring.
@@ -166,7 +166,7 @@ Partial Public Class SPGDSSdoWrapper
                 Dim isDeleteCallWire As Boolean = False
                 For Each shape As SdoShape In e.ShapeList
                     'Check input control wire: LINE
-                    If (shape.ShapeType = SdoShapeTypes.Line OrElse shape.ShapeType = SdoShapeTypes.Polyline) Then
+                    If (shape.ShapeType = SdoShapeTypes.線分 OrElse shape.ShapeType = SdoShapeTypes.ポリライン) Then
                         Dim shapeTag As TubingSystem.DecorationLineData = TryCast(shape.Tag, TubingSystem.DecorationLineData)
                         If shapeTag IsNot Nothing Then
                             If _activeSystem.DecorationLineDataList.Contains(shapeTag) Then
@@ -196,7 +196,7 @@ Partial Public Class SPGDSSdoWrapper
                         End If
 
                         'Check input control wire: Text
-                    ElseIf (shape.ShapeType = SdoShapeTypes.Text) Then
+                    ElseIf (shape.ShapeType = SdoShapeTypes.テキスト) Then
                         Dim shapeTag As TubingSystem.U1U2TextData = TryCast(shape.Tag, TubingSystem.U1U2TextData)
                         If shapeTag IsNot Nothing Then
                             If _activeSystem.U1U2TextDataList.Contains(shapeTag) Then
@@ -224,7 +224,7 @@ Partial Public Class SPGDSSdoWrapper
                 For Each shape As SdoShape In e.ShapeList
                     If shape.Tag Is Nothing Then Continue For
                     Select Case shape.ShapeType
-                        Case SdoShapeTypes.Line, SdoShapeTypes.Polyline
+                        Case SdoShapeTypes.線分, SdoShapeTypes.ポリライン
                             ' Select Case on GetType matches the exact runtime type only, so a
                             ' subclass of either tag type falls through and is left alone.
                             Select Case shape.Tag.[GetType]()
@@ -259,7 +259,7 @@ Partial Public Class SPGDSSdoWrapper
                                     isDeletePowerObj = True
                             End Select
 
-                        Case SdoShapeTypes.Text
+                        Case SdoShapeTypes.テキスト
                             'U40
                             Dim tagData = TryCast(shape.Tag, TubingSystem.PowerSupplyTextData)
                             If tagData Is Nothing Then Continue For
@@ -272,7 +272,7 @@ Partial Public Class SPGDSSdoWrapper
                             End If
                             isDeletePowerObj = True
 
-                        Case SdoShapeTypes.CircuitBreaker
+                        Case SdoShapeTypes.長方形
                             Dim tagData = TryCast(shape.Tag, TubingSystem.CircuitBreakerData)
                             If tagData Is Nothing Then Continue For
                             If TubingSystem.PowerBaseData.CheckNotMoveColorType(tagData.DrawColorType) Then
@@ -283,7 +283,7 @@ Partial Public Class SPGDSSdoWrapper
                                 _activeSystem.CircuitBreakerDataList.Remove(tagData)
                             End If
                             isDeletePowerObj = True
-                        Case SdoShapeTypes.PullBox
+                        Case SdoShapeTypes.グループ
                             If TypeOf shape.Tag Is TubingSystem.PullBoxData Then
                                 pullBoxDataRemove.Add(shape)
                                 Continue For
@@ -308,7 +308,7 @@ Partial Public Class SPGDSSdoWrapper
             End If
 
             ' Undo replays skip the unit checks and the outdoor-unit prompt.
-            If e.ActionType <> ShapeEventActionTypes.Undo Then
+            If e.ActionType <> ShapeEventActionTypes.UndoRedo Then
                 Dim isHaveUnit As Boolean = False
                 Dim isAllSelected As Boolean = False
 
@@ -317,16 +317,16 @@ Partial Public Class SPGDSSdoWrapper
 
                     Select Case shapeDeleting.ShapeType
 
-                        Case SdoShapeTypes.Line
+                        Case SdoShapeTypes.線分
 
-                        Case SdoShapeTypes.Polyline
+                        Case SdoShapeTypes.ポリライン
                             If TypeOf shapeDeleting.Tag Is Tube Then
                                 isHaveUnit = True
                             End If
 
-                        Case SdoShapeTypes.Text
+                        Case SdoShapeTypes.テキスト
 
-                        Case SdoShapeTypes.Group
+                        Case SdoShapeTypes.グループ
                             If shapeDeleting.Tag IsNot Nothing Then
                                 If TypeOf shapeDeleting.Tag Is IndoorUnit Then
                                     Dim indoor As IndoorUnit = CType(shapeDeleting.Tag, IndoorUnit)
@@ -453,7 +453,7 @@ Partial Public Class SPGDSSdoWrapper
             End If
 
             ' Undo shapes get their input mode set before the model cleanup below runs on them.
-            If e.ActionType = ShapeEventActionTypes.Undo Then
+            If e.ActionType = ShapeEventActionTypes.UndoRedo Then
                 SetInputModeForUndoRedoShape(e.ShapeList)
             End If
 
@@ -464,7 +464,7 @@ Partial Public Class SPGDSSdoWrapper
             Dim removeShapeList As New List(Of SdoShape)
             Dim layerKey As Integer = _activeSystem.ConvertToActiveFloorLayerKey(GlobalModule.ReservedLayerKeys.Icon)
             For Each tmpShape As SdoShape In e.ShapeList
-                If tmpShape.ShapeType = SdoShapeTypes.Group AndAlso TypeOf tmpShape.Tag Is GlobalModule.IuAccIcon Then
+                If tmpShape.ShapeType = SdoShapeTypes.グループ AndAlso TypeOf tmpShape.Tag Is GlobalModule.IuAccIcon Then
                     removeShapeList.Add(tmpShape)
                 ElseIf tmpShape.LayerKey = layerKey AndAlso tmpShape.Tag IsNot Nothing Then
                     If TypeOf tmpShape.Tag Is FlowSelector OrElse TypeOf tmpShape.Tag Is ShutoffValve Then
@@ -490,7 +490,7 @@ Partial Public Class SPGDSSdoWrapper
                 Dim deletingShape As SdoShape = e.ShapeList.Item(idxShape)
 
                 Select Case deletingShape.ShapeType
-                    Case SdoShapeTypes.Group 'Unit & Equipments
+                    Case SdoShapeTypes.グループ 'Unit & Equipments
 
                         'U25
                         If TypeOf deletingShape.Tag Is OutdoorUnit Then
@@ -788,7 +788,7 @@ Partial Public Class SPGDSSdoWrapper
                                 ' anything in the undo buffer. A TopToBaseRiser neighbour becomes
                                 ' an end riser, and a neighbour that is already an end riser is
                                 ' removed.
-                                If e.ActionType = ShapeEventActionTypes.Undo Then
+                                If e.ActionType = ShapeEventActionTypes.UndoRedo Then
                                     'Neu hinh da draw bi split -> merge lai thanh 1
                                     If RiserObj.SplitFlag Then
                                         For Each riserRowAfter As Riser In tmpList
@@ -904,7 +904,7 @@ Partial Public Class SPGDSSdoWrapper
                                         If upperFloorRiser.Type = RISER_TYPE_ENUM.TopToBaseRiser Then
                                             upperFloorRiser.Type = RISER_TYPE_ENUM.BaseRiser
                                             upperFloorRiser.LowerFloorRiserKey = 0
-                                            e.UndoBuffer.AddShape(SdoUndoActionTypes.Modify, CType(upperFloorRiser.Shape, SdoShape).Key, False, False)
+                                            e.UndoBuffer.AddShape(SdoUndoActionTypes.Edit, CType(upperFloorRiser.Shape, SdoShape).Key, False, False)
                                         Else
                                             ' Both links are cleared before the neighbour is
                                             ' removed, so neither riser still points at the other.
@@ -920,7 +920,7 @@ Partial Public Class SPGDSSdoWrapper
                                         If lowerFloorRiser.Type = RISER_TYPE_ENUM.TopToBaseRiser Then
                                             lowerFloorRiser.Type = RISER_TYPE_ENUM.TopRiser
                                             lowerFloorRiser.UpperFloorRiserKey = 0
-                                            e.UndoBuffer.AddShape(SdoUndoActionTypes.Modify, CType(lowerFloorRiser.Shape, SdoShape).Key, False, False)
+                                            e.UndoBuffer.AddShape(SdoUndoActionTypes.Edit, CType(lowerFloorRiser.Shape, SdoShape).Key, False, False)
                                         Else
                                             ' The lower neighbour is unlinked from both sides
                                             ' before it is removed, and the removal goes into the
@@ -949,7 +949,7 @@ Partial Public Class SPGDSSdoWrapper
                     ' Every comment that reaches this branch is removed from Comments, because
                     ' bReturnOK stays False here. The status cases only clear the owner's
                     ' reference when the owner stays on the page.
-                    Case SdoShapeTypes.Text 'Comment
+                    Case SdoShapeTypes.テキスト 'Comment
                         If deletingShape.Tag IsNot Nothing AndAlso TypeOf deletingShape.Tag Is Comment Then
                             Dim bReturnOK As Boolean = False
                             Dim commentItem As Comment = CType(deletingShape.Tag, Comment)
@@ -1037,7 +1037,7 @@ Partial Public Class SPGDSSdoWrapper
                             End If
                         End If
 
-                    Case SdoShapeTypes.PullBox
+                    Case SdoShapeTypes.グループ
                         ' Only child comments that are not already in the delete list are handled.
                         ' A child that ends up with bReturnOK still False is removed from Comments
                         ' and appended to e.ShapeList, so it is deleted with the pull box.
@@ -1163,7 +1163,7 @@ Partial Public Class SPGDSSdoWrapper
                         Next
 
 
-                    Case SdoShapeTypes.Line, SdoShapeTypes.Polyline
+                    Case SdoShapeTypes.線分, SdoShapeTypes.ポリライン
                         ' Objects connected to the line are detached first, before any
                         ' tube-specific cleanup.
                         _activeSystem.RemoveLineConnectedObject(CType(deletingShape, SdoShape))

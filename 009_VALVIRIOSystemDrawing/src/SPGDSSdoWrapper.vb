@@ -14,17 +14,17 @@ Partial Public Class SPGDSSdoWrapper
     '==============================================================
 
     '<summary>Sdoウィンドウを通常モードに戻す</summary>
-    Public Event ActionModeChanged As ActionModeChangedEventHandler
+    Public Event ActionModeChanged As SdoPage.ActionModeChangedEventHandler
 
     '<summary>コンテキストメニューの表示要求</summary>
     Public Event ShowContextMenu As ShowContextMenuEventHandler
 
 
     '<summary>Ｚoom 率が変わったときに発生するイベント</summary>
-    Public Event ZoomChanged As ZoomChangedEventHandler
+    Public Event ZoomChanged As SdoPage.ZoomChangedEventHandler
 
     '<summary>選択変更　（マルチセレクト用処理）</summary>
-    Public Event ShapeSelected As ShapeSelectedEventHandler
+    Public Event ShapeSelected As SdoPage.ShapeSelectedEventHandler
 
     '<summary>結果を更新し、ProperySheetを対応して表示する</summary>
     Public Event RefreshResult As RefreshResultEventHandler
@@ -32,8 +32,6 @@ Partial Public Class SPGDSSdoWrapper
     Public Event RefreshStatusMessage As RefreshStatusMessageEventHandler
 
 #Region "internal variable"
-
-    Protected Overrides Property _sdoActivePage As SdoPage
 
 
     '<summary>
@@ -101,7 +99,6 @@ Partial Public Class SPGDSSdoWrapper
     ''' </summary>
     Private Const _tooltipMarginV As Single = 7
     Private Const _tooltipMarginH As Single = 25
-    Private Const _toolTipShowTime As Integer = 4000   '4000=4秒間ツールチップ表示
     Public Const ToolBoxDropMode As String = "ToolBoxInput"
 
     Private _directShapeMoved As Boolean = False
@@ -158,7 +155,6 @@ Partial Public Class SPGDSSdoWrapper
 #End Region
 
 
-    Private _selectSdoImageShapePin As SdoPoint
 
 
     Private _mouseMoveStartFlag As Boolean = False
@@ -230,7 +226,7 @@ Partial Public Class SPGDSSdoWrapper
                 Case SdoWrapperActionModeKeys.Normal
                     ' _sdoActivePage must already be set before switching to Normal, or this line
                     ' throws.
-                    _sdoActivePage.ActionMode = SdoActionModes.Normal
+                    _sdoActivePage.ActionMode = SdoActionModes.選択
                     _sdoActivePage.Layers(103).Visible = False
                     _sdoActivePage.WindowEnterFocus = True
                     SdoConstants.DefaultCursor = Cursors.Default

@@ -245,7 +245,7 @@ Public Class SdoWrapperBase
     ''' <param name="sdoPage">＜引数＞</param>
     Public Sub InitializeSdoPage(ByVal sdoPage As SdoPage)
         '設定済みの小ページにたいする処理
-        sdoPage.PaperKey = SdoPaperKeys.User       '小ページ用紙（ユーザー設定）
+        sdoPage.PaperKey = SdoPaperKeys.Original       '小ページ用紙（ユーザー設定）
         sdoPage.PaperScale = 1      ' 小ページ縮尺（100%）
         sdoPage.PaperAnchor = AnchorStyles.Top Or AnchorStyles.Left Or AnchorStyles.Bottom Or AnchorStyles.Right
         ' Layers are created before the background is drawn on them.

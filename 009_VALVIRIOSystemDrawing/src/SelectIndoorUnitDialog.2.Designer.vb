@@ -1,7 +1,6 @@
 Partial Class SelectIndoorUnitDialog
     Inherits DialogBase
 
-    Private WithEvents _nextButton As Button
     Private WithEvents _closeButton As Button
     Friend WithEvents _pipeLengthGroupBox As GroupBox
     Private WithEvents _backButton As Button

@@ -16,7 +16,6 @@ Partial Class SelectIndoorUnitDialog
     Inherits DialogBase
 
 #Region " E x t e r n a l l y    r e f e r e n c e d    C o n s t a n t s "
-    Private Const _widthCapacity As Integer = 40
 #End Region
 
 #Region " I n t e r n a l l y    r e f e r e n c e d    V a r i a b l e s "

@@ -14,7 +14,6 @@ Partial Public Class SelectIndoorUnitDialog
     Friend WithEvents _indoorunits7C1FlexGrid As C1.Win.C1FlexGrid.C1FlexGrid
     Friend WithEvents _normalIUTabPage8 As System.Windows.Forms.TabPage
     Friend WithEvents _indoorunits8C1FlexGrid As C1.Win.C1FlexGrid.C1FlexGrid
-    Friend WithEvents _toolTip As System.Windows.Forms.ToolTip
     Friend WithEvents _typeGroup As GroupBox
     Friend WithEvents _typeCombo As ComboBox
     Friend WithEvents _bottomPanel As Panel
@@ -37,7 +36,6 @@ Partial Public Class SelectIndoorUnitDialog
 
     Private grids As List(Of C1FlexGrid) = New List(Of C1FlexGrid)
 
-    Private _iuDic As Dictionary(Of Integer, Model.IndoorUnit) = Nothing
 
     Private _useOuFreePreset As Boolean = False
 

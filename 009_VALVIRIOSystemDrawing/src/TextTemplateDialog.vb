@@ -127,11 +127,11 @@ Public Class TextTemplateDialog
         _colorLabel.BackColor = _returnInfos.Item(idx).BackColor
 
         Select Case _returnInfos.Item(idx).TextAlign
-            Case Belnedex.DrawingObjects.SdoTextHAlignTypes.Left
+            Case Belnedex.DrawingObjects.SdoTextHAlignTypes.左揃え
                 _alignLeftRadio.Checked = True
-            Case Belnedex.DrawingObjects.SdoTextHAlignTypes.Center
+            Case Belnedex.DrawingObjects.SdoTextHAlignTypes.中央揃え
                 _alignCenterRadio.Checked = True
-            Case Belnedex.DrawingObjects.SdoTextHAlignTypes.Right
+            Case Belnedex.DrawingObjects.SdoTextHAlignTypes.右揃え
                 _alignRightRadio.Checked = True
         End Select
 
@@ -276,11 +276,11 @@ Public Class TextTemplateDialog
         ' unchanged.
         Dim doSwitch = True
         If doSwitch = _alignLeftRadio.Checked Then
-            _returnInfos.Item(idx).TextAlign = Belnedex.DrawingObjects.SdoTextHAlignTypes.Left
+            _returnInfos.Item(idx).TextAlign = Belnedex.DrawingObjects.SdoTextHAlignTypes.左揃え
         ElseIf doSwitch = _alignCenterRadio.Checked Then
-            _returnInfos.Item(idx).TextAlign = Belnedex.DrawingObjects.SdoTextHAlignTypes.Center
+            _returnInfos.Item(idx).TextAlign = Belnedex.DrawingObjects.SdoTextHAlignTypes.中央揃え
         ElseIf doSwitch = _alignRightRadio.Checked Then
-            _returnInfos.Item(idx).TextAlign = Belnedex.DrawingObjects.SdoTextHAlignTypes.Right
+            _returnInfos.Item(idx).TextAlign = Belnedex.DrawingObjects.SdoTextHAlignTypes.右揃え
         End If
 
         _returnInfos.Item(idx).ViewFrame = _viewFrameCheck.Checked
@@ -323,15 +323,15 @@ Public Class TextTemplateDialog
         ' If no radio is checked, alignment never counts as a change.
         Dim doSwitch = True
         If doSwitch = _alignLeftRadio.Checked Then
-            If ent.TextAlign <> Belnedex.DrawingObjects.SdoTextHAlignTypes.Left Then
+            If ent.TextAlign <> Belnedex.DrawingObjects.SdoTextHAlignTypes.左揃え Then
                 Return True
             End If
         ElseIf doSwitch = _alignCenterRadio.Checked Then
-            If ent.TextAlign <> Belnedex.DrawingObjects.SdoTextHAlignTypes.Center Then
+            If ent.TextAlign <> Belnedex.DrawingObjects.SdoTextHAlignTypes.中央揃え Then
                 Return True
             End If
         ElseIf doSwitch = _alignRightRadio.Checked Then
-            If ent.TextAlign <> Belnedex.DrawingObjects.SdoTextHAlignTypes.Right Then
+            If ent.TextAlign <> Belnedex.DrawingObjects.SdoTextHAlignTypes.右揃え Then
                 Return True
             End If
         End If

@@ -53,7 +53,7 @@ Friend Class TubingDetailDialogSdoWrapper
             For idx As Integer = 0 To 1
                 'V
                 isvert = (idx = 0)
-                newshape = CType(page.Shapes.Add(SdoShapeTypes.sdoShapeLine, startZidx, -1), SdoLineShape)
+                newshape = CType(page.Shapes.Add(SdoShapeTypes.線分, startZidx, -1), SdoLineShape)
                 If isvert And Not (system Is Nothing) Then
                     system.LastGridShape = newshape
                 End If
@@ -101,7 +101,7 @@ Friend Class TubingDetailDialogSdoWrapper
                     ' with the default count that leaves 190 light lines per direction out of 201
                     ' positions.
                     If gtype = 0 Or (gtype = 1 And ((idx Mod BLOCK_SIZE_H) > 0)) Then
-                        newshape = CType(page.Shapes.Add(SdoShapeTypes.sdoShapeLine, startZidx, -1), SdoLineShape)
+                        newshape = CType(page.Shapes.Add(SdoShapeTypes.線分, startZidx, -1), SdoLineShape)
                         With newshape
                             .LayerKey = ReservedLayerKeys.Background
                             .Closed = False
@@ -150,7 +150,7 @@ Friend Class TubingDetailDialogSdoWrapper
         Select Case e.Button
             Case MouseButtons.Right
                 With _sdoActivePage
-                    If .OperationMode = SdoOperationModes.sdoOperationModeNormal And .ActionMode = SdoActionModes.sdoActionModeNone Then
+                    If .OperationMode = SdoOperationModes.Shape And .ActionMode = SdoActionModes.選択 Then
                         ' The menu is not raised while the left button is also held down.
                         If (Control.MouseButtons And MouseButtons.Left) = 0 Then
                             RaiseEvent ShowPopupMenu(e.Location)

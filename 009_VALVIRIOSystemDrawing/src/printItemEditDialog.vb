@@ -694,7 +694,7 @@ Partial Public Class printItemEditDialog
                 For Each s As SdoShape In ts.SdoPage.Shapes
                     ' The list is typed as ReservedLayerKeys, so the shape's key is cast before
                     ' the lookup.
-                    If layerKeys.Contains(CType(s.LayerKey, ReservedLayerKeys)) AndAlso s.ShapeType <> SdoShapeTypes.Legend Then
+                    If layerKeys.Contains(CType(s.LayerKey, ReservedLayerKeys)) AndAlso s.ShapeType <> SdoShapeTypes.グループ Then
                         ns = pageCopy.Add(s.ShapeType, -1, -1)
                         ns.Import(s)
                         ns.Refresh()
@@ -766,7 +766,7 @@ Partial Public Class printItemEditDialog
                 Dim gs As New SdoShapeList
 
                 For Each s As SdoShape In ts.SdoPage.Shapes
-                    If layerKeys.Contains(s.LayerKey) AndAlso s.ShapeType <> SdoShapeTypes.Legend Then
+                    If layerKeys.Contains(s.LayerKey) AndAlso s.ShapeType <> SdoShapeTypes.グループ Then
                         Dim ns As SdoShape = pageCopy.Add(s.ShapeType, -1, -1)
                         ns.Import(s)
                         'フロア番号を除外してから追加

@@ -1,7 +1,6 @@
-Namespace Controls
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class FS_SV_PipeLimitDialog
-    Inherits VALVIRIO.SystemDrawing.Controls.DialogBase
+    Inherits VALVIRIO.SystemDrawing.DialogBase
 
     'フォームがコンポーネントの一覧をクリーンアップするために dispose をオーバーライドします。
     <System.Diagnostics.DebuggerNonUserCode()> _
@@ -110,4 +109,3 @@ Partial Class FS_SV_PipeLimitDialog
     Friend WithEvents TabPage1 As System.Windows.Forms.TabPage
     Friend WithEvents _chart As System.Windows.Forms.DataVisualization.Charting.Chart
 End Class
-End Namespace

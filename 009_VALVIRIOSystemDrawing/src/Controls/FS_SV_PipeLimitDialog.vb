@@ -2,7 +2,6 @@ Imports System.Windows.Forms.DataVisualization.Charting
 Imports VALVIRIO.SystemDrawing.Model
 
 
-Namespace Controls
 ''' <summary>
 '''管長上限ダイアログクラス
 ''' </summary>
@@ -675,4 +674,3 @@ Partial Public Class FS_SV_PipeLimitDialog
 #End Region
 
 End Class
-End Namespace

@@ -4,24 +4,13 @@ Imports VALVIRIO.SystemDrawing.Model.R2Module
 Imports VALVIRIO.SystemDrawing.Model.UnitConversion
 Imports VALVIRIO.MultiLanguageUtility
 Imports Belnedex.CadDrawing
-Namespace Dialog
 Partial Public Class DesignDialog
     Inherits DialogBase
     ''' <summary>
     ''' Working copy the dialog edits. SaveData writes it back into _document.
     ''' </summary>
     Private _documentCopy As Document
-    Private _iuList As List(Of IndoorUnit)
-    Private _setDefaultTempIuList As List(Of Integer)
-    Private _isCreate As Boolean
-    Private _isEditPiping As Boolean
-    Private _operationModeList As Dictionary(Of Integer, OperationModeKeys)
-    Private _cancelGroupList As List(Of String)
-    Private _isCancelGroupHeatExchange As Boolean
-    Private _isCancelGroupERVkit As Boolean
 #Region "Private Controls"
-    Friend WithEvents _comboTree As TreeView
-    Friend WithEvents _unitPerRowNumericUpDown As NumericUpDown
 #End Region 'Private Controls
 
 #Region "Click Method"
@@ -324,4 +313,3 @@ Partial Public Class DesignDialog
 End Class
 
 
-End Namespace

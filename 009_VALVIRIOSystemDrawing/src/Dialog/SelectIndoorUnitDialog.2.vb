@@ -4,14 +4,11 @@ Imports C1.Win.C1Command
 Imports VALVIRIO.SystemDrawing.Control
 Imports VALVIRIO.SystemDrawing.Model
 Imports VALVIRIO.SystemDrawing.Model.GlobalModule
-Namespace Dialog
 
 Partial Public Class SelectIndoorUnitDialog
     Inherits DialogBase
 
 
-    Private Const _editableNumericStyle As String = "Editable"
-    Private Const _editableNumericValueChangeStyle As String = "EditableValueChanged"
 
 
 
@@ -519,4 +516,3 @@ Partial Public Class SelectIndoorUnitDialog
 
 #End Region
 End Class
-End Namespace

@@ -1,36 +1,12 @@
 Imports System.ComponentModel
 
-Namespace Dialog
 Partial Public Class SelectIndoorUnitDialog
     Inherits DialogBase
 
-    Private ReadOnly _unitRows As Integer
 
-    Private Const _CapacityColumns As Integer = 14
 
-    Private _widthIndoorUnitsWidth As Integer
-    Private _unitSet As Model.UnitSetting
-    Private grids As List(Of C1.Win.C1FlexGrid.C1FlexGrid)
 
-    Private WithEvents _nextButton As System.Windows.Forms.Button
 
-    Friend WithEvents _manualIndoorunitLabel As System.Windows.Forms.Label
-    Friend WithEvents _manualIndoorunitNumericUpDown As System.Windows.Forms.NumericUpDown
-    Friend WithEvents _manualBranchingLabel As System.Windows.Forms.Label
-    Friend WithEvents _manualBranchingNumericUpDown As System.Windows.Forms.NumericUpDown
-    Friend WithEvents _manualMainLabel As System.Windows.Forms.Label
-    Friend WithEvents _manualMainNumericUpDown As System.Windows.Forms.NumericUpDown
-    Friend WithEvents _autoFarthestNumericUpDown As System.Windows.Forms.NumericUpDown
-    Friend WithEvents _autoFarthestLabel As System.Windows.Forms.Label
-    Friend WithEvents _pipeLengthManualRadioButton As System.Windows.Forms.RadioButton
-    Friend WithEvents _pipeLengthAutoRadioButton As System.Windows.Forms.RadioButton
-    Friend WithEvents _errorMessageLabel As System.Windows.Forms.Label
-    Friend WithEvents _totalC1FlexGrid As C1.Win.C1FlexGrid.C1FlexGrid
-    Friend WithEvents _addSystemButton As System.Windows.Forms.ToolStripButton
-    Friend WithEvents _deleteSystemButton As System.Windows.Forms.ToolStripButton
-    Friend WithEvents _systemComboBox As System.Windows.Forms.ToolStripComboBox
-    Friend WithEvents _outdoorunitC1FlexGrid As C1.Win.C1FlexGrid.C1FlexGrid
-    Friend WithEvents _indoorunitsC1FlexGrid As C1.Win.C1FlexGrid.C1FlexGrid
 
     Private Sub _cancelBtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _closeButton.Click
         ' Quotation-only users keep their systems: the data is saved and the user is asked about
@@ -463,4 +439,3 @@ Partial Public Class SelectIndoorUnitDialog
     End Sub
 
 End Class
-End Namespace

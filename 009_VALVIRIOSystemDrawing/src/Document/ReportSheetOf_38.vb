@@ -3,7 +3,6 @@ Imports ST.Common
 Imports Belnedex.ExBook.EC
 Imports Belnedex.DrawingObjects
 
-Namespace Document
 Public Class ReportSheetOf_38
     Inherits ReportSheet
 
@@ -170,4 +169,3 @@ Public Class ReportSheetOf_38
 #End Region
 
 End Class
-End Namespace

@@ -9,7 +9,6 @@ Imports C1.Win.C1Input
 Imports VALVIRIO.SystemDrawing.Model
 Imports Belnedex.Win.Drawing
 
-Namespace Forms
     Partial Public Class AddressSettingDialog
         Inherits DialogBase
         Implements IAddressSettingDialog
@@ -189,4 +188,3 @@ Namespace Forms
 
 #End Region
     End Class
-End Namespace

@@ -2,13 +2,8 @@ Imports VALVIRIO.SystemDrawing.Model.GlobalModule
 Imports Belnedex.DrawingObjects
 Imports VALVIRIO.SystemDrawing.Model
 
-Namespace Forms
     Partial Public Class InstDiagSdoTool
 
-        Private _doc As VALVIRIO.SystemDrawing.Model.Document
-        Protected _instDiaglam As InstDiaglam
-        Private _pasteBtn As ToolStripButton
-        Protected WithEvents _sdoActivePage As SdoPage
 
 #Region "Events"
         ''' <summary>
@@ -27,7 +22,7 @@ Namespace Forms
 
             '### 仮レイヤの位置を在るべき場所に移動
             If groupItem.LayerKey <> 20 Then Return False
-            If groupItem.ShapeType <> SdoShapeTypes.Group Then Return False
+            If groupItem.ShapeType <> SdoShapeTypes.グループ Then Return False
             ' The pin is snapped only when the group has function points and Ctrl is not held, so
             ' holding Ctrl pastes at the exact drop position. The shift moves the first function
             ' point onto GetBlockPinPos; for example, if loc.X is 137 and GetBlockPinPos(137)
@@ -177,7 +172,7 @@ Namespace Forms
 
             '### 仮レイヤの位置
             If groupItem.LayerKey <> 80 Then Return False
-            If groupItem.ShapeType <> SdoShapeTypes.Group Then Return False
+            If groupItem.ShapeType <> SdoShapeTypes.グループ Then Return False
 
             groupItem.Refresh()
 
@@ -297,29 +292,29 @@ Namespace Forms
                 Dim excludeObjects As New List(Of Belnedex.DrawingObjects.SdoShape)
                 For Each shape As Belnedex.DrawingObjects.SdoShape In _sdoActivePage.Shapes.Selection
                     Select Case shape.ShapeType
-                        Case SdoShapeTypes.Image
+                        Case SdoShapeTypes.イメージ
                             ' An image is excluded when the selection also holds a TextRect with
                             ' the same image key.
                             Dim imgKey = GetImgKeyFromTxShpTag(shape, Nothing)
                             If _sdoActivePage.Shapes.Selection.Where( _
-                               Function(s As SdoShape) s.ShapeType = SdoShapeTypes.TextRect AndAlso _
+                               Function(s As SdoShape) s.ShapeType = SdoShapeTypes.テキスト AndAlso _
                                Object.Equals(GetImgKeyFromTxShpTag(s, Nothing), imgKey)).Any Then
                                 excludeObjects.Add(shape)
                             End If
-                        Case SdoShapeTypes.Vsd
+                        Case SdoShapeTypes.グループ
                             If shape.Tag IsNot Nothing AndAlso _
                                 GetObjectType(shape.Tag) = ObjectTypeKeys.Scale Then
                                 excludeObjects.Add(shape)
                             End If
                         ' Basic geometry is always copied. Images and Vsd shapes are copied only
                         ' if they pass the checks above, and every other shape type is excluded.
-                        Case SdoShapeTypes.Line _
-                                , SdoShapeTypes.Polyline _
-                                , SdoShapeTypes.Arc _
-                                , SdoShapeTypes.Bezier _
-                                , SdoShapeTypes.Ellipse _
-                                , SdoShapeTypes.Rectangle _
-                                , SdoShapeTypes.Circle
+                        Case SdoShapeTypes.線分 _
+                                , SdoShapeTypes.ポリライン _
+                                , SdoShapeTypes.円弧 _
+                                , SdoShapeTypes.スプライン _
+                                , SdoShapeTypes.楕円 _
+                                , SdoShapeTypes.長方形 _
+                                , SdoShapeTypes.円
 
                         Case Else
                             excludeObjects.Add(shape)
@@ -613,4 +608,3 @@ Namespace Forms
         End Sub
 
     End Class
-End Namespace

@@ -5,23 +5,15 @@ Imports VALVIRIO.SystemDrawing.Model.GlobalModule
 Imports VALVIRIO.SystemDrawing.Model.C1FlexGridTools
 Imports VALVIRIO.SystemDrawing.Model.Extension
 
-Namespace Forms
 Partial Public Class SelectIndoorUnitDialog
     Inherits DialogBase
 
-    Private ReadOnly _unitRows As Integer
 
-    Private Const _editableNumericStyle As String = "Editable"
-    Private Const _editableNumericValueChangeStyle As String = "EditableValueChanged"
 
-    Private _unitSet As UnitSetting
 
-    Private _strForm As String
-    Private grids As List(Of C1FlexGrid)
+
 
     Private _iuDic As Dictionary(Of FixedIndoorUnit, Integer)  '室内ユニット内訳　室内機,台数
-
-    Friend WithEvents _totalC1FlexGrid As C1.Win.C1FlexGrid.C1FlexGrid
 
     Private Sub setGridDataDx(targetGrid As C1FlexGrid, targetIndoorunits As SortedList(Of Long, FixedIndoorUnit), targetIndoorunitDivisions As SortedList(Of Integer, FixedIndoorUnitDivision), capacityRanks As SortedList(Of Decimal, Decimal))
         Dim evenner, oddner, pmvString, pmvReadOnlyString As Color
@@ -328,4 +320,3 @@ Partial Public Class SelectIndoorUnitDialog
     End Sub
 
 End Class
-End Namespace

@@ -2,48 +2,13 @@ Imports Belnedex.CadDrawing
 Imports Belnedex.DrawingObjects
 Imports Belnedex.Win.Drawing
 Imports VALVIRIO.SystemDrawing.Model.GlobalModule
+Imports VALVIRIO.SystemDrawing.Model
 
-Namespace Model
 Partial Public Class DesignDialog : Inherits DialogBase
 
 #Region "フィールド"
 
-    Friend WithEvents _saveBotton As System.Windows.Forms.Button
-    Friend WithEvents _importButton As System.Windows.Forms.Button
-    Friend WithEvents _exportButton As System.Windows.Forms.Button
-    Friend WithEvents _designButton As System.Windows.Forms.Button
-    Friend WithEvents _mainTabControl As System.Windows.Forms.TabControl
-    Friend WithEvents _addButton As System.Windows.Forms.Button
-    Friend WithEvents _comboIuGrid As C1.Win.C1FlexGrid.C1FlexGrid
-    Friend WithEvents _comboTree As System.Windows.Forms.TreeView
-    Friend WithEvents _iuGrid As C1.Win.C1FlexGrid.C1FlexGrid
-    Friend WithEvents _comboSplitContainer As System.Windows.Forms.SplitContainer
-    Friend WithEvents _unitPerRowNumericUpDown As System.Windows.Forms.NumericUpDown
-    Friend WithEvents _unitPerRowLabel As System.Windows.Forms.Label
-    Friend WithEvents _capaUnitLabel4 As System.Windows.Forms.Label
-    Friend WithEvents _capaUnitLabel3 As System.Windows.Forms.Label
-    Friend WithEvents _capaUnitLabel2 As System.Windows.Forms.Label
-    Friend WithEvents _heatCapaPanel As System.Windows.Forms.Panel
-    Friend WithEvents _heatCapaLabel As System.Windows.Forms.Label
-    Friend WithEvents _capaUnitPanel1 As System.Windows.Forms.Panel
-    Friend WithEvents _capaUnitLabel1 As System.Windows.Forms.Label
-    Friend WithEvents _coolCapaPanel As System.Windows.Forms.Panel
-    Friend WithEvents _coolCapaLabel As System.Windows.Forms.Label
-    Friend WithEvents _ouModelPanel As System.Windows.Forms.Panel
-    Friend WithEvents _ouModelLabel As System.Windows.Forms.Label
-    Friend WithEvents _systemTypePanel As System.Windows.Forms.Panel
-    Friend WithEvents _systemTypeLabel As System.Windows.Forms.Label
-    Friend WithEvents _ouNamePanel As System.Windows.Forms.Panel
-    Friend WithEvents _ouNameLabel As System.Windows.Forms.Label
 
-    Private _documentCopy As Document
-    Private _iuList As List(Of IndoorUnit)
-    Private _setDefaultTempIuList As List(Of Integer)
-    Private _gridRedraw As Boolean
-    Private _isCreate As Boolean
-    Private _isEditPiping As Boolean
-    Private _isSaved As Boolean
-    Private _operationModeList As Dictionary(Of Integer, OperationModeKeys)
     Private _maximumBuildingDiversity As Decimal = 0
     Private _pMVKitSeries As PmvSeriesKey = -1
     Private _equivalentLengthRatio As Decimal = 0
@@ -51,7 +16,6 @@ Partial Public Class DesignDialog : Inherits DialogBase
     Private _loadSharing As Boolean = False
     Private _isCancelGroupHeatExchange As Boolean = False
     Private _isCancelGroupERVkit As Boolean = False
-    Private _processMode As ProcessMode
     Private _SelectedTreeNode As TreeNode = Nothing
     ''' <summary>
     ''' The path is relative, so it depends on the working directory or base path it is combined
@@ -459,4 +423,3 @@ JumpOut:
 #End Region 'メソッド
 
 End Class
-End Namespace

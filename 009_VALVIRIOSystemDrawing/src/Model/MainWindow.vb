@@ -5,18 +5,14 @@ Imports C1.Win.C1Ribbon
 Imports C1.Win.C1Command
 Imports C1.Win.C1FlexGrid
 Imports System.ComponentModel
+Imports VALVIRIO.SystemDrawing.Model
+Imports VALVIRIO.Win
 
-Namespace Model
     Partial Public Class MainWindow
         Inherits MultiLanguageUtility.BaseMainWindow
 
 #Region " Fields "
 
-        ''' <summary>
-        ''' True while tab pages are being rebuilt. The handler then skips swapping the active
-        ''' system.
-        ''' </summary>
-        Private _isRefreshTabPages As Boolean
         ''' <summary>
         ''' Holds the user's AutoHiding setting while Central Controls or the isometric view forces
         ''' it to True.
@@ -27,27 +23,8 @@ Namespace Model
         ''' leaving.
         ''' </summary>
         Private _AutoHidingChangeFlag As Boolean
-        Private _disableTabChangeEvent As Boolean  'CR-547,CR-548 
-        Private _checkFloorList As List(Of Floor)
 
-        Friend WithEvents _c1Ribbon As C1.Win.C1Ribbon.C1Ribbon
-        Friend WithEvents _showGridLinesRibbonCheckBox As C1.Win.C1Ribbon.RibbonCheckBox
-        Friend WithEvents _mainPanel As System.Windows.Forms.Panel
-        Friend WithEvents _systemC1DockingTab As C1.Win.C1Command.C1DockingTab
-        Friend WithEvents _systemInformationC1DockingTab As C1.Win.C1Command.C1DockingTab
-        Friend WithEvents _startPanel As System.Windows.Forms.Panel
-        Friend WithEvents _ribbonSizeChanger As C1.Win.C1Ribbon.RibbonButton
-        Friend WithEvents _wireViewRibbonToggleButton As C1.Win.C1Ribbon.RibbonToggleButton
-        Friend WithEvents _unitPropertiesFlexGrid As C1.Win.C1FlexGrid.C1FlexGrid
-        Friend WithEvents _ribbonSizeChanger_Down As C1.Win.C1Ribbon.RibbonButton
-        Friend WithEvents _accessoriesFlexGrid As C1.Win.C1FlexGrid.C1FlexGrid
-        Friend WithEvents _wireAddNameCheck As System.Windows.Forms.CheckBox
 
-        Protected WithEvents _activeSystem As TubingSystem
-        Protected WithEvents _sdoWrapper As SPGDSSdoWrapper
-        Protected WithEvents _activeDocument As Document
-        Protected WithEvents _root As Root
-        Protected WithEvents _sdoActivePage As SdoPage
 
 #End Region
 
@@ -509,4 +486,3 @@ Namespace Model
 #End Region
 
     End Class
-End Namespace

@@ -4,7 +4,6 @@ Imports OBDALIA.Common
 Imports VALVIRIO.SystemDrawing.Model.GlobalModule
 Imports C1.Win.C1FlexGrid
 
-Namespace Model
 ''' <summary>
 ''' ProjectQuotationDialog
 ''' </summary>
@@ -13,8 +12,6 @@ Partial Public Class ProjectQuotationDialog
 
 #Region "Properties"
 
-    Friend WithEvents _totalTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents _toolStripComboBox As System.Windows.Forms.ToolStripComboBox
 #End Region
 
 #Region "Event"
@@ -626,4 +623,3 @@ Partial Public Class ProjectQuotationDialog
 
 End Class
 
-End Namespace

@@ -1,32 +1,13 @@
 Imports C1.Win.C1FlexGrid
+Imports VALVIRIO.SystemDrawing.Model
 
-Namespace Model
 Partial Public Class ProjectQuotationDialog
     Inherits DialogBase
 
 #Region "Controls"
-    Friend WithEvents _quotationTabControl As System.Windows.Forms.TabControl
-    Friend WithEvents _customItemTabPage As System.Windows.Forms.TabPage
-    Friend WithEvents _getToolStripButton As System.Windows.Forms.ToolStripButton
-    Friend WithEvents _componentsGrid As C1.Win.C1FlexGrid.C1FlexGrid
-    Friend WithEvents _editToolStripButton As System.Windows.Forms.ToolStripButton
-    Friend WithEvents _quoteRegerenceTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents _quoteNumberTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents _notesTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents Label7 As System.Windows.Forms.Label
-    Friend WithEvents _revisionTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents _removeSelectedItemButton As System.Windows.Forms.Button
-    Friend WithEvents _pipeGrid As C1.Win.C1FlexGrid.C1FlexGrid
-    Friend WithEvents _refrigerantGrid As C1.Win.C1FlexGrid.C1FlexGrid
-    Friend WithEvents _customGrid As C1.Win.C1FlexGrid.C1FlexGrid
-    Friend WithEvents _addButton As System.Windows.Forms.Button
-    Friend WithEvents _markupNumericUpDown As System.Windows.Forms.NumericUpDown
-    Friend WithEvents _currencyUnitLabel As System.Windows.Forms.Label
-    Friend WithEvents _notesPanel As System.Windows.Forms.Panel
 #End Region
 
 #Region "Fields"
-    Private _quotationData As QuotationData
     Private _priceFormat As String = ""
     Private _lengthFormat As String = ""
     Private _weightFormat As String = ""
@@ -177,4 +158,3 @@ Partial Public Class ProjectQuotationDialog
 #End Region
 
 End Class
-End Namespace

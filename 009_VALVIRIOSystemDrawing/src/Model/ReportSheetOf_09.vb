@@ -4,7 +4,6 @@ Imports VALVIRIO.SystemDrawing.Model
 
 Imports ExcelCreator6
 
-Namespace Model
 
 Public Class ReportSheetOf_09 : Inherits ReportSheet
 
@@ -2116,4 +2115,3 @@ Public Class ReportSheetOf_09 : Inherits ReportSheet
     End Function
 
 End Class
-End Namespace

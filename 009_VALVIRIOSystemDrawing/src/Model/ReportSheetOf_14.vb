@@ -2,7 +2,7 @@ Option Explicit On
 
 Imports Belnedex.DrawingObjects
 Imports Belnedex.ExBook.EC
-Namespace Model
+Imports VALVIRIO.SystemDrawing.Model
 Public Class ReportSheetOf_14 : Inherits ReportSheet
 
     Public Structure SymbolLegendItem
@@ -670,7 +670,7 @@ Public Class ReportSheetOf_14 : Inherits ReportSheet
     Private Function SetLegendImage(page As SdoPage, x1 As Double, y1 As Double, width As Double, height As Double, image As Image) As SdoShape
         Dim rect = New SdoRectRegion(x1, y1, x1 + width, y1 - height)
         Dim shape As SdoImageShape = page.Shapes.AddImage(rect.Center, image)
-        shape.PinType = SdoShapePinTypes.CenterMid
+        shape.PinType = SdoShapePinTypes.CenterMiddle
 
         ' The image is fitted inside the box with its aspect ratio kept, then shrunk to 90%. In a
         ' 20 × 10 box, a 40 × 10 image becomes 20 × 5 and then 18 × 4.5. A square image becomes 10
@@ -787,4 +787,3 @@ Public Class ReportSheetOf_14 : Inherits ReportSheet
         Return cnvValue
     End Function
 End Class
-End Namespace

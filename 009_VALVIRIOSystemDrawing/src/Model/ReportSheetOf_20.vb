@@ -1,7 +1,6 @@
 Imports Belnedex.ExBook.EC
 Imports VALVIRIO.SystemDrawing.Model
 Imports VALVIRIO.SystemDrawing.Model.GlobalModule
-Namespace Model
     Public Class ReportSheetOf_20
         Inherits ReportSheet
         Private _values As OutputValues
@@ -724,4 +723,3 @@ Namespace Model
 
     End Class
 
-End Namespace

@@ -1,6 +1,6 @@
 Imports Belnedex.DrawingObjects
+Imports VALVIRIO.SystemDrawing.Model
 
-Namespace Model
 Partial Public Class SPGDSSdoWrapper
     Inherits SdoWrapperBase
 
@@ -10,7 +10,7 @@ Partial Public Class SPGDSSdoWrapper
     ''' for every action except drag-drop; then shapes are converted one by one; removals, split
     ''' wire parts and deferred indoor imports are applied at the end.
     ''' </summary>
-    Private Sub _sdoActivePage_ShapeAdding(sender As Object, e As SdoCancelShapesEventArgs)
+    Private Sub _sdoActivePage_ShapeAdding(sender As Object, e As SdoCancelShapesEventArgs) Handles _sdoActivePage.ShapeAdding
 
         ' Shapes to drop are collected during the loop and removed from e.ShapeList and the page
         ' only after it.
@@ -43,7 +43,7 @@ Partial Public Class SPGDSSdoWrapper
 
         ' Validation is skipped for drag-drop. Inside this block only AddDrawFixedSize takes the
         ' empty branches below that also test for drag-drop.
-        If e.ActionType <> ShapeEventActionTypes.AddDragDrop Then
+        If e.ActionType <> ShapeEventActionTypes.Paste Then
 
             If _activeSystem.Text = "Central Controls" Then
                 ' Control.ModifierKeys is the keyboard state when the event runs, not when the
@@ -80,7 +80,7 @@ Partial Public Class SPGDSSdoWrapper
 
             ' The unit position check runs only for VRF and Flex Air systems.
             If (_activeSystem.IsVRF = True OrElse _activeSystem.isFlexAir = True) Then
-                If e.ActionType = ShapeEventActionTypes.AddDragDrop OrElse e.ActionType = ShapeEventActionTypes.AddDrawFixedSize Then
+                If e.ActionType = ShapeEventActionTypes.Paste OrElse e.ActionType = ShapeEventActionTypes.Add Then
                 Else
                     If UnitShapePositionCheck(e) = False Then
                         e.Cancel = True
@@ -95,7 +95,7 @@ Partial Public Class SPGDSSdoWrapper
                 Exit Sub
             End If
             '#2869回路図CopyにてCheck
-            If (e.ActionType = ShapeEventActionTypes.AddDragDrop) OrElse (e.ActionType = ShapeEventActionTypes.AddDrawFixedSize) Then
+            If (e.ActionType = ShapeEventActionTypes.Paste) OrElse (e.ActionType = ShapeEventActionTypes.Add) Then
             Else
                 If LineShapePositionCheckByShape(e, True) = False Then
                     ' A failed shape-based line check is tolerated while drawing control wires or
@@ -120,15 +120,15 @@ Partial Public Class SPGDSSdoWrapper
         End If
 
         ' Runs before the per-shape loop, which reads _inputMode for text layers and drawn lines.
-        If e.ActionType = ShapeEventActionTypes.Undo _
-            OrElse e.ActionType = ShapeEventActionTypes.Redo Then
+        If e.ActionType = ShapeEventActionTypes.UndoRedo _
+            OrElse e.ActionType = ShapeEventActionTypes.UndoRedo Then
             SetInputModeForUndoRedoShape(e.ShapeList)
         End If
 
         ' Paste-only refusals: a flow selector into a system that is not 3-way, an outdoor unit
         ' from another division, outside the document's second region or missing from FixedDatas,
         ' and any DX kit indoor unit.
-        If e.ActionType = ShapeEventActionTypes.AddPaste Then
+        If e.ActionType = ShapeEventActionTypes.Paste Then
             '統合空調により追加*****
             If e.ShapeList.Where(Function(item As SdoShape) TypeOf item.Tag Is FlowSelector).Any _
                 AndAlso _activeSystem IsNot Nothing AndAlso _activeSystem.SystemDivision IsNot Nothing _
@@ -165,7 +165,7 @@ Partial Public Class SPGDSSdoWrapper
             For Each item As SdoShape In e.ShapeList
 
                 Select Case item.ShapeType
-                    Case SdoShapeTypes.ImageShape
+                    Case SdoShapeTypes.イメージ
                         Select Case GlobalModule.GetObjectType(item.Tag)
                             Case ObjectTypeKeys.OutdoorUnit, ObjectTypeKeys.IndoorUnit, ObjectTypeKeys.Ventilator
                                 ' With Ctrl held, outdoor, indoor and ventilator shapes do not
@@ -217,12 +217,12 @@ Partial Public Class SPGDSSdoWrapper
 
                 Select Case .ShapeType
 
-                    Case SdoShapeTypes.TextShape
+                    Case SdoShapeTypes.テキスト
 
                         ' On paste, a comment with an owner or with status 300 is dropped; a free
                         ' comment becomes a new Comment in the active system with the same status
                         ' and no owner. Pasted text with any other tag is kept unchanged.
-                        If e.ActionType = ShapeEventActionTypes.AddPaste Then
+                        If e.ActionType = ShapeEventActionTypes.Paste Then
                             If TypeOf shape.Tag Is Comment Then
                                 Dim copiedComment As Comment = CType(shape.Tag, Comment)
                                 If copiedComment.OwnerObject IsNot Nothing OrElse copiedComment.Status = 300 Then
@@ -241,7 +241,7 @@ Partial Public Class SPGDSSdoWrapper
                             ' On Undo, a normal comment owned by a tube is taken off the page and
                             ' no Comment is made for it; power-supply and U1U2 text data are
                             ' linked again to their shapes.
-                            If e.ActionType = ShapeEventActionTypes.Undo Then
+                            If e.ActionType = ShapeEventActionTypes.UndoRedo Then
                                 Select Case True
                                     Case TypeOf shape.Tag Is Comment
                                         Dim undoComment As Comment = CType(shape.Tag, Comment)
@@ -317,7 +317,7 @@ Partial Public Class SPGDSSdoWrapper
                                 ' A freshly drawn text opens the editor. An empty text or a closed
                                 ' editor cancels the whole event, but the loop still runs for the
                                 ' remaining shapes.
-                                If e.ActionType = ShapeEventActionTypes.AddDraw Then
+                                If e.ActionType = ShapeEventActionTypes.Input Then
                                     If EditFreeText(shape.Pin, CType(shape, SdoTextShape)) Then
                                         If CType(shape, SdoTextShape).Text.Length = 0 Then
                                             e.Cancel = True
@@ -333,12 +333,12 @@ Partial Public Class SPGDSSdoWrapper
                             End If
                         End If
 
-                    Case SdoShapeTypes.RectangleShape
+                    Case SdoShapeTypes.長方形
 
                         ' Exact type match, so a subclass of CircuitBreakerData is not linked
                         ' again. The data object is re-added by reference when missing, otherwise
                         ' the existing one takes the shape.
-                        If e.ActionType = ShapeEventActionTypes.Undo AndAlso shape.Tag IsNot Nothing AndAlso shape.Tag.GetType() Is GetType(TubingSystem.CircuitBreakerData) Then
+                        If e.ActionType = ShapeEventActionTypes.UndoRedo AndAlso shape.Tag IsNot Nothing AndAlso shape.Tag.GetType() Is GetType(TubingSystem.CircuitBreakerData) Then
                             Dim breakerShape As SdoRectangleShape = CType(shape, SdoRectangleShape)
                             Dim breakerData As TubingSystem.CircuitBreakerData = CType(breakerShape.Tag, TubingSystem.CircuitBreakerData)
                             Dim existingBreakerData As TubingSystem.CircuitBreakerData = _activeSystem.CircuitBreakerDataList.Where(Function(item As TubingSystem.CircuitBreakerData) item Is breakerData).FirstOrDefault
@@ -354,9 +354,9 @@ Partial Public Class SPGDSSdoWrapper
                             End If
                         End If
 
-                    Case SdoShapeTypes.Line, SdoShapeTypes.PolyLine
+                    Case SdoShapeTypes.線分, SdoShapeTypes.ポリライン
 
-                        If e.ActionType = ShapeEventActionTypes.Undo Then
+                        If e.ActionType = ShapeEventActionTypes.UndoRedo Then
                             If shape.Tag IsNot Nothing Then
                                 ' Tags are matched by exact type. Tube and LinkSystem are rebuilt
                                 ' with their old keys; ControlWire and decoration lines get new
@@ -827,7 +827,7 @@ Partial Public Class SPGDSSdoWrapper
                         ' Every line shape, drawn or restored, goes through ZOrder(0).
                         shape.ZOrder(0)
 
-                    Case SdoShapeTypes.ImageShape
+                    Case SdoShapeTypes.イメージ
 
                         Dim imageShape As SdoImageShape = CType(shape, SdoImageShape)
 
@@ -1309,7 +1309,7 @@ Partial Public Class SPGDSSdoWrapper
                                     Dim imageShapePin As SdoPoint = Me.GetCorrectedPoint(imageShape.Pin, Nothing)
                                     ' The kit must land on an indoor unit found on the option-box
                                     ' layer under the corrected pin.
-                                    Dim zendChen As SdoShape = Me.ActiveSystem.SearchSdoShapeEx(_sdoActivePage, imageShapePin, GlobalModule.ReservedLayerKeys.OptionBox, SdoShapeTypes.ImageShape, Nothing, 1)
+                                    Dim zendChen As SdoShape = Me.ActiveSystem.SearchSdoShapeEx(_sdoActivePage, imageShapePin, GlobalModule.ReservedLayerKeys.OptionBox, SdoShapeTypes.イメージ, Nothing, 1)
                                     If zendChen IsNot Nothing AndAlso TypeOf (zendChen.Tag) Is IndoorUnit Then
                                         Dim ownerUnit As IndoorUnit = CType(zendChen.Tag, IndoorUnit)
 
@@ -1487,7 +1487,7 @@ Partial Public Class SPGDSSdoWrapper
                                     'その場所にOpenEndTubeとVirtualTubeがある
                                     'EndCapを設置する
                                     Dim openEndTube As SdoShape = Me.ActiveSystem.SearchSdoShapeEx(CType(_sdoActivePage, SdoPage), imageShapePin, GlobalModule.ReservedLayerKeys.FieldUnit, 0, Nothing, 1)
-                                    Dim zendChen As SdoShape = Me.ActiveSystem.SearchSdoShapeEx(CType(_sdoActivePage, SdoPage), imageShapePin, GlobalModule.ReservedLayerKeys.HeaderJoint, SdoShapeTypes.ImageShape, Nothing, 1)
+                                    Dim zendChen As SdoShape = Me.ActiveSystem.SearchSdoShapeEx(CType(_sdoActivePage, SdoPage), imageShapePin, GlobalModule.ReservedLayerKeys.HeaderJoint, SdoShapeTypes.イメージ, Nothing, 1)
 
                                     ' SearchSdoShapeEx is called again with the previous hit to
                                     ' step through image shapes on the header-joint layer under
@@ -1498,7 +1498,7 @@ Partial Public Class SPGDSSdoWrapper
                                         If GlobalModule.GetObjectType(zendChen.Tag) = ObjectTypeKeys.HeaderJoint Then
                                             Exit While
                                         End If
-                                        zendChen = Me.ActiveSystem.SearchSdoShapeEx(CType(_sdoActivePage, SdoPage), imageShapePin, GlobalModule.ReservedLayerKeys.HeaderJoint, SdoShapeTypes.ImageShape, zendChen, 1)
+                                        zendChen = Me.ActiveSystem.SearchSdoShapeEx(CType(_sdoActivePage, SdoPage), imageShapePin, GlobalModule.ReservedLayerKeys.HeaderJoint, SdoShapeTypes.イメージ, zendChen, 1)
 
                                     End While
 
@@ -1546,7 +1546,7 @@ Partial Public Class SPGDSSdoWrapper
                                         shape.Tag = newEndCap
 
                                         imageShape.Pin = endCapPos
-                                        imageShape.PinType = SdoShapePinTypes.CenterCenter
+                                        imageShape.PinType = SdoShapePinTypes.CenterMiddle
                                         imageShape.MoveLocked = True
                                         imageShape.Refresh()
 
@@ -1623,7 +1623,7 @@ Partial Public Class SPGDSSdoWrapper
 
                                             shape.Tag = newEndCap
                                             imageShape.Pin = endCapPin
-                                            imageShape.PinType = SdoShapePinTypes.CenterCenter
+                                            imageShape.PinType = SdoShapePinTypes.CenterMiddle
                                             imageShape.MoveLocked = True
                                             imageShape.Refresh()
 
@@ -1784,7 +1784,7 @@ Partial Public Class SPGDSSdoWrapper
                         Else
                             '新しい図面を作成する以外の場合
                             If TypeOf (imageShape.Tag) Is HeaderJoint OrElse TypeOf (imageShape.Tag) Is FlowSelector Then
-                                Dim imageShapeList As IEnumerable(Of Belnedex.DrawingObjects.SdoShape) = _sdoActivePage.Shapes.Where(Function(sdoPg As Belnedex.DrawingObjects.SdoShape) sdoPg.ShapeType = SdoShapeTypes.ImageShape And (sdoPg.LayerKey = 10 Or sdoPg.LayerKey = 11))
+                                Dim imageShapeList As IEnumerable(Of Belnedex.DrawingObjects.SdoShape) = _sdoActivePage.Shapes.Where(Function(sdoPg As Belnedex.DrawingObjects.SdoShape) sdoPg.ShapeType = SdoShapeTypes.イメージ And (sdoPg.LayerKey = 10 Or sdoPg.LayerKey = 11))
                                 If imageShapeList.Any Then
                                     For Each componentShape As SdoShape In imageShapeList
                                         If componentShape IsNot shape AndAlso SdoTools.RectInRect(imageShape.RectRegion, componentShape.RectRegion) Then
@@ -1800,7 +1800,7 @@ Partial Public Class SPGDSSdoWrapper
                             ' asks.
                             If TypeOf shape.Tag Is OutdoorUnit Then
                                 '水平、垂直モードUndo/Redoの場合
-                                If Not e.ActionType = ShapeEventActionTypes.Undo _
+                                If Not e.ActionType = ShapeEventActionTypes.UndoRedo _
                                     AndAlso _activeSystem.FloorStructure = GlobalModule.FloorStructureKey.Elevation_along_Floor Then
                                     If _activeSystem.Floors.Any Then
                                         If _activeSystem.ActiveFloor.Elevation <> 0 Then
@@ -1881,8 +1881,8 @@ Partial Public Class SPGDSSdoWrapper
 
                                 ' Undo and Redo restore the source key; a normal paste gets a new
                                 ' key.
-                                If e.ActionType = ShapeEventActionTypes.Undo _
-                                    OrElse e.ActionType = ShapeEventActionTypes.Redo Then
+                                If e.ActionType = ShapeEventActionTypes.UndoRedo _
+                                    OrElse e.ActionType = ShapeEventActionTypes.UndoRedo Then
                                     newOutdoorUnit = Me.ActiveSystem.OutdoorUnits.Add(copiedOutdoorUnit.Key)
                                 Else
                                     newOutdoorUnit = Me.ActiveSystem.OutdoorUnits.Add()
@@ -1892,7 +1892,7 @@ Partial Public Class SPGDSSdoWrapper
                                 newOutdoorUnit.Import(copiedOutdoorUnit, False)
 
                                 'undo/redo対応 2725
-                                If (e.ActionType = ShapeEventActionTypes.Undo OrElse e.ActionType = ShapeEventActionTypes.Redo) AndAlso copiedOutdoorUnit.Shape IsNot Nothing Then
+                                If (e.ActionType = ShapeEventActionTypes.UndoRedo OrElse e.ActionType = ShapeEventActionTypes.UndoRedo) AndAlso copiedOutdoorUnit.Shape IsNot Nothing Then
                                     CType(newOutdoorUnit.Shape, SdoShape).LayerKey = CType(copiedOutdoorUnit.Shape, SdoShape).LayerKey
                                     CType(newOutdoorUnit.Shape, SdoShape).Refresh()
                                 End If
@@ -1950,7 +1950,7 @@ Partial Public Class SPGDSSdoWrapper
                                 Dim newIndoorUnit As IndoorUnit = Nothing
                                 Dim tempNewIndoorUnit As Boolean = False
                                 ' Undo and Redo always restore the source key.
-                                If e.ActionType = ShapeEventActionTypes.Undo OrElse e.ActionType = ShapeEventActionTypes.Redo Then
+                                If e.ActionType = ShapeEventActionTypes.UndoRedo OrElse e.ActionType = ShapeEventActionTypes.UndoRedo Then
                                     newIndoorUnit = Me.ActiveSystem.IndoorUnits.Add(copiedIndoorUnit.Key)
                                 Else
                                     '#3345 室内機同士の重なりKEY 既に存在する場合は新たにKEYを起こしコピーペーストを行う
@@ -1987,7 +1987,7 @@ Partial Public Class SPGDSSdoWrapper
                                 End If
 
                                 'undo/redo対応 2725
-                                If (e.ActionType = ShapeEventActionTypes.Undo OrElse e.ActionType = ShapeEventActionTypes.Redo) AndAlso copiedIndoorUnit.Shape IsNot Nothing Then
+                                If (e.ActionType = ShapeEventActionTypes.UndoRedo OrElse e.ActionType = ShapeEventActionTypes.UndoRedo) AndAlso copiedIndoorUnit.Shape IsNot Nothing Then
                                     CType(newIndoorUnit.Shape, SdoShape).LayerKey = CType(copiedIndoorUnit.Shape, SdoShape).LayerKey
                                     CType(newIndoorUnit.Shape, SdoShape).Refresh()
                                 End If
@@ -1996,7 +1996,7 @@ Partial Public Class SPGDSSdoWrapper
                                 ' paste and Redo, to their own floor on Undo.
                                 If Me.ActiveSystem.Floors.Any AndAlso _activeSystem.FloorStructure = GlobalModule.FloorStructureKey.Elevation_along_Floor AndAlso _activeSystem.ActiveFloor IsNot Nothing Then
                                     If newIndoorUnit.IsAutomaticElevation Then
-                                        If Not e.ActionType = ShapeEventActionTypes.Undo Then
+                                        If Not e.ActionType = ShapeEventActionTypes.UndoRedo Then
                                             newIndoorUnit.Elevation = Me.ActiveSystem.Floors(Me.ActiveSystem.ActiveFloorKey).Elevation
                                         Else
                                             newIndoorUnit.Elevation = Me.ActiveSystem.Floors(newIndoorUnit.FloorKey).Elevation
@@ -2005,7 +2005,7 @@ Partial Public Class SPGDSSdoWrapper
                                 End If
 
                                 ' Undo keeps the imported Order; otherwise the unit goes last.
-                                If Not e.ActionType = ShapeEventActionTypes.Undo Then
+                                If Not e.ActionType = ShapeEventActionTypes.UndoRedo Then
                                     newIndoorUnit.Order = Me.ActiveSystem.IndoorUnits.Count
                                 End If
 
@@ -2019,7 +2019,7 @@ Partial Public Class SPGDSSdoWrapper
 
                                 Dim newBranch As Branch = Nothing
                                 ' Undo and Redo restore the source key; a paste gets a new one.
-                                If e.ActionType = ShapeEventActionTypes.Undo OrElse e.ActionType = ShapeEventActionTypes.Redo Then
+                                If e.ActionType = ShapeEventActionTypes.UndoRedo OrElse e.ActionType = ShapeEventActionTypes.UndoRedo Then
                                     newBranch = Me.ActiveSystem.Branches.Add(copiedBranch.Key)
                                 Else
                                     newBranch = Me.ActiveSystem.Branches.Add()
@@ -2027,7 +2027,7 @@ Partial Public Class SPGDSSdoWrapper
                                 newBranch.Shape = imageShape
                                 newBranch.Import(copiedBranch, False)
                                 'undo/redo対応 2725
-                                If (e.ActionType = ShapeEventActionTypes.Undo OrElse e.ActionType = ShapeEventActionTypes.Redo) AndAlso copiedBranch.Shape IsNot Nothing Then
+                                If (e.ActionType = ShapeEventActionTypes.UndoRedo OrElse e.ActionType = ShapeEventActionTypes.UndoRedo) AndAlso copiedBranch.Shape IsNot Nothing Then
                                     CType(newBranch.Shape, SdoShape).LayerKey = CType(copiedBranch.Shape, SdoShape).LayerKey
                                     CType(newBranch.Shape, SdoShape).Refresh()
                                 End If
@@ -2149,7 +2149,7 @@ Partial Public Class SPGDSSdoWrapper
 
                                 Dim newHeaderJoint As HeaderJoint = Nothing
                                 'undo/redo対応 2725
-                                If e.ActionType = ShapeEventActionTypes.Undo OrElse e.ActionType = ShapeEventActionTypes.Redo Then
+                                If e.ActionType = ShapeEventActionTypes.UndoRedo OrElse e.ActionType = ShapeEventActionTypes.UndoRedo Then
                                     newHeaderJoint = Me.ActiveSystem.HeaderJoints.Add(copiedJoint.Key)
                                 Else
                                     newHeaderJoint = Me.ActiveSystem.HeaderJoints.Add()
@@ -2157,7 +2157,7 @@ Partial Public Class SPGDSSdoWrapper
                                 newHeaderJoint.Shape = imageShape
                                 newHeaderJoint.Import(copiedJoint, False)
                                 'undo/redo対応 2725
-                                If (e.ActionType = ShapeEventActionTypes.Undo OrElse e.ActionType = ShapeEventActionTypes.Redo) AndAlso copiedJoint.Shape IsNot Nothing Then
+                                If (e.ActionType = ShapeEventActionTypes.UndoRedo OrElse e.ActionType = ShapeEventActionTypes.UndoRedo) AndAlso copiedJoint.Shape IsNot Nothing Then
                                     CType(newHeaderJoint.Shape, SdoShape).LayerKey = CType(copiedJoint.Shape, SdoShape).LayerKey
                                     CType(newHeaderJoint.Shape, SdoShape).Refresh()
                                 End If
@@ -2174,8 +2174,8 @@ Partial Public Class SPGDSSdoWrapper
                                 ' Accepted on Undo, Redo, for multi selectors, or when the pin
                                 ' lies on a field-unit shape; a single selector pasted anywhere
                                 ' else is refused.
-                                If e.ActionType = ShapeEventActionTypes.Undo _
-                                     OrElse e.ActionType = ShapeEventActionTypes.Redo _
+                                If e.ActionType = ShapeEventActionTypes.UndoRedo _
+                                     OrElse e.ActionType = ShapeEventActionTypes.UndoRedo _
                                      OrElse FixedDatas.FlowSelectors(copiedSelector.Master.Key).IsMulti = True Then
                                     addFlg = True
                                 Else
@@ -2261,7 +2261,7 @@ Partial Public Class SPGDSSdoWrapper
                                     End Select
                                     Dim newFlowSelector As FlowSelector = Nothing
                                     'undo/redo対応 2725
-                                    If e.ActionType = ShapeEventActionTypes.Undo OrElse e.ActionType = ShapeEventActionTypes.Redo Then
+                                    If e.ActionType = ShapeEventActionTypes.UndoRedo OrElse e.ActionType = ShapeEventActionTypes.UndoRedo Then
                                         newFlowSelector = Me.ActiveSystem.FlowSelectors.Add(copiedSelector.Key)
                                     Else
                                         newFlowSelector = Me.ActiveSystem.FlowSelectors.Add()
@@ -2270,13 +2270,13 @@ Partial Public Class SPGDSSdoWrapper
                                     newFlowSelector.Import(copiedSelector, False)
 
                                     'undo/redo対応 2725
-                                    If (e.ActionType = ShapeEventActionTypes.Undo OrElse e.ActionType = ShapeEventActionTypes.Redo) AndAlso copiedSelector.Shape IsNot Nothing Then
+                                    If (e.ActionType = ShapeEventActionTypes.UndoRedo OrElse e.ActionType = ShapeEventActionTypes.UndoRedo) AndAlso copiedSelector.Shape IsNot Nothing Then
                                         CType(newFlowSelector.Shape, SdoShape).LayerKey = CType(copiedSelector.Shape, SdoShape).LayerKey
                                         CType(newFlowSelector.Shape, SdoShape).Refresh()
                                     End If
 
                                     'Undo/Redo対応
-                                    If (e.ActionType = ShapeEventActionTypes.Undo OrElse e.ActionType = ShapeEventActionTypes.Redo) _
+                                    If (e.ActionType = ShapeEventActionTypes.UndoRedo OrElse e.ActionType = ShapeEventActionTypes.UndoRedo) _
                                         AndAlso copiedSelector.Shape IsNot Nothing AndAlso copiedSelector.Room IsNot Nothing Then
 
                                         newFlowSelector.Room = copiedSelector.Room
@@ -2309,7 +2309,7 @@ Partial Public Class SPGDSSdoWrapper
 
                                 Dim newTripleBranch As TripleBranch = Nothing
                                 'undo/redo対応 2725
-                                If e.ActionType = ShapeEventActionTypes.Undo OrElse e.ActionType = ShapeEventActionTypes.Redo Then
+                                If e.ActionType = ShapeEventActionTypes.UndoRedo OrElse e.ActionType = ShapeEventActionTypes.UndoRedo Then
                                     newTripleBranch = Me.ActiveSystem.TripleBranches.Add(copiedTriple.Key)
                                 Else
                                     newTripleBranch = Me.ActiveSystem.TripleBranches.Add()
@@ -2330,7 +2330,7 @@ Partial Public Class SPGDSSdoWrapper
                                 Dim pasteShapePinTemp = Me.GetCorrectedPoint(imageShape.Pin, Nothing)
                                 ' Undo and Redo skip the pipe check; a paste needs a field-unit
                                 ' shape under the corrected pin.
-                                If e.ActionType = ShapeEventActionTypes.Undo OrElse e.ActionType = ShapeEventActionTypes.Redo Then
+                                If e.ActionType = ShapeEventActionTypes.UndoRedo OrElse e.ActionType = ShapeEventActionTypes.UndoRedo Then
                                     'undo/redo対応
                                     pasteOKFlag = True
                                 Else
@@ -2344,7 +2344,7 @@ Partial Public Class SPGDSSdoWrapper
                                     imageShape.Pin = pasteShapePinTemp
                                     Dim newReducer As Reducer = Nothing
                                     'undo/redo対応 2725
-                                    If e.ActionType = ShapeEventActionTypes.Undo OrElse e.ActionType = ShapeEventActionTypes.Redo Then
+                                    If e.ActionType = ShapeEventActionTypes.UndoRedo OrElse e.ActionType = ShapeEventActionTypes.UndoRedo Then
                                         newReducer = Me.ActiveSystem.Reducers.Add(copiedReducer.Key)
                                     Else
                                         newReducer = Me.ActiveSystem.Reducers.Add()
@@ -2368,7 +2368,7 @@ Partial Public Class SPGDSSdoWrapper
 
                                 Dim newPowerSwitch As PowerSwitch = Nothing
                                 'undo/redo対応 2725
-                                If e.ActionType = ShapeEventActionTypes.Undo OrElse e.ActionType = ShapeEventActionTypes.Redo Then
+                                If e.ActionType = ShapeEventActionTypes.UndoRedo OrElse e.ActionType = ShapeEventActionTypes.UndoRedo Then
                                     newPowerSwitch = Me.ActiveSystem.PowerSwitches.Add(copiedSwitch.Key)
                                 Else
                                     newPowerSwitch = Me.ActiveSystem.PowerSwitches.Add()
@@ -2386,7 +2386,7 @@ Partial Public Class SPGDSSdoWrapper
                                 imageShape.Pin = New SdoPoint(CLng(imageShape.Pin.X) \ 200L * 200L + 100L, CLng(imageShape.Pin.Y) \ 200L * 200L + 100L)
                                 Dim newVentilator As Ventilator = Nothing
                                 '#2221
-                                If e.ActionType = ShapeEventActionTypes.Undo OrElse e.ActionType = ShapeEventActionTypes.Redo Then
+                                If e.ActionType = ShapeEventActionTypes.UndoRedo OrElse e.ActionType = ShapeEventActionTypes.UndoRedo Then
                                     newVentilator = Me.ActiveSystem.Ventilators.Add(copiedVentilator.Key)
                                 ElseIf Me.ActiveSystem.Ventilators.Contains(copiedVentilator.Key) Then
                                     newVentilator = Me.ActiveSystem.Ventilators.Add()
@@ -2472,7 +2472,7 @@ Partial Public Class SPGDSSdoWrapper
 
                                 imageShape.Pin = GetCorrectedPoint(imageShape.Pin, Nothing)
                                 'undo/redo対応 2725
-                                If e.ActionType = ShapeEventActionTypes.Undo OrElse e.ActionType = ShapeEventActionTypes.Redo Then
+                                If e.ActionType = ShapeEventActionTypes.UndoRedo OrElse e.ActionType = ShapeEventActionTypes.UndoRedo Then
                                     newBallValve = Me.ActiveSystem.BallValves.Add(ballvavue.Key)
                                 Else
                                     newBallValve = Me.ActiveSystem.BallValves.Add()
@@ -2490,7 +2490,7 @@ Partial Public Class SPGDSSdoWrapper
                                 End If
                                 newBallValve.Shape = imageShape
                                 'undo/redo対応 2725
-                                If (e.ActionType = ShapeEventActionTypes.Undo OrElse e.ActionType = ShapeEventActionTypes.Redo) AndAlso ballvavue.Shape IsNot Nothing Then
+                                If (e.ActionType = ShapeEventActionTypes.UndoRedo OrElse e.ActionType = ShapeEventActionTypes.UndoRedo) AndAlso ballvavue.Shape IsNot Nothing Then
                                     CType(newBallValve.Shape, SdoShape).LayerKey = CType(ballvavue.Shape, SdoShape).LayerKey
                                     CType(newBallValve.Shape, SdoShape).Refresh()
                                 End If
@@ -2505,14 +2505,14 @@ Partial Public Class SPGDSSdoWrapper
                                 ' the pin it stays at the corrected pin.
                                 imageShape.Pin = GetCorrectedPoint(imageShape.Pin, Nothing)
                                 'undo/redo対応 2725
-                                If e.ActionType = ShapeEventActionTypes.Undo OrElse e.ActionType = ShapeEventActionTypes.Redo Then
+                                If e.ActionType = ShapeEventActionTypes.UndoRedo OrElse e.ActionType = ShapeEventActionTypes.UndoRedo Then
                                     newEndCap = Me.ActiveSystem.EndCaps.Add(copiedEndCap.Key)
                                 Else
                                     newEndCap = Me.ActiveSystem.EndCaps.Add()
                                 End If
                                 newEndCap.Shape = imageShape
                                 'undo/redo対応 2725
-                                If (e.ActionType = ShapeEventActionTypes.Undo OrElse e.ActionType = ShapeEventActionTypes.Redo) AndAlso copiedEndCap.Shape IsNot Nothing Then
+                                If (e.ActionType = ShapeEventActionTypes.UndoRedo OrElse e.ActionType = ShapeEventActionTypes.UndoRedo) AndAlso copiedEndCap.Shape IsNot Nothing Then
                                     CType(newEndCap.Shape, SdoShape).LayerKey = CType(copiedEndCap.Shape, SdoShape).LayerKey
                                     CType(newEndCap.Shape, SdoShape).Refresh()
                                 End If
@@ -2522,14 +2522,14 @@ Partial Public Class SPGDSSdoWrapper
                                 'EndCapを設置する
                                 Dim imageShapePin As SdoPoint = imageShape.Pin
                                 Dim openEndTube As SdoShape = Me.ActiveSystem.SearchSdoShapeEx(CType(_sdoActivePage, SdoPage), imageShapePin, GlobalModule.ReservedLayerKeys.FieldUnit, 0, Nothing, 1)
-                                Dim zendChen As SdoShape = Me.ActiveSystem.SearchSdoShapeEx(CType(_sdoActivePage, SdoPage), imageShapePin, GlobalModule.ReservedLayerKeys.HeaderJoint, SdoShapeTypes.ImageShape, Nothing, 1)
+                                Dim zendChen As SdoShape = Me.ActiveSystem.SearchSdoShapeEx(CType(_sdoActivePage, SdoPage), imageShapePin, GlobalModule.ReservedLayerKeys.HeaderJoint, SdoShapeTypes.イメージ, Nothing, 1)
 
                                 While zendChen IsNot Nothing
 
                                     If GlobalModule.GetObjectType(zendChen.Tag) = ObjectTypeKeys.HeaderJoint Then
                                         Exit While
                                     End If
-                                    zendChen = Me.ActiveSystem.SearchSdoShapeEx(CType(_sdoActivePage, SdoPage), imageShapePin, GlobalModule.ReservedLayerKeys.HeaderJoint, SdoShapeTypes.ImageShape, zendChen, 1)
+                                    zendChen = Me.ActiveSystem.SearchSdoShapeEx(CType(_sdoActivePage, SdoPage), imageShapePin, GlobalModule.ReservedLayerKeys.HeaderJoint, SdoShapeTypes.イメージ, zendChen, 1)
 
                                 End While
 
@@ -2567,7 +2567,7 @@ Partial Public Class SPGDSSdoWrapper
                                         newEndCap.OwnerHeaderJoint = Nothing
 
                                         imageShape.Pin = endCapPos
-                                        imageShape.PinType = SdoShapePinTypes.CenterCenter
+                                        imageShape.PinType = SdoShapePinTypes.CenterMiddle
                                         imageShape.MoveLocked = True
                                         imageShape.Refresh()
                                     End If
@@ -2639,7 +2639,7 @@ Partial Public Class SPGDSSdoWrapper
                                         _sdoActivePage.Shapes.SetOrderFront(imageShape, hj.Shape)
 
                                         imageShape.Pin = endCapPin
-                                        imageShape.PinType = SdoShapePinTypes.CenterCenter
+                                        imageShape.PinType = SdoShapePinTypes.CenterMiddle
                                         imageShape.MoveLocked = True
                                         imageShape.Refresh()
 
@@ -2661,14 +2661,14 @@ Partial Public Class SPGDSSdoWrapper
 
                                 imageShape.Pin = GetCorrectedPoint(imageShape.Pin, Nothing)
                                 'undo/redo対応 2725
-                                If e.ActionType = ShapeEventActionTypes.Undo OrElse e.ActionType = ShapeEventActionTypes.Redo Then
+                                If e.ActionType = ShapeEventActionTypes.UndoRedo OrElse e.ActionType = ShapeEventActionTypes.UndoRedo Then
                                     newPageBreak = Me.ActiveSystem.PageBreaks.Add(copiedPageBreak.Key)
                                 Else
                                     newPageBreak = Me.ActiveSystem.PageBreaks.Add()
                                 End If
                                 newPageBreak.Shape = imageShape
                                 'undo/redo対応 2725
-                                If (e.ActionType = ShapeEventActionTypes.Undo OrElse e.ActionType = ShapeEventActionTypes.Redo) AndAlso copiedPageBreak.Shape IsNot Nothing Then
+                                If (e.ActionType = ShapeEventActionTypes.UndoRedo OrElse e.ActionType = ShapeEventActionTypes.UndoRedo) AndAlso copiedPageBreak.Shape IsNot Nothing Then
                                     CType(newPageBreak.Shape, SdoShape).LayerKey = CType(copiedPageBreak.Shape, SdoShape).LayerKey
                                     CType(newPageBreak.Shape, SdoShape).Refresh()
                                 End If
@@ -2681,7 +2681,7 @@ Partial Public Class SPGDSSdoWrapper
 
                                 'DxKitの設置
                                 Dim imageShapePin As SdoPoint = Me.GetCorrectedPoint(imageShape.Pin, Nothing)
-                                Dim zendChen As SdoShape = Me.ActiveSystem.SearchSdoShapeEx(_sdoActivePage, imageShapePin, GlobalModule.ReservedLayerKeys.OptionBox, SdoShapeTypes.ImageShape, Nothing, 1)
+                                Dim zendChen As SdoShape = Me.ActiveSystem.SearchSdoShapeEx(_sdoActivePage, imageShapePin, GlobalModule.ReservedLayerKeys.OptionBox, SdoShapeTypes.イメージ, Nothing, 1)
                                 If zendChen IsNot Nothing AndAlso TypeOf (zendChen.Tag) Is IndoorUnit Then
                                     Dim ownerUnit As IndoorUnit = CType(zendChen.Tag, IndoorUnit)
 
@@ -2698,14 +2698,14 @@ Partial Public Class SPGDSSdoWrapper
                                         Dim copiedPMVKit As PmvKit = CType(imageShape.Tag, PmvKit)
                                         Dim newPMVKit As PmvKit = Nothing
                                         'undo/redo対応
-                                        If e.ActionType = ShapeEventActionTypes.Undo OrElse e.ActionType = ShapeEventActionTypes.Redo Then
+                                        If e.ActionType = ShapeEventActionTypes.UndoRedo OrElse e.ActionType = ShapeEventActionTypes.UndoRedo Then
                                             newPMVKit = Me.ActiveSystem.PMVKits.Add(copiedPMVKit.Key)
                                         Else
                                             newPMVKit = Me.ActiveSystem.PMVKits.Add()
                                         End If
                                         newPMVKit.Shape = imageShape
                                         newPMVKit.Import(copiedPMVKit)
-                                        If (e.ActionType = ShapeEventActionTypes.Undo OrElse e.ActionType = ShapeEventActionTypes.Redo) AndAlso copiedPMVKit.Shape IsNot Nothing Then
+                                        If (e.ActionType = ShapeEventActionTypes.UndoRedo OrElse e.ActionType = ShapeEventActionTypes.UndoRedo) AndAlso copiedPMVKit.Shape IsNot Nothing Then
                                             CType(newPMVKit.Shape, SdoShape).LayerKey = CType(copiedPMVKit.Shape, SdoShape).LayerKey
                                             CType(newPMVKit.Shape, SdoShape).Refresh()
                                         End If
@@ -2729,8 +2729,8 @@ Partial Public Class SPGDSSdoWrapper
 
                                 Dim pin As SdoPoint = imageShape.Pin
 
-                                If e.ActionType = ShapeEventActionTypes.Undo _
-                                        OrElse e.ActionType = ShapeEventActionTypes.Redo Then
+                                If e.ActionType = ShapeEventActionTypes.UndoRedo _
+                                        OrElse e.ActionType = ShapeEventActionTypes.UndoRedo Then
                                     addFlg = True
                                 Else
                                     Dim oldShape As SdoShape = Me.ActiveSystem.SearchSdoShapeEx(CType(_sdoActivePage, SdoPage), pin, GlobalModule.ReservedLayerKeys.FieldUnit, 0, Nothing, 1)
@@ -2748,7 +2748,7 @@ Partial Public Class SPGDSSdoWrapper
                                     End If
 
                                     'undo/redo対応 2725
-                                    If e.ActionType = ShapeEventActionTypes.Undo OrElse e.ActionType = ShapeEventActionTypes.Redo Then
+                                    If e.ActionType = ShapeEventActionTypes.UndoRedo OrElse e.ActionType = ShapeEventActionTypes.UndoRedo Then
                                         newShutoffValve = Me.ActiveSystem.ShutoffValves.Add(shutoffValue.Key)
                                     Else
                                         newShutoffValve = Me.ActiveSystem.ShutoffValves.Add()
@@ -2756,14 +2756,14 @@ Partial Public Class SPGDSSdoWrapper
                                     newShutoffValve.Shape = imageShape
                                     newShutoffValve.Import(shutoffValue, False)
                                     'undo/redo対応 2725
-                                    If (e.ActionType = ShapeEventActionTypes.Undo OrElse e.ActionType = ShapeEventActionTypes.Redo) AndAlso shutoffValue.Shape IsNot Nothing Then
+                                    If (e.ActionType = ShapeEventActionTypes.UndoRedo OrElse e.ActionType = ShapeEventActionTypes.UndoRedo) AndAlso shutoffValue.Shape IsNot Nothing Then
                                         CType(newShutoffValve.Shape, SdoShape).LayerKey = CType(shutoffValue.Shape, SdoShape).LayerKey
                                         CType(newShutoffValve.Shape, SdoShape).Refresh()
                                     End If
 
 
                                     'Undo/Redo対応
-                                    If (e.ActionType = ShapeEventActionTypes.Undo OrElse e.ActionType = ShapeEventActionTypes.Redo) _
+                                    If (e.ActionType = ShapeEventActionTypes.UndoRedo OrElse e.ActionType = ShapeEventActionTypes.UndoRedo) _
                                         AndAlso shutoffValue.Shape IsNot Nothing AndAlso shutoffValue.Room IsNot Nothing Then
 
                                         newShutoffValve.Room = shutoffValue.Room
@@ -2798,7 +2798,7 @@ Partial Public Class SPGDSSdoWrapper
                                 Next
 
                                 'undo/redo対応 2725
-                                If e.ActionType = ShapeEventActionTypes.Undo OrElse e.ActionType = ShapeEventActionTypes.Redo Then
+                                If e.ActionType = ShapeEventActionTypes.UndoRedo OrElse e.ActionType = ShapeEventActionTypes.UndoRedo Then
                                     newRiser = Me.ActiveSystem.Risers.Add(copiedRiser.Key)
                                 Else
                                     newRiser = Me.ActiveSystem.Risers.Add()
@@ -2806,7 +2806,7 @@ Partial Public Class SPGDSSdoWrapper
                                 newRiser.Shape = imageShape
                                 newRiser.Import(copiedRiser)
                                 'undo/redo対応 2725
-                                If (e.ActionType = ShapeEventActionTypes.Undo OrElse e.ActionType = ShapeEventActionTypes.Redo) AndAlso copiedRiser.Shape IsNot Nothing Then
+                                If (e.ActionType = ShapeEventActionTypes.UndoRedo OrElse e.ActionType = ShapeEventActionTypes.UndoRedo) AndAlso copiedRiser.Shape IsNot Nothing Then
                                     CType(newRiser.Shape, SdoShape).LayerKey = CType(copiedRiser.Shape, SdoShape).LayerKey
                                     CType(newRiser.Shape, SdoShape).Refresh()
                                 End If
@@ -2845,7 +2845,7 @@ Partial Public Class SPGDSSdoWrapper
 
                                 'undo/redo対応
                                 ' #2693
-                                If e.ActionType = ShapeEventActionTypes.Undo OrElse e.ActionType = ShapeEventActionTypes.Redo Then
+                                If e.ActionType = ShapeEventActionTypes.UndoRedo OrElse e.ActionType = ShapeEventActionTypes.UndoRedo Then
                                     newLeakDetectorIF = Me.ActiveSystem.LeakDetectorIFs.Add(copiedDetector.Key)
                                 Else
                                     '#3345 コピーペースト時 既に存在する場合は新たにKEYを起こす
@@ -2859,13 +2859,13 @@ Partial Public Class SPGDSSdoWrapper
                                 newLeakDetectorIF.Shape = imageShape
                                 newLeakDetectorIF.Import(copiedDetector, False)
                                 'undo/redo対応 2725
-                                If (e.ActionType = ShapeEventActionTypes.Undo OrElse e.ActionType = ShapeEventActionTypes.Redo) AndAlso copiedDetector.Shape IsNot Nothing Then
+                                If (e.ActionType = ShapeEventActionTypes.UndoRedo OrElse e.ActionType = ShapeEventActionTypes.UndoRedo) AndAlso copiedDetector.Shape IsNot Nothing Then
                                     CType(newLeakDetectorIF.Shape, SdoShape).LayerKey = CType(copiedDetector.Shape, SdoShape).LayerKey
                                     CType(newLeakDetectorIF.Shape, SdoShape).Refresh()
                                 End If
 
                                 ' Undo keeps the imported Order.
-                                If e.ActionType <> ShapeEventActionTypes.Undo Then
+                                If e.ActionType <> ShapeEventActionTypes.UndoRedo Then
                                     newLeakDetectorIF.Order = Me.ActiveSystem.LeakDetectorIFs.Count
                                 End If
 
@@ -2876,7 +2876,7 @@ Partial Public Class SPGDSSdoWrapper
                         End If
 
                         ' #3302
-                        If e.ActionType <> ShapeEventActionTypes.Undo Then
+                        If e.ActionType <> ShapeEventActionTypes.UndoRedo Then
 
                             If .LayerKey < 1000 Then
                                 .LayerKey = _activeSystem.ConvertToActiveFloorLayerKey(.LayerKey)
@@ -2904,7 +2904,7 @@ Partial Public Class SPGDSSdoWrapper
         ' children is always dropped, because flg stays True.
         For Each shape As SdoShape In e.ShapeList
 
-            If shape.ShapeType = SdoShapeTypes.Group Then
+            If shape.ShapeType = SdoShapeTypes.グループ Then
                 Dim flg = True
                 For Each childShape As SdoShape In CType(shape, SdoGroupShape).GetAllChildShapeList
                     If Not deleteShapeList.Contains(childShape) Then
@@ -2957,7 +2957,7 @@ Partial Public Class SPGDSSdoWrapper
                     ' the active floor, or to their own floor on Undo.
                     If Me.ActiveSystem.Floors.Any AndAlso _activeSystem.FloorStructure = GlobalModule.FloorStructureKey.Elevation_along_Floor AndAlso _activeSystem.ActiveFloor IsNot Nothing Then
                         If newIndoorUnit.IsAutomaticElevation Then
-                            If Not e.ActionType = ShapeEventActionTypes.Undo Then
+                            If Not e.ActionType = ShapeEventActionTypes.UndoRedo Then
                                 newIndoorUnit.Elevation = Me.ActiveSystem.Floors(Me.ActiveSystem.ActiveFloorKey).Elevation
                             Else
                                 newIndoorUnit.Elevation = Me.ActiveSystem.Floors(newIndoorUnit.FloorKey).Elevation
@@ -2974,4 +2974,3 @@ Partial Public Class SPGDSSdoWrapper
 
     End Sub
 End Class
-End Namespace

@@ -1,24 +1,21 @@
 Imports Belnedex.DrawingObjects
 Imports VALVIRIO.SystemDrawing.Model.GlobalModule
+Imports VALVIRIO.SystemDrawing.Model
 
-Namespace Model
 
     Partial Public Class SPGDSSdoWrapper
         Inherits SdoWrapperBase
 
-        Private _toolTipText As String
         ''' <summary>
         ''' Tooltip display time in milliseconds, passed to MouseMoveToolTip.
         ''' </summary>
         Private Const _toolTipShowTime As Integer = 4000
-        Private WithEvents _toolTip As System.Windows.Forms.ToolTip
-        Private WithEvents _picGuide As System.Windows.Forms.PictureBox
 
 #Region "Mouse関連"
         ''' <summary>
         ''' マウスムーブ
         ''' </summary>
-        Private Sub _sdoActivePage_MouseMove(ByVal sender As Object, ByVal e As Belnedex.DrawingObjects.SdoMouseEventArgs)
+        Private Sub _sdoActivePage_MouseMove(ByVal sender As Object, ByVal e As Belnedex.DrawingObjects.SdoMouseEventArgs) Handles _sdoActivePage.MouseMove
 
             '### 2022/04/10 ADD
 
@@ -210,7 +207,7 @@ Namespace Model
                     End If
                 End If
             Else
-                If _sdoActivePage.OperationMode = SdoOperationModes.Normal Then
+                If _sdoActivePage.OperationMode = SdoOperationModes.Shape Then
                     If _unitDraging Then
                         ' The drop guide is drawn only for a left-button drag in Normal mode while
                         ' a unit drag is in progress.
@@ -240,12 +237,7 @@ Namespace Model
             End If
 
         End Sub
-        Private _mouseMoveStartFlag As Boolean
-        Private _mouseMoveMovingFlag As Boolean
-        Private _mouseMovePin As SdoPoint
-        Private _mouseMoveGrubStartFlag As Boolean
 
-        Private _unitDraging As Boolean
 
         ''' <summary>
         ''' With no stat, this turns off the frame line on every thumbnail and refreshes each one.
@@ -287,7 +279,7 @@ Namespace Model
         ''' <summary>
         ''' マウスダブルクリック
         ''' </summary>
-        Private Sub _sdoActivePage_MouseDoubleClick(ByVal sender As Object, ByVal e As Belnedex.DrawingObjects.SdoMouseEventArgs)
+        Private Sub _sdoActivePage_MouseDoubleClick(ByVal sender As Object, ByVal e As Belnedex.DrawingObjects.SdoMouseEventArgs) Handles _sdoActivePage.MouseDoubleClick
 
             '中央管理制御ダブルクリックは何もしない
             If _sdoActivePage.Equals(_activeSystem.Document.TubingSystems.ItemOfText("Central Controls").SdoPage) Then
@@ -316,7 +308,7 @@ Namespace Model
                             EditTubingLength(_sdoActivePage.Selection(0))
                         End If
                         '---------------------------------------------------------------------------------------
-                    ElseIf _sdoActivePage.Selection(0).ShapeType = Belnedex.DrawingObjects.SdoShapeTypes.SimpleText AndAlso TypeOf _sdoActivePage.Selection(0).Tag Is Comment AndAlso TypeOf DirectCast(_sdoActivePage.Selection(0).Tag, Comment).OwnerObject Is Tube Then
+                    ElseIf _sdoActivePage.Selection(0).ShapeType = Belnedex.DrawingObjects.SdoShapeTypes.テキスト AndAlso TypeOf _sdoActivePage.Selection(0).Tag Is Comment AndAlso TypeOf DirectCast(_sdoActivePage.Selection(0).Tag, Comment).OwnerObject Is Tube Then
 
                         '### 2020/11/17 ADD -------------------------------------------------------
                         'ダブルクリックがコメントの場合は該当管長編集ダイアログを出す
@@ -365,12 +357,9 @@ Namespace Model
         End Sub
 
         '### 2021/04/16 ADD -------------------------------------------
-        Private Const CC_MOVEIMAGE_KEY As String = "MOVEIMAGE"
-        Private _ccMoveCancel As Boolean
         '----------------------------------------------------------------------
 
 #Region " ThumbnailGroupドラッグ中 "
-        Protected _dragStateBak As ThumbnailImageGroups.DragState
 #End Region
 
 #End Region
@@ -378,4 +367,3 @@ Namespace Model
     End Class
 
 
-End Namespace

@@ -2,7 +2,6 @@ Imports Belnedex.DrawingObjects
 Imports VALVIRIO.SystemDrawing.Model
 Imports VALVIRIO.SystemDrawing.Model.GlobalModule
 
-Namespace Model
 
     Partial Public Class SPGDSSdoWrapper
         Inherits SdoWrapperBase
@@ -378,4 +377,3 @@ Namespace Model
 
     End Class
 
-End Namespace

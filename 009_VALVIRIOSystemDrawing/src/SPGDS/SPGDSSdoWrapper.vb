@@ -4,17 +4,14 @@ Imports VALVIRIO.SystemDrawing.Model
 Imports VALVIRIO.SystemDrawing.Addin
 Imports Belnedex.CadDrawing
 
-Namespace SPGDS
 
 Partial Public Class SPGDSSdoWrapper : Inherits SdoWrapperBase
 
-    Private WithEvents _textBox As NumericUpDown
 
 #Region "new code C.1"
 
 #Region "Event"
 
-    Public Event ActionModeChanged As ActionModeChangedEventHandler
 
 #End Region 'Event
 
@@ -48,7 +45,7 @@ Partial Public Class SPGDSSdoWrapper : Inherits SdoWrapperBase
     ''' Passes the page's sender through unchanged, so listeners see the page as the source, not
     ''' this wrapper.
     ''' </summary>
-    Private Sub _sdoActivePage_ActionModeChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub _sdoActivePage_ActionModeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _sdoActivePage.ActionModeChanged
         RaiseEvent ActionModeChanged(sender, e)
     End Sub
 
@@ -58,4 +55,3 @@ Partial Public Class SPGDSSdoWrapper : Inherits SdoWrapperBase
 
 End Class
 
-End Namespace

@@ -11,14 +11,12 @@ Imports VALVIRIO.SystemDrawing.My.Resources
 
 #End Region
 
-Namespace Systems
 
     Partial Public Class DesignDialog
         Inherits DialogBase
 
 #Region "Declare"
 
-        Dim _documentCopy As Document
 #End Region
 
 #Region "Grouping"
@@ -178,4 +176,3 @@ Namespace Systems
 
     End Class
 
-End Namespace

@@ -19,20 +19,9 @@ Imports ExcelCreator
 Imports Belnedex.ExBook.EC
 Imports System.Drawing.Drawing2D
 
-Namespace UI
 Partial Public Class DesignDialog
     Inherits DialogBase
-    Private _documentCopy As Document
-    Private _iuList As List(Of IndoorUnit)
-    Private _isCreate As Boolean
-    Private _cancelGroupList As List(Of String)
-    Private _isCancelGroupHeatExchange As Boolean
-    Private _isCancelGroupERVkit As Boolean
 
-    Friend WithEvents _orderingUpButton As System.Windows.Forms.Button
-    Friend WithEvents _orderingDownButton As System.Windows.Forms.Button
-    Friend WithEvents _comboIuGrid As C1.Win.C1FlexGrid.C1FlexGrid
-    Friend WithEvents _comboTree As System.Windows.Forms.TreeView
 
     ''' <summary>
     ''' Each unit's group name is recorded before it is cleared, so the later comparisons match
@@ -308,4 +297,3 @@ Partial Public Class DesignDialog
     End Sub
 
 End Class
-End Namespace

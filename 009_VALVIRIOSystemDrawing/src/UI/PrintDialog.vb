@@ -2,7 +2,6 @@ Imports VALVIRIO.SystemDrawing.Model
 Imports VALVIRIO.SystemDrawing.Model.GlobalModule
 Imports C1.Win.C1FlexGrid
 
-Namespace UI
 Partial Public Class PrintDialog
     Inherits DialogBase
 
@@ -11,14 +10,7 @@ Partial Public Class PrintDialog
     ''' layout applies.
     ''' </summary>
     Private ReadOnly _outdoorIndoorProfileItemCnt As Integer
-    Private _activeProfiles As OutputProfiles
-    Private _activeProfile As OutputProfile
-    Private _profileNotProcess As Boolean
 
-    Friend WithEvents salesDataList As System.Windows.Forms.CheckedListBox
-    Friend WithEvents profilesGrid As C1.Win.C1FlexGrid.C1FlexGrid
-    Friend WithEvents selectAllProfileCheck As System.Windows.Forms.CheckBox
-    Friend WithEvents profileTreeView As VALVIRIO.SystemDrawing.Model.TreeViewEx
 
     Private Sub ReadSalesData()
         ' The list is cleared even when the folder is missing, so a missing folder leaves it
@@ -543,4 +535,3 @@ Partial Public Class PrintDialog
     End Sub
 
 End Class
-End Namespace

@@ -1,4 +1,3 @@
-Namespace View
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class PrintPreviewDialog
     Inherits DialogBase
@@ -577,4 +576,3 @@ Partial Class PrintPreviewDialog
 #End Region
 
 End Class
-End Namespace

@@ -1,7 +1,6 @@
 Imports System.IO
 Imports System.Drawing.Imaging
 
-Namespace View
 Partial Public Class PrintPreviewDialog
     Inherits DialogBase
 
@@ -17,7 +16,7 @@ Partial Public Class PrintPreviewDialog
     Private _outputMode As VALVIRIO.SystemDrawing.Model.GlobalModule.OutputMode = 0
     Private _printDialog As PrintDialog = Nothing
 
-    Public Sub New(root As VALVIRIO.SystemDrawing.View.Root,
+    Public Sub New(root As VALVIRIO.SystemDrawing.Root,
                    outputMode As VALVIRIO.SystemDrawing.Model.GlobalModule.OutputMode,
                    printDialog As PrintDialog)
         MyBase.New(root, True)
@@ -422,4 +421,3 @@ Partial Public Class PrintPreviewDialog
 #End Region
 
 End Class
-End Namespace

@@ -12,23 +12,16 @@ Imports VALVIRIO.Common
 Imports VALVIRIO.SystemDrawing.Model.GlobalModule
 Imports VALVIRIO.SystemDrawing.DocumentOperation
 
-Namespace Views
 Partial Public Class MainWindow
     Inherits MultiLanguageUtility.BaseMainWindow
 
 #Region "Member Fieldsx"
-    Protected WithEvents _activeSystem As TubingSystem
 #Region "Enter Mode Components"
-    Friend WithEvents _wiringEnterCheck As System.Windows.Forms.CheckBox
-    Friend WithEvents _powerEnterCheck As System.Windows.Forms.CheckBox
 #End Region
 
 #End Region
 
 
-    Protected WithEvents _sdoWrapper As SPGDSSdoWrapper
-    Protected WithEvents _root As Root
-    Protected WithEvents _sdoActivePage As SdoPage
 
 
     Private Sub _enterPipingModeMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _enterPipingModeMenuItem.Click
@@ -238,13 +231,13 @@ Partial Public Class MainWindow
 
                 ' The two main-pipe points sit at the left and right edges, offset 5 from the pin
                 ' towards the bottom.
-                branch.Shape.FunctionPoints.Add(SdoFunctionPointTypes.Fixed, branch.Shape.Pin.X - branch.Shape.Width / 2, branch.Shape.Pin.Y + oldPntDist, 0, False, False, "")
-                branch.Shape.FunctionPoints.Add(SdoFunctionPointTypes.Fixed, branch.Shape.Pin.X + branch.Shape.Width / 2, branch.Shape.Pin.Y + oldPntDist, 0, False, False, "")
+                branch.Shape.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, branch.Shape.Pin.X - branch.Shape.Width / 2, branch.Shape.Pin.Y + oldPntDist, 0, False, False, "")
+                branch.Shape.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, branch.Shape.Pin.X + branch.Shape.Width / 2, branch.Shape.Pin.Y + oldPntDist, 0, False, False, "")
 
                 ' Outlets are spaced 10 apart, starting 10 in from the left edge. With pin X 100
                 ' and width 50 they fall at 85, 95, 105 and 115.
                 For i = 0 To pntcount - 1
-                    branch.Shape.FunctionPoints.Add(SdoFunctionPointTypes.Fixed, branch.Shape.Pin.X - branch.Shape.Width / 2 + ((i + 1) * 10), branch.Shape.Pin.Y - branch.Shape.Height / 2, 0, False, False, "")
+                    branch.Shape.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, branch.Shape.Pin.X - branch.Shape.Width / 2 + ((i + 1) * 10), branch.Shape.Pin.Y - branch.Shape.Height / 2, 0, False, False, "")
                 Next
 
 
@@ -277,12 +270,12 @@ Partial Public Class MainWindow
                 End If
                 ' The mirror of Down: the main-pipe points are offset 5 towards the top, and the
                 ' outlets run from the right edge along the bottom.
-                branch.Shape.FunctionPoints.Add(SdoFunctionPointTypes.Fixed, branch.Shape.Pin.X + branch.Shape.Width / 2, branch.Shape.Pin.Y - oldPntDist, 0, False, False, "")
-                branch.Shape.FunctionPoints.Add(SdoFunctionPointTypes.Fixed, branch.Shape.Pin.X - branch.Shape.Width / 2, branch.Shape.Pin.Y - oldPntDist, 0, False, False, "")
+                branch.Shape.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, branch.Shape.Pin.X + branch.Shape.Width / 2, branch.Shape.Pin.Y - oldPntDist, 0, False, False, "")
+                branch.Shape.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, branch.Shape.Pin.X - branch.Shape.Width / 2, branch.Shape.Pin.Y - oldPntDist, 0, False, False, "")
 
                 For i = 0 To pntcount - 1
                     ' Outlets step leftwards by 10 from the right edge.
-                    branch.Shape.FunctionPoints.Add(SdoFunctionPointTypes.Fixed, branch.Shape.Pin.X + branch.Shape.Width / 2 - ((i + 1) * 10), branch.Shape.Pin.Y + branch.Shape.Height / 2, 0, False, False, "")
+                    branch.Shape.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, branch.Shape.Pin.X + branch.Shape.Width / 2 - ((i + 1) * 10), branch.Shape.Pin.Y + branch.Shape.Height / 2, 0, False, False, "")
                 Next
 
 
@@ -323,12 +316,12 @@ Partial Public Class MainWindow
                 End If
                 ' With the width and height swapped, the main-pipe points lie on the top and
                 ' bottom edges, offset 5 to the right of the pin.
-                branch.Shape.FunctionPoints.Add(SdoFunctionPointTypes.Fixed, branch.Shape.Pin.X + oldPntDist, branch.Shape.Pin.Y + branch.Shape.Height / 2, 0, False, False, "")
-                branch.Shape.FunctionPoints.Add(SdoFunctionPointTypes.Fixed, branch.Shape.Pin.X + oldPntDist, branch.Shape.Pin.Y - branch.Shape.Height / 2, 0, False, False, "")
+                branch.Shape.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, branch.Shape.Pin.X + oldPntDist, branch.Shape.Pin.Y + branch.Shape.Height / 2, 0, False, False, "")
+                branch.Shape.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, branch.Shape.Pin.X + oldPntDist, branch.Shape.Pin.Y - branch.Shape.Height / 2, 0, False, False, "")
 
                 For i = 0 To pntcount - 1
                     ' Outlets run up the left edge, 10 apart, starting 10 above the bottom edge.
-                    branch.Shape.FunctionPoints.Add(SdoFunctionPointTypes.Fixed, branch.Shape.Pin.X - branch.Shape.Width / 2, branch.Shape.Pin.Y + branch.Shape.Height / 2 - ((i + 1) * 10), 0, False, False, "")
+                    branch.Shape.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, branch.Shape.Pin.X - branch.Shape.Width / 2, branch.Shape.Pin.Y + branch.Shape.Height / 2 - ((i + 1) * 10), 0, False, False, "")
                 Next
 
 
@@ -362,12 +355,12 @@ Partial Public Class MainWindow
                             branch.Shape.Pin = pinPoint
                     End Select
                 End If
-                branch.Shape.FunctionPoints.Add(SdoFunctionPointTypes.Fixed, branch.Shape.Pin.X - oldPntDist, branch.Shape.Pin.Y - branch.Shape.Height / 2, 0, False, False, "")
-                branch.Shape.FunctionPoints.Add(SdoFunctionPointTypes.Fixed, branch.Shape.Pin.X - oldPntDist, branch.Shape.Pin.Y + branch.Shape.Height / 2, 0, False, False, "")
+                branch.Shape.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, branch.Shape.Pin.X - oldPntDist, branch.Shape.Pin.Y - branch.Shape.Height / 2, 0, False, False, "")
+                branch.Shape.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, branch.Shape.Pin.X - oldPntDist, branch.Shape.Pin.Y + branch.Shape.Height / 2, 0, False, False, "")
 
                 For i = 0 To pntcount - 1
                     ' Outlets run down the right edge, 10 apart, starting 10 below the top edge.
-                    branch.Shape.FunctionPoints.Add(SdoFunctionPointTypes.Fixed, branch.Shape.Pin.X + branch.Shape.Width / 2, branch.Shape.Pin.Y - branch.Shape.Height / 2 + ((i + 1) * 10), 0, False, False, "")
+                    branch.Shape.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, branch.Shape.Pin.X + branch.Shape.Width / 2, branch.Shape.Pin.Y - branch.Shape.Height / 2 + ((i + 1) * 10), 0, False, False, "")
                 Next
         End Select
 
@@ -384,4 +377,3 @@ Partial Public Class MainWindow
     End Sub
 
 End Class
-End Namespace

@@ -1,6 +1,5 @@
 Imports VALVIRIO.SystemDrawing.Model
 Imports Belnedex.ExBook.EC
-Namespace Views
 Public Class ReportSheetOf_19
     Inherits ReportSheet
 #Region "Constructors"
@@ -362,4 +361,3 @@ Public Class ReportSheetOf_19
 #End Region
 
 End Class
-End Namespace

@@ -7,28 +7,11 @@ Imports System.IO
 Imports VALVIRIO.SystemDrawing.gui.ReportManeger
 Imports Belnedex.ExBook.EC
 
-Namespace gui
 Partial Public Class DesignDialog
     Inherits DialogBase
 
-    Friend WithEvents _orderingUpButton As System.Windows.Forms.Button
-    Friend WithEvents _orderingDownButton As System.Windows.Forms.Button
-    Friend WithEvents _designButton As System.Windows.Forms.Button
-    Friend WithEvents _addButton As System.Windows.Forms.Button
-    Friend WithEvents _comboIuGrid As C1.Win.C1FlexGrid.C1FlexGrid
-    Friend WithEvents _comboTree As System.Windows.Forms.TreeView
-    Friend WithEvents _iuGrid As C1.Win.C1FlexGrid.C1FlexGrid
 
-    Private _documentCopy As Document
-    Private _iuList As List(Of IndoorUnit)
-    Private _isCreate As Boolean
-    Private _isEditPiping As Boolean
-    Private _isSaved As Boolean
-    Private _indoorunitAutoSize As Boolean
-    Private _processMode As ProcessMode
-    Private _templateFileName As String
 
-    Private Shared ReadOnly _excelProcessName As String
 
     Private Sub _exportButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles _exportButton.Click
 
@@ -549,4 +532,3 @@ Partial Public Class DesignDialog
     End Sub
 
 End Class
-End Namespace

@@ -10,7 +10,6 @@ Imports System.Windows.Forms
 Imports System.Drawing.Drawing2D
 
 
-Namespace GUI
 
 Partial Public Class MainWindow
     Inherits BaseMainWindow
@@ -364,7 +363,7 @@ Partial Public Class MainWindow
         If _pipeViewRibbonToggleButton.Pressed Then
             ' Outside the simultaneous draw modes, S is highlighted and P is gray. Inside them, P
             ' takes the mode colour.
-            If _sdoWrapper.ActivePage.ActionMode <> SdoActionModes.SimultaneousDrawMode AndAlso _sdoWrapper.ActivePage.ActionMode <> SdoActionModes.SimultaneousDrawPowerMode Then
+            If _sdoWrapper.ActivePage.ActionMode <> SdoActionModes.直角ポリライン AndAlso _sdoWrapper.ActivePage.ActionMode <> SdoActionModes.ポリライン Then
                 _pmodeBtn.BackColor = Color.Gray
                 _smodeBtn.BackColor = Color.Orange
             Else
@@ -378,7 +377,7 @@ Partial Public Class MainWindow
 
         ElseIf _wireViewRibbonToggleButton.Pressed Then
 
-            If _sdoWrapper.ActivePage.ActionMode <> SdoActionModes.SimultaneousDrawMode AndAlso _sdoWrapper.ActivePage.ActionMode <> SdoActionModes.SimultaneousDrawPowerMode Then
+            If _sdoWrapper.ActivePage.ActionMode <> SdoActionModes.直角ポリライン AndAlso _sdoWrapper.ActivePage.ActionMode <> SdoActionModes.ポリライン Then
                 _pmodeBtn.BackColor = Color.Gray
                 _smodeBtn.BackColor = Color.Orange
                 _pmodeBtn.ForeColor = Color.Black
@@ -397,7 +396,7 @@ Partial Public Class MainWindow
             _pmodeBtn.Text = "W"
             _toolTip.SetToolTip(_pmodeBtn, "Wiring Mode")
         ElseIf _powerWiringViewRibbonToggleButton.Pressed Then
-            If _sdoWrapper.ActivePage.ActionMode <> SdoActionModes.SimultaneousDrawMode AndAlso _sdoWrapper.ActivePage.ActionMode <> SdoActionModes.SimultaneousDrawPowerMode Then
+            If _sdoWrapper.ActivePage.ActionMode <> SdoActionModes.直角ポリライン AndAlso _sdoWrapper.ActivePage.ActionMode <> SdoActionModes.ポリライン Then
                 _pmodeBtn.BackColor = Color.Gray
                 _smodeBtn.BackColor = Color.Orange
                 _pmodeBtn.ForeColor = Color.Black
@@ -508,7 +507,7 @@ Partial Public Class MainWindow
     Private Sub _pmodeBtn_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles _pmodeBtn.Click
 
         ' A mode starts only from idle; a click while a mode is active does nothing.
-        If _sdoWrapper.ActivePage.ActionMode = SdoActionModes.None Then
+        If _sdoWrapper.ActivePage.ActionMode = SdoActionModes.選択 Then
 
             If Me._pipeViewRibbonToggleButton.Pressed Then
                 '手動配管リボンの選択に従い配管モードを選択する
@@ -547,7 +546,7 @@ Partial Public Class MainWindow
 
         ' This acts only while a mode is active. It resets the check styling and returns the page
         ' to idle.
-        If _sdoWrapper.ActivePage.ActionMode <> SdoActionModes.None Then
+        If _sdoWrapper.ActivePage.ActionMode <> SdoActionModes.選択 Then
 
             If Me._pipeViewRibbonToggleButton.Pressed Then
 
@@ -558,7 +557,7 @@ Partial Public Class MainWindow
                 _pipingSlantCheck.BackColor = Color.White
                 _slantingpipngLabel.ForeColor = Color.Black
                 _pipingNormalCheck.ResumeLayout()
-                _sdoWrapper.ActivePage.ActionMode = SdoActionModes.None
+                _sdoWrapper.ActivePage.ActionMode = SdoActionModes.選択
 
             ElseIf Me._wireViewRibbonToggleButton.Pressed Then
 
@@ -569,7 +568,7 @@ Partial Public Class MainWindow
                 _wireAddNameCheck.BackColor = Color.White
                 _wireAddNameLabel.ForeColor = Color.Black
                 _wiringEnterCheck.ResumeLayout()
-                _sdoWrapper.ActivePage.ActionMode = SdoActionModes.None
+                _sdoWrapper.ActivePage.ActionMode = SdoActionModes.選択
 
             ElseIf Me._powerWiringViewRibbonToggleButton.Pressed Then
 
@@ -578,7 +577,7 @@ Partial Public Class MainWindow
                 _powerEnterCheck.BackColor = Color.White
                 _powerLabel.ForeColor = Color.Black
                 _powerEnterCheck.ResumeLayout()
-                _sdoWrapper.ActivePage.ActionMode = SdoActionModes.None
+                _sdoWrapper.ActivePage.ActionMode = SdoActionModes.選択
 
             End If
 
@@ -846,4 +845,3 @@ Partial Public Class MainWindow
 
 End Class
 
-End Namespace

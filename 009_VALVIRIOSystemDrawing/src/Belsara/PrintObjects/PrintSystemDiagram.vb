@@ -483,7 +483,7 @@ Namespace Global.Belsara.PrintObjects
 
             args.ShapeColor = Color.Empty
             args.LineWidthDraw = True
-            args.PaperColorRightDarkMode = SdoColorRightDarkModes.Nothing
+            args.PaperColorRightDarkMode = SdoColorRightDarkModes.Light
             args.GridDraw = False
             args.PrintMode = True
 

@@ -6,59 +6,26 @@ Imports VALVIRIO.Common.Forms
 Imports Belnedex.DrawingObjects
 Imports MultiLanguageUtility
 
-Namespace Drawing.Controls
 
     Partial Public Class InstDiaglam
         Inherits System.Windows.Forms.Form
 
 #Region "Private Fields"
 
-        ''' <summary>編集タイプ設定タイプ</summary>
-        Private _editAdd As String
 
-        ''' <summary>ルート</summary>
-        Private _root As Root
 
-        ''' <summary>ドキュメント</summary>
-        Private _doc As VALVIRIO.SystemDrawing.Model.Document
 
-        ''' <summary>パッケージツール</summary>
-        Private _sdoTool As InstDiagSdoTool
 
-        ''' <summary>ユーティリティクラス</summary>
-        Private _langUty As ResourceUtility
 
-        ''' <summary>表示レイヤー</summary>
-        Private _drawLayers As List(Of Integer)
 
-        ''' <summary>テキストテンプレート情報</summary>
-        Private _textTempList As List(Of TextTempInfo)
 
-        ''' <summary>レイヤーキー</summary>
-        Private _layerKey As Integer
 
-        ''' <summary>読み込み中</summary>
-        Private _loadaing As Boolean
 
-        ''' <summary>テキストドラッグ開始フラグ</summary>
-        Private textTempDropStart As Boolean
 
 #End Region
 
 #Region "Controls"
 
-        Friend WithEvents _sdoTab As System.Windows.Forms.TabControl
-        Friend WithEvents GroupBox_BG As System.Windows.Forms.GroupBox
-        Friend WithEvents _adjustCheck As System.Windows.Forms.CheckBox
-        Friend WithEvents _bgPosRight As System.Windows.Forms.Button
-        Friend WithEvents _bgPosLeft As System.Windows.Forms.Button
-        Friend WithEvents _bgPosDown As System.Windows.Forms.Button
-        Friend WithEvents _bgPosUpBtn As System.Windows.Forms.Button
-        Friend WithEvents _bgSizedownBtn As System.Windows.Forms.Button
-        Friend WithEvents _bgSizeupBtn As System.Windows.Forms.Button
-        Friend WithEvents _legendBtn As System.Windows.Forms.Button
-        Friend WithEvents _textCombo As System.Windows.Forms.ComboBox
-        Friend WithEvents _textBtn As System.Windows.Forms.Button
 
 #End Region
 
@@ -900,4 +867,3 @@ Namespace Drawing.Controls
 
     End Class
 
-End Namespace

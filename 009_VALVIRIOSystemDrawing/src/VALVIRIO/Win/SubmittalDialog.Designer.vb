@@ -2,7 +2,7 @@ Imports VALVIRIO.SystemDrawing
 Namespace Global.VALVIRIO.Win
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class SubmittalDialog
-    Inherits VALVIRIO.Win.DialogBase
+    Inherits VALVIRIO.SystemDrawing.DialogBase
 
     'Form は Dispose をオーバーライドしてコンポーネント一覧をクリーンアップします。
     <System.Diagnostics.DebuggerNonUserCode()> _

@@ -4,7 +4,7 @@ Imports System.ComponentModel
 
 Namespace Global.VALVIRIO.Win
 Partial Friend Class SubmittalDialog
-    Inherits VALVIRIO.Win.DialogBase
+    Inherits VALVIRIO.SystemDrawing.DialogBase
 
     ''' <summary>
     ''' RunWorkerAsyncArgument

@@ -6,21 +6,9 @@ Imports VALVIRIO.SystemDrawing.Model.Memento
 Imports VALVIRIO.SystemDrawing.Controller.Common
 Imports C1.Win.C1FlexGrid
 
-Namespace View.Dialog
 Partial Public Class AddressSettingDialog
     Inherits DialogBase
 
-    ''' <summary>
-    ''' コントローラ種別のフィールド
-    ''' ※中継IFの場合のみに使用
-    ''' </summary>
-    ''' <remarks></remarks>
-    Protected _controllerType As ControllerTypeKeys
-    ''' <summary>
-    ''' Selects between the outdoor unit and controller layouts. Both the numbering and the copying
-    ''' branch on it.
-    ''' </summary>
-    Private _dialogMode As AddressSettingDialog.DialogModeKeys
 
 #Region "自動採番ボタン押下"
     ''' <summary>
@@ -429,13 +417,7 @@ Partial Public Class AddressSettingDialog
         End Try
     End Sub
 
-    ''' <summary>
-    ''' 入力前の値を一時保存する
-    ''' </summary>
-    ''' <remarks></remarks>
-    Private _preValueDic As Dictionary(Of String, Object)
 
 #End Region
 
 End Class
-End Namespace

@@ -1,20 +1,11 @@
-Namespace View.Layout
 Partial Public Class SelectIndoorUnitDialog
     Inherits DialogBase
 
 #Region "定数"
 
-    ''' <summary>同じ行の前の行とユニット内容が異なるか</summary>
-    Private ReadOnly _unitRows As Integer
 
-    ''' <summary>変更前の効率</summary>
-    Dim _preEfficiency As Model.UnitTypeKeys
 
-    ''' <summary>変更後効率</summary>
-    Dim _changeEfficiency As Model.UnitTypeKeys
 
-    ''' <summary>オート選定のオプション</summary>
-    Dim _autoSizeOptionKey As Model.GlobalModule.AutoSizeOptionKey
 
     ''' <summary>基準能力を設定することでチェックする列の基準値と同じになる値</summary>
     ''' <remarks>基準能力を変更する場合は使用するデータはなくなる</remarks>
@@ -23,32 +14,14 @@ Partial Public Class SelectIndoorUnitDialog
     ''' <summary>基準能力を変更した場合の編集可能な行で値が0以外になった場合</summary>
     Private Const _editableNumericValueChangeStyle As String = "EditableValueChanged"
 
-    ''' <summary>単位情報</summary>
-    Private _unitSet As Model.UnitSetting
 
-    ''' <summary>フォーマット</summary>
-    Private _strForm As String
 
-    ''' <summary>室内機比率全算定時に算定された現在の室内機数dictionary（Keyに値がある場合のみ）</summary>
-    Private _iuDic As Dictionary(Of Model.FixedIndoorUnit, Integer)
 
-    ''' <summary>使用する室外機をプルダウンから選択するか</summary>
-    Private _useOuFreePreset As Boolean
 
 #End Region
 
 #Region "プロパティ"
 
-    Friend WithEvents _highEffRadioButton As System.Windows.Forms.RadioButton
-    Friend WithEvents _errorMessageLabel As System.Windows.Forms.Label
-    Friend WithEvents _totalC1FlexGrid As C1.Win.C1FlexGrid.C1FlexGrid
-    Friend WithEvents _outdoorunitC1FlexGrid As C1.Win.C1FlexGrid.C1FlexGrid
-    Friend WithEvents _indoorunitsC1FlexGrid As C1.Win.C1FlexGrid.C1FlexGrid
-    Friend WithEvents _ouSelectVoltageGroupBox As System.Windows.Forms.GroupBox
-    Friend WithEvents _autosizeSinglePhaseRadioButton As System.Windows.Forms.RadioButton
-    Friend WithEvents _autosize230VRadioButton As System.Windows.Forms.RadioButton
-    Friend WithEvents _autosize460VRadioButton As System.Windows.Forms.RadioButton
-    Friend WithEvents _typeCombo As System.Windows.Forms.ComboBox
 
 #End Region
 
@@ -618,4 +591,3 @@ CheckEfficiency:
 #End Region
 
 End Class
-End Namespace

@@ -1,4 +1,3 @@
-Namespace Windows.Dialog
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class CadDataExportDialog
     Inherits DialogBase
@@ -209,4 +208,3 @@ Partial Class CadDataExportDialog
     Friend WithEvents _debugButton As Button
     Private WithEvents _messageLabel As System.Windows.Forms.Label
 End Class
-End Namespace

@@ -3,7 +3,6 @@ Imports Belnedex.CadDrawing.CadTools.Shared
 Imports System.IO
 Imports VALVIRIO.SystemDrawing.Model
 
-Namespace Windows.Dialog
 Friend Class CadDataExportDialog
     Inherits DialogBase
 
@@ -299,4 +298,3 @@ Friend Class CadDataExportDialog
 #End Region
 
 End Class
-End Namespace

@@ -13,7 +13,6 @@ Imports MultiLanguageUtility.BaseMainWindow
 Imports VALVIRIO.SystemDrawing.Enums
 
 
-Namespace GUI.Main
 Partial Public Class MainWindow
     Inherits MultiLanguageUtility.BaseMainWindow
 
@@ -541,7 +540,7 @@ Partial Public Class MainWindow
             _pipngLabel.ForeColor = Color.Black
             'Overrid_2007/02/27
             If Not _pipingSlantCheck.Checked Then
-                _sdoWrapper.ActivePage.ActionMode = SdoActionModes.None
+                _sdoWrapper.ActivePage.ActionMode = SdoActionModes.選択
             End If
         End If
         _pipingNormalCheck.ResumeLayout()
@@ -565,7 +564,7 @@ Partial Public Class MainWindow
             _slantingpipngLabel.ForeColor = Color.Black
             'Overrid_2007/02/27
             If Not _pipingNormalCheck.Checked Then
-                _sdoWrapper.ActivePage.ActionMode = SdoActionModes.None
+                _sdoWrapper.ActivePage.ActionMode = SdoActionModes.選択
             End If
 
         End If
@@ -599,7 +598,7 @@ Partial Public Class MainWindow
             _wiringEnterCheck.BackColor = Color.White
             _wiringLabel.ForeColor = Color.Black
             If Not _wireAddNameCheck.Checked Then
-                _sdoWrapper.ActivePage.ActionMode = SdoActionModes.None
+                _sdoWrapper.ActivePage.ActionMode = SdoActionModes.選択
             End If
         End If
         _wiringEnterCheck.ResumeLayout()
@@ -619,14 +618,14 @@ Partial Public Class MainWindow
             ' is already checked. This handler then sets ActionMode and InputSubMode itself.
             _wiringEnterCheck.Checked = False
 
-            _sdoWrapper.ActivePage.ActionMode = SdoActionModes.None
+            _sdoWrapper.ActivePage.ActionMode = SdoActionModes.選択
             _sdoWrapper.InputSubMode = InputSubModeTypes.ConstructionMode
 
         Else
 
             _wireAddNameCheck.BackColor = Color.White
             _wireAddNameLabel.ForeColor = Color.Black
-            _sdoWrapper.ActivePage.ActionMode = SdoActionModes.None
+            _sdoWrapper.ActivePage.ActionMode = SdoActionModes.選択
             _sdoWrapper.InputSubMode = InputSubModeTypes.None
         End If
 
@@ -653,7 +652,7 @@ Partial Public Class MainWindow
         Else
             _powerEnterCheck.BackColor = Color.White
             _powerLabel.ForeColor = Color.Black
-            _sdoWrapper.ActivePage.ActionMode = SdoActionModes.None
+            _sdoWrapper.ActivePage.ActionMode = SdoActionModes.選択
         End If
         _powerEnterCheck.ResumeLayout()
         UpdateInputTypeButton()
@@ -667,7 +666,7 @@ Partial Public Class MainWindow
         ' clear raises no event, and the power-wiring box is left as it is.
         Select Case _sdoWrapper.ActivePage.ActionMode
             '　GotFocus時に、アキュームレータ・ジャンパーを選択している場合、入力モードを解除する様に修正（20050727）
-            Case SdoActionModes.InputFittings3, SdoActionModes.InputFittings4
+            Case SdoActionModes.直角ポリライン, SdoActionModes.ポリライン
                 _pipingNormalCheck.Checked = False '2013/04/11
                 _pipingSlantCheck.Checked = False '2013/04/11
 
@@ -741,14 +740,14 @@ Partial Public Class MainWindow
                 'テキスト入力モードであれば、オブジェクトのドラッグ無効
                 If CType(selItem, InputModeTypes) = InputModeTypes.TextBox Then
                     'テキスト入力モードであれば、テキスト入力モードへ変更する
-                    _sdoWrapper.ActivePage.ActionMode = SdoActionModes.TextUpdate
+                    _sdoWrapper.ActivePage.ActionMode = SdoActionModes.テキスト
                     _sdoWrapper.SdoWrapperActionMode = SPGDSSdoWrapper.SdoWrapperActionModeKeys.テキスト入力
                     _sdoWrapper.ActivePage.AutoScroll = False 'システムタブの有効化にてスクロール対応 2012/08/29
                 ElseIf CType(selItem, InputModeTypes) = InputModeTypes.LinkLine Then
                     ' Link lines join systems, so at least two tubing systems are required.
                     ' Otherwise a message is shown and the mode is left unchanged.
                     If _activeSystem.Document.TubingSystems.Count >= 2 Then
-                        _sdoWrapper.ActivePage.ActionMode = SdoActionModes.None
+                        _sdoWrapper.ActivePage.ActionMode = SdoActionModes.選択
                         _sdoWrapper.SdoWrapperActionMode = SPGDSSdoWrapper.SdoWrapperActionModeKeys.リンク入力
                     Else
                         MessageBox.Show(getString("D0001M0031"), "Solvimex Selection Tool", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -843,4 +842,3 @@ Partial Public Class MainWindow
 #End Region
 
 End Class
-End Namespace

@@ -8,7 +8,6 @@ Imports System.Text
 Imports VALVIRIO.SystemDrawing.Model
 Imports VALVIRIO.SystemDrawing.Model.GlobalModule
 
-Namespace Global.Belsara.Win.FixedDesigns
     
     Partial Public Class InstDiaglam
         
@@ -162,12 +161,12 @@ Namespace Global.Belsara.Win.FixedDesigns
             AddHandler Me.NumericUpDown_BGPosY.MouseWheel, AddressOf Me.NumericUD_Mousewheel
             
             'Tag設定
-            Me._lineCheck.Tag = SdoActionModes.Line
-            Me._curveCheck.Tag = SdoActionModes.Curve
-            Me._squareCheck.Tag = SdoActionModes.Square
-            Me._circleCheck.Tag = SdoActionModes.Circle
-            Me._roundCheck.Tag = SdoActionModes.Round
-            Me._textCheck.Tag = SdoActionModes.Text
+            Me._lineCheck.Tag = SdoActionModes.単線
+            Me._curveCheck.Tag = SdoActionModes.スプライン
+            Me._squareCheck.Tag = SdoActionModes.長方形
+            Me._circleCheck.Tag = SdoActionModes.円
+            Me._roundCheck.Tag = SdoActionModes.楕円
+            Me._textCheck.Tag = SdoActionModes.テキスト
             
             'Checkbox制御用
             Me._chkBoxes = New List(Of CheckBox)
@@ -654,4 +653,3 @@ Namespace Global.Belsara.Win.FixedDesigns
         
     End Class
     
-End Namespace

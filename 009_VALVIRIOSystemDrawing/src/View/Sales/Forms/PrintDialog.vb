@@ -6,11 +6,9 @@ Imports C1.Win.C1Report
 Imports C1.Win.C1FlexGrid
 Imports VALVIRIO.SystemDrawing.Model
 
-Namespace View.Sales.Forms
 Partial Public Class PrintDialog
     Inherits DialogBase
 
-    Private _isCheckUseRootNode As Boolean
 
     ''' <summary>
     ''' True only if the node and every ancestor are checked. For example, with a checked root, an
@@ -357,4 +355,3 @@ Public Class OutputTubingSystem
         Return _dispName
     End Function
 End Class
-End Namespace

@@ -1,4 +1,3 @@
-Namespace View.Base._Utility._Forms
 Partial Class PrintHeaderSettingDialog
     Inherits DialogBase
 
@@ -133,4 +132,3 @@ Partial Class PrintHeaderSettingDialog
     Friend WithEvents headerPrintImagePictureBox As System.Windows.Forms.PictureBox
     Friend WithEvents headerImageSearchButton As System.Windows.Forms.Button
 End Class
-End Namespace

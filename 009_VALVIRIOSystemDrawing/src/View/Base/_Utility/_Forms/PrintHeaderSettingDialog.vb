@@ -1,4 +1,3 @@
-Namespace View.Base._Utility._Forms
 ''' <summary>
 ''' Lets the user choose a header image, previews it, and hands the path back through ImagePath.
 ''' ImagePath changes only when OK is pressed.
@@ -179,4 +178,3 @@ Public Class PrintHeaderSettingDialog
 
 
 End Class
-End Namespace

@@ -1,0 +1,613 @@
+Imports Belnedex.DrawingObjects
+Imports VALVIRIO.SystemDrawing.Model
+Imports VALVIRIO.SystemDrawing.Model.GlobalModule
+
+Partial Public Class SPGDSSdoWrapper
+    Inherits SdoWrapperBase
+
+#Region "Delegate"
+
+    '<summary>コンテキストメニューの表示要求</summary>
+    Public Delegate Sub ShowContextMenuEventHandler(ByVal sender As Object, ByVal e As MouseEventArgs)
+
+    '<summary>結果の更新</summary>
+    Public Delegate Sub RefreshResultEventHandler()
+
+    '<summary>ツールボックスの更新</summary>
+    Public Delegate Sub RefreshToolBoxEventHandler()
+
+    '<summary>状態メッセージの更新</summary>
+    Public Delegate Sub RefreshStatusMessageEventHandler(ByVal message As String)
+
+#End Region
+
+#Region "Enum"
+
+    ''' <summary>
+    ''' SDOWrapper用ActionModeKey
+    ''' </summary>
+    Public Enum SdoWrapperActionModeKeys
+        Normal = 1
+        配管径入力
+        配管長入力
+        高低差入力
+        室内アドレス入力
+        テキスト入力
+        リンク入力
+        ガス管弁キット入力
+        EEEバルブ入力
+    End Enum
+
+#End Region
+
+#Region "編集後処理"
+
+    ''' <summary>
+    ''' 編集後処理：更新フラグの立っている情報を更新し、フラグを戻す
+    ''' </summary>
+    ''' <param name="allInputMode">True：配管以外（操作配線、電源配線）の表示も更新する</param>
+    Public Sub AfterEditProcedure(Optional ByVal allInputMode As Boolean = False)
+        If _activeSystem Is Nothing Then
+            Exit Sub
+        End If
+
+        If _refreshBranch Then
+            _activeSystem.RefreshBranch()
+        End If
+        If _refreshConnection Then
+            _activeSystem.Connection.RefreshConnections()
+        End If
+        If _refreshModelName Then
+            _activeSystem.RefreshModelNumbers()
+        End If
+        If _refreshPipingAccessories Then
+            _activeSystem.RefreshPipingAccessories()
+        End If
+        If allInputMode Then
+            _activeSystem.Drawing.RefreshControlWiringDecoration()
+            _activeSystem.Drawing.RefreshPowerSupplyWiringDecoration()
+        End If
+        If _refreshResult Then
+            _activeSystem.Calculation()
+            _activeSystem.Drawing.RefreshInformationLayer()
+        End If
+        If _refreshErrorList Then
+            _activeSystem.ErrorCheck()
+        End If
+        If _refreshResult Then
+            RaiseEvent RefreshResult()
+        End If
+
+        SetRefreshFlg_All(False)
+    End Sub
+
+    ''' <summary>コピー、切り取りボタンの有効／無効を選択状態に合わせる</summary>
+    Public Sub SetCanCopy()
+        Dim isEnable As Boolean = _sdoActivePage IsNot Nothing AndAlso _sdoActivePage.CanCopy
+        _root.MainWindow._copyRibbonButton.Enabled = isEnable
+        _root.MainWindow._cutRibbonButton.Enabled = isEnable
+    End Sub
+
+    ''' <summary>元に戻す、やり直しボタンの有効／無効をページに合わせる</summary>
+    Private Sub SetUndoRedoEnabled()
+        _root.MainWindow._undoRibbonButton.Enabled = _sdoActivePage.CanUndo
+        _root.MainWindow._redoRibbonButton.Enabled = _sdoActivePage.CanRedo
+    End Sub
+
+    ''' <summary>
+    ''' 選択中のユニット情報をユニットプロパティ表と付属品表に表示する
+    ''' </summary>
+    ''' <param name="shape">省略時は選択中の先頭の図形</param>
+    Public Sub printSelectedUnitInfos(ByVal shape As SdoShape)
+        If _activeSystem Is Nothing OrElse _sdoActivePage Is Nothing Then
+            Exit Sub
+        End If
+        If shape Is Nothing AndAlso _sdoActivePage.Selection.Count > 0 Then
+            shape = _sdoActivePage.Selection.ItemAt(0)
+        End If
+        With _root.MainWindow
+            UnitPropertiesCreator.RefreshSystemInformation(shape, _activeSystem, ._unitPropertiesFlexGrid, _root.AppConfig.FirstRegiron)
+            AccessoriesCreator.RefreshSystemInformation(_activeSystem, ._accessoriesFlexGrid, shape)
+        End With
+    End Sub
+
+    ''' <summary>系統タブ切替前：編集中の入力を閉じる</summary>
+    Public Sub BeforTabChange()
+        HidePipeDiameterEditPanel(0)
+        EditTubingTextBoxUIDispose()
+        If _toolTip IsNot Nothing AndAlso _sdoActivePage IsNot Nothing Then
+            _toolTip.Hide(_sdoActivePage.Window)
+            _toolTip.Tag = Nothing
+        End If
+    End Sub
+
+#End Region
+
+#Region "入力モード"
+
+    ''' <summary>
+    ''' 配管／配線の入力モードを開始する
+    ''' </summary>
+    ''' <param name="mode">配管（水平垂直）は直角ポリライン、斜め配管と配線はポリライン</param>
+    Public Sub StartEditPipeMode(ByVal mode As InputModeTypes)
+        If _sdoActivePage Is Nothing Then
+            Exit Sub
+        End If
+        clearGuideShape()
+        Select Case mode
+            Case InputModeTypes.Pipings, InputModeTypes.Piping, InputModeTypes.InputTubing
+                _sdoActivePage.ActionMode = SdoActionModes.直角ポリライン
+            Case Else
+                _sdoActivePage.ActionMode = SdoActionModes.ポリライン
+        End Select
+    End Sub
+
+#End Region
+
+#Region "画像名"
+
+    Private Function getOutdoorUnitImageName(ByVal master As FixedOutdoorUnit) As String
+        Return master.ImageViewName(_root.ActiveDocument.Properties.ShowTopView)
+    End Function
+
+    Private Function getOutdoorUnitImageName(ByVal master As FixedSystemDivision) As String
+        Return master.ImageViewName(_root.ActiveDocument.Properties.ShowTopView)
+    End Function
+
+    Private Function getIndoorUnitImageName(ByVal master As FixedIndoorUnit) As String
+        Return master.ImageViewName(_root.ActiveDocument.Properties.ShowTopView)
+    End Function
+
+    Private Function getVentilatorImageName(ByVal master As FixedVentilator) As String
+        Return master.ImageViewName(_root.ActiveDocument.Properties.ShowTopView)
+    End Function
+
+    Private Function getERVKitImageName(ByVal master As FixedERVKit) As String
+        Return master.ImageViewName(_root.ActiveDocument.Properties.ShowTopView)
+    End Function
+
+    ''' <summary>
+    ''' ユニット表示（上面図／側面図）の切替：系統のユニット画像を描き直す
+    ''' </summary>
+    ''' <param name="ts">省略（Nothing）時はアクティブ系統</param>
+    Public Sub ChangedUnitView(ByVal ts As TubingSystem)
+        If ts Is Nothing Then
+            ts = _activeSystem
+        End If
+        If ts Is Nothing Then
+            Exit Sub
+        End If
+        For Each ou As OutdoorUnit In ts.OutdoorUnits
+            If ou.Shape IsNot Nothing AndAlso ou.Master IsNot Nothing Then
+                RefreshImageShapeImageOutdoorUnit(ou.Shape, getOutdoorUnitImageName(ou.Master), ts.OutdoorUnitZoom)
+            End If
+        Next
+        For Each iu As IndoorUnit In ts.IndoorUnits
+            If iu.Shape IsNot Nothing AndAlso iu.Master(False) IsNot Nothing Then
+                RefreshImageShapeImage(iu.Shape, getIndoorUnitImageName(iu.Master(False)), ts.IndoorUnitZoom)
+            End If
+        Next
+        For Each vent As Ventilator In ts.Ventilators
+            If vent.Shape IsNot Nothing AndAlso vent.Master IsNot Nothing Then
+                RefreshImageShapeImage(vent.Shape, getVentilatorImageName(vent.Master), ts.IndoorUnitZoom)
+            End If
+        Next
+        RefreshEERVKitView(ts)
+    End Sub
+
+    ''' <summary>
+    ''' カスタム組み合せ描画：図形の無いユニットを配置する（室外機は上段、室内機はその下段に200間隔）
+    ''' </summary>
+    Public Sub DrawCombinationCustom()
+        If _activeSystem Is Nothing Then
+            Exit Sub
+        End If
+        Dim pin As New SdoPoint(100, 100)
+        For Each ou As OutdoorUnit In _activeSystem.OutdoorUnits
+            If ou.Shape Is Nothing AndAlso ou.Master IsNot Nothing Then
+                Dim ouShape As SdoImageShape = _activeSystem.SpgAddSdoImageShape(_activeSystem.SdoPage.Shapes, pin, getOutdoorUnitImageName(ou.Master), ObjectTypeKeys.室外機, ReservedLayerKeys.Unit, False)
+                ou.Shape = ouShape
+                ouShape.Tag = ou
+                pin = New SdoPoint(pin.X + 200, pin.Y)
+            End If
+        Next
+        pin = New SdoPoint(100, 300)
+        For Each iu As IndoorUnit In _activeSystem.IndoorUnits
+            If iu.Shape Is Nothing AndAlso iu.Master(False) IsNot Nothing Then
+                Dim iuShape As SdoImageShape = _activeSystem.SpgAddSdoImageShape(_activeSystem.SdoPage.Shapes, pin, getIndoorUnitImageName(iu.Master(False)), ObjectTypeKeys.室内機, ReservedLayerKeys.Unit, iu.IsFlexAirStand)
+                iu.Shape = iuShape
+                iuShape.Tag = iu
+                pin = New SdoPoint(pin.X + 200, pin.Y)
+            End If
+        Next
+    End Sub
+
+#End Region
+
+#Region "機種変更"
+
+    ''' <summary>選択中の先頭の図形で、Tagが指定の型のもの（無ければNothing）</summary>
+    Private Function GetSelectedItem(Of T As Class)() As T
+        For Each shape As SdoShape In _sdoActivePage.Selection
+            If TypeOf shape.Tag Is T Then
+                Return CType(shape.Tag, T)
+            End If
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>機種変更後の更新：全情報を更新して描き直す</summary>
+    Private Sub AfterChangeModel()
+        SetRefreshFlg_All(True)
+        AfterEditProcedure(False)
+        _sdoActivePage.Draw()
+    End Sub
+
+    ''' <summary>室外機の機種変更</summary>
+    ''' <param name="targetUnit">省略（Nothing）時は選択中の室外機</param>
+    Public Sub ChengeOutdoorUnitModel(ByVal changeData As FixedOutdoorUnit, ByVal targetUnit As OutdoorUnit)
+        If targetUnit Is Nothing Then
+            targetUnit = GetSelectedItem(Of OutdoorUnit)()
+        End If
+        If targetUnit Is Nothing Then
+            Exit Sub
+        End If
+        targetUnit.Master = changeData
+        targetUnit.MasterDivision = changeData.Division
+        If targetUnit.Shape IsNot Nothing Then
+            RefreshImageShapeImageOutdoorUnit(targetUnit.Shape, getOutdoorUnitImageName(changeData), _activeSystem.OutdoorUnitZoom)
+        End If
+        AfterChangeModel()
+    End Sub
+
+    ''' <summary>選択中の室内機の機種変更</summary>
+    Public Sub ChengeIndoorUnitModel(ByVal changeData As FixedIndoorUnit)
+        Dim targetUnit As IndoorUnit = GetSelectedItem(Of IndoorUnit)()
+        If targetUnit Is Nothing Then
+            Exit Sub
+        End If
+        targetUnit.MasterDivision = changeData.Division
+        targetUnit.Master(True) = changeData
+        If targetUnit.Shape IsNot Nothing Then
+            RefreshImageShapeImage(targetUnit.Shape, getIndoorUnitImageName(changeData), _activeSystem.IndoorUnitZoom)
+        End If
+        AfterChangeModel()
+    End Sub
+
+    ''' <summary>選択中の全熱交換ユニットの機種変更</summary>
+    Public Sub ChengeVentilatorModel(ByVal changeData As FixedVentilator)
+        Dim targetUnit As Ventilator = GetSelectedItem(Of Ventilator)()
+        If targetUnit Is Nothing Then
+            Exit Sub
+        End If
+        targetUnit.MasterDivision = changeData.Division
+        targetUnit.Master = changeData
+        If targetUnit.Shape IsNot Nothing Then
+            RefreshImageShapeImage(targetUnit.Shape, getVentilatorImageName(changeData), _activeSystem.IndoorUnitZoom)
+        End If
+        AfterChangeModel()
+    End Sub
+
+    ''' <summary>選択中のERVキットの機種変更</summary>
+    Public Sub ChengeERVKitModel(ByVal changeData As FixedERVKit)
+        Dim targetKit As ERVKit = GetSelectedItem(Of ERVKit)()
+        If targetKit Is Nothing Then
+            Exit Sub
+        End If
+        targetKit.MasterDivision = changeData.Division
+        targetKit.Master = changeData
+        If targetKit.Shape IsNot Nothing Then
+            RefreshImageShapeImage(targetKit.Shape, getERVKitImageName(changeData), _activeSystem.IndoorUnitZoom)
+        End If
+        AfterChangeModel()
+    End Sub
+
+#End Region
+
+#Region "Page events"
+
+    ''' <summary>ページのZoom変更をそのまま通知する</summary>
+    Private Sub _sdoActivePage_ZoomChanged(ByVal sender As Object, ByVal e As EventArgs) Handles _sdoActivePage.ZoomChanged
+        RaiseEvent ZoomChanged(sender, e)
+    End Sub
+
+    ''' <summary>右ボタンを離したらコンテキストメニューの表示を要求する</summary>
+    Private Sub _sdoActivePage_MouseUp(ByVal sender As Object, ByVal e As SdoMouseEventArgs) Handles _sdoActivePage.MouseUp
+        If e.Button = MouseButtons.Right Then
+            RaiseEvent ShowContextMenu(sender, e)
+        End If
+    End Sub
+
+    ''' <summary>座標の補正（自動配管と同じ規則）</summary>
+    Private Function GetCorrectedPoint(ByVal pt As SdoPoint, Optional ByVal targetBranch As Object = Nothing) As SdoPoint
+        Return New AutoTubing(_activeSystem).GetCorrectedPoint(pt, targetBranch)
+    End Function
+
+#End Region
+
+#Region "Drag Drop"
+
+    ''' <summary>
+    ''' Drag Drop開始：ツールボックスの項目から配置する図形を作り、ページをドロップ可能にする
+    ''' </summary>
+    ''' <param name="baseObject">ツールボックス項目のTag</param>
+    Public Sub StartDragDropMode(ByVal baseObject As Object)
+        If _sdoActivePage Is Nothing OrElse _activeSystem Is Nothing Then
+            Exit Sub
+        End If
+
+        Dim imageName As String = String.Empty
+        Dim objectType As ObjectTypeKeys = GlobalModule.GetObjectType(baseObject)
+        Dim isFlexAirStand As Boolean = False
+        If TypeOf baseObject Is FixedOutdoorUnit Then
+            imageName = getOutdoorUnitImageName(CType(baseObject, FixedOutdoorUnit))
+            objectType = ObjectTypeKeys.室外機
+        ElseIf TypeOf baseObject Is FixedIndoorUnit Then
+            imageName = getIndoorUnitImageName(CType(baseObject, FixedIndoorUnit))
+            objectType = ObjectTypeKeys.室内機
+        ElseIf TypeOf baseObject Is FixedVentilator Then
+            imageName = getVentilatorImageName(CType(baseObject, FixedVentilator))
+            objectType = ObjectTypeKeys.全熱交換ユニット
+        ElseIf TypeOf baseObject Is FixedERVKit Then
+            imageName = getERVKitImageName(CType(baseObject, FixedERVKit))
+            objectType = ObjectTypeKeys.ERVKit
+        End If
+
+        Dim shapes As New SdoShapeCollection(Nothing)
+        Dim shape As SdoImageShape = _activeSystem.SpgAddSdoImageShape(shapes, New SdoPoint(0, 0), imageName, objectType, ReservedLayerKeys.Unit, isFlexAirStand)
+        shape.Tag = baseObject
+
+        If _sdoActivePage.Selection.Count > 0 Then
+            _sdoActivePage.Selection.Clear()
+            _sdoActivePage.Draw()
+        End If
+        _activeDragShapes = New SdoShapeCollection(shapes.Page)
+        _activeDragShapes.Import(shapes)
+
+        ' DrawModeCustomShapeUniqueNameをToolBoxInputに設定
+        _sdoActivePage.OperationModeCustomShapeUniqueName = ToolBoxDropMode
+
+        ' マウス入力モードを設定
+        _sdoActivePage.ActionMode = SdoActionModes.選択
+
+        ' Drop対象のコントロール
+        _windowClientForDrop = _sdoActivePage.WindowClient
+
+        ' ドロップを許可
+        _windowClientForDrop.AllowDrop = True
+    End Sub
+
+    ''' <summary>Drag Drop終了</summary>
+    Public Sub EndDragDropMode()
+        _activeDragShapes = Nothing
+
+        If _sdoActivePage IsNot Nothing Then
+            ' DrawModeCustomShapeUniqueNameをClear
+            _sdoActivePage.OperationModeCustomShapeUniqueName = ""
+            _sdoActivePage.ActionMode = SdoActionModes.選択
+        End If
+
+        If _windowClientForDrop IsNot Nothing Then
+            _windowClientForDrop.AllowDrop = False
+            _windowClientForDrop = Nothing
+        End If
+    End Sub
+
+    ''' <summary>ガイドシェイプの消去</summary>
+    Public Sub clearGuideShape()
+        If _guideShape IsNot Nothing Then
+            If _sdoActivePage.Selection.Contains(_guideShape.Key) Then
+                _sdoActivePage.Selection.Remove(_guideShape)
+            End If
+            _sdoActivePage.Shapes.Remove(_guideShape, True)
+            _guideShape = Nothing
+        End If
+    End Sub
+
+    ''' <summary>ドラッグ中のツールボックス項目（ListViewItemのTag）</summary>
+    Private Function GetDragObject(ByVal e As DragEventArgs) As Object
+        If e.Data.GetDataPresent(GetType(ListViewItem)) Then
+            Return CType(e.Data.GetData(GetType(ListViewItem)), ListViewItem).Tag
+        End If
+        Return Nothing
+    End Function
+
+    Private Sub _windowClientForDrop_DragEnter(ByVal sender As Object, ByVal e As DragEventArgs) Handles _windowClientForDrop.DragEnter
+        If _sdoActivePage.OperationModeCustomShapeUniqueName = ToolBoxDropMode AndAlso GetDragObject(e) IsNot Nothing Then
+            e.Effect = DragDropEffects.Move
+        End If
+    End Sub
+
+    Private Sub _windowClientForDrop_DragOver(ByVal sender As Object, ByVal e As DragEventArgs) Handles _windowClientForDrop.DragOver
+        If _sdoActivePage.OperationModeCustomShapeUniqueName = ToolBoxDropMode Then
+            Dim obj As Object = GetDragObject(e)
+            If obj IsNot Nothing Then
+                Dim worldPt As SdoPoint = _sdoActivePage.ScreenDevice.GetWorldPoint(_windowClientForDrop.PointToClient(New Point(e.X, e.Y)))
+                ' ガイドを描き、配置できるかを判定する
+                If DrawDropGuide(obj, worldPt, True) Then
+                    e.Effect = DragDropEffects.Move
+                Else
+                    e.Effect = DragDropEffects.None
+                End If
+                _sdoActivePage.Draw()
+            End If
+        End If
+    End Sub
+
+    Private Sub _windowClientForDrop_DragDrop(ByVal sender As Object, ByVal e As DragEventArgs) Handles _windowClientForDrop.DragDrop
+        ' ガイドシェイプ消去
+        clearGuideShape()
+
+        If _activeDragShapes Is Nothing OrElse _activeDragShapes.Count = 0 Then
+            Exit Sub
+        End If
+
+        ' マウス座標を取得
+        Dim worldPt As SdoPoint = _sdoActivePage.ScreenDevice.GetWorldPoint(_windowClientForDrop.PointToClient(New Point(e.X, e.Y)))
+
+        Dim sourceShapeList As New SdoShapeList
+        For Each sp As SdoShape In _activeDragShapes
+            sourceShapeList.Add(sp)
+        Next
+        Dim pasteLayerList As New List(Of SdoLayer)
+        Dim pasteShapeList As New SdoShapeList
+        Dim undoAction As SdoUndoBuffer = _sdoActivePage.UndoBuffers.Create()
+
+        ' ドロップ位置に貼り付ける（ShapeAddingで系統のユニットになる）
+        If _sdoActivePage.PasteActionSub(sourceShapeList, worldPt, 1, 1, 0, 0, undoAction, "New", pasteLayerList, pasteShapeList) IsNot Nothing Then
+            _sdoActivePage.UndoBuffers.Add(undoAction)
+            _sdoActivePage.OnShapeAdded(New SdoShapesEventArgs(ShapeEventActionTypes.Paste, undoAction, pasteShapeList, Nothing))
+            SetRefreshFlg_All(True)
+            AfterEditProcedure(False)
+            SetUndoRedoEnabled()
+        End If
+
+        _sdoActivePage.Draw()
+    End Sub
+
+#End Region
+
+#Region "ToolTip"
+
+    ''' <summary>OwnerDrawのツールチップの大きさ：文字列に余白を加える</summary>
+    Private Sub _toolTip_Popup(ByVal sender As Object, ByVal e As PopupEventArgs) Handles _toolTip.Popup
+        If Not _toolTip.OwnerDraw Then
+            Exit Sub
+        End If
+        Dim textSize As Size = TextRenderer.MeasureText(_toolTipText, SystemFonts.StatusFont)
+        e.ToolTipSize = New Size(textSize.Width + CInt(_tooltipMarginH), textSize.Height + CInt(_tooltipMarginV) * 2)
+    End Sub
+
+    ''' <summary>OwnerDrawのツールチップの描画</summary>
+    Private Sub _toolTip_Draw(ByVal sender As Object, ByVal e As DrawToolTipEventArgs) Handles _toolTip.Draw
+        e.DrawBackground()
+        e.DrawBorder()
+        Using brush As New SolidBrush(SystemColors.InfoText)
+            e.Graphics.DrawString(e.ToolTipText, e.Font, brush, _tooltipMarginH / 2, _tooltipMarginV)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' 指定レイヤー以外で、指定位置にある図形を返す（無ければNothing）
+    ''' </summary>
+    Private Function SearchOtherThanSpecifiedLayer(ByVal page As SdoPage, ByVal searchPt As SdoPoint, ByVal layerKey As ReservedLayerKeys) As SdoShape
+        Dim excludedLayerKey As Integer = _activeSystem.ConvertToActiveFloorLayerKey(CInt(layerKey))
+        Dim shape As SdoShape = page.Shapes.Search(searchPt)
+        While shape IsNot Nothing AndAlso shape.LayerKey = excludedLayerKey
+            shape = page.Shapes.Search(searchPt, shape)
+        End While
+        Return shape
+    End Function
+
+#End Region
+
+#Region "Scroll"
+
+    ''' <summary>スクロール中は配管径の入力とツールチップを閉じる</summary>
+    Private Sub _windowHScrollbar_Scroll(ByVal sender As Object, ByVal e As ScrollEventArgs) Handles _windowHScrollbar.Scroll
+        WindowScrolled(e)
+    End Sub
+
+    Private Sub _windowVScrollbar_Scroll(ByVal sender As Object, ByVal e As ScrollEventArgs) Handles _windowVScrollbar.Scroll
+        WindowScrolled(e)
+    End Sub
+
+    Private Sub WindowScrolled(ByVal e As ScrollEventArgs)
+        ' A Scroll that does not change the value is ignored.
+        If e.OldValue = e.NewValue Then
+            Exit Sub
+        End If
+        HidePipeDiameterEditPanel(0)
+        EditTubingTextBoxUIDispose()
+        If _toolTip IsNot Nothing Then
+            _toolTip.Hide(_sdoActivePage.Window)
+            _toolTip.Tag = Nothing
+        End If
+    End Sub
+
+#End Region
+
+#Region "配管径入力"
+
+    ''' <summary>
+    ''' 配管径の入力：配管の中間点に数値入力を出す（液管径）
+    ''' </summary>
+    ''' <param name="shape">配管図形</param>
+    Public Sub EditTubingDiameter(ByVal shape As SdoShape)
+        Dim tubeItem As Tube = TryCast(shape.Tag, Tube)
+        If tubeItem Is Nothing OrElse tubeItem.BasePipes Is Nothing Then
+            Exit Sub
+        End If
+        EditTubingTextBoxUIDispose()
+
+        Dim halfPoint As SdoPoint = GetSdoPolylineHalfPoint(shape)
+        _textBox = New NumericUpDown
+        _textBox.DecimalPlaces = 2
+        _textBox.Maximum = Decimal.MaxValue
+        _textBox.Value = tubeItem.BasePipes.Liquid
+        _textBox.Tag = tubeItem
+        _textBox.Location = _sdoActivePage.ScreenDevice.GetDevicePoint(halfPoint.X, halfPoint.Y)
+        _sdoActivePage.WindowClient.Controls.Add(_textBox)
+        _textBox.Focus()
+    End Sub
+
+    ''' <summary>配管径入力を閉じる</summary>
+    Public Sub EditTubingTextBoxUIDispose()
+        If _textBox IsNot Nothing Then
+            ' Tagを外しておくと、破棄中のValidatedでは何も変わらない
+            _textBox.Tag = Nothing
+            _textBox.Dispose()
+            _textBox = Nothing
+        End If
+    End Sub
+
+    ''' <summary>配管径入力の表示（数値入力、分岐選択）を隠す</summary>
+    Public Sub HidePipeDiameterEditPanel(ByVal mode As Integer)
+        If _textBox IsNot Nothing Then
+            _textBox.Visible = False
+        End If
+        If _selectBranchBox IsNot Nothing Then
+            _selectBranchBox.Visible = False
+        End If
+    End Sub
+
+    Private Sub _textBox_GotFocus(ByVal sender As Object, ByVal e As EventArgs) Handles _textBox.GotFocus
+        _textBox.Select(0, _textBox.Text.Length)
+    End Sub
+
+    Private Sub _textBox_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles _textBox.KeyDown
+        Select Case e.KeyCode
+            Case Keys.Enter
+                ' Enterで確定する（フォーカス移動時と同じ）
+                _textBox_Validated(sender, EventArgs.Empty)
+            Case Keys.Escape
+                EditTubingTextBoxUIDispose()
+        End Select
+    End Sub
+
+    Private Sub _textBox_KeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs) Handles _textBox.KeyPress
+        ' EnterとEscapeはKeyDownで処理済み（警告音を出さない）
+        If e.KeyChar = ChrW(Keys.Enter) OrElse e.KeyChar = ChrW(Keys.Escape) Then
+            e.Handled = True
+        End If
+    End Sub
+
+    Private Sub _textBox_Validated(ByVal sender As Object, ByVal e As EventArgs) Handles _textBox.Validated
+        Dim tubeItem As Tube = TryCast(_textBox.Tag, Tube)
+        If tubeItem IsNot Nothing AndAlso tubeItem.BasePipes.Liquid <> _textBox.Value Then
+            tubeItem.BasePipes.Liquid = _textBox.Value
+            tubeItem.Renewal_ManualSized = True
+            _refreshModelName = True
+            _refreshResult = True
+            _refreshErrorList = True
+            AfterEditProcedure(False)
+        End If
+        EditTubingTextBoxUIDispose()
+        If _sdoActivePage IsNot Nothing Then
+            _sdoActivePage.Draw()
+        End If
+    End Sub
+
+#End Region
+
+End Class
