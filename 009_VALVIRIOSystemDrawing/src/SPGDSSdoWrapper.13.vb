@@ -323,6 +323,42 @@ Partial Public Class SPGDSSdoWrapper
         Return New AutoTubing(_activeSystem).GetCorrectedPoint(pt, targetBranch)
     End Function
 
+    ''' <summary>折線の頂点を補正座標（グリッド）に合わせる</summary>
+    Private Sub GridSnapPolyLine(ByVal shape As SdoShape)
+        For i As Integer = 0 To shape.Vertexes.Count - 1
+            shape.Vertexes.Item(i) = GetCorrectedPoint(shape.Vertexes.Item(i))
+        Next
+        shape.Refresh()
+    End Sub
+
+    ''' <summary>
+    ''' 新しく描いたテキストの入力：コメントのプロパティ画面（新規モード）で入力し、OKならTrue
+    ''' </summary>
+    Private Function EditFreeText(ByVal pin As SdoPoint, ByVal textShape As SdoTextShape) As Boolean
+        Using dlg As New TextProperty(_root)
+            If dlg.ShowDialog(_root.MainWindow) = DialogResult.OK Then
+                dlg.RefrectionData(textShape)
+                Return True
+            End If
+        End Using
+        Return False
+    End Function
+
+    ''' <summary>系統の室外機、室内機の図形が全て一覧にあればTrue</summary>
+    Private Function AllUnitSelected(ByVal shapeList As SdoShapeList) As Boolean
+        For Each ou As OutdoorUnit In _activeSystem.OutdoorUnits
+            If ou.Shape IsNot Nothing AndAlso Not shapeList.Contains(ou.Shape) Then
+                Return False
+            End If
+        Next
+        For Each iu As IndoorUnit In _activeSystem.IndoorUnits
+            If iu.Shape IsNot Nothing AndAlso Not shapeList.Contains(iu.Shape) Then
+                Return False
+            End If
+        Next
+        Return True
+    End Function
+
 #End Region
 
 #Region "Drag Drop"
@@ -345,6 +381,7 @@ Partial Public Class SPGDSSdoWrapper
         ElseIf TypeOf baseObject Is FixedIndoorUnit Then
             imageName = getIndoorUnitImageName(CType(baseObject, FixedIndoorUnit))
             objectType = ObjectTypeKeys.室内機
+            isFlexAirStand = CType(baseObject, FixedIndoorUnit).IsFlexAirStand
         ElseIf TypeOf baseObject Is FixedVentilator Then
             imageName = getVentilatorImageName(CType(baseObject, FixedVentilator))
             objectType = ObjectTypeKeys.全熱交換ユニット

@@ -234,9 +234,9 @@ Public Class Root
             If LicenseManager.UserConfig.TestDataFlg = ST.Common.TestDataClass.TestData.IS_TEST_USE Then
                 Dim tg As Model.FixedDatas.DataType
                 ' If the data-type file content does not parse, the target data type falls back to
-                ' Default.
+                ' Production.
                 If [Enum].TryParse(Of Model.FixedDatas.DataType)(MultiLanguageUtility.ResourceUtility.GetInstance.ReadDataTypeFile(AppDeclare.UserDataDirectory.ToString()), tg) = False Then
-                    tg = Model.FixedDatas.DataType.Default
+                    tg = Model.FixedDatas.DataType.Production
                 End If
                 FixedDatas.TargetDataType = tg
             End If

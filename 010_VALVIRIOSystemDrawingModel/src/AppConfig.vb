@@ -6,7 +6,7 @@ Imports System.Windows.Forms
 Imports System.Xml
 
 Imports MELRERO.Common
-Imports MELRERO.Common.AppDeclare
+Imports ST.Common.AppDeclare
 
 Imports Belnedex.CadDrawing
 Imports Belnedex.DrawingObjects
@@ -469,7 +469,7 @@ ByRef np As IntPtr) As Integer
     ''' an existing object rather than create one. A failing parse, such as a malformed colour
     ''' or a malformed decimal, makes the constructor throw.
     ''' </summary>
-    Public Sub New(ByVal appDeclare As MELRERO.Common.AppDeclare)
+    Public Sub New(ByVal appDeclare As ST.Common.AppDeclare)
         Dim culture = CultureInfo.CurrentCulture
         ' All Decimal.Parse, CDec and ToString calls in the load methods follow the current
         ' culture. Pinning it to ja-JP makes the file use the same number format on every
@@ -515,10 +515,10 @@ ByRef np As IntPtr) As Integer
             ' The picture folder is only composed here. It is under LocalApplicationData, not
             ' next to the config file, and is not created here.
             PicturePath = System.Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData)
-            PicturePath = IO.Path.Combine(PicturePath, MELRERO.Common.AppDeclare.Constants.CompanyName,
-                                             MELRERO.Common.AppDeclare.Constants.ApplicationSeriesName)
-            PicturePath = IO.Path.Combine(PicturePath, MELRERO.Common.AppDeclare.Constants.UserDataDirectory,
-                                             MELRERO.Common.AppDeclare.Constants.PictureDirectory)
+            PicturePath = IO.Path.Combine(PicturePath, ST.Common.AppDeclare.Constants.CompanyName,
+                                             ST.Common.AppDeclare.Constants.ApplicationSeriesName)
+            PicturePath = IO.Path.Combine(PicturePath, ST.Common.AppDeclare.Constants.UserDataDirectory,
+                                             ST.Common.AppDeclare.Constants.PictureDirectory)
 
 
 
@@ -612,7 +612,7 @@ ByRef np As IntPtr) As Integer
         Get
             ' Stored as the integer text of the enum under GeneralOption, and read straight
             ' from the document on each access. It defaults to 50 Hz.
-            Return CInt(_configFile.GetValue(GeneralOptionNames.Key, GeneralOptionNames.DefaultFrequencyValue, CInt(FrequencyKeys.freq50Hz).ToString))
+            Return CInt(_configFile.GetValue(GeneralOptionNames.Key, GeneralOptionNames.DefaultFrequencyValue, CInt(FrequencyKeys.Hz50).ToString))
         End Get
         Set(ByVal value As FrequencyKeys)
             _configFile.SetValue(GeneralOptionNames.Key, GeneralOptionNames.DefaultFrequencyValue, CInt(value).ToString)
@@ -1846,7 +1846,7 @@ ByRef np As IntPtr) As Integer
         ' The value comes from SelectionToolSetting but goes through the DefaultFrequency
         ' setter, which stores it under GeneralOption. SetTCATOptions writes it back to
         ' SelectionToolSetting, so the two copies stay equal.
-        DefaultFrequency = CType(_configFile.GetValue(TCToolSettingNames.Key, TCToolSettingNames.Frequency, CInt(FrequencyKeys.freq50Hz)), FrequencyKeys)
+        DefaultFrequency = CType(_configFile.GetValue(TCToolSettingNames.Key, TCToolSettingNames.Frequency, CInt(FrequencyKeys.Hz50)), FrequencyKeys)
         DefaultProDuct = CType(_configFile.GetValue(TCToolSettingNames.Key, TCToolSettingNames.Product, CInt(ProductEnum.None)), ProductEnum)
         DefaultSystem = CType(_configFile.GetValue(TCToolSettingNames.Key, TCToolSettingNames.SystemType, CInt(SystemTypeKeys.None)), SystemTypeKeys)
 

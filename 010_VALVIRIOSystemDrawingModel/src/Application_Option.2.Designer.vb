@@ -1,5 +1,5 @@
 Partial Class Application_Option
-    Inherits Belnedex.Forms.DialogBaseBase
+    Inherits DialogBaseBase
 
     Friend WithEvents _langSelectTabPage As System.Windows.Forms.TabPage
     Friend WithEvents _appSettingTabPage As System.Windows.Forms.TabPage

@@ -176,7 +176,7 @@ Partial Public Class Application_Option
                 Case Else
                     For Each iu As IndoorUnit In ts.IndoorUnits
                         '室内機にリモコンが接続されていて、代表的な
-                        If iu.RemoteControllers.Count > 0 AndAlso iu.Item(False) IsNot Nothing AndAlso iu.MasterDivision IsNot Nothing Then
+                        If iu.RemoteControllers.Count > 0 AndAlso iu.Master(False) IsNot Nothing AndAlso iu.MasterDivision IsNot Nothing Then
                             '代表系統がMRCより新しい使用可能バージョンの操作パネルに対応する場合、置き換える
                             Dim newRmcon As FixedRemoteController = iu.GetUsableRMC(mRemocon)
 

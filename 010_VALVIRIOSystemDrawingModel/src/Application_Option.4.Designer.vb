@@ -19,7 +19,7 @@ Partial Class Application_Option
         End Get
     End Property
 
-    Public Sub New(tabIndex As Integer, appDeclare As MELRERO.Common.AppDeclare, sourceAppConfig As AppConfig, document As Document, licenseManager As MELRERO.Common.LicenseManager)
+    Public Sub New(tabIndex As Integer, appDeclare As ST.Common.AppDeclare, sourceAppConfig As AppConfig, document As Document, licenseManager As ST.Common.LicenseManager)
         _userRegionDataDirectory = ""
         _userDataDirectory = ""
         _cycleType = CycleTypeKey.Only50
@@ -52,7 +52,7 @@ Partial Class Application_Option
         InitializeComponent()
         System.Windows.Forms.Cursor.Current = Cursors.Default
 
-        _document = document
+        CurrentDocument = document
         _licenseManager = licenseManager
         MyBase.StartPosition = FormStartPosition.CenterParent
         _onlySeparateDraw = True
@@ -134,12 +134,12 @@ Partial Class Application_Option
         _calcSub = New CalcTemperature(sourceAppConfig)
         _languageSelect.Enabled = True
 
-        If licenseManager.UserConfig.Authority = MELRERO.Common.AppDeclare.OperationModes.MasterMaintenance Then
+        If licenseManager.UserConfig.Authority = ST.Common.AppDeclare.OperationModes.MasterMaintenance Then
             _isMasterMaintener = True
         End If
 
         If _isMasterMaintener AndAlso licenseManager.UserConfig.TestDataFlg = 1 Then
-            If New MELRERO.Common.MasterDataTypeClass(appDeclare).ContainsDataType(False) Then
+            If New ST.Common.MasterDataTypeClass(appDeclare).ContainsDataType(False) Then
                 If Not [Enum].TryParse(Of MultiLanguageUtility.ResourceUtility.DataType)(MultiLanguageUtility.ResourceUtility.GetInstance().ReadDataTypeFile(appDeclare.UserDataDirectory.ToString()), _dataType) Then
                     _dataType = MultiLanguageUtility.ResourceUtility.DataType.Production
                 End If
@@ -344,7 +344,7 @@ Partial Class Application_Option
                         _r32Radio.Checked = True
                 End Select
                 Select Case _sourceAppConfig.AcPowerPhase
-                    Case GlobalModule.PhaseKeys.ThreePhase
+                    Case GlobalModule.PhaseKeys.TriplePhase
                         _threePhaseRadio.Checked = True
                     Case GlobalModule.PhaseKeys.SinglePhase
                         _singlePhaseRadio.Checked = True

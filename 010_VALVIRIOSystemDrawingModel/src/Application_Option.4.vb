@@ -98,11 +98,11 @@ Partial Public Class Application_Option
         Dim r410_kg As Decimal = 0
         Dim r32_kg As Decimal = 0
         ' A missing default key leaves that value at 0.
-        If DefaultValues.ContainsKey(DefaultValueKeys.R410A_Density) Then
-            r410_kg = DefaultValues.Item(DefaultValueKeys.R410A_Density).Value
+        If DefaultValues.ContainsKey(DefaultValueKeys.LimitDensity) Then
+            r410_kg = DefaultValues.Item(DefaultValueKeys.LimitDensity).Value
         End If
-        If DefaultValues.ContainsKey(DefaultValueKeys.R32_Density) Then
-            r32_kg = DefaultValues.Item(DefaultValueKeys.R32_Density).Value
+        If DefaultValues.ContainsKey(DefaultValueKeys.LimitDensityR32) Then
+            r32_kg = DefaultValues.Item(DefaultValueKeys.LimitDensityR32).Value
         End If
         ' Grid cell (10, 1) holds the density unit. Any text other than "kg/m³" converts the
         ' defaults to lb/ft³.

@@ -198,7 +198,7 @@ Partial Public Class Application_Option
     '''   UT メンテナンス.2021/08/02 
     ''' </summary>
     ''' <remarks></remarks>
-    Private _licenseManager As LicenseManager
+    Private _licenseManager As ST.Common.LicenseManager
 
     ''' <summary>
     '''   UT メンテナンス.2021/08/02 

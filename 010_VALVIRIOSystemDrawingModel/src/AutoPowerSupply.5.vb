@@ -222,7 +222,7 @@ Partial Public Class AutoPowerSupply
     If String.IsNullOrEmpty(mcaMocpText) = False Then
       ' The label goes 20 from the feed line's Y and 40 or 70 left of pullBoxPos, and carries
       ' the box key from the breaker tag.
-      drawPowerSupplyText(TubingSystem.PowerBaseData.ColorType.通常室内機, pullBoxPosMove.X, pullBoxPosMove.Y + MoveMFSOffsetX, mcaMocpText, layer, lineColor, floorkey, SdoShapePinTypes.MiddleLeft, False, pullBoxTag)
+      drawPowerSupplyText(TubingSystem.PowerBaseData.ColorType.通常室内機, pullBoxPosMove.X, pullBoxPosMove.Y + MoveMFSOffsetX, mcaMocpText, layer, lineColor, floorkey, SdoShapePinTypes.LeftMiddle, False, pullBoxTag)
     End If
 
   End Sub
@@ -381,7 +381,7 @@ Partial Public Class AutoPowerSupply
 
     If String.IsNullOrEmpty(mcaMocpText) = False Then
       ' Drawn with drawWiringText, so no color type, floor key or box key is attached.
-      drawWiringText(pullBoxPosMove.X, pullBoxPosMove.Y + MoveMFSOffsetX, mcaMocpText, layer, lineColor, SdoShapePinTypes.MiddleLeft, False)
+      drawWiringText(pullBoxPosMove.X, pullBoxPosMove.Y + MoveMFSOffsetX, mcaMocpText, layer, lineColor, SdoShapePinTypes.LeftMiddle, False)
     End If
 
   End Sub

@@ -133,7 +133,7 @@ Partial Public Class AutoPowerSupply
             '-------------------------------------------
 
             Dim jdx As Integer = 4
-            If indoor IsNot Nothing AndAlso indoor(False).NonuseNewtralPoint Then
+            If indoor IsNot Nothing AndAlso indoor.Master(False).NonuseNewtralPoint Then
                 jdx -= 1
             End If
 
@@ -153,7 +153,7 @@ Partial Public Class AutoPowerSupply
             Next
         Else
             Dim ilen = 2
-            If indoor IsNot Nothing AndAlso indoor(False).NonuseNewtralPoint Then
+            If indoor IsNot Nothing AndAlso indoor.Master(False).NonuseNewtralPoint Then
                 ilen -= 1
             End If
             '-------------------------------------------
@@ -172,7 +172,7 @@ Partial Public Class AutoPowerSupply
         '室内小分電源
         If Not String.IsNullOrEmpty(voltageText) Then
             ' The label is centred at the box's X, 20 units along Y from the box centre.
-            Me.drawWiringText(p0.X, p0.Y + MoveMFSOffsetX, voltageText, layer, lineColor, SdoShapePinTypes.Center, False)
+            Me.drawWiringText(p0.X, p0.Y + MoveMFSOffsetX, voltageText, layer, lineColor, SdoShapePinTypes.CenterMiddle, False)
         End If
 
     End Sub

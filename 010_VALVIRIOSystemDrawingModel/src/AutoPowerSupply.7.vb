@@ -121,7 +121,7 @@ Partial Public Class AutoPowerSupply
             Else
                 txtp.Y -= 13
             End If
-            drawPowerSupplyText(colorType, txtp.X, txtp.Y, txtvalue, layer, lineColor, floorkey, SdoShapePinTypes.kPinBottomRight, False, cbkey)
+            drawPowerSupplyText(colorType, txtp.X, txtp.Y, txtvalue, layer, lineColor, floorkey, SdoShapePinTypes.RightBottom, False, cbkey)
         End If
 
     End Sub
@@ -317,7 +317,7 @@ Partial Public Class AutoPowerSupply
     ''' <returns>描画したPowerSupplyテキスト</returns>
     Protected Function drawPowerSupplyText(colorType As PowerBaseData.ColorType, x As Integer, y As Integer, text As String, layer As GlobalModule.ReservedLayerKeys,
                                            textColor As Color, floorKey As Integer,
-                                           Optional pinType As SdoShapePinTypes = SdoShapePinTypes.kPinTopCenter,
+                                           Optional pinType As SdoShapePinTypes = SdoShapePinTypes.CenterTop,
                                            Optional isRightArrign As Boolean = False, Optional cbKey As Integer = 0) As SdoTextShape
         ' With the default cbKey of 0, the caption is recorded without a breaker link.
         Dim text_str As SdoTextShape = drawWiringText(x, y, text, layer, textColor, pinType, isRightArrign)

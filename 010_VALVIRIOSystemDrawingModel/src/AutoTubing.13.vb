@@ -451,7 +451,7 @@ Partial Public Class AutoTubing
 					'キャパシティ制限モデルなら3方、4方、6方、8方SWFS対象にセット
 					If _ts.UseFsUnit = UseFsUnits.Multiport Then
 						' SFJ-xx012（xx=8, 10, 12）
-						If yikSel(False).CapacityCode < Me._maxCapacityCode6Port OrElse yikSel(False).CapacityCode < Me._maxCapacityCode4Port Then
+						If yikSel.Master(False).CapacityCode < Me._maxCapacityCode6Port OrElse yikSel.Master(False).CapacityCode < Me._maxCapacityCode4Port Then
 							isCapacityLimitOK = True
 						End If
 					End If

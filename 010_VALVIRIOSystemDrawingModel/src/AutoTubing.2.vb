@@ -30,8 +30,8 @@ Partial Public Class AutoTubing
             Dim myIndoor As IndoorUnit = _ts.IndoorUnits.Add
             ' Every unit gets the first fixed indoor master, so all units in this layout share one
             ' model.
-            myIndoor(False) = FixedDatas.IndoorUnits(0)
-            Dim s As String = myIndoor(False).ImageViewName(_ts.Document.Properties.ShowTopView)
+            myIndoor.Master(False) = FixedDatas.IndoorUnits(0)
+            Dim s As String = myIndoor.Master(False).ImageViewName(_ts.Document.Properties.ShowTopView)
             ' This falls back to the division image name. If MasterDivision is Nothing, s stays
             ' empty and is passed on unchanged.
             If s.Length <= 0 Then
@@ -281,7 +281,7 @@ Partial Public Class AutoTubing
 
             '室内機作成
             Dim myIndoor As IndoorUnit = _ts.IndoorUnits(i)
-            Dim s As String = myIndoor(False).ImageViewName(_ts.Document.Properties.ShowTopView)
+            Dim s As String = myIndoor.Master(False).ImageViewName(_ts.Document.Properties.ShowTopView)
             If s.Length <= 0 Then
                 If myIndoor.MasterDivision IsNot Nothing Then
                     s = myIndoor.MasterDivision.ImageViewName(_ts.Document.Properties.ShowTopView)

@@ -13,16 +13,11 @@ Partial Public Class AutoTubing
 #Region "Tubing System Parametors"
 
     '配管同士の間隔
-    Protected Const _branchWidth As Double = 40.0 '＜外栓、内栓＞
 
     ''' <summary>
     ''' These are clearances between routes and unit blocks. For example, a row's horizontal run
     ''' lies 30 above the block top.
     ''' </summary>
-    Protected Const _returnOffset3 As Double = 30.0
-    Protected Const _returnOffset5 As Double = 50.0
-    Protected Const _returnOffset6 As Double = 60.0
-    Protected Const _returnOffset10 As Double = 100.0
 
 #End Region
     ''' <summary>

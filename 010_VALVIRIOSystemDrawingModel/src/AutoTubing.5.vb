@@ -433,8 +433,8 @@ Partial Public Class AutoTubing
                         ' when the FS mode is not one of the three multiport modes, or when
                         ' capacity reaches both the 6-port and 4-port maxima.
                         If _ts.UseFsUnit <> UseFsUnits.Auto AndAlso _ts.UseFsUnit <> UseFsUnits.Multiport_UVseries AndAlso _ts.UseFsUnit <> UseFsUnits.Multiport_Useries OrElse
-                            (xIU(False).CapacityCode >= _maxCapacityCode6Port AndAlso
-                            xIU(False).CapacityCode >= _maxCapacityCode4Port) Then
+                            (xIU.Master(False).CapacityCode >= _maxCapacityCode6Port AndAlso
+                            xIU.Master(False).CapacityCode >= _maxCapacityCode4Port) Then
                             Exit For
                         Else
                             uiCount += 1
@@ -454,10 +454,10 @@ Partial Public Class AutoTubing
                     '4_1m種別
                     If _ts.UseFsUnit = UseFsUnits.Auto OrElse _ts.UseFsUnit = UseFsUnits.Multiport_UVseries OrElse _ts.UseFsUnit = UseFsUnits.Multiport_Useries Then
                         '4,6,8,12に収まるならtrue
-                        If xIU(False).CapacityCode < _maxCapacityCode6Port OrElse
-                        xIU(False).CapacityCode < _maxCapacityCode4Port OrElse
-                        xIU(False).CapacityCode < _maxCapacityCode8Port OrElse
-                        xIU(False).CapacityCode < _maxCapacityCode12Port Then endessDirectSdo = True
+                        If xIU.Master(False).CapacityCode < _maxCapacityCode6Port OrElse
+                        xIU.Master(False).CapacityCode < _maxCapacityCode4Port OrElse
+                        xIU.Master(False).CapacityCode < _maxCapacityCode8Port OrElse
+                        xIU.Master(False).CapacityCode < _maxCapacityCode12Port Then endessDirectSdo = True
                     End If
                     'y列右枝縦線が作られるX座標を更新
                     rightwardYnumber = aboveY \ 200

@@ -12,7 +12,6 @@ Partial Public Class AutoTubing
     ''' Margin added beyond the outermost unit pin when measuring room beside a horizontal
     ''' joint.
     ''' </summary>
-    Protected Const _returnOffset10 As Double = 100.0#
 
     Public Sub DeleteHeaderDownstreamPipes(hj As HeaderJoint)
         For i = 0 To hj.Shape.FunctionPoints.Count - 1
@@ -337,7 +336,7 @@ Partial Public Class AutoTubing
     ''' Snaps a point to the 10 grid, then moves it to the connection offset of the target
     ''' branch. Other targets keep the grid point.
     ''' </summary>
-    Private Function GetCorrectedPoint(pt As SdoPoint, Optional targetBranch As Object = Nothing) As SdoPoint
+    Public Function GetCorrectedPoint(pt As SdoPoint, Optional targetBranch As Object = Nothing) As SdoPoint
         ' Math.Round rounds halves to even, so (123, 47) becomes (120, 50) and 125 becomes
         ' 120, not 130.
         Dim pt1 As New SdoPoint(Math.Round(pt.X / 10.0#) * 10, Math.Round(pt.Y / 10.0#) * 10)

@@ -7,7 +7,6 @@ Partial Public Class AutoTubing
     ''' 冷媒配管で挨拶オフセットの基本値
     ''' </summary>
     ''' <remarks>元々は10(Offset)だったが、配管を1cmちかづけたので100に変更</remarks>
-    Protected Const _returnOffset10 As Double = 100.0
 
 #Region "ヘッダジョイント冷媒自動配管処理"
 
@@ -297,7 +296,7 @@ Partial Public Class AutoTubing
                 Dim iu As IndoorUnit = CType(shp.Tag, IndoorUnit)
                 ' Units where iu(False) is Nothing, and total heat exchange units, are neither
                 ' listed nor counted.
-                If Not iu(False) Is Nothing AndAlso Not iu(False).IsTotalHeadExchangeUnit Then '総熱交換器はチェックしない処理を追加(切り離し用の決定した仮の仕様）
+                If Not iu.Master(False) Is Nothing AndAlso Not iu.Master(False).IsTotalHeadExchangeUnit Then '総熱交換器はチェックしない処理を追加(切り離し用の決定した仮の仕様）
                     If Not iuX.ContainsKey(shp.Pin.X) Then
                         iuX.Add(shp.Pin.X, iu)
                     End If

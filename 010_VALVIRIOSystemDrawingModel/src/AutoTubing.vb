@@ -35,14 +35,9 @@ Partial Public Class AutoTubing
     '--------------------------------------------------------------------------------------
     ' 定数
     '--------------------------------------------------------------------------------------
-    Protected Const _branchWidth As Double = 40 '分岐幅
     Protected Const _gridPitch As Double = 10 '座標取得の刻み幅
     Protected Const _returnOffset2 As Double = 20
-    Protected Const _returnOffset3 As Double = 30
-    Protected Const _returnOffset5 As Double = 50
-    Protected Const _returnOffset6 As Double = 60
     Protected Const _returnOffset9 As Double = 90
-    Protected Const _returnOffset10 As Double = 100
     Protected Const _hjOffsetX As Double = 20
     Protected Const _hjOffsetY As Double = 20
     Protected Const _fsMultiOffsetX As Double = 10
@@ -240,7 +235,7 @@ Partial Public Class AutoTubing
                 ' row of UnitPerLow units fills.
                 Dim endCount As Object = IIf(_ts.SystemDivision.Is3way, 2, 1)
                 For Each Iu As IndoorUnit In _ts.IndoorUnits
-                    Dim view As String = Iu(False).ImageViewName(_ts.Document.Properties.ShowTopView)
+                    Dim view As String = Iu.Master(False).ImageViewName(_ts.Document.Properties.ShowTopView)
                     If view.Length <= 0 AndAlso Iu.MasterDivision IsNot Nothing Then
                         view = Iu.MasterDivision.ImageViewName(_ts.Document.Properties.ShowTopView)
                     End If
@@ -252,8 +247,8 @@ Partial Public Class AutoTubing
                     Dim blk As Belnedex.DrawingObjects.SdoImageShape = _ts.SpgAddSdoImageShape(_ts.SdoPage.Shapes, iuPoint, view, ObjectTypeKeys.室内機, ReservedLayerKeys.Unit, False)
                     blk.Tag = Iu
                     Iu.Shape = blk
-                    If Iu(False) IsNot Nothing Then
-                        Iu.CeilingPanel = DirectCast(Iu(False).DefaultPanel, FixedIndoorUnit_Option)
+                    If Iu.Master(False) IsNot Nothing Then
+                        Iu.CeilingPanel = DirectCast(Iu.Master(False).DefaultPanel, FixedIndoorUnit_Option)
                     End If
                     blk.Refresh()
                     blkList.Add(blk)
@@ -475,7 +470,7 @@ Partial Public Class AutoTubing
         Dim iuMaxPoint As Decimal = 0
         For Each Iu As IndoorUnit In ius
 
-            Dim view As String = Iu(False).ImageViewName(_ts.Document.Properties.ShowTopView)
+            Dim view As String = Iu.Master(False).ImageViewName(_ts.Document.Properties.ShowTopView)
             If view.Length <= 0 AndAlso Iu.MasterDivision IsNot Nothing Then
                 view = Iu.MasterDivision.ImageViewName(_ts.Document.Properties.ShowTopView)
             End If

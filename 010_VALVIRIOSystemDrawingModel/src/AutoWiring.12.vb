@@ -153,7 +153,7 @@ Partial Public Class AutoWiring
         ' Right alignment is set only when asked for; otherwise the shape's own alignment
         ' stays.
         If isRightArrign Then
-            dtm.TextHAligin = SdoTextHAlignTypes.Right
+            dtm.TextHAligin = SdoTextHAlignTypes.右揃え
         End If
         dtm.Refresh()
 

@@ -30,7 +30,7 @@ Partial Public Class AutoWiring
         If alwayStartLeft Then
             If drawMode <> 0 Then Return res
             Dim firstIdu As IndoorUnit = CType(iduLcs.First().Tag, IndoorUnit)
-            If firstIdu(False) IsNot Nothing AndAlso String.IsNullOrEmpty(firstIdu(False).FanPowerText(_ts.Document.Properties.Cycle)) Then Return res
+            If firstIdu.Master(False) IsNot Nothing AndAlso String.IsNullOrEmpty(firstIdu.Master(False).FanPowerText(_ts.Document.Properties.Cycle)) Then Return res
         End If
 
         'UターンするY座標を決定する

@@ -367,7 +367,7 @@ Partial Public Class AutoWiring
                         Dim recOsImage As Image = _ts.Document.ImageManager.GetImage("leakdetector")
                         Dim ldaImage As SdoImageShape = _ts.SdoPage.Shapes.AddImage(pd, recOsImage, singleFSLayerKey)
 
-                        ldaImage.PinType = SdoShapePinTypes.Right
+                        ldaImage.PinType = SdoShapePinTypes.RightMiddle
                         If recOsImage.Width > recOsImage.Height Then
                             ldaImage.Width = 20
                             ' In Visual Basic "/" is floating division, so the aspect ratio is not
@@ -410,7 +410,7 @@ Partial Public Class AutoWiring
                                 False)
                         ' The text is created pinned LeftBottom and then re-pinned Right, so it
                         ' ends up to the left of the mark point.
-                        IOText.PinType = SdoShapePinTypes.Right
+                        IOText.PinType = SdoShapePinTypes.RightMiddle
                         IOText.Refresh()
                     Else
                         ldImage.Pin = pd

@@ -69,7 +69,7 @@ Partial Public Class AutoWiring
                 For Each text In _ts.U1U2TextDataList
                     If floorKey = 0 OrElse text.FloorKey = floorKey Then
                         Dim colot = If(text.IsBrownColor, Color.Brown, Color.DarkGreen)
-                        drawWiringText(text.Pin.X + 200, text.Pin.Y, U1U2Str, mainLayer, colot, SdoShapePinTypes.CC, False)
+                        drawWiringText(text.Pin.X + 200, text.Pin.Y, U1U2Str, mainLayer, colot, SdoShapePinTypes.CenterMiddle, False)
                     End If
                 Next
                 If _ts.IsLC OrElse _ts.IsRAC OrElse _ts.IsIMS Then

@@ -8,7 +8,6 @@ Partial Public Class AutoWiring
     ''' This is the longer side of a controller icon, the gap between line points and image, the
     ''' step between controllers, and the LC adapter width.
     ''' </summary>
-    Protected Const _remoteControlSize As Double = 30
 #End Region
 #End Region
 
@@ -394,7 +393,7 @@ Partial Public Class AutoWiring
                                     remoteControlShape.Height = _remoteControlSize
                                     remoteControlShape.Width = _remoteControlSize * (CDbl(rmcImage.Width) / CDbl(rmcImage.Height))
                                 End If
-                                remoteControlShape.PinType = SdoShapePinTypes.TopMiddle
+                                remoteControlShape.PinType = SdoShapePinTypes.CenterTop
                                 remoteControlShape.MoveLocked = True
                                 remoteControlShape.Tag = acTag
                                 remoteControlShape.Refresh()
@@ -594,7 +593,7 @@ Partial Public Class AutoWiring
                             tccai.Width = 20
                         End If
                         tccai.Height = 20
-                        tccai.PinType = SdoShapePinTypes.TopMiddle
+                        tccai.PinType = SdoShapePinTypes.CenterTop
                         tccai.MoveLocked = True
                         tccai.Tag = InstDiagramViewOption.RemoteController
                         tccai.Refresh()

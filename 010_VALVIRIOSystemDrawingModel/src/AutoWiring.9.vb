@@ -423,7 +423,7 @@ Partial Public Class AutoWiring
         If pmvKitHeight >= 100 Then
             diff += 8
         End If
-        drawWiringText(nextPos.X + 10, startLinePos.Y + diff, "CN", targetLayer, signalColor, SdoShapePinTypes.AttachMiddleCenter, False)
+        drawWiringText(nextPos.X + 10, startLinePos.Y + diff, "CN", targetLayer, signalColor, SdoShapePinTypes.CenterMiddle, False)
 
         nextPos.X = pmvKitPin.X
         nextPos.Y = pmvKitPin.Y
@@ -465,7 +465,7 @@ Partial Public Class AutoWiring
         ' + (120 - 260) / 2 = 190, minus 5 gives 185; the text goes 12 further in Y.
         startLinePos.X = CInt(startLinePos.X - (markCount * 5) / 2 * direction)
         drawLine5Mark(targetLayer, startLinePos, markCount, signalColor, LineMarkType.Horizontal)
-        drawWiringText(startLinePos.X, startLinePos.Y + 12, "CN", targetLayer, signalColor, SdoShapePinTypes.AttachMiddleCenter, False)
+        drawWiringText(startLinePos.X, startLinePos.Y + 12, "CN", targetLayer, signalColor, SdoShapePinTypes.CenterMiddle, False)
 
         nextPos.X = pmvKitPin.X
         nextPos.Y = pmvKitPin.Y

@@ -4,7 +4,6 @@ Imports Belnedex.DrawingObjects
 
 Partial Public Class AutoWiring
 
-    Protected Const _remoteControlSize As Double = 30.0#
     Protected Const MAX_DEEP_COUNT As Integer = 10
     Protected Const PowerSupplyY As Integer = 10
 

@@ -125,7 +125,7 @@ Partial Public Class AutoWiring
                         ' - 100) / 2 = 200.
                         uhLMY = pointPair.Item(1).Y - (pointPair.Item(1).Y - pointPair.Item(2).Y) / 2
                         Dim uhLineMarkPoint As New Point(pointPair.Item(1).X, uhLMY)
-                        Dim uhText = drawWiringText(uhLineMarkPoint.X + 5, uhLineMarkPoint.Y, CtrlLineName(LineType.U3U4_Uh, AgeNumber.TypeNew), mainLayer, SpgDrawingConfig.ControlWire_U3U4, SdoShapePinTypes.z_Start, False)
+                        Dim uhText = drawWiringText(uhLineMarkPoint.X + 5, uhLineMarkPoint.Y, CtrlLineName(LineType.U3U4_Uh, AgeNumber.TypeNew), mainLayer, SpgDrawingConfig.ControlWire_U3U4, SdoShapePinTypes.LeftMiddle, False)
                         If mainLayer <> 520 Then
                             Dim data As New TubingSystem.U1U2TextData(uhText, _ts.ActiveFloorKey)
                             _ts.U1U2TextDataList.Add(data)
@@ -170,7 +170,7 @@ Partial Public Class AutoWiring
                         Dim uhLineMarkX As Integer = uhShapePoint + (nextUhShapeHafSlotX - uhShapePoint) / 2
                         Dim uhLineMarkPoint As New Point(uhLineMarkX, midPointY)
 
-                        Dim uhText = drawWiringText(uhLineMarkPoint.X + 5, uhLineMarkPoint.Y, CtrlLineName(LineType.U3U4_Uh, AgeNumber.TypeNew), mainLayer, SpgDrawingConfig.ControlWire_U3U4, SdoShapePinTypes.Y_End, False)
+                        Dim uhText = drawWiringText(uhLineMarkPoint.X + 5, uhLineMarkPoint.Y, CtrlLineName(LineType.U3U4_Uh, AgeNumber.TypeNew), mainLayer, SpgDrawingConfig.ControlWire_U3U4, SdoShapePinTypes.LeftBottom, False)
                         If mainLayer <> 520 Then
                             Dim data As New TubingSystem.U1U2TextData(uhText, _ts.ActiveFloorKey)
                             _ts.U1U2TextDataList.Add(data)
@@ -263,7 +263,7 @@ Partial Public Class AutoWiring
                     Dim uhLineMarkX As Integer
                     uhLineMarkX = uh1Point.X + (uh1pairPoint.X - uh1Point.X) / 2
                     Dim uhLineMarkPoint As New Point(uhLineMarkX, uh1MidY)
-                    Dim uhText = drawWiringText(uhLineMarkPoint.X + 5, uhLineMarkPoint.Y, CtrlLineName(LineType.U3U4_Uh, AgeNumber.TypeNew), mainLayer, SpgDrawingConfig.ControlWire_U3U4, SdoShapePinTypes.Y_End, False)
+                    Dim uhText = drawWiringText(uhLineMarkPoint.X + 5, uhLineMarkPoint.Y, CtrlLineName(LineType.U3U4_Uh, AgeNumber.TypeNew), mainLayer, SpgDrawingConfig.ControlWire_U3U4, SdoShapePinTypes.LeftBottom, False)
 
                     If mainLayer <> 520 Then
                         Dim data As New TubingSystem.U1U2TextData(uhText, _ts.ActiveFloorKey)
@@ -308,7 +308,7 @@ Partial Public Class AutoWiring
                     ' unit's riser, which is the segment between its list items 1 and 2.
                     uhLineMarkX = uhSinglelist.Item(1).Y - (uhSinglelist.Item(1).Y - uhSinglelist.Item(2).Y) / 2
                     uhLineMarkPoint = New Point(uhSinglelist.Item(1).X, uhLineMarkX)
-                    uhText = drawWiringText(uhLineMarkPoint.X + 5, uhLineMarkPoint.Y, CtrlLineName(LineType.U3U4_Uh, AgeNumber.TypeNew), mainLayer, SpgDrawingConfig.ControlWire_U3U4, SdoShapePinTypes.z_Start, False)
+                    uhText = drawWiringText(uhLineMarkPoint.X + 5, uhLineMarkPoint.Y, CtrlLineName(LineType.U3U4_Uh, AgeNumber.TypeNew), mainLayer, SpgDrawingConfig.ControlWire_U3U4, SdoShapePinTypes.LeftMiddle, False)
 
                     If mainLayer <> 520 Then
                         Dim data As New TubingSystem.U1U2TextData(uhText, _ts.ActiveFloorKey)

@@ -513,15 +513,15 @@ Public Class BackGroundDialog
     End Sub
 
     Private Sub SpacifyAreaToolStripButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles _spacifyAreaToolStripButton.Click
-        _sdoActivePage.OperationMode = SdoOperationModes.EditShape
+        _sdoActivePage.OperationMode = SdoOperationModes.AreaZoom
     End Sub
 
     Private Sub GripControlToolStripButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles _gripControlToolStripButton.Click
         ' Toggles between selecting and the mode that was active before it.
-        If _sdoActivePage.OperationMode = SdoOperationModes.Selecting Then
+        If _sdoActivePage.OperationMode = SdoOperationModes.HandScroll Then
             _sdoActivePage.OperationMode = _sdoActivePage.PreOperationMode
         Else
-            _sdoActivePage.OperationMode = SdoOperationModes.Selecting
+            _sdoActivePage.OperationMode = SdoOperationModes.HandScroll
         End If
     End Sub
     Private Sub ViewGridLineToolStripButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles _viewGridLineToolStripButton.Click
@@ -714,7 +714,7 @@ Public Class BackGroundDialog
     Private Sub SdoActivePage_ShapeEditHandleMoved(sender As Object, e As SdoShapeEditHandleEventArgs)
         ' Magnification is the shape size over the size recorded at load; a shape stretched from
         ' 6000 to 9000 world units wide shows 1.5.
-        If e.Shape.ShapeType = SdoShapeTypes.BitmapImage Then
+        If e.Shape.ShapeType = SdoShapeTypes.イメージ Then
             _xPositionNumericUpDown.Value = e.Shape.Pin.X
             _yPositionNumericUpDown.Value = e.Shape.Pin.Y
             _horizontalMagnificationRatioNumericUpDown.Value = e.Shape.Width / _imageWidth
@@ -759,11 +759,11 @@ Public Class BackGroundDialog
         If _processMode <> ProcessMode.Loading Then
             If TypeOf sender Is SdoPage Then
                 Dim sdoCurrentPage As SdoPage = sender
-                If sdoCurrentPage.Selection.Count > 0 AndAlso sdoCurrentPage.Selection(0).ShapeType <> SdoShapeTypes.BitmapImage Then
+                If sdoCurrentPage.Selection.Count > 0 AndAlso sdoCurrentPage.Selection(0).ShapeType <> SdoShapeTypes.イメージ Then
                     If sdoCurrentPage.Shapes.GetCountOfLayerKey(_layerKey) <> 0 Then
                         Dim backgroundImageShape As SdoShape = _
                             (From item In sdoCurrentPage.Shapes _
-                                Where item.LayerKey = _layerKey AndAlso item.ShapeType = SdoShapeTypes.BitmapImage).First
+                                Where item.LayerKey = _layerKey AndAlso item.ShapeType = SdoShapeTypes.イメージ).First
                         sdoCurrentPage.Selection.Contains(backgroundImageShape)
                     End If
                 End If
@@ -1483,11 +1483,11 @@ Public Class BackGroundDialog
             ' check box.
             newSdoImageShape.AspectLocked = True
 
-            newSdoImageShape.PinType = SdoShapePinTypes.CenterCenter
+            newSdoImageShape.PinType = SdoShapePinTypes.CenterMiddle
             newSdoImageShape.Pin = centerPosition
             newSdoImageShape.ZOrder(1)
             newSdoImageShape.Refresh()
-            undoBuffer.AddShape(SdoUndoActionTypes.Create, newSdoImageShape.Key, True, False)
+            undoBuffer.AddShape(SdoUndoActionTypes.Add, newSdoImageShape.Key, True, False)
 
             newSdoImageShape.Select()
 
@@ -1687,7 +1687,7 @@ Public Class BackGroundDialog
                 Dim targetShape As SdoShape = _sdoActivePage.Shapes(shapeKey)
                 ' The Modify entry is recorded before the shape changes, so undo can restore the
                 ' old pin and size.
-                undoBuffer.AddShape(SdoUndoActionTypes.Modify, shapeKey, True, False)
+                undoBuffer.AddShape(SdoUndoActionTypes.Edit, shapeKey, True, False)
 
                 targetShape.Pin = New Belnedex.DrawingObjects.SdoPoint(Convert.ToDouble(_adjustValuePosition.XPosition), Convert.ToDouble(_adjustValuePosition.YPosition))
 
@@ -1848,7 +1848,7 @@ Public Class BackGroundDialog
         ' Does nothing while the page is not built yet, as during LoadData.
         If _sdoActivePage IsNot Nothing AndAlso _divideImage IsNot Nothing Then
             For Each shape As SdoShape In _sdoActivePage.Shapes
-                If shape.LayerKey = _layerKey AndAlso shape.ShapeType = SdoShapeTypes.BitmapImage Then
+                If shape.LayerKey = _layerKey AndAlso shape.ShapeType = SdoShapeTypes.イメージ Then
                     Dim imageShape As SdoImageShape = shape
                     SetDevideImage(imageShape.DivideImage, _divideImage, brightnessValue)
                     imageShape.Refresh()
@@ -1923,7 +1923,7 @@ Public Class BackGroundDialog
                 If _isSetBackGround = False Then
                     undoBuffer.AddShape(SdoUndoActionTypes.Delete, sourceBackgroundShape.Key, False, False)
                 Else
-                    undoBuffer.AddShape(SdoUndoActionTypes.Modify, sourceBackgroundShape.Key, False, False)
+                    undoBuffer.AddShape(SdoUndoActionTypes.Edit, sourceBackgroundShape.Key, False, False)
                     backgroundImageShapeKeySet.Add(sourceBackgroundShape.Key)
                 End If
             End If
@@ -1957,7 +1957,7 @@ Public Class BackGroundDialog
                 If layerKey <> _layerKey Then existLayer.Visible = False
                 If importLayerKeySet.Contains(existLayer.Key) = False Then
                     ' A new layer is recorded so undo removes it.
-                    undoBuffer.AddLayer(SdoUndoActionTypes.Create, existLayer)
+                    undoBuffer.AddLayer(SdoUndoActionTypes.Add, existLayer)
                 End If
             End If
         End If
@@ -1996,7 +1996,7 @@ Public Class BackGroundDialog
                 newShape.Refresh(True)
                 '上書き保存時にfalseで登録したShapeを登録しなおす形で処理
                 If backgroundImageShapeKeySet.Contains(newShape.Key) = False Then
-                    undoBuffer.AddShape(SdoUndoActionTypes.Create, newShape.Key, True, False)
+                    undoBuffer.AddShape(SdoUndoActionTypes.Add, newShape.Key, True, False)
                 End If
             End If
         Next

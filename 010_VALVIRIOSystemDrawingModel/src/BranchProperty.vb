@@ -43,9 +43,9 @@ Public Class BranchProperty
         _targetInstance = target
 
         ' The active system's ratio, when there is one, replaces the default auto value.
-        If aez IsNot Nothing Then
-            If aez.ActiveSystem IsNot Nothing Then
-                _autoChk = aez.ActiveSystem.EquivalentLengthRatio
+        If CurrentDocument IsNot Nothing Then
+            If CurrentDocument.ActiveSystem IsNot Nothing Then
+                _autoChk = CurrentDocument.ActiveSystem.EquivalentLengthRatio
             End If
         End If
 
@@ -75,19 +75,19 @@ Public Class BranchProperty
 
         '名前を返還
         Select Case _targetType
-            Case VALVIRIO.ObjectTypeKeys.分岐菅
+            Case ObjectTypeKeys.分岐菅
                 branch = CType(_targetInstance, VALVIRIO.SystemDrawing.Model.Branch)
                 _nameTextBox.Text = branch.Name
-            Case VALVIRIO.ObjectTypeKeys.ヘッダー
+            Case ObjectTypeKeys.ヘッダー
                 Dim j As VALVIRIO.SystemDrawing.Model.HeaderJoint = CType(_targetInstance, VALVIRIO.SystemDrawing.Model.HeaderJoint)
                 _nameTextBox.Text = j.Name
-            Case VALVIRIO.ObjectTypeKeys.電磁弁
+            Case ObjectTypeKeys.電磁弁
                 Dim j As VALVIRIO.SystemDrawing.Model.FlowSelector = CType(_targetInstance, VALVIRIO.SystemDrawing.Model.FlowSelector)
                 _nameTextBox.Text = j.Name
-            Case VALVIRIO.ObjectTypeKeys.配管, VALVIRIO.ObjectTypeKeys.立ち管
+            Case ObjectTypeKeys.配管, ObjectTypeKeys.立ち管
                 _nameLabel.Visible = False
                 _nameTextBox.Visible = False
-            Case VALVIRIO.ObjectTypeKeys.トリプル
+            Case ObjectTypeKeys.トリプル
                 '分岐菅モデル(通常接続部)
         End Select
 
@@ -96,11 +96,11 @@ Public Class BranchProperty
         _txtChangeCancel = True
 
         If _inTube IsNot Nothing Then
-            TextTools.SetNumValue(_pipeLengthNumUpDown, aez.UnitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Length, _inTube.Length))
+            TextTools.SetNumValue(_pipeLengthNumUpDown, CurrentDocument.UnitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Length, _inTube.Length))
             ' The minimum is set before the equivalent length is loaded, so the equivalent length
             ' can never be shown below the pipe length.
             _equivalentLengthUpDown.Minimum = CType(_pipeLengthNumUpDown.Text, Decimal)
-            TextTools.SetNumValue(_equivalentLengthUpDown, aez.UnitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Length, _inTube.EquivalentLength))
+            TextTools.SetNumValue(_equivalentLengthUpDown, CurrentDocument.UnitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Length, _inTube.EquivalentLength))
             TextTools.SetNumValue(_equivalentRatioUpDown, _inTube.EquivalentCoef)
             TextTools.SetNumValue(_bendCountNormalUpDown, New Decimal(_inTube.BendCountNormal))
             TextTools.SetNumValue(_bendCountLongUpDown, New Decimal(_inTube.BendCountLong))
@@ -183,8 +183,8 @@ Public Class BranchProperty
         Me.initializeWindow(Me)
 
         '15/02/02対応
-        Label3.Text = UnitSetting.PhysicalUnitLongText(aez.UnitSetting.GetUnitType(PhysicalUnitType.Length))
-        Label9.Text = UnitSetting.PhysicalUnitLongText(aez.UnitSetting.GetUnitType(PhysicalUnitType.Length))
+        Label3.Text = UnitSetting.PhysicalUnitLongText(CurrentDocument.UnitSetting.GetUnitType(PhysicalUnitType.Length))
+        Label9.Text = UnitSetting.PhysicalUnitLongText(CurrentDocument.UnitSetting.GetUnitType(PhysicalUnitType.Length))
 
         '配管長さを選択状態にする
         _pipeLengthNumUpDown.Select(0, Integer.MaxValue)
@@ -385,7 +385,7 @@ Public Class BranchProperty
 
         If _inTube IsNot Nothing Then
             calcTube.BasePipes = _inTube.GetPipeSize()
-            calcTube.DummyDocument = aez
+            calcTube.DummyDocument = CurrentDocument
 
 
             Dim workStr As String
@@ -444,13 +444,13 @@ Public Class BranchProperty
         ' skip this step.
         Select Case _targetType
 
-            Case VALVIRIO.ObjectTypeKeys.分岐菅
+            Case ObjectTypeKeys.分岐菅
                 CType(_targetInstance, VALVIRIO.SystemDrawing.Model.Branch).Name = _nameTextBox.Text
 
-            Case VALVIRIO.ObjectTypeKeys.ヘッダー
+            Case ObjectTypeKeys.ヘッダー
                 CType(_targetInstance, VALVIRIO.SystemDrawing.Model.HeaderJoint).Name = _nameTextBox.Text
 
-            Case VALVIRIO.ObjectTypeKeys.電磁弁
+            Case ObjectTypeKeys.電磁弁
                 CType(_targetInstance, VALVIRIO.SystemDrawing.Model.FlowSelector).Name = _nameTextBox.Text
 
         End Select
@@ -458,8 +458,8 @@ Public Class BranchProperty
 
         ' Lengths are converted from display units back to base units, the reverse of what
         ' initialize() does.
-        _inTube.Length = aez.UnitSetting.UnitToBaseUnit(GlobalModule.PhysicalUnitType.Length, TextTools.GetNumValue(Me._pipeLengthNumUpDown, True))
-        _inTube.EquivalentLength = aez.UnitSetting.UnitToBaseUnit(GlobalModule.PhysicalUnitType.Length, TextTools.GetNumValue(Me._equivalentLengthUpDown, True))
+        _inTube.Length = CurrentDocument.UnitSetting.UnitToBaseUnit(GlobalModule.PhysicalUnitType.Length, TextTools.GetNumValue(Me._pipeLengthNumUpDown, True))
+        _inTube.EquivalentLength = CurrentDocument.UnitSetting.UnitToBaseUnit(GlobalModule.PhysicalUnitType.Length, TextTools.GetNumValue(Me._equivalentLengthUpDown, True))
         _inTube.EquivalentCoef = TextTools.GetNumValue(Me._equivalentRatioUpDown, True)
         _inTube.BendCountNormal = TextTools.GetNumValue(Me._bendCountNormalUpDown, True)
         _inTube.BendCountLong = TextTools.GetNumValue(Me._bendCountLongUpDown, True)

@@ -372,8 +372,8 @@ Partial Public Class CadDataExportDrawingPage
 
         ' These ends at (-Width/2, 0) and (Width/2, 0) are where CorrectTube splits the pipe; for
         ' example, a 20-wide valve leaves a 20-long gap centred on its pin.
-        group.FunctionPoints.Add(SdoFunctionPointTypes.Normal, -size.Width / 2, 0)
-        group.FunctionPoints.Add(SdoFunctionPointTypes.Normal, size.Width / 2, 0)
+        group.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, -size.Width / 2, 0)
+        group.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, size.Width / 2, 0)
 
         If lineAngle <> 0 Then
             group.Angle = lineAngle
@@ -446,8 +446,8 @@ Partial Public Class CadDataExportDrawingPage
 
         Dim gp As SdoGroupShape = page.Shapes.AddGroup(pmvSList)
         ' Before rotation, the pipe ends lie on the Y axis at (0, ±Height/2).
-        gp.FunctionPoints.Add(SdoFunctionPointTypes.Normal, 0, size.Height / 2)
-        gp.FunctionPoints.Add(SdoFunctionPointTypes.Normal, 0, -size.Height / 2)
+        gp.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, 0, size.Height / 2)
+        gp.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, 0, -size.Height / 2)
 
         If lineAngle <> 0 Then
             gp.Angle = lineAngle

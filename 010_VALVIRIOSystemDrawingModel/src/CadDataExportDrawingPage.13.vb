@@ -106,7 +106,7 @@ Partial Public Class CadDataExportDrawingPage
 		leftMargin = Convert.ToDouble(450 * scale)
 		Dim labelFrameTitle = page.Shapes.AddText(New SdoPoint(0, 0), MultiLanguageUtility.ResourceUtility.GetInstance().GetString("D0002F0080"), -1)
 		InitializeFrameWorkShape(labelFrameTitle, layerKey, False)
-		labelFrameTitle.PinType = SdoShapePinTypes.BottomLeft
+		labelFrameTitle.PinType = SdoShapePinTypes.LeftBottom
 		labelFrameTitle.Height = textHeight * 2
 		labelFrameTitle.TextFontName = _textFontName
 		labelFrameTitle.TextFontHeight = CType(textHeight, Single)
@@ -118,7 +118,7 @@ Partial Public Class CadDataExportDrawingPage
 		leftMargin = Convert.ToDouble(192 * scale)
 		Dim labelFrameSubject = page.Shapes.AddText(New SdoPoint(0, 0), sysDoc.Properties.SubjectName, -1)
 		InitializeFrameWorkShape(labelFrameSubject, layerKey, False)
-		labelFrameSubject.PinType = SdoShapePinTypes.MiddleLeft
+		labelFrameSubject.PinType = SdoShapePinTypes.LeftMiddle
 		labelFrameSubject.TextFontName = _textFontName
 		' The subject is fitted into the fourth column after its indent and 20 units of padding,
 		' and shrinks rather than overflows. With scale 2 the width is 1200 - 384 - 40 = 776.
@@ -127,7 +127,7 @@ Partial Public Class CadDataExportDrawingPage
 		labelFrameSubject.TextFontHeight = CType(textHeight, Single)
 		labelFrameSubject.TextShrinkToFit = True
 		labelFrameSubject.TextNonAutoSize = True
-		labelFrameSubject.TextVAligin = SdoTextVAlignTypes.Middle
+		labelFrameSubject.TextVAligin = SdoTextVAlignTypes.中央揃え
 		labelFrameSubject.Pin = New SdoPoint(firstPoint.X + column0LeftMargin + column1LeftMargin + leftMargin, firstPoint.Y + row3TopMargin)
 		labelFrameSubject.Refresh()
 
@@ -135,14 +135,14 @@ Partial Public Class CadDataExportDrawingPage
 		leftMargin = Convert.ToDouble(192 * scale)
 		Dim labelFrameTitleEn = page.Shapes.AddText(New SdoPoint(0, 0), sysDoc.Properties.DrawingName, -1)
 		InitializeFrameWorkShape(labelFrameTitleEn, layerKey, False)
-		labelFrameTitleEn.PinType = SdoShapePinTypes.MiddleLeft
+		labelFrameTitleEn.PinType = SdoShapePinTypes.LeftMiddle
 		labelFrameTitleEn.TextFontName = _textFontName
 		labelFrameTitleEn.Width = remainingWidth - leftMargin - Convert.ToDouble(20 * scale)
 		labelFrameTitleEn.Height = textHeight
 		labelFrameTitleEn.TextFontHeight = CType(textHeight, Single)
 		labelFrameTitleEn.TextShrinkToFit = True
 		labelFrameTitleEn.TextNonAutoSize = True
-		labelFrameTitleEn.TextVAligin = SdoTextVAlignTypes.Middle
+		labelFrameTitleEn.TextVAligin = SdoTextVAlignTypes.中央揃え
 		labelFrameTitleEn.Pin = New SdoPoint(firstPoint.X + column0LeftMargin + column1LeftMargin + leftMargin, firstPoint.Y + row1TopMargin)
 		labelFrameTitleEn.Refresh()
 
@@ -152,13 +152,13 @@ Partial Public Class CadDataExportDrawingPage
 		' regional settings.
 		Dim labelDate = page.Shapes.AddText(New SdoPoint(0, 0), Date.Now.ToShortDateString(), -1)
 		InitializeFrameWorkShape(labelDate, layerKey, False)
-		labelDate.PinType = SdoShapePinTypes.MiddleLeft
+		labelDate.PinType = SdoShapePinTypes.LeftMiddle
 		labelDate.TextFontName = _textFontName
 		' The width is (1390 - 250 - 20) * scale, which is 1120 * scale, so the date stays inside
 		' the second column.
 		labelDate.Width = column2LeftMargin - leftMargin - Convert.ToDouble(20 * scale)
 		labelDate.Height = textHeight
-		labelDate.TextVAligin = SdoTextVAlignTypes.Middle
+		labelDate.TextVAligin = SdoTextVAlignTypes.中央揃え
 		labelDate.TextFontHeight = CType(textHeight, Single)
 		labelDate.TextShrinkToFit = True
 		labelDate.TextNonAutoSize = True
@@ -178,12 +178,12 @@ Partial Public Class CadDataExportDrawingPage
 
 		Dim labelScale = page.Shapes.AddText(New SdoPoint(0, 0), scaleText, -1)
 		InitializeFrameWorkShape(labelScale, layerKey, False)
-		labelScale.PinType = SdoShapePinTypes.MiddleLeft
+		labelScale.PinType = SdoShapePinTypes.LeftMiddle
 		labelScale.TextFontName = _textFontName
 		labelScale.TextFontHeight = CType(textHeight, Single)
 		labelScale.Width = column2LeftMargin - leftMargin - Convert.ToDouble(20 * scale)
 		labelScale.Height = textHeight
-		labelScale.TextVAligin = SdoTextVAlignTypes.Middle
+		labelScale.TextVAligin = SdoTextVAlignTypes.中央揃え
 		labelScale.TextShrinkToFit = True
 		labelScale.TextNonAutoSize = True
 		labelScale.Refresh()
@@ -197,12 +197,12 @@ Partial Public Class CadDataExportDrawingPage
 		' scale.
 		Dim labelPage = page.Shapes.AddText(New SdoPoint(0, 0), If(pageCount = 0, "", pageCount.ToString()), -1)
 		InitializeFrameWorkShape(labelPage, layerKey, False)
-		labelPage.PinType = SdoShapePinTypes.BottomLeft
+		labelPage.PinType = SdoShapePinTypes.LeftBottom
 		labelPage.TextFontName = _textFontName
 		labelPage.TextFontHeight = CType(textHeight, Single)
 		labelPage.Width = column2LeftMargin - leftMargin - Convert.ToDouble(20 * scale)
 		labelPage.Height = textHeight * 1.2
-		labelPage.TextVAligin = SdoTextVAlignTypes.Middle
+		labelPage.TextVAligin = SdoTextVAlignTypes.中央揃え
 		labelPage.TextShrinkToFit = True
 		labelPage.TextNonAutoSize = True
 		labelPage.Refresh()
@@ -219,7 +219,7 @@ Partial Public Class CadDataExportDrawingPage
 		'ShapeFileFramework
 		Dim labelPageText = page.Shapes.AddText(New SdoPoint(0, 0), MultiLanguageUtility.ResourceUtility.GetInstance().GetString("D0002F0079"), -1)
 		InitializeFrameWorkShape(labelPageText, layerKey, False)
-		labelPageText.PinType = SdoShapePinTypes.BottomLeft
+		labelPageText.PinType = SdoShapePinTypes.LeftBottom
 		labelPageText.Height = textHeight
 		labelPageText.TextFontName = _textFontName
 		labelPageText.TextFontHeight = CType(textHeight, Single)

@@ -257,7 +257,7 @@ Partial Public Class CadDataExportDrawingPage
         _systemItem.InitializeSpgSdoPolylineShape(shape, GlobalModule.InputModeTypes.冷媒配管, 0)
         tb.Shape.LineColor = GlobalModule.SpgDrawingConfig.InitRefrigerantTube_2way
         tb.Shape.LineWidth = 1
-        tb.Shape.VertexCornerType = SdoVertexCornerTypes.sdoFillet
+        tb.Shape.VertexCornerType = SdoVertexCornerTypes.丸
         tb.Shape.VertexCornerRadius = 10
     End Sub
 

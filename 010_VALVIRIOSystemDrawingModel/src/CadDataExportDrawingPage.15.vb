@@ -240,7 +240,7 @@ Partial Public Class CadDataExportDrawingPage
         Next
         Dim newShapeDicList As New Dictionary(Of ISystemObject, List(Of Belnedex.DrawingObjects.SdoShape))
         For Each dxVI As IndoorUnit In dxManyValveList
-            Dim xKey As FixedDXKit_Detail = FixedDatas.DXKit_Details.GetItem(dxVI(False).Key)
+            Dim xKey As FixedDXKit_Detail = FixedDatas.DXKit_Details.GetItem(dxVI.Master(False).Key)
             ' Kits that fail this test are only shifted. No extra valve units, branches or tubes
             ' are drawn for them.
             If Not IsValveSizeMoveDxKitIU(dxVI) Then Continue For
@@ -304,7 +304,7 @@ Partial Public Class CadDataExportDrawingPage
             Dim valveNameText As Belnedex.DrawingObjects.SdoTextShape = DrawText(newPage, ModelLayerName,
                                                                                New Belnedex.DrawingObjects.SdoPoint(_sysShapeDic(dxVI).Pin.X,
                                                                                                                  _sysShapeDic(dxVI).Pin.Y + textY),
-                                                                               Belnedex.DrawingObjects.SdoShapePinTypes.MiddleCenter,
+                                                                               Belnedex.DrawingObjects.SdoShapePinTypes.CenterMiddle,
                                                                                xKey.Valves(0).ModelName, "Arial")
             ' Valves(valveIndex - 1) requires the kit detail to list at least GetDxValveCount
             ' valves.
@@ -317,7 +317,7 @@ Partial Public Class CadDataExportDrawingPage
                 Dim newIUnameText As Belnedex.DrawingObjects.SdoTextShape = DrawText(newPage, ModelLayerName,
                                                                                                            New Belnedex.DrawingObjects.SdoPoint(newIU.Pin.X,
                                                                                                                  newIU.Pin.Y + textY),
-                                                                                                           Belnedex.DrawingObjects.SdoShapePinTypes.TopCenter,
+                                                                                                           Belnedex.DrawingObjects.SdoShapePinTypes.CenterTop,
                                                                                                            xKey.Valves(valveIndex - 1).ModelName, "Arial")
             Next
             ' Add throws if the same unit reaches this point twice, so dxManyValveList must not
@@ -344,7 +344,7 @@ Partial Public Class CadDataExportDrawingPage
             End If
 
             '分岐器
-            Dim xSelect As FixedDXKit_Detail = FixedDatas.DXKit_Details.GetItem(dxVI(False).Key)
+            Dim xSelect As FixedDXKit_Detail = FixedDatas.DXKit_Details.GetItem(dxVI.Master(False).Key)
             Dim dxParamGetter As DxKitProperty3.DxKitParamGetter = New DxKitProperty3.DxKitParamGetter(dxVI, xSelect)
             Dim branchNameList As New List(Of String)
             Dim searchCount As Integer = 0
@@ -397,7 +397,7 @@ Partial Public Class CadDataExportDrawingPage
 
                 ' This index check covers a name list shorter than the branch list.
                 If branchNameIndex < branchNameList.Count AndAlso _systemItem.Document.Properties.ShowBranchName = True Then
-                    Dim flgPos As Belnedex.DrawingObjects.SdoShapePinTypes = If(PipeDirection = PipeDirection.Up, Belnedex.DrawingObjects.SdoShapePinTypes.BottomLeft, Belnedex.DrawingObjects.SdoShapePinTypes.TopLeft)
+                    Dim flgPos As Belnedex.DrawingObjects.SdoShapePinTypes = If(PipeDirection = PipeDirection.Up, Belnedex.DrawingObjects.SdoShapePinTypes.LeftBottom, Belnedex.DrawingObjects.SdoShapePinTypes.LeftTop)
                     Dim branchNameText As Belnedex.DrawingObjects.SdoTextShape = DrawText(newPage, BranchLayerName,
                                                                                New Belnedex.DrawingObjects.SdoPoint(branchShape.Pin.X + 5,
                                                                                                                  branchShape.Pin.Y),
@@ -425,12 +425,12 @@ Partial Public Class CadDataExportDrawingPage
                     flowSelectorOutShapeList.Add(flowSele)
 
                     Dim xPos As New Belnedex.DrawingObjects.SdoPoint(flowSele.Pin.X + flowOffsetX, flowSele.Pin.Y)
-                    Dim isFist As Belnedex.DrawingObjects.SdoShapePinTypes = Belnedex.DrawingObjects.SdoShapePinTypes.MiddleLeft
+                    Dim isFist As Belnedex.DrawingObjects.SdoShapePinTypes = Belnedex.DrawingObjects.SdoShapePinTypes.LeftMiddle
 
                     ' The first selector's label goes to its left; all others go to the right.
                     If newshape Is newShapeList.First Then
                         xPos = New Belnedex.DrawingObjects.SdoPoint(flowSele.Pin.X - flowOffsetX, flowSele.Pin.Y)
-                        isFist = Belnedex.DrawingObjects.SdoShapePinTypes.MiddleRight
+                        isFist = Belnedex.DrawingObjects.SdoShapePinTypes.RightMiddle
                     End If
                     Dim flowText As Belnedex.DrawingObjects.SdoTextShape = DrawText(newPage, ModelLayerName, xPos, isFist, flowSelectorModelName, "Arial")
                     CType(flowText, Belnedex.DrawingObjects.SdoShape).Tag = flowSele
@@ -441,7 +441,7 @@ Partial Public Class CadDataExportDrawingPage
             ' that unit is drawn. Each later tube therefore starts at the previous column.
             Dim inOutShapeYPositoin As Belnedex.DrawingObjects.SdoPoint = New Belnedex.DrawingObjects.SdoPoint(iuPin.X, iuPin.Y + yBranchUpperPos)
             Dim nowX As String = ""
-            Dim basePoint As Belnedex.DrawingObjects.SdoShapePinTypes = Belnedex.DrawingObjects.SdoShapePinTypes.TopCenter
+            Dim basePoint As Belnedex.DrawingObjects.SdoShapePinTypes = Belnedex.DrawingObjects.SdoShapePinTypes.CenterTop
             Dim index As Integer = 0
             '吸込みデータ
             '冷媒分岐器あり
@@ -461,7 +461,7 @@ Partial Public Class CadDataExportDrawingPage
                     If kvp Is newShapeList.First Then
                         Dim tubeLeft As Belnedex.DrawingObjects.SdoShape = DrawTube(newPage, addPipeBranchShapeList(index), flowOutShape, New Belnedex.DrawingObjects.SdoPoint(kvp.Pin.X, inOutShapeYPositoin.Y), flowOutShape.Pin)
                         Dim tubeRight As Belnedex.DrawingObjects.SdoShape = DrawTube(newPage, flowOutShape, outShape, flowOutShape.Pin, outShape.Pin)
-                        basePoint = If(PipeDirection = PipeDirection.Up, Belnedex.DrawingObjects.SdoShapePinTypes.TopRight, Belnedex.DrawingObjects.SdoShapePinTypes.BottomRight)
+                        basePoint = If(PipeDirection = PipeDirection.Up, Belnedex.DrawingObjects.SdoShapePinTypes.RightTop, Belnedex.DrawingObjects.SdoShapePinTypes.RightBottom)
                         ' Adding index to discharge1, suction1 or connection1 assumes the marks
                         ' for later valves follow consecutively.
                         nowX = GetDxInnerTubeInfoText(ts, dxVI, GlobalModule.DxInnerMark.discharge1 + index, True, False)
@@ -471,7 +471,7 @@ Partial Public Class CadDataExportDrawingPage
                     ElseIf kvp Is newShapeList.Last Then
                         Dim tubeLeft As Belnedex.DrawingObjects.SdoShape = DrawTube(newPage, addPipeBranchShapeList(index - 1), flowOutShape, inOutShapeYPositoin, New Belnedex.DrawingObjects.SdoPoint(flowOutShape.Pin.X, inOutShapeYPositoin.Y), flowOutShape.Pin)
                         Dim tubeRight As Belnedex.DrawingObjects.SdoShape = DrawTube(newPage, flowOutShape, kvp, flowOutShape.Pin, kvp.Pin)
-                        basePoint = If(PipeDirection = PipeDirection.Up, Belnedex.DrawingObjects.SdoShapePinTypes.TopLeft, Belnedex.DrawingObjects.SdoShapePinTypes.BottomLeft)
+                        basePoint = If(PipeDirection = PipeDirection.Up, Belnedex.DrawingObjects.SdoShapePinTypes.LeftTop, Belnedex.DrawingObjects.SdoShapePinTypes.LeftBottom)
 
                         nowX = GetDxInnerTubeInfoText(ts, dxVI, GlobalModule.DxInnerMark.discharge1 + index, True, False)
                         Dim text2 As Belnedex.DrawingObjects.SdoTextShape = DrawText(newPage, ModelLayerName, New Belnedex.DrawingObjects.SdoPoint(tubeRight.Vertexes.Item(0).X, tubeLeft.Vertexes.Item(0).Y), basePoint, nowX, "Arial")
@@ -481,13 +481,13 @@ Partial Public Class CadDataExportDrawingPage
                         Dim tubeLeft As Belnedex.DrawingObjects.SdoShape = DrawTube(newPage, addPipeBranchShapeList(index - 1), addPipeBranchShapeList(index), inOutShapeYPositoin, New Belnedex.DrawingObjects.SdoPoint(kvp.Pin.X, inOutShapeYPositoin.Y))
                         Dim tubeCentor As Belnedex.DrawingObjects.SdoShape = DrawTube(newPage, addPipeBranchShapeList(index), flowOutShape, New Belnedex.DrawingObjects.SdoPoint(kvp.Pin.X, inOutShapeYPositoin.Y), flowOutShape.Pin)
                         Dim tubeRight As Belnedex.DrawingObjects.SdoShape = DrawTube(newPage, flowOutShape, kvp, flowOutShape.Pin, kvp.Pin)
-                        basePoint = If(PipeDirection = PipeDirection.Up, Belnedex.DrawingObjects.SdoShapePinTypes.BottomLeft, Belnedex.DrawingObjects.SdoShapePinTypes.TopLeft)
+                        basePoint = If(PipeDirection = PipeDirection.Up, Belnedex.DrawingObjects.SdoShapePinTypes.LeftBottom, Belnedex.DrawingObjects.SdoShapePinTypes.LeftTop)
 
                         ' The connection mark uses index - 1 because the first connection joins
                         ' the first and second units.
                         nowX = GetDxInnerTubeInfoText(ts, dxVI, GlobalModule.DxInnerMark.connection1 + (index - 1), True, True)
                         Dim text2 As Belnedex.DrawingObjects.SdoTextShape = DrawText(newPage, ModelLayerName, New Belnedex.DrawingObjects.SdoPoint((tubeLeft.Vertexes.Item(0).X + tubeLeft.Vertexes.Item(1).X) * 0.5, tubeLeft.Vertexes.Item(0).Y), basePoint, nowX, "Arial")
-                        basePoint = If(PipeDirection = PipeDirection.Up, Belnedex.DrawingObjects.SdoShapePinTypes.TopLeft, Belnedex.DrawingObjects.SdoShapePinTypes.BottomLeft)
+                        basePoint = If(PipeDirection = PipeDirection.Up, Belnedex.DrawingObjects.SdoShapePinTypes.LeftTop, Belnedex.DrawingObjects.SdoShapePinTypes.LeftBottom)
                         nowX = GetDxInnerTubeInfoText(ts, dxVI, GlobalModule.DxInnerMark.discharge1 + index, True, False)
                         Dim text1 As Belnedex.DrawingObjects.SdoTextShape = DrawText(newPage, ModelLayerName, tubeCentor.Vertexes.Item(0), basePoint, nowX, "Arial")
 
@@ -505,24 +505,24 @@ Partial Public Class CadDataExportDrawingPage
                     If kvp Is newShapeList.First Then
                         Dim tubeShape As Belnedex.DrawingObjects.SdoShape = DrawTube(newPage, addPipeBranchShapeList(index), outShape, New Belnedex.DrawingObjects.SdoPoint(kvp.Pin.X, inOutShapeYPositoin.Y), outShape.Pin)
                         Dim textpoint As Belnedex.DrawingObjects.SdoPoint = New Belnedex.DrawingObjects.SdoPoint(tubeShape.Vertexes.Item(1).X, tubeShape.Vertexes.Item(1).Y + distance)
-                        basePoint = If(PipeDirection = PipeDirection.Up, Belnedex.DrawingObjects.SdoShapePinTypes.TopRight, Belnedex.DrawingObjects.SdoShapePinTypes.TopRight)
+                        basePoint = If(PipeDirection = PipeDirection.Up, Belnedex.DrawingObjects.SdoShapePinTypes.RightTop, Belnedex.DrawingObjects.SdoShapePinTypes.RightTop)
                         nowX = GetDxInnerTubeInfoText(ts, dxVI, GlobalModule.DxInnerMark.suction1 + index, False, False)
                         Dim newText3 As Belnedex.DrawingObjects.SdoTextShape = DrawText(newPage, ModelLayerName, textpoint, basePoint, nowX, "Arial")
                     ElseIf kvp Is newShapeList.Last Then
                         Dim tubeShape As Belnedex.DrawingObjects.SdoShape = DrawTube(newPage, addPipeBranchShapeList(index - 1), kvp, inOutShapeYPositoin, New Belnedex.DrawingObjects.SdoPoint(kvp.Pin.X, inOutShapeYPositoin.Y), kvp.Pin)
                         Dim textpoint As Belnedex.DrawingObjects.SdoPoint = New Belnedex.DrawingObjects.SdoPoint(tubeShape.Vertexes.Item(2).X, tubeShape.Vertexes.Item(2).Y + distance)
-                        basePoint = If(PipeDirection = PipeDirection.Up, Belnedex.DrawingObjects.SdoShapePinTypes.TopLeft, Belnedex.DrawingObjects.SdoShapePinTypes.TopLeft)
+                        basePoint = If(PipeDirection = PipeDirection.Up, Belnedex.DrawingObjects.SdoShapePinTypes.LeftTop, Belnedex.DrawingObjects.SdoShapePinTypes.LeftTop)
                         nowX = GetDxInnerTubeInfoText(ts, dxVI, GlobalModule.DxInnerMark.suction1 + index, False, False)
                         Dim newText1 As Belnedex.DrawingObjects.SdoTextShape = DrawText(newPage, ModelLayerName, textpoint, basePoint, nowX, "Arial")
                     Else
                         Dim tubeShape As Belnedex.DrawingObjects.SdoShape = DrawTube(newPage, addPipeBranchShapeList(index - 1), addPipeBranchShapeList(index), inOutShapeYPositoin, New Belnedex.DrawingObjects.SdoPoint(kvp.Pin.X, inOutShapeYPositoin.Y))
                         Dim tubeShape2 As Belnedex.DrawingObjects.SdoShape = DrawTube(newPage, addPipeBranchShapeList(index), kvp, New Belnedex.DrawingObjects.SdoPoint(kvp.Pin.X, inOutShapeYPositoin.Y), kvp.Pin)
-                        basePoint = If(PipeDirection = PipeDirection.Up, Belnedex.DrawingObjects.SdoShapePinTypes.BottomLeft, Belnedex.DrawingObjects.SdoShapePinTypes.TopLeft)
+                        basePoint = If(PipeDirection = PipeDirection.Up, Belnedex.DrawingObjects.SdoShapePinTypes.LeftBottom, Belnedex.DrawingObjects.SdoShapePinTypes.LeftTop)
                         nowX = GetDxInnerTubeInfoText(ts, dxVI, GlobalModule.DxInnerMark.connection1 + (index - 1), False, True)
                         Dim txtPt As Belnedex.DrawingObjects.SdoPoint = New Belnedex.DrawingObjects.SdoPoint((tubeShape.Vertexes.Item(0).X + tubeShape.Vertexes.Item(1).X) * 0.5, tubeShape.Vertexes.Item(0).Y)
                         Dim newText1 As Belnedex.DrawingObjects.SdoTextShape = DrawText(newPage, ModelLayerName, txtPt, basePoint, nowX, "Arial")
                         Dim textpoint As Belnedex.DrawingObjects.SdoPoint = New Belnedex.DrawingObjects.SdoPoint(tubeShape2.Vertexes.Item(1).X, tubeShape2.Vertexes.Item(1).Y + distance)
-                        basePoint = If(PipeDirection = PipeDirection.Up, Belnedex.DrawingObjects.SdoShapePinTypes.TopLeft, Belnedex.DrawingObjects.SdoShapePinTypes.TopLeft)
+                        basePoint = If(PipeDirection = PipeDirection.Up, Belnedex.DrawingObjects.SdoShapePinTypes.LeftTop, Belnedex.DrawingObjects.SdoShapePinTypes.LeftTop)
                         nowX = GetDxInnerTubeInfoText(ts, dxVI, GlobalModule.DxInnerMark.suction1 + index, False, False)
                         Dim createShape1 As Belnedex.DrawingObjects.SdoTextShape = DrawText(newPage, ModelLayerName, textpoint, basePoint, nowX, "Arial")
                     End If

@@ -510,9 +510,9 @@ Partial Public Class CadDataExportDrawingPage
 
                 faUnitnameString = faManyUnit.FlexAirUnits.Item(FlexAirUnitPos.Unit1).Name
                 Dim faUnitname As Belnedex.DrawingObjects.SdoTextShape
-                faUnitname = DrawText(newpage, ModelLayerName, New Belnedex.DrawingObjects.SdoPoint(basefirstpoint.X + MarginX + _unitSize.Width * 0.5, basefirstpoint.Y - branchoffsety), Belnedex.DrawingObjects.SdoShapePinTypes.TopCenter, faUnitnameString,
+                faUnitname = DrawText(newpage, ModelLayerName, New Belnedex.DrawingObjects.SdoPoint(basefirstpoint.X + MarginX + _unitSize.Width * 0.5, basefirstpoint.Y - branchoffsety), Belnedex.DrawingObjects.SdoShapePinTypes.CenterTop, faUnitnameString,
                                                    "Arial")
-                faUnitname.PinType = Belnedex.DrawingObjects.SdoShapePinTypes.MiddleCenter
+                faUnitname.PinType = Belnedex.DrawingObjects.SdoShapePinTypes.CenterMiddle
                 faUnitname.Refresh()
 
                 For faUnitIndex = 2 To tmpunitCount
@@ -530,9 +530,9 @@ Partial Public Class CadDataExportDrawingPage
 
                     Dim faUnitname2 As Belnedex.DrawingObjects.SdoTextShape
 
-                    faUnitname2 = DrawText(newpage, ModelLayerName, New Belnedex.DrawingObjects.SdoPoint(basefirstpoint.X + MarginX + _unitSize.Width * 0.5, basefirstpoint.Y + MarginY), Belnedex.DrawingObjects.SdoShapePinTypes.BottomCenter, faUnitnameString,
+                    faUnitname2 = DrawText(newpage, ModelLayerName, New Belnedex.DrawingObjects.SdoPoint(basefirstpoint.X + MarginX + _unitSize.Width * 0.5, basefirstpoint.Y + MarginY), Belnedex.DrawingObjects.SdoShapePinTypes.CenterBottom, faUnitnameString,
                                                        "Arial")
-                    faUnitname2.PinType = Belnedex.DrawingObjects.SdoShapePinTypes.MiddleCenter
+                    faUnitname2.PinType = Belnedex.DrawingObjects.SdoShapePinTypes.CenterMiddle
                     faUnitname2.Refresh()
                 Next
 

@@ -12,7 +12,6 @@ Partial Public Class CadDataExportDrawingPage
     ''' This gap is subtracted once when placing the header, and once more when the outdoor pipe
     ''' runs down.
     ''' </summary>
-    Private Const _defaultTopToFirstBranchOffsetY As Double = 150.0
 
 #Region "System和每一页上对应唯一一个SdoShape的结构"
 
@@ -75,8 +74,8 @@ Partial Public Class CadDataExportDrawingPage
             pinList.Add(branchShape)
             'draw branch name text
             If (branchIndex < innerBranchNameList.Count AndAlso _systemItem.Document.Properties.ShowBranchName) Then
-                Dim pintype As SdoShapePinTypes = SdoShapePinTypes.pinTopLeft
-                If pipeConnect.upDownPipeDir = PipeDirection.Up Then pintype = SdoShapePinTypes.pinBottomLeft
+                Dim pintype As SdoShapePinTypes = SdoShapePinTypes.LeftTop
+                If pipeConnect.upDownPipeDir = PipeDirection.Up Then pintype = SdoShapePinTypes.LeftBottom
                 Dim branchName As String = innerBranchNameList(branchIndex)
                 DrawText(newPage, BranchLayerName, New SdoPoint(branchShape.Pin.X + 5, branchShape.Pin.Y), pintype, branchName, "ＭＳ Ｐゴシック")
             End If
@@ -88,14 +87,14 @@ Partial Public Class CadDataExportDrawingPage
 
         Dim foward As SdoPoint = New SdoPoint(defaultPin.X, fitstBranchPin.Y)
         Dim tubeName As String = ""
-        Dim tubePinType As SdoShapePinTypes = SdoShapePinTypes.pinTopCenter
+        Dim tubePinType As SdoShapePinTypes = SdoShapePinTypes.CenterTop
         branchIndex = 0
 
         For Each unitShapeItem As SdoShape In unitShapeList
             If (unitShapeItem Is unitShapeList.First) Then
                 Dim tubeShape As SdoShape = DrawTube(newPage, pinList(branchIndex), unitShape, New SdoPoint(foward.X, unitShapeItem.Pin.Y), unitShape.Pin)
                 Dim textPoint As SdoPoint = New SdoPoint((tubeShape.Vertexes.Item(0).X + tubeShape.Vertexes.Item(1).X) * 0.5, tubeShape.Vertexes.Item(1).Y)
-                tubePinType = If(pipeConnect.upDownPipeDir = PipeDirection.Up, SdoShapePinTypes.pinTopCenter, SdoShapePinTypes.pinBottomCenter)
+                tubePinType = If(pipeConnect.upDownPipeDir = PipeDirection.Up, SdoShapePinTypes.CenterTop, SdoShapePinTypes.CenterBottom)
                 tubeName = GetFlexAirInnerTubeInfoText(ts, iuFA.FlexAirInnerTubes(GlobalModule.FlexAirTubePos.ConnectUnit1), False)
                 DrawText(newPage, ModelLayerName, textPoint, tubePinType, tubeName, "Arial")
 
@@ -104,7 +103,7 @@ Partial Public Class CadDataExportDrawingPage
                 ' The label sits at the middle of the level leg into the unit. This tube has an
                 ' extra trunk point in front, so that leg is vertexes 1 to 2.
                 Dim textPoint As SdoPoint = New SdoPoint((tubeShape.Vertexes.Item(1).X + tubeShape.Vertexes.Item(2).X) * 0.5, tubeShape.Vertexes.Item(2).Y)
-                tubePinType = If(pipeConnect.upDownPipeDir = PipeDirection.Up, SdoShapePinTypes.pinTopCenter, SdoShapePinTypes.pinBottomCenter)
+                tubePinType = If(pipeConnect.upDownPipeDir = PipeDirection.Up, SdoShapePinTypes.CenterTop, SdoShapePinTypes.CenterBottom)
                 tubeName = GetFlexAirInnerTubeInfoText(ts, iuFA.FlexAirInnerTubes(CType(1 + branchIndex, GlobalModule.FlexAirTubePos)), False)
                 DrawText(newPage, ModelLayerName, textPoint, tubePinType, tubeName, "Arial")
             Else
@@ -112,7 +111,7 @@ Partial Public Class CadDataExportDrawingPage
                 Dim tubeShape2 As SdoShape = DrawTube(newPage, pinList(branchIndex), unitShapeItem, New SdoPoint(foward.X, unitShapeItem.Pin.Y), unitShapeItem.Pin)
                 Dim textPoint As New SdoPoint(tubeShape1.Vertexes.Item(0).X, (tubeShape1.Vertexes.Item(0).Y + tubeShape1.Vertexes.Item(1).Y) * 0.5)
 
-                tubePinType = If(pipeConnect.upDownPipeDir = PipeDirection.Up, SdoShapePinTypes.pinCenterRight, SdoShapePinTypes.pinCenterRight)
+                tubePinType = If(pipeConnect.upDownPipeDir = PipeDirection.Up, SdoShapePinTypes.RightMiddle, SdoShapePinTypes.RightMiddle)
                 ' Tubes between branches take position 5 + (index - 1), and unit tubes take 1 +
                 ' index. The third unit (index 2) labels its trunk tube with position 6 and its
                 ' unit tube with position 3.
@@ -120,7 +119,7 @@ Partial Public Class CadDataExportDrawingPage
                 DrawText(newPage, ModelLayerName, textPoint, tubePinType, tubeName, "Arial")
 
                 Dim tubeTextPoint As New SdoPoint((tubeShape2.Vertexes.Item(0).X + tubeShape2.Vertexes.Item(1).X) * 0.5, tubeShape2.Vertexes.Item(1).Y)
-                tubePinType = If(pipeConnect.upDownPipeDir = PipeDirection.Up, SdoShapePinTypes.pinTopCenter, SdoShapePinTypes.pinBottomCenter)
+                tubePinType = If(pipeConnect.upDownPipeDir = PipeDirection.Up, SdoShapePinTypes.CenterTop, SdoShapePinTypes.CenterBottom)
                 tubeName = GetFlexAirInnerTubeInfoText(ts, iuFA.FlexAirInnerTubes(CType(1 + branchIndex, GlobalModule.FlexAirTubePos)), False)
                 DrawText(newPage, ModelLayerName, tubeTextPoint, tubePinType, tubeName, "Arial")
             End If
@@ -199,20 +198,20 @@ Partial Public Class CadDataExportDrawingPage
 
         If (_systemItem.Document.Properties.ShowBranchName) Then
             ' draw header name
-            Dim pintype As SdoShapePinTypes = If(pipeConnect.upDownPipeDir = PipeDirection.Up, SdoShapePinTypes.pinBottomLeft, SdoShapePinTypes.pinTopLeft)
+            Dim pintype As SdoShapePinTypes = If(pipeConnect.upDownPipeDir = PipeDirection.Up, SdoShapePinTypes.LeftBottom, SdoShapePinTypes.LeftTop)
             Dim headerName As String = iuFA.FlexAirInnerHeader.ModelName
             Dim txtPoint = New SdoPoint(headerPin.X - headerSize.Width * 0.5 + distance * 10, headerPin.Y - headerSize.Height * 0.5)
             Dim textShape = DrawText(newPage, BranchLayerName, txtPoint, pintype, headerName, "ＭＳ Ｐゴシック")
             ' The anchor is reset to top-left after drawing, so the final anchor does not depend
             ' on pipe direction.
-            textShape.PinType = SdoShapePinTypes.pinTopLeft
+            textShape.PinType = SdoShapePinTypes.LeftTop
             textShape.Refresh()
         End If
         '======================================================================================================
 
         'draw header-tube , tube-unit 
         Dim tubeItem As String = ""
-        Dim tubePinItem As SdoShapePinTypes = SdoShapePinTypes.pinTopCenter
+        Dim tubePinItem As SdoShapePinTypes = SdoShapePinTypes.CenterTop
         ' Outlets start 3 × FlexAirUnits.Count in from the header's left edge, at Y minus half the
         ' header height, and step 3 left per unit. Four units give 12, 9, 6 and 3. They stay on
         ' the header only while unitShapeList has no more shapes than FlexAirUnits.
@@ -222,7 +221,7 @@ Partial Public Class CadDataExportDrawingPage
 
             Dim tubeShape As SdoShape = DrawTube(newPage, headerShape, unitShapeItem, foward, New SdoPoint(foward.X, unitShapeItem.Pin.Y), unitShapeItem.Pin)
             Dim tubeTextPoint As SdoPoint = New SdoPoint((tubeShape.Vertexes.Item(1).X + tubeShape.Vertexes.Item(2).X) * 0.5, tubeShape.Vertexes.Item(2).Y)
-            tubePinItem = If(pipeConnect.upDownPipeDir = PipeDirection.Up, SdoShapePinTypes.pinTopCenter, SdoShapePinTypes.pinBottomCenter)
+            tubePinItem = If(pipeConnect.upDownPipeDir = PipeDirection.Up, SdoShapePinTypes.CenterTop, SdoShapePinTypes.CenterBottom)
             tubeItem = GetFlexAirInnerTubeInfoText(ts, iuFA.FlexAirInnerTubes(CType(1 + unitIndex, GlobalModule.FlexAirTubePos)), False)
             DrawText(newPage, ModelLayerName, tubeTextPoint, tubePinItem, tubeItem, "Arial")
 

@@ -89,7 +89,7 @@ Partial Public Class CadDataExportDrawingPage
         Me.InitializeShape(rect, layerKey)
         rect.Pin = pt
         ' Only the square gets a Left pin type; the diagonals keep their default pin type.
-        rect.PinType = SdoShapePinTypes.Left
+        rect.PinType = SdoShapePinTypes.LeftMiddle
         rect.Refresh()
 
         gsps.Add(rect)
@@ -244,10 +244,10 @@ Partial Public Class CadDataExportDrawingPage
             ' its top.
             Dim ld As SdoLine = l.Vertexes.GetMaxDistanceLine(False)
             Dim mPoint As SdoPoint = ld.GetMiddlePoint
-            Dim ptext As SdoTextShape = Me.AddText(page, ABStr, AbLineLayerName, New SdoPoint(mPoint.X, mPoint.Y + 10), SdoShapePinTypes.Bottom)
+            Dim ptext As SdoTextShape = Me.AddText(page, ABStr, AbLineLayerName, New SdoPoint(mPoint.X, mPoint.Y + 10), SdoShapePinTypes.CenterBottom)
             ptext.Refresh()
 
-            Dim itext As SdoTextShape = Me.AddText(page, idxText, AbLineLayerName, New SdoPoint(mPoint.X, mPoint.Y - 10), SdoShapePinTypes.Top)
+            Dim itext As SdoTextShape = Me.AddText(page, idxText, AbLineLayerName, New SdoPoint(mPoint.X, mPoint.Y - 10), SdoShapePinTypes.CenterTop)
             itext.Refresh()
         End If
 
@@ -274,10 +274,10 @@ Partial Public Class CadDataExportDrawingPage
 
             Dim ld As SdoLine = l.Vertexes.GetMaxDistanceLine(False)
             Dim mPoint As SdoPoint = ld.GetMiddlePoint
-            Dim atext As SdoTextShape = Me.AddText(page, ABStr, AbLineLayerName, New SdoPoint(mPoint.X, mPoint.Y + 10), SdoShapePinTypes.Bottom)
+            Dim atext As SdoTextShape = Me.AddText(page, ABStr, AbLineLayerName, New SdoPoint(mPoint.X, mPoint.Y + 10), SdoShapePinTypes.CenterBottom)
             atext.Refresh()
 
-            Dim itext As SdoTextShape = Me.AddText(page, idxText, AbLineLayerName, New SdoPoint(mPoint.X, mPoint.Y - 10), SdoShapePinTypes.Top)
+            Dim itext As SdoTextShape = Me.AddText(page, idxText, AbLineLayerName, New SdoPoint(mPoint.X, mPoint.Y - 10), SdoShapePinTypes.CenterTop)
             itext.Refresh()
         End If
     End Sub
@@ -344,7 +344,7 @@ Partial Public Class CadDataExportDrawingPage
                 Me.AddMarkForPowerSupplyWiring(l, CadDataExportDrawingPage.WireTypeKeys.二本, AbLineLayerName)
 
                 Dim idxText As String = String.Format("{0}-{1}", fs.Key, idx)
-                Dim fsText As SdoTextShape = Me.AddText(page, idxText, AbLineLayerName, New SdoPoint(lines(2).X + 20, lines(2).Y), SdoShapePinTypes.Center)
+                Dim fsText As SdoTextShape = Me.AddText(page, idxText, AbLineLayerName, New SdoPoint(lines(2).X + 20, lines(2).Y), SdoShapePinTypes.CenterMiddle)
                 fsText.Refresh()
             End If
 
@@ -370,11 +370,11 @@ Partial Public Class CadDataExportDrawingPage
                 Dim mPoint As SdoPoint = ld.GetMiddlePoint
                 ' These labels sit further left than in the unconnected case, and the index
                 ' label is drawn with the extra 0.7 argument.
-                Dim atext As SdoTextShape = Me.AddText(page, ABStr, AbLineLayerName, New SdoPoint(mPoint.X - 5, mPoint.Y + 10), SdoShapePinTypes.Bottom)
+                Dim atext As SdoTextShape = Me.AddText(page, ABStr, AbLineLayerName, New SdoPoint(mPoint.X - 5, mPoint.Y + 10), SdoShapePinTypes.CenterBottom)
                 atext.Refresh()
 
                 Dim idxText As String = String.Format("{0}-{1}", fs.Key, idx)
-                Dim itext As SdoTextShape = Me.AddText(page, idxText, AbLineLayerName, New SdoPoint(mPoint.X - 10, mPoint.Y + 20), SdoShapePinTypes.Top, 0.7)
+                Dim itext As SdoTextShape = Me.AddText(page, idxText, AbLineLayerName, New SdoPoint(mPoint.X - 10, mPoint.Y + 20), SdoShapePinTypes.CenterTop, 0.7)
                 itext.Refresh()
 
             End If

@@ -8,7 +8,7 @@ Partial Public Class CadDataExportDrawingPage
 	''' can be requested; otherwise the alignment from AddText stays.
 	''' </summary>
 	Protected Function drawWiringText(ByVal page As SdoPage, ByVal x As Int32, ByVal y As Int32, ByVal text As String, ByVal drawLayerName As String,
-		Optional ByVal pinType As SdoShapePinTypes = SdoShapePinTypes.MiddleCenter,
+		Optional ByVal pinType As SdoShapePinTypes = SdoShapePinTypes.CenterMiddle,
 		Optional ByVal isRightArrign As Boolean = False) As SdoTextShape
 
 		Dim layerKey As ReservedLayerKeys = page.Layers.ItemOfText(drawLayerName).Key
@@ -19,7 +19,7 @@ Partial Public Class CadDataExportDrawingPage
 		s.PinType = pinType
 
 		If isRightArrign Then
-			s.TextHAligin = SdoTextHAlignTypes.RightAlign
+			s.TextHAligin = SdoTextHAlignTypes.右揃え
 		End If
 		s.Refresh()
 
@@ -65,7 +65,7 @@ Partial Public Class CadDataExportDrawingPage
 				' the box position is known.
 				Dim remoteTextShape As SdoTextShape = pageObj.Shapes.AddText(0, 0, remoteText)	'とりあえず適当な位置に描画する
 				InitializeShape(remoteTextShape, ModelLayerName)
-				remoteTextShape.PinType = SdoShapePinTypes.TopCenter
+				remoteTextShape.PinType = SdoShapePinTypes.CenterTop
 				remoteTextShape.TextFontName = _textFontName
 				remoteTextShape.TextFontHeight = 10
 				remoteTextShape.Refresh()
@@ -104,8 +104,8 @@ Partial Public Class CadDataExportDrawingPage
 					Dim x As Double = remoteShape.Pin.X + remoteShape.Width / 2
 					Dim y As Double = remoteShape.Pin.Y - remoteTextHeight - 5
 					remoteTextShape.Pin = New SdoPoint(x, y)
-					remoteTextShape.PinType = SdoShapePinTypes.BottomLeft
-					remoteTextShape.TextHAligin = SdoTextHAlignTypes.RightAlign
+					remoteTextShape.PinType = SdoShapePinTypes.LeftBottom
+					remoteTextShape.TextHAligin = SdoTextHAlignTypes.右揃え
 
 				ElseIf remoteList.Count = 2 Then
 					If addCount = 0 Then
@@ -117,8 +117,8 @@ Partial Public Class CadDataExportDrawingPage
 						Dim x As Double = remoteShape.Pin.X + remoteShape.Width / 2
 						Dim y As Double = remoteShape.Pin.Y - remoteTextHeight - 5
 						remoteTextShape.Pin = New SdoPoint(x, y)
-						remoteTextShape.PinType = SdoShapePinTypes.BottomLeft
-						remoteTextShape.TextHAligin = SdoTextHAlignTypes.RightAlign
+						remoteTextShape.PinType = SdoShapePinTypes.LeftBottom
+						remoteTextShape.TextHAligin = SdoTextHAlignTypes.右揃え
 
 					Else
 						remoteShape.Pin = New SdoPoint(unitShape.Pin.X + remoteInterval + _remoteRightDist.X, tPin_Y - _remoteRightDist.Y)
@@ -127,8 +127,8 @@ Partial Public Class CadDataExportDrawingPage
 						Dim x As Double = remoteShape.Pin.X - remoteShape.Width / 2
 						Dim y As Double = remoteShape.Pin.Y - remoteTextHeight - 5
 						remoteTextShape.Pin = New SdoPoint(x, y)
-						remoteTextShape.PinType = SdoShapePinTypes.BottomRight
-						remoteTextShape.TextHAligin = SdoTextHAlignTypes.LeftAlign
+						remoteTextShape.PinType = SdoShapePinTypes.RightBottom
+						remoteTextShape.TextHAligin = SdoTextHAlignTypes.左揃え
 
 					End If
 				End If
@@ -218,7 +218,7 @@ Partial Public Class CadDataExportDrawingPage
 					' Two tick marks for the two A/B wires, placed on the longest leg of the
 					' polyline.
 					Dim abMarks As List(Of SdoShape) = Me.AddMarkForPowerSupplyWiring(abLine, WireTypeKeys.二本, abLayerName)
-					Dim nameText As SdoTextShape = DirectCast(AddText(pageObj, ABStr, abLayerName, New SdoPoint(remoteShape.Pin.X, remoteShape.Pin.Y + remoteShape.Height + 20), SdoShapePinTypes.MiddleLeft, 0.7), SdoTextShape)
+					Dim nameText As SdoTextShape = DirectCast(AddText(pageObj, ABStr, abLayerName, New SdoPoint(remoteShape.Pin.X, remoteShape.Pin.Y + remoteShape.Height + 20), SdoShapePinTypes.LeftMiddle, 0.7), SdoTextShape)
 					'マークと標記との間を少し詰める
 					If remoteList.Count = 1 Then
 						' Nudges apply only to one or two controllers and differ by position.

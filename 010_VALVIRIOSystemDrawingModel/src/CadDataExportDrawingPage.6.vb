@@ -16,7 +16,6 @@ Partial Class CadDataExportDrawingPage
     ''' <summary>
     ''' 高さ方向最長配管にTopToFirstBranchUpPipeに加算されるオフセット
     ''' </summary>
-    Private Const _defaultTopToFirstBranchUpPipeAddOffsetY As Double = 70.0
 
 
 #End Region
@@ -396,10 +395,10 @@ Partial Class CadDataExportDrawingPage
             ' The A,B text is placed 5 right of the mark. It sits at the font size below the
             ' midpoint under Me(ts), and 12 below it otherwise.
             abText = AddText(page, ABStr, targetLayer, New SdoPoint(CDbl(x + 5), CDbl(y + _textFontSize)),
-                                     SdoShapePinTypes.MiddleLeft, 0.7)
+                                     SdoShapePinTypes.LeftMiddle, 0.7)
         Else
             abText = AddText(page, ABStr, targetLayer, New SdoPoint(CDbl(x + 5), CDbl(y + 12)),
-                                     SdoShapePinTypes.MiddleLeft, 0.7)
+                                     SdoShapePinTypes.LeftMiddle, 0.7)
         End If
         If abText IsNot Nothing Then
             ' The tag marks the text as part of the ABwire view option.
@@ -425,10 +424,10 @@ Partial Class CadDataExportDrawingPage
         If Me(ts) Then
             ' The group name sits above the A,B text, 4 up under Me(ts) and 2 up otherwise.
             groupTextShap = AddText(page, groupText, targetLayer, New SdoPoint(CDbl(x + 5), CDbl(y - 4)),
-                                     SdoShapePinTypes.MiddleLeft, 0.7)
+                                     SdoShapePinTypes.LeftMiddle, 0.7)
         Else
             groupTextShap = AddText(page, groupText, targetLayer, New SdoPoint(CDbl(x + 5), CDbl(y - 2)),
-                                     SdoShapePinTypes.MiddleLeft, 0.7)
+                                     SdoShapePinTypes.LeftMiddle, 0.7)
         End If
         If groupTextShap IsNot Nothing Then
             groupTextShap.Tag = GlobalModule.InstDiagramViewOption.ABwire

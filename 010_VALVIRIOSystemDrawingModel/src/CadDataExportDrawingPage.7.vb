@@ -217,7 +217,7 @@ Partial Public Class CadDataExportDrawingPage
                         text.TextShrinkToFit = True
                         text.TextFontHeight = ouHeight / 10
                         text.PinType = SdoShapePinTypes.CenterTop
-                        text.TextHAligin = SdoTextHAlignTypes.Center
+                        text.TextHAligin = SdoTextHAlignTypes.中央揃え
                         text.Refresh()
                         ' Odd-indexed units get their label moved by ouHeight/5, so labels of
                         ' neighbouring units alternate in height.
@@ -255,7 +255,7 @@ Partial Public Class CadDataExportDrawingPage
 
 
         If isZoom AndAlso setOU IsNot Nothing Then
-            Dim ouName As String = setOU(ts.AntiCorrosion, ts.HeavyAntiCorrosion)
+            Dim ouName As String = setOU.ModelName(ts.AntiCorrosion, ts.HeavyAntiCorrosion)
             Dim setOutdoorLabel = page.Shapes.AddText(rect.Center.X, rect.Y1 + rect.Width, ouName, -1)
             InitializeShape(setOutdoorLabel, ModelLayerName)
             ' The set label spans all unit slots and shrinks its text to fit that width.

@@ -59,9 +59,9 @@ Partial Public Class CadDataExportDrawingPage
     Private Function AddIndoorUnit(page As SdoPage, ts As TubingSystem, iu As IndoorUnit, Optional xOffset As Double = 0, Optional yOffset As Double = 0) As SdoShape
         Dim shapeList As New SdoShapeList
         Dim showTopView = ts.Document.Properties.ShowTopView
-        Dim cadName = iu(False).CadNameSys
+        Dim cadName = iu.Master(False).CadNameSys
         ' The top view uses the floor CAD drawing instead of the system one.
-        If showTopView Then cadName = iu(False).CadNameFloor
+        If showTopView Then cadName = iu.Master(False).CadNameFloor
         ' If the unit has no CAD name of its own, the master division's name is used, with the
         ' same top-view choice.
         If cadName.Length = 0 AndAlso iu.MasterDivision IsNot Nothing Then
@@ -95,11 +95,11 @@ Partial Public Class CadDataExportDrawingPage
             Dim circle = page.Shapes.AddCircle(iconPin, cr,
                                     page.Layers.ItemOfText(layerName).Key)
             InitializeShape(circle, layerName)
-            circle.PinType = SdoShapePinTypes.Center
+            circle.PinType = SdoShapePinTypes.CenterMiddle
             Dim txtShape = page.Shapes.AddText(iconPin, "L", page.Layers.ItemOfText(layerName).Key)
             txtShape.TextFontHeight = 10
             InitializeShape(txtShape, layerName)
-            txtShape.PinType = SdoShapePinTypes.Center
+            txtShape.PinType = SdoShapePinTypes.CenterMiddle
             circle.Refresh()
             txtShape.Refresh()
             shapeList.Add(circle)
@@ -107,7 +107,7 @@ Partial Public Class CadDataExportDrawingPage
         End If
         If shapeList.Any Then
             firstShape = page.Shapes.AddGroup(shapeList, page.Layers.ItemOfText(layerName).Key)
-            firstShape.PinType = SdoShapePinTypes.Center
+            firstShape.PinType = SdoShapePinTypes.CenterMiddle
             firstShape.Pin = iconPin
             firstShape.Refresh()
         End If
@@ -151,11 +151,11 @@ Partial Public Class CadDataExportDrawingPage
             Dim circle = page.Shapes.AddCircle(p1, cr,
                                     page.Layers.ItemOfText(layerName).Key)
             InitializeShape(circle, layerName)
-            circle.PinType = SdoShapePinTypes.Center
+            circle.PinType = SdoShapePinTypes.CenterMiddle
             Dim txtShape = page.Shapes.AddText(p1, "L", page.Layers.ItemOfText(layerName).Key)
             txtShape.TextFontHeight = 10
             InitializeShape(txtShape, layerName)
-            txtShape.PinType = SdoShapePinTypes.Center
+            txtShape.PinType = SdoShapePinTypes.CenterMiddle
             circle.Refresh()
             txtShape.Refresh()
             shapeList.Add(circle)
@@ -172,11 +172,11 @@ Partial Public Class CadDataExportDrawingPage
             Dim circle = page.Shapes.AddCircle(p1, cr,
                                     page.Layers.ItemOfText(layerName).Key)
             InitializeShape(circle, layerName)
-            circle.PinType = SdoShapePinTypes.Center
+            circle.PinType = SdoShapePinTypes.CenterMiddle
             Dim txtShape = page.Shapes.AddText(p1, "B", page.Layers.ItemOfText(layerName).Key)
             txtShape.TextFontHeight = 10
             InitializeShape(txtShape, layerName)
-            txtShape.PinType = SdoShapePinTypes.Center
+            txtShape.PinType = SdoShapePinTypes.CenterMiddle
             circle.Refresh()
             txtShape.Refresh()
             shapeList.Add(circle)
@@ -272,14 +272,14 @@ Partial Public Class CadDataExportDrawingPage
                 Dim ellipseShape = page.Shapes.AddCircle(p1, cr,
              page.Layers.ItemOfText(layerName).Key)
                 InitializeShape(ellipseShape, layerName)
-                ellipseShape.PinType = SdoShapePinTypes.Center
+                ellipseShape.PinType = SdoShapePinTypes.CenterMiddle
                 ellipseShape.Refresh()
                 Dim text = accTexts(n)
                 Dim txtShape = page.Shapes.AddText(p1, text,
                                     page.Layers.ItemOfText(layerName).Key)
                 txtShape.TextFontHeight = 10
                 InitializeShape(txtShape, layerName)
-                txtShape.PinType = SdoShapePinTypes.Center
+                txtShape.PinType = SdoShapePinTypes.CenterMiddle
                 txtShape.Refresh()
                 shapeList.Add(ellipseShape)
                 shapeList.Add(txtShape)

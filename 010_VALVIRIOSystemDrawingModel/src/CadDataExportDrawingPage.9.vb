@@ -113,13 +113,13 @@ Partial Public Class CadDataExportDrawingPage
                     '丸
                     Dim shape1 = uPage.Shapes.AddCircle(pwLine.Pin, lineDistance, uPage.Layers.ItemOfText(ModelLayerName).Key)
                     InitializeShape(shape1, ModelLayerName)
-                    shape1.PinType = SdoShapePinTypes.FixShape            'Pin固定
+                    shape1.PinType = SdoShapePinTypes.Custom            'Pin固定
                     shape1.Refresh()
                     'テキスト　
                     Dim textShape = uPage.Shapes.AddText(pwLine.Pin, "I", uPage.Layers.ItemOfText(ModelLayerName).Key)
                     textShape.TextFontHeight = 10 'シェイプのサイズを大きくすると文字も一緒に大きくなってしまうので文字のサイズは別で指定
                     InitializeShape(textShape, ModelLayerName)
-                    textShape.PinType = SdoShapePinTypes.FixShape            'Pin固定
+                    textShape.PinType = SdoShapePinTypes.Custom            'Pin固定
                     textShape.Refresh()
                     '-----------------------------------------------------------------------------
                     '丸とテキストをグループ化
@@ -143,13 +143,13 @@ Partial Public Class CadDataExportDrawingPage
                         '丸
                         Dim shapeB1 = uPage.Shapes.AddCircle(circleBPoint, circleRadius2, uPage.Layers.ItemOfText(ModelLayerName).Key)
                         InitializeShape(shapeB1, ModelLayerName)
-                        shapeB1.PinType = SdoShapePinTypes.FixShape            'Pin固定
+                        shapeB1.PinType = SdoShapePinTypes.Custom            'Pin固定
                         shapeB1.Refresh()
                         'テキスト　
                         Dim textShapeB1 = uPage.Shapes.AddText(circleBPoint, "B", uPage.Layers.ItemOfText(ModelLayerName).Key)
                         textShapeB1.TextFontHeight = 6 'シェイプのサイズを大きくすると文字も一緒に大きくなってしまうので文字のサイズは別で指定
                         InitializeShape(textShapeB1, ModelLayerName)
-                        textShapeB1.PinType = SdoShapePinTypes.FixShape            'Pin固定
+                        textShapeB1.PinType = SdoShapePinTypes.Custom            'Pin固定
                         textShapeB1.Refresh()
                         '-----------------------------------------------------------------------------
                         '丸とテキストをグループ化
@@ -194,13 +194,13 @@ Partial Public Class CadDataExportDrawingPage
                     '丸
                     Dim shape2 = uPage.Shapes.AddCircle(pwLine2.Pin, lineDistance, uPage.Layers.ItemOfText(ModelLayerName).Key)
                     InitializeShape(shape2, ModelLayerName)
-                    shape2.PinType = SdoShapePinTypes.FixShape            'Pin固定
+                    shape2.PinType = SdoShapePinTypes.Custom            'Pin固定
                     shape2.Refresh()
                     'テキスト　
                     Dim textShape2 = uPage.Shapes.AddText(pwLine2.Pin, "L", uPage.Layers.ItemOfText(ModelLayerName).Key)
                     textShape2.TextFontHeight = 10 'シェイプのサイズを大きくすると文字も一緒に大きくなってしまうので文字のサイズは別で指定
                     InitializeShape(textShape2, ModelLayerName)
-                    textShape2.PinType = SdoShapePinTypes.FixShape            'Pin固定
+                    textShape2.PinType = SdoShapePinTypes.Custom            'Pin固定
                     textShape2.Refresh()
                     '-----------------------------------------------------------------------------
                     '丸とテキストをグループ化
@@ -241,7 +241,7 @@ Partial Public Class CadDataExportDrawingPage
                             ' offset 10 in Y. The flow selector and shutoff valve branch uses -20
                             ' instead.
                             Dim linaPonit = acLine.Vertexes.GetMaxDistanceLine(False).GetMiddlePoint()
-                            CType(AddText(uPage, ABStr, AbLineLayerName, New SdoPoint(linaPonit.X, linaPonit.Y + 10), SdoShapePinTypes.FixShape, 0.7), SdoShape).Refresh()
+                            CType(AddText(uPage, ABStr, AbLineLayerName, New SdoPoint(linaPonit.X, linaPonit.Y + 10), SdoShapePinTypes.Custom, 0.7), SdoShape).Refresh()
 
                             ' The I-to-L link exists only when both boxes were drawn.
                             If powerLines.Count = 2 Then
@@ -271,7 +271,7 @@ Partial Public Class CadDataExportDrawingPage
                                 AddMarkForPowerSupplyWiring(acLine2, WireTypeKeys.二本, AbLineLayerName)
 
                                 Dim linaPonit = acLine2.Vertexes.GetMaxDistanceLine(False).GetMiddlePoint()
-                                CType(AddText(uPage, ABStr, AbLineLayerName, New SdoPoint(linaPonit.X, linaPonit.Y - 20), SdoShapePinTypes.FixShape, 0.7), SdoShape).Refresh()
+                                CType(AddText(uPage, ABStr, AbLineLayerName, New SdoPoint(linaPonit.X, linaPonit.Y - 20), SdoShapePinTypes.Custom, 0.7), SdoShape).Refresh()
 
                             End If
                         End If
@@ -304,12 +304,12 @@ Partial Public Class CadDataExportDrawingPage
         '１−２　丸とテキストをグループ化
         Dim shape1 = page.Shapes.AddCircle(LDShape.Pin, lineDistance, page.Layers.ItemOfText(ModelLayerName).Key)
         InitializeShape(shape1, ModelLayerName)
-        shape1.PinType = SdoShapePinTypes.FixShape            'Pin固定
+        shape1.PinType = SdoShapePinTypes.Custom            'Pin固定
 
         Dim textShape = page.Shapes.AddText(LDShape.Pin, "L", page.Layers.ItemOfText(ModelLayerName).Key)
         textShape.TextFontHeight = 10 'シェイプのサイズを大きくすると文字も一緒に大きくなってしまうので文字のサイズは別で指定
         InitializeShape(textShape, ModelLayerName)
-        textShape.PinType = SdoShapePinTypes.FixShape            'Pin固定
+        textShape.PinType = SdoShapePinTypes.Custom            'Pin固定
         ' Refresh runs after InitializeShape and the pin type are set, so both shapes are redrawn
         ' with their final settings.
         shape1.Refresh()                                        '更新
@@ -337,7 +337,7 @@ Partial Public Class CadDataExportDrawingPage
         AddMarkForPowerSupplyWiring(acLine, WireTypeKeys.二本, AbLineLayerName)
 
         Dim linaPonit = acLine.Vertexes.GetMaxDistanceLine(False).GetMiddlePoint()
-        CType(AddText(page, ABStr, AbLineLayerName, New SdoPoint(linaPonit.X, linaPonit.Y + 10), SdoShapePinTypes.FixShape, 0.7), SdoShape).Refresh()
+        CType(AddText(page, ABStr, AbLineLayerName, New SdoPoint(linaPonit.X, linaPonit.Y + 10), SdoShapePinTypes.Custom, 0.7), SdoShape).Refresh()
     End Sub
 
     ''' <summary>
@@ -372,12 +372,12 @@ Partial Public Class CadDataExportDrawingPage
         '１−２　丸とテキストをグループ化
         Dim shape1 = page.Shapes.AddCircle(LDShape.Pin, lineDistance, page.Layers.ItemOfText(ModelLayerName).Key)
         InitializeShape(shape1, ModelLayerName)
-        shape1.PinType = SdoShapePinTypes.FixShape            'Pin固定
+        shape1.PinType = SdoShapePinTypes.Custom            'Pin固定
 
         Dim textShape = page.Shapes.AddText(LDShape.Pin, "L", page.Layers.ItemOfText(ModelLayerName).Key)
         textShape.TextFontHeight = 10 'シェイプのサイズを大きくすると文字も一緒に大きくなってしまうので文字のサイズは別で指定
         InitializeShape(textShape, ModelLayerName)
-        textShape.PinType = SdoShapePinTypes.FixShape            'Pin固定
+        textShape.PinType = SdoShapePinTypes.Custom            'Pin固定
         shape1.Refresh()                                        '更新
         textShape.Refresh()                                     '更新
 
@@ -404,7 +404,7 @@ Partial Public Class CadDataExportDrawingPage
         AddMarkForPowerSupplyWiring(acLine, WireTypeKeys.二本, AbLineLayerName)
 
         Dim linaPonit = acLine.Vertexes.GetMaxDistanceLine(False).GetMiddlePoint()
-        CType(AddText(page, ABStr, AbLineLayerName, New SdoPoint(linaPonit.X, linaPonit.Y + 10), SdoShapePinTypes.FixShape, 0.7), SdoShape).Refresh()
+        CType(AddText(page, ABStr, AbLineLayerName, New SdoPoint(linaPonit.X, linaPonit.Y + 10), SdoShapePinTypes.Custom, 0.7), SdoShape).Refresh()
     End Sub
 
     ''' <summary>換気扇を追加します。 </summary>

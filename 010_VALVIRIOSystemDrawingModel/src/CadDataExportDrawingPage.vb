@@ -126,10 +126,8 @@ Partial Public Class CadDataExportDrawingPage
     Private ReadOnly _header8Size As New SdoSize(90, 30)
 
     ''' <summary>系統垂直方向の上の余白</summary>
-    Private Const _defaultTopToFirstBranchOffsetY As Double = 150
 
     ''' <summary>系統垂直方向の上の余白(アップピング)</summary>
-    Private Const _defaultTopToFirstBranchUpPipeAddOffsetY As Double = 70
 
     ''' <summary>
     ''' Returns False for Nothing. The IsVRF flag is checked first, so a system that also has IsLC,

@@ -397,7 +397,7 @@ Partial Public Class CadDataExportPage
 
                         Dim textShape As SdoTextShape = sysShapeDic(currentNode).OwnerCollection.Page.Shapes.AddText(crossPt.X, crossPt.Y, ResourceUtility.GetInstance().GetString("D0002F0018"), -1)
                         InitializeShape(textShape, UnitLayerName)
-                        textShape.PinType = SdoShapePinTypes.MiddleCenter
+                        textShape.PinType = SdoShapePinTypes.CenterMiddle
                         textShape.TextFontName = _textFontName
                         textShape.TextFontHeight = 10
                         ' Refresh runs first so that Width reflects the text. With the

@@ -261,7 +261,7 @@ Partial Public Class CadDataExportPage
                     pinPt.X = upLine.ToRectRegion.X2 - (_inDoorUnitSize.Width / 2) - (resultTextShape.Width / 2 + 12) + offsetPt.X
                     pinPt.Y = upLine.P2.Y + 10 + offsetPt.Y
 
-                    resultTextShape.PinType = SdoShapePinTypes.sdoPinTopLeft
+                    resultTextShape.PinType = SdoShapePinTypes.LeftTop
                     resultTextShape.Pin = pinPt
                     resultTextShape.Angle = 0
                     resultTextShape.Refresh()
@@ -285,13 +285,13 @@ Partial Public Class CadDataExportPage
                     pinPt.X += 10
                 End If
 
-                resultTextShape.PinType = SdoShapePinTypes.sdoPinTopLeft
+                resultTextShape.PinType = SdoShapePinTypes.LeftTop
                 ' For IMS systems the label hangs from its bottom right corner, 10 left of the
                 ' end point and 160 off it in Y.
                 If _systemItem.IsIMS Then
                     pinPt.X = upLine.P2.X - 10
                     pinPt.Y = upLine.P2.Y + 160
-                    resultTextShape.PinType = SdoShapePinTypes.sdoPinBottomRight
+                    resultTextShape.PinType = SdoShapePinTypes.RightBottom
                 End If
 
                 resultTextShape.Pin = pinPt
@@ -319,7 +319,7 @@ Partial Public Class CadDataExportPage
                 pinPt.Y = 2770 - ConstructionParam.OutDoorUnitStartHeight - (_outDoorUnitSize.Height / 2) - 50
             End If
 
-            resultTextShape.PinType = SdoShapePinTypes.sdoPinBottomCenter
+            resultTextShape.PinType = SdoShapePinTypes.CenterBottom
             resultTextShape.Pin = pinPt
             resultTextShape.Angle = 0
             resultTextShape.Refresh()
@@ -346,7 +346,7 @@ Partial Public Class CadDataExportPage
                         pinPt.X = polylineShape.Vertexes.Item(polylineShape.Vertexes.Count - 1).X - CDbl(_inDoorUnitSize.Width / 2) - (resultTextShape.Width / 2)
                         pinPt.Y = upLine.P2.Y + 138
 
-                        resultTextShape.PinType = SdoShapePinTypes.sdoPinTopLeft
+                        resultTextShape.PinType = SdoShapePinTypes.LeftTop
                         resultTextShape.Pin = pinPt
                         resultTextShape.Angle = 0
                         resultTextShape.Refresh()
@@ -423,7 +423,7 @@ Partial Public Class CadDataExportPage
 
                     End If
 
-                    resultTextShape.PinType = SdoShapePinTypes.sdoPinBottomCenter
+                    resultTextShape.PinType = SdoShapePinTypes.CenterBottom
                     resultTextShape.Pin = pinPt
                     resultTextShape.Angle = 0
                     resultTextShape.Refresh()
@@ -483,7 +483,7 @@ Partial Public Class CadDataExportPage
             '入り組んだ場合のエラー  エラーでもいいので10回で抜ける
             While roomText = True AndAlso loopCnt < 10
 
-                resultTextShape.PinType = SdoShapePinTypes.sdoPinBottomCenter
+                resultTextShape.PinType = SdoShapePinTypes.CenterBottom
                 resultTextShape.Pin = New SdoPoint(resultTextShape.Pin.X + moodRoomX, resultTextShape.Pin.Y + moodRoomY)
                 moodRoomX = 0
                 moodRoomY = CInt(-1 * resultTextShape.RectRegion.Height)
@@ -609,7 +609,7 @@ Partial Public Class CadDataExportPage
         ' The label sits on the midpoint of the longest horizontal segment, raised 10 in Y.
         maxDistanceCenterPoint.Y += 10
 
-        resultTextShape.PinType = SdoShapePinTypes.sdoPinBottomCenter
+        resultTextShape.PinType = SdoShapePinTypes.CenterBottom
         resultTextShape.Pin = maxDistanceCenterPoint
         resultTextShape.Angle = 0
         resultTextShape.Refresh()

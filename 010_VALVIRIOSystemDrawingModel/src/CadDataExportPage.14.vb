@@ -114,7 +114,7 @@ Partial Public Class CadDataExportPage
                 Dim text As String = getOutdoorSupplyText(setOu, sys)
                 Dim t As SdoTextShape = targetPage.Shapes.AddText(300, y, text)
                 InitializeShape(t, PowerSourceLayerName)
-                t.PinType = SdoShapePinTypes.中央
+                t.PinType = SdoShapePinTypes.CenterMiddle
                 t.TextFontName = _textFontName
                 t.TextFontHeight = 15
                 t.Refresh()
@@ -208,7 +208,7 @@ Partial Public Class CadDataExportPage
                         Dim pBox As SdoShape = targetPage.Shapes.AddRectangle(New SdoPoint(0, 0), pBoxAreaSize)
                         InitializeShape(pBox, PowerSourceLayerName)
                         pBox.Pin = powBoxPoint
-                        pBox.PinType = SdoShapePinTypes.中央
+                        pBox.PinType = SdoShapePinTypes.CenterMiddle
                         pBox.Refresh()
 
                         For Each sd In outDootUnitDic(targetPage)
@@ -253,7 +253,7 @@ Partial Public Class CadDataExportPage
                                 Dim powBoxPoint2 = New SdoPoint(sd.Pin.X - sd.Width / 2 + 10, txtY)
                                 InitializeShape(pBox2, PowerSourceLayerName)
                                 pBox2.Pin = powBoxPoint2
-                                pBox2.PinType = SdoShapePinTypes.中央
+                                pBox2.PinType = SdoShapePinTypes.CenterMiddle
                                 pBox2.Refresh()
                                 electricbranchCount += +1
                             Else
@@ -306,7 +306,7 @@ Partial Public Class CadDataExportPage
                                 Dim powBoxPoint2 = New SdoPoint(sd.Pin.X - sd.Width / 2 + 10, txtY)
                                 InitializeShape(pBox2, PowerSourceLayerName)
                                 pBox2.Pin = powBoxPoint2
-                                pBox2.PinType = SdoShapePinTypes.中央
+                                pBox2.PinType = SdoShapePinTypes.CenterMiddle
                                 pBox2.Refresh()
                                 electricbranchCount += +1
                             Else
@@ -335,7 +335,7 @@ Partial Public Class CadDataExportPage
                         Dim text As String = ResourceUtility.GetInstance.GetString("D0001F1273")
                         Dim t2 As SdoTextShape = targetPage.Shapes.AddText(filterTextPoint.X, filterTextPoint.Y, text)
                         InitializeShape(t2, PowerSourceLayerName)
-                        t2.PinType = SdoShapePinTypes.下中央
+                        t2.PinType = SdoShapePinTypes.CenterBottom
                         t2.TextFontName = _textFontName
                         t2.TextFontHeight = 15
                         t2.Refresh()
@@ -390,7 +390,7 @@ Partial Public Class CadDataExportPage
                     End If
                     Dim t As SdoTextShape = targetPage.Shapes.AddText(x2, y, text2)
                     InitializeShape(t, PowerSourceLayerName)
-                    t.PinType = SdoShapePinTypes.上中央
+                    t.PinType = SdoShapePinTypes.CenterTop
                     t.TextFontName = _textFontName
                     t.TextFontHeight = 15
                     t.Refresh()
@@ -474,13 +474,13 @@ Partial Public Class CadDataExportPage
                     ' 四本. With no pullIu it stays 三本.
                     wire = WireTypeKeys.三本
                     If pullIu IsNot Nothing Then
-                        If pullIu(False).NonuseNewtralPoint Then
+                        If pullIu.Master(False).NonuseNewtralPoint Then
                             wire = WireTypeKeys.二本
                         End If
                         'IUに電源プルボックスと電力ロスコントロールがある  
                         If masterScan Mod 2 <> 0 Then
                             wire = WireTypeKeys.五本
-                            If pullIu(False).NonuseNewtralPoint Then
+                            If pullIu.Master(False).NonuseNewtralPoint Then
                                 wire = WireTypeKeys.四本
                             End If
                         End If
@@ -549,7 +549,7 @@ Partial Public Class CadDataExportPage
                                     targetSd = page.Shapes.AddLine(New SdoPoint(iuSd.Pin.X + 5, setLineHeight), New SdoPoint(iuSd.Pin.X + 5, setLineHeight))
                                     InitializeShape(targetSd, PowerSourceLayerName)
                                     targetSd.Pin = New SdoPoint(iuSd.Pin.X + 5, setLineHeight)
-                                    targetSd.PinType = SdoShapePinTypes.中央
+                                    targetSd.PinType = SdoShapePinTypes.CenterMiddle
                                     targetSd.LineColor = Color.Transparent
                                     targetSd.Refresh()
                                     targetSd.Tag = iuSd
@@ -718,7 +718,7 @@ Partial Public Class CadDataExportPage
                                     '電源上段のセデックス管理用番号
                                     Dim setKanriTextLine = page.Shapes.AddText(setPowPullSd.Pin.X, setPowPullSd.Pin.Y, String.Format(ResourceUtility.GetInstance.GetString("D0002F0016"), sysCount.ToString))
                                     InitializeShape(setKanriTextLine, PowerSourceLayerName)        'レイヤー名設定
-                                    setKanriTextLine.PinType = SdoShapePinTypes.中央
+                                    setKanriTextLine.PinType = SdoShapePinTypes.CenterMiddle
                                     setKanriTextLine.TextFontName = _textFontName
                                     setKanriTextLine.TextFontHeight = 15
                                     setKanriTextLine.Refresh()
@@ -768,7 +768,7 @@ Partial Public Class CadDataExportPage
                                     ' so row index 0 appears as 1.
                                     Dim setKanriTextBackLine = page.Shapes.AddText(bypull.Pin.X, bypull.Pin.Y, String.Format(ResourceUtility.GetInstance.GetString("D0002F0015"), (nextRowIndex + 1).ToString))
                                     InitializeShape(setKanriTextBackLine, PowerSourceLayerName)        'レイヤー名設定
-                                    setKanriTextBackLine.PinType = SdoShapePinTypes.中央
+                                    setKanriTextBackLine.PinType = SdoShapePinTypes.CenterMiddle
                                     setKanriTextBackLine.TextFontName = _textFontName
                                     setKanriTextBackLine.TextFontHeight = 15
                                     setKanriTextBackLine.Refresh()
@@ -788,7 +788,7 @@ Partial Public Class CadDataExportPage
                             If caption.Length > 0 Then
                                 Dim t As SdoTextShape = page.Shapes.AddText(0, 0, caption)
                                 InitializeShape(t, PowerSourceLayerName)
-                                t.PinType = SdoShapePinTypes.中央
+                                t.PinType = SdoShapePinTypes.CenterMiddle
                                 t.TextFontName = _textFontName
                                 t.TextFontHeight = 15
                                 t.Refresh()
@@ -799,19 +799,19 @@ Partial Public Class CadDataExportPage
                                     '高効率<CX>セパレートで電力ロスコントロール＆MOC/MCA取得行のある場合、電源が上書きされるため退避。
                                     If masterScan Mod 2 <> 0 Then
                                         t.Pin = New SdoPoint(setPowPullSd.Pin.X, lineYPosition + 4)
-                                        t.PinType = SdoShapePinTypes.上左
+                                        t.PinType = SdoShapePinTypes.LeftTop
                                     Else
                                         t.Pin = New SdoPoint(setPowPullSd.Pin.X, lineYPosition - 5)
-                                        t.PinType = SdoShapePinTypes.下左
+                                        t.PinType = SdoShapePinTypes.LeftBottom
                                     End If
                                     If sys.IsLC Then
                                         t.Pin = New SdoPoint(t.Pin.X + 20, t.Pin.Y)
                                     Else
                                         t.Pin = New SdoPoint(t.Pin.X - 80, t.Pin.Y)
                                         If masterScan Mod 2 <> 0 Then
-                                            t.PinType = SdoShapePinTypes.左中央
+                                            t.PinType = SdoShapePinTypes.LeftMiddle
                                         Else
-                                            t.PinType = SdoShapePinTypes.上中央
+                                            t.PinType = SdoShapePinTypes.CenterTop
                                         End If
                                     End If
                                 Else
@@ -833,7 +833,7 @@ Partial Public Class CadDataExportPage
                                             ' LC captions move 20 right of the breaker X. All
                                             ' others move 80 left.
                                             t.Pin = New SdoPoint(t.Pin.X - 80, t.Pin.Y)
-                                            t.PinType = SdoShapePinTypes.下中央
+                                            t.PinType = SdoShapePinTypes.CenterBottom
                                         End If
                                     End If
                                 End If

@@ -227,7 +227,7 @@ Partial Public Class CadDataExportPage
         For Each lcPage As SdoPage In firstPullBoxes.Keys
             ' A shape stays only if its tag is an IndoorUnit whose FanPowerText for the current
             ' cycle is non-empty.
-            Dim lcShapes = firstPullBoxes(lcPage).Where(Function(s) Not String.IsNullOrEmpty(TryCast(s.Tag, IndoorUnit)?(False)?.FanPowerText(cycle)))
+            Dim lcShapes = firstPullBoxes(lcPage).Where(Function(s) Not String.IsNullOrEmpty(TryCast(s.Tag, IndoorUnit)?.Master(False)?.FanPowerText(cycle)))
             If lcShapes.Any Then
                 pagesLC.Add(lcPage, lcShapes.ToList)
             End If
@@ -244,7 +244,7 @@ Partial Public Class CadDataExportPage
 
         Dim wireType As WireTypeKeys = WireTypeKeys.none
         ' Units that do not use the neutral point are wired with two lines, all others with three.
-        If masterIu IsNot Nothing AndAlso masterIu(False).NonuseNewtralPoint Then
+        If masterIu IsNot Nothing AndAlso masterIu.Master(False).NonuseNewtralPoint Then
             wireType = WireTypeKeys.二本
         Else
             wireType = WireTypeKeys.三本
@@ -393,7 +393,7 @@ Partial Public Class CadDataExportPage
                 End If
 
                 '電源表記のテキストボックス追加と表示位置の設定
-                Dim ElectricCaption As String = masterIu(False).FanPowerText(sys.Document.Properties.Cycle)
+                Dim ElectricCaption As String = masterIu.Master(False).FanPowerText(sys.Document.Properties.Cycle)
                 If ElectricCaption.Length > 0 Then
                     Dim elec As SdoTextShape = brakerPage.Shapes.AddText(0, 0, ElectricCaption, -1)
                     InitializeShape(elec, PowerSourceLayerName)
@@ -488,7 +488,7 @@ Partial Public Class CadDataExportPage
                     Mocp = Math.Max(Mocp, v.GetMOCPValue(sys.Document.Properties.Cycle))
 
                 Case Else
-                    Dim m As FixedIndoorUnit = TryCast(ShapeIu.Tag, IndoorUnit)?(False)
+                    Dim m As FixedIndoorUnit = TryCast(ShapeIu.Tag, IndoorUnit)?.Master(False)
                     If m IsNot Nothing Then
                         Mca += m.GetMCAValue(sys.Document.Properties.Cycle)
                         Mocp = Math.Max(Mocp, m.GetMOCPValue(sys.Document.Properties.Cycle))

@@ -421,7 +421,7 @@ Partial Public Class CadDataExportPage
                                 text2 = targsp.Shapes.AddText(vpt20.X, vpt20.Y + tHe, "*" + gn, -1)
                                 text2.TextFontName = _textFontName
                                 text2.TextFontHeight = 13
-                                text2.PinType = Belnedex.DrawingObjects.SdoShapePinTypes.Right
+                                text2.PinType = Belnedex.DrawingObjects.SdoShapePinTypes.RightMiddle
                                 InitializeShape(text2, orglayerName)
                                 text2.Refresh()
                             End If
@@ -441,7 +441,7 @@ Partial Public Class CadDataExportPage
                                 text2 = sdopg.Shapes.AddText(vpt20.X, vpt20.Y + tHe, "*" + gn, -1)
                                 text2.TextFontName = _textFontName
                                 text2.TextFontHeight = 13
-                                text2.PinType = Belnedex.DrawingObjects.SdoShapePinTypes.Right
+                                text2.PinType = Belnedex.DrawingObjects.SdoShapePinTypes.RightMiddle
                                 InitializeShape(text2, orglayerName)
                                 text2.Refresh()
                             End If
@@ -491,7 +491,7 @@ Partial Public Class CadDataExportPage
                                     text2 = sdopg.Shapes.AddText(vpt20.X, vpt20.Y + tHe, "*" + gn, -1)
                                     text2.TextFontName = _textFontName
                                     text2.TextFontHeight = 13
-                                    text2.PinType = Belnedex.DrawingObjects.SdoShapePinTypes.Right
+                                    text2.PinType = Belnedex.DrawingObjects.SdoShapePinTypes.RightMiddle
                                     InitializeShape(text2, orglayerName)
                                     text2.Refresh()
 
@@ -642,7 +642,7 @@ Partial Public Class CadDataExportPage
 
                                 VlabelA = AddText(sdopg, FSSVStringName,
                                                   fsLayerName, New SdoPoint(pointList(pointList.Count - 1).X + 5, pointList(pointList.Count - 1).Y),
-                                                  SdoShapePinTypes.Left, 1)
+                                                  SdoShapePinTypes.LeftMiddle, 1)
                                 VlabelA.Pin = New SdoPoint(VlabelA.Pin.X + VlabelA.Width / 2, VlabelA.Pin.Y)
                                 InitializeShape(VlabelA, fsLayerName)
 
@@ -667,7 +667,7 @@ Partial Public Class CadDataExportPage
                                     FSSVStringName = String.Format("{0}-2", tCnt + 1)
                                 End If
 
-                                VlabelA = AddText(sdopg, FSSVStringName, fsLayerName, New SdoPoint(pointList(pointList.Count - 1).X + 5, pointList(pointList.Count - 1).Y), SdoShapePinTypes.Left, 1)
+                                VlabelA = AddText(sdopg, FSSVStringName, fsLayerName, New SdoPoint(pointList(pointList.Count - 1).X + 5, pointList(pointList.Count - 1).Y), SdoShapePinTypes.LeftMiddle, 1)
                                 VlabelA.Pin = New SdoPoint(VlabelA.Pin.X + VlabelA.Width / 2, VlabelA.Pin.Y)
                                 InitializeShape(VlabelA, fsLayerName)
 
@@ -697,7 +697,7 @@ Partial Public Class CadDataExportPage
                             Else
                                 FSSVStringName = String.Format("{0}-1", tCnt + 1)
                             End If
-                            VlabelA = AddText(sdopg, FSSVStringName, fsLayerName, New SdoPoint(pointList(pointList.Count - 1).X + 10, pointList(pointList.Count - 1).Y + 10), SdoShapePinTypes.Left, 1)
+                            VlabelA = AddText(sdopg, FSSVStringName, fsLayerName, New SdoPoint(pointList(pointList.Count - 1).X + 10, pointList(pointList.Count - 1).Y + 10), SdoShapePinTypes.LeftMiddle, 1)
                             InitializeShape(VlabelA, fsLayerName)
 
                             'フロースライダーに出ている配線ライン
@@ -724,7 +724,7 @@ Partial Public Class CadDataExportPage
                             Else
                                 FSSVStringName = String.Format("{0}-2", tCnt + 1)
                             End If
-                            VlabelA = AddText(sdopg, FSSVStringName, fsLayerName, New SdoPoint(pointList(pointList.Count - 1).X + 10, pointList(pointList.Count - 1).Y + 10), SdoShapePinTypes.Left, 1)
+                            VlabelA = AddText(sdopg, FSSVStringName, fsLayerName, New SdoPoint(pointList(pointList.Count - 1).X + 10, pointList(pointList.Count - 1).Y + 10), SdoShapePinTypes.LeftMiddle, 1)
                             InitializeShape(VlabelA, fsLayerName)
 
                             ' tCnt counts three-wire selectors across all pages. Two-wire
@@ -771,7 +771,7 @@ Partial Public Class CadDataExportPage
 
                                 AddMarkForPowerSupplyWiring(Vline, WireTypeKeys.二本, fsLayerName)
 
-                                VlabelA = AddText(fsyshape.OwnerCollection.Page, ABStr, fsLayerName, New SdoPoint(pointList(pointList.Count - 1).X - 10, pointList(pointList.Count - 1).Y + 15), SdoShapePinTypes.Left, 1)
+                                VlabelA = AddText(fsyshape.OwnerCollection.Page, ABStr, fsLayerName, New SdoPoint(pointList(pointList.Count - 1).X - 10, pointList(pointList.Count - 1).Y + 15), SdoShapePinTypes.LeftMiddle, 1)
 
                                 InitializeShape(VlabelA, fsLayerName)
 
@@ -780,7 +780,7 @@ Partial Public Class CadDataExportPage
                                 Else
                                     FSSVStringName = String.Format("{0}", saCnt + 1)
                                 End If
-                                VlabelA = AddText(sdopg, FSSVStringName, fsLayerName, New SdoPoint(pointList(pointList.Count - 1).X + 5, pointList(pointList.Count - 1).Y), SdoShapePinTypes.Left, 1)
+                                VlabelA = AddText(sdopg, FSSVStringName, fsLayerName, New SdoPoint(pointList(pointList.Count - 1).X + 5, pointList(pointList.Count - 1).Y), SdoShapePinTypes.LeftMiddle, 1)
                                 VlabelA.Pin = New SdoPoint(VlabelA.Pin.X + VlabelA.Width / 2, VlabelA.Pin.Y)
                                 InitializeShape(VlabelA, fsLayerName)
 
@@ -807,7 +807,7 @@ Partial Public Class CadDataExportPage
                             Dim sump As SdoPoint = New SdoPoint((pointList(pointList.Count - 1).X + pointList(pointList.Count - 2).X) / 2, (pointList(pointList.Count - 1).Y + pointList(pointList.Count - 2).Y) / 2)
                             AddMarkForPowerSupplyWiring(sdopg, sump, WireTypeKeys.二本, fsLayerName, True, 1)
 
-                            VlabelA = AddText(sdopg, ABStr, fsLayerName, New SdoPoint(pointList(pointList.Count - 1).X - 20, pointList(pointList.Count - 1).Y - 5), SdoShapePinTypes.Left, 1)
+                            VlabelA = AddText(sdopg, ABStr, fsLayerName, New SdoPoint(pointList(pointList.Count - 1).X - 20, pointList(pointList.Count - 1).Y - 5), SdoShapePinTypes.LeftMiddle, 1)
                             InitializeShape(VlabelA, fsLayerName)
 
                             If fs.Name.Length > 0 Then
@@ -815,7 +815,7 @@ Partial Public Class CadDataExportPage
                             Else
                                 FSSVStringName = String.Format("{0}", saCnt + 1)
                             End If
-                            VlabelA = AddText(sdopg, FSSVStringName, fsLayerName, New SdoPoint(pointList(pointList.Count - 1).X, pointList(pointList.Count - 1).Y + 10), SdoShapePinTypes.Left, 1)
+                            VlabelA = AddText(sdopg, FSSVStringName, fsLayerName, New SdoPoint(pointList(pointList.Count - 1).X, pointList(pointList.Count - 1).Y + 10), SdoShapePinTypes.LeftMiddle, 1)
                             InitializeShape(VlabelA, fsLayerName)
 
                             saCnt += 1
@@ -874,7 +874,7 @@ Partial Public Class CadDataExportPage
 
                                 VlabelA = AddText(fsyshape.OwnerCollection.Page, FSSVStringName,
                                                   fsLayerName, New SdoPoint(pointList(pointList.Count - 1).X + 5, pointList(pointList.Count - 1).Y),
-                                                  SdoShapePinTypes.Left, 1)
+                                                  SdoShapePinTypes.LeftMiddle, 1)
                                 VlabelA.Pin = New SdoPoint(VlabelA.Pin.X + VlabelA.Width / 2, VlabelA.Pin.Y)
 
                                 InitializeShape(VlabelA, fsLayerName)
@@ -901,9 +901,9 @@ Partial Public Class CadDataExportPage
 
                             AddMarkForPowerSupplyWiring(sdopg, sump, WireTypeKeys.二本, fsLayerName, True, 1)
 
-                            VlabelA = AddText(sdopg, ABStr, fsLayerName, New SdoPoint(pointList(pointList.Count - 1).X - 15, pointList(pointList.Count - 1).Y - 5), SdoShapePinTypes.Left, 1)
+                            VlabelA = AddText(sdopg, ABStr, fsLayerName, New SdoPoint(pointList(pointList.Count - 1).X - 15, pointList(pointList.Count - 1).Y - 5), SdoShapePinTypes.LeftMiddle, 1)
                             InitializeShape(VlabelA, fsLayerName)
-                            VlabelA = AddText(sdopg, FSSVStringName, fsLayerName, New SdoPoint(pointList(pointList.Count - 1).X - 5, pointList(pointList.Count - 1).Y + 10), SdoShapePinTypes.Left, 1)
+                            VlabelA = AddText(sdopg, FSSVStringName, fsLayerName, New SdoPoint(pointList(pointList.Count - 1).X - 5, pointList(pointList.Count - 1).Y + 10), SdoShapePinTypes.LeftMiddle, 1)
                             InitializeShape(VlabelA, fsLayerName)
 
                             Exit For
@@ -946,11 +946,11 @@ Partial Public Class CadDataExportPage
 
                                 AddMarkForPowerSupplyWiring(Vline, WireTypeKeys.二本, svLayerName)
 
-                                VlabelA = AddText(svshape.OwnerCollection.Page, ABStr, svLayerName, New SdoPoint(pointList(pointList.Count - 1).X - 10, pointList(pointList.Count - 1).Y + 15), SdoShapePinTypes.Left, 1)
+                                VlabelA = AddText(svshape.OwnerCollection.Page, ABStr, svLayerName, New SdoPoint(pointList(pointList.Count - 1).X - 10, pointList(pointList.Count - 1).Y + 15), SdoShapePinTypes.LeftMiddle, 1)
                                 InitializeShape(VlabelA, svLayerName)
 
                                 SVStringName = String.Format("{0}", svCnt + 1)
-                                VlabelA = AddText(sdopg, SVStringName, svLayerName, New SdoPoint(pointList(pointList.Count - 1).X + 5, pointList(pointList.Count - 1).Y), SdoShapePinTypes.Left, 1)
+                                VlabelA = AddText(sdopg, SVStringName, svLayerName, New SdoPoint(pointList(pointList.Count - 1).X + 5, pointList(pointList.Count - 1).Y), SdoShapePinTypes.LeftMiddle, 1)
                                 VlabelA.Pin = New SdoPoint(VlabelA.Pin.X + VlabelA.Width / 2, VlabelA.Pin.Y)
                                 InitializeShape(VlabelA, svLayerName)
 
@@ -974,11 +974,11 @@ Partial Public Class CadDataExportPage
                             Dim sump As SdoPoint = New SdoPoint((pointList(pointList.Count - 1).X + pointList(pointList.Count - 2).X) / 2, (pointList(pointList.Count - 1).Y + pointList(pointList.Count - 2).Y) / 2)
                             AddMarkForPowerSupplyWiring(sdopg, sump, WireTypeKeys.二本, svLayerName, True, 1)
 
-                            VlabelA = AddText(sdopg, ABStr, svLayerName, New SdoPoint(pointList(pointList.Count - 1).X - 20, pointList(pointList.Count - 1).Y - 5), SdoShapePinTypes.Left, 1)
+                            VlabelA = AddText(sdopg, ABStr, svLayerName, New SdoPoint(pointList(pointList.Count - 1).X - 20, pointList(pointList.Count - 1).Y - 5), SdoShapePinTypes.LeftMiddle, 1)
                             InitializeShape(VlabelA, svLayerName)
 
                             SVStringName = String.Format("{0}", svCnt + 1)
-                            VlabelA = AddText(sdopg, SVStringName, svLayerName, New SdoPoint(pointList(pointList.Count - 1).X, pointList(pointList.Count - 1).Y + 10), SdoShapePinTypes.Left, 1)
+                            VlabelA = AddText(sdopg, SVStringName, svLayerName, New SdoPoint(pointList(pointList.Count - 1).X, pointList(pointList.Count - 1).Y + 10), SdoShapePinTypes.LeftMiddle, 1)
                             InitializeShape(VlabelA, svLayerName)
 
                             svCnt += 1
@@ -1353,7 +1353,7 @@ Partial Public Class CadDataExportPage
 
                     If Not someobj Is Nothing Then
                         InitializeShape(someobj, layerName)
-                        someobj.PinType = SdoShapePinTypes.Left
+                        someobj.PinType = SdoShapePinTypes.LeftMiddle
                         someobj.TextFontName = _textFontName
                         someobj.TextFontHeight = 15
                         someobj.Refresh()
@@ -1408,7 +1408,7 @@ Partial Public Class CadDataExportPage
 
                         Dim txt = sdopg.Shapes.AddText(0, 0, String.Format(MultiLanguageUtility.ResourceUtility.GetInstance.GetString("D0002F0015"), (sPtn + 2).ToString()), -1)
                         InitializeShape(txt, UnitLayerName)
-                        txt.PinType = SdoShapePinTypes.Left
+                        txt.PinType = SdoShapePinTypes.LeftMiddle
                         txt.TextFontName = _textFontName
                         txt.TextFontHeight = 15
                         txt.Refresh()
@@ -1446,7 +1446,7 @@ Partial Public Class CadDataExportPage
 
                         Dim txt = sdopg.Shapes.AddText(0, 0, String.Format(MultiLanguageUtility.ResourceUtility.GetInstance.GetString("D0002F0016"), sPtn.ToString()), -1)
                         InitializeShape(txt, UnitLayerName)
-                        txt.PinType = SdoShapePinTypes.Left
+                        txt.PinType = SdoShapePinTypes.LeftMiddle
                         txt.TextFontName = _textFontName
                         txt.TextFontHeight = 15
                         txt.Refresh()

@@ -111,7 +111,7 @@ Partial Public Class CadDataExportPage
 						Dim percentText3 As SdoTextShape
 						percentText3 = page.Shapes.AddText(0, 0, U3U4Str)
 						InitializeShape(percentText3, UnitLayerName)
-						percentText3.PinType = SdoShapePinTypes.Bottom
+						percentText3.PinType = SdoShapePinTypes.CenterBottom
 						percentText3.TextFontName = _textFontName		' フォント名は共通のものを使用する
 						percentText3.TextFontHeight = 15
 						' The pin is set only after this Refresh, and the placement of the other
@@ -143,7 +143,7 @@ Partial Public Class CadDataExportPage
 							Dim percentText3 As SdoTextShape
 							percentText3 = page.Shapes.AddText(0, 0, U3U4Str)
 							InitializeShape(percentText3, UnitLayerName)
-							percentText3.PinType = SdoShapePinTypes.Top
+							percentText3.PinType = SdoShapePinTypes.CenterTop
 							percentText3.TextFontName = _textFontName		' フォント名は共通のものを使用する
 							percentText3.TextFontHeight = 15
 							percentText3.Refresh()
@@ -186,7 +186,7 @@ Partial Public Class CadDataExportPage
 						Dim percentText3 As SdoTextShape
 						percentText3 = page.Shapes.AddText(0, 0, U3U4Str)
 						InitializeShape(percentText3, UnitLayerName)
-						percentText3.PinType = SdoShapePinTypes.Top
+						percentText3.PinType = SdoShapePinTypes.CenterTop
 						percentText3.TextFontName = _textFontName
 						percentText3.TextFontHeight = 15
 						percentText3.Refresh()
@@ -243,7 +243,7 @@ Partial Public Class CadDataExportPage
 							Dim percentText3 As SdoTextShape
 							percentText3 = page.Shapes.AddText(0, 0, U3U4Str)
 							InitializeShape(percentText3, UnitLayerName)
-							percentText3.PinType = SdoShapePinTypes.Top
+							percentText3.PinType = SdoShapePinTypes.CenterTop
 							percentText3.TextFontName = _textFontName
 							percentText3.TextFontHeight = 15
 							percentText3.Refresh()
@@ -276,7 +276,7 @@ Partial Public Class CadDataExportPage
 							Dim percentText3 As SdoTextShape
 							percentText3 = page.Shapes.AddText(0, 0, U3U4Str)
 							InitializeShape(percentText3, UnitLayerName)
-							percentText3.PinType = SdoShapePinTypes.Top
+							percentText3.PinType = SdoShapePinTypes.CenterTop
 							percentText3.TextFontName = _textFontName
 							percentText3.TextFontHeight = 15
 							percentText3.Refresh()
@@ -411,7 +411,7 @@ Partial Public Class CadDataExportPage
 						Dim percentText3 As SdoTextShape
 						percentText3 = page.Shapes.AddText(0, 0, U3U4Str)
 						InitializeShape(percentText3, UnitLayerName)
-						percentText3.PinType = SdoShapePinTypes.Top
+						percentText3.PinType = SdoShapePinTypes.CenterTop
 						percentText3.TextFontName = _textFontName
 						percentText3.TextFontHeight = 15
 						percentText3.Refresh()
@@ -426,7 +426,7 @@ Partial Public Class CadDataExportPage
 						End If
 						Dim percentText4 As SdoTextShape = page.Shapes.AddText(0, 0, text)
 						InitializeShape(percentText4, UnitLayerName)
-						percentText4.TextHAligin = SdoTextHAlignTypes.Left
+						percentText4.TextHAligin = SdoTextHAlignTypes.左揃え
 						percentText4.PinType = SdoShapePinTypes.LeftTop
 						percentText4.TextFontName = _textFontName
 						percentText4.TextFontHeight = 15
@@ -442,7 +442,7 @@ Partial Public Class CadDataExportPage
 							Dim sp As SdoPoint = New SdoPoint(percentText4.Pin.X, percentText4.Pin.Y - ((idx + 1) * 15 * 1.5))
 							Dim percentText5 As SdoTextShape = page.Shapes.AddText(sp.X, sp.Y, s)
 							InitializeShape(percentText5, UnitLayerName)
-							percentText5.TextHAligin = SdoTextHAlignTypes.Left
+							percentText5.TextHAligin = SdoTextHAlignTypes.左揃え
 							percentText5.PinType = SdoShapePinTypes.LeftTop
 							percentText5.TextFontName = _textFontName
 							percentText5.TextFontHeight = 15

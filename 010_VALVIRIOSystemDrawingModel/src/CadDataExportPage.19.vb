@@ -66,7 +66,7 @@ Partial Public Class CadDataExportPage
                     ' Refresh, because its pin Y depends on its Height.
                     textShape = page.Shapes.AddText(0, 0, U3U4Str, -1)
                     InitializeShape(textShape, UnitLayerName)
-                    textShape.PinType = SdoShapePinTypes.BottomLeft
+                    textShape.PinType = SdoShapePinTypes.LeftBottom
                     textShape.TextFontName = _textFontName
                     textShape.TextFontHeight = 15
                     textShape.Refresh()
@@ -85,7 +85,7 @@ Partial Public Class CadDataExportPage
                         End If
                         textShape = page.Shapes.AddText(textPoint.X - 12, textPoint.Y, linkText, -1)
                         InitializeShape(textShape, UnitLayerName)
-                        textShape.PinType = SdoShapePinTypes.BottomLeft
+                        textShape.PinType = SdoShapePinTypes.LeftBottom
                         textShape.TextFontName = _textFontName
                         textShape.TextFontHeight = 15
                         Dim maxLineCount As Integer = 7
@@ -119,7 +119,7 @@ Partial Public Class CadDataExportPage
                         End If
                         textShape = page.Shapes.AddText(textPoint.X - 12, textPoint.Y, ccText, -1)
                         InitializeShape(textShape, UnitLayerName)
-                        textShape.PinType = SdoShapePinTypes.BottomLeft
+                        textShape.PinType = SdoShapePinTypes.LeftBottom
                         textShape.TextFontName = _textFontName
                         textShape.TextFontHeight = 15
                         textShape.Refresh()
@@ -147,7 +147,7 @@ Partial Public Class CadDataExportPage
                     AddMarkForPowerSupplyWiring(lineShape, WireTypeKeys.二本, UnitLayerName)
                     textShape = page.Shapes.AddText(0, 0, U3U4Str, -1)
                     InitializeShape(textShape, UnitLayerName)
-                    textShape.PinType = SdoShapePinTypes.MiddleLeft
+                    textShape.PinType = SdoShapePinTypes.LeftMiddle
                     textShape.TextFontName = _textFontName
                     textShape.TextFontHeight = 15
                     textShape.Refresh()
@@ -170,7 +170,7 @@ Partial Public Class CadDataExportPage
                         End If
                         textShape = page.Shapes.AddText(textPoint.X - 12, textPoint.Y, linkText, -1)
                         InitializeShape(textShape, UnitLayerName)
-                        textShape.PinType = SdoShapePinTypes.BottomLeft
+                        textShape.PinType = SdoShapePinTypes.LeftBottom
                         textShape.TextFontName = _textFontName
                         textShape.TextFontHeight = 15
                         Dim maxLineCount As Integer = 7
@@ -200,7 +200,7 @@ Partial Public Class CadDataExportPage
                         End If
                         textShape = page.Shapes.AddText(textPoint.X - 12, textPoint.Y, ccText, -1)
                         InitializeShape(textShape, UnitLayerName)
-                        textShape.PinType = SdoShapePinTypes.BottomLeft
+                        textShape.PinType = SdoShapePinTypes.LeftBottom
                         textShape.TextFontName = _textFontName
                         textShape.TextFontHeight = 15
                         textShape.Refresh()
@@ -336,7 +336,7 @@ Partial Public Class CadDataExportPage
                                     If pageIndex > 0 AndAlso yIndex = 0 Then
                                         Dim fromText As SdoTextShape = drawPage.Shapes.AddText(fromPoint.X, fromPoint.Y, String.Format(ResourceUtility.GetInstance().GetString("D0002F0016"), fromPageNo.ToString()), -1)
                                         InitializeShape(fromText, layerName)
-                                        fromText.PinType = SdoShapePinTypes.MiddleLeft
+                                        fromText.PinType = SdoShapePinTypes.LeftMiddle
                                         fromText.TextFontName = _textFontName
                                         fromText.TextFontHeight = 15
                                         fromText.Refresh()
@@ -381,7 +381,7 @@ Partial Public Class CadDataExportPage
                                             End If
                                             Dim toText As SdoTextShape = drawPage.Shapes.AddText(toPoint.X, toPoint.Y, String.Format(ResourceUtility.GetInstance().GetString("D0002F0015"), toPageNo.ToString()), -1)
                                             InitializeShape(toText, layerName)
-                                            toText.PinType = SdoShapePinTypes.MiddleLeft
+                                            toText.PinType = SdoShapePinTypes.LeftMiddle
                                             toText.TextFontName = _textFontName
                                             toText.TextFontHeight = 15
                                             toText.Refresh()

@@ -100,7 +100,7 @@ Partial Public Class CadDataExportPage
       Dim sdoTextShape As SdoTextShape = page.Shapes.AddText(breakerShape.Pin.X, breakerShape.Pin.Y - 15, txt, -1)
 
       InitializeShape(sdoTextShape, PowerSourceLayerName)
-      sdoTextShape.PinType = SdoShapePinTypes.PinCenterCenter
+      sdoTextShape.PinType = SdoShapePinTypes.CenterMiddle
       sdoTextShape.TextFontName = _textFontName
       sdoTextShape.TextFontHeight = 15
       sdoTextShape.Refresh()
@@ -108,7 +108,7 @@ Partial Public Class CadDataExportPage
         txt = controllerPowerSupplyTexts(1)
         sdoTextShape = page.Shapes.AddText(breakerShape.Pin.X, breakerShape.Pin.Y - 30, txt, -1)
         InitializeShape(sdoTextShape, PowerSourceLayerName)
-        sdoTextShape.PinType = SdoShapePinTypes.PinCenterCenter
+        sdoTextShape.PinType = SdoShapePinTypes.CenterMiddle
         sdoTextShape.TextFontName = _textFontName
         sdoTextShape.TextFontHeight = 15
         sdoTextShape.Refresh()
@@ -219,8 +219,8 @@ Partial Public Class CadDataExportPage
 
           Dim txtShp As SdoTextShape = page.Shapes.AddText(0, 0, tempText, -1)
           InitializeShape(txtShp, UnitLayerName)
-          txtShp.TextHAligin = SdoTextHAlignTypes.Center
-          txtShp.PinType = SdoShapePinTypes.PinLeftCenter
+          txtShp.TextHAligin = SdoTextHAlignTypes.中央揃え
+          txtShp.PinType = SdoShapePinTypes.LeftMiddle
           txtShp.TextFontName = _textFontName
           txtShp.TextFontHeight = 15
 
@@ -252,7 +252,7 @@ Partial Public Class CadDataExportPage
     ' A 40 x 40 square. PinType is set before Pin so that pt becomes its center.
     Dim rctShape As SdoRectangleShape = page.Shapes.AddRectangle(New SdoPoint(0, 0), New SdoPoint(CENTRAL_CONTROLLER_WIDTH, CENTRAL_CONTROLLER_HEIGHT), -1)
     InitializeShape(rctShape, UnitLayerName)
-    rctShape.PinType = SdoShapePinTypes.PinCenterCenter
+    rctShape.PinType = SdoShapePinTypes.CenterMiddle
     rctShape.Pin = pt
 
     ' テキストを追加する
@@ -273,7 +273,7 @@ Partial Public Class CadDataExportPage
       End If
       Dim n As Integer = 0
       For Each s As String In sList
-        Dim txtShape As SdoTextShape = AddText(page, s, UnitLayerName, rctShape.Pin, SdoShapePinTypes.PinLeftBottomCorner, 1)
+        Dim txtShape As SdoTextShape = AddText(page, s, UnitLayerName, rctShape.Pin, SdoShapePinTypes.LeftBottom, 1)
         ' Lines stack 23 apart and sit 15 plus half their width left of the box pin.
         txtShape.Pin = New SdoPoint(txtShape.Pin.X - 15 - txtShape.Width / 2, txtShape.Pin.Y - rctShape.Height - (n * 23))
         txtShape.Refresh()
@@ -457,7 +457,7 @@ Partial Public Class CadDataExportPage
         Dim locationBV As SdoPoint = GetLineTypeTextLocationOfLeftToRight(lineTypeShape, 0, Me._ballValveSize, angle1)
         addShape = Me.CreateBallValve(page, angle1)
 
-        addShape.PinType = SdoShapePinTypes.PinCenterCenter
+        addShape.PinType = SdoShapePinTypes.CenterMiddle
         addShape.Pin = locationBV
         addShape.Refresh()
 
@@ -514,7 +514,7 @@ Partial Public Class CadDataExportPage
             locationPMV = New SdoPoint(pt.X, unitShape.Pin.Y + maxYoffset)
             addShape = Me.CreatePmvKit(page)
 
-            addShape.PinType = SdoShapePinTypes.PinCenterCenter
+            addShape.PinType = SdoShapePinTypes.CenterMiddle
             addShape.Pin = locationPMV
             addShape.Refresh()
             CreateText(page, pmvKiths, addShape, UnitLayerName)
@@ -525,7 +525,7 @@ Partial Public Class CadDataExportPage
 
             addShape = Me.CreatePmvKit(page)
 
-            addShape.PinType = SdoShapePinTypes.PinCenterCenter
+            addShape.PinType = SdoShapePinTypes.CenterMiddle
             addShape.Pin = locationPMV
             addShape.Refresh()
             CreateText(page, pmvKiths, addShape, UnitLayerName)
@@ -667,8 +667,8 @@ Partial Public Class CadDataExportPage
 
     Dim G1 As SdoShape = page.Shapes.AddGroup(lineList, -1)
     ' Function points at (0, ±Height/2) are the pipe ends where AddAccessories cuts the pipe.
-    G1.FunctionPoints.Add(SdoFunctionPointTypes.CenterPointType, 0, _pmvKithSize.Height / 2, 0, False, False, "")
-    G1.FunctionPoints.Add(SdoFunctionPointTypes.CenterPointType, 0, -_pmvKithSize.Height / 2, 0, False, False, "")
+    G1.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, 0, _pmvKithSize.Height / 2, 0, False, False, "")
+    G1.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, 0, -_pmvKithSize.Height / 2, 0, False, False, "")
     G1.Refresh()
 
     Return G1
@@ -696,8 +696,8 @@ Partial Public Class CadDataExportPage
     polylineShape.Vertexes.Add(New SdoPoint(-_ballValveSize.Width / 2, -_ballValveSize.Height / 2))
 
     ' Function points at (±Width/2, 0) mark where the pipe is cut around the valve.
-    polylineShape.FunctionPoints.Add(SdoFunctionPointTypes.CenterPointType, -_ballValveSize.Width / 2, 0, 0, False, False, "")
-    polylineShape.FunctionPoints.Add(SdoFunctionPointTypes.CenterPointType, _ballValveSize.Width / 2, 0, 0, False, False, "")
+    polylineShape.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, -_ballValveSize.Width / 2, 0, 0, False, False, "")
+    polylineShape.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, _ballValveSize.Width / 2, 0, 0, False, False, "")
 
 
     '閉じる　イメージは砂時計

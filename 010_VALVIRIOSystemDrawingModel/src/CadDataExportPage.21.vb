@@ -21,8 +21,8 @@ Partial Public Class CadDataExportPage
         s = page.Shapes.AddRectangle(New SdoPoint(-_shutoffValveSize.Width / 2, _shutoffValveSize.Height / 2), New SdoPoint(_shutoffValveSize.Width / 2, -_shutoffValveSize.Height / 2))
         InitializeShape(s, UnitLayerName)
         ss = CType(s, SdoShape)
-        ss.FunctionPoints.Add(SdoFunctionPointTypes.Normal, -_shutoffValveSize.Width / 2, 0, 0, False)
-        ss.FunctionPoints.Add(SdoFunctionPointTypes.Normal, _shutoffValveSize.Width / 2, 0, 0, False)
+        ss.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, -_shutoffValveSize.Width / 2, 0, 0, False)
+        ss.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, _shutoffValveSize.Width / 2, 0, 0, False)
         ss.Closed = True
         ' A zero angle leaves the shape's angle as created.
         If lineAngle <> 0 Then
@@ -184,8 +184,8 @@ Partial Public Class CadDataExportPage
             titleShape.Height = cellHeight / 2
             titleShape.TextShrinkToFit = True
             titleShape.TextNonAutoSize = True
-            titleShape.TextVAligin = SdoTextVAlignTypes.LeftTop
-            titleShape.TextHAligin = SdoTextHAlignTypes.Left
+            titleShape.TextVAligin = SdoTextVAlignTypes.上詰め
+            titleShape.TextHAligin = SdoTextHAlignTypes.左揃え
             ' The title box is half a cell high and pinned by its left-bottom corner at a
             ' quarter of the cell, so it ends at three quarters of the cell, the height where
             ' the logo is pinned.
@@ -219,7 +219,7 @@ Partial Public Class CadDataExportPage
         ' fixed box instead of widening the box.
         companyNameValueShape.TextShrinkToFit = True
         companyNameValueShape.TextNonAutoSize = True
-        companyNameValueShape.TextVAligin = Belnedex.DrawingObjects.SdoTextVAlignTypes.MiddleCenter
+        companyNameValueShape.TextVAligin = Belnedex.DrawingObjects.SdoTextVAlignTypes.中央揃え
         ' Values start 256 * scale into the comment column and stop 20 * scale before its
         ' right line. At scale 1 that is 1925 - 256 - 20 = 1649 units wide and one row,
         ' cellHeight / 4, high.
@@ -252,7 +252,7 @@ Partial Public Class CadDataExportPage
         approveValueShape.TextFontHeight = fontSize
         approveValueShape.TextShrinkToFit = True
         approveValueShape.TextNonAutoSize = True
-        approveValueShape.TextVAligin = Belnedex.DrawingObjects.SdoTextVAlignTypes.MiddleCenter
+        approveValueShape.TextVAligin = Belnedex.DrawingObjects.SdoTextVAlignTypes.中央揃え
         approveValueShape.Pin = New SdoPoint(leftTop.X + logoColumnWidth + firstlabelLeft, leftTop.Y + (cellHeight - cellHeight / 4))
         approveValueShape.Refresh()
 
@@ -280,7 +280,7 @@ Partial Public Class CadDataExportPage
         cadDrawingNoValueShape.TextFontHeight = fontSize
         cadDrawingNoValueShape.TextShrinkToFit = True
         cadDrawingNoValueShape.TextNonAutoSize = True
-        cadDrawingNoValueShape.TextVAligin = Belnedex.DrawingObjects.SdoTextVAlignTypes.MiddleCenter
+        cadDrawingNoValueShape.TextVAligin = Belnedex.DrawingObjects.SdoTextVAlignTypes.中央揃え
         cadDrawingNoValueShape.Pin = New SdoPoint(leftTop.X + logoColumnWidth + firstlabelLeft, leftTop.Y + (cellHeight - cellHeight / 4 * 2))
         cadDrawingNoValueShape.Refresh()
 
@@ -308,7 +308,7 @@ Partial Public Class CadDataExportPage
             keChoRoomCodeValue.TextFontHeight = fontSize
             keChoRoomCodeValue.TextShrinkToFit = True
             keChoRoomCodeValue.TextNonAutoSize = True
-            keChoRoomCodeValue.TextVAligin = Belnedex.DrawingObjects.SdoTextVAlignTypes.MiddleCenter
+            keChoRoomCodeValue.TextVAligin = Belnedex.DrawingObjects.SdoTextVAlignTypes.中央揃え
             keChoRoomCodeValue.Pin = New SdoPoint(leftTop.X + logoColumnWidth + firstlabelLeft, leftTop.Y + (cellHeight - cellHeight / 4 * 3))
             keChoRoomCodeValue.Refresh()
         End If
@@ -340,7 +340,7 @@ Partial Public Class CadDataExportPage
         dateValueShape.TextFontName = _textFontName
         dateValueShape.Width = unitColumnWidth - firstlabelLeft - Convert.ToDouble(20 * scale)
         dateValueShape.Height = cellHeight / 4
-        dateValueShape.TextVAligin = Belnedex.DrawingObjects.SdoTextVAlignTypes.MiddleCenter
+        dateValueShape.TextVAligin = Belnedex.DrawingObjects.SdoTextVAlignTypes.中央揃え
         dateValueShape.TextFontHeight = fontSize
         dateValueShape.TextShrinkToFit = True
         dateValueShape.TextNonAutoSize = True
@@ -379,7 +379,7 @@ Partial Public Class CadDataExportPage
         scaleValueShape.TextFontHeight = fontSize
         scaleValueShape.Width = unitColumnWidth - firstlabelLeft - Convert.ToDouble(20 * scale)
         scaleValueShape.Height = cellHeight / 4
-        scaleValueShape.TextVAligin = Belnedex.DrawingObjects.SdoTextVAlignTypes.MiddleCenter
+        scaleValueShape.TextVAligin = Belnedex.DrawingObjects.SdoTextVAlignTypes.中央揃え
         scaleValueShape.TextShrinkToFit = True
         scaleValueShape.TextNonAutoSize = True
         scaleValueShape.Refresh()
@@ -409,7 +409,7 @@ Partial Public Class CadDataExportPage
         unitValueShape.TextFontHeight = fontSize
         unitValueShape.Width = unitColumnWidth - firstlabelLeft - Convert.ToDouble(20 * scale)
         unitValueShape.Height = cellHeight / 4
-        unitValueShape.TextVAligin = Belnedex.DrawingObjects.SdoTextVAlignTypes.MiddleCenter
+        unitValueShape.TextVAligin = Belnedex.DrawingObjects.SdoTextVAlignTypes.中央揃え
         unitValueShape.TextShrinkToFit = True
         unitValueShape.TextNonAutoSize = True
         unitValueShape.Refresh()
@@ -439,7 +439,7 @@ Partial Public Class CadDataExportPage
         sheetNumberValueShape.TextFontHeight = fontSize
         sheetNumberValueShape.Width = unitColumnWidth - firstlabelLeft - Convert.ToDouble(20 * scale)
         sheetNumberValueShape.Height = cellHeight / 4
-        sheetNumberValueShape.TextVAligin = Belnedex.DrawingObjects.SdoTextVAlignTypes.MiddleCenter
+        sheetNumberValueShape.TextVAligin = Belnedex.DrawingObjects.SdoTextVAlignTypes.中央揃え
         sheetNumberValueShape.TextShrinkToFit = True
         sheetNumberValueShape.TextNonAutoSize = True
         sheetNumberValueShape.Refresh()

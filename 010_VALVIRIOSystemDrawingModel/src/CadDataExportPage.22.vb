@@ -163,7 +163,7 @@ Partial Public Class CadDataExportPage
 
         Dim tittleText3 As SdoTextShape = page.Shapes.AddText(New SdoPoint(0, 0), MultiLanguageUtility.ResourceUtility.GetInstance().GetString("D0002F0080"), -1)
         Me.InitializeFrameWorkShape(tittleText3, layerKey, False)
-        tittleText3.PinType = SdoShapePinTypes.LowerLeft
+        tittleText3.PinType = SdoShapePinTypes.LeftBottom
         ' The caption box is twice the text height.
         tittleText3.Height = titleAreaTextHeight * 2
         tittleText3.TextFontName = _textFontName
@@ -175,7 +175,7 @@ Partial Public Class CadDataExportPage
         chidFloorSystemText = CType(192.0 * frameScale, Double)
         Dim drawingTitleShape As SdoTextShape = page.Shapes.AddText(New SdoPoint(0, 0), sysDoc.Properties.SubjectName, -1)
         Me.InitializeFrameWorkShape(drawingTitleShape, layerKey, False)
-        drawingTitleShape.PinType = SdoShapePinTypes.UpperLeft
+        drawingTitleShape.PinType = SdoShapePinTypes.LeftTop
         drawingTitleShape.TextFontName = _textFontName
         ' The width leaves the left inset plus a 20-unit right margin inside the cell; at scale 1
         ' the cell is 600 wide, so this is 600 - 192 - 20 = 388.
@@ -184,7 +184,7 @@ Partial Public Class CadDataExportPage
         drawingTitleShape.TextFontHeight = CType(titleAreaTextHeight, Single)
         drawingTitleShape.TextShrinkToFit = True
         drawingTitleShape.TextNonAutoSize = True
-        drawingTitleShape.TextVAligin = SdoTextVAlignTypes.Middle
+        drawingTitleShape.TextVAligin = SdoTextVAlignTypes.中央揃え
         ' The subject name goes on the 210 row and the drawing name on the 110 row. The row values
         ' decide the placement, not the variable names.
         drawingTitleShape.Pin = New SdoPoint(basePoint.X + memoWidth + MiRegistarWidth + chidFloorSystemText, basePoint.Y + executoinNameRowHeight)
@@ -193,14 +193,14 @@ Partial Public Class CadDataExportPage
         chidFloorSystemText = CType(192.0 * frameScale, Double)
         Dim drawingTitleShape2 As SdoTextShape = page.Shapes.AddText(New SdoPoint(0, 0), sysDoc.Properties.DrawingName, -1)
         Me.InitializeFrameWorkShape(drawingTitleShape2, layerKey, False)
-        drawingTitleShape2.PinType = SdoShapePinTypes.UpperLeft
+        drawingTitleShape2.PinType = SdoShapePinTypes.LeftTop
         drawingTitleShape2.TextFontName = _textFontName
         drawingTitleShape2.Width = drawingNameWidth - chidFloorSystemText - (20 * frameScale)
         drawingTitleShape2.Height = titleAreaTextHeight
         drawingTitleShape2.TextFontHeight = CType(titleAreaTextHeight, Single)
         drawingTitleShape2.TextShrinkToFit = True
         drawingTitleShape2.TextNonAutoSize = True
-        drawingTitleShape2.TextVAligin = SdoTextVAlignTypes.Middle
+        drawingTitleShape2.TextVAligin = SdoTextVAlignTypes.中央揃え
         drawingTitleShape2.Pin = New SdoPoint(basePoint.X + memoWidth + MiRegistarWidth + chidFloorSystemText, basePoint.Y + subjectNameRowHeight)
         drawingTitleShape2.Refresh()
 
@@ -210,11 +210,11 @@ Partial Public Class CadDataExportPage
         ' locales.
         Dim executionDate As SdoTextShape = page.Shapes.AddText(New SdoPoint(0, 0), DateTime.Now.ToShortDateString, -1)
         Me.InitializeFrameWorkShape(executionDate, layerKey, False)
-        executionDate.PinType = SdoShapePinTypes.UpperLeft
+        executionDate.PinType = SdoShapePinTypes.LeftTop
         executionDate.TextFontName = _textFontName
         executionDate.Width = DiRegistarWidth - chidFloorSystemText - (20 * frameScale)
         executionDate.Height = titleAreaTextHeight
-        executionDate.TextVAligin = SdoTextVAlignTypes.Middle
+        executionDate.TextVAligin = SdoTextVAlignTypes.中央揃え
         executionDate.TextFontHeight = CType(titleAreaTextHeight, Single)
         executionDate.TextShrinkToFit = True
         executionDate.TextNonAutoSize = True
@@ -236,12 +236,12 @@ Partial Public Class CadDataExportPage
         End If
         Dim executionType As SdoTextShape = page.Shapes.AddText(New SdoPoint(0, 0), strPaperScale, -1)
         Me.InitializeFrameWorkShape(executionType, layerKey, False)
-        executionType.PinType = SdoShapePinTypes.UpperLeft
+        executionType.PinType = SdoShapePinTypes.LeftTop
         executionType.TextFontName = _textFontName
         executionType.TextFontHeight = CType(titleAreaTextHeight, Single)
         executionType.Width = DiRegistarWidth - chidFloorSystemText - (20 * frameScale)
         executionType.Height = titleAreaTextHeight
-        executionType.TextVAligin = SdoTextVAlignTypes.Middle
+        executionType.TextVAligin = SdoTextVAlignTypes.中央揃え
         executionType.TextShrinkToFit = True
         executionType.TextNonAutoSize = True
         executionType.Refresh()
@@ -252,12 +252,12 @@ Partial Public Class CadDataExportPage
         ' A page count of 0 leaves the page number blank.
         Dim pageNoShape As SdoTextShape = page.Shapes.AddText(New SdoPoint(0, 0), If(pageCount = 0, "", pageCount.ToString), -1)
         Me.InitializeFrameWorkShape(pageNoShape, layerKey, False)
-        pageNoShape.PinType = SdoShapePinTypes.LowerLeft
+        pageNoShape.PinType = SdoShapePinTypes.LeftBottom
         pageNoShape.TextFontName = _textFontName
         pageNoShape.TextFontHeight = CType(titleAreaTextHeight, Single)
         pageNoShape.Width = DiRegistarWidth - chidFloorSystemText - (20 * frameScale)
         pageNoShape.Height = titleAreaTextHeight * 1.2
-        pageNoShape.TextVAligin = SdoTextVAlignTypes.Middle
+        pageNoShape.TextVAligin = SdoTextVAlignTypes.中央揃え
         pageNoShape.TextShrinkToFit = True
         pageNoShape.TextNonAutoSize = True
         pageNoShape.Refresh()
@@ -271,7 +271,7 @@ Partial Public Class CadDataExportPage
         chidFloorSystemText = CType((140 + pageNoName * _branchCount) * frameScale, Double)
         Dim pageNoTitile As SdoTextShape = page.Shapes.AddText(New SdoPoint(0, 0), MultiLanguageUtility.ResourceUtility.GetInstance().GetString("D0002F0079"), -1)
         Me.InitializeFrameWorkShape(pageNoTitile, layerKey, False)
-        pageNoTitile.PinType = SdoShapePinTypes.LowerLeft
+        pageNoTitile.PinType = SdoShapePinTypes.LeftBottom
         pageNoTitile.Height = titleAreaTextHeight
         pageNoTitile.TextFontName = _textFontName
         pageNoTitile.TextFontHeight = CType(titleAreaTextHeight, Single)
@@ -395,15 +395,15 @@ Partial Public Class CadDataExportPage
         Dim statement As String = "操作配線と電源配線は系統図とは違う接続をしている可能性があります"
         Dim statementShape As SdoTextShape = page.Shapes.AddText(New SdoPoint(0, 0), statement, -1)
         Me.InitializeFrameWorkShape(statementShape, layerKey, False)
-        statementShape.PinType = SdoShapePinTypes.MiddleLeft
+        statementShape.PinType = SdoShapePinTypes.LeftMiddle
         statementShape.TextFontName = _textFontName
         statementShape.Width = CType(2000 * frameScale, Double)
         statementShape.Height = CType(100 * frameScale, Double)
         statementShape.TextFontHeight = CType(rowHeightBase2, Single)
         statementShape.TextShrinkToFit = True
         statementShape.TextNonAutoSize = True
-        statementShape.TextHAligin = SdoTextHAlignTypes.Left
-        statementShape.TextVAligin = SdoTextVAlignTypes.Bottom
+        statementShape.TextHAligin = SdoTextHAlignTypes.左揃え
+        statementShape.TextVAligin = SdoTextVAlignTypes.下詰め
         statementShape.Pin = New SdoPoint(textPoint.X, textPoint.Y)
         statementShape.Refresh()
 

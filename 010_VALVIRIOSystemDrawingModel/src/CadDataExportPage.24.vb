@@ -452,7 +452,7 @@ Partial Public Class CadDataExportPage
                 ' Then set Pac Unit Model Name by the largePAC Setting.
                 systemText.AddRange(CreateTextLength(iu.TubingSystem.LargePACDetail.PACModelName.Replace("/", vbCrLf & "/"), 210.0))
             Else
-                systemText.AddRange(CreateTextLength(If(iu(False) Is Nothing, "", iu(False).ModelName), 210.0))
+                systemText.AddRange(CreateTextLength(If(iu.Master(False) Is Nothing, "", iu.Master(False).ModelName), 210.0))
             End If
             systemText.AddRange(CreateText(iu.RoomName, 10))
 
@@ -495,7 +495,7 @@ Partial Public Class CadDataExportPage
                 textList.Add(result)
                 index += 1
             Next
-            If iu(False) IsNot Nothing AndAlso Not iu(False).isLC AndAlso Not iu(False).isRAC Then
+            If iu.Master(False) IsNot Nothing AndAlso Not iu.Master(False).isLC AndAlso Not iu.Master(False).isRAC Then
                 Dim rated As Boolean = sys.OwnerCollection.Document.Properties.ShowRatedCapacity
                 Dim required As Boolean = sys.OwnerCollection.Document.Properties.ShowRquiredCapacity
                 Dim corrected As Boolean = sys.OwnerCollection.Document.Properties.ShowCorrectedCapacity
@@ -542,14 +542,14 @@ Partial Public Class CadDataExportPage
         Dim ts As TubingSystem = iu.TubingSystem
         If ts Is Nothing Then Return 0
         Dim result As Integer = 0
-        If Not iu(False) Is Nothing Then result += 1
+        If Not iu.Master(False) Is Nothing Then result += 1
         If iu.DrawingNumber.Length > 0 Then
             result += 1
         End If
         If iu.RoomName.Length > 0 Then
             result += 1
         End If
-        If iu(False) IsNot Nothing AndAlso Not iu(False).isLC AndAlso Not iu(False).isRAC Then
+        If iu.Master(False) IsNot Nothing AndAlso Not iu.Master(False).isLC AndAlso Not iu.Master(False).isRAC Then
             If ts.OwnerCollection.Document.Properties.ShowRatedCapacity Then
                 result += 1
             End If

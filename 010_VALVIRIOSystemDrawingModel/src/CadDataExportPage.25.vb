@@ -61,9 +61,9 @@ Partial Public Class CadDataExportPage
                 Else
                     unitString = New String() _
                         {
-                        currentUnitSetting.BaseUnitToUnitText(PhysicalUnitType.Capacity, iu(False).CoolCapacity, False, False),
-                        currentUnitSetting.BaseUnitToUnitText(PhysicalUnitType.Capacity, iu(False).SenesibleCapacity, False, False),
-                        currentUnitSetting.BaseUnitToUnitText(PhysicalUnitType.Capacity, iu(False)(ownerSystem.UseHeatMax), False, False),
+                        currentUnitSetting.BaseUnitToUnitText(PhysicalUnitType.Capacity, iu.Master(False).CoolCapacity, False, False),
+                        currentUnitSetting.BaseUnitToUnitText(PhysicalUnitType.Capacity, iu.Master(False).SenesibleCapacity, False, False),
+                        currentUnitSetting.BaseUnitToUnitText(PhysicalUnitType.Capacity, iu.Master(False).HeatCapacity(ownerSystem.UseHeatMax), False, False),
                         UnitSetting.PhysicalUnitText(currentUnitSetting.GetUnitType(PhysicalUnitType.Capacity))
                         }
                 End If
@@ -255,7 +255,7 @@ Partial Public Class CadDataExportPage
             Dim vUnitName As String = String.Empty
             ' The set outdoor unit takes priority. Otherwise the typical unit's temporary
             ' model name is used if present, else its model name.
-            vUnitName = unit(_systemItem.AntiCorrosion)
+            vUnitName = unit.ModelName(_systemItem.AntiCorrosion)
             outdoorUnitText.Add(vUnitName)
             master = unit
 

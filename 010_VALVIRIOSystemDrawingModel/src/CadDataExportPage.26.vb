@@ -27,7 +27,7 @@ Partial Public Class CadDataExportPage
 
         titleTextShape = DirectCast(page.Shapes.AddText(0, 0, text), SdoTextShape)
         InitializeShape(titleTextShape, UnitLayerName)
-        titleTextShape.PinType = SdoShapePinTypes.cnstSdoBottomLeft
+        titleTextShape.PinType = SdoShapePinTypes.LeftBottom
         titleTextShape.TextFontName = _textFontName
         titleTextShape.TextFontHeight = 15
         titleTextShape.Refresh()
@@ -40,7 +40,7 @@ Partial Public Class CadDataExportPage
         ' margin above the title.
         Dim SdoUpperShape As SdoShape = page.Shapes.AddRectangle(0, 0, titleTextShape.Width, titleTextShape.Height + 10)
         InitializeShape(SdoUpperShape, UnitLayerName)
-        SdoUpperShape.PinType = SdoShapePinTypes.cnstSdoBottomLeft
+        SdoUpperShape.PinType = SdoShapePinTypes.LeftBottom
         SdoUpperShape.Pin = titleTextShape.Pin
         SdoUpperShape.Refresh()
 
@@ -60,47 +60,47 @@ Partial Public Class CadDataExportPage
             ' term. The same pattern applies to the next two blocks.
             Dim comment = ResourceUtility.GetInstance().GetString("D0002F0030").Replace("U5/U6", U5U6Str)
             commentTextShape =
-            DirectCast(AddText(page, comment, UnitLayerName, pt, SdoShapePinTypes.cnstSdoTopLeft), SdoTextShape)
+            DirectCast(AddText(page, comment, UnitLayerName, pt, SdoShapePinTypes.LeftTop), SdoTextShape)
             pt = New SdoPoint(pt.X, commentTextShape.Pin.Y - 23)
         End If
         If _u3u4ExistFlag Then
             Dim comment = ResourceUtility.GetInstance().GetString("D0002F0031").Replace("U3/U4", U3U4Str)
             commentTextShape =
-                DirectCast(AddText(page, comment, UnitLayerName, pt, SdoShapePinTypes.cnstSdoTopLeft), SdoTextShape)
+                DirectCast(AddText(page, comment, UnitLayerName, pt, SdoShapePinTypes.LeftTop), SdoTextShape)
             pt = New SdoPoint(pt.X, commentTextShape.Pin.Y - 23)
         End If
         If _u1u2ExistFlag Then
             Dim comment = ResourceUtility.GetInstance().GetString("D0002F0032").Replace("U1/U2", U1U2Str)
             commentTextShape =
-                DirectCast(AddText(page, comment, UnitLayerName, pt, SdoShapePinTypes.cnstSdoTopLeft), SdoTextShape)
+                DirectCast(AddText(page, comment, UnitLayerName, pt, SdoShapePinTypes.LeftTop), SdoTextShape)
             pt = New SdoPoint(pt.X, commentTextShape.Pin.Y - 23)
         End If
         If _abExistFlag Then
             ' The A/B term is not configurable; it is always shown as "A,B".
             Dim comment = ResourceUtility.GetInstance().GetString("D0002F0033").Replace("A/B", "A,B")
             commentTextShape =
-                DirectCast(AddText(page, comment, UnitLayerName, pt, SdoShapePinTypes.cnstSdoTopLeft), SdoTextShape)
+                DirectCast(AddText(page, comment, UnitLayerName, pt, SdoShapePinTypes.LeftTop), SdoTextShape)
             pt = New SdoPoint(pt.X, commentTextShape.Pin.Y - 23)
         End If
         If _rs485ExistFlag Then
             commentTextShape =
                 DirectCast(
                     AddText(page, ResourceUtility.GetInstance().GetString("D0002F0034"), UnitLayerName, pt,
-                            SdoShapePinTypes.cnstSdoTopLeft), SdoTextShape)
+                            SdoShapePinTypes.LeftTop), SdoTextShape)
             pt = New SdoPoint(pt.X, commentTextShape.Pin.Y - 23)
         End If
         If _123ExistFlag Then
             commentTextShape =
                 DirectCast(
                     AddText(page, ResourceUtility.GetInstance().GetString("D0002F0035"), UnitLayerName, pt,
-                            SdoShapePinTypes.cnstSdoTopLeft), SdoTextShape)
+                            SdoShapePinTypes.LeftTop), SdoTextShape)
             pt = New SdoPoint(pt.X, commentTextShape.Pin.Y - 23)
         End If
         If _12ExistFlag Then
             commentTextShape =
                 DirectCast(
                     AddText(page, ResourceUtility.GetInstance().GetString("D0002F0036"), UnitLayerName, pt,
-                            SdoShapePinTypes.cnstSdoTopLeft), SdoTextShape)
+                            SdoShapePinTypes.LeftTop), SdoTextShape)
             pt = New SdoPoint(pt.X, commentTextShape.Pin.Y - 23)
         End If
 
@@ -110,7 +110,7 @@ Partial Public Class CadDataExportPage
                 AddPulBox(page, New SdoPoint(pt.X + 7, pt.Y - 40), UnitLayerName)
             Dim boxTextShape As SdoTextShape = page.Shapes.AddText(0, 0, ResourceUtility.GetInstance.GetString("D0002F0037"))
             InitializeShape(boxTextShape, UnitLayerName)
-            boxTextShape.PinType = SdoShapePinTypes.cnstSdoCenterLeft
+            boxTextShape.PinType = SdoShapePinTypes.LeftMiddle
             boxTextShape.TextFontName = _textFontName
             boxTextShape.TextFontHeight = 15
             boxTextShape.Refresh()
@@ -137,7 +137,7 @@ Partial Public Class CadDataExportPage
 
             Dim powerTextShape As SdoTextShape = page.Shapes.AddText(0, 0, electricCaption)
             InitializeShape(powerTextShape, UnitLayerName)
-            powerTextShape.PinType = SdoShapePinTypes.cnstSdoCenterLeft
+            powerTextShape.PinType = SdoShapePinTypes.LeftMiddle
             powerTextShape.TextFontName = _textFontName
             powerTextShape.TextFontHeight = 15
             powerTextShape.Refresh()
@@ -189,55 +189,55 @@ Partial Public Class CadDataExportPage
 
         ' The dashed line sits on row 1, under the header row at row 0 and above the first body
         ' row.
-        CreateListText(page, New SdoPoint(pt.X + xPoints(0), pt.Y + yPoints(1)), linetypeStr, SdoShapePinTypes.cnstSdoTopLeft)
+        CreateListText(page, New SdoPoint(pt.X + xPoints(0), pt.Y + yPoints(1)), linetypeStr, SdoShapePinTypes.LeftTop)
 
         ' 凡例のタイトルを書く.
         CreateListText(page, New SdoPoint(pt.X + xPoints(0), pt.Y + yPoints(0)), ResourceUtility.GetInstance().GetString("D0113F0000"),
-                       SdoShapePinTypes.cnstSdoTopLeft)
+                       SdoShapePinTypes.LeftTop)
         CreateListText(page, New SdoPoint(pt.X + xPoints(1), pt.Y + yPoints(0)), ResourceUtility.GetInstance().GetString("D0113F0005"),
-                       SdoShapePinTypes.cnstSdoTopLeft)
+                       SdoShapePinTypes.LeftTop)
         CreateListText(page, New SdoPoint(pt.X + xPoints(2), pt.Y + yPoints(0)), ResourceUtility.GetInstance().GetString("D0114F0000"),
-                       SdoShapePinTypes.cnstSdoTopLeft)
+                       SdoShapePinTypes.LeftTop)
         CreateListText(page, New SdoPoint(pt.X + xPoints(3), pt.Y + yPoints(0)), ResourceUtility.GetInstance().GetString("D0113F0006"),
-                       SdoShapePinTypes.cnstSdoTopLeft)
+                       SdoShapePinTypes.LeftTop)
 
         ' 本体配管区分に対応する文字列を書く.
         CreateListText(page, New SdoPoint(pt.X + xPoints(0), pt.Y + yPoints(2)), ResourceUtility.GetInstance().GetString("D0114F0005"),
-                       SdoShapePinTypes.cnstSdoTopLeft)
+                       SdoShapePinTypes.LeftTop)
         CreateListText(page, New SdoPoint(pt.X + xPoints(0), pt.Y + yPoints(3)), ResourceUtility.GetInstance().GetString("D0114F0006"),
-                       SdoShapePinTypes.cnstSdoTopLeft)
+                       SdoShapePinTypes.LeftTop)
 
         CreateListText(page, New SdoPoint(pt.X + xPoints(0), pt.Y + yPoints(4)), ResourceUtility.GetInstance().GetString("D0114F0007"),
-                       SdoShapePinTypes.cnstSdoTopLeft)
+                       SdoShapePinTypes.LeftTop)
         CreateListText(page, New SdoPoint(pt.X + xPoints(0), pt.Y + yPoints(5)), ResourceUtility.GetInstance().GetString("D0114F0008"),
-                       SdoShapePinTypes.cnstSdoTopLeft)
+                       SdoShapePinTypes.LeftTop)
 
-        CreateListText(page, New SdoPoint(pt.X + xPoints(1), pt.Y + yPoints(2)), U1U2Str, SdoShapePinTypes.cnstSdoTopLeft)
-        CreateListText(page, New SdoPoint(pt.X + xPoints(1), pt.Y + yPoints(3)), U3U4Str, SdoShapePinTypes.cnstSdoTopLeft)
-        CreateListText(page, New SdoPoint(pt.X + xPoints(1), pt.Y + yPoints(4)), U5U6Str, SdoShapePinTypes.cnstSdoTopLeft)
-        CreateListText(page, New SdoPoint(pt.X + xPoints(1), pt.Y + yPoints(5)), ABStr, SdoShapePinTypes.cnstSdoTopLeft)
+        CreateListText(page, New SdoPoint(pt.X + xPoints(1), pt.Y + yPoints(2)), U1U2Str, SdoShapePinTypes.LeftTop)
+        CreateListText(page, New SdoPoint(pt.X + xPoints(1), pt.Y + yPoints(3)), U3U4Str, SdoShapePinTypes.LeftTop)
+        CreateListText(page, New SdoPoint(pt.X + xPoints(1), pt.Y + yPoints(4)), U5U6Str, SdoShapePinTypes.LeftTop)
+        CreateListText(page, New SdoPoint(pt.X + xPoints(1), pt.Y + yPoints(5)), ABStr, SdoShapePinTypes.LeftTop)
 
         CreateListText(page, New SdoPoint(pt.X + xPoints(2), pt.Y + yPoints(2)), ResourceUtility.GetInstance().GetString("D0114F0001"),
-                       SdoShapePinTypes.cnstSdoTopLeft)
+                       SdoShapePinTypes.LeftTop)
         ' 選択機で利用するため
         CreateListText(page, New SdoPoint(pt.X + xPoints(2), pt.Y + yPoints(3)), ResourceUtility.GetInstance().GetString("D0114F0001"),
-                       SdoShapePinTypes.cnstSdoTopLeft)
+                       SdoShapePinTypes.LeftTop)
         CreateListText(page, New SdoPoint(pt.X + xPoints(2), pt.Y + yPoints(4)), ResourceUtility.GetInstance().GetString("D0114F0001"),
-                       SdoShapePinTypes.cnstSdoTopLeft)
+                       SdoShapePinTypes.LeftTop)
         CreateListText(page, New SdoPoint(pt.X + xPoints(2), pt.Y + yPoints(5)), ResourceUtility.GetInstance().GetString("D0114F0002"),
-                       SdoShapePinTypes.cnstSdoTopLeft)
+                       SdoShapePinTypes.LeftTop)
 
         ' Entries 0 to 2 of _lineState select the spec text for the U1/U2, U3/U4 and U5/U6 rows,
         ' so the array needs at least three elements.
         If _lineState(0) = ResearvedLine Then
             CreateListText(page, New SdoPoint(pt.X + xPoints(3), pt.Y + yPoints(2)),
                            String.Format(ResourceUtility.GetInstance().GetString("D0113F0009"), GetDecStr(1, 1), GetDecStr(1.5, 1),
-                             GetDecStr(1000, 0)), SdoShapePinTypes.cnstSdoTopLeft)
+                             GetDecStr(1000, 0)), SdoShapePinTypes.LeftTop)
         Else
             CreateListText(page, New SdoPoint(pt.X + xPoints(3), pt.Y + yPoints(2)),
                            String.Format(ResourceUtility.GetInstance().GetString("D0113F0007"), GetDecStr(1.25, 2), GetDecStr(1000, 0),
                              GetDecStr(2, 1),
-                             GetDecStr(2000, 0)), SdoShapePinTypes.cnstSdoTopLeft)
+                             GetDecStr(2000, 0)), SdoShapePinTypes.LeftTop)
         End If
         If _lineState(1) = ResearvedLine Then
             ' The range is passed as literal text where the other rows pass values through
@@ -245,35 +245,35 @@ Partial Public Class CadDataExportPage
             CreateListText(page, New SdoPoint(pt.X + xPoints(3), pt.Y + yPoints(3)),
                            String.Format(ResourceUtility.GetInstance().GetString("D0113F0007"), "1.0-1.5", GetDecStr(1000, 0),
                              GetDecStr(2, 1),
-                             GetDecStr(2000, 0)), SdoShapePinTypes.cnstSdoTopLeft)
+                             GetDecStr(2000, 0)), SdoShapePinTypes.LeftTop)
         Else
             CreateListText(page, New SdoPoint(pt.X + xPoints(3), pt.Y + yPoints(3)),
                            String.Format(ResourceUtility.GetInstance().GetString("D0113F0007"), GetDecStr(1.25, 2), GetDecStr(1000, 0),
                              GetDecStr(2, 1),
-                             GetDecStr(2000, 0)), SdoShapePinTypes.cnstSdoTopLeft)
+                             GetDecStr(2000, 0)), SdoShapePinTypes.LeftTop)
         End If
 
         If _lineState(2) = ResearvedLine Then
             CreateListText(page, New SdoPoint(pt.X + xPoints(3), pt.Y + yPoints(4)),
                            String.Format(ResourceUtility.GetInstance().GetString("D0113F0009"), GetDecStr(1, 1), GetDecStr(1.5, 1),
-                             GetDecStr(1000, 0)), SdoShapePinTypes.cnstSdoTopLeft)
+                             GetDecStr(1000, 0)), SdoShapePinTypes.LeftTop)
         Else
             CreateListText(page, New SdoPoint(pt.X + xPoints(3), pt.Y + yPoints(4)),
                            String.Format(ResourceUtility.GetInstance().GetString("D0113F0009"), GetDecStr(1.25, 2), GetDecStr(2, 1),
-                             GetDecStr(100, 0)), SdoShapePinTypes.cnstSdoTopLeft)
+                             GetDecStr(100, 0)), SdoShapePinTypes.LeftTop)
         End If
 
         CreateListText(page, New SdoPoint(pt.X + xPoints(3), pt.Y + yPoints(5)), String.Format(ResourceUtility.GetInstance().GetString("D0113F0010"), GetDecStr(0.5, 1), GetDecStr(2, 1), GetDecStr(500, 0)),
-                       SdoShapePinTypes.cnstSdoTopLeft)
+                       SdoShapePinTypes.LeftTop)
         CreateListText(page, New SdoPoint(pt.X + xPoints(3), pt.Y + yPoints(6)), String.Format(ResourceUtility.GetInstance().GetString("D0113F0011"), GetDecStr(400, 0)),
-                       SdoShapePinTypes.cnstSdoTopLeft)
+                       SdoShapePinTypes.LeftTop)
         CreateListText(page, New SdoPoint(pt.X + xPoints(3), pt.Y + yPoints(7)), String.Format(ResourceUtility.GetInstance().GetString("D0113F0012"), GetDecStr(200, 0)),
-                       SdoShapePinTypes.cnstSdoTopLeft)
+                       SdoShapePinTypes.LeftTop)
 
         ' xPoints(4) / 2 = 400, the middle of the 800-wide table, and the center-center pin
         ' centers this note on that point.
         CreateListText(page, New SdoPoint(pt.X + xPoints(4) / 2, pt.Y + yPoints(8)), ResourceUtility.GetInstance().GetString("D0113F0014"),
-                       SdoShapePinTypes.cnstSdoCenterCenter)
+                       SdoShapePinTypes.CenterMiddle)
 
     End Sub
 
@@ -325,10 +325,10 @@ Partial Public Class CadDataExportPage
         For Each indoor In ts.IndoorUnits
             ' There is no null check here, so every indoor unit must yield a model name; the
             ' dictionary rejects a Nothing key.
-            If modelindoors.ContainsKey(indoor(False).ModelName) Then
-                modelindoors(indoor(False).ModelName) += 1
+            If modelindoors.ContainsKey(indoor.Master(False).ModelName) Then
+                modelindoors(indoor.Master(False).ModelName) += 1
             Else
-                modelindoors.Add(indoor(False).ModelName, 1)
+                modelindoors.Add(indoor.Master(False).ModelName, 1)
             End If
         Next indoor
 

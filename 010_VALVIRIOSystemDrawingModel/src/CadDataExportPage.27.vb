@@ -61,11 +61,11 @@ Partial Public Class CadDataExportPage
 
         For Each indoor As IndoorUnit In ts.IndoorUnits
             ' Indoor units whose indoor(False) is Nothing are not counted.
-            If indoor(False) IsNot Nothing Then
-                If dicIn.ContainsKey(indoor(False).ModelName) Then
-                    dicIn.Item(indoor(False).ModelName) += 1
+            If indoor.Master(False) IsNot Nothing Then
+                If dicIn.ContainsKey(indoor.Master(False).ModelName) Then
+                    dicIn.Item(indoor.Master(False).ModelName) += 1
                 Else
-                    dicIn.Add(indoor(False).ModelName, 1)
+                    dicIn.Add(indoor.Master(False).ModelName, 1)
                 End If
             End If
         Next
@@ -149,7 +149,7 @@ Partial Public Class CadDataExportPage
         Dim outline As SdoShape = page.Shapes.AddRectangle(0, 0, listWidth(3), listTotalHeight, -1)
 
         InitializeShape(outline, UnitLayerName)
-        outline.PinType = Belnedex.DrawingObjects.SdoShapePinTypes.BottomLeft
+        outline.PinType = Belnedex.DrawingObjects.SdoShapePinTypes.LeftBottom
         outline.Pin = pt
         outline.Refresh()
 
@@ -177,49 +177,49 @@ Partial Public Class CadDataExportPage
         End If
 
         'Text
-        CreateListText(page, New SdoPoint(pt.X + textX(0), pt.Y + offsetY), ResourceUtility.GetInstance.GetString("D0002F0073"), SdoShapePinTypes.BottomCenter)
-        CreateListText(page, New SdoPoint(pt.X + textX(1), pt.Y + offsetY), ResourceUtility.GetInstance.GetString("D0002F0074"), SdoShapePinTypes.BottomCenter)
-        CreateListText(page, New SdoPoint(pt.X + textX(2), pt.Y + offsetY), ResourceUtility.GetInstance.GetString("D0002F0075"), SdoShapePinTypes.BottomCenter)
+        CreateListText(page, New SdoPoint(pt.X + textX(0), pt.Y + offsetY), ResourceUtility.GetInstance.GetString("D0002F0073"), SdoShapePinTypes.CenterBottom)
+        CreateListText(page, New SdoPoint(pt.X + textX(1), pt.Y + offsetY), ResourceUtility.GetInstance.GetString("D0002F0074"), SdoShapePinTypes.CenterBottom)
+        CreateListText(page, New SdoPoint(pt.X + textX(2), pt.Y + offsetY), ResourceUtility.GetInstance.GetString("D0002F0075"), SdoShapePinTypes.CenterBottom)
 
         For Each dicItem In dicOut
             CreateListText(page, New SdoPoint(pt.X + listWidth(0) + sepOffsetX, pt.Y - (listHeight * num) + offsetY), ResourceUtility.GetInstance.GetString("D0002F0028"))
             CreateListText(page, New SdoPoint(pt.X + listWidth(1) + sepOffsetX, pt.Y - (listHeight * num) + offsetY), dicItem.Key)
             ' Counts are centred 10 units inside the right edge, at x = 510 with the default
             ' widths.
-            CreateListText(page, New SdoPoint(pt.X + listWidth(3) - sepOffsetX, pt.Y - (listHeight * num) + offsetY), dicItem.Value.ToString, SdoShapePinTypes.BottomCenter)
+            CreateListText(page, New SdoPoint(pt.X + listWidth(3) - sepOffsetX, pt.Y - (listHeight * num) + offsetY), dicItem.Value.ToString, SdoShapePinTypes.CenterBottom)
             num += 1
         Next
         For Each dicItem In dicIn
             CreateListText(page, New SdoPoint(pt.X + listWidth(0) + sepOffsetX, pt.Y - (listHeight * num) + offsetY), ResourceUtility.GetInstance.GetString("D0002F0071"))
             CreateListText(page, New SdoPoint(pt.X + listWidth(1) + sepOffsetX, pt.Y - (listHeight * num) + offsetY), dicItem.Key)
-            CreateListText(page, New SdoPoint(pt.X + listWidth(3) - sepOffsetX, pt.Y - (listHeight * num) + offsetY), dicItem.Value.ToString, SdoShapePinTypes.BottomCenter)
+            CreateListText(page, New SdoPoint(pt.X + listWidth(3) - sepOffsetX, pt.Y - (listHeight * num) + offsetY), dicItem.Value.ToString, SdoShapePinTypes.CenterBottom)
             num += 1
         Next
         For Each dicItem In dicOthers
             CreateListText(page, New SdoPoint(pt.X + listWidth(0) + sepOffsetX, pt.Y - (listHeight * num) + offsetY), ventilatorErv)
             CreateListText(page, New SdoPoint(pt.X + listWidth(1) + sepOffsetX, pt.Y - (listHeight * num) + offsetY), dicItem.Key)
-            CreateListText(page, New SdoPoint(pt.X + listWidth(3) - sepOffsetX, pt.Y - (listHeight * num) + offsetY), dicItem.Value.ToString, SdoShapePinTypes.BottomCenter)
+            CreateListText(page, New SdoPoint(pt.X + listWidth(3) - sepOffsetX, pt.Y - (listHeight * num) + offsetY), dicItem.Value.ToString, SdoShapePinTypes.CenterBottom)
             num += 1
         Next
 
         For Each dicItem In dicBranch
             CreateListText(page, New SdoPoint(pt.X + listWidth(0) + sepOffsetX, pt.Y - (listHeight * num) + offsetY), ResourceUtility.GetInstance.GetString("D0002F0072"))
             CreateListText(page, New SdoPoint(pt.X + listWidth(1) + sepOffsetX, pt.Y - (listHeight * num) + offsetY), dicItem.Key)
-            CreateListText(page, New SdoPoint(pt.X + listWidth(3) - sepOffsetX, pt.Y - (listHeight * num) + offsetY), dicItem.Value.ToString, SdoShapePinTypes.BottomCenter)
+            CreateListText(page, New SdoPoint(pt.X + listWidth(3) - sepOffsetX, pt.Y - (listHeight * num) + offsetY), dicItem.Value.ToString, SdoShapePinTypes.CenterBottom)
             num += 1
         Next
 
         For Each dicItem In dicFlowSelect
             CreateListText(page, New SdoPoint(pt.X + listWidth(0) + sepOffsetX, pt.Y - (listHeight * num) + offsetY), ResourceUtility.GetInstance.GetString("D0001F0504"))
             CreateListText(page, New SdoPoint(pt.X + listWidth(1) + sepOffsetX, pt.Y - (listHeight * num) + offsetY), dicItem.Key)
-            CreateListText(page, New SdoPoint(pt.X + listWidth(3) - sepOffsetX, pt.Y - (listHeight * num) + offsetY), dicItem.Value.ToString, SdoShapePinTypes.BottomCenter)
+            CreateListText(page, New SdoPoint(pt.X + listWidth(3) - sepOffsetX, pt.Y - (listHeight * num) + offsetY), dicItem.Value.ToString, SdoShapePinTypes.CenterBottom)
             num += 1
         Next
 
         For Each dicItem In dicHJ
             CreateListText(page, New SdoPoint(pt.X + listWidth(0) + sepOffsetX, pt.Y - (listHeight * num) + offsetY), ResourceUtility.GetInstance.GetString("D0001F0229"))
             CreateListText(page, New SdoPoint(pt.X + listWidth(1) + sepOffsetX, pt.Y - (listHeight * num) + offsetY), dicItem.Key)
-            CreateListText(page, New SdoPoint(pt.X + listWidth(3) - sepOffsetX, pt.Y - (listHeight * num) + offsetY), dicItem.Value.ToString, SdoShapePinTypes.BottomCenter)
+            CreateListText(page, New SdoPoint(pt.X + listWidth(3) - sepOffsetX, pt.Y - (listHeight * num) + offsetY), dicItem.Value.ToString, SdoShapePinTypes.CenterBottom)
             num += 1
         Next
     End Sub
@@ -231,7 +231,7 @@ Partial Public Class CadDataExportPage
         Return shape
     End Function
 
-    Private Function CreateListText(ByVal page As Belnedex.DrawingObjects.SdoPage, ByVal pt As SdoPoint, ByVal text As String, Optional ByVal align As Belnedex.DrawingObjects.SdoShapePinTypes = Belnedex.DrawingObjects.SdoShapePinTypes.BottomLeft) As SdoTextShape
+    Private Function CreateListText(ByVal page As Belnedex.DrawingObjects.SdoPage, ByVal pt As SdoPoint, ByVal text As String, Optional ByVal align As Belnedex.DrawingObjects.SdoShapePinTypes = Belnedex.DrawingObjects.SdoShapePinTypes.LeftBottom) As SdoTextShape
         Dim shape As SdoTextShape = page.Shapes.AddText(0D, 0D, text, -1)
 
         InitializeShape(shape, UnitLayerName)
@@ -450,8 +450,8 @@ Partial Public Class CadDataExportPage
         Dim fileName As String = ""
         ' The system-side CAD name is tried first, and the master division's name is used only
         ' when that is empty. If both are empty, the empty name yields the fallback rectangle.
-        If iu(False) IsNot Nothing Then
-            fileName = iu(False).CadNameSys
+        If iu.Master(False) IsNot Nothing Then
+            fileName = iu.Master(False).CadNameSys
         End If
 
         '他に適用DXFがないせいか、系統側の名前が入っていてもマスター側には入っていない

@@ -457,11 +457,11 @@ Partial Public Class CadDataExportPage
         'ピンポイント決定
         Dim pinPoint As SdoPoint = New SdoPoint((tubePin1.X + tubePin2.X) * 0.5, (tubePin1.Y + tubePin2.Y) * 0.5)
         ' The pin is the midpoint of the two tube points.
-        Dim pinType As SdoShapePinTypes = SdoShapePinTypes.sdoShapePin_CenterMiddle
+        Dim pinType As SdoShapePinTypes = SdoShapePinTypes.CenterMiddle
         ' Branch-to-branch labels pin at their right middle, so the text ends at the midpoint
         ' instead of centring on it.
         If tubePoint = GlobalModule.FlexAirTubePos.BrabchToBranchUpper OrElse tubePoint = GlobalModule.FlexAirTubePos.BrabchToBranchLower Then
-            pinType = SdoShapePinTypes.sdoShapePin_RightMiddle
+            pinType = SdoShapePinTypes.RightMiddle
         End If
 
         Dim textShape As SdoTextShape = page.Shapes.AddText(pinPoint.X, pinPoint.Y, text, -1)

@@ -122,31 +122,31 @@ Partial Public Class CadDataExportPage
                                                 ' Points are in shape-local coordinates: one at the
                                                 ' left edge and two at the right edge, 6 and 18
                                                 ' below the origin.
-                                                branchShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.MoveTo, 0, -6, 0, False, False, "")
-                                                branchShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.MoveTo, _YbranchSize.Width, -6, 0, False, False, "")
-                                                branchShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.MoveTo, _YbranchSize.Width, -18, 0, False, False, "")
+                                                branchShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.ConnectPoint, 0, -6, 0, False, False, "")
+                                                branchShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.ConnectPoint, _YbranchSize.Width, -6, 0, False, False, "")
+                                                branchShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.ConnectPoint, _YbranchSize.Width, -18, 0, False, False, "")
                                             Case "brancht_top"
                                                 branchShape = CreateTBranch(sdoPage)
                                                 ' For the T shape, one point sits at the middle of
                                                 ' the top edge and two at the side edges, 6 short of
                                                 ' the full height.
-                                                branchShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.MoveTo, _TbranchSize.Width / 2, 0, 0, False, False, "")
-                                                branchShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.MoveTo, 0, -(_TbranchSize.Height - 6), 0, False, False, "")
-                                                branchShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.MoveTo, _TbranchSize.Width, -(_TbranchSize.Height - 6), 0, False, False, "")
+                                                branchShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.ConnectPoint, _TbranchSize.Width / 2, 0, 0, False, False, "")
+                                                branchShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.ConnectPoint, 0, -(_TbranchSize.Height - 6), 0, False, False, "")
+                                                branchShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.ConnectPoint, _TbranchSize.Width, -(_TbranchSize.Height - 6), 0, False, False, "")
                                             Case Else
                                                 branchShape = sdoPage.Shapes.AddRectangle(New Belnedex.DrawingObjects.SdoPoint(0, 0),
                                                                            New Belnedex.DrawingObjects.SdoPoint(_YbranchSize.Width, _YbranchSize.Height), -1)
                                                 InitializeShape(branchShape, BranchLayerName)
-                                                branchShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.MoveTo, 0, 0, 0, False, False, "")
+                                                branchShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.ConnectPoint, 0, 0, 0, False, False, "")
                                         End Select
                                         If branchItem.IsOuConnect = True Then
-                                            branchShape.PinType = Belnedex.DrawingObjects.SdoShapePinTypes.None
+                                            branchShape.PinType = Belnedex.DrawingObjects.SdoShapePinTypes.LeftTop
                                             ' An outdoor-connected T branch sits over its outdoor
                                             ' unit column at 598 + i * unit width + 30. Unlike the
                                             ' outdoor units at i > 0, it does not add ouSpace.
                                             branchShape.Pin = New Belnedex.DrawingObjects.SdoPoint(598 + (i * _outDoorUnitSize.Width) + 30, 2770 - ConstructionParam.TBranchStartHeight)
                                         Else
-                                            branchShape.PinType = Belnedex.DrawingObjects.SdoShapePinTypes.LeftCenter
+                                            branchShape.PinType = Belnedex.DrawingObjects.SdoShapePinTypes.LeftMiddle
                                             ' Branch columns start at i = 2, and each step of i
                                             ' moves the branch XOffset to the right. Each earlier
                                             ' item in the same block moves it a further branch
@@ -289,17 +289,17 @@ Partial Public Class CadDataExportPage
                                                 Dim flowSelectorShape As Belnedex.DrawingObjects.SdoShape = Nothing
                                                 Dim shutoffValveShape As Belnedex.DrawingObjects.SdoShape = Nothing
                                                 InitializeShape(branchShape, BranchLayerName)
-                                                branchShape.PinType = Belnedex.DrawingObjects.SdoShapePinTypes.None
+                                                branchShape.PinType = Belnedex.DrawingObjects.SdoShapePinTypes.LeftTop
                                                 ' This gives functionCount + 1 outlets plus the
                                                 ' inlet; a 6-point template gets 3 + 1 = 4 outlets
                                                 ' and 5 points in all.
                                                 Dim functionCount As Integer = headerJointItem.Shape.FunctionPoints.Count - 3
-                                                branchShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.MoveTo, headerSize.X / 2, headerSize.Y / 2 - 6, 0, False, False, "")
+                                                branchShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.ConnectPoint, headerSize.X / 2, headerSize.Y / 2 - 6, 0, False, False, "")
                                                 For f As Integer = 0 To functionCount
                                                     ' Outlets are spaced _intervals apart. f =
                                                     ' functionCount sits 6 below mid-height, and f = 0
                                                     ' lies furthest below.
-                                                    branchShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.MoveTo, headerSize.X + headerSize.X / 2, headerSize.Y / 2 - (6 + (functionCount - f) * _intervals), 0, False, False, "")
+                                                    branchShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.ConnectPoint, headerSize.X + headerSize.X / 2, headerSize.Y / 2 - (6 + (functionCount - f) * _intervals), 0, False, False, "")
                                                 Next
                                                 ' X follows the Y-branch rule, but Y is one
                                                 ' _intervals higher than a branch in the same slot.
@@ -392,12 +392,12 @@ Partial Public Class CadDataExportPage
                                                                    fsHeaderSize, -1)
                                             Dim shutoffValveShape As Belnedex.DrawingObjects.SdoShape = Nothing
                                             InitializeShape(branchShape, BranchLayerName)
-                                            branchShape.PinType = Belnedex.DrawingObjects.SdoShapePinTypes.None
+                                            branchShape.PinType = Belnedex.DrawingObjects.SdoShapePinTypes.LeftTop
                                             ' One inlet point comes first, then one outlet per
                                             ' branch, _intervals apart.
-                                            branchShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.MoveTo, fsHeaderSize.X / 2, fsHeaderSize.Y / 2 - 6, 0, False, False, "")
+                                            branchShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.ConnectPoint, fsHeaderSize.X / 2, fsHeaderSize.Y / 2 - 6, 0, False, False, "")
                                             For f As Integer = 0 To fs3item.Master.BranchCount - 1
-                                                branchShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.MoveTo, fsHeaderSize.X + fsHeaderSize.X / 2, fsHeaderSize.Y / 2 - (6 + (fs3item.Master.BranchCount - 1 - f) * _intervals), 0, False, False, "")
+                                                branchShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.ConnectPoint, fsHeaderSize.X + fsHeaderSize.X / 2, fsHeaderSize.Y / 2 - (6 + (fs3item.Master.BranchCount - 1 - f) * _intervals), 0, False, False, "")
                                             Next
                                             branchShape.Pin = New Belnedex.DrawingObjects.SdoPoint(648 + ((i - 2) * ConstructionParam.XOffset + (_YbranchSize.Width + 20) * itemIndex), 2770 - (branchStartHeight + _intervals * k) + _intervals)
                                             branchShape.Refresh()
@@ -490,7 +490,7 @@ Partial Public Class CadDataExportPage
                                     If IsIMS Then
                                         Dim functionPointCount As Integer = unitShape.FunctionPoints.Count
                                         For pointIndex As Integer = functionPointCount To outdoorUnitItem.Shape.FunctionPoints.Count - 1
-                                            unitShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.MoveTo, unitShape.Pin.X + pointIndex * 20, unitShape.Pin.Y, 0, False, False, "")
+                                            unitShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.ConnectPoint, unitShape.Pin.X + pointIndex * 20, unitShape.Pin.Y, 0, False, False, "")
                                         Next
                                         unitShape.Refresh()
                                     End If
@@ -570,9 +570,9 @@ Partial Public Class CadDataExportPage
                                                     branchShape.Vertexes.Add(New Belnedex.DrawingObjects.SdoPoint(-halfWidth + 0, halfHeight + -_YbranchSize.Height))
                                                     branchShape.Vertexes.Add(New Belnedex.DrawingObjects.SdoPoint(-halfWidth + _YbranchSize.Width, halfHeight + -_YbranchSize.Height))
                                                     branchShape.Closed = True
-                                                    branchShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.MoveTo, -halfWidth + 6, halfHeight + 0, 0, False, False, "")
-                                                    branchShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.MoveTo, -halfWidth + 6, halfHeight + -_YbranchSize.Height, 0, False, False, "")
-                                                    branchShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.MoveTo, -halfWidth + 18, halfHeight + -_YbranchSize.Height, 0, False, False, "")
+                                                    branchShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.ConnectPoint, -halfWidth + 6, halfHeight + 0, 0, False, False, "")
+                                                    branchShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.ConnectPoint, -halfWidth + 6, halfHeight + -_YbranchSize.Height, 0, False, False, "")
+                                                    branchShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.ConnectPoint, -halfWidth + 18, halfHeight + -_YbranchSize.Height, 0, False, False, "")
                                                     branchShape.Center = New Belnedex.DrawingObjects.SdoPoint(_xStart + (i - 1) * ConstructionParam.XOffset, 2770 - unitStartHeight)
                                                     branchShape.Tag = indoorUnitItem
                                                     branchShape.Pin = New Belnedex.DrawingObjects.SdoPoint(_xStart + (i - 1) * ConstructionParam.XOffset + branchOffsetX, 2770 - unitStartHeight - (_flexAirBranchStdSpaceY + _flexAirUnitBetweenSpaceY * branchIndex))
@@ -595,7 +595,7 @@ Partial Public Class CadDataExportPage
                                                         Dim modelName As String = indoorUnitItem.FlexAirInnerBranch(branchIndex).ModelName
                                                         Dim branchNameText As Belnedex.DrawingObjects.SdoTextShape = sdoPage.Shapes.AddText(branchShape.Pin.X - 12, branchShape.Pin.Y - 8, modelName, -1)
                                                         InitializeShape(branchNameText, BranchLayerName)
-                                                        branchNameText.PinType = Belnedex.DrawingObjects.SdoShapePinTypes.RightCenter
+                                                        branchNameText.PinType = Belnedex.DrawingObjects.SdoShapePinTypes.RightMiddle
                                                         branchNameText.TextFontName = _textFontName
                                                         branchNameText.TextFontHeight = 13
                                                         branchNameText.Refresh()
@@ -605,16 +605,16 @@ Partial Public Class CadDataExportPage
                                                 Dim headerSize As New Belnedex.DrawingObjects.SdoPoint(_header4Size.Height, _header4Size.Width)
                                                 Dim headerShape As Belnedex.DrawingObjects.SdoShape = sdoPage.Shapes.AddRectangle(New Belnedex.DrawingObjects.SdoPoint(0, 0), headerSize, -1)
                                                 InitializeShape(headerShape, BranchLayerName)
-                                                headerShape.PinType = Belnedex.DrawingObjects.SdoShapePinTypes.None
+                                                headerShape.PinType = Belnedex.DrawingObjects.SdoShapePinTypes.LeftTop
                                                 ' Both header kinds get one inlet and four outlets,
                                                 ' pointSpace apart, and are drawn turned with width
                                                 ' and height swapped.
                                                 Dim startPoint As New Belnedex.DrawingObjects.SdoPoint(headerSize.X, headerSize.Y * 0.5 - pointSpace)
-                                                headerShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.MoveTo, startPoint.X, startPoint.Y, 0, False, False, "")
-                                                headerShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.MoveTo, startPoint.X + headerSize.X * 0.5, startPoint.Y, 0, False, False, "")
-                                                headerShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.MoveTo, startPoint.X + headerSize.X * 0.5, startPoint.Y - pointSpace * 1, 0, False, False, "")
-                                                headerShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.MoveTo, startPoint.X + headerSize.X * 0.5, startPoint.Y - pointSpace * 2, 0, False, False, "")
-                                                headerShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.MoveTo, startPoint.X + headerSize.X * 0.5, startPoint.Y - pointSpace * 3, 0, False, False, "")
+                                                headerShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.ConnectPoint, startPoint.X, startPoint.Y, 0, False, False, "")
+                                                headerShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.ConnectPoint, startPoint.X + headerSize.X * 0.5, startPoint.Y, 0, False, False, "")
+                                                headerShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.ConnectPoint, startPoint.X + headerSize.X * 0.5, startPoint.Y - pointSpace * 1, 0, False, False, "")
+                                                headerShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.ConnectPoint, startPoint.X + headerSize.X * 0.5, startPoint.Y - pointSpace * 2, 0, False, False, "")
+                                                headerShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.ConnectPoint, startPoint.X + headerSize.X * 0.5, startPoint.Y - pointSpace * 3, 0, False, False, "")
                                                 headerShape.Center = New Belnedex.DrawingObjects.SdoPoint(_xStart + (i - 1) * ConstructionParam.XOffset, 2770 - unitStartHeight)
                                                 headerShape.Tag = indoorUnitItem
                                                 headerShape.Pin = New Belnedex.DrawingObjects.SdoPoint(_xStart + (i - 1) * ConstructionParam.XOffset + headerOffsetX, 2770 - unitStartHeight)
@@ -626,7 +626,7 @@ Partial Public Class CadDataExportPage
                                                     Dim modelName As String = indoorUnitItem.FlexAirInnerHeader.ModelName
                                                     Dim headerNameText As Belnedex.DrawingObjects.SdoTextShape = sdoPage.Shapes.AddText(headerShape.Pin.X, headerShape.Pin.Y - 20, modelName, -1)
                                                     InitializeShape(headerNameText, BranchLayerName)
-                                                    headerNameText.PinType = Belnedex.DrawingObjects.SdoShapePinTypes.LeftCenter
+                                                    headerNameText.PinType = Belnedex.DrawingObjects.SdoShapePinTypes.LeftMiddle
                                                     headerNameText.TextFontName = _textFontName
                                                     headerNameText.TextFontHeight = 13
                                                     headerNameText.Refresh()
@@ -635,13 +635,13 @@ Partial Public Class CadDataExportPage
                                                 Dim headerSize As New Belnedex.DrawingObjects.SdoPoint(_header8Size.Height, _header8Size.Width)
                                                 Dim headerShape As Belnedex.DrawingObjects.SdoShape = sdoPage.Shapes.AddRectangle(New Belnedex.DrawingObjects.SdoPoint(0, 0), headerSize, -1)
                                                 InitializeShape(headerShape, BranchLayerName)
-                                                headerShape.PinType = Belnedex.DrawingObjects.SdoShapePinTypes.None
+                                                headerShape.PinType = Belnedex.DrawingObjects.SdoShapePinTypes.LeftTop
                                                 Dim startPoint As New Belnedex.DrawingObjects.SdoPoint(headerSize.X, headerSize.Y * 0.5 - pointSpace)
-                                                headerShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.MoveTo, startPoint.X, startPoint.Y, 0, False, False, "")
-                                                headerShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.MoveTo, startPoint.X + headerSize.X * 0.5, startPoint.Y, 0, False, False, "")
-                                                headerShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.MoveTo, startPoint.X + headerSize.X * 0.5, startPoint.Y - pointSpace * 1, 0, False, False, "")
-                                                headerShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.MoveTo, startPoint.X + headerSize.X * 0.5, startPoint.Y - pointSpace * 2, 0, False, False, "")
-                                                headerShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.MoveTo, startPoint.X + headerSize.X * 0.5, startPoint.Y - pointSpace * 3, 0, False, False, "")
+                                                headerShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.ConnectPoint, startPoint.X, startPoint.Y, 0, False, False, "")
+                                                headerShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.ConnectPoint, startPoint.X + headerSize.X * 0.5, startPoint.Y, 0, False, False, "")
+                                                headerShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.ConnectPoint, startPoint.X + headerSize.X * 0.5, startPoint.Y - pointSpace * 1, 0, False, False, "")
+                                                headerShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.ConnectPoint, startPoint.X + headerSize.X * 0.5, startPoint.Y - pointSpace * 2, 0, False, False, "")
+                                                headerShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.ConnectPoint, startPoint.X + headerSize.X * 0.5, startPoint.Y - pointSpace * 3, 0, False, False, "")
                                                 headerShape.Center = New Belnedex.DrawingObjects.SdoPoint(_xStart + (i - 1) * ConstructionParam.XOffset, 2770 - unitStartHeight)
                                                 headerShape.Tag = indoorUnitItem
                                                 headerShape.Pin = New Belnedex.DrawingObjects.SdoPoint(_xStart + (i - 1) * ConstructionParam.XOffset + headerOffsetX, 2770 - unitStartHeight)
@@ -653,7 +653,7 @@ Partial Public Class CadDataExportPage
                                                     Dim modelName As String = indoorUnitItem.FlexAirInnerHeader.ModelName
                                                     Dim headerNameText As Belnedex.DrawingObjects.SdoTextShape = sdoPage.Shapes.AddText(headerShape.Pin.X, headerShape.Pin.Y - 20, modelName, -1)
                                                     InitializeShape(headerNameText, BranchLayerName)
-                                                    headerNameText.PinType = Belnedex.DrawingObjects.SdoShapePinTypes.LeftCenter
+                                                    headerNameText.PinType = Belnedex.DrawingObjects.SdoShapePinTypes.LeftMiddle
                                                     headerNameText.TextFontName = _textFontName
                                                     headerNameText.TextFontHeight = 13
                                                     headerNameText.Refresh()
@@ -700,13 +700,13 @@ Partial Public Class CadDataExportPage
                                         End If
                                         InitializeShape(unitShape, UnitLayerName)
                                         unitShape.Pin = New Belnedex.DrawingObjects.SdoPoint(_xStart + (i - 1) * ConstructionParam.XOffset + _flexAirUnitStdSpaceX, 2770 - unitStartHeight - _flexAirUnitStdSpaceY - _flexAirUnitBetweenSpaceY * unitIndex)
-                                        unitShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.MoveTo, unitShape.Pin.X, unitShape.Pin.Y, 0, False, False, "")
+                                        unitShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.ConnectPoint, unitShape.Pin.X, unitShape.Pin.Y, 0, False, False, "")
                                         unitShape.Refresh()
                                         unitShape.Tag = indoorUnitItem
                                         ' FlexAirUnitPos is 1-based, so unitIndex 0 reads position
                                         ' 1.
                                         Dim unitName As String = indoorUnitItem.FlexAirUnits(CType(1 + unitIndex, GlobalModule.FlexAirUnitPos)).Name
-                                        CType(AddText(sdoPage, unitName, UnitLayerName, New Belnedex.DrawingObjects.SdoPoint(unitShape.Pin.X - unitShape.Width * 0.5, unitShape.Pin.Y - unitShape.Height * 0.5 - 12), Belnedex.DrawingObjects.SdoShapePinTypes.None, 1), Belnedex.DrawingObjects.SdoTextShape).Refresh()
+                                        CType(AddText(sdoPage, unitName, UnitLayerName, New Belnedex.DrawingObjects.SdoPoint(unitShape.Pin.X - unitShape.Width * 0.5, unitShape.Pin.Y - unitShape.Height * 0.5 - 12), Belnedex.DrawingObjects.SdoShapePinTypes.LeftTop, 1), Belnedex.DrawingObjects.SdoTextShape).Refresh()
                                         If unitIndex = 0 Then
                                             flexAirUnitShape = unitShape
                                         End If
@@ -763,7 +763,7 @@ Partial Public Class CadDataExportPage
                                                 wireShape.Vertexes.Add(New Belnedex.DrawingObjects.SdoPoint(remoconShape.Pin.X - remoconShape.Width * 0.5, remoconShape.Pin.Y))
                                                 wireShape.Refresh()
                                                 AddMarkForPowerSupplyWiring(wireShape, WireTypeKeys.二本, wiringLayerName)
-                                                CType(AddText(sdoPage, ABStr, wiringLayerName, New Belnedex.DrawingObjects.SdoPoint(remoconShape.Pin.X + 5, remoconShape.Pin.Y + 10), Belnedex.DrawingObjects.SdoShapePinTypes.None, 1), Belnedex.DrawingObjects.SdoTextShape).Refresh()
+                                                CType(AddText(sdoPage, ABStr, wiringLayerName, New Belnedex.DrawingObjects.SdoPoint(remoconShape.Pin.X + 5, remoconShape.Pin.Y + 10), Belnedex.DrawingObjects.SdoShapePinTypes.LeftTop, 1), Belnedex.DrawingObjects.SdoTextShape).Refresh()
                                             End If
                                         End If
                                     Next
@@ -793,10 +793,10 @@ Partial Public Class CadDataExportPage
                                     Dim unitShapes As New Belnedex.DrawingObjects.SdoShapeList
                                     Dim unitShape As Belnedex.DrawingObjects.SdoShape = Nothing
                                     Dim cadName As String = ""
-                                    If indoorUnitItem(False) IsNot Nothing Then
-                                        cadName = indoorUnitItem(False).CadNameSys
+                                    If indoorUnitItem.Master(False) IsNot Nothing Then
+                                        cadName = indoorUnitItem.Master(False).CadNameSys
                                         If showTopView Then
-                                            cadName = indoorUnitItem(False).CadNameFloor
+                                            cadName = indoorUnitItem.Master(False).CadNameFloor
                                         End If
                                     End If
                                     If cadName.Length = 0 AndAlso indoorUnitItem.MasterDivision IsNot Nothing Then
@@ -860,17 +860,17 @@ Partial Public Class CadDataExportPage
                                                 ' points.
                                                 Dim quarterHeight As Decimal = CDec(unitShape.Height / 4)
                                                 If groupUnitList.Count = 1 Then
-                                                    unitShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.MoveTo, unitShape.Pin.X, unitShape.Pin.Y, 0, False, False, "")
+                                                    unitShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.ConnectPoint, unitShape.Pin.X, unitShape.Pin.Y, 0, False, False, "")
                                                 ElseIf groupUnitList.Count = 2 Then
-                                                    unitShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.MoveTo, unitShape.Pin.X, unitShape.Pin.Y - CDbl(quarterHeight), 0, False, False, "")
-                                                    unitShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.MoveTo, unitShape.Pin.X, unitShape.Pin.Y, 0, False, False, "")
+                                                    unitShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.ConnectPoint, unitShape.Pin.X, unitShape.Pin.Y - CDbl(quarterHeight), 0, False, False, "")
+                                                    unitShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.ConnectPoint, unitShape.Pin.X, unitShape.Pin.Y, 0, False, False, "")
                                                 ElseIf groupUnitList.Count = 3 Then
-                                                    unitShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.MoveTo, unitShape.Pin.X, unitShape.Pin.Y - CDbl(quarterHeight), 0, False, False, "")
-                                                    unitShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.MoveTo, unitShape.Pin.X, unitShape.Pin.Y, 0, False, False, "")
-                                                    unitShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.MoveTo, unitShape.Pin.X, unitShape.Pin.Y + CDbl(quarterHeight), 0, False, False, "")
+                                                    unitShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.ConnectPoint, unitShape.Pin.X, unitShape.Pin.Y - CDbl(quarterHeight), 0, False, False, "")
+                                                    unitShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.ConnectPoint, unitShape.Pin.X, unitShape.Pin.Y, 0, False, False, "")
+                                                    unitShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.ConnectPoint, unitShape.Pin.X, unitShape.Pin.Y + CDbl(quarterHeight), 0, False, False, "")
                                                 End If
                                             Else
-                                                unitShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.MoveTo, unitPin.X, unitPin.Y, 0, False, False, "")
+                                                unitShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.ConnectPoint, unitPin.X, unitPin.Y, 0, False, False, "")
                                             End If
                                             unitShape.Refresh()
                                             Dim textPoint As New Belnedex.DrawingObjects.SdoPoint
@@ -987,7 +987,7 @@ Partial Public Class CadDataExportPage
                                             unitShape.Pin = New Belnedex.DrawingObjects.SdoPoint(_xStart + (i - 1) * ConstructionParam.XOffset, 2770 - unitStartHeight)
                                             Dim unitPin As Belnedex.DrawingObjects.SdoPoint = unitShape.Pin
                                             unitShape.Refresh()
-                                            unitShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.MoveTo, unitPin.X, unitPin.Y, 0, False, False, "")
+                                            unitShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.ConnectPoint, unitPin.X, unitPin.Y, 0, False, False, "")
                                             unitShape.Refresh()
                                             Dim textPoint As New Belnedex.DrawingObjects.SdoPoint
                                             ' The label uses the indoor unit offsets, while
@@ -1050,7 +1050,7 @@ Partial Public Class CadDataExportPage
                                                 unitShape.Refresh()
                                                 unitShape.Pin = New Belnedex.DrawingObjects.SdoPoint(_xStart + (i - 1) * ConstructionParam.XOffset, 2770 - unitStartHeight)
                                                 unitShape.Refresh()
-                                                unitShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.MoveTo, unitShape.Pin.X, unitShape.Pin.Y, 0, False, False, "")
+                                                unitShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.ConnectPoint, unitShape.Pin.X, unitShape.Pin.Y, 0, False, False, "")
                                                 unitShape.Refresh()
                                                 Dim textPoint As New Belnedex.DrawingObjects.SdoPoint
                                                 textPoint.X = unitShape.Pin.X - unitShape.Width / 2 + ConstructionParam.VentilatorTextOffset.X
@@ -1109,7 +1109,7 @@ Partial Public Class CadDataExportPage
                                                     unitShape.Refresh()
                                                     unitShape.Pin = New Belnedex.DrawingObjects.SdoPoint(_xStart + (i - 1) * ConstructionParam.XOffset, 2770 - unitStartHeight)
                                                     unitShape.Refresh()
-                                                    unitShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.MoveTo, unitShape.Pin.X, unitShape.Pin.Y, 0, False, False, "")
+                                                    unitShape.FunctionPoints.Add(Belnedex.DrawingObjects.SdoFunctionPointTypes.ConnectPoint, unitShape.Pin.X, unitShape.Pin.Y, 0, False, False, "")
                                                     unitShape.Refresh()
                                                     Dim textPoint As New Belnedex.DrawingObjects.SdoPoint
                                                     ' ERV kits share the ventilator text offsets.
@@ -1230,7 +1230,7 @@ Partial Public Class CadDataExportPage
                             InitializeShape(pageText, UnitLayerName)
                             newLineSlavePageDic(newLinePage).Add(_sdoPageList.IndexOf(sdoPage) + 1)
                             newLineSlaveShapeDic(newLinePage).Add(pageText)
-                            pageText.PinType = Belnedex.DrawingObjects.SdoShapePinTypes.Center
+                            pageText.PinType = Belnedex.DrawingObjects.SdoShapePinTypes.CenterMiddle
                             pageText.TextFontName = _textFontName
                             pageText.TextFontHeight = 15
                             pageText.Refresh()
@@ -1255,7 +1255,7 @@ Partial Public Class CadDataExportPage
                             InitializeShape(pageText, UnitLayerName)
                             newLineMasterPageDic(sdoPage).Add(_sdoPageList.IndexOf(newLinePage) + 1)
                             newLineMasterShapeDic(sdoPage).Add(pageText)
-                            pageText.PinType = Belnedex.DrawingObjects.SdoShapePinTypes.Center
+                            pageText.PinType = Belnedex.DrawingObjects.SdoShapePinTypes.CenterMiddle
                             pageText.TextFontName = _textFontName
                             pageText.TextFontHeight = 15
                             pageText.Refresh()

@@ -131,9 +131,9 @@ Partial Public Class CadDataExportPage
         Dim iushapeList As SdoShapeList = Nothing
         Dim iuShape As SdoShape = Nothing
         Dim cadName = ""
-        If indoorUnit.Item(False) IsNot Nothing Then
-            cadName = indoorUnit.Item(False).CadNameSys
-            If isTopView = True Then cadName = indoorUnit.Item(False).CadNameFloor
+        If indoorUnit.Master(False) IsNot Nothing Then
+            cadName = indoorUnit.Master(False).CadNameSys
+            If isTopView = True Then cadName = indoorUnit.Master(False).CadNameFloor
         End If
         If cadName.Length = 0 Then
             If indoorUnit.MasterDivision IsNot Nothing Then
@@ -209,10 +209,10 @@ Partial Public Class CadDataExportPage
             ' beside it, 10 off the first vertex in Y. Otherwise it is right-centred at the
             ' midpoint.
             If pin.X = polylineShape.Vertexes.Item(0).X Then
-                tubetextShape.PinType = SdoShapePinTypes.LeftCenter
+                tubetextShape.PinType = SdoShapePinTypes.LeftMiddle
                 pin.Y = polylineShape.Vertexes.Item(0).Y - 10
             Else
-                tubetextShape.PinType = SdoShapePinTypes.RightCenter
+                tubetextShape.PinType = SdoShapePinTypes.RightMiddle
             End If
         Else
             tubetextShape.PinType = SdoShapePinTypes.LeftBottom

@@ -78,9 +78,9 @@ Partial Public Class CadDataExportPage
                         ' The order of these points matters, because later code picks them by
                         ' index. Point 0 takes the unit tube, and points 1 and 2 are the side
                         ' outlets, both Height-6 off the pin.
-                        tBranchShape.FunctionPoints.Add(SdoFunctionPointTypes.Flow, _TbranchSize.Width / 2, 0, 0)
-                        tBranchShape.FunctionPoints.Add(SdoFunctionPointTypes.Flow, 0, -(_TbranchSize.Height - 6), 0)
-                        tBranchShape.FunctionPoints.Add(SdoFunctionPointTypes.Flow, _TbranchSize.Width, -(_TbranchSize.Height - 6), 0)
+                        tBranchShape.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, _TbranchSize.Width / 2, 0, 0)
+                        tBranchShape.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, 0, -(_TbranchSize.Height - 6), 0)
+                        tBranchShape.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, _TbranchSize.Width, -(_TbranchSize.Height - 6), 0)
                         ' Pin X matches the X where the unit's tube starts below, 30 in from
                         ' the unit pin and 100 off its Y1 edge.
                         tBranchShape.Pin = New SdoPoint(unitShape.Pin.X + tubeTbranchHGap, unitShape.RectRegion.Y1 - tubeHeight)
@@ -119,7 +119,7 @@ Partial Public Class CadDataExportPage
             Dim remoteCircle As SdoCircleShape = page.Shapes.AddCircle(unitPoint, 7,
                                                     page.Layers.ItemOfText(IndoorUnitTextLayerName).Key)
             Dim remoteText = AddText(page, "R", UnitLayerName, unitPoint,
-                                     SdoShapePinTypes.MiddleCenter, 0.8)
+                                     SdoShapePinTypes.CenterMiddle, 0.8)
             remoteText.Refresh()
             Dim shapeList = New SdoShapeList()
             shapeList.Add(remoteText)

@@ -29,7 +29,7 @@ Partial Public Class CadDataExportPage
         End If
         ' The pin is set after the function points and before Refresh, so the points move with the
         ' placed square.
-        shape.PinType = SdoShapePinTypes.HOR_MIDDLE
+        shape.PinType = SdoShapePinTypes.CenterMiddle
         shape.Pin = pt
         shape.Refresh()
 
@@ -51,7 +51,7 @@ Partial Public Class CadDataExportPage
         ' On the 24 by 24 square, both points sit on the left and right edges at 24 - 6 = 18.
         shape.FunctionPoints.Add(0, 0, size.Height - 6)
         shape.FunctionPoints.Add(0, size.Width, size.Height - 6)
-        shape.PinType = SdoShapePinTypes.HOR_BOTTOM
+        shape.PinType = SdoShapePinTypes.CenterBottom
         shape.Pin = pt
         shape.Refresh()
 
@@ -60,7 +60,7 @@ Partial Public Class CadDataExportPage
             mt = page.Shapes.AddText(New SdoPoint(shape.WorkDatas.GetRectRegion.Center.X - 100,
                                                   shape.WorkDatas.GetRectRegion.Center.Y - 100), sl.Master.ModelName)
             InitializeShape(mt, layerKey)
-            mt.PinType = SdoShapePinTypes.HOR_MIDDLE
+            mt.PinType = SdoShapePinTypes.CenterMiddle
             mt.TextFontName = _textFontName
             mt.TextFontHeight = 15
             mt.Angle = 0
@@ -90,7 +90,7 @@ Partial Public Class CadDataExportPage
         ' On the 38 by 46 box, both points sit on the top and bottom edges, 8 in from X1.
         shape.FunctionPoints.Add(0, 8, size.Height)
         shape.FunctionPoints.Add(0, 8, 0)
-        shape.PinType = SdoShapePinTypes.HOR_MIDDLE
+        shape.PinType = SdoShapePinTypes.CenterMiddle
         shape.Pin = pt
         shape.Refresh()
 
@@ -186,7 +186,7 @@ Partial Public Class CadDataExportPage
                 AddMarkForPowerSupplyWiring(page, ptMk, wirekey, lineLayerName, True)
 
                 'ABラベルを書く。
-                mt = CType(AddText(page, ABStr, lineLayerName, New SdoPoint(listWirePt(0).X - 20, listWirePt(0).Y - 2), SdoShapePinTypes.HOR_MIDDLE), SdoTextShape)
+                mt = CType(AddText(page, ABStr, lineLayerName, New SdoPoint(listWirePt(0).X - 20, listWirePt(0).Y - 2), SdoShapePinTypes.CenterMiddle), SdoTextShape)
                 ' The AB label sits 20 left of and 2 below the first wire vertex.
                 mt.Refresh()
             End If
@@ -195,7 +195,7 @@ Partial Public Class CadDataExportPage
         If sl.Master IsNot Nothing Then
             ' Refresh runs before the pin is moved so that Width and Height reflect the 13-high
             ' text. The label then ends at the shape's X1, centred on Y2.
-            mt = CType(AddText(page, sl.Master.ModelName, layerKey, New SdoPoint(0, 0), SdoShapePinTypes.LEFT_MIDDLE), SdoTextShape)
+            mt = CType(AddText(page, sl.Master.ModelName, layerKey, New SdoPoint(0, 0), SdoShapePinTypes.LeftMiddle), SdoTextShape)
             mt.TextFontHeight = 13
             mt.Refresh()
             mt.Pin = New SdoPoint(shape.WorkDatas.GetRectRegion.X1 - mt.Width, shape.WorkDatas.GetRectRegion.Y2 - mt.Height / 2)
@@ -205,7 +205,7 @@ Partial Public Class CadDataExportPage
             If sl.RoomName.Length > 0 Then
                 ' The room name is offset by one model-label height from the model label and
                 ' starts at the same X.
-                With AddText(page, sl.RoomName, layerKey, New SdoPoint(0, 0), SdoShapePinTypes.LEFT_MIDDLE)
+                With AddText(page, sl.RoomName, layerKey, New SdoPoint(0, 0), SdoShapePinTypes.LeftMiddle)
                     .TextFontHeight = 13
                     .Refresh()
                     .Pin = New SdoPoint(mt.Pin.X, mt.Pin.Y - mt.Height)
@@ -231,7 +231,7 @@ Partial Public Class CadDataExportPage
         InitializeShape(shape, layerKey)
         shape.FunctionPoints.Add(0, 0, size.Height - 6)
         shape.FunctionPoints.Add(0, size.Width, size.Height - 6)
-        shape.PinType = SdoShapePinTypes.HOR_BOTTOM
+        shape.PinType = SdoShapePinTypes.CenterBottom
         shape.Pin = pt
         shape.Refresh()
 
@@ -240,7 +240,7 @@ Partial Public Class CadDataExportPage
             mt = page.Shapes.AddText(New SdoPoint(shape.WorkDatas.GetRectRegion.Center.X - 100,
                                                   shape.WorkDatas.GetRectRegion.Center.Y - 100), sv.Master.Model)
             InitializeShape(mt, layerKey)
-            mt.PinType = SdoShapePinTypes.HOR_MIDDLE
+            mt.PinType = SdoShapePinTypes.CenterMiddle
             mt.TextFontName = _textFontName
             mt.TextFontHeight = 15
             mt.Angle = 0
@@ -270,7 +270,7 @@ Partial Public Class CadDataExportPage
         InitializeShape(shape, layerKey)
         shape.FunctionPoints.Add(0, 7, size.Height)
         shape.FunctionPoints.Add(0, 7, 0)
-        shape.PinType = SdoShapePinTypes.HOR_MIDDLE
+        shape.PinType = SdoShapePinTypes.CenterMiddle
         shape.Pin = pt
         shape.Refresh()
         Dim mt As SdoTextShape = Nothing
@@ -307,12 +307,12 @@ Partial Public Class CadDataExportPage
             AddMarkForPowerSupplyWiring(page, ptMk, wirekey, lineLayerName, True)
 
             'ABラベルを書く。
-            mt = CType(AddText(page, ABStr, lineLayerName, New SdoPoint(listWirePt(0).X - 20, listWirePt(0).Y - 2), SdoShapePinTypes.HOR_MIDDLE), SdoTextShape)
+            mt = CType(AddText(page, ABStr, lineLayerName, New SdoPoint(listWirePt(0).X - 20, listWirePt(0).Y - 2), SdoShapePinTypes.CenterMiddle), SdoTextShape)
             mt.Refresh()
         End If
 
         If sv.Master IsNot Nothing Then
-            mt = CType(AddText(page, sv.Master.Model, layerKey, New SdoPoint(0, 0), SdoShapePinTypes.LEFT_MIDDLE), SdoTextShape)
+            mt = CType(AddText(page, sv.Master.Model, layerKey, New SdoPoint(0, 0), SdoShapePinTypes.LeftMiddle), SdoTextShape)
             mt.TextFontHeight = 13
             mt.Refresh()
             mt.Pin = New SdoPoint(shape.WorkDatas.GetRectRegion.X1 - mt.Width, shape.WorkDatas.GetRectRegion.Y2 - mt.Height / 2)
@@ -407,7 +407,7 @@ Partial Public Class CadDataExportPage
                                   wstr,
                                   layerKey,
                                   ptMin,
-                                  SdoShapePinTypes.HOR_MIDDLE,
+                                  SdoShapePinTypes.CenterMiddle,
                                   0.8),
                                SdoTextShape)
                     mt.Refresh()

@@ -114,7 +114,7 @@ Partial Public Class CadDataExportPage
             End If
 
             InitializeShape(ldifInterface, IndoorUnitTextLayerName)
-            ldifInterface.PinType = SdoShapePinTypes.CentCent
+            ldifInterface.PinType = SdoShapePinTypes.CenterMiddle
             ldifInterface.Pin = ldifInterfaceCenterPt
             ldifInterface.Refresh()
 
@@ -127,7 +127,7 @@ Partial Public Class CadDataExportPage
                                               page.Layers.ItemOfText(IndoorUnitTextLayerName).Key)
             fsSvOptLDI.OtherShapes.Add(ldifShape)
 
-            optLdifPtnsText = AddText(page, "I", IndoorUnitTextLayerName, ldifInterfaceCenterPt, SdoShapePinTypes.CentCent, 0.8)
+            optLdifPtnsText = AddText(page, "I", IndoorUnitTextLayerName, ldifInterfaceCenterPt, SdoShapePinTypes.CenterMiddle, 0.8)
 
             optLdifPtnsText.Refresh()
             fsSvOptLDI.OtherShapes.Add(optLdifPtnsText)
@@ -142,7 +142,7 @@ Partial Public Class CadDataExportPage
                 ldifShape = page.Shapes.AddCircle(batteryKitPt, 5, page.Layers.ItemOfText(IndoorUnitTextLayerName).Key)
 
                 fsSvOptLDI.OtherShapes.Add(ldifShape)
-                optLdifPtnsText = AddText(page, "B", IndoorUnitTextLayerName, batteryKitPt, SdoShapePinTypes.CentCent, 0.5)
+                optLdifPtnsText = AddText(page, "B", IndoorUnitTextLayerName, batteryKitPt, SdoShapePinTypes.CenterMiddle, 0.5)
 
                 optLdifPtnsText.Refresh()
                 fsSvOptLDI.OtherShapes.Add(optLdifPtnsText)
@@ -168,7 +168,7 @@ Partial Public Class CadDataExportPage
                                                 New SdoPoint(ldLeftRectSize.Width, ldLeftRectSize.Height), -1)
 
             InitializeShape(ldlshape, IndoorUnitTextLayerName)
-            ldlshape.PinType = SdoShapePinTypes.CentCent
+            ldlshape.PinType = SdoShapePinTypes.CenterMiddle
             ldlshape.Pin = ldiLeftRectCenterPt
             ldlshape.Refresh()
 
@@ -180,7 +180,7 @@ Partial Public Class CadDataExportPage
                                               page.Layers.ItemOfText(IndoorUnitTextLayerName).Key)
             fsSvOptLDI.OtherShapes.Add(ldifShape)
 
-            optLdifPtnsText = AddText(page, "L", IndoorUnitTextLayerName, ldiLeftRectCenterPt, SdoShapePinTypes.CentCent, 0.8)
+            optLdifPtnsText = AddText(page, "L", IndoorUnitTextLayerName, ldiLeftRectCenterPt, SdoShapePinTypes.CenterMiddle, 0.8)
 
             optLdifPtnsText.Refresh()
             fsSvOptLDI.OtherShapes.Add(optLdifPtnsText)

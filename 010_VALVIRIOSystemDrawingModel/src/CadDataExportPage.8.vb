@@ -19,7 +19,6 @@ Partial Public Class CadDataExportPage
 
     Private _systemItem As TubingSystem
 
-    Private ABStr As String
 
     Private optLdifShapes As Dictionary(Of SdoPage, List(Of SdoShape))
 
@@ -42,7 +41,7 @@ Partial Public Class CadDataExportPage
                     ' blocks sets the order of the row.
                     Dim p = New SdoPoint(pt.X - iuWidth * 0.5 + 15 + idxLayer * 20, pt.Y + iuHeight * 0.5 + 10)
                     circle = page.Shapes.AddCircle(p, 7, page.Layers.ItemOfText(IndoorUnitTextLayerName).Key)
-                    text = CType(AddText(page, "B", layerKey, p, SdoShapePinTypes.Center, 0.8), SdoTextShape)
+                    text = CType(AddText(page, "B", layerKey, p, SdoShapePinTypes.CenterMiddle, 0.8), SdoTextShape)
                     text.Refresh()
                     ' The same list is reused for every group, so it is cleared before each
                     ' text and circle pair is added.
@@ -56,7 +55,7 @@ Partial Public Class CadDataExportPage
                 If iu.HasLeakDetectorInterface Then
                     Dim p = New SdoPoint(pt.X - iuWidth * 0.5 + 15 + idxLayer * 20, pt.Y + iuHeight * 0.5 + 10)
                     circle = page.Shapes.AddCircle(p, 7, page.Layers.ItemOfText(IndoorUnitTextLayerName).Key)
-                    text = CType(AddText(page, "I", layerKey, p, SdoShapePinTypes.Center, 0.8), SdoTextShape)
+                    text = CType(AddText(page, "I", layerKey, p, SdoShapePinTypes.CenterMiddle, 0.8), SdoTextShape)
                     text.Refresh()
                     group.Clear()
                     group.Add(text)
@@ -71,7 +70,7 @@ Partial Public Class CadDataExportPage
                 If iu.HasLeakDetector OrElse iu.LDInclude AndAlso ViewPiping Then
                     Dim p = New SdoPoint(pt.X - iuWidth * 0.5 + 15 + idxLayer * 20, pt.Y + iuHeight * 0.5 + 10)
                     circle = page.Shapes.AddCircle(p, 7, page.Layers.ItemOfText(IndoorUnitTextLayerName).Key)
-                    text = CType(AddText(page, "L", layerKey, p, SdoShapePinTypes.Center, 0.8), SdoTextShape)
+                    text = CType(AddText(page, "L", layerKey, p, SdoShapePinTypes.CenterMiddle, 0.8), SdoTextShape)
                     text.Refresh()
                     group.Clear()
                     group.Add(text)
@@ -96,7 +95,7 @@ Partial Public Class CadDataExportPage
                     ' Height * 0.5 to reach the box edge.
                     di = page.Shapes.AddRectangle(New SdoPoint(0, 0), New SdoPoint(size.Width, size.Height), -1)
                     InitializeShape(di, layerKey)
-                    di.PinType = SdoShapePinTypes.Center
+                    di.PinType = SdoShapePinTypes.CenterMiddle
                     di.Pin = p
                     di.Refresh()
                     listLds.Add(di)
@@ -109,7 +108,7 @@ Partial Public Class CadDataExportPage
                     optLdifShapes(page).Add(di)
 
                     circle = page.Shapes.AddCircle(p, 7, page.Layers.ItemOfText(IndoorUnitTextLayerName).Key)
-                    text = CType(AddText(page, "I", layerKey, p, SdoShapePinTypes.Center, 0.8), SdoTextShape)
+                    text = CType(AddText(page, "I", layerKey, p, SdoShapePinTypes.CenterMiddle, 0.8), SdoTextShape)
                     text.Refresh()
 
                     If iu.HasBatteryKit Then
@@ -120,7 +119,7 @@ Partial Public Class CadDataExportPage
                         bp.X += 5
                         bp.Y += 6
                         circle = page.Shapes.AddCircle(bp, 5, page.Layers.ItemOfText(IndoorUnitTextLayerName).Key)
-                        text = CType(AddText(page, "B", layerKey, bp, SdoShapePinTypes.Center, 0.5), SdoTextShape)
+                        text = CType(AddText(page, "B", layerKey, bp, SdoShapePinTypes.CenterMiddle, 0.5), SdoTextShape)
                         text.Refresh()
                         group.Clear()
                         group.Add(text)
@@ -144,19 +143,19 @@ Partial Public Class CadDataExportPage
 
                     ldShape = page.Shapes.AddRectangle(New SdoPoint(0, 0), New SdoPoint(size.Width, size.Height), -1)
                     InitializeShape(ldShape, layerKey)
-                    ldShape.PinType = SdoShapePinTypes.Center
+                    ldShape.PinType = SdoShapePinTypes.CenterMiddle
                     ldShape.Pin = p
                     ldShape.Refresh()
                     listLds.Add(ldShape)
 
                     circle = page.Shapes.AddCircle(p, 7, page.Layers.ItemOfText(IndoorUnitTextLayerName).Key)
-                    text = CType(AddText(page, "L", layerKey, p, SdoShapePinTypes.Center, 0.8), SdoTextShape)
+                    text = CType(AddText(page, "L", layerKey, p, SdoShapePinTypes.CenterMiddle, 0.8), SdoTextShape)
                     text.Refresh()
 
                 ElseIf iu.LDInclude AndAlso ViewPiping Then
                     Dim p = New SdoPoint(pt.X - iuWidth * 0.5 + 15 + idxLayer * 20, pt.Y + iuHeight * 0.5 + 10)
                     circle = page.Shapes.AddCircle(p, 7, page.Layers.ItemOfText(IndoorUnitTextLayerName).Key)
-                    text = CType(AddText(page, "L", layerKey, p, SdoShapePinTypes.Center, 0.8), SdoTextShape)
+                    text = CType(AddText(page, "L", layerKey, p, SdoShapePinTypes.CenterMiddle, 0.8), SdoTextShape)
                     text.Refresh()
                     group.Clear()
                     group.Add(text)
@@ -227,7 +226,7 @@ Partial Public Class CadDataExportPage
                         AddMarkForPowerSupplyWiring(page, New SdoPoint(pl.WorkDatas.GetRectRegion.Center.X, inclinedY),
                                                     typeKey, abLayerKey, False, 1)
                         text = CType(AddText(page, ABStr, abLayerKey, New SdoPoint(pl.WorkDatas.GetRectRegion.Center.X, inclinedY - 13),
-                                             SdoShapePinTypes.Center, 1), SdoTextShape)
+                                             SdoShapePinTypes.CenterMiddle, 1), SdoTextShape)
                         text.Refresh()
                     End If
                 End If
@@ -243,7 +242,7 @@ Partial Public Class CadDataExportPage
             If isView Then
                 Dim p = New SdoPoint(pt.X - iuWidth * 0.5 + 15 + idxLayer * 20, pt.Y + iuHeight * 0.5 + 10)
                 circle = page.Shapes.AddCircle(p, 7, page.Layers.ItemOfText(IndoorUnitTextLayerName).Key)
-                text = CType(AddText(page, "R", layerKey, p, SdoShapePinTypes.Center, 0.8), SdoTextShape)
+                text = CType(AddText(page, "R", layerKey, p, SdoShapePinTypes.CenterMiddle, 0.8), SdoTextShape)
                 text.Refresh()
                 group.Clear()
                 group.Add(text)
@@ -256,7 +255,7 @@ Partial Public Class CadDataExportPage
             If iu.HasBatteryKit Then
                 Dim p = New SdoPoint(pt.X - iuWidth * 0.5 + 15 + idxLayer * 20, pt.Y + iuHeight * 0.5 + 10)
                 circle = page.Shapes.AddCircle(p, 7, page.Layers.ItemOfText(IndoorUnitTextLayerName).Key)
-                text = CType(AddText(page, "B", layerKey, p, SdoShapePinTypes.Center, 0.8), SdoTextShape)
+                text = CType(AddText(page, "B", layerKey, p, SdoShapePinTypes.CenterMiddle, 0.8), SdoTextShape)
                 text.Refresh()
                 group.Clear()
                 group.Add(text)
@@ -269,7 +268,7 @@ Partial Public Class CadDataExportPage
             If iu.HasLeakDetectorInterface Then
                 Dim p = New SdoPoint(pt.X - iuWidth * 0.5 + 15 + idxLayer * 20, pt.Y + iuHeight * 0.5 + 10)
                 circle = page.Shapes.AddCircle(p, 7, page.Layers.ItemOfText(IndoorUnitTextLayerName).Key)
-                text = CType(AddText(page, "I", layerKey, p, SdoShapePinTypes.Center, 0.8), SdoTextShape)
+                text = CType(AddText(page, "I", layerKey, p, SdoShapePinTypes.CenterMiddle, 0.8), SdoTextShape)
                 text.Refresh()
                 group.Clear()
                 group.Add(text)
@@ -282,7 +281,7 @@ Partial Public Class CadDataExportPage
             If iu.HasLeakDetector Or iu.LDInclude Then
                 Dim p = New SdoPoint(pt.X - iuWidth * 0.5 + 15 + idxLayer * 20, pt.Y + iuHeight * 0.5 + 10)
                 circle = page.Shapes.AddCircle(p, 7, page.Layers.ItemOfText(IndoorUnitTextLayerName).Key)
-                text = CType(AddText(page, "L", layerKey, p, SdoShapePinTypes.Center, 0.8), SdoTextShape)
+                text = CType(AddText(page, "L", layerKey, p, SdoShapePinTypes.CenterMiddle, 0.8), SdoTextShape)
                 text.Refresh()
                 group.Clear()
                 group.Add(text)

@@ -27,11 +27,11 @@ Partial Public Class CadDataExportPage
                 Dim ablayer As String = CadDataExportPage.AbLineLayerName
                 rect = page.Shapes.AddRectangle(New SdoPoint(0, 0), New SdoPoint(rectSize.Width, rectSize.Height))
                 InitializeShape(rect, layerKey)
-                rect.PinType = SdoShapePinTypes.MiddleCenter
+                rect.PinType = SdoShapePinTypes.CenterMiddle
                 rect.Pin = recPoint
                 rect.Refresh()
                 retShape = page.Shapes.AddCircle(recPoint, 7, page.Layers.ItemOfText(CadDataExportPage.IndoorUnitTextLayerName).Key)
-                retText = DirectCast(AddText(page, "L", layerKey, recPoint, SdoShapePinTypes.MiddleCenter, 0.8), SdoTextShape)
+                retText = DirectCast(AddText(page, "L", layerKey, recPoint, SdoShapePinTypes.CenterMiddle, 0.8), SdoTextShape)
                 retText.Refresh()
 
                 Dim retPoly As SdoPolylineShape
@@ -51,7 +51,7 @@ Partial Public Class CadDataExportPage
                 ' The wiring mark and the AB label are centred on the wire's bounding box in X and
                 ' on the box centre in Y. The label is offset 15 from it.
                 AddMarkForPowerSupplyWiring(page, New SdoPoint(retPoly.WorkDatas.GetRectRegion().Center.X, rect.WorkDatas.GetRectRegion().Center.Y), ret, ablayer, False, 1.0)
-                retText = DirectCast(AddText(page, Me.ABStr, ablayer, New SdoPoint(retPoly.WorkDatas.GetRectRegion().Center.X, rect.WorkDatas.GetRectRegion().Center.Y + 15), SdoShapePinTypes.MiddleCenter, 1.0), SdoTextShape)
+                retText = DirectCast(AddText(page, Me.ABStr, ablayer, New SdoPoint(retPoly.WorkDatas.GetRectRegion().Center.X, rect.WorkDatas.GetRectRegion().Center.Y + 15), SdoShapePinTypes.CenterMiddle, 1.0), SdoTextShape)
                 retText.Refresh()
             End If
         Else
@@ -61,7 +61,7 @@ Partial Public Class CadDataExportPage
                 Dim recPoint As SdoPoint = New SdoPoint(pt.X - ouWidth * 0.5 - 25, pt.Y + ouHeight * 0.5 - 10)
                 ' 「L」丸
                 retShape = page.Shapes.AddCircle(recPoint, 7, page.Layers.ItemOfText(CadDataExportPage.IndoorUnitTextLayerName).Key)
-                retText = DirectCast(AddText(page, "L", layerKey, recPoint, SdoShapePinTypes.MiddleCenter, 0.8), SdoTextShape)
+                retText = DirectCast(AddText(page, "L", layerKey, recPoint, SdoShapePinTypes.CenterMiddle, 0.8), SdoTextShape)
                 retText.Refresh()
                 sdoList.Clear()
                 sdoList.Add(retText)
@@ -90,11 +90,11 @@ Partial Public Class CadDataExportPage
                 Dim ablayer As String = CadDataExportPage.AbLineLayerName
                 rect = page.Shapes.AddRectangle(New SdoPoint(0, 0), New SdoPoint(rectSize.Width, rectSize.Height))
                 InitializeShape(rect, layerKey)
-                rect.PinType = SdoShapePinTypes.MiddleCenter
+                rect.PinType = SdoShapePinTypes.CenterMiddle
                 rect.Pin = recPoint
                 rect.Refresh()
                 retShape = page.Shapes.AddCircle(recPoint, 7, page.Layers.ItemOfText(CadDataExportPage.IndoorUnitTextLayerName).Key)
-                retText = DirectCast(AddText(page, "L", layerKey, recPoint, SdoShapePinTypes.MiddleCenter, 0.8), SdoTextShape)
+                retText = DirectCast(AddText(page, "L", layerKey, recPoint, SdoShapePinTypes.CenterMiddle, 0.8), SdoTextShape)
                 retText.Refresh()
 
                 Dim retPoly As SdoPolylineShape
@@ -120,7 +120,7 @@ Partial Public Class CadDataExportPage
                 Dim ret As WireTypeKeys
                 ret = WireTypeKeys.二本
                 AddMarkForPowerSupplyWiring(page, New SdoPoint(retPoly.WorkDatas.GetRectRegion().Center.X, yAdj), ret, ablayer, False, 1.0)
-                retText = DirectCast(AddText(page, Me.ABStr, ablayer, New SdoPoint(retPoly.WorkDatas.GetRectRegion().Center.X, yAdj - 13), SdoShapePinTypes.MiddleCenter, 1.0), SdoTextShape)
+                retText = DirectCast(AddText(page, Me.ABStr, ablayer, New SdoPoint(retPoly.WorkDatas.GetRectRegion().Center.X, yAdj - 13), SdoShapePinTypes.CenterMiddle, 1.0), SdoTextShape)
                 retText.Refresh()
             End If
         Else
@@ -131,7 +131,7 @@ Partial Public Class CadDataExportPage
                 Dim recPoint As SdoPoint = New SdoPoint(pt.X - iuWidth * 0.5 + 15 + ldCount * 20, pt.Y + iuHeight * 0.5 + 10)
                 ' 「L」丸
                 retShape = page.Shapes.AddCircle(recPoint, 7, page.Layers.ItemOfText(CadDataExportPage.IndoorUnitTextLayerName).Key)
-                retText = DirectCast(AddText(page, "L", layerKey, recPoint, SdoShapePinTypes.MiddleCenter, 0.8), SdoTextShape)
+                retText = DirectCast(AddText(page, "L", layerKey, recPoint, SdoShapePinTypes.CenterMiddle, 0.8), SdoTextShape)
                 retText.Refresh()
                 sdoList.Clear()
                 sdoList.Add(retText)
@@ -147,7 +147,7 @@ Partial Public Class CadDataExportPage
             Dim recPoint As SdoPoint = New SdoPoint(pt.X - iuWidth * 0.5 + 15 + ldCount * 20, pt.Y + iuHeight * 0.5 + 10)
             ' 「B」丸
             retShape = page.Shapes.AddCircle(recPoint, 7, page.Layers.ItemOfText(CadDataExportPage.IndoorUnitTextLayerName).Key)
-            retText = DirectCast(AddText(page, "B", layerKey, recPoint, SdoShapePinTypes.MiddleCenter, 0.8), SdoTextShape)
+            retText = DirectCast(AddText(page, "B", layerKey, recPoint, SdoShapePinTypes.CenterMiddle, 0.8), SdoTextShape)
             retText.Refresh()
             sdoList.Clear()
             sdoList.Add(retText)
@@ -166,7 +166,7 @@ Partial Public Class CadDataExportPage
                 Dim s As String = rc.ModelNumber
                 Dim shape As SdoTextShape = page.Shapes.AddText(0, 0, s)
                 InitializeShape(shape, CadDataExportPage.UnitLayerName)
-                shape.PinType = SdoShapePinTypes.MiddleCenter
+                shape.PinType = SdoShapePinTypes.CenterMiddle
                 shape.TextFontName = _textFontName
                 shape.TextFontHeight = 10.0F
                 shape.Refresh()
@@ -200,8 +200,8 @@ Partial Public Class CadDataExportPage
                     Dim shapex As Double = rect.Pin.X + rect.Width * 0.5
                     Dim shapey As Double = rect.Pin.Y - textHeight - 5
                     shape.Pin = New SdoPoint(shapex, shapey)
-                    shape.PinType = SdoShapePinTypes.BottomCenter
-                    shape.TextHAligin = SdoTextHAlignTypes.Left
+                    shape.PinType = SdoShapePinTypes.CenterBottom
+                    shape.TextHAligin = SdoTextHAlignTypes.左揃え
                     _firstRmcTextLF = False
                 ElseIf remoteList.Count = 2 Then    '２台置きの場合のx位置を計算
                     If remoteCount = 0 Then
@@ -215,9 +215,9 @@ Partial Public Class CadDataExportPage
                         Dim shapex As Double = rect.Pin.X + rect.Width * 0.5 + yOffset
                         Dim shapey As Double = rect.Pin.Y - textHeight - 5
                         shape.Pin = New SdoPoint(shapex, shapey)
-                        shape.PinType = SdoShapePinTypes.BottomCenter
+                        shape.PinType = SdoShapePinTypes.CenterBottom
 
-                        shape.TextHAligin = SdoTextHAlignTypes.Left
+                        shape.TextHAligin = SdoTextHAlignTypes.左揃え
 
                         ' Records whether the first of two controller labels spans more than one
                         ' line.
@@ -236,9 +236,9 @@ Partial Public Class CadDataExportPage
                         Dim shapex As Double = rect.Pin.X - rect.Width * 0.5 - 22
                         Dim shapey As Double = rect.Pin.Y - textHeight - 5
                         shape.Pin = New SdoPoint(shapex, shapey)
-                        shape.PinType = SdoShapePinTypes.BottomLeft
+                        shape.PinType = SdoShapePinTypes.LeftBottom
 
-                        shape.TextHAligin = SdoTextHAlignTypes.Left
+                        shape.TextHAligin = SdoTextHAlignTypes.左揃え
 
                         _firstRmcTextLF = False
                     End If
@@ -292,7 +292,7 @@ Partial Public Class CadDataExportPage
                     ' シンボル「⊥」表示
                     AddMarkForPowerSupplyWiring(retPoly, WireTypeKeys.二本, ablayer)
                     ' 「AB」テキスト
-                    retText = AddText(page, Me.ABStr, ablayer, New SdoPoint(rect.Pin.X, rect.Pin.Y + rect.Height + 20), SdoShapePinTypes.TopCenter, 1.0)
+                    retText = AddText(page, Me.ABStr, ablayer, New SdoPoint(rect.Pin.X, rect.Pin.Y + rect.Height + 20), SdoShapePinTypes.CenterTop, 1.0)
                     retText.Pin = New SdoPoint(retText.Pin.X - 3, retText.Pin.Y)
                     retText.Refresh()
                     ' Set once any AB label is drawn. It is never cleared here.

@@ -96,7 +96,7 @@ Partial Public Class CadDataExportPage
         Dim brakerShape = page.Shapes.AddRectangle(New SdoPoint(0, 0), New SdoPoint(30, 10), -1)
         InitializeShape(brakerShape, PowerSourceLayerName)
         brakerShape.Pin = pt
-        brakerShape.PinType = SdoShapePinTypes.sdoPinTypeCenterCenter
+        brakerShape.PinType = SdoShapePinTypes.CenterMiddle
 
         brakerShape.Refresh()
 
@@ -105,7 +105,7 @@ Partial Public Class CadDataExportPage
             ' move or delete the box must handle the text separately.
             Dim text = page.Shapes.AddText(brakerShape.Pin.X, brakerShape.Pin.Y, "B", -1)
             InitializeShape(text, PowerSourceLayerName)
-            text.PinType = SdoShapePinTypes.sdoPinTypeCenterCenter
+            text.PinType = SdoShapePinTypes.CenterMiddle
             ' _textFontName is Shared, so one font name applies to every page and must be set
             ' before breakers are drawn.
             text.TextFontName = _textFontName
@@ -306,7 +306,7 @@ Partial Public Class CadDataExportPage
         Dim pullBoxShape = page.Shapes.AddRectangle(New SdoPoint(0, 0), New SdoPoint(pullBoxSize.Width, pullBoxSize.Height), -1)
         InitializeShape(pullBoxShape, layerKey)
         pullBoxShape.Pin = pt
-        pullBoxShape.PinType = SdoShapePinTypes.sdoPinTypeCenterCenter
+        pullBoxShape.PinType = SdoShapePinTypes.CenterMiddle
 
         pullBoxShape.Refresh()
 

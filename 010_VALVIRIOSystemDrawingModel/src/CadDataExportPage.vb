@@ -16,7 +16,6 @@ Partial Public Class CadDataExportPage
     Public Const PowerSourceLayerName As String = "LAYER004"
     Public Const BalancePipeLayerName As String = "LAYER005"
     Public Const SingleFS3WireLayerName As String = "LAYER006"
-    Public Const AbLineLayerName As String = "LAYER007"
     Public Const RefrigerantPipeLayerName As String = "LAYER021"
     Public Const FrameLayerName As String = "LAYER030"
     Public Const Frame2LayerName As String = "LAYER031"
@@ -25,7 +24,6 @@ Partial Public Class CadDataExportPage
     Public Const OtherLayerName As String = "LAYER050"
     Public Const OtherTextLayerName As String = "LAYER051"
     Public Const BackgroundLayerName As String = "LAYER100"
-    Public Const IndoorUnitTextLayerName As String = "LAYER200"
     Public Const RedTextLayerName As String = "LAYER201"
     Public Const BlueTextLayerName As String = "LAYER202"
 
@@ -119,7 +117,6 @@ Partial Public Class CadDataExportPage
     Private _legendRowHeight As Integer = 20
 
     Private _unitDxfManager As UnitDxfManager = Nothing
-    Private _systemItem As TubingSystem = Nothing
 
     Private _sdoRoot As SdoRoot = Nothing
     Private _sdoPageList As List(Of SdoPage) = Nothing
@@ -178,7 +175,6 @@ Partial Public Class CadDataExportPage
     Private mcaMocpTextFormat As String = ""
     Private ampereUnit As String = ""
 
-    Private optLdifShapes As Dictionary(Of SdoPage, List(Of SdoShape))
 
     Private Const PowerAdpterCaption As String = "電源アダプタ"
 

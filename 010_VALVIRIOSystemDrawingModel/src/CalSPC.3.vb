@@ -2,31 +2,6 @@ Imports VALVIRIO.SystemDrawing.Model.GlobalModule
 
 Partial Public Class CalSPC
 #Region "Fields"
-
-    ''' <summary>
-    ''' WeatherData and CoolingPeriod use their own fields. InitializeData fills _weatherData and
-    ''' _coolingPeriod, not these.
-    ''' </summary>
-    Private _weatherDataValue As Dictionary(Of Integer, Dictionary(Of Integer, Dictionary(Of Integer, Decimal)))
-    Private _coolingPeriodValue As DataSPC.Period
-
-    Public Property WeatherData As Dictionary(Of Integer, Dictionary(Of Integer, Dictionary(Of Integer, Decimal)))
-        Get
-            Return _weatherDataValue
-        End Get
-        Set(value As Dictionary(Of Integer, Dictionary(Of Integer, Dictionary(Of Integer, Decimal))))
-            _weatherDataValue = value
-        End Set
-    End Property
-
-    Public Property CoolingPeriod As DataSPC.Period
-        Get
-            Return _coolingPeriodValue
-        End Get
-        Set(value As DataSPC.Period)
-            _coolingPeriodValue = value
-        End Set
-    End Property
 #End Region
 
 #Region "Initialize"

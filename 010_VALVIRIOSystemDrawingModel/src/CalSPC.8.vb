@@ -149,30 +149,6 @@ Partial Public Class CalSPC
         Dim CoolingH As Decimal
     End Structure
 
-
-    ''' <summary>
-    ''' Sixteen fields, the same count as the Factor1 to Factor16 columns that FixedCalcSpcData
-    ''' reads from each row.
-    ''' </summary>
-    Public Structure CoefficientUsingFixdCalcSpc
-        Dim F1 As Decimal
-        Dim F2 As Decimal
-        Dim F3 As Decimal
-        Dim F4 As Decimal
-        Dim F5 As Decimal
-        Dim F6 As Decimal
-        Dim F7 As Decimal
-        Dim F8 As Decimal
-        Dim F9 As Decimal
-        Dim F10 As Decimal
-        Dim F11 As Decimal
-        Dim F12 As Decimal
-        Dim F13 As Decimal
-        Dim F14 As Decimal
-        Dim F15 As Decimal
-        Dim F16 As Decimal
-    End Structure
-
     Public Structure DecimalValueSet
         Dim Heating As Decimal
         Dim Cooling As Decimal

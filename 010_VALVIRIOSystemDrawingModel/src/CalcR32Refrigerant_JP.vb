@@ -626,14 +626,14 @@ Public Class CalcR32Refrigerant_JP
 
                 For Each entry In list
                     '統合した時、同室から接続されていれば計算対象としない
-                    If entry(False) IsNot Nothing Then
+                    If entry.Master(False) IsNot Nothing Then
                         If entry.Room IsNot Nothing AndAlso entry.Room.R32InformationJP.AreaState = GlobalModule.R32GraphAreas.AreaB Then
                             ' Several indoor units in one room add their R32mREL into a single
                             ' entry keyed by room.
                             If ServiceValveRooms.Keys.Contains(entry.Room.Key) = False Then
                                 ServiceValveRooms.Add(entry.Room.Key, Decimal.Zero)
                             End If
-                            ServiceValveRooms(entry.Room.Key) += entry(False).R32mREL
+                            ServiceValveRooms(entry.Room.Key) += entry.Master(False).R32mREL
                         End If
                     End If
                 Next

@@ -210,8 +210,8 @@ Public Class CalcR454Refrigerant
         For Each iu In ts.IndoorUnits
             ' Indoor-unit entries whose iu(False) is Nothing add nothing, either to volume or
             ' to valve sizes.
-            If iu(False) IsNot Nothing Then
-                Dim volume = 熱交換器容量 + iu(False).Hex_Volume + iu(False).Indoor_Volume + 室内機容量 '(m3)
+            If iu.Master(False) IsNot Nothing Then
+                Dim volume = 熱交換器容量 + iu.Master(False).Hex_Volume + iu.Master(False).Indoor_Volume + 室内機容量 '(m3)
                 If Not isASHRE_152 Then
                     muL_電子膨張弁 += 位置係数 * volume
                 Else
@@ -221,10 +221,10 @@ Public Class CalcR454Refrigerant
                 ' FSSV volumes come from the first indoor unit with a non-zero value. Every
                 ' shut-off valve is then charged with those same volumes.
                 If valveLiq = 0 Then
-                    valveLiq = iu(False).FSSV_Liquid
+                    valveLiq = iu.Master(False).FSSV_Liquid
                 End If
                 If valveGas = 0 Then
-                    valveGas = iu(False).FSSV_Gas
+                    valveGas = iu.Master(False).FSSV_Gas
                 End If
 
             End If

@@ -197,9 +197,9 @@ Partial Public Class CalculationActualCapacity
 				resultCool.配管Factor = 1
 			End If
 			resultCool.室内外ユニットNo = iu.Key
-			If Not iu.Item(False) Is Nothing Then
-				resultCool.室内外機器名称 = iu.Item(False).ModelName
-				resultCool.室内機形名 = iu.Item(False).ModelName
+			If Not iu.Master(False) Is Nothing Then
+				resultCool.室内外機器名称 = iu.Master(False).ModelName
+				resultCool.室内機形名 = iu.Master(False).ModelName
 			Else
 				resultCool.室内外機器名称 = ""
 				resultCool.室内機形名 = ""
@@ -257,9 +257,9 @@ Partial Public Class CalculationActualCapacity
 				resultHeat.配管Factor = 1
 			End If
 
-			If Not iu.Item(False) Is Nothing Then
-				resultHeat.室内外機器名称 = iu.Item(False).ModelName
-				resultHeat.室内機形名 = iu.Item(False).ModelName
+			If Not iu.Master(False) Is Nothing Then
+				resultHeat.室内外機器名称 = iu.Master(False).ModelName
+				resultHeat.室内機形名 = iu.Master(False).ModelName
 			Else
 				resultHeat.室内外機器名称 = ""
 				resultHeat.室内機形名 = ""
@@ -331,18 +331,18 @@ Partial Public Class CalculationActualCapacity
 					Dim s As Integer = 0
 					Dim h As Integer = 0
 					For Each iu In rg.iuList.Values
-						If iu.iu.Item(False).CoolCapacity <> 0 Then
+						If iu.iu.Master(False).CoolCapacity <> 0 Then
 							c += 1
 						End If
-						If iu.iu.Item(False).SenesibleCapacity <> 0 Then
+						If iu.iu.Master(False).SenesibleCapacity <> 0 Then
 							s += 1
 						End If
-						If iu.iu.Item(False)(tubingSystem.UseHeatMax) <> 0 AndAlso iu.iu.IsCoolingOnly = False Then
+						If iu.iu.Master(False).HeatCapacity(tubingSystem.UseHeatMax) <> 0 AndAlso iu.iu.IsCoolingOnly = False Then
 							h += 1
 						End If
 					Next
 					For Each iu In rg.iuList.Values
-						If iu.iu.Item(False).CoolCapacity <> 0 Then
+						If iu.iu.Master(False).CoolCapacity <> 0 Then
 							If c <> 0 Then
 								iu.RequiredCooling = rg.Room.LoadCooling / c
 							Else
@@ -351,14 +351,14 @@ Partial Public Class CalculationActualCapacity
 						Else
 							iu.RequiredCooling = 0
 						End If
-						If iu.iu.Item(False).SenesibleCapacity <> 0 Then
+						If iu.iu.Master(False).SenesibleCapacity <> 0 Then
 							If s <> 0 Then
 								iu.RequiredSensible = rg.Room.LoadSensible / s
 							Else
 								iu.RequiredSensible = rg.Room.LoadSensible / rg.iuList.Count
 							End If
 						End If
-						If iu.iu.Item(False)(tubingSystem.UseHeatMax) <> 0 AndAlso iu.iu.IsCoolingOnly = False Then
+						If iu.iu.Master(False).HeatCapacity(tubingSystem.UseHeatMax) <> 0 AndAlso iu.iu.IsCoolingOnly = False Then
 							If h <> 0 Then
 								iu.RequiredHeating = rg.Room.LoadHeating / h
 							Else
@@ -417,13 +417,13 @@ Partial Public Class CalculationActualCapacity
 							iu.RequiredSensible = iu.iu.CapabilitySensible
 							iu.RequiredHeating = iu.iu.CapabilityHeating
 						Else
-							If iu.iu.Item(False).CoolCapacity <> 0 Then
+							If iu.iu.Master(False).CoolCapacity <> 0 Then
 								c += 1
 							End If
-							If iu.iu.Item(False).SenesibleCapacity <> 0 Then
+							If iu.iu.Master(False).SenesibleCapacity <> 0 Then
 								s += 1
 							End If
-							If iu.iu.Item(False)(tubingSystem.UseHeatMax) <> 0 AndAlso iu.iu.IsCoolingOnly = False Then
+							If iu.iu.Master(False).HeatCapacity(tubingSystem.UseHeatMax) <> 0 AndAlso iu.iu.IsCoolingOnly = False Then
 								h += 1
 							End If
 						End If
@@ -431,7 +431,7 @@ Partial Public Class CalculationActualCapacity
 
 					For Each iu In iuList.Values
 						If _ts.IndoorunitAutoSize AndAlso Not iu.iu.ExclideAutoSize Then
-							If iu.iu.Item(False).CoolCapacity <> 0 Then
+							If iu.iu.Master(False).CoolCapacity <> 0 Then
 								If c <> 0 Then
 									iu.RequiredCooling = caDemand / c
 								Else
@@ -440,7 +440,7 @@ Partial Public Class CalculationActualCapacity
 							Else
 								iu.RequiredCooling = 0
 							End If
-							If iu.iu.Item(False).SenesibleCapacity <> 0 Then
+							If iu.iu.Master(False).SenesibleCapacity <> 0 Then
 								If s <> 0 Then
 									iu.RequiredSensible = saDemand / s
 								Else
@@ -449,7 +449,7 @@ Partial Public Class CalculationActualCapacity
 							Else
 								iu.RequiredSensible = 0
 							End If
-							If iu.iu.Item(False)(tubingSystem.UseHeatMax) <> 0 AndAlso iu.iu.IsCoolingOnly = False Then
+							If iu.iu.Master(False).HeatCapacity(tubingSystem.UseHeatMax) <> 0 AndAlso iu.iu.IsCoolingOnly = False Then
 								If h <> 0 Then
 									iu.RequiredHeating = haDemand / h
 								Else
@@ -487,13 +487,13 @@ Partial Public Class CalculationActualCapacity
 				If tubingSystem.IndoorunitAutoSize AndAlso _
 				_iu.ExclideAutoSize = False Then
 					'下限（冷房最大、暖房最大）
-					lstIu = FixedIndoorUnits.GetNextMinimumCapacity(_ts.Document.Properties.SecondRegion, _iu.Item(False).Division.Key, _ts.Document.Properties.Cycle, sysDivision, isCooling Or _iu.IsCoolingOnly, _iu.RequiredCooling, _iu.RequiredSensible, _iu.RequiredHeating, resultCool.FanFactor * resultCool.室内温度Factor * resultCool.配管Factor * resultCool.AltitudeFactor, resultCool.FanSensibleFactor * resultCool.配管Factor * resultCool.AltitudeFactor, resultHeat.FanFactor * resultHeat.室内温度Factor * resultHeat.配管Factor * resultHeat.AltitudeFactor, resultCool.SHC, _ts.UseHeatMax, _iu.SensibleMargin, _iu.CoolingCapasityMargin)
+					lstIu = FixedIndoorUnits.GetNextMinimumCapacity(_ts.Document.Properties.SecondRegion, _iu.Master(False).Division.Key, _ts.Document.Properties.Cycle, sysDivision, isCooling Or _iu.IsCoolingOnly, _iu.RequiredCooling, _iu.RequiredSensible, _iu.RequiredHeating, resultCool.FanFactor * resultCool.室内温度Factor * resultCool.配管Factor * resultCool.AltitudeFactor, resultCool.FanSensibleFactor * resultCool.配管Factor * resultCool.AltitudeFactor, resultHeat.FanFactor * resultHeat.室内温度Factor * resultHeat.配管Factor * resultHeat.AltitudeFactor, resultCool.SHC, _ts.UseHeatMax, _iu.SensibleMargin, _iu.CoolingCapasityMargin)
 					If Not lstIu Is Nothing AndAlso 0 < lstIu.Count Then
-						_iu.Item(False) = lstIu.Item(0)
+						_iu.Master(False) = lstIu.Item(0)
 						resultCool.IsOverCapacity = False
 						resultHeat.IsOverCapacity = False
 					Else
-						_iu.Item(False) = FixedIndoorUnits.GetMaxCapacity(_ts.Document.Properties.SecondRegion, _iu.Item(False).Division.Key, _ts.Document.Properties.Cycle, sysDivision, _ts.UseHeatMax)
+						_iu.Master(False) = FixedIndoorUnits.GetMaxCapacity(_ts.Document.Properties.SecondRegion, _iu.Master(False).Division.Key, _ts.Document.Properties.Cycle, sysDivision, _ts.UseHeatMax)
 						resultCool.IsOverCapacity = True
 						resultHeat.IsOverCapacity = True
 
@@ -502,8 +502,8 @@ Partial Public Class CalculationActualCapacity
 
 					End If
 				Else
-					lstIu = New List(Of FixedIndoorUnit) From {_iu.Item(False)}
-					_iu.Item(False) = lstIu.Item(0)
+					lstIu = New List(Of FixedIndoorUnit) From {_iu.Master(False)}
+					_iu.Master(False) = lstIu.Item(0)
 					resultCool.IsOverCapacity = False
 					resultHeat.IsOverCapacity = False
 				End If
@@ -533,13 +533,13 @@ Partial Public Class CalculationActualCapacity
 							_iu.ExclideAutoSize = False AndAlso
 							rd.IsError = False Then
 								'下限（冷房最大、暖房最大）
-								_fiu = FixedIndoorUnits.GetSmallestCapacity(_ts.Document.Properties.SecondRegion, _iu.Item(False).Division.Key, _ts.Document.Properties.Cycle, sysDivision, isCooling Or _iu.IsCoolingOnly, _ts.UseHeatMax)
+								_fiu = FixedIndoorUnits.GetSmallestCapacity(_ts.Document.Properties.SecondRegion, _iu.Master(False).Division.Key, _ts.Document.Properties.Cycle, sysDivision, isCooling Or _iu.IsCoolingOnly, _ts.UseHeatMax)
 								If Not _fiu Is Nothing Then
-									_iu.Item(False) = _fiu
+									_iu.Master(False) = _fiu
 									resultCool.IsOverCapacity = False
 									resultHeat.IsOverCapacity = False
 								Else
-									_iu.Item(False) = FixedIndoorUnits.GetMaxCapacity(_ts.Document.Properties.SecondRegion, _iu.Item(False).Division.Key, _ts.Document.Properties.Cycle, sysDivision, _ts.UseHeatMax)
+									_iu.Master(False) = FixedIndoorUnits.GetMaxCapacity(_ts.Document.Properties.SecondRegion, _iu.Master(False).Division.Key, _ts.Document.Properties.Cycle, sysDivision, _ts.UseHeatMax)
 									resultCool.IsOverCapacity = True
 									resultHeat.IsOverCapacity = True
 
@@ -572,13 +572,13 @@ Partial Public Class CalculationActualCapacity
 							_iu.ExclideAutoSize = False AndAlso
 							rd.IsError = False Then
 								'下限（冷房最大、暖房最大）
-								lstIu = FixedIndoorUnits.GetNextMinimumCapacity(_ts.Document.Properties.SecondRegion, _iu.Item(False).Division.Key, _ts.Document.Properties.Cycle, sysDivision, isCooling Or _iu.IsCoolingOnly, rd.RequiredCooling, rd.RequiredSensible, rd.RequiredHeating, resultCool.FanFactor * resultCool.室内温度Factor * resultCool.配管Factor * resultCool.AltitudeFactor, resultCool.FanSensibleFactor * resultCool.配管Factor * resultCool.AltitudeFactor, resultHeat.FanFactor * resultHeat.室内温度Factor * resultHeat.配管Factor * resultHeat.AltitudeFactor, resultCool.SHC, _ts.UseHeatMax, _iu.SensibleMargin, _iu.CoolingCapasityMargin)
+								lstIu = FixedIndoorUnits.GetNextMinimumCapacity(_ts.Document.Properties.SecondRegion, _iu.Master(False).Division.Key, _ts.Document.Properties.Cycle, sysDivision, isCooling Or _iu.IsCoolingOnly, rd.RequiredCooling, rd.RequiredSensible, rd.RequiredHeating, resultCool.FanFactor * resultCool.室内温度Factor * resultCool.配管Factor * resultCool.AltitudeFactor, resultCool.FanSensibleFactor * resultCool.配管Factor * resultCool.AltitudeFactor, resultHeat.FanFactor * resultHeat.室内温度Factor * resultHeat.配管Factor * resultHeat.AltitudeFactor, resultCool.SHC, _ts.UseHeatMax, _iu.SensibleMargin, _iu.CoolingCapasityMargin)
 								If Not lstIu Is Nothing AndAlso 0 < lstIu.Count Then
-									_iu.Item(False) = lstIu.Item(0)
+									_iu.Master(False) = lstIu.Item(0)
 									resultCool.IsOverCapacity = False
 									resultHeat.IsOverCapacity = False
 								Else
-									_iu.Item(False) = FixedIndoorUnits.GetMaxCapacity(_ts.Document.Properties.SecondRegion, _iu.Item(False).Division.Key, _ts.Document.Properties.Cycle, sysDivision, _ts.UseHeatMax)
+									_iu.Master(False) = FixedIndoorUnits.GetMaxCapacity(_ts.Document.Properties.SecondRegion, _iu.Master(False).Division.Key, _ts.Document.Properties.Cycle, sysDivision, _ts.UseHeatMax)
 									resultCool.IsOverCapacity = True
 									resultHeat.IsOverCapacity = True
 
@@ -591,8 +591,8 @@ Partial Public Class CalculationActualCapacity
 									End If
 								End If
 							Else
-								lstIu = New List(Of FixedIndoorUnit) From {_iu.Item(False)}
-								_iu.Item(False) = lstIu.Item(0)
+								lstIu = New List(Of FixedIndoorUnit) From {_iu.Master(False)}
+								_iu.Master(False) = lstIu.Item(0)
 								resultCool.IsOverCapacity = False
 								resultHeat.IsOverCapacity = False
 							End If
@@ -612,10 +612,10 @@ Partial Public Class CalculationActualCapacity
 							CalcIU(iudata.iu.Key, isCooling)
 							' Capacity counts as the lesser of the corrected capability and
 							' the rated value, so a correction above rated adds nothing.
-							Ccap += Math.Min(iudata.iu.CapabilityCooling, iudata.iu.Item(False).CoolCapacity)
-							Scap += Math.Min(iudata.iu.CapabilitySensible, iudata.iu.Item(False).SenesibleCapacity)
+							Ccap += Math.Min(iudata.iu.CapabilityCooling, iudata.iu.Master(False).CoolCapacity)
+							Scap += Math.Min(iudata.iu.CapabilitySensible, iudata.iu.Master(False).SenesibleCapacity)
 							If Not isCooling AndAlso Not iudata.iu.IsCoolingOnly Then
-								Hcap += Math.Min(iudata.iu.CapabilityHeating, iudata.iu.Item(False).Item(_ts.UseHeatMax))
+								Hcap += Math.Min(iudata.iu.CapabilityHeating, iudata.iu.Master(False).Item(_ts.UseHeatMax))
 							End If
 						Next
 						' Cooling-only systems check only the cooling and sensible loads, and
@@ -664,15 +664,15 @@ RETRY:
 							iuCSCount -= 1
 							iuHCount -= 1
 						Else
-							If iu.iu.Item(False).CoolCapacity = 0 Then
+							If iu.iu.Master(False).CoolCapacity = 0 Then
 								iu.RequiredCooling = 0
 								iuCount -= 1
 							End If
-							If iu.iu.Item(False).SenesibleCapacity = 0 Then
+							If iu.iu.Master(False).SenesibleCapacity = 0 Then
 								iu.RequiredSensible = 0
 								iuCSCount -= 1
 							End If
-							If iu.iu.Item(False).Item(_ts.UseHeatMax) = 0 OrElse iu.iu.IsCoolingOnly Then
+							If iu.iu.Master(False).Item(_ts.UseHeatMax) = 0 OrElse iu.iu.IsCoolingOnly Then
 								iu.RequiredHeating = 0
 								iuHCount -= 1
 							End If

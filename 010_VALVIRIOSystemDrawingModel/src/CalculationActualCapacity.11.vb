@@ -28,22 +28,22 @@ Partial Public Class CalculationActualCapacity
         Dim sumCorrectedHeating As Decimal = 0
         For Each iu In ts.IndoorUnits
             ' Units with no iu(False) add to neither the required nor the corrected sums.
-            If iu(False) Is Nothing Then Continue For
+            If iu.Master(False) Is Nothing Then Continue For
             Dim resultInCool = _resultCool_SOLVIMEX(iu.Key.ToString())
             Dim resultInHeat = _resultHeat_SOLVIMEX(iu.Key.ToString())
 
-            SumRequiredCooling += iu(False).CoolCapacity
+            SumRequiredCooling += iu.Master(False).CoolCapacity
             ' The corrected sum is only read when maximum building diversity is in use.
-            sumCorrectedCooling += iu(False).CoolCapacity * resultInCool.室内温度Factor * resultInCool.配管Factor * resultInCool.FanFactor
+            sumCorrectedCooling += iu.Master(False).CoolCapacity * resultInCool.室内温度Factor * resultInCool.配管Factor * resultInCool.FanFactor
             ' Heating is summed only when both the outdoor unit and the indoor unit can heat.
             If Not fou.IsCoolingOnly AndAlso Not iu.IsCoolingOnly Then
-                SumRequiredHeating += iu(False)(TubingSystem.UseHeatMax)
-                sumCorrectedHeating += iu(False)(TubingSystem.UseHeatMax) * resultInHeat.室内温度Factor * resultInHeat.配管Factor * resultInHeat.FanFactor
+                SumRequiredHeating += iu.Master(False).HeatCapacity(TubingSystem.UseHeatMax)
+                sumCorrectedHeating += iu.Master(False).HeatCapacity(TubingSystem.UseHeatMax) * resultInHeat.室内温度Factor * resultInHeat.配管Factor * resultInHeat.FanFactor
             End If
         Next
 
         For Each result_ In _resultCool_SOLVIMEX.Values
-            If result_.iu(False) IsNot Nothing AndAlso result_.iu(False).CoolCapacity <> 0 Then
+            If result_.iu.Master(False) IsNot Nothing AndAlso result_.iu.Master(False).CoolCapacity <> 0 Then
 
                 '冷房最低室内温度ファクタ
                 If Not result_.iu.IsAllFreshAir_Utype(True) AndAlso result_.iu.DxCorrect_Cool AndAlso result_.室内温度Factor < _resultOuCool.IT_Factor Then
@@ -113,7 +113,7 @@ Partial Public Class CalculationActualCapacity
 
                 ' Cooling-only indoor units with no positive heating capacity take no part in the
                 ' heating factors.
-                If result.iu.IsCoolingOnly AndAlso result.iu(False)(TubingSystem.UseHeatMax) <= 0 Then
+                If result.iu.IsCoolingOnly AndAlso result.iu.Master(False).HeatCapacity(TubingSystem.UseHeatMax) <= 0 Then
                     Continue For
                 End If
 
@@ -383,7 +383,7 @@ Partial Public Class CalculationActualCapacity
         Dim sensibleFactor As Decimal = 0
         Dim tdew As Decimal = 0
         If Not RootConstants.IsSimpleMode Then
-            Dim formula As String = iu(False).DuctSensibleFormula
+            Dim formula As String = iu.Master(False).DuctSensibleFormula
             If formula <> "" Then
                 ' Keys 1 to 4 must cover every DuctSensParams value, or the lookup below throws.
                 ' Humidity is passed as a fraction.

@@ -15,8 +15,6 @@ Partial Public Class CalculationActualCapacity
     ''' </summary>
     Private _resultCool_SOLVIMEX As Dictionary(Of String, calcIUResult)
     Private _resultHeat_SOLVIMEX As Dictionary(Of String, calcIUResult)
-    Private _resultOuCool As calcOUResult
-    Private _resultOuHeat As calcOUResult
 #End Region
 
     Private _isBusy As Boolean
@@ -146,9 +144,9 @@ Partial Public Class CalculationActualCapacity
 
                 '冷房時の結果計算を行う
                 iuResultCool.室内外ユニットNo = iu.Key
-                If iu(False) IsNot Nothing Then
-                    iuResultCool.室内外機器名称 = iu(False).ModelName
-                    iuResultCool.室内機形名 = iu(False).ModelName
+                If iu.Master(False) IsNot Nothing Then
+                    iuResultCool.室内外機器名称 = iu.Master(False).ModelName
+                    iuResultCool.室内機形名 = iu.Master(False).ModelName
                 Else
                     iuResultCool.室内外機器名称 = ""
                     iuResultCool.室内機形名 = ""
@@ -167,9 +165,9 @@ Partial Public Class CalculationActualCapacity
                 iuResultCool.SHC = ConvertValue.ShcFactor(_ts.Document.Properties.FirstRegion, iu.Temperature.WB.Cooling, iu.Temperature.DB.Cooling)
 
                 '暖房時の結果計算を行う
-                If iu(False) IsNot Nothing Then
-                    iuResultHeat.室内外機器名称 = iu(False).ModelName
-                    iuResultHeat.室内機形名 = iu(False).ModelName
+                If iu.Master(False) IsNot Nothing Then
+                    iuResultHeat.室内外機器名称 = iu.Master(False).ModelName
+                    iuResultHeat.室内機形名 = iu.Master(False).ModelName
                 Else
                     iuResultHeat.室内外機器名称 = ""
                     iuResultHeat.室内機形名 = ""
@@ -527,37 +525,37 @@ Partial Public Class CalculationActualCapacity
                             ius = iuorder.ToList
                         End If
                     Else
-                        ius.Add(iu(False))
+                        ius.Add(iu.Master(False))
                     End If
                 Else
-                    ius.Add(iu(False))
+                    ius.Add(iu.Master(False))
                 End If
 
                 'iuXOrderをループ基点とする.
                 For Each iuFim As FixedIndoorUnit In ius
                     ' The indoor unit takes each candidate model in turn. It keeps the one
                     ' that met the load, or else the last one tried.
-                    iu(False) = iuFim
+                    iu.Master(False) = iuFim
                     iuResultCool.IsOverCapacity = False
                     iuResultHeat.IsOverCapacity = False
-                    If iu(False) IsNot Nothing Then
+                    If iu.Master(False) IsNot Nothing Then
                         ' Capability applies the indoor temperature, pipe, fan and altitude
                         ' factors to the catalog rating.
-                        iu.CapabilityCooling = iu(False).CoolCapacity * iuResultCool.室内温度Factor * iuResultCool.配管Factor * iuResultCool.FanFactor * iuResultCool.AltitudeFactor
-                        If iu(False).CoolCapacity * iuResultCool.室内温度Factor <> 0 Then
+                        iu.CapabilityCooling = iu.Master(False).CoolCapacity * iuResultCool.室内温度Factor * iuResultCool.配管Factor * iuResultCool.FanFactor * iuResultCool.AltitudeFactor
+                        If iu.Master(False).CoolCapacity * iuResultCool.室内温度Factor <> 0 Then
                             ' SHF scales the sensible rating by SHC against the
                             ' temperature-corrected cooling rating. For example, sensible 7,
                             ' SHC 1, cooling 10 and factor 1 give 0.7. A zero denominator
                             ' falls back to SHC.
-                            iuResultCool.SHF = iu(False).SenesibleCapacity * iuResultCool.SHC / (iu(False).CoolCapacity * iuResultCool.室内温度Factor)
+                            iuResultCool.SHF = iu.Master(False).SenesibleCapacity * iuResultCool.SHC / (iu.Master(False).CoolCapacity * iuResultCool.室内温度Factor)
                         Else
                             iuResultCool.SHF = iuResultCool.SHC
                         End If
-                        Dim capShF As Decimal = iu(False).CoolCapacity * iuResultCool.室内温度Factor * iuResultCool.SHF
-                        iu.CapabilitySensible = iu(False).CoolCapacity * iuResultCool.室内温度Factor * iuResultCool.配管Factor * iuResultCool.SHF * iuResultCool.FanSensibleFactor * iuResultCool.AltitudeFactor
+                        Dim capShF As Decimal = iu.Master(False).CoolCapacity * iuResultCool.室内温度Factor * iuResultCool.SHF
+                        iu.CapabilitySensible = iu.Master(False).CoolCapacity * iuResultCool.室内温度Factor * iuResultCool.配管Factor * iuResultCool.SHF * iuResultCool.FanSensibleFactor * iuResultCool.AltitudeFactor
 
                         If Not iu.IsCoolingOnly Then
-                            iu.CapabilityHeating = iu(False)(_ts.UseHeatMax) * iuResultHeat.室内温度Factor * iuResultHeat.配管Factor * iuResultHeat.FanFactor * iuResultHeat.AltitudeFactor
+                            iu.CapabilityHeating = iu.Master(False).HeatCapacity(_ts.UseHeatMax) * iuResultHeat.室内温度Factor * iuResultHeat.配管Factor * iuResultHeat.FanFactor * iuResultHeat.AltitudeFactor
                         End If
                     Else
                         iuResultCool.SHF = 0
@@ -569,8 +567,8 @@ Partial Public Class CalculationActualCapacity
                     ' capacity, capped at 1 so the indoor unit never gets more than its
                     ' rating. For example, 9 over 10 gives 0.9 and a corrected cooling of 9,
                     ' while 12 over 10 gives 1 and 10. A zero rating counts as 1.
-                    If iu(False).CoolCapacity <> 0 Then
-                        _resultOuCool.CalcSLC = _resultOuCool.Corrected / iu(False).CoolCapacity
+                    If iu.Master(False).CoolCapacity <> 0 Then
+                        _resultOuCool.CalcSLC = _resultOuCool.Corrected / iu.Master(False).CoolCapacity
                     Else
                         _resultOuCool.CalcSLC = 1.0
                     End If
@@ -580,8 +578,8 @@ Partial Public Class CalculationActualCapacity
                         _resultOuCool.FinalSLC = _resultOuCool.CalcSLC
                     End If
 
-                    If iu(False)(_ts.UseHeatMax) <> 0 Then
-                        _resultOuHeat.CalcSLC = _resultOuHeat.Corrected / iu(False)(_ts.UseHeatMax)
+                    If iu.Master(False).HeatCapacity(_ts.UseHeatMax) <> 0 Then
+                        _resultOuHeat.CalcSLC = _resultOuHeat.Corrected / iu.Master(False).HeatCapacity(_ts.UseHeatMax)
                     Else
                         _resultOuHeat.CalcSLC = 1.0
                     End If
@@ -592,8 +590,8 @@ Partial Public Class CalculationActualCapacity
                         _resultOuHeat.FinalSLC = _resultOuHeat.CalcSLC
                     End If
                     Dim v As Decimal = 0
-                    If iu(False) IsNot Nothing Then
-                        v = iu(False).CoolCapacity * _resultOuCool.FinalSLC
+                    If iu.Master(False) IsNot Nothing Then
+                        v = iu.Master(False).CoolCapacity * _resultOuCool.FinalSLC
                     End If
                     iu.CorrectedCooling = v
                     ' Sensible capacity is not corrected here and is always 0.
@@ -602,8 +600,8 @@ Partial Public Class CalculationActualCapacity
                         iu.CorrectedHeating = 0
                     Else
                         v = 0
-                        If iu(False) IsNot Nothing Then
-                            v = iu(False)(_ts.UseHeatMax) * _resultOuHeat.FinalSLC
+                        If iu.Master(False) IsNot Nothing Then
+                            v = iu.Master(False).HeatCapacity(_ts.UseHeatMax) * _resultOuHeat.FinalSLC
                         End If
                         iu.CorrectedHeating = v
                     End If

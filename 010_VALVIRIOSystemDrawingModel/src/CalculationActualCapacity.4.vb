@@ -1,6 +1,5 @@
 Partial Public Class CalculationActualCapacity
 
-	Private _roomGroups As List(Of RoomGroup)
 
 #Region "Public Method"
 

@@ -49,7 +49,7 @@ Partial Public Class CalculationActualCapacity
         Dim OtPac01 As Decimal = Me.TubingSystem.PacMainTube_1.EquivalentLength
 
         Dim OtPacOU As Decimal : OtPacOU = 0D
-        Dim pac As LargePACunit = Me.TubingSystem.LargePACUnits(LargePACSysPos.System1)
+        Dim pac As TubingSystem.LargePACunit = Me.TubingSystem.LargePACUnits(LargePACSysPos.System1)
 
         ' Adds the longest path from the main tube to an outdoor unit. With two units and two
         ' tubes, the longer tube counts. With three units and four tubes, tube 3 is shared by
@@ -85,7 +85,7 @@ Partial Public Class CalculationActualCapacity
 
             OtPac02 = Me.TubingSystem.PacMainTube_2.EquivalentLength
             OtPacOU = 0D
-            Dim pac2 As LargePACunit = Me.TubingSystem.LargePACUnits(LargePACSysPos.System2)
+            Dim pac2 As TubingSystem.LargePACunit = Me.TubingSystem.LargePACUnits(LargePACSysPos.System2)
             Select Case pac2.Units.Count
                 Case 2
                     If pac2.OuTubes.Count = 2 Then
@@ -123,7 +123,7 @@ Partial Public Class CalculationActualCapacity
             OtPac03 = Me.TubingSystem.PacMainTube_3.EquivalentLength
 
             OtPacOU = 0D
-            Dim pac3 As LargePACunit = Me.TubingSystem.LargePACUnits(LargePACSysPos.System3)
+            Dim pac3 As TubingSystem.LargePACunit = Me.TubingSystem.LargePACUnits(LargePACSysPos.System3)
             Select Case pac3.Units.Count
                 Case 2
                     If pac3.OuTubes.Count = 2 Then
@@ -269,9 +269,9 @@ Partial Public Class CalculationActualCapacity
         End If
 
         resultCool.室内外ユニットNo = iu1.Key
-        If iu1(False) IsNot Nothing Then
-            resultCool.室内外機器名称 = iu1(False).ModelName
-            resultCool.室内機形名 = iu1(False).ModelName
+        If iu1.Master(False) IsNot Nothing Then
+            resultCool.室内外機器名称 = iu1.Master(False).ModelName
+            resultCool.室内機形名 = iu1.Master(False).ModelName
         Else
             resultCool.室内外機器名称 = ""
             resultCool.室内機形名 = ""
@@ -318,9 +318,9 @@ Partial Public Class CalculationActualCapacity
             resultHeat.配管Factor = 1
         End If
 
-        If iu1(False) IsNot Nothing Then
-            resultHeat.室内外機器名称 = iu1(False).ModelName
-            resultHeat.室内機形名 = iu1(False).ModelName
+        If iu1.Master(False) IsNot Nothing Then
+            resultHeat.室内外機器名称 = iu1.Master(False).ModelName
+            resultHeat.室内機形名 = iu1.Master(False).ModelName
         Else
             resultHeat.室内外機器名称 = ""
             resultHeat.室内機形名 = ""
@@ -439,7 +439,7 @@ Partial Public Class CalculationActualCapacity
         Dim totalRateClgActual As Decimal = 0
         Dim totalRateHtgActual As Decimal = 0
 
-        If iu1(False) IsNot Nothing Then
+        If iu1.Master(False) IsNot Nothing Then
 
             Dim _coolResult As calcIUResult = resultCool
             Dim _heatResult As calcIUResult = resultHeat
@@ -447,15 +447,15 @@ Partial Public Class CalculationActualCapacity
             ' Actual capacity is rated × indoor temperature × pipe × fan factor: 28 × 0.95 × 0.9 ×
             ' 1.0 = 23.94. Only iu1 contributes, and a unit with no model adds nothing to either
             ' total.
-            totalRateClgCapacity += iu1(False).CoolCapacity
-            totalRateClgActual += iu1(False).CoolCapacity * _coolResult.室内温度Factor _
+            totalRateClgCapacity += iu1.Master(False).CoolCapacity
+            totalRateClgActual += iu1.Master(False).CoolCapacity * _coolResult.室内温度Factor _
                                         * _coolResult.配管Factor _
                                         * _coolResult.FanFactor
 
             If coolOnly = False Then
                 ' The heating capacity is read from the model through UseHeatMax.
-                totalRateHtgCapacity += iu1(False)(Me.TubingSystem.UseHeatMax)
-                totalRateHtgActual += iu1(False)(Me.TubingSystem.UseHeatMax) * _heatResult.室内温度Factor _
+                totalRateHtgCapacity += iu1.Master(False).HeatCapacity(Me.TubingSystem.UseHeatMax)
+                totalRateHtgActual += iu1.Master(False).HeatCapacity(Me.TubingSystem.UseHeatMax) * _heatResult.室内温度Factor _
                                                * _heatResult.配管Factor _
                                                * _heatResult.FanFactor
             End If

@@ -211,7 +211,7 @@ Partial Public Class CalculationActualCapacity
             factorTempIUHeat = _ts.Document.Properties.AltitudeCoefIndoorHeat
 
             ' This sensible heat factor travels in rCool.SHC into model selection.
-            Dim climZ As Decimal = ST.Common.ACET.Util.ConvertValue.ShcFactor(_ts.Document.Properties.FirstRegion, iu.Temperature.WB.Cooling, iu.Temperature.DB.Cooling)
+            Dim climZ As Decimal = ConvertValue.ShcFactor(_ts.Document.Properties.FirstRegion, iu.Temperature.WB.Cooling, iu.Temperature.DB.Cooling)
 
             Dim rCool As CalculationActualCapacity.calcIUResult = Nothing  ' 冷房時
             Dim rHeat As CalculationActualCapacity.calcIUResult = Nothing  ' 暖房時
@@ -296,9 +296,9 @@ Partial Public Class CalculationActualCapacity
 
             rCool.室内外ユニットNo = iu.Key()
             ' If no model is assigned, the names are empty rather than Nothing.
-            If IsNothing(iu(False)) = False Then
-                rCool.室内外機器名称 = iu(False).ModelName()
-                rCool.室内機形名 = iu(False).ModelName()
+            If IsNothing(iu.Master(False)) = False Then
+                rCool.室内外機器名称 = iu.Master(False).ModelName()
+                rCool.室内機形名 = iu.Master(False).ModelName()
             Else
                 rCool.室内外機器名称 = ""
                 rCool.室内機形名 = ""
@@ -371,9 +371,9 @@ Partial Public Class CalculationActualCapacity
                 rHeat.配管Factor = 1
             End If
 
-            If IsNothing(iu(False)) = False Then
-                rHeat.室内外機器名称 = iu(False).ModelName()
-                rHeat.室内機形名 = iu(False).ModelName()
+            If IsNothing(iu.Master(False)) = False Then
+                rHeat.室内外機器名称 = iu.Master(False).ModelName()
+                rHeat.室内機形名 = iu.Master(False).ModelName()
             Else
                 rHeat.室内外機器名称 = ""
                 rHeat.室内機形名 = ""
@@ -464,12 +464,12 @@ Partial Public Class CalculationActualCapacity
                     Dim sensibleUnitCount As Integer = 0  ' 顕熱能力を持つ室内機の台数
                     Dim heatUnitCount As Integer = 0  ' 暖房能力を持つ室内機の台数
                     For Each i As CalculationActualCapacity.RoomGroup.iuData In g.iuList.Values
-                        If i.iu(False).CoolCapacity() <> 0 Then coolUnitCount += 1
-                        If i.iu(False).SenesibleCapacity() <> 0 Then sensibleUnitCount += 1
-                        If i.iu(False).HeatCapacityMax(tubingSystem.UseHeatMax) <> 0 AndAlso i.iu.IsCoolingOnly = False Then heatUnitCount += 1
+                        If i.iu.Master(False).CoolCapacity() <> 0 Then coolUnitCount += 1
+                        If i.iu.Master(False).SenesibleCapacity() <> 0 Then sensibleUnitCount += 1
+                        If i.iu.Master(False).HeatCapacityMax(tubingSystem.UseHeatMax) <> 0 AndAlso i.iu.IsCoolingOnly = False Then heatUnitCount += 1
                     Next
                     For Each i As CalculationActualCapacity.RoomGroup.iuData In g.iuList.Values
-                        If i.iu(False).CoolCapacity() <> 0 Then
+                        If i.iu.Master(False).CoolCapacity() <> 0 Then
                             If coolUnitCount <> 0 Then
                                 i.RequiredCooling = g.Room.LoadCooling / CDec(coolUnitCount)
                             Else
@@ -478,14 +478,14 @@ Partial Public Class CalculationActualCapacity
                         Else
                             i.RequiredCooling = 0
                         End If
-                        If i.iu(False).SenesibleCapacity() <> 0 Then
+                        If i.iu.Master(False).SenesibleCapacity() <> 0 Then
                             If sensibleUnitCount <> 0 Then
                                 i.RequiredSensible = g.Room.LoadSensible / CDec(sensibleUnitCount)
                             Else
                                 i.RequiredSensible = g.Room.LoadSensible / CDec(g.iuList.Count)
                             End If
                         End If
-                        If i.iu(False).HeatCapacityMax(tubingSystem.UseHeatMax) <> 0 AndAlso i.iu.IsCoolingOnly = False Then
+                        If i.iu.Master(False).HeatCapacityMax(tubingSystem.UseHeatMax) <> 0 AndAlso i.iu.IsCoolingOnly = False Then
                             If heatUnitCount <> 0 Then
                                 i.RequiredHeating = g.Room.LoadHeating / CDec(heatUnitCount)
                             Else
@@ -547,13 +547,13 @@ Partial Public Class CalculationActualCapacity
                             it.RequiredSensible = it.iu.CapabilitySensible
                             it.RequiredHeating = it.iu.CapabilityHeating
                         Else
-                            If it.iu(False).CoolCapacity() <> 0 Then
+                            If it.iu.Master(False).CoolCapacity() <> 0 Then
                                 iuCoolCount += 1
                             End If
-                            If it.iu(False).SenesibleCapacity() <> 0 Then
+                            If it.iu.Master(False).SenesibleCapacity() <> 0 Then
                                 iuSensibleCount += 1
                             End If
-                            If it.iu(False).HeatCapacityMax(tubingSystem.UseHeatMax) <> 0 AndAlso it.iu.IsCoolingOnly = False Then
+                            If it.iu.Master(False).HeatCapacityMax(tubingSystem.UseHeatMax) <> 0 AndAlso it.iu.IsCoolingOnly = False Then
                                 iuHeatCount += 1
                             End If
 
@@ -563,7 +563,7 @@ Partial Public Class CalculationActualCapacity
                     For Each iu As CalculationActualCapacity.RoomGroup.iuData In g.iuList.Values
                         If _ts.IndoorunitAutoSize = True AndAlso iu.iu.ExclideAutoSize = False Then
                             ' 自動サイズの場合は後で計算する
-                            If iu.iu(False).CoolCapacity() <> 0 Then
+                            If iu.iu.Master(False).CoolCapacity() <> 0 Then
                                 If iuCoolCount <> 0 Then
                                     iu.RequiredCooling = requiredCooling / CDec(iuCoolCount)
                                 Else
@@ -572,7 +572,7 @@ Partial Public Class CalculationActualCapacity
                             Else
                                 iu.RequiredCooling = 0
                             End If
-                            If iu.iu(False).SenesibleCapacity() <> 0 Then
+                            If iu.iu.Master(False).SenesibleCapacity() <> 0 Then
                                 If iuSensibleCount <> 0 Then
                                     iu.RequiredSensible = requiredSensible / CDec(iuSensibleCount)
                                 Else
@@ -581,7 +581,7 @@ Partial Public Class CalculationActualCapacity
                             Else
                                 iu.RequiredSensible = 0
                             End If
-                            If iu.iu(False).HeatCapacityMax(tubingSystem.UseHeatMax) <> 0 AndAlso iu.iu.IsCoolingOnly = False Then
+                            If iu.iu.Master(False).HeatCapacityMax(tubingSystem.UseHeatMax) <> 0 AndAlso iu.iu.IsCoolingOnly = False Then
                                 If iuHeatCount <> 0 Then
                                     iu.RequiredHeating = requiredHeating / CDec(iuHeatCount)
                                 Else
@@ -624,19 +624,19 @@ Partial Public Class CalculationActualCapacity
                 If tubingSystem.IndoorunitAutoSize = True AndAlso iu.ExclideAutoSize = False Then
                     ' The multipliers combine fan, temperature, pipe and altitude. Example: 0.95 ×
                     ' 1.05 × 0.9 × 1 ≈ 0.898, with sensible leaving out temperature.
-                    fiuList = FixedIndoorUnits.GetNextMinimumCapacity(_ts.Document.Properties.SecondRegion(), iu(False).Division().Key, CType(_ts.Document.Properties.Cycle(), FixedCapacity.CycleKeys), fixedSystemDivision, isOnlyCoolerdSystem Or iu.IsCoolingOnly, iu.RequiredCooling, iu.RequiredSensible, iu.RequiredHeating,
+                    fiuList = FixedIndoorUnits.GetNextMinimumCapacity(_ts.Document.Properties.SecondRegion(), iu.Master(False).Division().Key, CType(_ts.Document.Properties.Cycle(), CycleKeys), fixedSystemDivision, isOnlyCoolerdSystem Or iu.IsCoolingOnly, iu.RequiredCooling, iu.RequiredSensible, iu.RequiredHeating,
                                                                            rCool.FanFactor * rCool.室内温度Factor * rCool.配管Factor * rCool.AltitudeFactor, rCool.FanSensibleFactor * rCool.配管Factor * rCool.AltitudeFactor, rHeat.FanFactor * rHeat.室内温度Factor * rHeat.配管Factor * rHeat.AltitudeFactor,
                                                                            rCool.SHC, _ts.UseHeatMax, iu.SensibleMargin, iu.CoolingCapasityMargin)
 
                     If fiuList IsNot Nothing AndAlso 0 < fiuList.Count Then
-                        iu(False) = fiuList(0)
+                        iu.Master(False) = fiuList(0)
                         rCool.IsOverCapacity = False
                         rHeat.IsOverCapacity = False
                     Else
 
                         ' When no model covers the load, the largest model is used and flagged as
                         ' over capacity.
-                        iu(False) = FixedIndoorUnits.GetMaxCapacity(_ts.Document.Properties.SecondRegion(), iu(False).Division().Key, CType(_ts.Document.Properties.Cycle(), FixedCapacity.CycleKeys), fixedSystemDivision, _ts.UseHeatMax)
+                        iu.Master(False) = FixedIndoorUnits.GetMaxCapacity(_ts.Document.Properties.SecondRegion(), iu.Master(False).Division().Key, CType(_ts.Document.Properties.Cycle(), CycleKeys), fixedSystemDivision, _ts.UseHeatMax)
                         rCool.IsOverCapacity = True
                         rHeat.IsOverCapacity = True
                         rCool.IsRequiredOverMaxIuCapacity = True
@@ -644,8 +644,8 @@ Partial Public Class CalculationActualCapacity
                     End If
                 Else
                     ' 自動選択でない場合，変更しない．
-                    fiuList = New List(Of FixedIndoorUnit) From {iu(False)}
-                    iu(False) = fiuList(0)
+                    fiuList = New List(Of FixedIndoorUnit) From {iu.Master(False)}
+                    iu.Master(False) = fiuList(0)
                     rCool.IsOverCapacity = False
                     rHeat.IsOverCapacity = False
                 End If
@@ -683,14 +683,14 @@ Partial Public Class CalculationActualCapacity
                             ' Units already marked IsError keep their current model and are not
                             ' re-selected.
                             If tubingSystem.IndoorunitAutoSize = True AndAlso icu.ExclideAutoSize = False AndAlso iu.IsError = False Then
-                                fiu = FixedIndoorUnits.GetSmallestCapacity(_ts.Document.Properties.SecondRegion(), icu(False).Division().Key, CType(_ts.Document.Properties.Cycle(), FixedCapacity.CycleKeys), fixedSystemDivision, isOnlyCoolerdSystem Or icu.IsCoolingOnly, _ts.UseHeatMax())
+                                fiu = FixedIndoorUnits.GetSmallestCapacity(_ts.Document.Properties.SecondRegion(), icu.Master(False).Division().Key, CType(_ts.Document.Properties.Cycle(), CycleKeys), fixedSystemDivision, isOnlyCoolerdSystem Or icu.IsCoolingOnly, _ts.UseHeatMax())
                                 If fiu IsNot Nothing Then
-                                    icu(False) = fiu
+                                    icu.Master(False) = fiu
                                     rCool.IsOverCapacity = False
                                     rHeat.IsOverCapacity = False
                                 Else
 
-                                    icu(False) = FixedIndoorUnits.GetMaxCapacity(_ts.Document.Properties.SecondRegion(), icu(False).Division().Key, CType(_ts.Document.Properties.Cycle(), FixedCapacity.CycleKeys), fixedSystemDivision, _ts.UseHeatMax)
+                                    icu.Master(False) = FixedIndoorUnits.GetMaxCapacity(_ts.Document.Properties.SecondRegion(), icu.Master(False).Division().Key, CType(_ts.Document.Properties.Cycle(), CycleKeys), fixedSystemDivision, _ts.UseHeatMax)
                                     rCool.IsOverCapacity = True
                                     rHeat.IsOverCapacity = True
                                     rCool.IsRequiredOverMaxIuCapacity = True
@@ -729,18 +729,18 @@ Partial Public Class CalculationActualCapacity
                             Dim fiuList As List(Of FixedIndoorUnit) = Nothing
 
                             If tubingSystem.IndoorunitAutoSize = True AndAlso iud.ExclideAutoSize = False AndAlso iu.IsError = False Then
-                                fiuList = FixedIndoorUnits.GetNextMinimumCapacity(_ts.Document.Properties.SecondRegion(), iud(False).Division().Key, CType(_ts.Document.Properties.Cycle(), FixedCapacity.CycleKeys), fixedSystemDivision, isOnlyCoolerdSystem Or iud.IsCoolingOnly, iu.RequiredCooling, iu.RequiredSensible, iu.RequiredHeating,
+                                fiuList = FixedIndoorUnits.GetNextMinimumCapacity(_ts.Document.Properties.SecondRegion(), iud.Master(False).Division().Key, CType(_ts.Document.Properties.Cycle(), CycleKeys), fixedSystemDivision, isOnlyCoolerdSystem Or iud.IsCoolingOnly, iu.RequiredCooling, iu.RequiredSensible, iu.RequiredHeating,
                             rCool.FanFactor * rCool.室内温度Factor * rCool.配管Factor * rCool.AltitudeFactor,
                             rCool.FanSensibleFactor * rCool.配管Factor * rCool.AltitudeFactor,
                             rHeat.FanFactor * rHeat.室内温度Factor * rHeat.配管Factor * rHeat.AltitudeFactor,
                             rCool.SHC, _ts.UseHeatMax, iud.SensibleMargin, iud.CoolingCapasityMargin)
                                 If fiuList IsNot Nothing AndAlso 0 < fiuList.Count Then
-                                    iud(False) = fiuList(0)
+                                    iud.Master(False) = fiuList(0)
 
                                     rCool.IsOverCapacity = False
                                     rHeat.IsOverCapacity = False
                                 Else
-                                    iud(False) = FixedIndoorUnits.GetMaxCapacity(_ts.Document.Properties.SecondRegion(), iud(False).Division().Key, CType(_ts.Document.Properties.Cycle(), FixedCapacity.CycleKeys), fixedSystemDivision, _ts.UseHeatMax)
+                                    iud.Master(False) = FixedIndoorUnits.GetMaxCapacity(_ts.Document.Properties.SecondRegion(), iud.Master(False).Division().Key, CType(_ts.Document.Properties.Cycle(), CycleKeys), fixedSystemDivision, _ts.UseHeatMax)
                                     rCool.IsOverCapacity = True
                                     rHeat.IsOverCapacity = True
                                     rCool.IsRequiredOverMaxIuCapacity = True
@@ -752,8 +752,8 @@ Partial Public Class CalculationActualCapacity
                                 End If
                             Else
                                 ' 自動サイズでない場合，
-                                Dim fiuSelectedList As List(Of FixedIndoorUnit) = New List(Of FixedIndoorUnit) From {iud(False)}
-                                iud(False) = fiuSelectedList(0)
+                                Dim fiuSelectedList As List(Of FixedIndoorUnit) = New List(Of FixedIndoorUnit) From {iud.Master(False)}
+                                iud.Master(False) = fiuSelectedList(0)
                                 rCool.IsOverCapacity = False
                                 rHeat.IsOverCapacity = False
                             End If
@@ -776,10 +776,10 @@ Partial Public Class CalculationActualCapacity
                         For Each iu As CalculationActualCapacity.RoomGroup.iuData In g.iuList.Values
                             Me.CalcIU(iu.iu.Key(), isOnlyCoolerdSystem)
                             ' Each unit counts for no more than its catalog capacity.
-                            coolRes = coolRes + Math.Min(iu.iu.CapabilityCooling, iu.iu(False).CoolCapacity)
-                            sensRes = sensRes + Math.Min(iu.iu.CapabilitySensible, iu.iu(False).SenesibleCapacity)
+                            coolRes = coolRes + Math.Min(iu.iu.CapabilityCooling, iu.iu.Master(False).CoolCapacity)
+                            sensRes = sensRes + Math.Min(iu.iu.CapabilitySensible, iu.iu.Master(False).SenesibleCapacity)
                             If isOnlyCoolerdSystem = False AndAlso iu.iu.IsCoolingOnly = False Then
-                                heatRes = heatRes + Math.Min(iu.iu.CapabilityHeating, iu.iu(False).HeatCapacityMax(_ts.UseHeatMax))
+                                heatRes = heatRes + Math.Min(iu.iu.CapabilityHeating, iu.iu.Master(False).HeatCapacityMax(_ts.UseHeatMax))
                             End If
                         Next
 
@@ -825,15 +825,15 @@ Partial Public Class CalculationActualCapacity
                         Else
                             ' A unit with no capacity of a kind leaves that divisor and gets 0 for
                             ' that kind.
-                            If iu.iu(False).CoolCapacity() = 0 Then
+                            If iu.iu.Master(False).CoolCapacity() = 0 Then
                                 iu.RequiredCooling = 0
                                 iuCoolCount -= 1
                             End If
-                            If iu.iu(False).SenesibleCapacity() = 0 Then
+                            If iu.iu.Master(False).SenesibleCapacity() = 0 Then
                                 iu.RequiredSensible = 0
                                 iuSensibleCount -= 1
                             End If
-                            If iu.iu(False).HeatCapacityMax(_ts.UseHeatMax) = 0 OrElse iu.iu.IsCoolingOnly = True Then
+                            If iu.iu.Master(False).HeatCapacityMax(_ts.UseHeatMax) = 0 OrElse iu.iu.IsCoolingOnly = True Then
                                 iu.RequiredHeating = 0
                                 iuHeatCount -= 1
                             End If

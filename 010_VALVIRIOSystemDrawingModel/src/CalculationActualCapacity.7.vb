@@ -33,22 +33,22 @@ Partial Public Class CalculationActualCapacity
         Dim shc As Decimal = result.SHC
         Dim sh As Decimal = 0
 
-        If Not iu(False) Is Nothing Then
+        If Not iu.Master(False) Is Nothing Then
 
             ' Example: 5.6 × 0.95 × 0.9 × 1 × 1 = 4.788.
-            iu.CapabilityCooling = CDec(iu(False).CoolCapacity * result.室内温度Factor * result.配管Factor * result.FanFactor * result.AltitudeFactor)
+            iu.CapabilityCooling = CDec(iu.Master(False).CoolCapacity * result.室内温度Factor * result.配管Factor * result.FanFactor * result.AltitudeFactor)
 
             ' Guards the division. With zero catalogue cooling or a zero temperature factor,
             ' SHF falls back to SHC.
-            If iu(False).CoolCapacity * result.室内温度Factor <> 0 Then
-                result.SHF = iu(False).SenesibleCapacity * shc / (iu(False).CoolCapacity * result.室内温度Factor)
+            If iu.Master(False).CoolCapacity * result.室内温度Factor <> 0 Then
+                result.SHF = iu.Master(False).SenesibleCapacity * shc / (iu.Master(False).CoolCapacity * result.室内温度Factor)
             Else
                 result.SHF = shc
             End If
 
             'CalcSensibleFactor = True 対応
-            sh = iu(False).CoolCapacity * result.室内温度Factor * result.SHF
-            iu.CapabilitySensible = CDec(iu(False).CoolCapacity * result.室内温度Factor * result.配管Factor * result.SHF * result.FanSensibleFactor * result.AltitudeFactor)
+            sh = iu.Master(False).CoolCapacity * result.室内温度Factor * result.SHF
+            iu.CapabilitySensible = CDec(iu.Master(False).CoolCapacity * result.室内温度Factor * result.配管Factor * result.SHF * result.FanSensibleFactor * result.AltitudeFactor)
 
             ' This overwrites the sensible capacity with a DB/WB table rate applied to
             ' catalogue sensible capacity, defaulting to 1 when no factor is found. Only this
@@ -56,9 +56,9 @@ Partial Public Class CalculationActualCapacity
             If iu.CalcSensibleFactor Then
                 Dim rateSH As Decimal = 0
 
-                If Not FixedActualCapacityCalculations.GetFactor(iu.MasterDivision.SensibleFactor, iu.Temperature.DB.Cooling, rateSH, iu.Temperature.WB.Cooling, Nothing, iu(False).CapacityCode, Nothing) Then rateSH = 1
+                If Not FixedActualCapacityCalculations.GetFactor(iu.MasterDivision.SensibleFactor, iu.Temperature.DB.Cooling, rateSH, iu.Temperature.WB.Cooling, Nothing, iu.Master(False).CapacityCode, Nothing) Then rateSH = 1
 
-                sh = iu(False).SenesibleCapacity * rateSH
+                sh = iu.Master(False).SenesibleCapacity * rateSH
 
                 iu.CapabilitySensible = CDec(sh * result.配管Factor * result.FanSensibleFactor * result.AltitudeFactor)
                 iu.CorrectedSensible = iu.CapabilitySensible
@@ -68,7 +68,7 @@ Partial Public Class CalculationActualCapacity
             ' Heating is set only when neither the call nor the unit is cooling-only.
             ' Otherwise CapabilityHeating is left unchanged.
             If Not (isCoolingOnly) AndAlso Not iu.IsCoolingOnly Then
-                iu.CapabilityHeating = CDec(iu(False)(_ts.UseHeatMax) * resultHeat.室内温度Factor * resultHeat.配管Factor * resultHeat.FanFactor * resultHeat.AltitudeFactor)
+                iu.CapabilityHeating = CDec(iu.Master(False).HeatCapacity(_ts.UseHeatMax) * resultHeat.室内温度Factor * resultHeat.配管Factor * resultHeat.FanFactor * resultHeat.AltitudeFactor)
             End If
         Else
             ' Without a model, every capability is zero and the stored sensible load stays 0.
@@ -286,16 +286,16 @@ Partial Public Class CalculationActualCapacity
         '配管相当長
         For Each iu In ts.IndoorUnits
 
-            If Not iu(False) Is Nothing Then
+            If Not iu.Master(False) Is Nothing Then
                 Dim result = _resultCool_SOLVIMEX(iu.Key.ToString)
                 Dim resultHeat = _resultHeat_SOLVIMEX(iu.Key.ToString)
 
-                coolCap += iu(False).CoolCapacity
-                coolCapH += iu(False).CoolCapacity * result.室内温度Factor * result.配管Factor * result.FanFactor
+                coolCap += iu.Master(False).CoolCapacity
+                coolCapH += iu.Master(False).CoolCapacity * result.室内温度Factor * result.配管Factor * result.FanFactor
 
                 If Not (Me.TubingSystem.GetTypicalFixedOutdoorUnit.IsCoolingOnly OrElse iu.IsCoolingOnly) Then
-                    heatCap += iu(False)(Me.TubingSystem.UseHeatMax)
-                    heatCapH += iu(False)(Me.TubingSystem.UseHeatMax) * resultHeat.室内温度Factor * resultHeat.配管Factor * resultHeat.FanFactor
+                    heatCap += iu.Master(False).HeatCapacity(Me.TubingSystem.UseHeatMax)
+                    heatCapH += iu.Master(False).HeatCapacity(Me.TubingSystem.UseHeatMax) * resultHeat.室内温度Factor * resultHeat.配管Factor * resultHeat.FanFactor
                 End If
             End If
 
@@ -305,7 +305,7 @@ Partial Public Class CalculationActualCapacity
         ' cooling factors.
         For Each rs In _resultCool_SOLVIMEX.Values
 
-            If rs.iu(False) IsNot Nothing AndAlso rs.iu(False).CoolCapacity <> 0 Then
+            If rs.iu.Master(False) IsNot Nothing AndAlso rs.iu.Master(False).CoolCapacity <> 0 Then
                 If rs.iu.DxCorrect_Cool AndAlso
                 _resultOuCool.IT_Factor > rs.室内温度Factor Then
 
@@ -384,7 +384,7 @@ Partial Public Class CalculationActualCapacity
             For Each rs In _resultHeat_SOLVIMEX.Values
                 ' Cooling-only indoor units still count here when they have a positive heating
                 ' capacity.
-                If Not rs.iu.IsCoolingOnly OrElse 0 < rs.iu(False)(Me.TubingSystem.UseHeatMax) Then
+                If Not rs.iu.IsCoolingOnly OrElse 0 < rs.iu.Master(False).HeatCapacity(Me.TubingSystem.UseHeatMax) Then
 
                     If rs.iu.DxCorrect_Heat AndAlso
                         _resultOuHeat.IT_Factor > rs.室内温度Factor Then

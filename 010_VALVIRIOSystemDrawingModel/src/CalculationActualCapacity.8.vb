@@ -37,14 +37,14 @@ Partial Public Class CalculationActualCapacity
             Dim exUnitCap_Cool As Decimal = 0D      'EX．室内機容量合計(Cool,A値) 
             Dim exUnitCap_Heat As Decimal = 0D      'EX．室内機容量合計(Heat,A値) 
 
-            If calcCool.iu(False) IsNot Nothing Then
+            If calcCool.iu.Master(False) IsNot Nothing Then
                 '台数制御についての変更に区変更
                 If Not Me.TubingSystem.IsUseMaximumBuildingDiversity Then
-                    exUnitCap_Cool = calcCool.iu(False).CoolCapacity * _resultOuCool.FinalSLC
+                    exUnitCap_Cool = calcCool.iu.Master(False).CoolCapacity * _resultOuCool.FinalSLC
                 Else
                     ' Example: CoolCapacity 5.6 with temperature 1, pipe 0.95, fan 0.9 and
                     ' FinalSLC 1.0 gives 5.6 * 0.855 = 4.788.
-                    exUnitCap_Cool = (calcCool.iu(False).CoolCapacity * calcCool.室内温度Factor * calcCool.配管Factor * calcCool.FanFactor) * _resultOuCool.FinalSLC
+                    exUnitCap_Cool = (calcCool.iu.Master(False).CoolCapacity * calcCool.室内温度Factor * calcCool.配管Factor * calcCool.FanFactor) * _resultOuCool.FinalSLC
                 End If
             End If
 
@@ -92,15 +92,15 @@ Partial Public Class CalculationActualCapacity
 
             '室外機のみの処理ではない                       かつ   室内機が冷房専用ではない
             If Not IsOuCoolingOnly AndAlso calcCool.iu.IsCoolingOnly = False Then
-                If calcCool.iu(False) IsNot Nothing Then
+                If calcCool.iu.Master(False) IsNot Nothing Then
                     '台数制御についての変更に区変更
                     If Not Me.TubingSystem.IsUseMaximumBuildingDiversity Then
-                        exUnitCap_Heat = calcCool.iu(False)(Me.TubingSystem.UseHeatMax) * _resultOuHeat.FinalSLC
+                        exUnitCap_Heat = calcCool.iu.Master(False).HeatCapacity(Me.TubingSystem.UseHeatMax) * _resultOuHeat.FinalSLC
                     Else
                         ' Throws if no heat entry exists for this key. CalcIndoorUnitLC adds a
                         ' cool and a heat entry for every indoor unit under the same key.
                         Dim calcHeat As calcIUResult = _resultHeat_SOLVIMEX(calcCool.iu.Key.ToString)
-                        exUnitCap_Heat = (calcCool.iu(False)(Me.TubingSystem.UseHeatMax) * calcHeat.室内温度Factor * calcHeat.配管Factor * calcHeat.FanFactor) * _resultOuHeat.FinalSLC
+                        exUnitCap_Heat = (calcCool.iu.Master(False).HeatCapacity(Me.TubingSystem.UseHeatMax) * calcHeat.室内温度Factor * calcHeat.配管Factor * calcHeat.FanFactor) * _resultOuHeat.FinalSLC
                     End If
                 End If
                 'IU能力補正(Heat)
@@ -166,13 +166,13 @@ Partial Public Class CalculationActualCapacity
             Dim iuActualHeatA As Decimal = 0D
 
             For Each d As RoomGroup.iuData In rg.iuList.Values
-                If d.iu(False) IsNot Nothing Then
-                    iuActualCoolA += d.iu(False).CoolCapacity
-                    iuActualSensibleA += d.iu(False).SenesibleCapacity
+                If d.iu.Master(False) IsNot Nothing Then
+                    iuActualCoolA += d.iu.Master(False).CoolCapacity
+                    iuActualSensibleA += d.iu.Master(False).SenesibleCapacity
                     ' Heating sums stay zero when cooling-only, and the heating checks below are
                     ' skipped then.
                     If Not isOuCoolingOnly Then
-                        iuActualHeatA += d.iu(False)(Me.TubingSystem.UseHeatMax)
+                        iuActualHeatA += d.iu.Master(False).HeatCapacity(Me.TubingSystem.UseHeatMax)
                     End If
                 End If
                 iuCapCool += d.iu.CapabilityCooling
@@ -417,9 +417,9 @@ Partial Public Class CalculationActualCapacity
             End If
 
             result_cool.室内外ユニットNo = iu.Key
-            If iu(False) IsNot Nothing Then
-                result_cool.室内外機器名称 = iu(False).ModelName
-                result_cool.室内機形名 = iu(False).ModelName
+            If iu.Master(False) IsNot Nothing Then
+                result_cool.室内外機器名称 = iu.Master(False).ModelName
+                result_cool.室内機形名 = iu.Master(False).ModelName
             Else
                 result_cool.室内外機器名称 = ""
                 result_cool.室内機形名 = ""
@@ -465,9 +465,9 @@ Partial Public Class CalculationActualCapacity
                 result_heat.配管Factor = (M_OU容量補正G * (100D + Me.TubingSystem.LiftIUHeatSpecialFactor)) / 100D
             End If
 
-            If iu(False) IsNot Nothing Then
-                result_heat.室内外機器名称 = iu(False).ModelName
-                result_heat.室内機形名 = iu(False).ModelName
+            If iu.Master(False) IsNot Nothing Then
+                result_heat.室内外機器名称 = iu.Master(False).ModelName
+                result_heat.室内機形名 = iu.Master(False).ModelName
             Else
                 result_heat.室内外機器名称 = ""
                 result_heat.室内機形名 = ""

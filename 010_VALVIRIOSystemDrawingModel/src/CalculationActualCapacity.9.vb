@@ -97,9 +97,9 @@ Partial Public Class CalculationActualCapacity
 
             r.室内外ユニットNo = iu.Key
 
-            If iu(False) IsNot Nothing Then
-                r.室内外機器名称 = iu(False).ModelName
-                r.室内機形名 = iu(False).ModelName
+            If iu.Master(False) IsNot Nothing Then
+                r.室内外機器名称 = iu.Master(False).ModelName
+                r.室内機形名 = iu.Master(False).ModelName
             Else
                 r.室内外機器名称 = ""
                 r.室内機形名 = ""
@@ -143,9 +143,9 @@ Partial Public Class CalculationActualCapacity
                 rh.配管Factor = fact3 * (100 + TubingSystem.LiftIUHeatSpecialFactor) / 100
             End If
 
-            If iu(False) IsNot Nothing Then
-                rh.室内外機器名称 = iu(False).ModelName
-                rh.室内機形名 = iu(False).ModelName
+            If iu.Master(False) IsNot Nothing Then
+                rh.室内外機器名称 = iu.Master(False).ModelName
+                rh.室内機形名 = iu.Master(False).ModelName
             Else
                 rh.室内外機器名称 = ""
                 rh.室内機形名 = ""
@@ -325,8 +325,8 @@ Partial Public Class CalculationActualCapacity
         Dim reqHeat As Decimal = 0
         Dim rooms As New List(Of Room)
         For Each iu In _ts.IndoorUnits
-            If iu(False) IsNot Nothing Then
-                iuCapacityCode += iu(False).CapacityCode
+            If iu.Master(False) IsNot Nothing Then
+                iuCapacityCode += iu.Master(False).CapacityCode
             End If
             If iu.Room Is Nothing Then
                 reqCool += iu.RequiredCooling
@@ -473,13 +473,13 @@ Partial Public Class CalculationActualCapacity
         ' FactF are left as passed in.
         Dim res = False
         If Not fou Is Nothing AndAlso Not iu Is Nothing AndAlso
-            iu.IsAllFreshAir_Utype(True) AndAlso iu(False) IsNot Nothing Then
+            iu.IsAllFreshAir_Utype(True) AndAlso iu.Master(False) IsNot Nothing Then
 
             ' FactA is the cooling factor from FormulaL at the unit's cooling dry and wet bulb. It
             ' falls back to 1 when the formula gives no result.
             If Not GetFactor(fou.FormulaL, iu.Temperature.DB.Cooling, FactA,
                              iu.Temperature.WB.Cooling, Nothing,
-                             iu(False).CapacityCode, Nothing) Then
+                             iu.Master(False).CapacityCode, Nothing) Then
                 FactA = 1
             End If
 
@@ -487,7 +487,7 @@ Partial Public Class CalculationActualCapacity
             ' back to 1 when the formula gives no result.
             If Not GetFactor(fou.FormulaM, 0, FactF,
                              iu.Temperature.DB.Heating, Nothing,
-                             iu(False).CapacityCode, Nothing) Then
+                             iu.Master(False).CapacityCode, Nothing) Then
                 FactF = 1
             End If
 
@@ -515,18 +515,18 @@ Partial Public Class CalculationActualCapacity
 
         ' Applies only to models with SpecialActionKey 16. The factors fall back to 1 the same way
         ' as for all-fresh units.
-        If Not fou Is Nothing AndAlso Not iu Is Nothing AndAlso iu(False) IsNot Nothing AndAlso
-            iu(False).SpecialActionKey = 16 Then
+        If Not fou Is Nothing AndAlso Not iu Is Nothing AndAlso iu.Master(False) IsNot Nothing AndAlso
+            iu.Master(False).SpecialActionKey = 16 Then
 
             If Not GetFactor(fou.FormulaL, iu.Temperature.DB.Cooling, FactA,
                              iu.Temperature.WB.Cooling, Nothing,
-                             iu(False).CapacityCode, Nothing) Then
+                             iu.Master(False).CapacityCode, Nothing) Then
                 FactA = 1
             End If
 
             If Not GetFactor(fou.FormulaM, 0, FactF,
                              iu.Temperature.DB.Heating, Nothing,
-                             iu(False).CapacityCode, Nothing) Then
+                             iu.Master(False).CapacityCode, Nothing) Then
                 FactF = 1
             End If
 

@@ -13,9 +13,6 @@ Partial Public Class CalculationActualCapacity
 
 #Region "内部変数"
 
-    Private _ts As TubingSystem = Nothing
-    Private _resultCool_SOLVIMEX As Dictionary(Of String, calcIUResult)
-    Private _resultHeat_SOLVIMEX As Dictionary(Of String, calcIUResult)
     Private _resultOuCool As calcOUResult = New calcOUResult
     Private _resultOuHeat As calcOUResult = New calcOUResult
     ''' <summary>
@@ -28,12 +25,7 @@ Partial Public Class CalculationActualCapacity
     ''' written back, so the unit at position 0 keeps its own height.
     ''' </summary>
     Private _ouElevations(5) As Decimal
-    Private _isBusy As Boolean = False
-    Private _calcSoftening As Boolean = False
-    Private _calcLogic2023 As Boolean = False
     Private _ahu1on1 As Boolean = False
-    Private _correctIuCapa As Boolean = False
-    Private _isRequiredOverMaxIuCapacity As Boolean
     Private _roomGroups As List(Of RoomGroup) = New List(Of RoomGroup)
 
 #End Region

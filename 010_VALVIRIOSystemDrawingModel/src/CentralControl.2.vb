@@ -493,7 +493,7 @@ Partial Public Class CentralControl
 
     Public Sub ThumbnailImageGroupReset(ByVal activeActionShapes As SdoShapeCollection)
         For Each shape As Belnedex.DrawingObjects.SdoShape In activeActionShapes
-            If shape.ShapeType = Belnedex.DrawingObjects.SdoShapeTypes.GraphicImage Then
+            If shape.ShapeType = Belnedex.DrawingObjects.SdoShapeTypes.イメージ Then
                 Dim thmbnailIMage As ThumbnailImage = Me._thumbnailGroups.FindThumbnailImage(shape)
                 If Not thmbnailIMage Is Nothing Then
                     Dim groupKey As Integer = thmbnailIMage.group.Key
@@ -545,7 +545,7 @@ Partial Public Class CentralControl
             Dim shape As Belnedex.DrawingObjects.SdoShape = e.ShapeList(i)
 
             Select Case shape.ShapeType
-                Case Belnedex.DrawingObjects.SdoShapeTypes.GraphicImage
+                Case Belnedex.DrawingObjects.SdoShapeTypes.イメージ
                     'イメージシェイプが管理コントローラーだった場合
 
                     If shape.LayerKey = 12 Then

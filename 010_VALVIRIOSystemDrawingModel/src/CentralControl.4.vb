@@ -431,7 +431,7 @@ Partial Public Class CentralControl
                             Case TypeOf targetSuborAddress Is IndoorUnit
                                 Dim idu As IndoorUnit = CType(targetSuborAddress, IndoorUnit)
                                 unitTypName = idu.TubingSystem.DisplayText
-                                unitMdlName = idu(False).ModelName
+                                unitMdlName = idu.Master(False).ModelName
                             Case TypeOf targetSuborAddress Is LeakDetectorIF
                                 Dim ledecDevice As LeakDetectorIF = CType(targetSuborAddress, LeakDetectorIF)
                                 unitTypName = ledecDevice.TubingSystem.DisplayText

@@ -172,7 +172,7 @@ Partial Public Class CentralControl
 
 	End Function
 
-	Public Shared Function GetAllControllerData(ByVal document As Belnedex.CadDrawing.Document) As List(Of FixedCentralController)
+	Public Shared Function GetAllControllerData(ByVal document As Document) As List(Of FixedCentralController)
 		Dim res As List(Of FixedCentralController) = New List(Of FixedCentralController)
 		If _instance Is Nothing Then Return res
 		If _instance._thumbnailGroups Is Nothing Then Return res
@@ -185,7 +185,7 @@ Partial Public Class CentralControl
 		Return res
 	End Function
 
-	Public Shared Function GetReportAddressData(ByVal document As Belnedex.CadDrawing.Document) As List(Of ReportAddressData)
+	Public Shared Function GetReportAddressData(ByVal document As Document) As List(Of ReportAddressData)
 		' 端末数
 		Dim res As List(Of ReportAddressData) = New List(Of ReportAddressData)()
 		If _instance Is Nothing Then Return res
@@ -269,7 +269,7 @@ Partial Public Class CentralControl
 
 	End Function
 
-	Public Shared Function GetReportControllerData(ByVal document As Belnedex.CadDrawing.Document) As List(Of FixedCentralController)
+	Public Shared Function GetReportControllerData(ByVal document As Document) As List(Of FixedCentralController)
 		Dim res As List(Of FixedCentralController) = New List(Of FixedCentralController)
 
 		If _instance Is Nothing Then Return res
@@ -284,7 +284,7 @@ Partial Public Class CentralControl
 		Return res
 	End Function
 
-	Public Shared Function GetQuotationControllers(ByVal document As Belnedex.CadDrawing.Document) As SortedList(Of Integer, CentralControllerImage)
+	Public Shared Function GetQuotationControllers(ByVal document As Document) As SortedList(Of Integer, CentralControllerImage)
 
 		Dim res As SortedList(Of Integer, CentralControllerImage) = New SortedList(Of Integer, CentralControllerImage)
 

@@ -347,7 +347,7 @@ Partial Public Class CentralControl
                 line.InterfaceNo = interfaceAddress
                 line.SystemName = ts.SystemName
                 line.OutdoorUnitCombinationModelName = outerUnitName
-                line.IndoorUnitModelName = item(False).ModelName
+                line.IndoorUnitModelName = item.Master(False).ModelName
                 line.SystemAddress = outerUnit.Address.SystemAddress
                 line.IndoorUnitAddress = item.Address.IndoorUnitAddress
                 line.GroupAddress = CInt(item.GroupControl).ToString

@@ -204,7 +204,7 @@ Partial Public Class CentralControllerImages
             Dim tp As ObjectTypeKeys
             For Each s In e.ShapeList
                 Select Case s.ShapeType
-                    Case SdoShapeTypes.Image
+                    Case SdoShapeTypes.イメージ
                         tp = GetObjectType(s.Tag)
                         Select Case tp
                             Case ObjectTypeKeys.ブリッジコントローラ, ObjectTypeKeys.コントローラ, ObjectTypeKeys.スケジュールタイマー, ObjectTypeKeys.マルチコントローラ

@@ -293,7 +293,7 @@ Partial Public Class CentralControllerImages
         For Each shp In _tubingSystem.SdoPage.Shapes
             ' Set after all wires exist, so only polylines drawn above get the custom draw
             ' routine.
-            If shp.ShapeType = SdoShapeTypes.Polyline AndAlso shp.LayerKey = DefaultLayer.CentralControl Then
+            If shp.ShapeType = SdoShapeTypes.ポリライン AndAlso shp.LayerKey = DefaultLayer.CentralControl Then
                 shp.DrawShape = AddressOf CentralControlLineShape
             End If
         Next

@@ -314,7 +314,7 @@ Partial Public Class CentralControllerImages
         sdoLine.Vertexes.Clear()
         sdoLine.Vertexes = Vertexes
         'VertexCornerType
-        sdoLine.VertexCornerType = SdoVertexCornerTypes.scLine
+        sdoLine.VertexCornerType = SdoVertexCornerTypes.角
         'LineWidth
         sdoLine.LineWidth = 8.0!
         'LinePrintWidth初期化

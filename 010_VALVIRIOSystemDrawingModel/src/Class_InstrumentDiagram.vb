@@ -12,7 +12,7 @@
     Public Property FontHeight As Single = 10
     Public Property ForeColor As Color = Color.Black
     Public Property BackColor As Color = Color.White
-    Public Property TextAlign As Belnedex.DrawingObjects.SdoTextHAlignTypes = Belnedex.DrawingObjects.SdoTextHAlignTypes.shaLeft
+    Public Property TextAlign As Belnedex.DrawingObjects.SdoTextHAlignTypes = Belnedex.DrawingObjects.SdoTextHAlignTypes.左揃え
     Public Property ViewFrame As Boolean = False
     ''' <summary>キーの名称文字列を返却</summary>
     Public ReadOnly Property Text As String

@@ -8,7 +8,7 @@ Public Class DebugCadDataExportWindow
 
     Private _sdoActivePage As SdoPage = Nothing
     ''' <summary>編集対象のシステム</summary>
-    Private _systemItem As ARTC.TubingSystem = Nothing
+    Private _systemItem As TubingSystem = Nothing
     ''' <summary>編集対象のページ(ベースグラフから呼び出された場合)</summary>
     Private _page As Belnedex.DrawingObjects.SdoPage = Nothing
 

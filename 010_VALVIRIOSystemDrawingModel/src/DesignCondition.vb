@@ -1,8 +1,8 @@
 Public Class DesignCondition
 
-    Inherits CountKeyObjectItemBase(Of Model.DesignConditions, Model.DesignCondition)
+    Inherits CountKeyObjectItemBase(Of DesignConditions, Model.DesignCondition)
 
-    Sub New(ByVal ownerCollection As Model.DesignConditions, ByVal key As Integer)
+    Sub New(ByVal ownerCollection As DesignConditions, ByVal key As Integer)
 
 
         MyBase.New(ownerCollection, key)

@@ -5,6 +5,8 @@ Public Class DialogBaseBase : Inherits MultiLanguageUtility.BaseForm
 
     Protected _idlgArgs As IDialogArgs = Nothing
     Protected _adoc As Document = Nothing
+    ''' <summary>The document the property dialogs work on; shared by every dialog.</summary>
+    Public Shared CurrentDocument As Document = Nothing
 
     Protected _colorDesigned As Boolean = False
 

@@ -22,7 +22,7 @@ Public Class DocumentProperties
     Protected _fanSpeedCoef As FanSpeedcoefficient
     Public Event BuildUseTypeChanged As EventHandler
     Public Property QuotationData As QuotationData = Nothing
-    Protected _cycle As CycleKeys = VALVIRIO.SystemDrawing.CycleKeys.none
+    Protected _cycle As CycleKeys = CycleKeys.none
     Private _documentFirtsRegion As GlobalModule.FirstRegionKeys = GlobalModule.FirstRegionKeys.None
     ''' <summary>
     ''' -1 is the unset marker checked by LimitDensity and LimitDensityR32.
@@ -93,8 +93,8 @@ Public Class DocumentProperties
         Get
             ' none means unset. The first read takes AppConfig.DefaultFrequency and stores it
             ' in the field, so AppendXml always writes the resolved value.
-            If _cycle = VALVIRIO.SystemDrawing.CycleKeys.none Then
-                _cycle = CType(_document.AppConfig.DefaultFrequency, VALVIRIO.SystemDrawing.CycleKeys)
+            If _cycle = CycleKeys.none Then
+                _cycle = CType(_document.AppConfig.DefaultFrequency, CycleKeys)
             End If
             Return _cycle
         End Get

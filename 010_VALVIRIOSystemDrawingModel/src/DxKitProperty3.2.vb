@@ -222,7 +222,7 @@ Partial Public Class DxKitProperty3
         End If
 
         'この先ダイアログに関係しないコントロールの設定
-        Me.Text = _languageUty.GetString(Me.Tag.ToString()) & " - " & _dxKit(False).ModelName
+        Me.Text = _languageUty.GetString(Me.Tag.ToString()) & " - " & _dxKit.Master(False).ModelName
         _okBtn.Text = _languageUty.GetString(_okBtn.Tag.ToString())
         _cancelBtn.Text = _languageUty.GetString(_cancelBtn.Tag.ToString())
 

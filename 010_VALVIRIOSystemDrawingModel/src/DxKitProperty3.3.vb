@@ -72,7 +72,7 @@ Partial Public Class DxKitProperty3
         Dim imgFS As Image = _document.ImageManager.GetImage("singlefs_dxdetail")
 
         Dim imgRoot As Image
-        imgRoot = _document.ImageManager.GetImage(_dxKit(False).ImageName)
+        imgRoot = _document.ImageManager.GetImage(_dxKit.Master(False).ImageName)
 
         ' The root image is drawn 110 high with its width kept in proportion. A 220x110 image
         ' gives a rate of 2 and a width of 220.
@@ -651,7 +651,7 @@ Partial Public Class DxKitProperty3
 
         '描画イメージの作成
         Dim imgRoot As Image
-        imgRoot = _document.ImageManager.GetImage(_dxKit(False).ImageName)
+        imgRoot = _document.ImageManager.GetImage(_dxKit.Master(False).ImageName)
 
         Dim imgTCCReducer As Image = My.Resources.Reducer
         ' Rotated so that the reducer lies along the horizontal inner lines. It is drawn as 24x13.

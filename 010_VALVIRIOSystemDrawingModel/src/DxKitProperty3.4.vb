@@ -74,7 +74,7 @@ Partial Public Class DxKitProperty3
             btnTemp.Visible = False
             btnTemp.Tag = Nothing
         Next
-        Dim imgDX As Image = _document.ImageManager.GetImage(_dxKit(False).ImageName)
+        Dim imgDX As Image = _document.ImageManager.GetImage(_dxKit.Master(False).ImageName)
         Dim imgReducer As Image = My.Resources.Reducer
         ' RotateFlip turns the bitmap in place by a quarter turn. The reducer is then drawn at
         ' 24 wide by 13 high.
@@ -384,7 +384,7 @@ Partial Public Class DxKitProperty3
         ' Read up front. At the end it decides whether the fittings are drawn at all.
         Dim TCCBranches As List(Of FixedBranch) = getTCCBranches()
 
-        Dim imgDX As Image = _document.ImageManager.GetImage(_dxKit(False).ImageName)
+        Dim imgDX As Image = _document.ImageManager.GetImage(_dxKit.Master(False).ImageName)
         Dim imgReducer As Image = My.Resources.Reducer
         imgReducer.RotateFlip(RotateFlipType.Rotate90FlipNone)
         Dim dxaspect As Double = imgDX.Width / imgDX.Height

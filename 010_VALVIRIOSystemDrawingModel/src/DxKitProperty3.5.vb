@@ -77,7 +77,7 @@ Partial Public Class DxKitProperty3
         Dim outConnectPoints As New List(Of Point)
 
         'Init parameters
-        Dim DxKitImage As Image = _document.ImageManager.GetImage(_dxKit(False).ImageName)
+        Dim DxKitImage As Image = _document.ImageManager.GetImage(_dxKit.Master(False).ImageName)
         Dim image45ElbowTypeDown As Image = My.Resources.Reducer
         image45ElbowTypeDown.RotateFlip(RotateFlipType.Rotate90FlipNone)
         ' Kits are drawn 110 high, so this ratio keeps the image aspect. A 220x110 image gives

@@ -65,7 +65,7 @@ Partial Public Class DxKitProperty3
         ' way to the liquid one.
         gasReducerImage.RotateFlip(RotateFlipType.Rotate180FlipNone)
 
-        Dim dxImg = _document.ImageManager.GetImage(_dxKit(False).ImageName)
+        Dim dxImg = _document.ImageManager.GetImage(_dxKit.Master(False).ImageName)
 
         Dim dxImgRatio As Double = CDbl(dxImg.Width) / CDbl(dxImg.Height)
         ' The coil image is drawn 110 high, and its width keeps the image's aspect. For example, a

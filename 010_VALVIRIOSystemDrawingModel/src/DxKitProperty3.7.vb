@@ -55,7 +55,7 @@ Partial Public Class DxKitProperty3
         imageReductingL.RotateFlip(RotateFlipType.RotateNoneFlipX)
 
         'DX
-        Dim img As Image = Me._document.ImageManager.GetImage(Me._dxKit(False).ImageName)
+        Dim img As Image = Me._document.ImageManager.GetImage(Me._dxKit.Master(False).ImageName)
         ' This is the drawn width of a DX image scaled to 110 high, keeping its aspect ratio. For
         ' example, a 200x220 image gives CInt(200/220*110) = 100.
         Dim branchSpan As Integer = CInt(img.Width / img.Height * 110)

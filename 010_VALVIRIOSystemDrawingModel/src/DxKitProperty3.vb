@@ -97,7 +97,7 @@ Partial Public Class DxKitProperty3
         Me.StartPosition = FormStartPosition.CenterScreen
 
         Me._dxKit = dxKit
-        Me._dxDetail = FixedDatas.DXKit_Details.GetItem(Me._dxKit(False).Key)
+        Me._dxDetail = FixedDatas.DXKit_Details.GetItem(Me._dxKit.Master(False).Key)
         If Me._dxDetail Is Nothing Then
             Return
         End If

@@ -359,15 +359,15 @@ Public Class EseerScopDialog
 
     Private Sub _defaultValuesButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _defaultValuesButton.Click
 
-        _eer100TextBox.Text = FixedDatas.DefaultValues(E_DEFVAL_NUM.EER_FOU_A_VAL).Value
-        _eer75TextBox.Text = FixedDatas.DefaultValues(E_DEFVAL_NUM.EER_FOU_B_VAL).Value
-        _eer50TextBox.Text = FixedDatas.DefaultValues(E_DEFVAL_NUM.EER_FOU_C_VAL).Value
-        _eer25TextBox.Text = FixedDatas.DefaultValues(E_DEFVAL_NUM.EER_FOU_D_VAL).Value
+        _eer100TextBox.Text = FixedDatas.DefaultValues(DefaultValueKeys.AppliedEER_A).Value
+        _eer75TextBox.Text = FixedDatas.DefaultValues(DefaultValueKeys.AppliedEER_B).Value
+        _eer50TextBox.Text = FixedDatas.DefaultValues(DefaultValueKeys.AppliedEER_C).Value
+        _eer25TextBox.Text = FixedDatas.DefaultValues(DefaultValueKeys.AppliedEER_D).Value
 
-        _cop100TextBox.Text = FixedDatas.DefaultValues(E_DEFVAL_NUM.COP_FOU_A_VAL).Value
-        _cop75TextBox.Text = FixedDatas.DefaultValues(E_DEFVAL_NUM.COP_FOU_B_VAL).Value
-        _cop50TextBox.Text = FixedDatas.DefaultValues(E_DEFVAL_NUM.COP_FOU_C_VAL).Value
-        _cop25TextBox.Text = FixedDatas.DefaultValues(E_DEFVAL_NUM.COP_FOU_D_VAL).Value
+        _cop100TextBox.Text = FixedDatas.DefaultValues(DefaultValueKeys.AppliedCOP_A).Value
+        _cop75TextBox.Text = FixedDatas.DefaultValues(DefaultValueKeys.AppliedCOP_B).Value
+        _cop50TextBox.Text = FixedDatas.DefaultValues(DefaultValueKeys.AppliedCOP_C).Value
+        _cop25TextBox.Text = FixedDatas.DefaultValues(DefaultValueKeys.AppliedCOP_D).Value
 
         _recalculatButton_Click(Nothing, Nothing)
 
@@ -418,16 +418,16 @@ Public Class EseerScopDialog
                     Dim data As ESEER_SCOP_DATA = _tsList(ts)
 
                     If data.eerSumErr Then
-                        data.eerA = FixedDatas.DefaultValues(E_DEFVAL_NUM.EER_FOU_A_VAL).Value
-                        data.eerB = FixedDatas.DefaultValues(E_DEFVAL_NUM.EER_FOU_B_VAL).Value
-                        data.eerC = FixedDatas.DefaultValues(E_DEFVAL_NUM.EER_FOU_C_VAL).Value
-                        data.eerD = FixedDatas.DefaultValues(E_DEFVAL_NUM.EER_FOU_D_VAL).Value
+                        data.eerA = FixedDatas.DefaultValues(DefaultValueKeys.AppliedEER_A).Value
+                        data.eerB = FixedDatas.DefaultValues(DefaultValueKeys.AppliedEER_B).Value
+                        data.eerC = FixedDatas.DefaultValues(DefaultValueKeys.AppliedEER_C).Value
+                        data.eerD = FixedDatas.DefaultValues(DefaultValueKeys.AppliedEER_D).Value
                     End If
                     If data.copSumErr Then
-                        data.copA = FixedDatas.DefaultValues(E_DEFVAL_NUM.COP_FOU_A_VAL).Value
-                        data.copB = FixedDatas.DefaultValues(E_DEFVAL_NUM.COP_FOU_B_VAL).Value
-                        data.copC = FixedDatas.DefaultValues(E_DEFVAL_NUM.COP_FOU_C_VAL).Value
-                        data.copD = FixedDatas.DefaultValues(E_DEFVAL_NUM.COP_FOU_D_VAL).Value
+                        data.copA = FixedDatas.DefaultValues(DefaultValueKeys.AppliedCOP_A).Value
+                        data.copB = FixedDatas.DefaultValues(DefaultValueKeys.AppliedCOP_B).Value
+                        data.copC = FixedDatas.DefaultValues(DefaultValueKeys.AppliedCOP_C).Value
+                        data.copD = FixedDatas.DefaultValues(DefaultValueKeys.AppliedCOP_D).Value
                     End If
                     _tsList(ts) = data
 

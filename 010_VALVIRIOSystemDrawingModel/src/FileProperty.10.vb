@@ -80,30 +80,30 @@ Partial Public Class FileProperty
                         ' Decimal.TryParse leaves 0 when the cell does not parse, so a blank
                         ' or non-numeric cell is saved as 0 converted from the display unit.
                         Decimal.TryParse(.Item(i, RoomCols.DB), oldRoomCoolingTempMin)
-                        room.CoolDB = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, oldRoomCoolingTempMin)
+                        room.CoolDB = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, oldRoomCoolingTempMin)
                         oldRoomCoolingTempMin = 0
                         Decimal.TryParse(.Item(i, RoomCols.WB), oldRoomCoolingTempMin)
-                        room.CoolWB = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, oldRoomCoolingTempMin)
+                        room.CoolWB = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, oldRoomCoolingTempMin)
                         oldRoomCoolingTempMin = 0
                         Decimal.TryParse(.Item(i, RoomCols.RH), oldRoomCoolingTempMin)
                         ' Relative humidity is stored as entered, with no unit conversion.
                         room.CoolRH = oldRoomCoolingTempMin
                         oldRoomCoolingTempMin = 0
                         Decimal.TryParse(.Item(i, RoomCols.DBHeat), oldRoomCoolingTempMin)
-                        room.HeatDB = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, oldRoomCoolingTempMin)
+                        room.HeatDB = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, oldRoomCoolingTempMin)
 
                         oldRoomCoolingTempMin = 0
                         Decimal.TryParse(.Item(i, RoomCols.AFADB_C), oldRoomCoolingTempMin)
-                        room.AFACDB = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, oldRoomCoolingTempMin)
+                        room.AFACDB = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, oldRoomCoolingTempMin)
                         oldRoomCoolingTempMin = 0
                         Decimal.TryParse(.Item(i, RoomCols.AFAWB), oldRoomCoolingTempMin)
-                        room.AFACWB = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, oldRoomCoolingTempMin)
+                        room.AFACWB = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, oldRoomCoolingTempMin)
                         oldRoomCoolingTempMin = 0
                         Decimal.TryParse(.Item(i, RoomCols.AFARH), oldRoomCoolingTempMin)
-                        room.AFARH = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, oldRoomCoolingTempMin)
+                        room.AFARH = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, oldRoomCoolingTempMin)
                         oldRoomCoolingTempMin = 0
                         Decimal.TryParse(.Item(i, RoomCols.AFADB_H), oldRoomCoolingTempMin)
-                        room.AFAHDB = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, oldRoomCoolingTempMin)
+                        room.AFAHDB = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, oldRoomCoolingTempMin)
 
                         oldAreaNum = 0
                         Decimal.TryParse(.Item(i, RoomCols.Area), oldAreaNum)
@@ -115,21 +115,21 @@ Partial Public Class FileProperty
 
                         oldRoomLoadCooling = 0
                         Decimal.TryParse(.Item(i, RoomCols.RoomLoadCooling), oldRoomLoadCooling)
-                        room.LoadCooling = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Capacity, oldRoomLoadCooling)
+                        room.LoadCooling = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Capacity, oldRoomLoadCooling)
                         If (_tabChangedRoomCool.Item(room) = -1) Then
                             _tabChangedRoomCool.Item(room) = oldRoomLoadCooling
                         End If
 
                         oldRoomLoadSensible = 0
                         Decimal.TryParse(.Item(i, RoomCols.RoomLoadSensible), oldRoomLoadSensible)
-                        room.LoadSensible = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Capacity, oldRoomLoadSensible)
+                        room.LoadSensible = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Capacity, oldRoomLoadSensible)
                         If (_tabChangedRoomSens.Item(room) = -1) Then
                             _tabChangedRoomSens.Item(room) = oldRoomLoadSensible
                         End If
 
                         oldRoomLoadHeating = 0
                         Decimal.TryParse(.Item(i, RoomCols.RoomLoadHeating), oldRoomLoadHeating)
-                        room.LoadHeating = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Capacity, oldRoomLoadHeating)
+                        room.LoadHeating = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Capacity, oldRoomLoadHeating)
                         If (_tabChangedRoomHeat.Item(room) = -1) Then
                             _tabChangedRoomHeat.Item(room) = oldRoomLoadHeating
                         End If
@@ -164,7 +164,7 @@ Partial Public Class FileProperty
                     Else
                         ' Indoor units are matched to the room by Key, and their link is
                         ' cleared before the room leaves _activeRooms.
-                        For Each tubingsystem As TubingSystem In aez.TubingSystems
+                        For Each tubingsystem As TubingSystem In CurrentDocument.TubingSystems
                             For Each indoor As IndoorUnit In tubingsystem.IndoorUnits
                                 If Not (indoor.Room Is Nothing) Then
                                     If indoor.Room.Key = room.Key Then
@@ -334,7 +334,7 @@ Partial Public Class FileProperty
     '室温度段数ラベル、外気温度が変更になった時、あるいは表示時に表示の更新をする
     Private Sub initRoomTempMinMaxLabels(systemDivision As FixedSystemDivision,
                                          fou As FixedOutdoorUnit, coolODB As Decimal)
-        Dim unitText = UnitSetting.PhysicalUnitLongText(aez.UnitSetting.GetUnitType(GlobalModule.PhysicalUnitType.Temperature))
+        Dim unitText = UnitSetting.PhysicalUnitLongText(CurrentDocument.UnitSetting.GetUnitType(GlobalModule.PhysicalUnitType.Temperature))
         Dim ovr = _activeSystem.LimitOverrides
 
         Dim setting = _activeSystem.Document.UnitSetting
@@ -374,8 +374,8 @@ Partial Public Class FileProperty
 
         ' Any DX kit values go through the same conversion, so they are taken to be in base
         ' units.
-        min = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, min)
-        max = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, max)
+        min = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, min)
+        max = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, max)
 
         _indoorDBCoolMinLabel.Text = String.Format("{0}{1}", min, unitText)
         _indoorDBCoolMaxLabel.Text = String.Format(" - {0}{1}", max, unitText)
@@ -399,8 +399,8 @@ Partial Public Class FileProperty
             max = xUseriesMinMax(3)
         End If
 
-        min = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, min)
-        max = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, max)
+        min = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, min)
+        max = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, max)
 
         _indoorWBCoolMinLabel.Text = String.Format("{0}{1}", min, unitText)
         _indoorWBCoolMaxLabel.Text = String.Format(" - {0}{1}", max, unitText)
@@ -423,8 +423,8 @@ Partial Public Class FileProperty
             max = xUseriesMinMax(5)
         End If
 
-        min = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, min)
-        max = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, max)
+        min = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, min)
+        max = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, max)
 
         _indoorDBHeatingLabel.Text = String.Format("{0} {1}{3} - {2}{3}", heatingText, min, max, unitText)
 
@@ -451,7 +451,7 @@ Partial Public Class FileProperty
             ' converted to the display unit, rounded away from zero (2.345 at 2 places becomes
             ' 2.35), then clamped to the editor's Minimum and Maximum.
             Dim RoomLoadBase As Decimal = areaNumeric * room.ROTValue.Cooling '面積[m2]*負荷[kWm2]=負荷[w]
-            Dim RoomLoad As Decimal = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Capacity, RoomLoadBase)
+            Dim RoomLoad As Decimal = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Capacity, RoomLoadBase)
 
             RoomLoad = Math.Round(RoomLoad, areaScale.DecimalPlaces, MidpointRounding.AwayFromZero)
 
@@ -464,7 +464,7 @@ Partial Public Class FileProperty
             End If
 
             RoomLoadBase = areaNumeric * room.ROTValue.Sensible '面積[m2]*負荷[kWm2]=負荷[w]
-            RoomLoad = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Capacity, RoomLoadBase)
+            RoomLoad = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Capacity, RoomLoadBase)
 
             RoomLoad = Math.Round(RoomLoad, areaScale.DecimalPlaces, MidpointRounding.AwayFromZero)
 
@@ -477,7 +477,7 @@ Partial Public Class FileProperty
             End If
 
             RoomLoadBase = areaNumeric * room.ROTValue.Heating '面積[m2]*負荷[kWm2]=負荷[w]
-            RoomLoad = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Capacity, RoomLoadBase)
+            RoomLoad = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Capacity, RoomLoadBase)
 
             RoomLoad = Math.Round(RoomLoad, areaScale.DecimalPlaces, MidpointRounding.AwayFromZero)
 

@@ -56,8 +56,8 @@ Partial Public Class FileProperty
         End If
 
         ' 人に関わる値については、ユーザー単位とする
-        min = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, min)
-        max = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, max)
+        min = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, min)
+        max = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, max)
         With CType(Me.colCoolingWB.Editor, NumericUpDown)
             ' Setting Minimum first can raise Maximum and move Value into range before Maximum is
             ' applied, which may raise ValueChanged on the editor.
@@ -100,8 +100,8 @@ Partial Public Class FileProperty
         '2023/08/03 #2465【ACETシステム図】冷房WB１０℃～２４℃に修正_END
 
         ' 人に関わる値については、ユーザー単位とする
-        min = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, min)
-        max = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, max)
+        min = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, min)
+        max = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, max)
         With CType(Me.colCoolingDB.Editor, NumericUpDown)
             .Minimum = min
             .Maximum = max
@@ -135,8 +135,8 @@ Partial Public Class FileProperty
         End If
 
         ' 人に関わる値については、ユーザー単位とする
-        min = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, min)
-        max = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, max)
+        min = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, min)
+        max = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, max)
         With CType(Me.colHeatingDB.Editor, NumericUpDown)
             .Minimum = min
             .Maximum = max
@@ -274,8 +274,8 @@ Partial Public Class FileProperty
                         max = kitValue(1)
                     End If
 
-                    min = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, min)
-                    max = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, max)
+                    min = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, min)
+                    max = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, max)
 
                     ' An entry outside the range is replaced by the nearer limit. An entry equal
                     ' to a limit is kept.
@@ -292,8 +292,8 @@ Partial Public Class FileProperty
                         Me._dataLoading = True
                         Dim tDB As Decimal = CDec(_roomsGrid.GetData(e.Row, 5))
 
-                        newValue = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, newValue)
-                        tDB = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, tDB)
+                        newValue = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, newValue)
+                        tDB = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, tDB)
                         ' Both cooling cases pass column 4 first and column 5 second to CalcRH,
                         ' and the intake air cases pass column 8 then column 9. Grid values are in
                         ' user units and are converted to base units before the call. The RH
@@ -335,8 +335,8 @@ Partial Public Class FileProperty
                         max = kitValue(3)
                     End If
 
-                    min = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, min)
-                    max = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, max)
+                    min = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, min)
+                    max = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, max)
 
                     If newValue < min Then
                         _roomsGrid.Item(e.Row, e.Col) = min
@@ -348,8 +348,8 @@ Partial Public Class FileProperty
                         ' Column 4 is the dry bulb paired with the wet bulb entered here.
                         Dim tDB As Decimal = CDec(_roomsGrid.GetData(e.Row, 4))
 
-                        tDB = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, tDB)
-                        newValue = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, newValue)
+                        tDB = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, tDB)
+                        newValue = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, newValue)
                         Dim tRH As Decimal = Me._calcTemp.CalcRH(tDB, newValue, CalcTemperature.RHKind.Cool, CalcTemperature.RHType.Internal, False)
                         _roomsGrid.Item(e.Row, 6) = tRH
                         Me._dataLoading = False
@@ -379,11 +379,11 @@ Partial Public Class FileProperty
                         ' The RH entry drives the wet bulb: column 4 is converted to base units,
                         ' and RH goes to CalcWetBulb as entered.
                         Dim tDB As Decimal = CDec(_roomsGrid.GetData(e.Row, 4))
-                        tDB = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, tDB)
+                        tDB = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, tDB)
                         Dim tWB As Decimal = Me._calcTemp.CalcWetBulb(tDB, newValue, CalcTemperature.RHKind.Cool, CalcTemperature.RHType.Internal)
                         ' The wet bulb comes back in base units and is converted to user units
                         ' before it is stored in column 5.
-                        _roomsGrid.Item(e.Row, 5) = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, tWB)
+                        _roomsGrid.Item(e.Row, 5) = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, tWB)
                         Me._dataLoading = False
                     End If
                 Else
@@ -405,8 +405,8 @@ Partial Public Class FileProperty
                         max = kitValue(5)
                     End If
 
-                    min = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, min)
-                    max = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, max)
+                    min = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, min)
+                    max = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, max)
 
                     ' Heating DB is only limited. No other cell is derived from it.
                     If newValue < min Then
@@ -426,8 +426,8 @@ Partial Public Class FileProperty
                         DesignConditionTypes.IntakeAirDBCooling,
                         Decimal.Zero, divType, taos, lo, us, min, max, _hAmbient, 0, Nothing, False)
 
-                    min = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, min)
-                    max = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, max)
+                    min = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, min)
+                    max = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, max)
 
                     If newValue < min Then
                         _roomsGrid.Item(e.Row, e.Col) = min
@@ -441,8 +441,8 @@ Partial Public Class FileProperty
                         ' column 10.
                         Dim tDB As Decimal = CDec(_roomsGrid.GetData(e.Row, 9))
 
-                        newValue = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, newValue)
-                        tDB = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, tDB)
+                        newValue = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, newValue)
+                        tDB = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, tDB)
                         Dim tRH As Decimal = Me._calcTemp.CalcRH(newValue, tDB, CalcTemperature.RHKind.Cool, CalcTemperature.RHType.Internal, False)
                         _roomsGrid.Item(e.Row, 10) = tRH
                         Me._dataLoading = False
@@ -459,8 +459,8 @@ Partial Public Class FileProperty
                         DesignConditionTypes.IntakeAirWBCooling,
                         Decimal.Zero, divType, taos, lo, us, min, max, _hAmbient, 0, Nothing, False)
 
-                    min = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, min)
-                    max = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, max)
+                    min = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, min)
+                    max = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, max)
 
                     If newValue < min Then
                         _roomsGrid.Item(e.Row, e.Col) = min
@@ -472,8 +472,8 @@ Partial Public Class FileProperty
                         Me._dataLoading = True
                         Dim tDB As Decimal = CDec(_roomsGrid.GetData(e.Row, 8))
 
-                        tDB = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, tDB)
-                        newValue = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, newValue)
+                        tDB = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, tDB)
+                        newValue = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, newValue)
                         Dim tRH As Decimal = Me._calcTemp.CalcRH(tDB, newValue, CalcTemperature.RHKind.Cool, CalcTemperature.RHType.Internal, False)
                         _roomsGrid.Item(e.Row, 10) = tRH
                         Me._dataLoading = False
@@ -514,8 +514,8 @@ Partial Public Class FileProperty
                             Decimal.Zero, divType, taos, lo, us, min, max, _hAmbient, _activeSystem.ControlBoardCount(False), Nothing, False)
                     End If
                     Decimal.TryParse(CStr(data), newValue)
-                    min = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, min)
-                    max = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, max)
+                    min = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, min)
+                    max = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, max)
 
                     If newValue < min Then
                         _roomsGrid.Item(e.Row, e.Col) = min

@@ -532,10 +532,10 @@ Partial Public Class FileProperty
         ' is never returned.
         result = ROTStatus.kWm2
 
-        If VALVIRIO.Properties.aez IsNot Nothing Then
+        If CurrentDocument IsNot Nothing Then
             '保存単位と表示単位を比較して必要な単位変換を行う。
-            Dim capUnit As PhysicalUnit = aez.UnitSetting.GetUnitType(PhysicalUnitType.Capacity)
-            Dim lenUnit As PhysicalUnit = aez.UnitSetting.GetUnitType(PhysicalUnitType.Length)
+            Dim capUnit As PhysicalUnit = CurrentDocument.UnitSetting.GetUnitType(PhysicalUnitType.Capacity)
+            Dim lenUnit As PhysicalUnit = CurrentDocument.UnitSetting.GetUnitType(PhysicalUnitType.Length)
 
             '一致していればそのまま
             Select Case True
@@ -561,8 +561,8 @@ Partial Public Class FileProperty
     Private Function GetBaseArea(ByVal area As Double) As Double
         Dim result As Double = area
 
-        If VALVIRIO.Properties.aez IsNot Nothing Then
-            Dim lengthUnit = VALVIRIO.Properties.aez.UnitSetting.GetUnitType(PhysicalUnitType.Length)
+        If CurrentDocument IsNot Nothing Then
+            Dim lengthUnit = CurrentDocument.UnitSetting.GetUnitType(PhysicalUnitType.Length)
 
             Select Case lengthUnit
                 Case PhysicalUnit.feet
@@ -578,8 +578,8 @@ Partial Public Class FileProperty
     Private Function GetUnitArea(ByVal area As Double) As Double
         Dim result As Double = area
 
-        If VALVIRIO.Properties.aez IsNot Nothing Then
-            Dim lengthUnit = VALVIRIO.Properties.aez.UnitSetting.GetUnitType(PhysicalUnitType.Length)
+        If CurrentDocument IsNot Nothing Then
+            Dim lengthUnit = CurrentDocument.UnitSetting.GetUnitType(PhysicalUnitType.Length)
 
             Select Case lengthUnit
                 Case PhysicalUnit.feet
@@ -594,8 +594,8 @@ Partial Public Class FileProperty
     Private Function GetBaseVolume(ByVal vol As Double) As Double
         Dim result As Double = vol
 
-        If VALVIRIO.Properties.aez IsNot Nothing Then
-            Dim lengthUnit = VALVIRIO.Properties.aez.UnitSetting.GetUnitType(PhysicalUnitType.Length)
+        If CurrentDocument IsNot Nothing Then
+            Dim lengthUnit = CurrentDocument.UnitSetting.GetUnitType(PhysicalUnitType.Length)
 
             Select Case lengthUnit
                 Case PhysicalUnit.feet
@@ -610,8 +610,8 @@ Partial Public Class FileProperty
     Private Function GetUnitVolume(ByVal vol As Double) As Double
         Dim result As Double = vol
 
-        If VALVIRIO.Properties.aez IsNot Nothing Then
-            Dim lengthUnit = VALVIRIO.Properties.aez.UnitSetting.GetUnitType(PhysicalUnitType.Length)
+        If CurrentDocument IsNot Nothing Then
+            Dim lengthUnit = CurrentDocument.UnitSetting.GetUnitType(PhysicalUnitType.Length)
 
             Select Case lengthUnit
                 Case PhysicalUnit.feet
@@ -625,8 +625,8 @@ Partial Public Class FileProperty
     Private Function GetBaseInstallHeight(ByVal height As Double) As Double
         Dim result As Double = height
 
-        If VALVIRIO.Properties.aez IsNot Nothing Then
-            result = CDbl(VALVIRIO.Properties.aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Length, CDec(height)))
+        If CurrentDocument IsNot Nothing Then
+            result = CDbl(CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Length, CDec(height)))
         End If
         ' Install heights are rounded to 1 decimal place, unlike area and volume.
         Return Math.Round(result, 1, MidpointRounding.AwayFromZero)
@@ -635,8 +635,8 @@ Partial Public Class FileProperty
 
         Dim result As Double = height
 
-        If VALVIRIO.Properties.aez IsNot Nothing Then
-            result = CDbl(VALVIRIO.Properties.aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Length, CDec(height)))
+        If CurrentDocument IsNot Nothing Then
+            result = CDbl(CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Length, CDec(height)))
         End If
         Return Math.Round(result, 1, MidpointRounding.AwayFromZero)
     End Function
@@ -647,7 +647,7 @@ Partial Public Class FileProperty
         Dim result As Double = rot
 
         Dim digitROT As ROTDigit = ROTDigit.kWm2
-        If VALVIRIO.Properties.aez IsNot Nothing Then
+        If CurrentDocument IsNot Nothing Then
             Select Case CheckROTState()
                 Case ROTStatus.kWm2
                 Case ROTStatus.kWft2
@@ -664,7 +664,7 @@ Partial Public Class FileProperty
         Dim result As Double = rot
 
         Dim digitROT As ROTDigit = ROTDigit.kWm2
-        If VALVIRIO.Properties.aez IsNot Nothing Then
+        If CurrentDocument IsNot Nothing Then
             Select Case CheckROTState()
                 Case ROTStatus.kWm2
                     digitROT = ROTDigit.kWm2

@@ -74,7 +74,7 @@ Partial Public Class FileProperty
                 ' The lower limit is shown in the display unit: ft² when lengths are in feet,
                 ' m² otherwise.
                 Dim lowerLimit As String = GetUnitArea(CDbl(rm.FsSvErrorArea)).ToString()
-                If aez.UnitSetting.GetUnitType(PhysicalUnitType.Length) = PhysicalUnit.feet Then
+                If CurrentDocument.UnitSetting.GetUnitType(PhysicalUnitType.Length) = PhysicalUnit.feet Then
                     lowerLimit = lowerLimit & "ft²"
                 Else
                     lowerLimit = lowerLimit & "m²"
@@ -116,11 +116,11 @@ Partial Public Class FileProperty
         Dim DPPInt As Integer = 1
 
         ' HasRoomError shows its own message, so the export returns here silently.
-        If aez Is Nothing OrElse HasRoomError() Then Return 'if there is any room error, cannot export
+        If CurrentDocument Is Nothing OrElse HasRoomError() Then Return 'if there is any room error, cannot export
         ' This runs before the sheet is filled, because the rows below are read from
         ' _activeRooms.
         SaveRooms2(True)
-        Dim defaultFolderName As String = System.IO.Path.GetDirectoryName(aez.GetSaveAsDefaultFilePath())
+        Dim defaultFolderName As String = System.IO.Path.GetDirectoryName(CurrentDocument.GetSaveAsDefaultFilePath())
         Using dialog As New SaveFileDialog()
             Dim extension As String = ".xlsx"
             Dim tmpFileName As String = ""
@@ -219,30 +219,30 @@ Partial Public Class FileProperty
 
                                     If rm.Floor IsNot Nothing Then
                                         roomSheet.SetValueByAddress(rowIdx, 1, rm.Floor.FloorName)
-                                        roomSheet.SetValueByAddress(rowIdx, 2, Math.Round(aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Length, rm.Floor.Elevation), 2, MidpointRounding.AwayFromZero))
+                                        roomSheet.SetValueByAddress(rowIdx, 2, Math.Round(CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Length, rm.Floor.Elevation), 2, MidpointRounding.AwayFromZero))
                                     End If
 
                                     ' Temperatures are rounded to DPPInt (1) decimals, and
                                     ' lengths and capacities to 2. AwayFromZero rounds a
                                     ' midpoint up in size, e.g. 25.25 becomes 25.3 where the
                                     ' default ToEven would give 25.2.
-                                    roomSheet.SetValueByAddress(rowIdx, 3, Math.Round(aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, rm.CoolDB), DPPInt, MidpointRounding.AwayFromZero))
-                                    roomSheet.SetValueByAddress(rowIdx, 4, Math.Round(aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, rm.CoolWB), DPPInt, MidpointRounding.AwayFromZero))
+                                    roomSheet.SetValueByAddress(rowIdx, 3, Math.Round(CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, rm.CoolDB), DPPInt, MidpointRounding.AwayFromZero))
+                                    roomSheet.SetValueByAddress(rowIdx, 4, Math.Round(CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, rm.CoolWB), DPPInt, MidpointRounding.AwayFromZero))
                                     roomSheet.SetValueByAddress(rowIdx, 5, rm.CoolRH)
 
-                                    roomSheet.SetValueByAddress(rowIdx, 6, Math.Round(aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, rm.HeatDB), DPPInt, MidpointRounding.AwayFromZero))
+                                    roomSheet.SetValueByAddress(rowIdx, 6, Math.Round(CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, rm.HeatDB), DPPInt, MidpointRounding.AwayFromZero))
 
-                                    roomSheet.SetValueByAddress(rowIdx, 7, Math.Round(aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, rm.AFACDB), DPPInt, MidpointRounding.AwayFromZero))
-                                    roomSheet.SetValueByAddress(rowIdx, 8, Math.Round(aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, rm.AFACWB), DPPInt, MidpointRounding.AwayFromZero))
+                                    roomSheet.SetValueByAddress(rowIdx, 7, Math.Round(CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, rm.AFACDB), DPPInt, MidpointRounding.AwayFromZero))
+                                    roomSheet.SetValueByAddress(rowIdx, 8, Math.Round(CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, rm.AFACWB), DPPInt, MidpointRounding.AwayFromZero))
                                     roomSheet.SetValueByAddress(rowIdx, 9, rm.AFARH)
 
-                                    roomSheet.SetValueByAddress(rowIdx, 10, Math.Round(aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, rm.AFAHDB), DPPInt, MidpointRounding.AwayFromZero))
+                                    roomSheet.SetValueByAddress(rowIdx, 10, Math.Round(CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, rm.AFAHDB), DPPInt, MidpointRounding.AwayFromZero))
 
                                     roomSheet.SetValueByAddress(rowIdx, 11, GetUnitArea(CDbl(rm.Area)))
                                     roomSheet.SetValueByAddress(rowIdx, 12, GetUnitVolume(CDbl(rm.Volume)))
-                                    roomSheet.SetValueByAddress(rowIdx, 13, Math.Round(aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Capacity, rm.LoadCooling), 2, MidpointRounding.AwayFromZero))
-                                    roomSheet.SetValueByAddress(rowIdx, 14, Math.Round(aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Capacity, rm.LoadSensible), 2, MidpointRounding.AwayFromZero))
-                                    roomSheet.SetValueByAddress(rowIdx, 15, Math.Round(aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Capacity, rm.LoadHeating), 2, MidpointRounding.AwayFromZero))
+                                    roomSheet.SetValueByAddress(rowIdx, 13, Math.Round(CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Capacity, rm.LoadCooling), 2, MidpointRounding.AwayFromZero))
+                                    roomSheet.SetValueByAddress(rowIdx, 14, Math.Round(CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Capacity, rm.LoadSensible), 2, MidpointRounding.AwayFromZero))
+                                    roomSheet.SetValueByAddress(rowIdx, 15, Math.Round(CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Capacity, rm.LoadHeating), 2, MidpointRounding.AwayFromZero))
 
                                     If rm.ROTCheck Then
                                         ' This must be the exact same character the import
@@ -274,15 +274,15 @@ Partial Public Class FileProperty
                                     If Not isFloorWidthNoRoom Then
                                         rowIdx += 1
                                         roomSheet.SetValueByAddress(rowIdx, 1, fl.FloorName)
-                                        roomSheet.SetValueByAddress(rowIdx, 2, Math.Round(aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Length, fl.Elevation), 2, MidpointRounding.AwayFromZero))
+                                        roomSheet.SetValueByAddress(rowIdx, 2, Math.Round(CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Length, fl.Elevation), 2, MidpointRounding.AwayFromZero))
                                     End If
                                 Next
                             End If
 
                             ' the others
-                            roomSheet.SetValueByAddress(1, 18, UnitSetting.PhysicalUnitLongText(aez.UnitSetting.UnitSettingDict(PhysicalUnitType.Temperature)))
-                            roomSheet.SetValueByAddress(2, 18, UnitSetting.PhysicalUnitLongText(aez.UnitSetting.UnitSettingDict(PhysicalUnitType.Capacity)))
-                            roomSheet.SetValueByAddress(3, 18, UnitSetting.PhysicalUnitLongText(aez.UnitSetting.UnitSettingDict(PhysicalUnitType.Length)))
+                            roomSheet.SetValueByAddress(1, 18, UnitSetting.PhysicalUnitLongText(CurrentDocument.UnitSetting.UnitSettingDict(PhysicalUnitType.Temperature)))
+                            roomSheet.SetValueByAddress(2, 18, UnitSetting.PhysicalUnitLongText(CurrentDocument.UnitSetting.UnitSettingDict(PhysicalUnitType.Capacity)))
+                            roomSheet.SetValueByAddress(3, 18, UnitSetting.PhysicalUnitLongText(CurrentDocument.UnitSetting.UnitSettingDict(PhysicalUnitType.Length)))
 
                             ' Save and Close Template
                             roomReportBook.SaveAs(outputFolderPath)
@@ -320,12 +320,12 @@ Partial Public Class FileProperty
     Private Sub _importButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) _
         Handles _importButton.Click
         Dim extension As String = ".xlsx"
-        Dim defaultFolderName As String = System.IO.Path.GetDirectoryName(aez.GetSaveAsDefaultFilePath())
+        Dim defaultFolderName As String = System.IO.Path.GetDirectoryName(CurrentDocument.GetSaveAsDefaultFilePath())
         Dim hasError As Boolean = False
         Dim message As String = ""
         Dim errorList As New List(Of String)
 
-        If aez Is Nothing Then Return
+        If CurrentDocument Is Nothing Then Return
 
         Using dialog As New OpenFileDialog()
             With dialog

@@ -89,8 +89,8 @@ Partial Public Class FileProperty
             ' The limits are fetched in the base unit and converted to the display unit
             ' because aDec is compared exactly as typed. Only after it passes is the value
             ' converted back to the base unit for storage.
-            temp_min = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, temp_min)
-            temp_max = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, temp_max)
+            temp_min = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, temp_min)
+            temp_max = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, temp_max)
 
             If aDec < temp_min OrElse aDec > temp_max Then
                 aIsRangeEntered = False
@@ -106,11 +106,11 @@ Partial Public Class FileProperty
                     Case RoomCols.Volume
                         SettingItem = CDec(GetBaseVolume(aDec))
                     Case RoomCols.LoadCool, RoomCols.LoadSens, RoomCols.LoadHeat
-                        SettingItem = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Capacity, aDec)
+                        SettingItem = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Capacity, aDec)
                     Case RoomCols.Floor
-                        SettingItem = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Length, aDec)
+                        SettingItem = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Length, aDec)
                     Case Else
-                        SettingItem = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, aDec)
+                        SettingItem = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, aDec)
                 End Select
             Else
                 eMessage = Me.getString("D0061M0002")
@@ -192,7 +192,7 @@ Partial Public Class FileProperty
                         .Rows.Add()
                         Dim i As Integer = .Rows.Count - 1
                         .Item(i, 1) = NFL.FloorName  '階名称
-                        .Item(i, 2) = aez.UnitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Length, NFL.Elevation)
+                        .Item(i, 2) = CurrentDocument.UnitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Length, NFL.Elevation)
                         .SetUserData(i, 1, NFL) 'Rowに係数の階オブジェクトをセット
                     End With
                 End If
@@ -248,16 +248,16 @@ Partial Public Class FileProperty
                         NRM.Floor = Nothing
                     End If
                 End If
-                .Item(i, RoomCols.DB) = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, NRM.CoolDB)
+                .Item(i, RoomCols.DB) = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, NRM.CoolDB)
                 ' RH is calculated from the base-unit dry-bulb and wet-bulb values, not from
                 ' the converted values shown next to it.
                 .Item(i, RoomCols.RH) = _calcTemp.CalcRH(NRM.CoolDB, NRM.CoolWB, CalcTemperature.RHKind.Cool, CalcTemperature.RHType.Internal, False)
-                .Item(i, RoomCols.WB) = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, NRM.CoolWB)
-                .Item(i, RoomCols.DBHeat) = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, NRM.HeatDB)
-                .Item(i, RoomCols.AFADB_C) = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, NRM.AFACDB)
+                .Item(i, RoomCols.WB) = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, NRM.CoolWB)
+                .Item(i, RoomCols.DBHeat) = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, NRM.HeatDB)
+                .Item(i, RoomCols.AFADB_C) = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, NRM.AFACDB)
                 .Item(i, RoomCols.AFARH) = _calcTemp.CalcRH(NRM.AFACDB, NRM.AFACWB, CalcTemperature.RHKind.Cool, CalcTemperature.RHType.Internal, False)
-                .Item(i, RoomCols.AFAWB) = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, NRM.AFACWB)
-                .Item(i, RoomCols.AFADB_H) = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, NRM.AFAHDB)
+                .Item(i, RoomCols.AFAWB) = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, NRM.AFACWB)
+                .Item(i, RoomCols.AFADB_H) = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, NRM.AFAHDB)
                 .Item(i, RoomCols.Area) = GetUnitArea(NRM.Area)
                 .GetCellRange(i, RoomCols.Area).StyleNew.Editor = MakeAreaNumEditor()
                 .Item(i, RoomCols.Volume) = GetUnitVolume(NRM.Volume)
@@ -267,9 +267,9 @@ Partial Public Class FileProperty
                 If NRM.ROTCheck Then
                     Me.CalcRoomLoad(i, NRM)
                 Else
-                    .Item(i, RoomCols.LoadCool) = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Capacity, NRM.LoadCooling)
-                    .Item(i, RoomCols.LoadSens) = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Capacity, NRM.LoadSensible)
-                    .Item(i, RoomCols.LoadHeat) = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Capacity, NRM.LoadHeating)
+                    .Item(i, RoomCols.LoadCool) = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Capacity, NRM.LoadCooling)
+                    .Item(i, RoomCols.LoadSens) = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Capacity, NRM.LoadSensible)
+                    .Item(i, RoomCols.LoadHeat) = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Capacity, NRM.LoadHeating)
                 End If
 
                 ' The ROT flag and the row's Room object are both kept on column 33.
@@ -623,7 +623,7 @@ Partial Public Class FileProperty
 
             If _activeSystem.SelectHiAmbient Then
 
-                Me._cmbDxKitDDC.SelectedItem = GlobalModule.DxkitDDCMode.High_Ambient
+                Me._cmbDxKitDDC.SelectedItem = GlobalModule.DxkitDDCMode.HighAmbient
                 Me._hAmbient = True
                 Me._hAmbientDivision = aTubingSys.SystemDivision
             Else
@@ -649,7 +649,7 @@ Partial Public Class FileProperty
         'Add For Ver2.0 Sekkei-Man Connection
 
         'Not LogOn
-        If (Me._ageCombo.SelectedIndex = -1 AndAlso CInt(aez.AgeNumber) = 0) OrElse (Me._ageCombo.SelectedIndex >= 0 AndAlso Me._ageCombo.SelectedItem = GlobalModule.AgeNumber.TypeNew) Then
+        If (Me._ageCombo.SelectedIndex = -1 AndAlso CInt(CurrentDocument.AgeNumber) = 0) OrElse (Me._ageCombo.SelectedIndex >= 0 AndAlso Me._ageCombo.SelectedItem = GlobalModule.AgeNumber.TypeNew) Then
             'OnLine mode product combo
 
             Me._productComboBox.Items.Add(ProductEnum.VRF)

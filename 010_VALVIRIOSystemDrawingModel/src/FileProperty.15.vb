@@ -11,8 +11,8 @@ Partial Public Class FileProperty
     ''' </summary>
     Private Sub ProductSelect(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _productComboBox.SelectedIndexChanged
         Try
-            DoBeginControlUpdate(_systemDetailGroupBox)
-            DoBeginControlUpdate(_layoutGroupBox)
+            BeginControlUpdate(_systemDetailGroupBox)
+            BeginControlUpdate(_layoutGroupBox)
             '-- IMS選択フラグ
             Dim imsFlag As Boolean = False
             ' Cooling only is disabled before the layout is rebuilt for the new product.
@@ -158,8 +158,8 @@ Partial Public Class FileProperty
 
         Finally
             ' Updates are ended in Finally, so both groups are redrawn even if a step throws.
-            DoEndControlUpdate(_systemDetailGroupBox)
-            DoEndControlUpdate(_layoutGroupBox)
+            EndControlUpdate(_systemDetailGroupBox)
+            EndControlUpdate(_layoutGroupBox)
         End Try
     End Sub
 
@@ -171,7 +171,7 @@ Partial Public Class FileProperty
     ''' </summary>
     Private Sub systemTableFomart()
         Try
-            DoBeginControlUpdate(_sys_TablePanel)
+            BeginControlUpdate(_sys_TablePanel)
             ' Each product's layout is built from empty panels, so panels a product does not use
             ' stay blank. The shared panels are then added again to the cells that product needs.
             _sys_RefCombBasePanel.Controls.Clear()                                                  'テーブルの格納を一旦全解除
@@ -255,7 +255,7 @@ Partial Public Class FileProperty
                 'IMSはFreshAir、DX／FS、単一図
             End Select
         Finally
-            DoEndControlUpdate(_sys_TablePanel)
+            EndControlUpdate(_sys_TablePanel)
         End Try
 
     End Sub
@@ -294,7 +294,7 @@ Partial Public Class FileProperty
             End If
 
             Try
-                DoBeginControlUpdate(_systemDetailGroupBox)
+                BeginControlUpdate(_systemDetailGroupBox)
                 'シンプルモード判定
                 If RootConstants.IsSimpleMode Then
                     SimpleModeHide()
@@ -357,7 +357,7 @@ Partial Public Class FileProperty
                     _r32AccGroup.Visible = _isR454B
                 End If
             Finally
-                DoEndControlUpdate(_systemDetailGroupBox)
+                EndControlUpdate(_systemDetailGroupBox)
             End Try
         End If
     End Sub
@@ -510,7 +510,7 @@ Partial Public Class FileProperty
         If _dataLoading OrElse _activeSystem Is Nothing Then Return
 
         Try
-            DoBeginControlUpdate(_systemDetailGroupBox)
+            BeginControlUpdate(_systemDetailGroupBox)
             SetVisible_CoolColdAntiCorr()
             If Not _dataLoading AndAlso sender IsNot Nothing AndAlso TypeOf sender Is RadioButton Then
                 Dim rdobtn As RadioButton = DirectCast(sender, RadioButton)
@@ -528,7 +528,7 @@ Partial Public Class FileProperty
             'パイプサイズダウンチェック【非表示】
             PipeSizeDownVisibleControl()
         Finally
-            DoEndControlUpdate(_systemDetailGroupBox)
+            EndControlUpdate(_systemDetailGroupBox)
         End Try
     End Sub
 #End Region

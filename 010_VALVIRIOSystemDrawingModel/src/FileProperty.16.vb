@@ -71,7 +71,7 @@ Partial Public Class FileProperty
                     '候補の屋外機の単独冷房専用可能型を取得
                     OutdoorTarget = Nothing
 
-                    Dim pPhase As GlobalModule.EquipmentPhase = GetSelectPhase()
+                    Dim pPhase As GlobalModule.PhaseKeys = GetSelectPhase()
 
                     ' LC and SingleSplit candidates must match the selected phase. Any other
                     ' product drops LC, RAC and IMS units and ignores the phase.
@@ -655,7 +655,7 @@ Partial Public Class FileProperty
         End Try
 
         Dim prjRI As PrjRegInformation = GetPrjRegionInformation()
-        Dim pPhase As GlobalModule.EquipmentPhase = GetSelectPhase()
+        Dim pPhase As GlobalModule.PhaseKeys = GetSelectPhase()
         ' Any selection other than R32 is treated as R410A.
         Dim rType As RefrigerantTypeKeys = RefrigerantTypeKeys.R410A
         If _r32Radio.Checked = True Then

@@ -17,7 +17,7 @@ Partial Public Class FileProperty
         _hAmbientDivision = Nothing
 
         If _isHighAmbientVisible Then
-            If _cmbDxKitDDC.SelectedItem = DxkitDDCMode.High_Ambient Then
+            If _cmbDxKitDDC.SelectedItem = DxkitDDCMode.HighAmbient Then
                 _hAmbient = True
                 _hAmbientDivision = GetSystemDivision()
             End If
@@ -694,7 +694,7 @@ Partial Public Class FileProperty
         ' Items are enum values. Their display text comes from HiambientComboFormat.
         _cmbDxKitDDC.Items.Clear()
         _cmbDxKitDDC.Items.Add(DxkitDDCMode.Standard)
-        _cmbDxKitDDC.Items.Add(DxkitDDCMode.High_Ambient)
+        _cmbDxKitDDC.Items.Add(DxkitDDCMode.HighAmbient)
     End Sub
 
     Private Sub HiambientComboFormat(sender As Object, e As ListControlConvertEventArgs) Handles _cmbDxKitDDC.Format
@@ -703,7 +703,7 @@ Partial Public Class FileProperty
 
             Select Case intNum
 
-            Case DxkitDDCMode.High_Ambient
+            Case DxkitDDCMode.HighAmbient
                 e.Value = getString("D0081F0057") 'DxKit圧縮機接続型高外気温
             Case DxkitDDCMode.Standard
                 e.Value = getString("D0081F0058") 'DxKit圧縮機（標準）

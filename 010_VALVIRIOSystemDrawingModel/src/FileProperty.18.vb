@@ -44,7 +44,7 @@ Partial Public Class FileProperty
                 sysDiv = TryCast(_typeComboBox.SelectedItem, FixedSystemDivision)
             Case GlobalModule.ProductEnum.SingleSplit
                 '日本向けでなくかつ見積表入力モードであれば
-                If aez IsNot Nothing AndAlso aez.Properties.FirstRegion <> GlobalModule.FirstRegionKeys.Japanese AndAlso _mode = PropertyMode.Quotation Then
+                If CurrentDocument IsNot Nothing AndAlso CurrentDocument.Properties.FirstRegion <> GlobalModule.FirstRegionKeys.Japanese AndAlso _mode = PropertyMode.Quotation Then
                     ' Returning here also skips the refrigerant-saving substitution below, so the
                     ' caller gets Nothing for this case.
                     Return Nothing
@@ -103,8 +103,8 @@ Partial Public Class FileProperty
         For Each outdoor As FixedOutdoorUnit In FixedDatas.OutdoorUnits
             ' Only outdoor units that match the second region, this division and the current cycle
             ' are counted.
-            If outdoor.RegionKeys.Contains(CInt(aez.Properties.SecondRegion)) AndAlso
-                outdoor.DivisionKey = sysDiv.Key AndAlso outdoor.Cycle.Contains(CInt(aez.Properties.Cycle)) Then
+            If outdoor.RegionKeys.Contains(CInt(CurrentDocument.Properties.SecondRegion)) AndAlso
+                outdoor.DivisionKey = sysDiv.Key AndAlso outdoor.Cycle.Contains(CInt(CurrentDocument.Properties.Cycle)) Then
 
                 If outdoor.Voltage = 2 Then
                     If outdoor.Phase = 0 Then

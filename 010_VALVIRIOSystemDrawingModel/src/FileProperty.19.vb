@@ -62,9 +62,9 @@ Partial Public Class FileProperty
         ' This captures the 60 Hz button's position after initializeWindow has laid out the form.
         Me._save60HzLocation = Me._60HzRadioBtn.Location
 
-        ' aez must be set here, before CheckCycle and before the Floors and Rooms collections
+        ' CurrentDocument must be set here, before CheckCycle and before the Floors and Rooms collections
         ' below are built from it.
-        aez = document
+        CurrentDocument = document
         Call CheckCycle()
 
         '-- Temperature 表示調整
@@ -74,7 +74,7 @@ Partial Public Class FileProperty
         Me._mode = mode
         ' A Nothing ts falls back to the document's active system, which may itself be Nothing.
         If (ts Is Nothing) Then
-            Me._activeSystem = aez.ActiveSystem
+            Me._activeSystem = CurrentDocument.ActiveSystem
         Else
             Me._activeSystem = ts
         End If
@@ -90,8 +90,8 @@ Partial Public Class FileProperty
 
         ' New collections are filled from the system by Import. If no system was found, both stay
         ' empty.
-        Me._activefloors = New Floors(aez, Nothing)
-        Me._activeRooms = New Rooms(aez, Nothing)
+        Me._activefloors = New Floors(CurrentDocument, Nothing)
+        Me._activeRooms = New Rooms(CurrentDocument, Nothing)
 
         If Not Me._activeSystem Is Nothing Then
             Me._activefloors.Import(Me._activeSystem.Floors)

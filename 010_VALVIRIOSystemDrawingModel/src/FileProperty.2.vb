@@ -11,7 +11,7 @@ Partial Public Class FileProperty
     '#############################################################################################
     Private Sub LoadAdvanced()
         If _propertyTab.TabPages.Contains(Me._advancedTabPage) Then
-            With Me.aez.Properties
+            With Me.CurrentDocument.Properties
                 Call Me.moveProjectDefaultLabel(.DefaultFanSpeed)
                 ' Every NumericUpDown in the group gets 0 to 99 first. The next lines then narrow
                 ' only High's Maximum and Low's Minimum, so this loop must stay before them or it
@@ -92,7 +92,7 @@ Partial Public Class FileProperty
         ' When the advanced tab is not in the dialog, the project properties are left unchanged.
         ' The same check in LoadAdvanced keeps the two methods in step.
         If _propertyTab.TabPages.Contains(Me._advancedTabPage) Then
-            With Me.aez.Properties
+            With Me.CurrentDocument.Properties
                 .FanSpeedCoef.Cool.High = TextTools.GetNumValue(Me._coolingHighUpDown, False)
                 .FanSpeedCoef.Cool.MidPlus = TextTools.GetNumValue(Me._coolingMidPlusUpDown, False)
                 .FanSpeedCoef.Cool.Middle = TextTools.GetNumValue(Me._coolingMidUpDown, False)
@@ -125,7 +125,7 @@ Partial Public Class FileProperty
     '# Description  　　　： Update Fan Speed
     '#############################################################################################
     Private Sub UpdateFanSpeed(ByVal fanSpeed As GlobalModule.FanSpeeds, ByVal buttonTxt As String)
-        If Me.aez IsNot Nothing AndAlso Me.aez.TubingSystems IsNot Nothing Then
+        If Me.CurrentDocument IsNot Nothing AndAlso Me.CurrentDocument.TubingSystems IsNot Nothing Then
             ' change is the least number of fan speeds a unit's model must support to take the
             ' chosen step. High and Low need 2, Medium needs 3, MidPlus and LowPlus need 5. Any
             ' other value leaves it at 0, which every unit with a Master passes.
@@ -145,7 +145,7 @@ Partial Public Class FileProperty
             Me._advancedTabPage.Focus()
             ' $1 in the message text is replaced by the caption of the button that was clicked.
             If MessageBox.Show(Me.getString("D0001M0140").Replace("$1", buttonTxt), Application.ProductName, MessageBoxButtons.YesNo, MessageBoxIcon.Information) = DialogResult.Yes Then
-                For Each ts As TubingSystem In Me.aez.TubingSystems
+                For Each ts As TubingSystem In Me.CurrentDocument.TubingSystems
                     For Each iu As IndoorUnit In ts.IndoorUnits
                         If iu.Master IsNot Nothing Then
                             ' A unit whose Master offers fewer speeds keeps its current fan speed.
@@ -171,10 +171,10 @@ Partial Public Class FileProperty
                     Next
                 Next
                 'Set project default
-                Me.aez.Properties.DefaultFanSpeed = fanSpeed
+                Me.CurrentDocument.Properties.DefaultFanSpeed = fanSpeed
                 ' The project default and its marker change whenever the user answers Yes, even if
                 ' no unit could take the new speed.
-                Call Me.moveProjectDefaultLabel(Me.aez.Properties.DefaultFanSpeed)
+                Call Me.moveProjectDefaultLabel(Me.CurrentDocument.Properties.DefaultFanSpeed)
             End If
         End If
     End Sub
@@ -187,11 +187,11 @@ Partial Public Class FileProperty
     '#############################################################################################
     Private Sub _fanResetDefaultButton_Click(ByVal sender As System.Object, _
                   ByVal e As EventArgs) Handles _fanResetDefaultButton.Click
-        If Me.aez IsNot Nothing Then
+        If Me.CurrentDocument IsNot Nothing Then
             If MessageBox.Show(Me.getString("D0061M0012") + vbNewLine + Me.getString("D0081M0004") + vbNewLine + Me.getString("D0081M0005"), Application.ProductName, MessageBoxButtons.YesNo, MessageBoxIcon.Information) = DialogResult.Yes Then
                 ' The coefficients are reset first and the tab is then reloaded. The reload
                 ' re-clamps High and Low and rebuilds the neighbour bounds from the new values.
-                Me.aez.Properties.FanSpeedCoef.GetDefaultValues()
+                Me.CurrentDocument.Properties.FanSpeedCoef.GetDefaultValues()
                 Call Me.LoadAdvanced()
             End If
         End If
@@ -274,9 +274,9 @@ Partial Public Class FileProperty
         ' The dialog's current coefficients are written into every indoor unit's FanSpeedDetail.
         ' Ventilators and ERV kits are not changed here. The project's own FanSpeedCoef is changed
         ' only by SaveAdvanced.
-        If Me.aez IsNot Nothing AndAlso Me.aez.TubingSystems IsNot Nothing Then
+        If Me.CurrentDocument IsNot Nothing AndAlso Me.CurrentDocument.TubingSystems IsNot Nothing Then
             If MessageBox.Show(Me.getString("D0061M0012") + vbNewLine + Me.getString("D0081M0004") + vbNewLine + Me.getString("D0081M0005"), Application.ProductName, MessageBoxButtons.YesNo, MessageBoxIcon.Information) = DialogResult.Yes Then
-                For Each ts As TubingSystem In Me.aez.TubingSystems
+                For Each ts As TubingSystem In Me.CurrentDocument.TubingSystems
                     For Each iu As IndoorUnit In ts.IndoorUnits
                         Dim coolNowCoefs As FanCoefs = iu.FanSpeedDetail.Cool
                         coolNowCoefs.High = TextTools.GetNumValue(Me._coolingHighUpDown, False)
@@ -379,7 +379,7 @@ Partial Public Class FileProperty
         _afaRHNumeric.DecimalPlaces = 0
         _tevaNumeric.DecimalPlaces = 1
 
-        UnitSetting.PhysicalUnitLongText(aez.UnitSetting.GetUnitType(GlobalModule.PhysicalUnitType.Temperature))
+        UnitSetting.PhysicalUnitLongText(CurrentDocument.UnitSetting.GetUnitType(GlobalModule.PhysicalUnitType.Temperature))
 
         ' <IR-013> 2012/05/15 Start
         If FixedDatas.DefaultValues IsNot Nothing Then
@@ -466,22 +466,22 @@ Partial Public Class FileProperty
                 Dim indoorTemp As TemperatureBase = Me._activeSystem.InnerDesignCondition
                 ' Temperatures are stored in the base unit and converted to the unit shown in the
                 ' dialog.
-                TextTools.SetNumValue(Me._intCoolDBNumeric, Me.aez.UnitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Temperature, indoorTemp.DB.Cooling))
-                TextTools.SetNumValue(Me._intCoolWBNumeric, Me.aez.UnitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Temperature, indoorTemp.WB.Cooling))
-                TextTools.SetNumValue(Me._intHeatDBNumeric, Me.aez.UnitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Temperature, indoorTemp.DB.Heating))
+                TextTools.SetNumValue(Me._intCoolDBNumeric, Me.CurrentDocument.UnitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Temperature, indoorTemp.DB.Cooling))
+                TextTools.SetNumValue(Me._intCoolWBNumeric, Me.CurrentDocument.UnitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Temperature, indoorTemp.WB.Cooling))
+                TextTools.SetNumValue(Me._intHeatDBNumeric, Me.CurrentDocument.UnitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Temperature, indoorTemp.DB.Heating))
                 'Calculate INDOOR RH
                 TextTools.SetNumValue(Me._intCoolRHNumeric, Me._calcTemp.CalcRH(indoorTemp.DB.Cooling, indoorTemp.WB.Cooling, CalcTemperature.RHKind.Cool, CalcTemperature.RHType.Internal, False))
                 indoorTemp = Nothing
                 'Set OUTDOOR TEMPERATURES
                 Dim outTemp As TemperatureOuter = Me._activeSystem.OuterDesignCondition
-                TextTools.SetNumValue(Me._outCoolDBNumeric, Me.aez.UnitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Temperature, outTemp.DB.Cooling))
-                TextTools.SetNumValue(Me._outHeatWBNumeric, Me.aez.UnitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Temperature, outTemp.WB.Heating))
+                TextTools.SetNumValue(Me._outCoolDBNumeric, Me.CurrentDocument.UnitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Temperature, outTemp.DB.Cooling))
+                TextTools.SetNumValue(Me._outHeatWBNumeric, Me.CurrentDocument.UnitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Temperature, outTemp.WB.Heating))
                 outTemp = Nothing
                 'Set FRESH AIR TEMPERATURES
                 Dim freshAirTemp As TemperatureBase = Me._activeSystem.FreshAirCondition
-                TextTools.SetNumValue(Me._afaCoolWBNumeric, Me.aez.UnitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Temperature, freshAirTemp.WB.Cooling))
-                TextTools.SetNumValue(Me._afaHeatDBNumeric, Me.aez.UnitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Temperature, freshAirTemp.DB.Heating))
-                TextTools.SetNumValue(Me._afaCoolDBNumeric, Me.aez.UnitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Temperature, freshAirTemp.DB.Cooling))
+                TextTools.SetNumValue(Me._afaCoolWBNumeric, Me.CurrentDocument.UnitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Temperature, freshAirTemp.WB.Cooling))
+                TextTools.SetNumValue(Me._afaHeatDBNumeric, Me.CurrentDocument.UnitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Temperature, freshAirTemp.DB.Heating))
+                TextTools.SetNumValue(Me._afaCoolDBNumeric, Me.CurrentDocument.UnitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Temperature, freshAirTemp.DB.Cooling))
                 ' This value is written as stored, without BaseUnitToUnit.
                 TextTools.SetNumValue(Me._afaRHNumeric, freshAirTemp.RH.Cooling)
                 freshAirTemp = Nothing
@@ -504,9 +504,9 @@ Partial Public Class FileProperty
                 ' AHU group is hidden. Even when filled, the heating requirement controls are
                 ' always hidden.
                 If FixedDatas.PerformanceData.Any() Then
-                    TextTools.SetNumValue(Me._tevaNumeric, aez.UnitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Temperature, Me._activeSystem.AhuTevaTemperature))
-                    TextTools.SetNumValue(Me._ahuRequireCoolingNumeric, aez.UnitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Capacity, Me._activeSystem.AhuRequireCooling))
-                    TextTools.SetNumValue(Me._ahuRequireHeatingNumeric, aez.UnitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Capacity, Me._activeSystem.AhuRequireHeating))
+                    TextTools.SetNumValue(Me._tevaNumeric, CurrentDocument.UnitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Temperature, Me._activeSystem.AhuTevaTemperature))
+                    TextTools.SetNumValue(Me._ahuRequireCoolingNumeric, CurrentDocument.UnitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Capacity, Me._activeSystem.AhuRequireCooling))
+                    TextTools.SetNumValue(Me._ahuRequireHeatingNumeric, CurrentDocument.UnitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Capacity, Me._activeSystem.AhuRequireHeating))
                     Me._ahuRequireHeatingUnitLabel.Visible = False
                     Me._ahuRequireHeatingLabel.Visible = False
                     Me._ahuRequireHeatingNumeric.Visible = False

@@ -449,7 +449,7 @@ Partial Public Class FileProperty
 
                         End Select
                         Select Case .AcPowerPhase
-                            Case PhaseKeys.ThreePhase
+                            Case PhaseKeys.TriplePhase
                                 _threePhaseRadio.Checked = True
 
                             Case PhaseKeys.SinglePhase
@@ -832,9 +832,6 @@ Partial Public Class FileProperty
 #Region "メソッド"
 
 
-    Private ChangedLC As Boolean = False
-    Private ChangedIMS As Boolean = False
-    Private RemovedIMS As Boolean = False
 
     Private _ageComboChengedFlag As Boolean = False
     Private _ageComboCreate As Boolean = False
@@ -846,7 +843,6 @@ Partial Public Class FileProperty
     Private _showRoomDetail As Boolean = False
     Private _roomDetailRow As Integer = 0
 
-    Private Dim SelectedSystemDivision As FixedSystemDivision = Nothing
 
     Private _dataLoading As Boolean = False
     Private _decimalLength As Integer = 0 'NumericUPDOWNの小数点落とす

@@ -23,15 +23,15 @@ Partial Public Class FileProperty
         Dim _area As SecondRegionKeys
         Dim _cycle As CycleKeys
         'Add New Product Only
-        If ((_ageCombo.SelectedIndex = -1) AndAlso (aez.AgeNumber = AgeNumber.None)) _
+        If ((_ageCombo.SelectedIndex = -1) AndAlso (CurrentDocument.AgeNumber = AgeNumber.None)) _
         OrElse ((_ageCombo.SelectedIndex >= 0) AndAlso (_ageCombo.SelectedItem = GlobalModule.AgeNumber.TypeNew)) Then
 
             If beAddVRF Then
                 _productComboBox.Items.Add(ProductEnum.VRF)
             End If
 
-            _area = aez.Properties.SecondRegion
-            _cycle = aez.Properties.Cycle
+            _area = CurrentDocument.Properties.SecondRegion
+            _cycle = CurrentDocument.Properties.Cycle
 
             Me.SetProductCBXList_LCRAC(_area, _cycle, AgeNumber.[TypeNew])
         Else
@@ -39,8 +39,8 @@ Partial Public Class FileProperty
                 _productComboBox.Items.Add(ProductEnum.VRF)
             End If
 
-            _area = aez.Properties.SecondRegion
-            _cycle = aez.Properties.Cycle
+            _area = CurrentDocument.Properties.SecondRegion
+            _cycle = CurrentDocument.Properties.Cycle
 
             Me.SetProductCBXList_LCRAC(_area, _cycle, AgeNumber.Mixed0and1)
 
@@ -147,7 +147,7 @@ Partial Public Class FileProperty
     ''' first, then the shared loaders run for every mode.
     ''' </summary>
     Private Sub LoadData()
-        If aez Is Nothing Then Exit Sub
+        If CurrentDocument Is Nothing Then Exit Sub
 
         Select Case _mode
             Case PropertyMode.Quotation
@@ -187,8 +187,8 @@ Partial Public Class FileProperty
         If Not _propertyTab.TabPages.Contains(_generalTabPage) Then Exit Sub
 
         '----FileProperty
-        If aez.Properties IsNot Nothing Then
-            With aez.Properties
+        If CurrentDocument.Properties IsNot Nothing Then
+            With CurrentDocument.Properties
                 _projectTitleTextBox.Text = .SubjectName
 
                 Me.LoadCycle()
@@ -199,10 +199,10 @@ Partial Public Class FileProperty
 
                 ' String = in VB treats Nothing as "", so a missing path also shows the
                 ' default save path.
-                If aez.FilePath = "" Then
-                    _saveLocLabel.Text = aez.AppConfig.DefaultSavePath
+                If CurrentDocument.FilePath = "" Then
+                    _saveLocLabel.Text = CurrentDocument.AppConfig.DefaultSavePath
                 Else
-                    _saveLocLabel.Text = aez.FilePath
+                    _saveLocLabel.Text = CurrentDocument.FilePath
                 End If
             End With
         End If
@@ -260,7 +260,7 @@ Partial Public Class FileProperty
 
                     ' Quotation passes the system's division to LoadSystemType, while DragDrop
                     ' passes Nothing.
-                    Me.LoadSystemType(aez.ActiveSystem.SystemDivision)
+                    Me.LoadSystemType(CurrentDocument.ActiveSystem.SystemDivision)
                     _systemLoading = False
                     Me.SetCoolingOnlyEnabled(False)
                     Me.SetAntiCorrosionEnabled(False)
@@ -299,8 +299,8 @@ Partial Public Class FileProperty
     Private Sub LoadData_Design()
         If Not _propertyTab.TabPages.Contains(_generalTabPage) Then Exit Sub
         '---- FileProperty
-        If aez.Properties IsNot Nothing Then
-            With aez.Properties
+        If CurrentDocument.Properties IsNot Nothing Then
+            With CurrentDocument.Properties
                 _projectTitleTextBox.Text = .SubjectName
 
                 Me.LoadCycle()
@@ -312,10 +312,10 @@ Partial Public Class FileProperty
                 _preparedTextBox.Text = .PreparedByText
                 _revisonTextBox.Text = .RevisionText
 
-                If aez.FilePath = "" Then
-                    _saveLocLabel.Text = aez.AppConfig.DefaultSavePath
+                If CurrentDocument.FilePath = "" Then
+                    _saveLocLabel.Text = CurrentDocument.AppConfig.DefaultSavePath
                 Else
-                    _saveLocLabel.Text = aez.FilePath
+                    _saveLocLabel.Text = CurrentDocument.FilePath
                 End If
 
             End With
@@ -365,8 +365,8 @@ Partial Public Class FileProperty
         Dim _ispmv As Boolean = False
         If _propertyTab.TabPages.Contains(_generalTabPage) Then
             '---- FileProperty
-            If aez.Properties IsNot Nothing Then
-                With aez.Properties
+            If CurrentDocument.Properties IsNot Nothing Then
+                With CurrentDocument.Properties
                     _projectTitleTextBox.Text = .SubjectName
 
                     Me.LoadCycle()
@@ -378,10 +378,10 @@ Partial Public Class FileProperty
                     _preparedTextBox.Text = .PreparedByText
                     _revisonTextBox.Text = .RevisionText
 
-                    If aez.FilePath = "" Then
-                        _saveLocLabel.Text = aez.AppConfig.DefaultSavePath
+                    If CurrentDocument.FilePath = "" Then
+                        _saveLocLabel.Text = CurrentDocument.AppConfig.DefaultSavePath
                     Else
-                        _saveLocLabel.Text = aez.FilePath
+                        _saveLocLabel.Text = CurrentDocument.FilePath
                     End If
                 End With
             End If
@@ -507,16 +507,16 @@ Partial Public Class FileProperty
     ''' for every mode, even without the general tab.
     ''' </summary>
     Private Sub SaveData()
-        If aez Is Nothing Then Exit Sub
+        If CurrentDocument Is Nothing Then Exit Sub
 
         ' The XML is captured before any field is written, because it is compared at the end
         ' of SaveData with the XML of the saved state. If anything in it changed, the limit
         ' overrides are cleared. Taking the snapshot after the first write would hide that
         ' change.
-        Dim bfClearingXml As String = GetXmlForClearingLimitOverride(aez)
+        Dim bfClearingXml As String = GetXmlForClearingLimitOverride(CurrentDocument)
 
         If _propertyTab.TabPages.Contains(_generalTabPage) Then
-            If aez.Properties IsNot Nothing Then
+            If CurrentDocument.Properties IsNot Nothing Then
                 ' Design mode matches neither case, so project title, cycle, region and
                 ' reference fields are not written in that mode. Quotation skips only the
                 ' reference fields.
@@ -529,7 +529,7 @@ Partial Public Class FileProperty
                         beSaveDesign = True
                 End Select
 
-                With aez.Properties
+                With CurrentDocument.Properties
                     If beSaveQuotation OrElse beSaveDesign Then
                         .SubjectName = _projectTitleTextBox.Text
                         ' Any state other than 50 Hz checked is saved as 60 Hz.
@@ -877,8 +877,8 @@ Partial Public Class FileProperty
 
         ' The savers above run before this comparison, so changes they make also count towards
         ' clearing the limit overrides.
-        If bfClearingXml <> GetXmlForClearingLimitOverride(aez) Then
-            aez.ClearLimitOverride(Nothing, True)
+        If bfClearingXml <> GetXmlForClearingLimitOverride(CurrentDocument) Then
+            CurrentDocument.ClearLimitOverride(Nothing, True)
         End If
     End Sub
 
@@ -887,7 +887,7 @@ Partial Public Class FileProperty
     ''' </summary>
     Private Sub LoadClient()
         If _propertyTab.TabPages.Contains(_clientTabPage) Then
-            With aez.Properties
+            With CurrentDocument.Properties
                 _clientNameTextBox.Text = .CustomerName
                 _clientAddress1TextBox.Text = .ClientAddress1
                 _clientAddress2TextBox.Text = .ClientAddress2

@@ -27,7 +27,7 @@ Partial Public Class FileProperty
         ' fields of a removed tab from overwriting document properties with unloaded control
         ' values.
         If _propertyTab.TabPages.Contains(_clientTabPage) = False Then Return
-        With ACETDocument.Properties
+        With CurrentDocument.Properties
             .CustomerName = _clientNameTextBox.Text
             .ClientAddress1 = _clientAddress1TextBox.Text
             .ClientAddress2 = _clientAddress2TextBox.Text
@@ -56,7 +56,7 @@ Partial Public Class FileProperty
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub _clientSelectButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles _clientSelectButton.Click
-        Dim dialog As SelectClientDialog = New SelectClientDialog(ACETDocument.AppConfig)
+        Dim dialog As SelectClientDialog = New SelectClientDialog(CurrentDocument.AppConfig)
         dialog.StartPosition = FormStartPosition.CenterScreen
         If dialog.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
             Dim cData As ClientData = dialog.SelectCient
@@ -96,12 +96,12 @@ Partial Public Class FileProperty
 
     Private Sub LoadUnits()
         If _propertyTab.TabPages.Contains(_unitMeasurementTabPage) = False Then Return
-        _unitSettiongControl1.LoadData(ACETDocument)
+        _unitSettiongControl1.LoadData(CurrentDocument)
     End Sub
 
     Private Sub SaveUnits()
         If _propertyTab.TabPages.Contains(_unitMeasurementTabPage) = False Then Return
-        _unitSettiongControl1.SaveData(ACETDocument)
+        _unitSettiongControl1.SaveData(CurrentDocument)
     End Sub
 
     Private Function GetXmlForClearingLimitOverride(ByVal doc As Document) As String
@@ -118,21 +118,20 @@ Partial Public Class FileProperty
 #Region "Comment"
     Private Sub LoadComments()
         If _propertyTab.TabPages.Contains(_commentTabPage) = False Then Return
-        _commentTextBox.Text = ACETDocument.Properties.Comment
-        _drawingNameTextBox.Text = ACETDocument.Properties.DrawingName
-        _topviewBackColorPictureBox.BackColor = ACETDocument.Properties.TopViewBackColor
-        _topviewLineColorPictureBox.BackColor = ACETDocument.Properties.TopViewLineColor
+        _commentTextBox.Text = CurrentDocument.Properties.Comment
+        _drawingNameTextBox.Text = CurrentDocument.Properties.DrawingName
+        _topviewBackColorPictureBox.BackColor = CurrentDocument.Properties.TopViewBackColor
+        _topviewLineColorPictureBox.BackColor = CurrentDocument.Properties.TopViewLineColor
     End Sub
 
     Private Sub SaveComments()
         If _propertyTab.TabPages.Contains(_commentTabPage) = False Then Return
-        ACETDocument.Properties.Comment = _commentTextBox.Text
-        ACETDocument.Properties.DrawingName = _drawingNameTextBox.Text
-        ACETDocument.Properties.TopViewBackColor = _topviewBackColorPictureBox.BackColor
-        ACETDocument.Properties.TopViewLineColor = _topviewLineColorPictureBox.BackColor
+        CurrentDocument.Properties.Comment = _commentTextBox.Text
+        CurrentDocument.Properties.DrawingName = _drawingNameTextBox.Text
+        CurrentDocument.Properties.TopViewBackColor = _topviewBackColorPictureBox.BackColor
+        CurrentDocument.Properties.TopViewLineColor = _topviewLineColorPictureBox.BackColor
     End Sub
 
-    Public Property ChangedTopViewSettings As Boolean
 
 
     ''' <summary>
@@ -143,8 +142,8 @@ Partial Public Class FileProperty
         Dim result As Boolean = False
         ' When the top-view group is hidden, the colours are never reported as changed.
         If _topviewGroupBox.Visible = True Then
-            If ACETDocument.Properties.TopViewBackColor <> _topviewBackColorPictureBox.BackColor OrElse
-    ACETDocument.Properties.TopViewLineColor <> _topviewLineColorPictureBox.BackColor Then
+            If CurrentDocument.Properties.TopViewBackColor <> _topviewBackColorPictureBox.BackColor OrElse
+    CurrentDocument.Properties.TopViewLineColor <> _topviewLineColorPictureBox.BackColor Then
                 result = True
             End If
         End If
@@ -196,7 +195,7 @@ Partial Public Class FileProperty
 #End Region
     Private Sub LoadSystemCheck()
         If _propertyTab.TabPages.Contains(_systemCheckTabPage) = False Then Return
-        IsPipingRuleCheckedCheckBox.Checked = Me.ACETDocument.IsPipingRuleChecked
+        IsPipingRuleCheckedCheckBox.Checked = Me.CurrentDocument.IsPipingRuleChecked
         '絶対に安全率１にする
         _safetyLevel1RadioButton.Checked = True
         ' The safety group starts disabled; ResetSafetyLevel enables it when every condition
@@ -236,9 +235,9 @@ Partial Public Class FileProperty
             _ageCombo.Items.Add(AgeNumber.TypeNew)
         End If
 
-        If ACETDocument IsNot Nothing Then
+        If CurrentDocument IsNot Nothing Then
             ' The document's current age type replaces the default selection.
-            _ageCombo.SelectedItem = ACETDocument.AgeNumber
+            _ageCombo.SelectedItem = CurrentDocument.AgeNumber
         End If
         _ageCombo.Enabled = IsNew
 
@@ -260,27 +259,27 @@ Partial Public Class FileProperty
 
     Private Sub SaveSystemCheck()
         If _propertyTab.TabPages.Contains(_systemCheckTabPage) = False Then Return
-        ACETDocument.IsPipingRuleChecked = IsPipingRuleCheckedCheckBox.Checked
+        CurrentDocument.IsPipingRuleChecked = IsPipingRuleCheckedCheckBox.Checked
         ' Softing2Level is 1 unless the safety options are visible; a stale radio state is
         ' ignored.
         If _isSafetyVisible Then
             If _safetyLevel2RadioButton.Checked Then
-                ACETDocument.Softing2Level = 2
+                CurrentDocument.Softing2Level = 2
             ElseIf _safetyLevel3RadioButton.Checked Then
-                ACETDocument.Softing2Level = 3
+                CurrentDocument.Softing2Level = 3
             Else
-                ACETDocument.Softing2Level = 1
+                CurrentDocument.Softing2Level = 1
             End If
         Else
-            ACETDocument.Softing2Level = 1
+            CurrentDocument.Softing2Level = 1
         End If
         If IsOutputCorrectionValueCheckBox.Visible Then
-            ACETDocument.IsOutputCorrectionValue = IsOutputCorrectionValueCheckBox.Checked
+            CurrentDocument.IsOutputCorrectionValue = IsOutputCorrectionValueCheckBox.Checked
         End If
         ' The age type is saved only for a new document, matching the combo being enabled only
         ' when IsNew.
         If Me.IsNew AndAlso _ageCombo.SelectedItem IsNot Nothing Then
-            ACETDocument.AgeNumber = _ageCombo.SelectedItem
+            CurrentDocument.AgeNumber = _ageCombo.SelectedItem
         End If
     End Sub
 
@@ -290,7 +289,7 @@ Partial Public Class FileProperty
         If Not IsPipingRuleCheckedCheckBox.Checked Then
              Dim dlgResult As Windows.Forms.DialogResult = MessageBox.Show(ResourceUtility.GetInstance.GetString("D0081M0007"), Application.ProductName, MessageBoxButtons.OKCancel, MessageBoxIcon.Warning)
             If dlgResult = Windows.Forms.DialogResult.OK Then
-                ResetAllTubeLength(Me.ACETDocument)
+                ResetAllTubeLength(Me.CurrentDocument)
                 ' The caller is notified here because lengths changed even though the dialog stays
                 ' open.
                 RaiseEvent RefreshInfo()
@@ -306,7 +305,7 @@ Partial Public Class FileProperty
 
     Private Sub _resetPipingLengthButton_Click(sender As Object, e As EventArgs) Handles _resetPipingLengthButton.Click
         Dim dlgResult As Windows.Forms.DialogResult = MessageBox.Show(ResourceUtility.GetInstance.GetString("D0081M0007"), Application.ProductName, MessageBoxButtons.OKCancel, MessageBoxIcon.Warning)
-        If dlgResult = Windows.Forms.DialogResult.OK Then ResetAllTubeLength(Me.ACETDocument)
+        If dlgResult = Windows.Forms.DialogResult.OK Then ResetAllTubeLength(Me.CurrentDocument)
     End Sub
 
     Private Sub ResetAllTubeLength(ByVal targetDocument As Document)
@@ -410,7 +409,7 @@ Partial Public Class FileProperty
         Dim tempUnit As PhysicalUnitType
         ' Every system with a division must allow the safety factor at its cooling dry-bulb value;
         ' one refusal disables the choice for the whole document.
-        For Each sys As TubingSystem In ACETDocument.TubingSystems
+        For Each sys As TubingSystem In CurrentDocument.TubingSystems
             If sys.SystemDivision IsNot Nothing Then
                 Dim temp As Decimal = sys.OuterDesignCondition.DB.Cooling
                 ' For the active system, the unsaved value from the condition tab is tested
@@ -425,7 +424,7 @@ Partial Public Class FileProperty
             End If
         Next
         ' The stored temperature unit is the fallback when the unit tab is not shown.
-        tempUnit = CType(ACETDocument.UnitSetting.UnitSettingDict(PhysicalUnitType.Temperature), PhysicalUnitType)
+        tempUnit = CType(CurrentDocument.UnitSetting.UnitSettingDict(PhysicalUnitType.Temperature), PhysicalUnitType)
         If Me._propertyTab.TabPages.Contains(_unitMeasurementTabPage) Then
             'タブページ表示中の場合は、タブページコントロールから取得する
             tempUnit = Me._unitSettiongControl1.GetTempUnit
@@ -471,7 +470,7 @@ Partial Public Class FileProperty
         Try
             ' Control updates are suspended during initialization, and the Finally block resumes
             ' them even if loading throws.
-            DoBeginControlUpdate(Me)
+            BeginControlUpdate(Me)
             _inithalizing = True
             InitializeDialog()
             _inithalizing = False
@@ -479,7 +478,7 @@ Partial Public Class FileProperty
             ' their loaded values.
             RefreshLimitTemp()
         Finally
-            DoEndControlUpdate(Me)
+            EndControlUpdate(Me)
         End Try
     End Sub
 

@@ -68,11 +68,11 @@ Partial Public Class FileProperty
         If selectProduct <> GlobalModule.ProductEnum.MultiSplit Then
             Select Case _mode
                 Case PropertyMode.Quotation
-                    ' 221219 New_Japanese(aez.Properties.FirstRegion = GlobalModule.FirstRegionKeys.Japanese)の判定方法は移行
+                    ' 221219 New_Japanese(CurrentDocument.Properties.FirstRegion = GlobalModule.FirstRegionKeys.Japanese)の判定方法は移行
                     Dim SystemDivisionRefEn As Boolean = True
                     ' Outside the Japanese first region, a SingleSplit quotation may be confirmed
                     ' without a system division.
-                    If aez.Properties.FirstRegion <> GlobalModule.FirstRegionKeys.Japanese AndAlso selectProduct = GlobalModule.ProductEnum.SingleSplit Then
+                    If CurrentDocument.Properties.FirstRegion <> GlobalModule.FirstRegionKeys.Japanese AndAlso selectProduct = GlobalModule.ProductEnum.SingleSplit Then
                         SystemDivisionRefEn = False
                     End If
                     If SystemDivisionRefEn Then
@@ -96,7 +96,7 @@ Partial Public Class FileProperty
             Case PropertyMode.Project
                 If _regionComboBox.SelectedItem IsNot Nothing Then
                     '2次カテゴリの変更確認
-                    If aez.Properties.SecondRegion <> GetSelectRegion() Then
+                    If CurrentDocument.Properties.SecondRegion <> GetSelectRegion() Then
                         Dim message As String = getString("D0001M0143")
                         If MessageBox.Show(Me, message, Me.Text, MessageBoxButtons.OKCancel, MessageBoxIcon.Warning) = DialogResult.Cancel Then
                             ' Setting DialogResult on a modal form closes it. Declining the
@@ -108,11 +108,11 @@ Partial Public Class FileProperty
                     Else
                         Dim check As Boolean = False
                         '周波数の変更確認
-                        If aez.Properties.Cycle = CycleKeys.Hz50 Then
+                        If CurrentDocument.Properties.Cycle = CycleKeys.Hz50 Then
                             If Me._60HzRadioBtn.Checked Then
                                 check = True
                             End If
-                        ElseIf aez.Properties.Cycle = CycleKeys.Hz60 Then
+                        ElseIf CurrentDocument.Properties.Cycle = CycleKeys.Hz60 Then
                             If Me._50HzRadioBtn.Checked Then
                                 check = True
                             End If
@@ -290,7 +290,7 @@ Partial Public Class FileProperty
                                         cIMS = True   ' 系統切り替え
 
                                     Case (_activeSystem.PhazeType = GlobalModule.PhaseKeys.SinglePhase) AndAlso _threePhaseRadio.Checked,
-                                        (_activeSystem.PhazeType = GlobalModule.PhaseKeys.ThreePhase) AndAlso _singlePhaseRadio.Checked
+                                        (_activeSystem.PhazeType = GlobalModule.PhaseKeys.TriplePhase) AndAlso _singlePhaseRadio.Checked
 
                                         cIMS = True   ' 系統切り替え
 
@@ -617,7 +617,7 @@ Partial Public Class FileProperty
                 ' cleared so later visits keep the user's product selection.
                 If _ageComboChengedFlag = True Then
                     _typeComboBox_SelectedIndexChanged(Nothing, Nothing)
-                    If aez IsNot Nothing Then
+                    If CurrentDocument IsNot Nothing Then
                         _productComboBox.Items.Clear()
                         AddProductComboBox()
                         _productComboBox.SelectedIndex = 0

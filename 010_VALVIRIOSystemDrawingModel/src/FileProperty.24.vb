@@ -146,21 +146,6 @@ Partial Public Class FileProperty
     End Enum
 
 #Region "空調室の計算-ROT 単位"
-    Private Enum ROTStatus As Integer
-        none
-        kWm2
-        kWft2
-        BTUm2
-        BTUft2
-    End Enum
-    ''' <summary>
-    ''' kWft2 takes 3 from following kWm2, and value 1 has no member.
-    ''' </summary>
-    Private Enum ROTDigit As Integer
-        BTU
-        kWm2 = 2
-        kWft2
-    End Enum
 #End Region
 
 #End Region

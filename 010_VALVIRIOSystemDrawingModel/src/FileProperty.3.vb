@@ -6,7 +6,6 @@ Partial Public Class FileProperty
     Inherits DialogBaseBase
 
 #Region " Windows フォーム デザイナ用"
-    Private WithEvents _roomsGrid As C1.Win.C1FlexGrid.C1FlexGrid
 #End Region
 
     ''' <summary>
@@ -23,15 +22,15 @@ Partial Public Class FileProperty
             ' compared or stored. The two RH fields are kept as entered. Every write below reads
             ' from this dictionary, so the stored values never depend on the display unit.
             Dim controlToValues As New Dictionary(Of NumericUpDown, Decimal)
-            controlToValues.Add(_intCoolDBNumeric, aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, _intCoolDBNumeric.Value))
-            controlToValues.Add(_intCoolWBNumeric, aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, _intCoolWBNumeric.Value))
+            controlToValues.Add(_intCoolDBNumeric, CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, _intCoolDBNumeric.Value))
+            controlToValues.Add(_intCoolWBNumeric, CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, _intCoolWBNumeric.Value))
             controlToValues.Add(_intCoolRHNumeric, _intCoolRHNumeric.Value)
-            controlToValues.Add(_intHeatDBNumeric, aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, _intHeatDBNumeric.Value))
-            controlToValues.Add(_outCoolDBNumeric, aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, _outCoolDBNumeric.Value))
-            controlToValues.Add(_outHeatWBNumeric, aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, _outHeatWBNumeric.Value))
-            controlToValues.Add(_afaCoolWBNumeric, aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, _afaCoolWBNumeric.Value))
-            controlToValues.Add(_afaHeatDBNumeric, aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, _afaHeatDBNumeric.Value))
-            controlToValues.Add(_afaCoolDBNumeric, aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, _afaCoolDBNumeric.Value))
+            controlToValues.Add(_intHeatDBNumeric, CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, _intHeatDBNumeric.Value))
+            controlToValues.Add(_outCoolDBNumeric, CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, _outCoolDBNumeric.Value))
+            controlToValues.Add(_outHeatWBNumeric, CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, _outHeatWBNumeric.Value))
+            controlToValues.Add(_afaCoolWBNumeric, CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, _afaCoolWBNumeric.Value))
+            controlToValues.Add(_afaHeatDBNumeric, CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, _afaHeatDBNumeric.Value))
+            controlToValues.Add(_afaCoolDBNumeric, CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, _afaCoolDBNumeric.Value))
             controlToValues.Add(_afaRHNumeric, _afaRHNumeric.Value)
 
             Dim isChanged As Boolean = False
@@ -244,7 +243,7 @@ Partial Public Class FileProperty
 
                     If _activeSystem.CME_SafeFactorEnable(-100) = False Then
                         'そうでないなら強調モードを戻します
-                        aez.Softing2Level = 1
+                        CurrentDocument.Softing2Level = 1
                     End If
 
                     ' Calculation runs last, so it works on the conditions just written to the
@@ -396,7 +395,7 @@ Partial Public Class FileProperty
 
                                 If item.CME_SafeFactorEnable(-100) = False Then
                                     'そうでないなら強調モードを戻します
-                                    aez.Softing2Level = 1
+                                    CurrentDocument.Softing2Level = 1
                                 End If
 
                                 'ダクト系統
@@ -425,34 +424,34 @@ Partial Public Class FileProperty
                 ' The AHU values are stored only when performance data exists; otherwise the
                 ' system keeps its previous values. _tevaNumeric is converted as a temperature,
                 ' and the two requirement fields as capacities.
-                _activeSystem.AhuTevaTemperature = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, _tevaNumeric.Value)
-                _activeSystem.AhuRequireCooling = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Capacity, _ahuRequireCoolingNumeric.Value)
-                _activeSystem.AhuRequireHeating = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Capacity, _ahuRequireHeatingNumeric.Value)
+                _activeSystem.AhuTevaTemperature = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, _tevaNumeric.Value)
+                _activeSystem.AhuRequireCooling = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Capacity, _ahuRequireCoolingNumeric.Value)
+                _activeSystem.AhuRequireHeating = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Capacity, _ahuRequireHeatingNumeric.Value)
             End If
         End If
 
     End Sub
 
     ''' <summary>
-    ''' Refills the condition fields from the default conditions in AppConfig. If aez, AppConfig or
+    ''' Refills the condition fields from the default conditions in AppConfig. If CurrentDocument, AppConfig or
     ''' UnitSetting is missing, the fields are left as they are. This handler writes only to the
     ''' controls; the system is changed in SaveTemperature.
     ''' </summary>
     Private Sub _resetTempButton_Click(sender As Object, e As System.EventArgs) Handles _resetTempButton.Click
-        If aez Is Nothing Then
+        If CurrentDocument Is Nothing Then
             Return
         End If
 
-        If aez.AppConfig Is Nothing Then
+        If CurrentDocument.AppConfig Is Nothing Then
             Return
         End If
 
-        If aez.UnitSetting Is Nothing Then
+        If CurrentDocument.UnitSetting Is Nothing Then
             Return
         End If
 
         _dataLoading = True
-        With aez
+        With CurrentDocument
             ' Setting Value outside a NumericUpDown's Minimum and Maximum throws
             ' ArgumentOutOfRangeException, so the defaults must fit each control's range.
             _intCoolDBNumeric.Value = .UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, .AppConfig.Internal.DB.Cooling)
@@ -498,7 +497,7 @@ Partial Public Class FileProperty
         ' matching template is shown exactly as stored, with no rounding.
         If isImpertal <> item.isImperial Then
             '反転
-            Dim toUnit As GlobalModule.PhysicalUnit = aez.UnitSetting.UnitSettingDict(PhysicalUnitType.Temperature)
+            Dim toUnit As GlobalModule.PhysicalUnit = CurrentDocument.UnitSetting.UnitSettingDict(PhysicalUnitType.Temperature)
             ' Only Celsius and Fahrenheit are handled. The source unit is whichever of the two the
             ' display unit is not.
             Dim fromUnit As GlobalModule.PhysicalUnit = IIf(toUnit = PhysicalUnit.Celsius, PhysicalUnit.FahrenHeit, PhysicalUnit.Celsius)
@@ -587,7 +586,7 @@ Partial Public Class FileProperty
     ''' here.
     ''' </summary>
     Private Sub SetUnitSettingDesignConditionsTab()
-        Dim unitstr As String = aez.UnitSetting.GetUnitText(PhysicalUnitType.Temperature, False)
+        Dim unitstr As String = CurrentDocument.UnitSetting.GetUnitText(PhysicalUnitType.Temperature, False)
         _internalDBLabel1.Text = unitstr
 
         _internalDBLabel2.Text = unitstr
@@ -608,7 +607,7 @@ Partial Public Class FileProperty
     ''' on their own.
     ''' </summary>
     Private Sub SetUnitSettingDesignConditionsTabCapacity()
-        Dim unitstr As String = aez.UnitSetting.GetUnitText(PhysicalUnitType.Capacity, False)
+        Dim unitstr As String = CurrentDocument.UnitSetting.GetUnitText(PhysicalUnitType.Capacity, False)
         _ahuRequireCoolingUnitLabel.Text = unitstr
         _ahuRequireHeatingUnitLabel.Text = unitstr
 

@@ -1,5 +1,5 @@
 Partial Public Class FileProperty
-    Inherits MELRERO.Common.Forms.DialogBaseBase
+    Inherits DialogBaseBase
 
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponentPart4()

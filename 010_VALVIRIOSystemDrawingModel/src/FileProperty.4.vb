@@ -27,24 +27,24 @@ Partial Public Class FileProperty
         Else
             Select Case col
                 Case RoomCols.DB
-                    Return aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, _activeSystem.InnerDesignCondition.DB.Cooling)
+                    Return CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, _activeSystem.InnerDesignCondition.DB.Cooling)
                 Case RoomCols.WB
-                    Return aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, _activeSystem.InnerDesignCondition.WB.Cooling)
+                    Return CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, _activeSystem.InnerDesignCondition.WB.Cooling)
                 Case RoomCols.RH
                     ' RH is computed from the stored base-unit DB and WB rather than read from
                     ' storage.
                     Return _calcTemp.CalcRH(_activeSystem.InnerDesignCondition.DB.Cooling, _activeSystem.InnerDesignCondition.WB.Cooling, CalcTemperature.RHKind.Cool, CalcTemperature.RHType.Internal, False)
                 Case RoomCols.DBHeat
-                    Return aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, _activeSystem.InnerDesignCondition.DB.Heating)
+                    Return CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, _activeSystem.InnerDesignCondition.DB.Heating)
                 Case RoomCols.AFADB_C
-                    Return aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, _activeSystem.FreshAirCondition.DB.Cooling)
+                    Return CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, _activeSystem.FreshAirCondition.DB.Cooling)
                 Case RoomCols.AFAWB
-                    Return aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, _activeSystem.FreshAirCondition.WB.Cooling)
+                    Return CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, _activeSystem.FreshAirCondition.WB.Cooling)
                 Case RoomCols.AFARH
                     ' Relative humidity is returned as stored, with no unit conversion.
                     Return _activeSystem.FreshAirCondition.RH.Cooling
                 Case RoomCols.AFADB_H
-                    Return aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, _activeSystem.FreshAirCondition.DB.Heating)
+                    Return CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, _activeSystem.FreshAirCondition.DB.Heating)
             End Select
         End If
 
@@ -132,8 +132,8 @@ Partial Public Class FileProperty
             ' stays unset.
             If hAWBOutdoorUnit.HighAmbientWBMin <> 0 AndAlso hAWBOutdoorUnit.HighAmbientWBMax <> 0 Then
 
-                numRange.Min = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, hAWBOutdoorUnit.HighAmbientWBMin)
-                numRange.Max = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, hAWBOutdoorUnit.HighAmbientWBMax)
+                numRange.Min = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, hAWBOutdoorUnit.HighAmbientWBMin)
+                numRange.Max = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, hAWBOutdoorUnit.HighAmbientWBMax)
                 numRange.VariantObject = hAWBOutdoorUnit
                 numRange.Result = True
             End If
@@ -160,8 +160,8 @@ Partial Public Class FileProperty
             ' As with WB, a zero at either end leaves the range unset.
             If hADBOutdoorUnit.HiAmbientDBMin <> 0 AndAlso hADBOutdoorUnit.HiAmbientDBMax <> 0 Then
 
-                numRange.Min = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, hADBOutdoorUnit.HiAmbientDBMin)
-                numRange.Max = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, hADBOutdoorUnit.HiAmbientDBMax)
+                numRange.Min = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, hADBOutdoorUnit.HiAmbientDBMin)
+                numRange.Max = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, hADBOutdoorUnit.HiAmbientDBMax)
                 numRange.VariantObject = hADBOutdoorUnit
                 numRange.Result = True
             End If
@@ -380,8 +380,8 @@ Partial Public Class FileProperty
             _dataLoading = True
             ' The controls hold display units, while CalcRH works in base units. RH itself is not
             ' converted.
-            Dim db As Decimal = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, _intCoolDBNumeric.Value)
-            Dim wb As Decimal = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, _intCoolWBNumeric.Value)
+            Dim db As Decimal = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, _intCoolDBNumeric.Value)
+            Dim wb As Decimal = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, _intCoolWBNumeric.Value)
             _intCoolRHNumeric.Value = _calcTemp.CalcRH(db, wb, CalcTemperature.RHKind.Cool, CalcTemperature.RHType.Internal, False)
             _dataLoading = False
         End If
@@ -391,8 +391,8 @@ Partial Public Class FileProperty
         ' Same re-entry guard as the indoor cooling handler.
         If _calcTemp IsNot Nothing AndAlso Not _dataLoading Then
             _dataLoading = True
-            Dim db As Decimal = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, _afaCoolDBNumeric.Value)
-            Dim wb As Decimal = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, _afaCoolWBNumeric.Value)
+            Dim db As Decimal = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, _afaCoolDBNumeric.Value)
+            Dim wb As Decimal = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, _afaCoolWBNumeric.Value)
             _afaRHNumeric.Value = _calcTemp.CalcRH(db, wb, CalcTemperature.RHKind.Cool, CalcTemperature.RHType.Internal, False)
             _dataLoading = False
         End If
@@ -401,7 +401,7 @@ Partial Public Class FileProperty
     Private Sub InterenalCoolRH_ValueChanged(sender As Object, e As EventArgs) Handles _intCoolRHNumeric.ValueChanged
         If _calcTemp IsNot Nothing AndAlso Not _dataLoading Then
             _dataLoading = True
-            Dim internalDB As Decimal = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, _intCoolDBNumeric.Value)
+            Dim internalDB As Decimal = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, _intCoolDBNumeric.Value)
             Dim Wb As Decimal
             ' Rounded away from zero to _decimalLength digits, so 19.45 with one digit gives 19.5
             ' rather than the banker's result of 19.4.
@@ -414,7 +414,7 @@ Partial Public Class FileProperty
                 Wb = _intCoolWBNumeric.Minimum
             End If
 
-            _intCoolWBNumeric.Value = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, Wb)
+            _intCoolWBNumeric.Value = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, Wb)
             _dataLoading = False
         End If
     End Sub
@@ -424,13 +424,13 @@ Partial Public Class FileProperty
         If _inithalizing Then Exit Sub
 
         Dim convertToF As Boolean = False
-        If aez.UnitSetting.UnitSettingDict.Item(PhysicalUnitType.Temperature) = PhysicalUnit.Celsius Then
+        If CurrentDocument.UnitSetting.UnitSettingDict.Item(PhysicalUnitType.Temperature) = PhysicalUnit.Celsius Then
             convertToF = True
         End If
 
         Dim numControl As NumericUpDown = CType(sender, NumericUpDown)
         Dim type As DesignConditionTypes = Nothing
-        Dim ut As String = aez.UnitSetting.GetUnitText(PhysicalUnitType.Temperature, False)
+        Dim ut As String = CurrentDocument.UnitSetting.GetUnitText(PhysicalUnitType.Temperature, False)
 
         Dim freshAir As Boolean = False
         ' Without a system division, nothing is checked.
@@ -494,7 +494,7 @@ Partial Public Class FileProperty
                 Case _intCoolWBNumeric.Name
                     numControl = CType(sender, NumericUpDown)
                     type = DesignConditionTypes.OutDoorDBCooling
-                    ut = aez.UnitSetting.GetUnitText(PhysicalUnitType.Temperature, False)
+                    ut = CurrentDocument.UnitSetting.GetUnitText(PhysicalUnitType.Temperature, False)
                     SetLimitTemp(fdiv, type, min, max, freshAir, isHighAmbient)
                     TextTools.CheckDesignConditions(_outCoolDBNumeric, type, ut, convertToF, min, max, False, 0.0)
                 ' RH edits change indoor WB through InterenalCoolRH_ValueChanged, so both indoor
@@ -502,13 +502,13 @@ Partial Public Class FileProperty
                 Case _intCoolRHNumeric.Name
                     numControl = CType(sender, NumericUpDown)
                     type = DesignConditionTypes.IndoorWBCooling
-                    ut = aez.UnitSetting.GetUnitText(PhysicalUnitType.Temperature, False)
+                    ut = CurrentDocument.UnitSetting.GetUnitText(PhysicalUnitType.Temperature, False)
                     SetLimitTemp(fdiv, type, min, max, freshAir, isHighAmbient)
                     TextTools.CheckDesignConditions(_intCoolWBNumeric, type, ut, convertToF, min, max, False, 0.0)
 
                     numControl = CType(sender, NumericUpDown)
                     type = DesignConditionTypes.OutDoorDBCooling
-                    ut = aez.UnitSetting.GetUnitText(PhysicalUnitType.Temperature, False)
+                    ut = CurrentDocument.UnitSetting.GetUnitText(PhysicalUnitType.Temperature, False)
                     SetLimitTemp(fdiv, type, min, max, freshAir, isHighAmbient)
                     TextTools.CheckDesignConditions(_outCoolDBNumeric, type, ut, convertToF, min, max, False, 0.0)
                 ' Indoor WB limits are looked up against outdoor cooling DB. With the flex air
@@ -516,7 +516,7 @@ Partial Public Class FileProperty
                 Case _outCoolDBNumeric.Name
                     numControl = CType(sender, NumericUpDown)
                     type = DesignConditionTypes.IndoorWBCooling
-                    ut = aez.UnitSetting.GetUnitText(PhysicalUnitType.Temperature, False)
+                    ut = CurrentDocument.UnitSetting.GetUnitText(PhysicalUnitType.Temperature, False)
                     SetLimitTemp(fdiv, type, min, max, freshAir, isHighAmbient)
                     TextTools.CheckDesignConditions(_intCoolWBNumeric, type, ut, convertToF, min, max, False, 0.0)
 
@@ -529,7 +529,7 @@ Partial Public Class FileProperty
                 Case _tevaNumeric.Name
                     numControl = CType(sender, NumericUpDown)
                     type = DesignConditionTypes.TeveCooling
-                    ut = aez.UnitSetting.GetUnitText(PhysicalUnitType.Temperature, False)
+                    ut = CurrentDocument.UnitSetting.GetUnitText(PhysicalUnitType.Temperature, False)
                     ' Checked with no limits on either side, without calling SetLimitTemp.
                     TextTools.CheckDesignConditions(_tevaNumeric, type, ut, convertToF, Double.MaxValue, Double.MaxValue, False, 0.0)
             End Select
@@ -540,12 +540,12 @@ Partial Public Class FileProperty
         ' Skips while the list is empty, for example right after it is cleared.
         If _tempCtrlCombo.Items.Count > 0 AndAlso Me._tempCtrlCombo.SelectedIndex < Me._tempCtrlCombo.Items.Count Then
             Dim convertToF As Boolean = False
-            If aez.UnitSetting.UnitSettingDict.Item(PhysicalUnitType.Temperature) = PhysicalUnit.Celsius Then
+            If CurrentDocument.UnitSetting.UnitSettingDict.Item(PhysicalUnitType.Temperature) = PhysicalUnit.Celsius Then
                 convertToF = True
             End If
 
             Dim type As DesignConditionTypes = Nothing
-            Dim ut As String = aez.UnitSetting.GetUnitText(PhysicalUnitType.Temperature, False)
+            Dim ut As String = CurrentDocument.UnitSetting.GetUnitText(PhysicalUnitType.Temperature, False)
 
             Dim freshAir As Boolean = False
             Dim fdiv As FixedSystemDivision = GetSystemDivision()
@@ -565,17 +565,17 @@ Partial Public Class FileProperty
                 ' The zoning control selection changes the TCTC kit limits, so the three fields
                 ' those limits cover are re-checked.
                 type = DesignConditionTypes.IndoorDBCooling
-                ut = aez.UnitSetting.GetUnitText(PhysicalUnitType.Temperature, False)
+                ut = CurrentDocument.UnitSetting.GetUnitText(PhysicalUnitType.Temperature, False)
                 SetLimitTemp(fdiv, type, min, max, freshAir, isHighAmbient)
                 TextTools.CheckDesignConditions(_intCoolDBNumeric, type, ut, convertToF, min, max, False, 0.0)
 
                 type = DesignConditionTypes.IndoorWBCooling
-                ut = aez.UnitSetting.GetUnitText(PhysicalUnitType.Temperature, False)
+                ut = CurrentDocument.UnitSetting.GetUnitText(PhysicalUnitType.Temperature, False)
                 SetLimitTemp(fdiv, type, min, max, freshAir, isHighAmbient)
                 TextTools.CheckDesignConditions(_intCoolWBNumeric, type, ut, convertToF, min, max, False, 0.0)
 
                 type = DesignConditionTypes.IndoorDBHeating
-                ut = aez.UnitSetting.GetUnitText(PhysicalUnitType.Temperature, False)
+                ut = CurrentDocument.UnitSetting.GetUnitText(PhysicalUnitType.Temperature, False)
                 SetLimitTemp(fdiv, type, min, max, freshAir, isHighAmbient)
                 TextTools.CheckDesignConditions(_intHeatDBNumeric, type, ut, convertToF, min, max, False, 0.0)
             End If

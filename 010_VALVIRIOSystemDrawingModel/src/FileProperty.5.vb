@@ -9,21 +9,21 @@ Partial Public Class FileProperty
 
 
     Private Sub _selectTempButton_Click(sender As Object, e As EventArgs) Handles _selectTempButton.Click
-        Dim isnorthAm As Boolean = aez.Properties.FirstRegion = FirstRegionKeys.NorthAmerica
-        Using tempfrm As New Temperture_Profiles(aez.AppConfig.DesignConditions, isnorthAm)
+        Dim isnorthAm As Boolean = CurrentDocument.Properties.FirstRegion = FirstRegionKeys.NorthAmerica
+        Using tempfrm As New Temperture_Profiles(CurrentDocument.AppConfig.DesignConditions, isnorthAm)
             If tempfrm.ShowDialog() = DialogResult.OK Then
                 Dim distemp As DesignCondition = tempfrm.SelectedDesignCodition
                 ' The profile dialog follows the region, while SetDesignCondition gets its
                 ' flag from the current temperature unit, so the two may differ.
-                isnorthAm = aez.UnitSetting.GetUnitType(PhysicalUnitType.Temperature) = PhysicalUnit.FahrenHeit
+                isnorthAm = CurrentDocument.UnitSetting.GetUnitType(PhysicalUnitType.Temperature) = PhysicalUnit.FahrenHeit
                 SetDesignCondition(distemp, isnorthAm)
             End If
         End Using
     End Sub
     Private Sub _editTempProfButton_Click(sender As Object, e As EventArgs) Handles _editTempProfButton.Click
-        Dim isnorthAm As Boolean = aez.Properties.FirstRegion = FirstRegionKeys.NorthAmerica
-        Using designFRM As New DesignConditionsSetting(aez.AppConfig.DesignConditions, isnorthAm, aez.AppConfig)
-            ' Edits act on aez.AppConfig.DesignConditions as passed; the dialog result is not
+        Dim isnorthAm As Boolean = CurrentDocument.Properties.FirstRegion = FirstRegionKeys.NorthAmerica
+        Using designFRM As New DesignConditionsSetting(CurrentDocument.AppConfig.DesignConditions, isnorthAm, CurrentDocument.AppConfig)
+            ' Edits act on CurrentDocument.AppConfig.DesignConditions as passed; the dialog result is not
             ' checked.
             designFRM.ShowDialog()
         End Using
@@ -55,7 +55,7 @@ Partial Public Class FileProperty
             .Cols(1).Caption = getString("D0004F0007")
             .Cols(2).Style = .Styles("Numeric")
             .Cols(2).Format = "0.00"
-            .Cols(2).Caption = getString("D0081F0022") & "(" & UnitSetting.PhysicalUnitLongText(aez.UnitSetting.GetUnitType(PhysicalUnitType.Length)) & ")"
+            .Cols(2).Caption = getString("D0081F0022") & "(" & UnitSetting.PhysicalUnitLongText(CurrentDocument.UnitSetting.GetUnitType(PhysicalUnitType.Length)) & ")"
 
         End With
         If _activefloors.Any Then
@@ -89,7 +89,7 @@ Partial Public Class FileProperty
                     .Item(newrowidx, 1) = flr.FloorName
                     ' Shown in the current length unit; saveFloors converts it back with
                     ' UnitToBaseUnit.
-                    .Item(newrowidx, 2) = aez.UnitSetting.BaseUnitToUnitText(PhysicalUnitType.Length, flr.Elevation, False, False)
+                    .Item(newrowidx, 2) = CurrentDocument.UnitSetting.BaseUnitToUnitText(PhysicalUnitType.Length, flr.Elevation, False, False)
                     ' The Floor object rides on the row so edits can be written back
                     ' regardless of how the grid is sorted.
                     .SetUserData(newrowidx, 1, flr)
@@ -124,7 +124,7 @@ Partial Public Class FileProperty
                     ' When parsing fails, TryParse leaves elv at 0, so an unreadable elevation
                     ' is saved as 0.
                     Decimal.TryParse(CStr(_floorsGrid.Item(rowidx, 2)), elv)
-                    f.Elevation = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Length, elv)
+                    f.Elevation = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Length, elv)
 
                 Next
             End With
@@ -146,9 +146,9 @@ Partial Public Class FileProperty
                             ' key 3 gives 500 + 3 * 1000 = 3500.
                             Dim backlayerkey As Integer = 500 + sysf.Key * 1000
                             If _activeSystem.SdoPage.Layers.Contains(backlayerkey) Then
-                                For Each back As BackGroundObject In aez.BackGroundCollection
+                                For Each back As BackGroundObject In CurrentDocument.BackGroundCollection
                                     If back.SystemKey = _activeSystem.Key AndAlso back.FloorKey = sysf.Key AndAlso back.ToolMode = ToolMode.TubingSystem Then
-                                        aez.BackGroundCollection.Remove(back)
+                                        CurrentDocument.BackGroundCollection.Remove(back)
                                         ' Leave the loop right after Remove, since the
                                         ' collection being enumerated has just changed; only
                                         ' the first matching background is removed.
@@ -206,7 +206,7 @@ Partial Public Class FileProperty
                 If _activeSystem.Floors.Any AndAlso _activeSystem.FloorStructure = FloorStructureKey.Building Then
                     If _activefloors.Count > 1 Then
                         'RISER置く
-                        Dim colorShape As SdoShape = _activeSystem.SearchSdoShapeEx(_activeSystem.SdoPage, New SdoPoint(100, CDbl((200 * _activeSystem.CanvasBlockCount_Y - 100))), ReservedLayerKeys.None, SdoShapeTypes.Line + SdoShapeTypes.Rectangle + SdoShapeTypes.ArcRectangle)
+                        Dim colorShape As SdoShape = _activeSystem.SearchSdoShapeEx(_activeSystem.SdoPage, New SdoPoint(100, CDbl((200 * _activeSystem.CanvasBlockCount_Y - 100))), ReservedLayerKeys.None, SdoShapeTypes.線分 + SdoShapeTypes.長方形 + SdoShapeTypes.円弧)
                         If colorShape IsNot Nothing AndAlso Not TypeOf colorShape.Tag Is Riser Then
 
                             _activeSystem.CanvasBlockCount_X += 1
@@ -251,7 +251,7 @@ Partial Public Class FileProperty
                         ' details without a floor for this system follow it.
                         _activeSystem.ActiveFloor = (From item In _activeSystem.Floors Order By Math.Abs(item.Elevation)).First
                         _activeSystem.MoveLayersToActiveFloor()
-                        For Each sdp As SystemDiaglamPrintItem In aez.SystemDiagramPrintItems
+                        For Each sdp As SystemDiaglamPrintItem In CurrentDocument.SystemDiagramPrintItems
                             For Each detail As PrintItemDetail In sdp.Details
                                 If _activeSystem.Equals(detail.TubingSystem) AndAlso detail.Floor Is Nothing Then
                                     detail.Floor = _activeSystem.ActiveFloor
@@ -268,7 +268,7 @@ Partial Public Class FileProperty
                                 For Each bkgshape As SdoShape In _activeSystem.SdoPage.Shapes.GetLayerShapeList(500)
                                     bkgshape.LayerKey = _activeSystem.ConvertToActiveFloorLayerKey(bkgshape.LayerKey)
                                     bkgshape.Refresh()
-                                    For Each bg As BackGroundObject In aez.BackGroundCollection
+                                    For Each bg As BackGroundObject In CurrentDocument.BackGroundCollection
                                         If bg.SdoImageShapeKey = bkgshape.Key Then
                                             bg.FloorKey = _activeSystem.ActiveFloor.Key
                                         End If
@@ -318,7 +318,7 @@ Partial Public Class FileProperty
                     Else
                         Dim elv As Decimal = 0
                         Decimal.TryParse(CStr(.Item(rowidx, 2)), elv)
-                        f.Elevation = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Length, elv)
+                        f.Elevation = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Length, elv)
                     End If
 
                 Next

@@ -4,10 +4,8 @@ Partial Class FileProperty
     Friend WithEvents _propertyTab As System.Windows.Forms.TabControl
     Friend WithEvents _generalTabPage As System.Windows.Forms.TabPage
     Friend WithEvents _systemDetailGroupBox As System.Windows.Forms.GroupBox
-    Friend WithEvents _systemNameTextBox As System.Windows.Forms.TextBox
     Friend WithEvents _systemNameLabel As System.Windows.Forms.Label
     Friend WithEvents _projectDetalGroupBox As System.Windows.Forms.GroupBox
-    Friend WithEvents _projectTitleTextBox As System.Windows.Forms.TextBox
     Friend WithEvents projectData_Label As System.Windows.Forms.Label
     Private WithEvents _okButton As System.Windows.Forms.Button
     Private WithEvents _cancelButton As System.Windows.Forms.Button

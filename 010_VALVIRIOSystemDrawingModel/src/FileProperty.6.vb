@@ -381,7 +381,7 @@ Partial Public Class FileProperty
     Private Sub _copyFloorButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles _copyFloorButton.Click
         ' The copy dialog works on a separate Floors collection built from the grid values, so the
         ' active floors are only touched when OK is pressed.
-        Dim floors As New Floors(Me.aez, Nothing)
+        Dim floors As New Floors(Me.CurrentDocument, Nothing)
         Dim activeFloor As Floor = Nothing
         With Me._floorsGrid
             Dim row As Integer = .Row
@@ -521,8 +521,8 @@ Partial Public Class FileProperty
 
     Private Sub LoadData_Project()
 
-        If Me._propertyTab.TabPages.Contains(Me._generalTabPage) AndAlso Me.aez.Properties IsNot Nothing Then
-            With Me.aez.Properties
+        If Me._propertyTab.TabPages.Contains(Me._generalTabPage) AndAlso Me.CurrentDocument.Properties IsNot Nothing Then
+            With Me.CurrentDocument.Properties
                 Me._projectTitleTextBox.Text = .SubjectName
                 ' The cycle must be loaded before the region list is rebuilt for it, and the list
                 ' must exist before LoadRegion can select the saved region.
@@ -538,10 +538,10 @@ Partial Public Class FileProperty
                 Me._revisonTextBox.Text = .RevisionText
 
                 ' A file that has never been saved shows the default save path.
-                If Me.aez.FilePath = "" Then
-                    Me._saveLocLabel.Text = Me.aez.AppConfig.DefaultSavePath 'bug#8614 12.03.2017
+                If Me.CurrentDocument.FilePath = "" Then
+                    Me._saveLocLabel.Text = Me.CurrentDocument.AppConfig.DefaultSavePath 'bug#8614 12.03.2017
                 Else
-                    Me._saveLocLabel.Text = Me.aez.FilePath
+                    Me._saveLocLabel.Text = Me.CurrentDocument.FilePath
                 End If
 
             End With
@@ -553,7 +553,7 @@ Partial Public Class FileProperty
     End Sub
 
     Private Sub LoadRegion()
-        With Me.aez.Properties
+        With Me.CurrentDocument.Properties
             Dim model As String = FixedDatas.Region_ModelEnums(.SecondRegion).SystemModelFull
             ' A saved region missing from the current list leaves the combo selection as it is.
             If (Me._regionComboBox.Items.Contains(model)) Then
@@ -564,7 +564,7 @@ Partial Public Class FileProperty
 
     Private Sub LoadCycle()
 
-        With Me.aez.Properties
+        With Me.CurrentDocument.Properties
             ' Any cycle other than 50 Hz or 60 Hz leaves both radio buttons unchanged.
             If .Cycle = CycleKeys.Hz50 Then
                 Me._50HzRadioBtn.Checked = True
@@ -648,10 +648,10 @@ Partial Public Class FileProperty
             If 0 < Me._regionComboBox.Items.Count Then
                 selectedRegion = _secondRegions(CStr(Me._regionComboBox.SelectedItem))
             Else
-                selectedRegion = Me.aez.Properties.SecondRegion
+                selectedRegion = Me.CurrentDocument.Properties.SecondRegion
             End If
         Else
-            selectedRegion = Me.aez.Properties.SecondRegion
+            selectedRegion = Me.CurrentDocument.Properties.SecondRegion
         End If
 
         Return selectedRegion

@@ -58,7 +58,6 @@ Partial Public Class FileProperty
     Friend WithEvents _dummyBuilDiversityUpDown As NumericUpDown
     Friend WithEvents Label50 As Label
     Friend WithEvents Label51 As Label
-    Friend WithEvents _toolTip As ToolTip
     Friend WithEvents _projectDefaultLabel As Label
     Friend WithEvents _systemCheckTabPage As TabPage
     Friend WithEvents GroupBox2 As GroupBox

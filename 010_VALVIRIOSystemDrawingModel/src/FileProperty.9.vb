@@ -6,7 +6,7 @@ Imports C1.Win.C1FlexGrid
 Imports System.Windows.Forms.DataVisualization.Charting
 
 Partial Public Class FileProperty
-    Inherits Belnedex.EcNs.Windows.Forms.DialogBaseBase
+    Inherits DialogBaseBase
 
     ''' <summary>
     ''' Builds the column-heading map. Entries that R32RoomColumnSet passes through getString hold
@@ -96,17 +96,17 @@ Partial Public Class FileProperty
         For c As RoomCols = RoomCols.DB To CType(14, RoomCols)
             Select Case c
                 Case RoomCols.DB, RoomCols.WB, RoomCols.DBHeat, RoomCols.AFADB_C, RoomCols.AFAWB, RoomCols.AFADB_H
-                    _roomsGrid(1, CInt(c)) = getString(_roomStrKey(c)) + vrfUnitPlaceString & "(" & UnitSetting.PhysicalUnitLongText(aez.UnitSetting.GetUnitType(GlobalModule.PhysicalUnitType.Temperature)) & ")"
+                    _roomsGrid(1, CInt(c)) = getString(_roomStrKey(c)) + vrfUnitPlaceString & "(" & UnitSetting.PhysicalUnitLongText(CurrentDocument.UnitSetting.GetUnitType(GlobalModule.PhysicalUnitType.Temperature)) & ")"
                 Case RoomCols.Area
-                    If aez.UnitSetting.GetUnitType(GlobalModule.PhysicalUnitType.Length) = GlobalModule.PhysicalUnit.feet Then
+                    If CurrentDocument.UnitSetting.GetUnitType(GlobalModule.PhysicalUnitType.Length) = GlobalModule.PhysicalUnit.feet Then
                         _roomsGrid(1, CInt(c)) = getString(_roomStrKey(c)) + vrfUnitPlaceString & "(ft²)"
                     Else
                         _roomsGrid(1, CInt(c)) = getString(_roomStrKey(c)) + vrfUnitPlaceString & "(m²)"
                     End If
                 Case RoomCols.InstallHeight
-                    _roomsGrid(1, CInt(c)) = getString(_roomStrKey(c)) + vrfUnitPlaceString & "(" & UnitSetting.PhysicalUnitLongText(aez.UnitSetting.GetUnitType(GlobalModule.PhysicalUnitType.Length)) & ")"
+                    _roomsGrid(1, CInt(c)) = getString(_roomStrKey(c)) + vrfUnitPlaceString & "(" & UnitSetting.PhysicalUnitLongText(CurrentDocument.UnitSetting.GetUnitType(GlobalModule.PhysicalUnitType.Length)) & ")"
                 Case RoomCols.Volume
-                    If aez.UnitSetting.GetUnitType(GlobalModule.PhysicalUnitType.Length) = GlobalModule.PhysicalUnit.feet Then
+                    If CurrentDocument.UnitSetting.GetUnitType(GlobalModule.PhysicalUnitType.Length) = GlobalModule.PhysicalUnit.feet Then
                         _roomsGrid(1, CInt(c)) = getString(_roomStrKey(c)) + vrfUnitPlaceString & "(ft³)"
                     Else
                         _roomsGrid(1, CInt(c)) = getString(_roomStrKey(c)) + vrfUnitPlaceString & "(m³)"

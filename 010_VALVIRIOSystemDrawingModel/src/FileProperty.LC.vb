@@ -61,12 +61,12 @@ Partial Public Class FileProperty
             For Each usableDiv In FixedDatas.SystemDivisions.GetSystemTypeStandardList()
                 If usableDiv.HideFlag Then Continue For
                 ' A selected TypeNew age admits only NotMixed divisions. Without a selection the
-                ' age from aez applies the same restriction.
+                ' age from CurrentDocument applies the same restriction.
                 If Me._ageCombo.SelectedItem IsNot Nothing Then
                     If Me._ageCombo.SelectedItem = AgeNumber.TypeNew AndAlso Not usableDiv.AgeNumber = AgeNumber.NotMixed Then Continue For
                 Else
-                    If Me.aez IsNot Nothing Then
-                        If Me.aez.AgeNumber = AgeNumber.NotMixed AndAlso Not usableDiv.AgeNumber = AgeNumber.NotMixed Then Continue For
+                    If Me.CurrentDocument IsNot Nothing Then
+                        If Me.CurrentDocument.AgeNumber = AgeNumber.NotMixed AndAlso Not usableDiv.AgeNumber = AgeNumber.NotMixed Then Continue For
                     End If
                 End If
 
@@ -133,13 +133,13 @@ Partial Public Class FileProperty
     ''' </summary>
     Private Function GetPrjRegionInformation() As PrjRegInformation
         Dim cont As New PrjRegInformation()
-        cont.Region1st = Me.aez.AppConfig.FirstRegiron
+        cont.Region1st = Me.CurrentDocument.AppConfig.FirstRegiron
         If _projectDetalGroupBox.Visible Then
             cont.Region2nd = Me.GetSelectRegion
             cont.Frequency = Me.GetSelectCycle
         Else
-            cont.Region2nd = Me.aez.Properties.SecondRegion
-            cont.Frequency = CInt(aez.Properties.Cycle)
+            cont.Region2nd = Me.CurrentDocument.Properties.SecondRegion
+            cont.Frequency = CInt(CurrentDocument.Properties.Cycle)
         End If
         Return cont
     End Function

@@ -4,7 +4,7 @@ Imports C1.Win.C1FlexGrid
 Imports OBDALIA.Win.Dialog
 
 Partial Public Class FileProperty
-    Inherits Win.DialogBaseBase
+    Inherits DialogBaseBase
 
 #Region "部屋"
 
@@ -112,13 +112,13 @@ Partial Public Class FileProperty
                     .Item(r, 3) = room.Floor.Key
                 End If
 
-                .Item(r, 4) = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, room.CoolDB)           '室内側TI(冷房)[DB]
-                .Item(r, 5) = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, room.CoolWB)           '室内側TI(冷房)[WB]
+                .Item(r, 4) = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, room.CoolDB)           '室内側TI(冷房)[DB]
+                .Item(r, 5) = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, room.CoolWB)           '室内側TI(冷房)[WB]
                 .Item(r, 6) = room.CoolRH                                                                         '室内側TI(冷房)[%]
-                .Item(r, 7) = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, room.HeatDB)           '室内側TI(暖房)[DB]
+                .Item(r, 7) = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, room.HeatDB)           '室内側TI(暖房)[DB]
 
-                .Item(r, 8) = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, room.AFACDB)           '入口湿球[DB]
-                .Item(r, 9) = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, room.AFACWB)           '入口湿球[WB]
+                .Item(r, 8) = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, room.AFACDB)           '入口湿球[DB]
+                .Item(r, 9) = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, room.AFACWB)           '入口湿球[WB]
 
                 ' When heating DB is zero, the humidity shown is computed from the cooling DB and
                 ' WB instead of the stored AFARH.
@@ -126,10 +126,10 @@ Partial Public Class FileProperty
                     Dim rh As Decimal = Me._calcTemp.CalcRH(room.AFACDB, room.AFACWB, CalcTemperature.RHKind.Cool, CalcTemperature.RHType.Internal, False)
                     .Item(r, 10) = rh
                 Else
-                    .Item(r, 10) = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, room.AFARH)         '室内相対湿度
+                    .Item(r, 10) = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, room.AFARH)         '室内相対湿度
                 End If
 
-                .Item(r, 11) = aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, room.AFAHDB)          '入口乾球[DB]
+                .Item(r, 11) = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, room.AFAHDB)          '入口乾球[DB]
 
                 ' Each area cell gets its own style and editor, so the red length-error colouring
                 ' applies to that row only.
@@ -163,17 +163,17 @@ Partial Public Class FileProperty
                 If Me._tabChangedRoomCool.ContainsKey(room) AndAlso Me._tabChangedRoomCool(room) <> -1 Then
                     .Item(r, 30) = Me._tabChangedRoomCool(room)
                 Else
-                    .Item(r, 30) = aez.UnitSetting.BaseUnitToUnitText(PhysicalUnitType.Capacity, room.LoadCooling, True, False)
+                    .Item(r, 30) = CurrentDocument.UnitSetting.BaseUnitToUnitText(PhysicalUnitType.Capacity, room.LoadCooling, True, False)
                 End If
                 If Me._tabChangedRoomSens.ContainsKey(room) AndAlso Me._tabChangedRoomSens(room) <> -1 Then
                     .Item(r, 31) = Me._tabChangedRoomSens(room)
                 Else
-                    .Item(r, 31) = aez.UnitSetting.BaseUnitToUnitText(PhysicalUnitType.Capacity, room.LoadSensible, True, False)
+                    .Item(r, 31) = CurrentDocument.UnitSetting.BaseUnitToUnitText(PhysicalUnitType.Capacity, room.LoadSensible, True, False)
                 End If
                 If Me._tabChangedRoomHeat.ContainsKey(room) AndAlso Me._tabChangedRoomHeat(room) <> -1 Then
                     .Item(r, 32) = Me._tabChangedRoomHeat(room)
                 Else
-                    .Item(r, 32) = aez.UnitSetting.BaseUnitToUnitText(PhysicalUnitType.Capacity, room.LoadHeating, True, False)
+                    .Item(r, 32) = CurrentDocument.UnitSetting.BaseUnitToUnitText(PhysicalUnitType.Capacity, room.LoadHeating, True, False)
                 End If
                 .Item(r, 33) = room.ROTCheck
                 ' The Room object rides on column 33 as user data. SaveRooms reads every row back
@@ -248,11 +248,11 @@ Partial Public Class FileProperty
                 Dim temp As [Decimal] = 0
                 ' A cell that does not parse is saved as 0 rather than raising an error.
                 Decimal.TryParse(CStr(.Item(i, 4)), temp)
-                room.CoolDB = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, temp)            '室内側TI(冷房)[DB]
+                room.CoolDB = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, temp)            '室内側TI(冷房)[DB]
 
                 temp = 0
                 Decimal.TryParse(CStr(.Item(i, 5)), temp)
-                room.CoolWB = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, temp)            '室内側TI(冷房)[WB]
+                room.CoolWB = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, temp)            '室内側TI(冷房)[WB]
 
                 temp = 0
                 Decimal.TryParse(CStr(.Item(i, 6)), temp)
@@ -260,23 +260,23 @@ Partial Public Class FileProperty
 
                 temp = 0
                 Decimal.TryParse(CStr(.Item(i, 7)), temp)
-                room.HeatDB = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, temp)            '室内側TI(暖房)[DB]
+                room.HeatDB = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, temp)            '室内側TI(暖房)[DB]
 
                 temp = 0
                 Decimal.TryParse(CStr(.Item(i, 8)), temp)
-                room.AFACDB = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, temp)            '入口湿球[DB]
+                room.AFACDB = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, temp)            '入口湿球[DB]
 
                 temp = 0
                 Decimal.TryParse(CStr(.Item(i, 9)), temp)
-                room.AFACWB = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, temp)            '入口湿球[WB]
+                room.AFACWB = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, temp)            '入口湿球[WB]
 
                 temp = 0
                 Decimal.TryParse(CStr(.Item(i, 10)), temp)
-                room.AFARH = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, temp)             '室内相対湿度
+                room.AFARH = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, temp)             '室内相対湿度
 
                 temp = 0
                 Decimal.TryParse(CStr(.Item(i, 11)), temp)
-                room.AFAHDB = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, temp)            '入口乾球[DB] 
+                room.AFAHDB = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, temp)            '入口乾球[DB] 
 
                 temp = 0
                 Decimal.TryParse(CStr(.Item(i, 12)), temp)
@@ -294,17 +294,17 @@ Partial Public Class FileProperty
                 temp = 0
                 Decimal.TryParse(CStr(.Item(i, 30)), temp)
                 Decimal.TryParse(temp.ToString(decimalPlace), temp)
-                room.LoadCooling = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Capacity, temp)
+                room.LoadCooling = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Capacity, temp)
 
                 temp = 0
                 Decimal.TryParse(CStr(.Item(i, 31)), temp)
                 Decimal.TryParse(temp.ToString(decimalPlace), temp)
-                room.LoadSensible = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Capacity, temp)
+                room.LoadSensible = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Capacity, temp)
 
                 temp = 0
                 Decimal.TryParse(CStr(.Item(i, 32)), temp)
                 Decimal.TryParse(temp.ToString(decimalPlace), temp)
-                room.LoadHeating = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Capacity, temp)
+                room.LoadHeating = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Capacity, temp)
 
                 room.ROTCheck = CBool(.Item(i, 33))
 
@@ -333,7 +333,7 @@ Partial Public Class FileProperty
                     ' units in every tubing system, not only the active one, and then removed from
                     ' _activeRooms.
                     If .Item(i, 2) = "" Then
-                        For Each system As TubingSystem In aez.TubingSystems
+                        For Each system As TubingSystem In CurrentDocument.TubingSystems
                             For Each indoor As IndoorUnit In system.IndoorUnits
                                 If Not indoor.Room Is Nothing AndAlso indoor.Room.Key = room.Key Then
                                     indoor.Room = Nothing

@@ -53,9 +53,6 @@ Partial Public Class FileProperty
     Private result As System.Windows.Forms.DialogResult
     Private _SelectedSystemDivision As FixedSystemDivision
     Private _activeSystem As TubingSystem
-    Private _activefloors As Floors
-    Private _activeRooms As Rooms
-    Private _calcTemp As CalcTemperature
     ''' <summary>
     ''' Point is a structure, so this field holds a copy of the coordinates. Moving a control later
     ''' does not change the stored value.

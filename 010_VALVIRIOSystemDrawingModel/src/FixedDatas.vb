@@ -1,6 +1,6 @@
 Imports System.IO
 Imports System.Xml.Serialization
-Imports VALVIRIO.ST.Common.AppDeclare
+Imports ST.Common.AppDeclare
 Imports VALVIRIO.SystemDrawing.Model.InfraredMultipurposeSystem
 Imports VALVIRIO.SystemDrawing.Model.LargeCentralControlSystem
 

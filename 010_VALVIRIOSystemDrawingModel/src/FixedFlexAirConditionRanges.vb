@@ -432,7 +432,7 @@ Public Class FixedFlexAirConditionRanges
     Public Function GetItem(ByVal iu As IndoorUnit) As FixedFlexAirConditionRange
         ' Returns Nothing when the unit, iu(False) or its tubing system is missing, so callers
         ' must handle Nothing.
-        If iu Is Nothing = True OrElse iu(False) Is Nothing = True OrElse iu.TubingSystem Is Nothing = True Then
+        If iu Is Nothing = True OrElse iu.Master(False) Is Nothing = True OrElse iu.TubingSystem Is Nothing = True Then
             Return Nothing
         End If
         Dim ts As TubingSystem = iu.TubingSystem
@@ -450,7 +450,7 @@ Public Class FixedFlexAirConditionRanges
             ElseIf ts.OutdoorUnits.Count >= 1 AndAlso ts.OutdoorUnits.First.Master Is Nothing = False Then
                 ouKey = ts.OutdoorUnits.First.Master.Key
             End If
-            Return GetItem(iu(False).Key, blowType, ouKey)
+            Return GetItem(iu.Master(False).Key, blowType, ouKey)
         End If
     End Function
     ''' <summary>

@@ -4,7 +4,7 @@
 ''' ReLinkRelation.
 ''' </summary>
 <Serializable()> Public Class FixedIndoorUnit_Option
-    Inherits DataModel.DataFixedKeyObjectItemBase(Of FixedIndoorUnit_Options, Integer, FixedIndoorUnit_Option)
+    Inherits DataFixedKeyObjectItemBase(Of FixedIndoorUnit_Options, Integer, FixedIndoorUnit_Option)
 
     Protected _categoryKey As Integer = 0
     Protected _order As Integer = 0

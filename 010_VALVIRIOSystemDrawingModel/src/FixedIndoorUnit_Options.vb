@@ -2,7 +2,7 @@
 ''' Indoor unit options keyed by each row's Key column.
 ''' </summary>
 Public Class FixedIndoorUnit_Options
-    Inherits DataModel.DataFixedKeyCollectionBase(Of FixedIndoorUnit_Options, Integer, FixedIndoorUnit_Option)
+    Inherits DataFixedKeyCollectionBase(Of FixedIndoorUnit_Options, Integer, FixedIndoorUnit_Option)
     Private Const _tableName As String = "FixedIndoorUnit_Options"
     Private Const _xmlDataSetName As String = "03_Accessories"
     Private Const _xmlTableName As String = "IndoorUnit_Options"

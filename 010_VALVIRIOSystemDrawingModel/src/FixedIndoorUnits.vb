@@ -195,7 +195,7 @@ Public Class FixedIndoorUnits
                                                                                           End If
                                                                                           If (fiu.CoolCapacity = 0 OrElse requiredCool <= cool) _
                                                                                               AndAlso (fiu.SenesibleCapacity = 0 OrElse requiredSensible <= sensible) _
-                                                                                              AndAlso (fiu(isUseHeatMax) = 0 OrElse requiredHeat <= fiu(isUseHeatMax) * heatFactor) Then
+                                                                                              AndAlso (fiu.HeatCapacity(isUseHeatMax) = 0 OrElse requiredHeat <= fiu.HeatCapacity(isUseHeatMax) * heatFactor) Then
                                                                                               Return True
                                                                                           End If
                                                                                       End If
@@ -204,7 +204,7 @@ Public Class FixedIndoorUnits
 
         ' CapacityCode and Order are the leading sort keys, so the first entry is not
         ' necessarily the one with the lowest cool capacity.
-        Dim retIus As List(Of FixedIndoorUnit) = normalIU.OrderBy(Function(o) o.CapacityCode).ThenBy(Function(o) o.Order).ThenBy(Function(o) o.CoolCapacity).ThenBy(Function(o) o.SenesibleCapacity).ThenBy(Function(o) o(isUseHeatMax)).ToList()
+        Dim retIus As List(Of FixedIndoorUnit) = normalIU.OrderBy(Function(o) o.CapacityCode).ThenBy(Function(o) o.Order).ThenBy(Function(o) o.CoolCapacity).ThenBy(Function(o) o.SenesibleCapacity).ThenBy(Function(o) o.HeatCapacity(isUseHeatMax)).ToList()
 
         Return retIus
 
@@ -260,12 +260,12 @@ Public Class FixedIndoorUnits
                                                         cool = CDec(CDbl(cool) * (1 + coolingMarginRaito / 100))
                                                         If (fiu.CoolCapacity = 0 OrElse requiredCool <= cool) _
                                                             AndAlso (fiu.SenesibleCapacity = 0 OrElse requiredSensible <= sensible) _
-                                                            AndAlso (fiu(isUseHeatMax) = 0 OrElse requiredHeat <= fiu(isUseHeatMax) * heatFactor) Then
+                                                            AndAlso (fiu.HeatCapacity(isUseHeatMax) = 0 OrElse requiredHeat <= fiu.HeatCapacity(isUseHeatMax) * heatFactor) Then
                                                             Return True
                                                         End If
                                                         Return False
                                                     End Function).ToList()
-            Dim ius As List(Of FixedIndoorUnit) = normalIU.OrderBy(Function(o) o.CapacityCode).ThenBy(Function(o) o.Order).ThenBy(Function(o) o.CoolCapacity).ThenBy(Function(o) o.SenesibleCapacity).ThenBy(Function(o) o(isUseHeatMax)).ToList()
+            Dim ius As List(Of FixedIndoorUnit) = normalIU.OrderBy(Function(o) o.CapacityCode).ThenBy(Function(o) o.Order).ThenBy(Function(o) o.CoolCapacity).ThenBy(Function(o) o.SenesibleCapacity).ThenBy(Function(o) o.HeatCapacity(isUseHeatMax)).ToList()
             Return ius
         Catch ex As Exception
             GoTo RET
@@ -319,14 +319,14 @@ RET:
                                                                                               End If
                                                                                               Return True
                                                                                           End If
-                                                                                          If fiu.CoolCapacity > 0 OrElse fiu.SenesibleCapacity > 0 OrElse fiu(isUseHeatMax) > 0 Then
+                                                                                          If fiu.CoolCapacity > 0 OrElse fiu.SenesibleCapacity > 0 OrElse fiu.HeatCapacity(isUseHeatMax) > 0 Then
                                                                                               Return True
                                                                                           End If
                                                                                       End If
                                                                                       Return False
                                                                                   End Function).ToList()
 
-        retIus = normalIU.OrderBy(Function(o) o.CapacityCode).ThenBy(Function(o) o.Order).ThenBy(Function(o) o.CoolCapacity).ThenBy(Function(o) o.SenesibleCapacity).ThenBy(Function(o) o(isUseHeatMax)).ToList()
+        retIus = normalIU.OrderBy(Function(o) o.CapacityCode).ThenBy(Function(o) o.Order).ThenBy(Function(o) o.CoolCapacity).ThenBy(Function(o) o.SenesibleCapacity).ThenBy(Function(o) o.HeatCapacity(isUseHeatMax)).ToList()
 
         If retIus Is Nothing OrElse retIus.Count = 0 Then
             Return Nothing
@@ -363,7 +363,7 @@ RET:
                                                 AndAlso (sdv Is Nothing OrElse fiu.SystemDivisions.ContainsKey(sdv.Key))).ToList()
 
 
-        Dim ius As IOrderedEnumerable(Of FixedIndoorUnit) = normalIU.OrderByDescending(Function(o) o.CapacityCode).ThenBy(Function(o) o.Order).ThenByDescending(Function(o) o.CoolCapacity).ThenByDescending(Function(o) o.SenesibleCapacity).ThenByDescending(Function(o) o(isUseHeatMax))
+        Dim ius As IOrderedEnumerable(Of FixedIndoorUnit) = normalIU.OrderByDescending(Function(o) o.CapacityCode).ThenBy(Function(o) o.Order).ThenByDescending(Function(o) o.CoolCapacity).ThenByDescending(Function(o) o.SenesibleCapacity).ThenByDescending(Function(o) o.HeatCapacity(isUseHeatMax))
 
         ' First throws InvalidOperationException when no model matches, unlike
         ' GetSmallestCapacity, which returns Nothing. Callers must make sure a match exists.

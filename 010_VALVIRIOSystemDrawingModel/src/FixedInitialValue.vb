@@ -4,7 +4,7 @@
 ''' </summary>
 <Serializable()> _
 Public Class FixedInitialValue
-    Inherits DataModel.DataFixedKeyObjectItemBase(Of FixedInitialValues, Integer, FixedInitialValue)
+    Inherits DataFixedKeyObjectItemBase(Of FixedInitialValues, Integer, FixedInitialValue)
     Public IntegerValue As Integer = 0
     Public StringValue As String = ""
     Public BooleanValue As Boolean = False

@@ -3,7 +3,7 @@
 ''' </summary>
 ''' <remarks></remarks>
 Public Class FixedInitialValues
-    Inherits DataModel.DataFixedKeyCollectionBase(Of FixedInitialValues, Integer, FixedInitialValue)
+    Inherits DataFixedKeyCollectionBase(Of FixedInitialValues, Integer, FixedInitialValue)
     Private Const _tableName As String = "FixedInitialValues"
 
     ''' <summary>

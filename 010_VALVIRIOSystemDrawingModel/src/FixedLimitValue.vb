@@ -4,7 +4,7 @@
 ''' </summary>
 <Serializable()> _
 Public Class FixedLimitValue
-    Inherits DataModel.DataFixedKeyObjectItemBase(Of FixedLimitValues, Integer, FixedLimitValue)
+    Inherits DataFixedKeyObjectItemBase(Of FixedLimitValues, Integer, FixedLimitValue)
 
     Protected _systemCheckTableKey As Integer = 0
     Protected _itemNo As Integer = 0

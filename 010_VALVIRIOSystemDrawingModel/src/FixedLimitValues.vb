@@ -1,5 +1,5 @@
 Public Class FixedLimitValues
-    Inherits DataModel.DataFixedKeyCollectionBase(Of FixedLimitValues, Integer, FixedLimitValue)
+    Inherits DataFixedKeyCollectionBase(Of FixedLimitValues, Integer, FixedLimitValue)
     Private Const _tableName As String = "FixedLimitValues"
     Private Const _xmlDataSetName As String = "06_SystemCheck"
     Private Const _xmlTableName As String = "LimitValues"

@@ -431,14 +431,14 @@ Public Class FixedSEER_IndoorGroup
 
                 ' A unit whose indoorUnit(False) is Nothing still has its division checked above,
                 ' but it adds no capacity and no group here, so it cannot decide the result.
-                If indoorUnit(False) IsNot Nothing Then
-                    totalCoolCapa += indoorUnit(False).CoolCapacity
+                If indoorUnit.Master(False) IsNot Nothing Then
+                    totalCoolCapa += indoorUnit.Master(False).CoolCapacity
 
                     If Not containGroups.Contains(containGroup) Then containGroups.Add(containGroup)
 
                     If Not containDivCap.ContainsKey(indoorUnit.MasterDivision) Then containDivCap.Add(indoorUnit.MasterDivision, 0)
 
-                    containDivCap(indoorUnit.MasterDivision) += indoorUnit(False).CoolCapacity
+                    containDivCap(indoorUnit.MasterDivision) += indoorUnit.Master(False).CoolCapacity
 
                 End If
 

@@ -1,6 +1,6 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class FreeOutdoorComb
-    Inherits VALVIRIO.SystemDrawing.DialogBaseBase
+    Inherits DialogBaseBase
 
     'フォームがコンポーネントの一覧をクリーンアップするために dispose をオーバーライドします。
     <System.Diagnostics.DebuggerNonUserCode()> _

@@ -29,7 +29,7 @@ Public Class FreeOutdoorComb
     '' コンストラクタ
     '' </summary>
     ''==========================================================================================
-    Public Sub New(ByVal root As ObjectModel.IDialogArgs, ByVal ts As TubingSystem,
+    Public Sub New(ByVal root As IDialogArgs, ByVal ts As TubingSystem,
                    ByVal doc As Document)
 
         MyBase.new(root)
@@ -44,9 +44,9 @@ Public Class FreeOutdoorComb
         Me.StartPosition = FormStartPosition.CenterScreen
 
         'Document 
-        If DialogBaseBase.aez Is Nothing AndAlso doc IsNot Nothing Then
+        If DialogBaseBase.CurrentDocument Is Nothing AndAlso doc IsNot Nothing Then
             ' The document is only assigned while none is set, so an existing one is kept.
-            DialogBaseBase.aez = doc
+            DialogBaseBase.CurrentDocument = doc
         End If
 
         'システム選択のデータとャの設定
@@ -233,8 +233,8 @@ Public Class FreeOutdoorComb
         'OU候補を取得
         _hpCombo.Items.Clear()
         Dim sysDiv As Integer = _ts.SystemDivisionKey
-        Dim reg As SecondRegionKeys = Me.aez.Properties.SecondRegion
-        Dim cyc As CycleKeys = Me.aez.Properties.Cycle
+        Dim reg As SecondRegionKeys = Me.CurrentDocument.Properties.SecondRegion
+        Dim cyc As CycleKeys = Me.CurrentDocument.Properties.Cycle
         Dim coolingOnly As Boolean = (_ts.UnitType = UnitTypeKeys.CoolOnly OrElse
                                       _ts.UnitType = UnitTypeKeys.CoolOnly_with_HighEfficiency)
         Dim isSmms_u_standerd = _ts.IsSMMS_u_Standard AndAlso
@@ -453,7 +453,7 @@ Public Class FreeOutdoorComb
             Dim ou As FixedOutdoorUnit = _ouList(cmb.SelectedItem.ToString())
 
             '画像の設定
-            _picts(ui).Image = Me.aez.ImageManager.GetImage(ou.ImageName)
+            _picts(ui).Image = Me.CurrentDocument.ImageManager.GetImage(ou.ImageName)
 
             '選んだOUを設定
             _selectList(ui) = ou

@@ -1,6 +1,6 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class GraphDialog_2
-    Inherits VALVIRIO.Common.Controls.DialogBaseBase
+    Inherits DialogBaseBase
 
     'Form overrides dispose to clean up the component list.
     <System.Diagnostics.DebuggerNonUserCode()> _

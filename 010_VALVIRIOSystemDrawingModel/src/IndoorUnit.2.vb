@@ -390,7 +390,7 @@ Partial Public Class IndoorUnit
                         If cap <> 0 Then
                             ' The share uses the master value selected by TubingSystem.UseHeatMax
                             ' over the system heating total. A total of 0 leaves b2 at 0.
-                            b2 = _master(Me.TubingSystem.UseHeatMax) / cap
+                            b2 = _master.HeatCapacity(Me.TubingSystem.UseHeatMax) / cap
                         End If
                         Dim B2dot As Decimal = 0
                         ' Same borrowing rule as cooling, using heating values. A zero requirement

@@ -415,9 +415,9 @@ Partial Public Class IndoorUnit
     ''' <summary>
     ''' This function return the size of Fs-unit collected about Direct Expansion K-it.
     ''' </summary>
-    Public Function GetDxInnerFsUnits() As List(Of ST.Data.FixedFlowSelector)
+    Public Function GetDxInnerFsUnits() As List(Of FixedFlowSelector)
         ' Every failure path returns this empty list rather than Nothing.
-        Dim results As New List(Of ST.Data.FixedFlowSelector)
+        Dim results As New List(Of FixedFlowSelector)
         If _master Is Nothing Then
             Return results
         End If

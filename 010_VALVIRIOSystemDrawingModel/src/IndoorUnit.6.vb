@@ -495,8 +495,8 @@ Partial Public Class IndoorUnit
         If getMaster = False AndAlso TemporaryModelName.Length > 0 Then
             GetModelName = TemporaryModelName
         Else
-            If Me(False) IsNot Nothing Then
-                GetModelName = Me(False).ModelName(withoutMotorText)
+            If Me.Master(False) IsNot Nothing Then
+                GetModelName = Me.Master(False).ModelName(withoutMotorText)
             Else
                 GetModelName = ""
             End If
@@ -511,12 +511,12 @@ Partial Public Class IndoorUnit
     Public Function GetCapacity(reiDan As CoolHeatKeys) As Decimal
         GetCapacity = 0
         If _master IsNot Nothing Then
-            If reiDan = CoolHeatKeys.Cool Then
+            If reiDan = CoolHeatKeys.冷房 Then
                 GetCapacity = _master.CoolCapacity
             Else
                 ' Heating reads TubingSystem.UseHeatMax, so a unit with a master must belong
                 ' to a tubing system here.
-                GetCapacity = _master(TubingSystem.UseHeatMax)
+                GetCapacity = _master.HeatCapacity(TubingSystem.UseHeatMax)
             End If
         End If
     End Function
@@ -542,7 +542,7 @@ Partial Public Class IndoorUnit
     Public Function GetCapacityMax(reiDan As CoolHeatKeys) As Decimal
         GetCapacityMax = 0
         If _master IsNot Nothing Then
-            If reiDan = CoolHeatKeys.Cool Then
+            If reiDan = CoolHeatKeys.冷房 Then
                 If _ownerCollection.Document.Properties.Cycle = CycleKeys.Hz50 Then
                     ' A maximum of 0 or less falls back to the rated value. For example,
                     ' CoolMax50Hz 0 with Cool50Hz 5.6 gives 5.6.

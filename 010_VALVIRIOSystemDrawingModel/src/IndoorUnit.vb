@@ -7,7 +7,7 @@ Imports ST.Common.Duct
 
 <Serializable()>
 Partial Public Class IndoorUnit
-    Inherits ST.Common.SpgDocumentCountKeyObjectItemBase(Of IndoorUnits, IndoorUnit)
+    Inherits SpgDocumentCountKeyObjectItemBase(Of IndoorUnits, IndoorUnit)
 
 #Region " プロパティ/メソッド/イベント 変数宣言 "
 
@@ -482,7 +482,7 @@ Partial Public Class IndoorUnit
 
             'App.configと比較して該当する場合のみセット
             If appCfgRMC Is Nothing Then
-                Dim appCfg As ST.Common.AppConfig = _ownerCollection.TubingSystem.Document.AppConfig
+                Dim appCfg As AppConfig = _ownerCollection.TubingSystem.Document.AppConfig
                 ' The null check is on DefaultRemoteController, but the match is on
                 ' DefaultRemoconKey, so both must describe the same controller.
                 If Not _ownerCollection.TubingSystem.Document.AppConfig.DefaultRemoteController Is Nothing AndAlso

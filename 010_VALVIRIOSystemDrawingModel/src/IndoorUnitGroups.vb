@@ -892,7 +892,7 @@ Public Class IndoorUnitGroups
                     iu.RemoteControllers.Clear()
                     iu.ScheduleTimer = Nothing
                     iu.WirelessSender = Nothing
-                    Dim rc = iu(False).IncludeRemoteController
+                    Dim rc = iu.Master(False).IncludeRemoteController
                     If rc IsNot Nothing AndAlso iu.IsDxKit Then
                         iu.RemoteControllers.Add(rc)
                     End If
@@ -1087,7 +1087,7 @@ Public Class IndoorUnitGroups
             ' member that is not a DX kit otherwise counts 1. For example, three such units,
             ' one with ControlBoardCount 2, give 4.
             For Each iu As IndoorUnit In chkIuList
-                If iu(False) Is Nothing OrElse iu(False).ControlBoardCount = 0 Then
+                If iu.Master(False) Is Nothing OrElse iu.Master(False).ControlBoardCount = 0 Then
                     If iu.IsDxKit Then
                         'DXキットの場合の計算処理
                         chkNo = iu.GetDxControllerCount
@@ -1095,8 +1095,8 @@ Public Class IndoorUnitGroups
                         chkNo = chkNo + 1
                     End If
                 Else
-                    chkNo = chkNo + iu(False).ControlBoardCount
-                    Dim boardKey = iu(False).ControlBoardCount
+                    chkNo = chkNo + iu.Master(False).ControlBoardCount
+                    Dim boardKey = iu.Master(False).ControlBoardCount
                 End If
             Next iu
 

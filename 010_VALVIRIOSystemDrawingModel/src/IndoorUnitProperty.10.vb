@@ -49,9 +49,9 @@ Partial Public Class IndoorUnitProperty
                 ' _dataLoading stays True while the derived field is written. Otherwise its
                 ' TextChanged would re-enter this handler and recompute the field just edited.
                 _dataLoading = True
-                Dim ct As New CalcTemperature(aez.AppConfig)
-                Dim db As Decimal = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, TextTools.GetNumValue(_dbCoolingUpDown, True))
-                Dim wb As Decimal = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, TextTools.GetNumValue(_wbCoolingUpDown, True))
+                Dim ct As New CalcTemperature(CurrentDocument.AppConfig)
+                Dim db As Decimal = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, TextTools.GetNumValue(_dbCoolingUpDown, True))
+                Dim wb As Decimal = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, TextTools.GetNumValue(_wbCoolingUpDown, True))
                 ' DB and WB are converted to the base temperature unit before CalcRH. RH has no
                 ' unit, so it is written without conversion.
                 TextTools.SetNumValue(_rhCoolingUpDown, ct.CalcRH(db, wb, CalcTemperature.RHKind.Cool, CalcTemperature.RHType.Internal, False))
@@ -62,12 +62,12 @@ Partial Public Class IndoorUnitProperty
 
                     _dataLoading = True
 
-                    Dim ct As New CalcTemperature(aez.AppConfig)
-                    Dim db As Decimal = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, TextTools.GetNumValue(_dbCoolingUpDown, True))
+                    Dim ct As New CalcTemperature(CurrentDocument.AppConfig)
+                    Dim db As Decimal = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, TextTools.GetNumValue(_dbCoolingUpDown, True))
                     ' RH goes in without conversion. The resulting WB is in base units and is
                     ' converted back for display.
                     Dim wb As Decimal = ct.CalcWetBulb(db, TextTools.GetNumValue(_rhCoolingUpDown, False), CalcTemperature.RHKind.Cool, CalcTemperature.RHType.Internal)
-                    TextTools.SetNumValue(_wbCoolingUpDown, aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, wb))
+                    TextTools.SetNumValue(_wbCoolingUpDown, CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, wb))
                     _dataLoading = False
                 End If
             End If
@@ -82,7 +82,7 @@ Partial Public Class IndoorUnitProperty
         If _calcTubingSystem Is Nothing Then Return
 
         beforeCheck = False
-        tempKey = CType(aez.UnitSetting.UnitSettingDict(PhysicalUnitType.Temperature), PhysicalUnitType)
+        tempKey = CType(CurrentDocument.UnitSetting.UnitSettingDict(PhysicalUnitType.Temperature), PhysicalUnitType)
 
         ' Limits are checked here only when the unit has no room. beforeCheck becomes True only in
         ' Fahrenheit, so in Celsius the fourth argument of CheckDesignConditions is always False.
@@ -97,7 +97,7 @@ Partial Public Class IndoorUnitProperty
             ' Cooling-only units editing DB heating keep type 0 and isChangeHighLimit False.
             Dim conditionType As DesignConditionTypes = 0
 
-            Dim tempUnit As String = aez.UnitSetting.GetUnitText(PhysicalUnitType.Temperature, False)
+            Dim tempUnit As String = CurrentDocument.UnitSetting.GetUnitText(PhysicalUnitType.Temperature, False)
             ' Both Double.MaxValue means "no override"; SetLimitTemp turns them into real limits
             ' or leaves them as they are.
             Dim minimum As Double = Double.MaxValue
@@ -313,7 +313,7 @@ Partial Public Class IndoorUnitProperty
                 ' FummulaFlag starts True, so this check always runs. The flag ends True only when
                 ' DuctSensibleFormula is not empty.
                 If FummulaFlag = True Then
-                    If _indoorUnit(False).DuctSensibleFormula = "" Then
+                    If _indoorUnit.Master(False).DuctSensibleFormula = "" Then
                         FummulaFlag = False
                     Else
                         FummulaFlag = True
@@ -671,7 +671,7 @@ Partial Public Class IndoorUnitProperty
     Private Sub _dxDetailButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _dxDetailButton.Click
         ' The detail dialog opens only for DX kit units.
         If _indoorUnit.IsDxKit = False Then Exit Sub
-        Dim win As New DxKitProperty3(_indoorUnit, aez, TextTools.GetNumValue(_elevationNumericUpDown, False), _tempTube)
+        Dim win As New DxKitProperty3(_indoorUnit, CurrentDocument, TextTools.GetNumValue(_elevationNumericUpDown, False), _tempTube)
         win.ShowDialog()
     End Sub
     Private Sub SetComboBoxEnabled(cb As ComboBox, enable As Boolean)

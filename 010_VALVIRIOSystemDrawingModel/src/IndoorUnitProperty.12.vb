@@ -28,7 +28,7 @@ Partial Public Class IndoorUnitProperty
                     dOuId = _activeSystem.OutdoorUnits.Typical.Master.Key
                 End If
                 If selection.Any Then
-                    dIuId = selection.FirstOrDefault()(False).Key
+                    dIuId = selection.FirstOrDefault().Master(False).Key
                 End If
                 ' Comments are cleared only when there is a selection, an active system and LC
                 ' detail data; dOuId and dIuId stay -1 when there is no outdoor unit or no
@@ -80,7 +80,7 @@ Partial Public Class IndoorUnitProperty
             i_Selecteditem.MasterDivision = GetSelectType() 'SetRoomInfo()より前に設定するようにする
             ' The indexer with False holds the unit's model; later steps read it back as mit and
             ' for the PMV check.
-            i_Selecteditem(False) = GetSelectModel()
+            i_Selecteditem.Master(False) = GetSelectModel()
 
             i_Selecteditem.UnitName = _iuNameTextBox.Text
             ' When the fan speed list is empty, the unit keeps its previous fan speed values.
@@ -327,7 +327,7 @@ Partial Public Class IndoorUnitProperty
                 '-----------------------------------------------------------------------------
                 Select Case i_Selecteditem.GroupControl
                     Case GroupControlStats.Individual, GroupControlStats.Header
-                        Dim mit = i_Selecteditem(False)
+                        Dim mit = i_Selecteditem.Master(False)
                         Dim selectDxKitVRV As FixedRemoteController = Nothing
                         Dim selectRm As FixedRemoteController = Nothing
                         ' The remote controller list is rebuilt from scratch for every unit.
@@ -436,9 +436,9 @@ Partial Public Class IndoorUnitProperty
             If updateGroup Then
                 'PMV接続に関しての処理
                 Dim bl As Boolean = False
-                If i_Selecteditem(False) IsNot Nothing AndAlso _calcTubingSystem IsNot Nothing _
+                If i_Selecteditem.Master(False) IsNot Nothing AndAlso _calcTubingSystem IsNot Nothing _
                     AndAlso _calcTubingSystem.SystemDivision IsNot Nothing Then
-                    bl = i_Selecteditem(False).ConnectablePMV(_calcTubingSystem.SystemDivision)
+                    bl = i_Selecteditem.Master(False).ConnectablePMV(_calcTubingSystem.SystemDivision)
                 End If
                 ' PMV values are kept only when the model can connect a PMV under the calculated
                 ' system's division; otherwise they are reset to False and 0.

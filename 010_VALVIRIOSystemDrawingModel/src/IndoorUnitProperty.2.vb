@@ -119,8 +119,8 @@ Partial Public Class IndoorUnitProperty
         RefreshModelCombo()
         ' The model is selected only when its name is in the rebuilt _modelList. Otherwise, and
         ' when there is no model, nothing is selected.
-        If _indoorUnit(False) IsNot Nothing Then
-            Dim modelname As String = _indoorUnit(False).ModelName
+        If _indoorUnit.Master(False) IsNot Nothing Then
+            Dim modelname As String = _indoorUnit.Master(False).ModelName
             If _modelList.ContainsKey(modelname) Then
                 _modelComboBox.SelectedItem = modelname
             Else
@@ -129,8 +129,8 @@ Partial Public Class IndoorUnitProperty
         Else
             _modelComboBox.SelectedIndex = -1
         End If
-        If _indoorUnit(False) IsNot Nothing Then
-            _indoorUnitImagePictureBox.BackgroundImage = aez.ImageManager.GetImage(_indoorUnit(False).ImageName)
+        If _indoorUnit.Master(False) IsNot Nothing Then
+            _indoorUnitImagePictureBox.BackgroundImage = CurrentDocument.ImageManager.GetImage(_indoorUnit.Master(False).ImageName)
         End If
 
         'ファンコンボリストの作成
@@ -199,7 +199,7 @@ Partial Public Class IndoorUnitProperty
                     ' ventilator, and its first controller is used.
                     Dim objType As ObjectTypeKeys = ObjectTypeKeys.None
 
-                    Dim test As Object = aez.IndoorUnitGroups.GetHas2ndRemoteUnit(_indoorUnit.GroupName, objType, _tubingSystemCopyKey)
+                    Dim test As Object = CurrentDocument.IndoorUnitGroups.GetHas2ndRemoteUnit(_indoorUnit.GroupName, objType, _tubingSystemCopyKey)
                     If test IsNot Nothing Then
                         Dim iu As IndoorUnit = TryCast(test, IndoorUnit)
                         If iu IsNot Nothing Then
@@ -233,7 +233,7 @@ Partial Public Class IndoorUnitProperty
                 'グループのヘッダーから表示
 
                 'ヘッダーユニットの1st参照
-                Dim headIu As Object = aez.IndoorUnitGroups.GetHeaderUnit(_indoorUnit.GroupName, _tubingSystemCopyKey)
+                Dim headIu As Object = CurrentDocument.IndoorUnitGroups.GetHeaderUnit(_indoorUnit.GroupName, _tubingSystemCopyKey)
                 If headIu IsNot Nothing Then
                     Dim iu As IndoorUnit = TryCast(headIu, IndoorUnit)
                     If iu IsNot Nothing _
@@ -267,7 +267,7 @@ Partial Public Class IndoorUnitProperty
                     _loadingState.Rmc2ndState = RemoconState.My2nd
                 Else
                     '自分にリモコンがないならヘッダーの2ndを参照
-                    Dim test As Object = aez.IndoorUnitGroups.GetHas2ndRemoteUnit(_indoorUnit.GroupName, ObjectTypeKeys.Merge, -1)
+                    Dim test As Object = CurrentDocument.IndoorUnitGroups.GetHas2ndRemoteUnit(_indoorUnit.GroupName, ObjectTypeKeys.Merge, -1)
                     If test IsNot Nothing Then
                         Dim iu As IndoorUnit = TryCast(test, IndoorUnit)
                         Dim vent As Ventilator = Nothing
@@ -432,7 +432,7 @@ Partial Public Class IndoorUnitProperty
         ' editing.
         RefreshTubeInfo(_tempTube)
         ' Pipe lengths can be edited only while piping rule checking is on.
-        _pipeLengthGroupBox.Enabled = aez.IsPipingRuleChecked
+        _pipeLengthGroupBox.Enabled = CurrentDocument.IsPipingRuleChecked
 
         'PMVコントロールキット
         _pmvKitGroupBox.Visible = False

@@ -29,7 +29,7 @@ Partial Public Class IndoorUnitProperty
                         outdoorKey = _activeSystem.OutdoorUnits.Typical.Master.Key
                     End If
                     If selection.Any() Then
-                        indoorKey = selection.FirstOrDefault()(False).Key
+                        indoorKey = selection.FirstOrDefault().Master(False).Key
                     End If
                     If _activeSystem.GetLCDetailData(lcDetail, outdoorKey, indoorKey) Then
                         ' LCDetailsJPKey is stored only for custom systems without
@@ -72,7 +72,7 @@ Partial Public Class IndoorUnitProperty
                 Dim unit As IndoorUnit = selection(index)
                 unit.Room = GetSelectRoom()
                 unit.MasterDivision = GetSelectType()
-                unit(False) = GetSelectModel()
+                unit.Master(False) = GetSelectModel()
                 unit.UnitName = _iuNameTextBox.Text
                 If _fanSpeedComboBox.Items.Count > 0 Then
                     ' SelectedItem must hold a value convertible to Integer that is valid for
@@ -332,8 +332,8 @@ Partial Public Class IndoorUnitProperty
                     ' PMV settings are kept only when the chosen model can connect a PMV kit
                     ' in the calculation system's division; otherwise connection, elevation
                     ' and length are reset to 0.
-                    If unit(False) IsNot Nothing AndAlso _calcTubingSystem IsNot Nothing AndAlso _calcTubingSystem.SystemDivision IsNot Nothing Then
-                        pmvConnectable = unit(False).ConnectablePMV(_calcTubingSystem.SystemDivision)
+                    If unit.Master(False) IsNot Nothing AndAlso _calcTubingSystem IsNot Nothing AndAlso _calcTubingSystem.SystemDivision IsNot Nothing Then
+                        pmvConnectable = unit.Master(False).ConnectablePMV(_calcTubingSystem.SystemDivision)
                     End If
                     If pmvConnectable Then
                         unit.PMVConnect = _pmvKitConnectCheckBox.Checked

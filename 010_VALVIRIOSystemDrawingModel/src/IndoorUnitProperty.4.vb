@@ -45,9 +45,9 @@ Partial Public Class IndoorUnitProperty
 
         End If
 
-        If aez IsNot Nothing Then
+        If CurrentDocument IsNot Nothing Then
 
-            secondType = aez.Properties.SecondRegion
+            secondType = CurrentDocument.Properties.SecondRegion
 
         End If
 
@@ -83,7 +83,7 @@ Partial Public Class IndoorUnitProperty
 
                     End If
 
-                    Dim unit2Group As Object = aez.IndoorUnitGroups.GetHeaderUnit(grpName, -1)
+                    Dim unit2Group As Object = CurrentDocument.IndoorUnitGroups.GetHeaderUnit(grpName, -1)
 
                     If unit2Group IsNot Nothing Then
 
@@ -235,7 +235,7 @@ Partial Public Class IndoorUnitProperty
 
                     ' In a TypeNew design only TypeNew remotes are offered; other designs skip
                     ' this filter.
-                    If flg AndAlso aez.AgeNumber = AgeNumber.TypeNew Then
+                    If flg AndAlso CurrentDocument.AgeNumber = AgeNumber.TypeNew Then
 
                         flg = (rm2nd.AgeNumber = AgeNumber.TypeNew)
 
@@ -348,7 +348,7 @@ Partial Public Class IndoorUnitProperty
 
             _uType = GetSelectType()
 
-            Me._indoorUnitImagePictureBox.BackgroundImage = aez.ImageManager.GetImage(_uType.ImageName)
+            Me._indoorUnitImagePictureBox.BackgroundImage = CurrentDocument.ImageManager.GetImage(_uType.ImageName)
 
         End If
 
@@ -395,9 +395,9 @@ Partial Public Class IndoorUnitProperty
 
                 If Me._fanSpeedComboBox.Items.Count > 0 Then
 
-                    If Me._fanSpeedComboBox.Items.Contains(aez.Properties.DefaultFanSpeed) Then
+                    If Me._fanSpeedComboBox.Items.Contains(CurrentDocument.Properties.DefaultFanSpeed) Then
 
-                        Me._fanSpeedComboBox.SelectedItem = aez.Properties.DefaultFanSpeed
+                        Me._fanSpeedComboBox.SelectedItem = CurrentDocument.Properties.DefaultFanSpeed
 
                     Else
 
@@ -546,7 +546,7 @@ Partial Public Class IndoorUnitProperty
 
         If iumodel IsNot Nothing Then
 
-            Me._indoorUnitImagePictureBox.BackgroundImage = aez.ImageManager.GetImage(iumodel.ImageName)
+            Me._indoorUnitImagePictureBox.BackgroundImage = CurrentDocument.ImageManager.GetImage(iumodel.ImageName)
 
             Dim flg As Boolean = False
 
@@ -621,7 +621,7 @@ Partial Public Class IndoorUnitProperty
 
             ' The unit takes the new model before its panel, division and inner tubes are set and
             ' before the accessory grid is refreshed.
-            Me._indoorUnit(False) = iumodel
+            Me._indoorUnit.Master(False) = iumodel
 
             chkNewAgeRemocons(iumodel)
 
@@ -631,9 +631,9 @@ Partial Public Class IndoorUnitProperty
 
             If Me._activeSystem IsNot Nothing Then
 
-                Me._indoorUnit.SetDxInnerTubes(isDx3pipeForDummy(), aez.ActiveSystem.SystemDivision.PipingTableKey)
+                Me._indoorUnit.SetDxInnerTubes(isDx3pipeForDummy(), CurrentDocument.ActiveSystem.SystemDivision.PipingTableKey)
 
-                Me._indoorUnit.SetFlexAirInnerTubes(aez)
+                Me._indoorUnit.SetFlexAirInnerTubes(CurrentDocument)
 
             End If
 
@@ -680,9 +680,9 @@ Partial Public Class IndoorUnitProperty
 
         Me._groupComboBox.Text = ""
 
-        For Each item As String In aez.IndoorUnitGroups.Dict.Keys
+        For Each item As String In CurrentDocument.IndoorUnitGroups.Dict.Keys
 
-            If aez.IndoorUnitGroups.CheckVentilatorHeader(item) Then
+            If CurrentDocument.IndoorUnitGroups.CheckVentilatorHeader(item) Then
 
                 Continue For
 
@@ -694,7 +694,7 @@ Partial Public Class IndoorUnitProperty
 
             End If
 
-            Dim unitGrp As Object = aez.IndoorUnitGroups.GetHeaderUnit(item, Me._tubingSystemCopyKey)
+            Dim unitGrp As Object = CurrentDocument.IndoorUnitGroups.GetHeaderUnit(item, Me._tubingSystemCopyKey)
 
             If unitGrp IsNot Nothing Then
 
@@ -1021,17 +1021,17 @@ Partial Public Class IndoorUnitProperty
 
             Dim stmHeadTm As FixedCentralController = Nothing
 
-            Dim iuGrp As IndoorUnit = TryCast(aez.IndoorUnitGroups.GetHeaderUnit(grpNm, Me._tubingSystemCopyKey), IndoorUnit)
+            Dim iuGrp As IndoorUnit = TryCast(CurrentDocument.IndoorUnitGroups.GetHeaderUnit(grpNm, Me._tubingSystemCopyKey), IndoorUnit)
 
             Dim get2nd As Boolean = False
 
             If iuGrp IsNot Nothing Then
 
-                If iuGrp(False) IsNot Nothing Then
+                If iuGrp.Master(False) IsNot Nothing Then
 
                     selectFanSp = iuGrp.FanSpeed
 
-                    Dim fSps As FanSpeeds = iuGrp(False).FanSpeeds
+                    Dim fSps As FanSpeeds = iuGrp.Master(False).FanSpeeds
 
                 End If
 
@@ -1105,7 +1105,7 @@ Partial Public Class IndoorUnitProperty
 
                 Dim ogType As ObjectTypeKeys = ObjectTypeKeys.None
 
-                Dim offHead2Unit As Object = aez.IndoorUnitGroups.GetHas2ndRemoteUnit(grpNm, ogType, Me._tubingSystemCopyKey)
+                Dim offHead2Unit As Object = CurrentDocument.IndoorUnitGroups.GetHas2ndRemoteUnit(grpNm, ogType, Me._tubingSystemCopyKey)
 
                 Select Case ogType
 

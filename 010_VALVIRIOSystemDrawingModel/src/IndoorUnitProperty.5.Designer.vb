@@ -83,7 +83,7 @@ Partial Public Class IndoorUnitProperty
         _followerUnchek = False
         _txtChangeCancel = True
         _root = root
-        _document = doc
+        CurrentDocument = doc
         _dataLoading = True
         InitializeComponent()
         InitializeUnitDecimal()
@@ -119,12 +119,12 @@ Partial Public Class IndoorUnitProperty
         initializeAccGrid()
         initRmHeaderCombo()
         initRmFollowerCombo()
-        If FixedDatas.Region_ModelEnums.ContainsKey(_document.Properties.SecondRegion) AndAlso FixedDatas.Region_ModelEnums(_document.Properties.SecondRegion).PMVLess Then
+        If FixedDatas.Region_ModelEnums.ContainsKey(CurrentDocument.Properties.SecondRegion) AndAlso FixedDatas.Region_ModelEnums(CurrentDocument.Properties.SecondRegion).PMVLess Then
             _pmvKitGroupBox.Visible = False
         Else
             _pmvKitGroupBox.Visible = True
         End If
-        If _document IsNot Nothing AndAlso _document.ActiveSystem IsNot Nothing AndAlso _document.ActiveSystem.IsJPmini_1fan Then
+        If CurrentDocument IsNot Nothing AndAlso CurrentDocument.ActiveSystem IsNot Nothing AndAlso CurrentDocument.ActiveSystem.IsJPmini_1fan Then
             _pmvKitGroupBox.Visible = True
         End If
         SetMaxMinValues()
@@ -168,7 +168,7 @@ Partial Public Class IndoorUnitProperty
                         _noCheckSens = True
                     End If
             End Select
-            If GlobalModule.GetBuildRegionKey() = GlobalModule.FirstRegionKeys.Japanese AndAlso brankIu(False) IsNot Nothing AndAlso brankIu(False).SpecialActionKey = 2 Then
+            If GlobalModule.GetBuildRegionKey() = GlobalModule.FirstRegionKeys.Japanese AndAlso brankIu.Master(False) IsNot Nothing AndAlso brankIu.Master(False).SpecialActionKey = 2 Then
                 _noCheckSens = brankIu.CalcSensibleFactor()
             End If
         End If
@@ -193,7 +193,7 @@ Partial Public Class IndoorUnitProperty
         Else
             _calcTubingSystem = Nothing
         End If
-        _fanSpeed = New FanSpeedcoefficient(_document)
+        _fanSpeed = New FanSpeedcoefficient(CurrentDocument)
         CopyFanSpec()
         MyBase.initializeWindow(Me)
         Dim title As String = MyBase.getString("D0020F0000")
@@ -335,19 +335,19 @@ Partial Public Class IndoorUnitProperty
         initializeAccGrid()
         initRmHeaderCombo()
         initRmFollowerCombo()
-        If FixedDatas.Region_ModelEnums.ContainsKey(_document.Properties.SecondRegion) AndAlso FixedDatas.Region_ModelEnums(_document.Properties.SecondRegion).PMVLess Then
+        If FixedDatas.Region_ModelEnums.ContainsKey(CurrentDocument.Properties.SecondRegion) AndAlso FixedDatas.Region_ModelEnums(CurrentDocument.Properties.SecondRegion).PMVLess Then
             _pmvKitGroupBox.Visible = False
         Else
             _pmvKitGroupBox.Visible = True
         End If
-        If _document IsNot Nothing AndAlso _document.ActiveSystem IsNot Nothing Then
-            If _document.ActiveSystem.IsJPmini_1fan Then
+        If CurrentDocument IsNot Nothing AndAlso CurrentDocument.ActiveSystem IsNot Nothing Then
+            If CurrentDocument.ActiveSystem.IsJPmini_1fan Then
                 _pmvKitGroupBox.Visible = True
             End If
-            If _document.ActiveSystem.IsCustom Then
+            If CurrentDocument.ActiveSystem.IsCustom Then
                 _jpCustom = True
             End If
-            _templessDDC = _document.ActiveSystem.SeamlessTempDDC()
+            _templessDDC = CurrentDocument.ActiveSystem.SeamlessTempDDC()
         End If
         If iuList IsNot Nothing AndAlso iuList.Count > 0 Then
             _indoorUnit = New IndoorUnit()
@@ -403,8 +403,8 @@ Partial Public Class IndoorUnitProperty
             _ctlHeaderRadioButton.Visible = False
             _ctlFollowerRadioButton.Visible = False
         End If
-        If _utype.IMS AndAlso iuList(0)(False) IsNot Nothing Then
-            _imsIuList = FixedDatas.IMS_Combinations.GetUsableIndoorUnits(_activeSystem.IMSCombination.Key, _activeSystem.Document.Properties.SecondRegion, _activeSystem.Document.Properties.Cycle, iuList(0)(False).CapacityRank, CType(DirectCast(iuList(0), SpgDocumentCountKeyObjectItemBase(Of IndoorUnits, IndoorUnit)).Key, GlobalModule.UnitIndex))
+        If _utype.IMS AndAlso iuList.Item(0).Master(False) IsNot Nothing Then
+            _imsIuList = FixedDatas.IMS_Combinations.GetUsableIndoorUnits(_activeSystem.IMSCombination.Key, _activeSystem.Document.Properties.SecondRegion, _activeSystem.Document.Properties.Cycle, iuList.Item(0).Master(False).CapacityRank, CType(DirectCast(iuList(0), SpgDocumentCountKeyObjectItemBase(Of IndoorUnits, IndoorUnit)).Key, GlobalModule.UnitIndex))
         End If
         _noRoom = iuList(0).Room Is Nothing
         _isfreshAir = iuList(0).chkAFA
@@ -419,7 +419,7 @@ Partial Public Class IndoorUnitProperty
                         _noCheckSens = True
                     End If
             End Select
-            If GlobalModule.GetBuildRegionKey() = GlobalModule.FirstRegionKeys.Japanese AndAlso _indoorUnit(False) IsNot Nothing AndAlso _indoorUnit(False).SpecialActionKey = 2 Then
+            If GlobalModule.GetBuildRegionKey() = GlobalModule.FirstRegionKeys.Japanese AndAlso _indoorUnit.Master(False) IsNot Nothing AndAlso _indoorUnit.Master(False).SpecialActionKey = 2 Then
                 _noCheckSens = _indoorUnit.CalcSensibleFactor()
             End If
         End If
@@ -439,7 +439,7 @@ Partial Public Class IndoorUnitProperty
         If _calcTubingSystem IsNot Nothing Then
             _autoChk = _calcTubingSystem.EquivalentLengthRatio
         End If
-        _fanSpeed = New FanSpeedcoefficient(_document)
+        _fanSpeed = New FanSpeedcoefficient(CurrentDocument)
         CopyFanSpec()
         setEnableControl()
         Select Case _indoorUnit.GroupControl
@@ -554,16 +554,16 @@ Partial Public Class IndoorUnitProperty
         _utype.IMS = False
         _utype.FlexAIR = False
         _utype.LargePAC = False
-        If iu(False) Is Nothing Then
+        If iu.Master(False) Is Nothing Then
             _utype.VRF = True
             Return
         End If
         Select Case True
-            Case iu(False).isLC
+            Case iu.Master(False).isLC
                 _utype.LC = True
-            Case iu(False).isRAC
+            Case iu.Master(False).isRAC
                 _utype.RAC = True
-            Case iu(False).isIMS
+            Case iu.Master(False).isIMS
                 _utype.IMS = True
             Case _activeSystem IsNot Nothing AndAlso _activeSystem.isLargePAC
                 _utype.LargePAC = True

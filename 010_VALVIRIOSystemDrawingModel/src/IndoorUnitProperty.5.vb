@@ -405,7 +405,7 @@ Partial Public Class IndoorUnitProperty
                     ' In a building floor structure that has floors, only rooms on the unit's
                     ' own floor are offered. A room with no floor is left out.
                     If Me._tubingSystemCopy.FloorStructure = FloorStructureKey.Building Then
-                        If GlobalModule.ActiveSystem.Floors.Count > 0 Then
+                        If Me._activeSystem.Floors.Count > 0 Then
                             If aroom.Floor Is Nothing OrElse aroom.Floor.Key <> Me._indoorUnit.FloorKey Then
                                 validFlag = False
                             End If

@@ -44,9 +44,9 @@ Partial Public Class IndoorUnitProperty
             If _tubingSystemCopy IsNot Nothing Then
                 product = _tubingSystemCopy.Product
             End If
-            If aez IsNot Nothing Then
-                rgKey = aez.Properties.SecondRegion
-                cycleKey = aez.Properties.Cycle
+            If CurrentDocument IsNot Nothing Then
+                rgKey = CurrentDocument.Properties.SecondRegion
+                cycleKey = CurrentDocument.Properties.Cycle
             End If
 
             Dim enableRmcList As New List(Of FixedRemoteController)
@@ -65,7 +65,7 @@ Partial Public Class IndoorUnitProperty
                     End If
                     ' The header unit may be an IndoorUnit or a FlexAirUnit, and each stores its
                     ' first remote differently.
-                    Dim ctrlObj As Object = aez.IndoorUnitGroups.GetHeaderUnit(groupName, -1)
+                    Dim ctrlObj As Object = CurrentDocument.IndoorUnitGroups.GetHeaderUnit(groupName, -1)
                     If ctrlObj IsNot Nothing Then
                         Dim indoor As IndoorUnit = TryCast(ctrlObj, IndoorUnit)
                         If indoor IsNot Nothing AndAlso indoor.RemoteControllers.Any Then
@@ -127,7 +127,7 @@ Partial Public Class IndoorUnitProperty
                         If enable AndAlso remoteController.Key = select1stRm.Key AndAlso select1stRm.Maxcount = 1 Then
                             enable = False
                         End If
-                        If enable AndAlso aez.AgeNumber = AgeNumber.AGE_NULL Then
+                        If enable AndAlso CurrentDocument.AgeNumber = AgeNumber.AGE_NULL Then
                             enable = remoteController.AgeNumber = AgeNumber.TypeNew
                         End If
                         If enable Then
@@ -183,8 +183,8 @@ Partial Public Class IndoorUnitProperty
             product = _tubingSystemCopy.Product
         End If
 
-        If aez IsNot Nothing Then
-            rgKey = aez.Properties.SecondRegion
+        If CurrentDocument IsNot Nothing Then
+            rgKey = CurrentDocument.Properties.SecondRegion
         End If
 
         ' The current selection is saved before the items are cleared, so it can be reselected if
@@ -203,7 +203,7 @@ Partial Public Class IndoorUnitProperty
                 If Not centralController.HideFlag AndAlso centralController.IsScheduleTimer AndAlso centralController.CheckCombined(product, rgKey, False) Then
                     Dim enable As Boolean = True
                     ' With AGE_NULL, only TypeNew timers are offered.
-                    If aez.AgeNumber = AgeNumber.AGE_NULL Then
+                    If CurrentDocument.AgeNumber = AgeNumber.AGE_NULL Then
                         enable = centralController.AgeNumber = AgeNumber.TypeNew
                     End If
                     If enable Then
@@ -295,8 +295,8 @@ Partial Public Class IndoorUnitProperty
             product = _tubingSystemCopy.Product
             sysDivKey = _tubingSystemCopy.SystemDivisionKey
         End If
-        If aez IsNot Nothing Then
-            rgKey = aez.Properties.SecondRegion
+        If CurrentDocument IsNot Nothing Then
+            rgKey = CurrentDocument.Properties.SecondRegion
         End If
         ' Accessories that fit the model go to one of three display groups, and those that don't
         ' fit go to removeOptions. Accessories that fail CheckCombined, conflict with a chosen

@@ -232,10 +232,10 @@ Partial Public Class IndoorUnitProperty
         ' If no second remote is chosen and the unit belongs to a named group, another group
         ' member's second remote is used. Indoor units are searched first, then 全熱交換ユニット. The
         ' combo is locked and _useGroupRm2nd is set.
-        If _rmFollwerC1Combo.Text = Item_None AndAlso _indoorUnit.GroupControl <> 0 AndAlso aez.IndoorUnitGroups.ContaintsName(_indoorUnit.GroupName) Then
-            Dim m As Object = aez.IndoorUnitGroups.GetHas2ndRemoteUnit(_indoorUnit.GroupName, ObjectTypeKeys.室内機, -1)
+        If _rmFollwerC1Combo.Text = Item_None AndAlso _indoorUnit.GroupControl <> 0 AndAlso CurrentDocument.IndoorUnitGroups.ContaintsName(_indoorUnit.GroupName) Then
+            Dim m As Object = CurrentDocument.IndoorUnitGroups.GetHas2ndRemoteUnit(_indoorUnit.GroupName, ObjectTypeKeys.室内機, -1)
             If m Is Nothing Then
-                m = aez.IndoorUnitGroups.GetHas2ndRemoteUnit(_indoorUnit.GroupName, ObjectTypeKeys.全熱交換ユニット, -1)
+                m = CurrentDocument.IndoorUnitGroups.GetHas2ndRemoteUnit(_indoorUnit.GroupName, ObjectTypeKeys.全熱交換ユニット, -1)
             End If
             If m IsNot Nothing Then
                 Dim o As IndoorUnit = TryCast(m, IndoorUnit)
@@ -278,7 +278,7 @@ Partial Public Class IndoorUnitProperty
         RefreshTubeInfo(_tempTube)
 
         ''配管長の拘束－DEP-2020-0060
-        _pipeLengthGroupBox.Enabled = aez.IsPipingRuleChecked
+        _pipeLengthGroupBox.Enabled = CurrentDocument.IsPipingRuleChecked
 
         'メイン表示以外は全てVRFと思われる
         _dataLoading = True

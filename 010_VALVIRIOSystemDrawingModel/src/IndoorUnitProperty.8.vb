@@ -360,9 +360,9 @@ Partial Public Class IndoorUnitProperty
     Private Sub _locatRoomsButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles _locatRoomsButton.Click
         Dim frm As FileProperty = Nothing
         If (Me._activeSystem IsNot Nothing) Then
-            frm = New FileProperty(Me._root, PropertyMode.Room, aez, Me._activeSystem, Nothing)
+            frm = New FileProperty(Me._root, PropertyMode.Room, CurrentDocument, Me._activeSystem, Nothing)
         Else
-            frm = New FileProperty(Me._root, PropertyMode.Room, aez, Nothing, Nothing)
+            frm = New FileProperty(Me._root, PropertyMode.Room, CurrentDocument, Nothing, Nothing)
         End If
         '表示する画面を設定（Room Data画面）
         frm._propertyTab.SelectedIndex = 4
@@ -398,7 +398,7 @@ Partial Public Class IndoorUnitProperty
         If (Me._typeComboBox.SelectedItem IsNot Nothing) Then
             '制御タイプ選択
             Dim fiud As FixedIndoorUnitDivision = Me.GetSelectType()
-            Me._indoorUnitImagePictureBox.BackgroundImage = Me.aez.ImageManager.GetImage(fiud.ImageName)
+            Me._indoorUnitImagePictureBox.BackgroundImage = Me.CurrentDocument.ImageManager.GetImage(fiud.ImageName)
             '20151127 IndoorUnitProperty改修 ADD START
             '空調機種類に依って、「室内機コントロールタイプ」の選択を行う
             If fiud.TypeEnum = IndoorunitTypes.RemoteControllerSensor Then
@@ -459,8 +459,8 @@ Partial Public Class IndoorUnitProperty
         If (Me._fanSpeedComboBox.Items.Contains(backFanSpeed)) Then
             Me._fanSpeedComboBox.SelectedItem = backFanSpeed
         ElseIf (0 < Me._fanSpeedComboBox.Items.Count) Then
-            If Me._fanSpeedComboBox.Items.Contains(aez.Properties.DefaultFanSpeed) Then
-                Me._fanSpeedComboBox.SelectedItem = aez.Properties.DefaultFanSpeed
+            If Me._fanSpeedComboBox.Items.Contains(CurrentDocument.Properties.DefaultFanSpeed) Then
+                Me._fanSpeedComboBox.SelectedItem = CurrentDocument.Properties.DefaultFanSpeed
             Else
                 Me._fanSpeedComboBox.SelectedItem = FanSpeeds.High
             End If
@@ -524,7 +524,7 @@ Partial Public Class IndoorUnitProperty
                         ' flag is cleared even when the default is not in the list.
                         If Me.isDefaultRemoteFirst Then
                             Dim defaultRM As FixedRemoteController
-                            defaultRM = Me.aez.AppConfig.DefaultRemoteController
+                            defaultRM = Me.CurrentDocument.AppConfig.DefaultRemoteController
 
                             '標準モデルを選択状態に設定
                             If defaultRM IsNot Nothing Then
@@ -578,7 +578,7 @@ Partial Public Class IndoorUnitProperty
         Dim selectModel As FixedIndoorUnit = Me.GetSelectModel()
         If (selectModel IsNot Nothing) Then
             ' Set Indoor unit image.
-            Me._indoorUnitImagePictureBox.BackgroundImage = Me.aez.ImageManager.GetImage(selectModel.ImageName)
+            Me._indoorUnitImagePictureBox.BackgroundImage = Me.CurrentDocument.ImageManager.GetImage(selectModel.ImageName)
             Dim pmvVisible As Boolean = False
             If Me._calcTubingSystem IsNot Nothing _
                 AndAlso Me._calcTubingSystem.SystemDivision IsNot Nothing Then
@@ -636,7 +636,7 @@ Partial Public Class IndoorUnitProperty
                         ' The Boolean indexer picks which heating capacity is shown. It
                         ' follows the system's UseHeatMax, and is False with no tubing system.
                         withoutDX = If(Not Me._calcTubingSystem Is Nothing, Me._calcTubingSystem.UseHeatMax, False)
-                        Me._ratedHeatingLabel.Text = Me.BtoDCapa(selectModel(withoutDX)).ToString(Me._strFormat)
+                        Me._ratedHeatingLabel.Text = Me.BtoDCapa(selectModel.HeatCapacity(withoutDX)).ToString(Me._strFormat)
                     End If
                 Case Me._utype.LC, Me._utype.RAC
                     If Me._utype.LC Then
@@ -667,7 +667,7 @@ Partial Public Class IndoorUnitProperty
                         ' LargePAC always passes False here, unlike VRF and FlexAIR, which
                         ' follow UseHeatMax.
                         Dim withoutDX As Boolean = False
-                        Me._ratedHeatingLabel.Text = Me.BtoDCapa(selectModel(withoutDX)).ToString(Me._strFormat)
+                        Me._ratedHeatingLabel.Text = Me.BtoDCapa(selectModel.HeatCapacity(withoutDX)).ToString(Me._strFormat)
                     End If
                     ' Added until here 2014/06/05
                 Case Else
@@ -676,12 +676,12 @@ Partial Public Class IndoorUnitProperty
             ' DX-coil
             Dim indoor3PipeFlag As Boolean = selectModel.Division.TypeEnum = IndoorunitTypes.AC_Indoor_ModuleSP
             Dim canAsignStdValue As Boolean = True
-            If (Me._indoorUnit(False) IsNot Nothing) Then
+            If (Me._indoorUnit.Master(False) IsNot Nothing) Then
                 ' True when no model was set yet or the key differs. Reselecting the same
                 ' model keeps the ceiling panel and design conditions.
-                canAsignStdValue = Not (Me._indoorUnit(False).Key = selectModel.Key)
+                canAsignStdValue = Not (Me._indoorUnit.Master(False).Key = selectModel.Key)
                 If (Not indoor3PipeFlag) Then
-                    indoor3PipeFlag = (Me._indoorUnit(False).Division.TypeEnum = IndoorunitTypes.AC_Indoor_ModuleSP)
+                    indoor3PipeFlag = (Me._indoorUnit.Master(False).Division.TypeEnum = IndoorunitTypes.AC_Indoor_ModuleSP)
                 End If
             End If
 
@@ -691,13 +691,13 @@ Partial Public Class IndoorUnitProperty
             ' design condition handlers to run again below.
             If Not Me._activeSystem Is Nothing _
                 AndAlso Me._activeSystem.SelectHiAmbient _
-                AndAlso Not Me._indoorUnit(False) Is Nothing _
-                AndAlso Not Me._indoorUnit(False).IsDxKit = selectModel.IsDxKit Then
+                AndAlso Not Me._indoorUnit.Master(False) Is Nothing _
+                AndAlso Not Me._indoorUnit.Master(False).IsDxKit = selectModel.IsDxKit Then
                 hiAmbientChange = True
             End If
 
             ' Set Indoor selectModel.
-            Me._indoorUnit(False) = selectModel
+            Me._indoorUnit.Master(False) = selectModel
             '20150618 ダクト計算対象判定変更（Koolnet計算対象判定を設ける場合の対応）
             Me._isDuctCalc = selectModel.DuctCalc()
             'ダクト計算ボタン制御
@@ -739,7 +739,7 @@ Partial Public Class IndoorUnitProperty
                 ' DX Retubeing for Fll3(Cool) and 3Pipe(DxReheat=3pipe mode)
                 Me._indoorUnit.SetDxInnerTubes(Me.isDx3pipeForDummy(), Me._activeSystem.SystemDivision.PipingTableKey)
                 ' FlexAir Retubeing for 2pipe flexair and 3Pipe flexair
-                Me._indoorUnit.SetFlexAirInnerTubes(Me.aez)
+                Me._indoorUnit.SetFlexAirInnerTubes(Me.CurrentDocument)
             End If
 
             Me.RefreshAccGrid()
@@ -802,10 +802,10 @@ Partial Public Class IndoorUnitProperty
     End Function
 
     Private Sub chkNewAgeRemocons(selectModel As FixedIndoorUnit)
-        If Not Me.aez Is Nothing AndAlso Me.aez.AgeNumber = AgeNumbers.NewAge AndAlso Me._indoorUnit.RemoteControllers.Any Then
+        If Not Me.CurrentDocument Is Nothing AndAlso Me.CurrentDocument.AgeNumber = AgeNumber.TypeNew AndAlso Me._indoorUnit.RemoteControllers.Any Then
             ' In NewAge mode, a single older remote clears all remotes, the schedule timer and
             ' the wireless sender together.
-            If Me._indoorUnit.RemoteControllers.Where(Function(rm) rm.AgeNumber <> AgeNumbers.NewAge).Any Then
+            If Me._indoorUnit.RemoteControllers.Where(Function(rm) rm.AgeNumber <> AgeNumber.TypeNew).Any Then
 
                 Me._indoorUnit.RemoteControllers.Clear()
                 Me._indoorUnit.ScheduleTimer = Nothing
@@ -875,7 +875,7 @@ Partial Public Class IndoorUnitProperty
                     ' Only the matching unit gets the model and is saved. If none matches,
                     ' nothing is saved or drawn.
                     If iu.Key = Me._thisUnitKey Then
-                        iu(False) = fiu
+                        iu.Master(False) = fiu
                         calcIU = iu
                         tmpSaveCalcIUList.Add(iu)
                         Exit For
@@ -917,7 +917,7 @@ Partial Public Class IndoorUnitProperty
         Dim selecteModel As FixedIndoorUnit = Me.GetSelectModel()
         ' Falls back to the unit's current model when the combo has none.
         If (selecteModel Is Nothing) Then
-            selecteModel = Me._indoorUnit(False)
+            selecteModel = Me._indoorUnit.Master(False)
         End If
         If (selecteModel IsNot Nothing) Then
             '風速/風量設定

@@ -124,10 +124,10 @@ Partial Public Class IndoorUnitProperty
 
                 ' Follower candidates are every group except ventilator-headed groups and this
                 ' unit's previous group.
-                For Each gName As String In aez.IndoorUnitGroups.Dict.Keys
+                For Each gName As String In CurrentDocument.IndoorUnitGroups.Dict.Keys
 
                     'ベンチレーターは除外
-                    If True = aez.IndoorUnitGroups.CheckVentilatorHeader(gName) Then
+                    If True = CurrentDocument.IndoorUnitGroups.CheckVentilatorHeader(gName) Then
                         Continue For
                     End If
 
@@ -135,14 +135,14 @@ Partial Public Class IndoorUnitProperty
                         Continue For
                     End If
 
-                    Dim headerUnit As Object = aez.IndoorUnitGroups.GetHeaderUnit(gName, -1)
+                    Dim headerUnit As Object = CurrentDocument.IndoorUnitGroups.GetHeaderUnit(gName, -1)
 
                     If headerUnit IsNot Nothing Then
                         Dim iu As IndoorUnit = TryCast(headerUnit, IndoorUnit)
                         If iu IsNot Nothing Then
                             'アクティブグループにいないグループは除外する
                             If (Not _isDesign) AndAlso _activeSystem IsNot Nothing AndAlso iu.TubingSystem IsNot Nothing AndAlso
-                                _activeSystem.Product IsNot iu.TubingSystem.Product Then
+                                _activeSystem.Product <> iu.TubingSystem.Product Then
                                 Continue For
                             End If
 
@@ -162,8 +162,8 @@ Partial Public Class IndoorUnitProperty
                                         '選択されたグループが属するシステム依存で発見エラー
                                         '22201対策(ハイドロモジュールユニット対応)
                                         If _activeSystem.ErrorCheckClass.IsHWMTargetRegion Then
-                                            selBlock = _indoorUnit(False).DivisionKey
-                                            iuBlock = iu(False).DivisionKey
+                                            selBlock = _indoorUnit.Master(False).DivisionKey
+                                            iuBlock = iu.Master(False).DivisionKey
                                             If iu.MasterDivision.TypeEnum = GlobalModule.IndoorUnitCoolingControl.送風 AndAlso selBlock = iuBlock Then
                                                 _groupComboBox.Items.Add(gName)
                                             End If
@@ -271,11 +271,11 @@ Partial Public Class IndoorUnitProperty
                 If _ctlHeaderRadioButton.Checked Then
                     Dim iuObj As Object = Nothing
 
-                    If aez.IndoorUnitGroups.ContaintsName(_groupComboBox.Text) Then
-                        iuObj = aez.IndoorUnitGroups.GetHas2ndRemoteUnit(
+                    If CurrentDocument.IndoorUnitGroups.ContaintsName(_groupComboBox.Text) Then
+                        iuObj = CurrentDocument.IndoorUnitGroups.GetHas2ndRemoteUnit(
                             _groupComboBox.Text, ObjectTypeKeys.室内機, -1)
                         If iuObj Is Nothing Then
-                            iuObj = aez.IndoorUnitGroups.GetHas2ndRemoteUnit(
+                            iuObj = CurrentDocument.IndoorUnitGroups.GetHas2ndRemoteUnit(
                                 _groupComboBox.Text, ObjectTypeKeys.全熱交換ユニット, -1)
                         End If
                     End If
@@ -375,7 +375,7 @@ Partial Public Class IndoorUnitProperty
         ' High is used when no indoor header is found in the group.
         Dim FanSpeeds As GlobalModule.FanSpeeds = GlobalModule.FanSpeeds.High
 
-        Dim list = aez.IndoorUnitGroups.GetIndoorUnitList(groupName, _tubingSystemCopyKey)
+        Dim list = CurrentDocument.IndoorUnitGroups.GetIndoorUnitList(groupName, _tubingSystemCopyKey)
 
         For Each iu As IndoorUnit In list
 
@@ -385,9 +385,9 @@ Partial Public Class IndoorUnitProperty
 
                 FanSpeeds = iu.FanSpeed
 
-                If iu(False) IsNot Nothing Then
+                If iu.Master(False) IsNot Nothing Then
                     ' 非フォロワーの場合、FanSpeeds にデフォルトの「弱H」が追加されるため不要
-                    Dim modelFanSpeeds = iu(False).FanSpeeds
+                    Dim modelFanSpeeds = iu.Master(False).FanSpeeds
                 End If
 
                 If iu.RemoteControllers.Count > 0 Then
@@ -428,7 +428,7 @@ Partial Public Class IndoorUnitProperty
                 Case GlobalModule.SystemDivisionKeys.FLEXAIR_GHP,
                     GlobalModule.SystemDivisionKeys.FLEXAIR_XHP,
                     GlobalModule.SystemDivisionKeys.FLEXAIR_XHP_R410Hq
-                    Dim list2 As List(Of IndoorUnit.FlexAirUnit) = aez.IndoorUnitGroups.GetFlexAirInnerUnits(
+                    Dim list2 As List(Of IndoorUnit.FlexAirUnit) = CurrentDocument.IndoorUnitGroups.GetFlexAirInnerUnits(
                     groupName, _tubingSystemCopyKey)
                     For Each fiu As IndoorUnit.FlexAirUnit In list2
                         Dim insert As Boolean = False
@@ -463,7 +463,7 @@ Partial Public Class IndoorUnitProperty
         ' Ventilators supply the first remote only as a fallback. Any ventilator remote counts
         ' as owned by another unit, so exRm2nd is True.
         If rc1st = "" Then
-            Dim listV As List(Of Ventilator) = aez.IndoorUnitGroups.GetVentilatorList(groupName, 0)
+            Dim listV As List(Of Ventilator) = CurrentDocument.IndoorUnitGroups.GetVentilatorList(groupName, 0)
             For Each vu As Ventilator In listV
                 If vu.GroupControl = GlobalModule.GroupControlStats.Header Then
                     If vu.RemoteControllers.Count > 0 Then
@@ -489,7 +489,7 @@ Partial Public Class IndoorUnitProperty
         Else
             ' With a header remote already found, ventilator followers can still replace the
             ' second remote.
-            Dim listV As List(Of Ventilator) = aez.IndoorUnitGroups.GetVentilatorList(groupName, 0)
+            Dim listV As List(Of Ventilator) = CurrentDocument.IndoorUnitGroups.GetVentilatorList(groupName, 0)
             For Each vu As Ventilator In listV
                 If vu.GroupControl = GlobalModule.GroupControlStats.Follwer Then
                     If vu.RemoteControllers.Count > 0 Then
@@ -644,7 +644,7 @@ Partial Public Class IndoorUnitProperty
             End If
 
             iu.MasterDivision = GetSelectType()
-            iu(False) = GetSelectModel()
+            iu.Master(False) = GetSelectModel()
             iu.Room = GetSelectRoom()
             iu.UnitName = _iuNameTextBox.Text
 
@@ -658,7 +658,7 @@ Partial Public Class IndoorUnitProperty
                 key = _tubingSystemCopy.Key
             End If
 
-            Dim sform As New GroupInformationDialog(_root, _thisUnitKey, key, iu, Nothing, aez, Nothing, Nothing)
+            Dim sform As New GroupInformationDialog(_root, _thisUnitKey, key, iu, Nothing, CurrentDocument, Nothing, Nothing)
             sform.ShowDialog(Me)
             ' A form shown with ShowDialog is not disposed on close, so it is disposed here.
             sform.Dispose()
@@ -869,7 +869,7 @@ Partial Public Class IndoorUnitProperty
         'ユニットの２台目を優先しないか
         Dim exRm2nd As Boolean = False
 
-        Dim list = aez.IndoorUnitGroups.GetIndoorUnitList(groupName, _tubingSystemCopyKey)
+        Dim list = CurrentDocument.IndoorUnitGroups.GetIndoorUnitList(groupName, _tubingSystemCopyKey)
         For Each iu As IndoorUnit In list
             If _activeSystem Is Nothing OrElse iu.TubingSystem Is Nothing Then Continue For
 
@@ -895,7 +895,7 @@ Partial Public Class IndoorUnitProperty
         Next
 
         If rc1st = "" Then
-            Dim listV As List(Of Ventilator) = aez.IndoorUnitGroups.GetVentilatorList(groupName, 0)
+            Dim listV As List(Of Ventilator) = CurrentDocument.IndoorUnitGroups.GetVentilatorList(groupName, 0)
             For Each vu As Ventilator In listV
                 If vu.GroupControl = GlobalModule.GroupControlStats.Header Then
                     If vu.RemoteControllers.Count > 0 Then
@@ -918,7 +918,7 @@ Partial Public Class IndoorUnitProperty
             Next
         Else
 
-            Dim listV As List(Of Ventilator) = aez.IndoorUnitGroups.GetVentilatorList(groupName, 0)
+            Dim listV As List(Of Ventilator) = CurrentDocument.IndoorUnitGroups.GetVentilatorList(groupName, 0)
 
             For Each vu As Ventilator In listV
 

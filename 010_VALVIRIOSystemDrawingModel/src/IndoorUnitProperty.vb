@@ -216,7 +216,6 @@ Partial Public Class IndoorUnitProperty
     ''' refresh or invalidate has to follow. Every disable needs a matching enable, or the control
     ''' stays frozen on screen.
     ''' </summary>
-    Private Const WM_SETREDRAW As Integer = 11
 
     Private _followerUnchek As Boolean
 

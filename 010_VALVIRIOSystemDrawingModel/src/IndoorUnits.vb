@@ -22,7 +22,7 @@ Public Class IndoorUnits
     ''' <remarks></remarks>
     Public Sub New(ByVal document As Document, ByVal ts As TubingSystem)
         MyBase.New(document)
-        _objectType = VALVIRIO.SystemDrawing.ObjectTypeKeys.室内機
+        _objectType = ObjectTypeKeys.室内機
         ' _ts is marked NonSerialized, so after binary deserialization TubingSystem returns
         ' Nothing.
         _ts = ts
@@ -73,7 +73,7 @@ Public Class IndoorUnits
             Dim item As IndoorUnit = Me.CreateItem(0)
             item.LoadXml(child)
             ' Items whose item(False) is Nothing after loading are dropped, not added.
-            If item(False) IsNot Nothing Then
+            If item.Master(False) IsNot Nothing Then
                 Add(item)
             End If
         Next
@@ -183,8 +183,8 @@ ChangeCollection:
         For Each iu As IndoorUnit In Me
             ' Entries whose iu(False) is Nothing appear in neither this list nor
             ' GetTotalHeatExchangeUnits.
-            If iu(False) IsNot Nothing Then
-                If iu(False).IsTotalHeadExchangeUnit = False Then
+            If iu.Master(False) IsNot Nothing Then
+                If iu.Master(False).IsTotalHeadExchangeUnit = False Then
                     ius.Add(iu)
                 End If
             End If
@@ -201,8 +201,8 @@ ChangeCollection:
     Public Function GetTotalHeatExchangeUnits() As List(Of IndoorUnit)
         Dim ius As New List(Of IndoorUnit)
         For Each iu As IndoorUnit In Me
-            If iu(False) IsNot Nothing Then
-                If iu(False).IsTotalHeadExchangeUnit = True Then
+            If iu.Master(False) IsNot Nothing Then
+                If iu.Master(False).IsTotalHeadExchangeUnit = True Then
                     ius.Add(iu)
                 End If
             End If

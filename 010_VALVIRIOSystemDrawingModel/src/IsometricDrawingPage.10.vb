@@ -220,9 +220,9 @@ Partial Public Class IsometricDrawingPage
         For Each iu In ts.IndoorUnits
             ' iu(False) is used for the block name, so units where it is Nothing are skipped
             ' entirely. Dimensions come from iu.Master.Name.
-            If iu(False) Is Nothing Then Continue For
+            If iu.Master(False) Is Nothing Then Continue For
             If currentFloor < 0 OrElse iu.FloorKey = currentFloor Then
-                Dim iuBtrName As String = _btrNameIuPrefix & CStr(iu(False).Key)
+                Dim iuBtrName As String = _btrNameIuPrefix & CStr(iu.Master(False).Key)
                 Dim ppid = pBlocks(iuBtrName)
                 If ppid.IsNull Then
                     Dim iuwidth As Decimal = 0

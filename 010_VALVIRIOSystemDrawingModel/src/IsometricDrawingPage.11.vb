@@ -333,7 +333,7 @@ Partial Public Class IsometricDrawingPage
             End If
 
             ' The block name is built from the Key returned by reIndoorUnit(False).
-            Dim blkName As String = _btrNameIuPrefix & reIndoorUnit(False).Key
+            Dim blkName As String = _btrNameIuPrefix & reIndoorUnit.Master(False).Key
             If Not pBlocks.Has(blkName) Then
                 ' The label lies past the Using block, so a missing definition skips the unit but
                 ' still reaches the leak detector code.

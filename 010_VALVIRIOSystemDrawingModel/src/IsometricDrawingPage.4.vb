@@ -617,7 +617,7 @@ Partial Public Class IsometricDrawingPage
                             pipeLenghtTextLocation = New Point3d(sample.X, sample.Y + 5, sample.Z)
                         End If
 
-                        pipeLengthPin = SdoShapePinTypes.SdoShapePinTypeTopMiddle
+                        pipeLengthPin = SdoShapePinTypes.CenterTop
                     Else
                         ' In every other case the length text goes 20 to the right of the
                         ' chosen point and keeps the pin of the source text shape.

@@ -223,7 +223,7 @@ Partial Public Class IsometricDrawingPage
                             If _isOutput Then
                                 ' The 0.1 Z offset keeps the letter in front of the circle.
                                 textPoint = New Point3d(origin.X, origin.Y, origin.Z + 0.1)
-                                AddMText(blockId, textPoint, markText, _defaultLegendMarkTextFontHeight - 4.0F, foreColor, _legendMarkStyleId, _ouIuModelMarkLayerId, 0, Belnedex.DrawingObjects.SdoShapePinTypes.MiddleCenter)
+                                AddMText(blockId, textPoint, markText, _defaultLegendMarkTextFontHeight - 4.0F, foreColor, _legendMarkStyleId, _ouIuModelMarkLayerId, 0, Belnedex.DrawingObjects.SdoShapePinTypes.CenterMiddle)
                             Else
                                 Dim imageSize As Double = markSize
                                 ' The image is a square of the circle's diameter, shifted by half

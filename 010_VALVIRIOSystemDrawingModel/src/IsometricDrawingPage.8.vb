@@ -386,7 +386,7 @@ Partial Public Class IsometricDrawingPage
         Return oid
     End Function
 
-    Private Function AddMText(ByVal btrId As ObjectId, pt As Point3d, text As String, height As Double, color As Color, textLayerId As ObjectId, layerId As ObjectId, Optional width As Double = 0, Optional pinType As SdoShapePinTypes = SdoShapePinTypes.Middle) As ObjectId
+    Private Function AddMText(ByVal btrId As ObjectId, pt As Point3d, text As String, height As Double, color As Color, textLayerId As ObjectId, layerId As ObjectId, Optional width As Double = 0, Optional pinType As SdoShapePinTypes = SdoShapePinTypes.CenterMiddle) As ObjectId
         Dim oid As New ObjectId
 
         Using blockTableRecord As BlockTableRecord = CType(btrId.GetObject(OpenMode.ForWrite), BlockTableRecord)
@@ -405,31 +405,31 @@ Partial Public Class IsometricDrawingPage
 
                     ' Pin types not listed keep the attachment set by SetDatabaseDefaults.
                     Select Case pinType
-                        Case SdoShapePinTypes.TopLeft
+                        Case SdoShapePinTypes.LeftTop
                             mText.Attachment = AttachmentPoint.TopLeft
 
-                        Case SdoShapePinTypes.TopCenter
+                        Case SdoShapePinTypes.CenterTop
                             mText.Attachment = AttachmentPoint.TopCenter
 
-                        Case SdoShapePinTypes.TopRight
+                        Case SdoShapePinTypes.RightTop
                             mText.Attachment = AttachmentPoint.TopRight
 
-                        Case SdoShapePinTypes.MiddleRight
+                        Case SdoShapePinTypes.RightMiddle
                             mText.Attachment = AttachmentPoint.MiddleRight
 
-                        Case SdoShapePinTypes.Middle
+                        Case SdoShapePinTypes.CenterMiddle
                             mText.Attachment = AttachmentPoint.MiddleCenter
 
-                        Case SdoShapePinTypes.MiddleLeft
+                        Case SdoShapePinTypes.LeftMiddle
                             mText.Attachment = AttachmentPoint.MiddleLeft
 
-                        Case SdoShapePinTypes.BottomRight
+                        Case SdoShapePinTypes.RightBottom
                             mText.Attachment = AttachmentPoint.BottomRight
 
-                        Case SdoShapePinTypes.BottomCenter
+                        Case SdoShapePinTypes.CenterBottom
                             mText.Attachment = AttachmentPoint.BottomCenter
 
-                        Case SdoShapePinTypes.BottomLeft
+                        Case SdoShapePinTypes.LeftBottom
                             mText.Attachment = AttachmentPoint.BottomLeft
                     End Select
 

@@ -493,7 +493,7 @@ Partial Public Class IsometricDrawingPage
                     Using sdArgs As New SdoShapeDrawArgs(sd)
                         sdArgs.ShapeColor = Drawing.Color.Empty
                         sdArgs.LineWidthDraw = True
-                        sdArgs.PaperColorRightDarkMode = SdoColorRightDarkModes.Normal
+                        sdArgs.PaperColorRightDarkMode = SdoColorRightDarkModes.Light
                         sdArgs.GridDraw = False
                         sdArgs.PrintMode = True
                         sdArgs.PaperDraw = False

@@ -28,12 +28,10 @@ Partial Public Class IsometricDrawingPage
     Private _defaultLegendMarkTextFontHeight As Single = DefaultTextFontHeight
     Private _defaultLegendAndSystemDetailTextFontHeight As Single = DefaultTextFontHeight
 
-    Private Const DedaultTextHeightFieldWidth As Double = 1000.0
     Private _dedaultTextHeightFieldWidth As Double = 1500.0
     Private _dedaultFixedTextHeightFieldWidth As Double = DedaultTextHeightFieldWidth
     Private _dedaultLegendTextHeightFieldWidth As Double = 1200.0
 
-    Private Const _branchSize As Single = 20.0F
     Private _extents As Extents3d = New Extents3d()
 
     ''' <summary>
@@ -270,7 +268,7 @@ Partial Public Class IsometricDrawingPage
     ' <param name="fileFormat">The format of a file to save a drawing page.</param>
     Public Sub Save(ByVal filePath As String, ByVal fileFormat As Belnedex.Win.Drawing.DrawingPage.FileFormats)
         ' Always writes the 2013 file version, whatever format is chosen.
-        _DrawingPage.SaveFile(filePath, fileFormat, Belnedex.Win.Drawing.DrawingPage.FileVersions.V2013, True)
+        _DrawingPage.SaveFile(filePath, fileFormat, Belnedex.Win.Drawing.DrawingPage.FileVersions.AC2013, True)
     End Sub
 
     ' <summary>

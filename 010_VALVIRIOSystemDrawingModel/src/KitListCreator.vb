@@ -477,7 +477,7 @@ Public Class KitListCreator
                 panel = iu.CeilingPanel
             ElseIf (activeSystem.Product = GlobalModule.ProductEnum.MultiSplit) Then
 
-                Dim dxKit As FixedIndoorUnit = iu(False)
+                Dim dxKit As FixedIndoorUnit = iu.Master(False)
                 If (dxKit IsNot Nothing) Then
                     ' A MultiSplit unit without an explicit ceiling panel falls back to the
                     ' default panel of iu(False). If there are no panels or no default, the unit
@@ -799,7 +799,7 @@ Public Class KitListCreator
         For Each iu As IndoorUnit In indoorShaped
             If iu.IsDxKit Then
 
-                Dim xKitDetail As FixedDXKit_Detail = FixedDatas.DXKit_Details.GetItem(iu(False).Key)
+                Dim xKitDetail As FixedDXKit_Detail = FixedDatas.DXKit_Details.GetItem(iu.Master(False).Key)
                 If xKitDetail IsNot Nothing Then
 
                     '* Controller: DX kit event PCB etc *
@@ -824,7 +824,7 @@ Public Class KitListCreator
                         Else
                             kitList.Add(key,
                                     New KitListItem(
-                                        key, 1, valve.ModelName, valve.TypeName, iu(False).CapacityCode))
+                                        key, 1, valve.ModelName, valve.TypeName, iu.Master(False).CapacityCode))
                         End If
                     Next
 
@@ -899,12 +899,12 @@ Public Class KitListCreator
             kitList = New Dictionary(Of String, KitListItem)
 
             For Each iu As IndoorUnit In indoorShaped
-                If (iu(False) IsNot Nothing AndAlso iu.MasterDivision IsNot Nothing) Then
+                If (iu.Master(False) IsNot Nothing AndAlso iu.MasterDivision IsNot Nothing) Then
                     ' Terminal and Unknown divisions are not listed.
                     If (iu.MasterDivision.TypeEnum <> GlobalModule.DivisionEnum.Terminal) AndAlso (iu.MasterDivision.TypeEnum <> GlobalModule.DivisionEnum.Unknown) Then
                         ' The key pairs model and division type, so one model with two division
                         ' types gives two rows.
-                        Dim key As String = iu(False).ModelName & ":" & iu.MasterDivision.TypeName
+                        Dim key As String = iu.Master(False).ModelName & ":" & iu.MasterDivision.TypeName
 
                         If kitList.ContainsKey(key) Then
                             kitList(key).Qty += 1
@@ -921,12 +921,12 @@ Public Class KitListCreator
                                         capacity = activeSystem.IMSCombination.IuCapas(iu.Key)
                                     End If
                                 Case activeSystem.IsLC, activeSystem.IsRAC
-                                    Decimal.TryParse(iu(False).CapacityinHP, capacity)
+                                    Decimal.TryParse(iu.Master(False).CapacityinHP, capacity)
                                 Case Else
-                                    capacity = iu(False).CapacityCode
+                                    capacity = iu.Master(False).CapacityCode
                             End Select
 
-                            kitList.Add(key, New KitListItem(key, 1, iu(False).ModelName, iu.MasterDivision.TypeName, iu.MasterDivision.TypeName, capacity))
+                            kitList.Add(key, New KitListItem(key, 1, iu.Master(False).ModelName, iu.MasterDivision.TypeName, iu.MasterDivision.TypeName, capacity))
                         End If
                     End If
                 End If
@@ -1268,7 +1268,7 @@ Public Class KitListCreator
                     ' and the unit is not a follower. Any further matches on the same unit are
                     ' counted.
                     If Not isFound Then
-                        If iu(False)?.IncludeRemoteController Is Nothing Then
+                        If iu.Master(False)?.IncludeRemoteController Is Nothing Then
                             If addedBKitList IsNot Nothing AndAlso addedBKitList.Contains(rc) Then
                                 If iu.GroupControl <> GlobalModule.GroupControlStats.Follwer Then
                                     isFound = True
@@ -1279,7 +1279,7 @@ Public Class KitListCreator
                     End If
                     '16.10.26 dx is always display remotecontrollers, wireless as wired
                     If Not isDxKitRC Then
-                        If rc Is iu(False)?.IncludeRemoteController Then
+                        If rc Is iu.Master(False)?.IncludeRemoteController Then
                             If Not activeSystem.IsCustom OrElse iu.GroupControl <> GlobalModule.GroupControlStats.Follwer Then
                                 isDxKitRC = True
                                 Continue For

@@ -5,7 +5,7 @@ Imports VALVIRIO.Common
 
 
 Public Class LocationData
-  Inherits Belnedex.Win.Drawing.DialogBaseBase
+  Inherits DialogBaseBase
   Private _userLocale As UserLocale = Nothing
   Private _defaultCountry As Integer = 231
   ''' <summary>

@@ -405,7 +405,7 @@ Imports Belnedex.DrawingObjects
     Public Function GetCapacity(ByVal reiDan As CoolHeatKeys) As Decimal
         GetCapacity = 0
         If _master IsNot Nothing Then
-            If reiDan = GlobalModule.CoolHeatKeys.Cool Then
+            If reiDan = GlobalModule.CoolHeatKeys.冷房 Then
                 Return _master.CoolCapacity
             Else
                 Dim useMax As Boolean = False
@@ -420,7 +420,7 @@ Imports Belnedex.DrawingObjects
     Public Function GetCapacityMax(ByVal reiDan As CoolHeatKeys) As Decimal
         GetCapacityMax = 0
         If _master IsNot Nothing Then
-            If reiDan = CoolHeatKeys.Cool Then
+            If reiDan = CoolHeatKeys.冷房 Then
                 Return _master.CoolCapacity
             Else
                 Dim useMax As Boolean = False

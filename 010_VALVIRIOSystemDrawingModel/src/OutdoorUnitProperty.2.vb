@@ -109,7 +109,7 @@ Partial Public Class OutdoorUnitProperty
         '配管図―製品オプション辞書作成
         makeOptionDict()
 
-        Me.aez = ouList(0).TubingSystem.Document
+        Me.CurrentDocument = ouList(0).TubingSystem.Document
         Me._activeSystem = ouList(0).OwnerCollection.TubingSystem
         Me._imageManager = root.ImageManager
 
@@ -255,8 +255,8 @@ Partial Public Class OutdoorUnitProperty
     Protected Overrides Sub Dispose(disposing As Boolean)
 
         If Not Me._tubingSystemCopy Is Nothing Then
-            If Me.aez IsNot Nothing Then
-                Me.aez.TubingSystems.Remove(Me._tubingSystemCopy)
+            If Me.CurrentDocument IsNot Nothing Then
+                Me.CurrentDocument.TubingSystems.Remove(Me._tubingSystemCopy)
             End If
 
             Me._tubingSystemCopy.Dispose()
@@ -446,9 +446,9 @@ Partial Public Class OutdoorUnitProperty
                     ' that option is offered.
                     If defaultOU.Voltage = VoltageKeys.V230 Then
 
-                        If (Me._isHasNot230V = False) AndAlso defaultOU.Phase = PhaseKeys.Three Then
+                        If (Me._isHasNot230V = False) AndAlso defaultOU.Phase = PhaseKeys.TriplePhase Then
                             Me._autosize230VRadioButton.Checked = True
-                        ElseIf (Me._isHasNotSinglePhase = False) AndAlso defaultOU.Phase = PhaseKeys.Single Then
+                        ElseIf (Me._isHasNotSinglePhase = False) AndAlso defaultOU.Phase = PhaseKeys.SinglePhase Then
                             Me._autosizeSinglePhaseRadioButton.Checked = True
                         End If
 
@@ -655,7 +655,7 @@ Partial Public Class OutdoorUnitProperty
 
     Private Sub _debugActualCapacityButton_Click(sender As Object, e As EventArgs) Handles _debugActualCapacityButton.Click
 
-        Dim actualCapacityFrm As New actualCapacity_Dialog(Me._paramRoot, Me.aez, Me._calcTubingSystem)
+        Dim actualCapacityFrm As New actualCapacity_Dialog(Me._paramRoot, Me.CurrentDocument, Me._calcTubingSystem)
 
         actualCapacityFrm.ShowDialog()
         actualCapacityFrm.Dispose()

@@ -137,7 +137,7 @@ Partial Public Class OutdoorUnitProperty
                     ' twice. A combo item and a list entry are always added together, which
                     ' keeps their indexes aligned.
                     If _fixedOutdoorUnits.Contains(ou.Key) = False Then
-                        Dim nemStr As String = ou(Me._tubingSystemCopy.AntiCorrosion)
+                        Dim nemStr As String = ou.ModelName(Me._tubingSystemCopy.AntiCorrosion)
                         _typeCombobox.Items.Add(nemStr)
                         _fixedOutdoorUnits.Add(ou)
                         selectInOU += 1         ' Modify 2009/01/09 
@@ -227,7 +227,7 @@ Partial Public Class OutdoorUnitProperty
 
         For Each ou As FixedOutdoorUnit In ouList.Values
             Dim nemStr As String = String.Empty
-            nemStr = ou(Me._tubingSystemCopy.AntiCorrosion)
+            nemStr = ou.ModelName(Me._tubingSystemCopy.AntiCorrosion)
             _typeCombobox.Items.Add(nemStr)
             'Memo: Free Combi Preset 対応ではない
             _fixedOutdoorUnits.Add(ou)
@@ -587,7 +587,7 @@ Partial Public Class OutdoorUnitProperty
                 tubing.SetTypicalFixedOutdoorUnit(masterOU)
                 Dim mdlName As String = String.Empty
 
-                mdlName = masterOU(mainOu.AntiCorrosion)
+                mdlName = masterOU.ModelName(mainOu.AntiCorrosion)
                 mainOu.TemporaryModelName = mdlName
 
                 tubing.UnitType = masterOU.TypeEnum

@@ -61,10 +61,10 @@ Partial Public Class OutdoorUnitProperty
             Dim labelOU1 As String = String.Empty
             Dim labelOU2 As String = String.Empty
             ' The master's label is shown only when there is a single unit.
-            labelOU1 = ou(ts.AntiCorrosion)
+            labelOU1 = ou.ModelName(ts.AntiCorrosion)
             If ou IsNot Nothing AndAlso ou.SetOutdoorUnits IsNot Nothing AndAlso
                     ou.SetOutdoorUnits(i + 1) IsNot Nothing Then
-                labelOU2 = CType(ou.SetOutdoorUnits(i + 1), FixedOutdoorUnit)(ts.AntiCorrosion)
+                labelOU2 = CType(ou.SetOutdoorUnits(i + 1), FixedOutdoorUnit).ModelName(ts.AntiCorrosion)
             End If
             ' With several units each slot shows the label of its own entry, which is read at
             ' index i + 1.

@@ -57,11 +57,11 @@ Partial Public Class OutdoorUnitProperty
 
 
                 '防錆
-                ouAc = ouSystemMaster(ts.AntiCorrosion)
+                ouAc = ouSystemMaster.ModelName(ts.AntiCorrosion)
                 ' SetOutdoorUnits is indexed from 1, so units 0..4 read entries 1..5; a missing
                 ' entry leaves the label empty.
                 If ouSystemMaster IsNot Nothing AndAlso ouSystemMaster.SetOutdoorUnits IsNot Nothing AndAlso ouSystemMaster.SetOutdoorUnits((ouCounter + 1)) IsNot Nothing Then
-                    ohterOuAc = CType(ouSystemMaster.SetOutdoorUnits((ouCounter + 1)), FixedOutdoorUnit)(ts.AntiCorrosion)
+                    ohterOuAc = CType(ouSystemMaster.SetOutdoorUnits((ouCounter + 1)), FixedOutdoorUnit).ModelName(ts.AntiCorrosion)
                 End If
                 ' ouAc is used only when there is a single unit; with five, each label comes from
                 ' its own unit.

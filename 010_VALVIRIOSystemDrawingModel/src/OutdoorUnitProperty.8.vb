@@ -11,12 +11,12 @@ Partial Public Class OutdoorUnitProperty
             If t IsNot Nothing Then
                 Dim size As Tube.PipeSize = t.GetPipeSize
                 '20190801 変管長、相当長入力 Start
-                Dim temp As String = "Liquid: " + FixedDatas.GetPipeDiameterText(aez, size.Liquid, False)
-                temp = temp + vbCrLf + "Suction: " + FixedDatas.GetPipeDiameterText(aez, size.Gaz, False)
+                Dim temp As String = "Liquid: " + FixedDatas.GetPipeDiameterText(CurrentDocument, size.Liquid, False)
+                temp = temp + vbCrLf + "Suction: " + FixedDatas.GetPipeDiameterText(CurrentDocument, size.Gaz, False)
                 If size.Discharge <> 0 Then
-                    temp = temp + vbCrLf + "Discharge: " + FixedDatas.GetPipeDiameterText(aez, size.Discharge, False)
+                    temp = temp + vbCrLf + "Discharge: " + FixedDatas.GetPipeDiameterText(CurrentDocument, size.Discharge, False)
                 End If
-                temp = temp + vbCrLf + "Pipe Length: " + aez.UnitSetting.BaseUnitToUnitWithUnitText(PhysicalUnitType.Length, t.Length, False, False)
+                temp = temp + vbCrLf + "Pipe Length: " + CurrentDocument.UnitSetting.BaseUnitToUnitWithUnitText(PhysicalUnitType.Length, t.Length, False, False)
                 ' A zero equivalent length gets the plain label. A nonzero coefficient marks it as
                 ' calculated. Otherwise any bend counts are listed and the value is marked as
                 ' calculated, and if there are no bends it is shown as entered.
@@ -41,7 +41,7 @@ Partial Public Class OutdoorUnitProperty
                 End If
                 ' The length value is appended after whichever label was chosen above, including
                 ' when it is 0.
-                temp = temp + aez.UnitSetting.BaseUnitToUnitWithUnitText(PhysicalUnitType.Length, t.EquivalentLength, False, False)
+                temp = temp + CurrentDocument.UnitSetting.BaseUnitToUnitWithUnitText(PhysicalUnitType.Length, t.EquivalentLength, False, False)
                 '20190801 変管長、相当長入力 End
                 Select Case tubeKey.Key
                     Case TubeLocationKeys.FirstOutdoorunit '1
@@ -109,7 +109,7 @@ Partial Public Class OutdoorUnitProperty
                 ' The converted elevation must lie within ±999.99 in display units, because
                 ' NumericUpDown.Value throws outside Minimum and Maximum. It is rounded to two
                 ' places away from zero to match DecimalPlaces, e.g. 12.3456 shows as 12.35.
-                num.Value = Math.Round(Me.aez.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Length, ou.Elevation), 2, MidpointRounding.AwayFromZero)
+                num.Value = Math.Round(Me.CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Length, ou.Elevation), 2, MidpointRounding.AwayFromZero)
             End If
             ' The handler is attached only after Value is set, so filling in the initial elevation
             ' does not fire ValueChanged or trigger a recalculation.
@@ -136,7 +136,7 @@ Partial Public Class OutdoorUnitProperty
         End If
         ' Orange marks the tube being edited. It is reset to white once the dialog closes.
         btn.BackColor = Color.Orange
-        If aez.IsPipingRuleChecked Then
+        If CurrentDocument.IsPipingRuleChecked Then
             Dim form As New BranchProperty(Me._paramRoot, t)
             form.StartPosition = FormStartPosition.CenterParent
             If form.ShowDialog(Me) = DialogResult.OK Then
@@ -145,10 +145,10 @@ Partial Public Class OutdoorUnitProperty
                 t.BendCountLong = Convert.ToInt32(TextTools.GetNumValue(form._bendCountLongUpDown, False))
                 ' The dialog values are in display units and are converted to base units before
                 ' being stored.
-                t.Length = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Length, TextTools.GetNumValue(form._pipeLengthNumUpDown, False))
-                t.EquivalentLength = aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Length, TextTools.GetNumValue(form._equivalentLengthUpDown, False))
-                If aez.Properties.ShowPipeLength Then
-                    _tubeLabels(tubeKey).Text = t.GetTubingSizeMergedText("/") + " " + aez.UnitSetting.BaseUnitToUnitWithUnitText(PhysicalUnitType.Length, t.Length, False, False)
+                t.Length = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Length, TextTools.GetNumValue(form._pipeLengthNumUpDown, False))
+                t.EquivalentLength = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Length, TextTools.GetNumValue(form._equivalentLengthUpDown, False))
+                If CurrentDocument.Properties.ShowPipeLength Then
+                    _tubeLabels(tubeKey).Text = t.GetTubingSizeMergedText("/") + " " + CurrentDocument.UnitSetting.BaseUnitToUnitWithUnitText(PhysicalUnitType.Length, t.Length, False, False)
                 Else
                     _tubeLabels(tubeKey).Text = t.GetTubingSizeMergedText("/") + " "
                 End If
@@ -193,7 +193,7 @@ Partial Public Class OutdoorUnitProperty
                     If ou.Elevation <> txt.Value Then
                         ' The stored elevation is converted to base units and rounded to two
                         ' places, away from zero.
-                        ou.Elevation = System.Math.Round(Me.aez.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Length, txt.Value), 2, MidpointRounding.AwayFromZero)
+                        ou.Elevation = System.Math.Round(Me.CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Length, txt.Value), 2, MidpointRounding.AwayFromZero)
                         RefreshCaluclation()
                     End If
                 End If
@@ -435,8 +435,8 @@ Partial Public Class OutdoorUnitProperty
         End If
 
         Dim divisionKey As Integer = _activeSystem.SystemDivisionKey
-        Dim domestic = aez.Properties.SecondRegion
-        Dim cycle = aez.Properties.Cycle
+        Dim domestic = CurrentDocument.Properties.SecondRegion
+        Dim cycle = CurrentDocument.Properties.Cycle
         Dim cool_only As Boolean = _calcTubingSystem.UnitType = UnitTypeKeys.CoolOnly OrElse _calcTubingSystem.UnitType = UnitTypeKeys.CoolOnly_with_HighEfficiency
 
         ' At least one visible unit must exist for this division, region and cycle. The button
@@ -541,7 +541,7 @@ Partial Public Class OutdoorUnitProperty
     End Sub
 
     Private Sub _freeCombiButton_Click(sender As Object, e As EventArgs) Handles _freeCombiButton.Click
-        Dim dg As New FreeOutdoorComb(_root, _calcTubingSystem, aez)
+        Dim dg As New FreeOutdoorComb(_root, _calcTubingSystem, CurrentDocument)
         If dg.ShowDialog <> DialogResult.OK Then
             ' A Nothing EventArgs means the call came from the checkbox handler. Only then does a
             ' cancel ask for the checkbox to be reverted. A real button click that is cancelled

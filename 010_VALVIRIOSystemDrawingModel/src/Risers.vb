@@ -15,7 +15,7 @@ Partial Public Class Risers
     <NonSerialized()>
     Private _tubingSystem As TubingSystem = Nothing
 
-    Public Sub New(document As Belnedex.Document, tubingSystem As TubingSystem)
+    Public Sub New(document As Document, tubingSystem As TubingSystem)
         MyBase.New(document)
         Me._objectType = ObjectTypeKeys.立ち管
         Me._tubingSystem = tubingSystem
@@ -89,13 +89,13 @@ Partial Public Class Risers
                 ' snapped pin1, before it moves to pin2.
                 If undoBuffer IsNot Nothing Then
                     Dim dragShapeKey As Integer = dragRiser.Shape.Key
-                    Dim undoBufferItems = undoBuffer.Where(Function(row) row.ShapeKey = dragShapeKey AndAlso row.Action = SdoUndoActionTypes.ResizeShape)
+                    Dim undoBufferItems = undoBuffer.Where(Function(row) row.ShapeKey = dragShapeKey AndAlso row.Action = SdoUndoActionTypes.Edit)
                     If undoBufferItems.Any Then
                         undoBuffer.Remove(undoBufferItems.First)
                     End If
-                    undoBuffer.AddShape(SdoUndoActionTypes.ResizeShape, dragRiser.Shape.Key, False, False)
-                    undoBuffer.AddShape(SdoUndoActionTypes.ResizeShape, dropRiser.Shape.Key, False, False)
-                    undoBuffer.AddShape(SdoUndoActionTypes.AddShape, dropRiser.Shape.Key, False, False)
+                    undoBuffer.AddShape(SdoUndoActionTypes.Edit, dragRiser.Shape.Key, False, False)
+                    undoBuffer.AddShape(SdoUndoActionTypes.Edit, dropRiser.Shape.Key, False, False)
+                    undoBuffer.AddShape(SdoUndoActionTypes.Add, dropRiser.Shape.Key, False, False)
                 End If
                 dropRiser.Shape.Pin = pin2
                 dropRiser.Shape.Refresh()
@@ -155,7 +155,7 @@ Partial Public Class Risers
                 backRiser = SearchRiserFromFloorSdoPoint(dragRiser.Floor, afterPin, dragRiser)
                 If backRiser Is Nothing Then
                     If undoBuffer IsNot Nothing Then
-                        undoBuffer.AddShape(SdoUndoActionTypes.ResizeShape, dragRiser.Shape.Key, False, False)
+                        undoBuffer.AddShape(SdoUndoActionTypes.Edit, dragRiser.Shape.Key, False, False)
                     End If
                     dragRiser.Shape.Pin = afterPin
                     dragRiser.Shape.Pin = moveOffsetShape(dragRiser.Shape)
@@ -177,7 +177,7 @@ Partial Public Class Risers
     Private Sub removeRiserObject(ByRef riser As Riser, ByRef undoBuffer As SdoUndoBuffer)
         If riser IsNot Nothing Then
             If undoBuffer IsNot Nothing Then
-                undoBuffer.AddShape(Belnedex.DrawingObjects.SdoUndoActionTypes.DeleteShape, riser.Shape.Key, False, False)
+                undoBuffer.AddShape(Belnedex.DrawingObjects.SdoUndoActionTypes.Delete, riser.Shape.Key, False, False)
             End If
             If riser.Tube IsNot Nothing Then _tubingSystem.VerticalTubes.Remove(riser.TubeKey)
             If riser.Branch IsNot Nothing Then _tubingSystem.Branches.Remove(riser.BranchKey)
@@ -1125,8 +1125,8 @@ Partial Public Class Risers
         If _tubingSystem.FloorStructure = FloorStructureKey.Building Then
             Do Until shp Is Nothing
                 Dim layer = shp.LayerKey Mod 1000
-                If layer = 10 AndAlso shp.ShapeType = SdoShapeTypes.ゾーン Then Exit Do
-                If layer = 11 AndAlso shp.ShapeType = SdoShapeTypes.ゾーン Then
+                If layer = 10 AndAlso shp.ShapeType = SdoShapeTypes.領域 Then Exit Do
+                If layer = 11 AndAlso shp.ShapeType = SdoShapeTypes.領域 Then
                     If TypeOf shp.Tag Is Riser AndAlso riserShape IsNot Nothing Then
                         Dim rSS As Riser = CType(riserShape.Tag, Riser)
                         Dim rSH As Riser = CType(shp.Tag, Riser)
@@ -1145,7 +1145,7 @@ Partial Public Class Risers
         Else
             Do Until shp Is Nothing
                 Dim layer = shp.LayerKey Mod 1000
-                If (layer = 10 OrElse layer = 11) AndAlso shp.ShapeType = SdoShapeTypes.ゾーン Then
+                If (layer = 10 OrElse layer = 11) AndAlso shp.ShapeType = SdoShapeTypes.領域 Then
 
                     Exit Do
                 End If
@@ -1430,7 +1430,7 @@ Partial Public Class Risers
     Public Function GetPointRegion(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) As RISER_CLICK_POSITION
         Dim dev As SdoDevice = Me._tubingSystem.SdoPage.ScreenDevice
         Dim blankWorld As SdoPoint = dev.GetWorldPoint(New System.Drawing.Point(e.X, e.Y))
-        Dim res As SdoShape = Me._tubingSystem.SearchSdoShapeEx(Me._tubingSystem.SdoPage, blankWorld, GlobalModule.ReservedLayerKeys.None, SdoShapeTypes.ゾーン, Nothing, 1)
+        Dim res As SdoShape = Me._tubingSystem.SearchSdoShapeEx(Me._tubingSystem.SdoPage, blankWorld, GlobalModule.ReservedLayerKeys.None, SdoShapeTypes.領域, Nothing, 1)
 
         If res IsNot Nothing AndAlso TypeOf res.Tag Is Riser Then
             Dim aRiser As Riser = CType(res.Tag, Riser)

@@ -578,12 +578,12 @@ Public Class Room
             If .HasAttribute("AFACDB") Then
                 Me.AFACDB = CDec(XmlTools.GetAttributeValue(parent, "AFACDB", Me.AFACDB))
             Else
-                Me.AFACDB = FixedDatas.DefaultValues(FixedDatas.DefaultValuesID.DefaultAFAC_DB).Value
+                Me.AFACDB = FixedDatas.DefaultValues(DefaultValueKeys.通風_全熱交換機_冷房_DB).Value
             End If
             If .HasAttribute("AFACWB") Then
                 Me.AFACWB = CDec(XmlTools.GetAttributeValue(parent, "AFACWB", Me.AFACWB))
             Else
-                Me.AFACWB = FixedDatas.DefaultValues(FixedDatas.DefaultValuesID.DefaultAFAC_WB).Value
+                Me.AFACWB = FixedDatas.DefaultValues(DefaultValueKeys.通風_全熱交換機_冷房_WB).Value
             End If
             If .HasAttribute("AFARH") Then
                 Me.AFARH = CDec(XmlTools.GetAttributeValue(parent, "AFARH", Me.AFARH))
@@ -591,7 +591,7 @@ Public Class Room
             If .HasAttribute("AFAHDB") Then
                 Me.AFAHDB = CDec(XmlTools.GetAttributeValue(parent, "AFAHDB", Me.AFAHDB))
             Else
-                Me.AFAHDB = FixedDatas.DefaultValues(FixedDatas.DefaultValuesID.DefaultAFAH_DB).Value
+                Me.AFAHDB = FixedDatas.DefaultValues(DefaultValueKeys.通風_全熱交換機_暖房_DB).Value
             End If
             Me.Area = CDec(XmlTools.GetAttributeValue(parent, "Area", Me.Area))
             Me.Volume = CDec(XmlTools.GetAttributeValue(parent, "Volume", Me.Volume))

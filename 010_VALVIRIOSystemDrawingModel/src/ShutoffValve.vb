@@ -695,7 +695,7 @@ Public Class ShutoffValve
             _shape.Tag = Me
             '接続点(接続点があればロードされている⇒ない場合、旧データ⇒生成する)
             If _shape.FunctionPoints.Count = 0 Then
-                _shape.FunctionPoints.Add(SdoFunctionPointTypes.Normal, _shape.Pin.X, _shape.Pin.Y, 0, False, False, "")
+                _shape.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, _shape.Pin.X, _shape.Pin.Y, 0, False, False, "")
             End If
         End If
     End Sub

@@ -179,13 +179,13 @@ Public Class SofteningFactorList
 
         ' InitializeComponent() 呼び出しの後で初期化を追加します。
         _root = root
-        ' aez must be set here, before the copies are made and before the header code reads
-        ' aez.UnitSetting.
-        aez = document
+        ' CurrentDocument must be set here, before the copies are made and before the header code reads
+        ' CurrentDocument.UnitSetting.
+        CurrentDocument = document
 
-        _tubingSystems = New TubingSystems(aez)
+        _tubingSystems = New TubingSystems(CurrentDocument)
 
-        For Each ts As TubingSystem In aez.TubingSystems
+        For Each ts As TubingSystem In CurrentDocument.TubingSystems
             ' LC and RAC systems are never copied, so they never get a tab; the same test is
             ' repeated when _selectIndex is counted below.
             If Not ts.IsLC AndAlso Not ts.IsRAC Then
@@ -449,11 +449,11 @@ Public Class SofteningFactorList
 
         rg = _editListC1FlexGrid.GetCellRange(0, 10, 0, 12)
         ' The unit text is taken from the document's capacity unit when the dialog opens.
-        rg.Data = Me.getString(ID_REQUIREMENTS) & " (" & UnitSetting.PhysicalUnitLongText(aez.UnitSetting.GetUnitType(GlobalModule.PhysicalUnitType.Capacity)) & ")"
+        rg.Data = Me.getString(ID_REQUIREMENTS) & " (" & UnitSetting.PhysicalUnitLongText(CurrentDocument.UnitSetting.GetUnitType(GlobalModule.PhysicalUnitType.Capacity)) & ")"
         _editListC1FlexGrid.MergedRanges.Add(rg)
 
         rg = _editListC1FlexGrid.GetCellRange(0, 13, 0, 24)
-        rg.Data = Me.getString(ID_CORRECTED) & " (" & UnitSetting.PhysicalUnitLongText(aez.UnitSetting.GetUnitType(GlobalModule.PhysicalUnitType.Capacity)) & ")"
+        rg.Data = Me.getString(ID_CORRECTED) & " (" & UnitSetting.PhysicalUnitLongText(CurrentDocument.UnitSetting.GetUnitType(GlobalModule.PhysicalUnitType.Capacity)) & ")"
         _editListC1FlexGrid.MergedRanges.Add(rg)
 
 
@@ -561,11 +561,11 @@ Public Class SofteningFactorList
         _ouC1FlexGrid.MergedRanges.Add(rg)
 
         rg = _ouC1FlexGrid.GetCellRange(0, 10, 0, 12)
-        rg.Data = Me.getString(ID_REQUIREMENTS) & " (" & UnitSetting.PhysicalUnitLongText(aez.UnitSetting.GetUnitType(GlobalModule.PhysicalUnitType.Capacity)) & ")"
+        rg.Data = Me.getString(ID_REQUIREMENTS) & " (" & UnitSetting.PhysicalUnitLongText(CurrentDocument.UnitSetting.GetUnitType(GlobalModule.PhysicalUnitType.Capacity)) & ")"
         _ouC1FlexGrid.MergedRanges.Add(rg)
 
         rg = _ouC1FlexGrid.GetCellRange(0, 13, 0, 24)
-        rg.Data = Me.getString(ID_CORRECTED) & " (" & UnitSetting.PhysicalUnitLongText(aez.UnitSetting.GetUnitType(GlobalModule.PhysicalUnitType.Capacity)) & ")"
+        rg.Data = Me.getString(ID_CORRECTED) & " (" & UnitSetting.PhysicalUnitLongText(CurrentDocument.UnitSetting.GetUnitType(GlobalModule.PhysicalUnitType.Capacity)) & ")"
         _ouC1FlexGrid.MergedRanges.Add(rg)
 
         ' The OU grid is read-only.
@@ -1004,8 +1004,8 @@ Public Class SofteningFactorList
             rg = _editListC1FlexGrid.GetCellRange(no, 3)
             _editListC1FlexGrid.MergedRanges.Add(rg)
             ' Uses the image of iu(False), or the MasterDivision image when iu(False) is Nothing.
-            If iu(False) IsNot Nothing Then
-                rg.Image = _root.ImageManager.GetImage(iu(False).ImageName)
+            If iu.Master(False) IsNot Nothing Then
+                rg.Image = _root.ImageManager.GetImage(iu.Master(False).ImageName)
             Else
                 rg.Image = _root.ImageManager.GetImage(iu.MasterDivision.ImageName)
             End If
@@ -1038,7 +1038,7 @@ Public Class SofteningFactorList
 
             ' Uses the same "model (capacity)" text RefreshModelCombo builds, so it matches an
             ' entry of mapTemp.
-            rg.Data = iu(False).ModelName & " (" & Me.BtoDCapaText(iu(False).CoolCapacity) & ")"
+            rg.Data = iu.Master(False).ModelName & " (" & Me.BtoDCapaText(iu.Master(False).CoolCapacity) & ")"
 
             If no Mod 2 = 0 Then
                 rg.StyleNew.BackColor = _rowColor1
@@ -1060,7 +1060,7 @@ Public Class SofteningFactorList
             ' RefrechFanSpeedCombo and RefreshRoomCombo address the grid through _currentRow, so
             ' it has to point at the new row before they are called.
             _currentRow = no
-            RefrechFanSpeedCombo(iu(False), iu.FanSpeed)
+            RefrechFanSpeedCombo(iu.Master(False), iu.FanSpeed)
             ' Whatever RefrechFanSpeedCombo put in the cell, this line then shows the unit's own
             ' fan speed name; the call still decides the cell's style.
             rg.Data = _dtFanSpeedMap1(iu.FanSpeed)
@@ -1184,7 +1184,7 @@ Public Class SofteningFactorList
                 '必要能力	cool
                 rg = _editListC1FlexGrid.GetCellRange(no, 10)
                 _editListC1FlexGrid.MergedRanges.Add(rg)
-                rg.Data = aez.UnitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Capacity, iu.Room.LoadCooling)
+                rg.Data = CurrentDocument.UnitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Capacity, iu.Room.LoadCooling)
 
                 '必要能力	sensible
                 rg = _editListC1FlexGrid.GetCellRange(no, 11)
@@ -1196,7 +1196,7 @@ Public Class SofteningFactorList
                     rg.Style = _disableStyle
                     rg.Data = "n/a"
                 Else
-                    rg.Data = aez.UnitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Capacity, iu.Room.LoadSensible)
+                    rg.Data = CurrentDocument.UnitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Capacity, iu.Room.LoadSensible)
                 End If
 
                 '必要能力	heating
@@ -1207,13 +1207,13 @@ Public Class SofteningFactorList
                     rg.Style = _disableStyle
                     rg.Data = "n/a"
                 Else
-                    rg.Data = aez.UnitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Capacity, iu.Room.LoadHeating)
+                    rg.Data = CurrentDocument.UnitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Capacity, iu.Room.LoadHeating)
                 End If
             Else
                 '必要能力	cool
                 rg = _editListC1FlexGrid.GetCellRange(no, 10)
                 _editListC1FlexGrid.MergedRanges.Add(rg)
-                rg.Data = aez.UnitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Capacity, iu.RequiredCooling)
+                rg.Data = CurrentDocument.UnitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Capacity, iu.RequiredCooling)
 
                 '必要能力	sensible
                 rg = _editListC1FlexGrid.GetCellRange(no, 11)
@@ -1222,7 +1222,7 @@ Public Class SofteningFactorList
                     rg.Style = _disableStyle
                     rg.Data = "n/a"
                 Else
-                    rg.Data = aez.UnitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Capacity, iu.RequiredSensible)
+                    rg.Data = CurrentDocument.UnitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Capacity, iu.RequiredSensible)
                 End If
 
                 '必要能力	heating
@@ -1232,7 +1232,7 @@ Public Class SofteningFactorList
                     rg.Style = _disableStyle
                     rg.Data = "n/a"
                 Else
-                    rg.Data = aez.UnitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Capacity, iu.RequiredHeating)
+                    rg.Data = CurrentDocument.UnitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Capacity, iu.RequiredHeating)
                 End If
 
             End If
@@ -1646,13 +1646,13 @@ Public Class SofteningFactorList
     Private Sub EditList_Load(sender As Object, e As EventArgs) Handles Me.Load
         ' Restores the position saved by EditList_FormClosed; SetFormPosInScreen then keeps the
         ' form on screen.
-        Me.Location = aez.AppConfig.GetFormLocation(Me)
-        Me.WindowState = aez.AppConfig.GetFormWindowState(Me, FormWindowState.Normal)
-        aez.AppConfig.SetFormPosInScreen(Me)
+        Me.Location = CurrentDocument.AppConfig.GetFormLocation(Me)
+        Me.WindowState = CurrentDocument.AppConfig.GetFormWindowState(Me, FormWindowState.Normal)
+        CurrentDocument.AppConfig.SetFormPosInScreen(Me)
     End Sub
 
     Private Sub EditList_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
-        aez.AppConfig.SetFormBounds(Me)
+        CurrentDocument.AppConfig.SetFormBounds(Me)
 
         RemoveHandler C1DockingTab.SelectedTabChanged, AddressOf Me.C1DockingTab_SelectedTabChanged
         RemoveHandler C1DockingTab.SelectedIndexChanging, AddressOf Me.C1DockingTab_SelectedIndexChanging
@@ -1717,8 +1717,8 @@ Public Class SofteningFactorList
     Private Sub saveData()
 
         For Each tsNew As TubingSystem In _tubingSystems
-            If aez.TubingSystems.Contains(tsNew.Key) Then
-                Dim ts As TubingSystem = aez.TubingSystems.Item(tsNew.Key)
+            If CurrentDocument.TubingSystems.Contains(tsNew.Key) Then
+                Dim ts As TubingSystem = CurrentDocument.TubingSystems.Item(tsNew.Key)
 
                 ' RMS(154)で追加された補正を移送します
                 ts.TempIUCoolSpecialFactor = tsNew.TempIUCoolSpecialFactor     ' Correction factor for ST-graph.
@@ -1766,8 +1766,8 @@ Public Class SofteningFactorList
         Dim capa As String = Me.BtoDCapa(value).ToString("0.0")
 
 
-        If aez.UnitSetting IsNot Nothing Then
-            capa &= aez.UnitSetting.GetUnitText(GlobalModule.PhysicalUnitType.Capacity, False)
+        If CurrentDocument.UnitSetting IsNot Nothing Then
+            capa &= CurrentDocument.UnitSetting.GetUnitText(GlobalModule.PhysicalUnitType.Capacity, False)
         End If
 
         Return capa
@@ -1779,8 +1779,8 @@ Public Class SofteningFactorList
     ''' <returns></returns>
     ''' <remarks></remarks>
     Private Function BtoDCapa(value As Decimal) As Decimal
-        If aez.UnitSetting IsNot Nothing Then
-            Return aez.UnitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Capacity, value)
+        If CurrentDocument.UnitSetting IsNot Nothing Then
+            Return CurrentDocument.UnitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Capacity, value)
         Else
             Return 0
         End If
@@ -1810,7 +1810,7 @@ Public Class SofteningFactorList
                     Continue For
                 End If
 
-                If fiu.DivisionKey = iud.Key AndAlso fiu.RegionKeys.Contains(aez.Properties.SecondRegion) Then
+                If fiu.DivisionKey = iud.Key AndAlso fiu.RegionKeys.Contains(CurrentDocument.Properties.SecondRegion) Then
 
                     ' Or evaluates both sides, so the right side repeats the Nothing check. With
                     ' no active system, every matching model is listed; an active system without a
@@ -2413,7 +2413,7 @@ Public Class SofteningFactorList
     Private Sub _debugButton_Click(sender As Object, e As EventArgs) Handles _debugButton.Click
 
         ' The debug dialog receives the working copy, so it sees the unsaved factors.
-        Dim dlg As New actualCapacity_Dialog(Me._root, aez, _ActiveTs)
+        Dim dlg As New actualCapacity_Dialog(Me._root, CurrentDocument, _ActiveTs)
         ' A form shown with ShowDialog is not disposed when closed, so it is disposed here.
         dlg.ShowDialog()
         dlg.Dispose()

@@ -177,7 +177,7 @@ Public Class SystemDiaglamPrintItem
                 If shape.LayerKey \ 1000 = detail.FloorKey Then
                     If layers.Contains(shape.LayerKey Mod 1000) Then
                         ' Connection points are not copied to the print.
-                        If Not shape.ShapeType = SdoShapeTypes.Connection_Point Then
+                        If Not shape.ShapeType = SdoShapeTypes.点 Then
                             Dim sdoshape As SdoShape = shapes.Add(shape.ShapeType, -1, -1)
                             sdoshape.Import(shape)
                             sdoshape.LayerKey = sdoshape.LayerKey Mod 1000
@@ -190,7 +190,7 @@ Public Class SystemDiaglamPrintItem
             Next
 
             For Each sh As SdoShape In shapeList
-                If sh.ShapeType = SdoShapeTypes.PolyLine Then
+                If sh.ShapeType = SdoShapeTypes.ポリライン Then
                     sh.ZOrder(0)
                 End If
             Next

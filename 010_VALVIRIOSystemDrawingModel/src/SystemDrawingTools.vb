@@ -76,7 +76,7 @@ Public Class UnitDxfConverter
         Dim page As New SdoPage(sdoRoot, sz)
         page.PaperVisible = False
         page.PaperMarginPixel = New Point(0, 0)
-        page.PaperKey = SdoPaperKeys.UserSize
+        page.PaperKey = SdoPaperKeys.Original
         page.PaperOriginalSize = sz  '1000=１ｍｍ
         page.PaperScale = 1.0    '倍率を元に戻す
         page.GridVisible = False

@@ -792,7 +792,7 @@ Public Class ThumbnailImageGroups
         line.Vertexes.Clear()
         line.Vertexes.Add(startPos.X, startPos.Y)
         line.Vertexes.Add(endPos.X, endPos.Y)
-        line.VertexCornerType = SdoVertexCornerTypes.Rectangle
+        line.VertexCornerType = SdoVertexCornerTypes.角
         line.LineWidth = 4 * 2
         line.LinePrintWidth.Items.Clear()
         line.LineStyle = System.Drawing.Drawing2D.DashStyle.Solid

@@ -107,7 +107,7 @@ Public Class Tube
         If (Me.TubingSystem IsNot Nothing) Then
             _equivalentRatio = Me.TubingSystem.EquivalentLengthRatio
         Else
-            _equivalentRatio = FixedDatas.DefaultValues(GlobalModule.DefaultValues.EquivalentLengthRatio).Value
+            _equivalentRatio = FixedDatas.DefaultValues(GlobalModule.DefaultValueKeys.EquivalentLengthRatio).Value
         End If
         BendCountNormal = 0
         BendCountLong = 0
@@ -1724,7 +1724,7 @@ Public Class Tube
     ''' <remarks></remarks>
     Public Shared Function IsTubeShape(ByVal shape As SdoShape) As Boolean
         ' Circles count as tube shapes as well as polylines.
-        If shape.ShapeType = SdoShapeTypes.PolylineShape OrElse shape.ShapeType = SdoShapeTypes.CircleShape Then
+        If shape.ShapeType = SdoShapeTypes.ポリライン OrElse shape.ShapeType = SdoShapeTypes.円 Then
             Return True
         End If
         Return False
@@ -1739,8 +1739,8 @@ Public Class Tube
         ' Both tip links and the stored keys are reset first, so a removed connection does not
         ' survive. For system kinds other than LC, RAC, IMS and large PAC, the method only
         ' clears them and refreshes.
-        _sdoshape.ClearLineTipConnectedInfo(SdoLineTipConnectionInfo.TipTypes.Start)
-        _sdoshape.ClearLineTipConnectedInfo(SdoLineTipConnectionInfo.TipTypes.Last)
+        _sdoshape.ClearLineTipConnectedInfo(SdoLineTipConnectionInfo.TipTypes.始点)
+        _sdoshape.ClearLineTipConnectedInfo(SdoLineTipConnectionInfo.TipTypes.終点)
         _StartConnectedShapeKey = -1
         _StartConnectedFunctionPointIndex = 0
         _EndConnectedShapeKey = -1
@@ -1769,13 +1769,13 @@ Public Class Tube
                         ' tip is set per connected item.
                         If _sdoshape.Vertexes.Item(0).Identical(connectShape.FunctionPoints(i).Location) Then
 
-                            _sdoshape.SetLineTipConnectedInfo(SdoLineTipConnectionInfo.TipTypes.Start, connectShape, i)
+                            _sdoshape.SetLineTipConnectedInfo(SdoLineTipConnectionInfo.TipTypes.始点, connectShape, i)
                             _StartConnectedShapeKey = connectShape.Key
                             _StartConnectedFunctionPointIndex = 0
                             Exit For
 
                         ElseIf _sdoshape.Vertexes.Item(_sdoshape.Vertexes.Count - 1).Identical(connectShape.FunctionPoints(i).Location) Then
-                            _sdoshape.SetLineTipConnectedInfo(SdoLineTipConnectionInfo.TipTypes.Last, connectShape, i)
+                            _sdoshape.SetLineTipConnectedInfo(SdoLineTipConnectionInfo.TipTypes.終点, connectShape, i)
                             _EndConnectedShapeKey = connectShape.Key
                             _EndConnectedFunctionPointIndex = _sdoshape.Vertexes.Count - 1
                             Exit For
@@ -1793,12 +1793,12 @@ Public Class Tube
                 If connectShape IsNot Nothing Then
                     For i As Integer = 0 To connectShape.FunctionPoints.Count - 1
                         If _sdoshape.Vertexes.Item(0).Identical(connectShape.FunctionPoints(i).Location) Then
-                            _sdoshape.SetLineTipConnectedInfo(SdoLineTipConnectionInfo.TipTypes.Start, connectShape, i)
+                            _sdoshape.SetLineTipConnectedInfo(SdoLineTipConnectionInfo.TipTypes.始点, connectShape, i)
                             _StartConnectedShapeKey = connectShape.Key
                             _StartConnectedFunctionPointIndex = 0
                             Exit For
                         ElseIf _sdoshape.Vertexes.Item(_sdoshape.Vertexes.Count - 1).Identical(connectShape.FunctionPoints(i).Location) Then
-                            _sdoshape.SetLineTipConnectedInfo(SdoLineTipConnectionInfo.TipTypes.Last, connectShape, i)
+                            _sdoshape.SetLineTipConnectedInfo(SdoLineTipConnectionInfo.TipTypes.終点, connectShape, i)
                             _EndConnectedShapeKey = connectShape.Key
                             _EndConnectedFunctionPointIndex = _sdoshape.Vertexes.Count - 1
                             Exit For

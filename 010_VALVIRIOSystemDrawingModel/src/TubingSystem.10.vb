@@ -115,7 +115,7 @@ Partial Public Class TubingSystem
                 If ouMaster IsNot Nothing AndAlso ouMaster.SetFlag = False Then
                     ' The cooling ratio is turned into a percent here, so 1.05 becomes 105.
                     ' R32VRF_JP_LiquidSizeUp compares the raw ratio with 1.05 instead.
-                    Dim coolingTotalRate As Double = Me(GlobalModule.CoolHeatKeys.冷房) * 100
+                    Dim coolingTotalRate As Double = Me.CapacityRatio(GlobalModule.CoolHeatKeys.冷房) * 100
                     If coolingTotalRate <= 105 Then
                         Dim UnitTypes As List(Of Integer)
                         UnitTypes = New List(Of Integer)
@@ -186,7 +186,7 @@ Partial Public Class TubingSystem
                 Dim ouMaster As FixedOutdoorUnit = GetSystemOuMaster()
                 If ouMaster IsNot Nothing AndAlso Not ouMaster.SetFlag Then
                     '総合能力比105%以下
-                    Dim coolingTotalRate As Double = Me(GlobalModule.CoolHeatKeys.冷房)
+                    Dim coolingTotalRate As Double = Me.CapacityRatio(GlobalModule.CoolHeatKeys.冷房)
 
                     ' This is the raw ratio, not a percent, so 1.05 means 105%.
                     If coolingTotalRate <= 1.05 Then
@@ -573,7 +573,7 @@ Partial Public Class TubingSystem
                             ' is 1.35 or more. For example, a tube charge of 10 becomes 13, or
                             ' 12.
                             Dim tubeCoef As Decimal = 1.3D
-                            If Me(GlobalModule.CoolHeatKeys.冷房) >= 1.35 Then
+                            If Me.CapacityRatio(GlobalModule.CoolHeatKeys.冷房) >= 1.35 Then
                                 tubeCoef = 1.2D
                             End If
                             amount = CDbl(AdditionalChargeAmountOutdoorUnit() + AdditionalChargeAmountTube(patternKey, GlobalModule.AddChargePipePosition.none) * tubeCoef + AddChargeIndoorUnit_New(patternKey) + AdditionalChargeAmount_SHRM_u_Table4(True))

@@ -70,8 +70,8 @@ Partial Public Class TubingSystem
             Dim oum As FixedOutdoorUnit = GetSystemOuMaster()
             For Each iu As IndoorUnit In Me._indoorUnits
                 '明細を取り出す
-                If Not iu(0) Is Nothing Then
-                    Dim iudf = iu(0)
+                If Not iu.Master(0) Is Nothing Then
+                    Dim iudf = iu.Master(0)
                     Dim val As Decimal = iudf.AddChargeRefrigerantMini
 
                     If Not oum Is Nothing Then
@@ -94,10 +94,10 @@ Partial Public Class TubingSystem
         Else
             For Each iu As IndoorUnit In Me._indoorUnits
                 '明細を取り出す
-                If Not iu(0) Is Nothing Then
+                If Not iu.Master(0) Is Nothing Then
                     ' The per-unit amount is scaled by capacity code. For example, 0.2 × 4 =
                     ' 0.8 kg.
-                    r += iu(0).AddChargeRefrigerant * iu(0).CapacityCode
+                    r += iu.Master(0).AddChargeRefrigerant * iu.Master(0).CapacityCode
                 End If
             Next
         End If
@@ -126,23 +126,23 @@ Partial Public Class TubingSystem
 
         For Each iu As IndoorUnit In Me._indoorUnits
             'SMMS_u 都合上、同一冷媒配管の同一室内機の比較の場合はカットする
-            If iu(0) Is Nothing Then
+            If iu.Master(0) Is Nothing Then
                 Continue For
             End If
 
             Dim r32 As Decimal = 0
             ' Key sets 1 to 5 are checked in order, and the first set containing the pattern
             ' decides the gas amount. A unit listed in none of them adds nothing.
-            If iu(0).AddChargeKeys1.Contains(pattern) = True Then
-                r32 = iu(0).AddChargeGas1
-            ElseIf iu(0).AddChargeKeys2.Contains(pattern) = True Then
-                r32 = iu(0).AddChargeGas2
-            ElseIf iu(0).AddChargeKeys3.Contains(pattern) = True Then
-                r32 = iu(0).AddChargeGas3
-            ElseIf iu(0).AddChargeKeys4.Contains(pattern) = True Then
-                r32 = iu(0).AddChargeGas4
-            ElseIf iu(0).AddChargeKeys5.Contains(pattern) = True Then
-                r32 = iu(0).AddChargeGas5
+            If iu.Master(0).AddChargeKeys1.Contains(pattern) = True Then
+                r32 = iu.Master(0).AddChargeGas1
+            ElseIf iu.Master(0).AddChargeKeys2.Contains(pattern) = True Then
+                r32 = iu.Master(0).AddChargeGas2
+            ElseIf iu.Master(0).AddChargeKeys3.Contains(pattern) = True Then
+                r32 = iu.Master(0).AddChargeGas3
+            ElseIf iu.Master(0).AddChargeKeys4.Contains(pattern) = True Then
+                r32 = iu.Master(0).AddChargeGas4
+            ElseIf iu.Master(0).AddChargeKeys5.Contains(pattern) = True Then
+                r32 = iu.Master(0).AddChargeGas5
             End If
 
             If r32 <> 0 Then
@@ -151,8 +151,8 @@ Partial Public Class TubingSystem
                 If Me.ZoningTemperatureControl = GlobalModule.ZoningTempControls.TF OrElse
                Me.ZoningTemperatureControl = GlobalModule.ZoningTempControls.DDC_TF Then
 
-                    If Not iu(0) Is Nothing AndAlso
-                   iu(0).SpecialActionKey = SpcialAction.TempratureFix Then
+                    If Not iu.Master(0) Is Nothing AndAlso
+                   iu.Master(0).SpecialActionKey = SpcialAction.TempratureFix Then
                         '温度固定は追加冷媒を0にする
                         r32 = 0
                     End If
@@ -177,7 +177,7 @@ Partial Public Class TubingSystem
                iu.MasterDivision.TypeEnum = GlobalModule.SystemTypeKeys.Simultaneous_series_OuterAir Then
                     ''''''''''''''''''''''''
                     '全外・同時系
-                    Select Case iu(0).CapacityCode
+                    Select Case iu.Master(0).CapacityCode
                         Case 8 '全熱1台
                             rt = 1.4
                         Case 10 '全熱2台
@@ -204,7 +204,7 @@ Partial Public Class TubingSystem
                 Else
                     ''''''''''''''''''''''''
                     '全外・同時系以外
-                    Select Case iu(0).CapacityCode
+                    Select Case iu.Master(0).CapacityCode
                         ' The ranges are inclusive Decimal bounds. Codes between them, such as
                         ' 1.5, 3.6 or 12, match nothing and add 0.
                         Case 0.6D To 1.4D
@@ -244,7 +244,7 @@ Partial Public Class TubingSystem
                Not iu.MasterDivision.TypeEnum = GlobalModule.SystemTypeKeys.Simultaneous_series_OuterAir Then
                     ''''''''''''''''''''''''
                     '全外・同時系以外
-                    Select Case iu(0).CapacityCode
+                    Select Case iu.Master(0).CapacityCode
                         Case 0.6D To 1.4D
                             rt = 0.2
                         Case 1.7D To 3.2D
@@ -293,7 +293,7 @@ Partial Public Class TubingSystem
                 '2011/4/28 追加
                 '新4way(スマートキャセッテ)のCRとCHについてはそれぞれ0.2、0.6加算
                 ''''''''''''''''''''''''''''
-                If iu(0).CapacityRank <= 12 Then
+                If iu.Master(0).CapacityRank <= 12 Then
                     r += 0.2
                 Else
                     r += 0.6
@@ -308,7 +308,7 @@ Partial Public Class TubingSystem
 
                 If iu.MasterDivision.TypeEnum = GlobalModule.SystemTypeKeys.Cassette_4way Then
                     'KRC
-                    Select Case iu(0).CapacityRank
+                    Select Case iu.Master(0).CapacityRank
                         Case 24, 48
                             r += 0.2
                             Continue For
@@ -319,7 +319,7 @@ Partial Public Class TubingSystem
             iu.MasterDivision.TypeEnum = GlobalModule.SystemTypeKeys.Simultaneous_series_OuterAir Then
                     ''''''''''''''''''''''''
                     '全外・同時系
-                    Select Case iu(0).CapacityCode
+                    Select Case iu.Master(0).CapacityCode
                         Case 2 '全熱0.5台
                             rt = 0.4
                         Case 2.5D, 3 '全熱0.8台
@@ -389,7 +389,7 @@ Partial Public Class TubingSystem
                     ''============================================================================
                     '全外気以外
                     ''============================================================================
-                    Select Case iu(0).CapacityCode '全熱1.5台のデータはfix
+                    Select Case iu.Master(0).CapacityCode '全熱1.5台のデータはfix
                         ' These ranges are wider than in the SMMS-7 table (up to 1.5 and 3.6),
                         ' and 16 to 20 gives 1.4 kg instead of 2. Codes in the gaps, such as
                         ' 12 or 14, add 0.

@@ -509,7 +509,7 @@ Partial Public Class TubingSystem
                    Not Me.IndoorUnits.Any Then Return False
 
                 Dim ouKey As Integer = Me.OutdoorUnits.Typical.Master.Key
-                Dim iuKey As Integer = Me.IndoorUnits.FirstOrDefault()(False).Key
+                Dim iuKey As Integer = Me.IndoorUnits.FirstOrDefault().Master(False).Key
                 Dim lcDetail As FixedDatas.LCDetailData = Nothing
 
                 ' It is a branch kit only when an LC detail exists for this outdoor/indoor key
@@ -1098,7 +1098,7 @@ Partial Public Class TubingSystem
     ''' </summary>
     ''' <remarks></remarks>
     Public Function CME_SafeFactorEnable(Optional ByVal coolDB As Decimal = -100D) As Boolean
-        Dim area As BuildRegionKeys = GetBuildRegionKey()
+        Dim area As FirstRegionKeys = GetBuildRegionKey()
 
         ' The safety factor is enabled only when both S mode and Pro mode are on.
         If RootConstants.IsSMode AndAlso RootConstants.IsProMode Then

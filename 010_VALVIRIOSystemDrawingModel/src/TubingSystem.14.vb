@@ -475,14 +475,14 @@ Partial Public Class TubingSystem
                     ' Units whose iu(False) is Nothing are skipped. The loop checks every unit
                     ' rather than stopping at the first mismatch. In this branch foud must not
                     ' be Nothing, because foud.Key and foud.TotalHeadExchangeUnits are read.
-                    If iu(False) IsNot Nothing Then
+                    If iu.Master(False) IsNot Nothing Then
                         ' A normal unit must list this division's key. A total heat exchange
                         ' unit must itself be listed by the division.
-                        If Not iu(False).IsTotalHeadExchangeUnit Then
-                            If Not iu(False).SystemDivisions.ContainsKey(foud.Key) Then
+                        If Not iu.Master(False).IsTotalHeadExchangeUnit Then
+                            If Not iu.Master(False).SystemDivisions.ContainsKey(foud.Key) Then
                                 errFlag = True
                             End If
-                        ElseIf Not foud.TotalHeadExchangeUnits.ContainsKey(iu(False).Key) Then
+                        ElseIf Not foud.TotalHeadExchangeUnits.ContainsKey(iu.Master(False).Key) Then
                             errFlag = True
                         End If
                     End If

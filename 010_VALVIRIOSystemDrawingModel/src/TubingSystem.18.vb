@@ -6,7 +6,7 @@ Imports System.Windows.Forms
 Imports Belnedex.ExBook
 
 Partial Public Class TubingSystem
-	Inherits Belnedex.DrawingObjects.DocumentDataCountKeyObjectItemBase(Of TubingSystems, TubingSystem)
+	Inherits DocumentDataCountKeyObjectItemBase(Of TubingSystems, TubingSystem)
 
 #Region "#Variables#"
 

@@ -69,8 +69,8 @@ Partial Public Class TubingSystem
                 Next
             End If
             For Each idu As IndoorUnit In _indoorUnits.GetIndoorUnits().Where(Function(x) Not x.IsHotWaterModule)
-                If idu(False) IsNot Nothing Then
-                    totalStdRatio += idu(False).CapacityCode
+                If idu.Master(False) IsNot Nothing Then
+                    totalStdRatio += idu.Master(False).CapacityCode
                 End If
             Next
         End If
@@ -102,8 +102,8 @@ Partial Public Class TubingSystem
                 Next
             End If
             For Each idu As IndoorUnit In _indoorUnits.GetIndoorUnits().Where(Function(x) x.IsHotWaterModule)
-                If idu(False) IsNot Nothing Then
-                    totalHmWRatio += idu(False).CapacityCode
+                If idu.Master(False) IsNot Nothing Then
+                    totalHmWRatio += idu.Master(False).CapacityCode
                 End If
             Next
         End If
@@ -182,7 +182,7 @@ Partial Public Class TubingSystem
         'のHWモジュールの合計
         For Each iiu As IndoorUnit In _indoorUnits
             If iiu.IsHotWaterModule Then
-                totalHotWaterModulesRatio += iiu(False)(UseHeatMax)
+                totalHotWaterModulesRatio += iiu.Master(False).HeatCapacity(UseHeatMax)
             End If
         Next
 
@@ -218,7 +218,7 @@ Partial Public Class TubingSystem
                     Case FirstRegionKeys.Europe, FirstRegionKeys.Africa
                     Case Else : Return False
                 End Select
-                IsExist = _indoorUnits.Any(Function(x) x.IsHotWaterModule AndAlso x(False).ApPriceCode = apcode)
+                IsExist = _indoorUnits.Any(Function(x) x.IsHotWaterModule AndAlso x.Master(False).ApPriceCode = apcode)
             End If
             Return IsExist
         End Get
@@ -247,7 +247,7 @@ Partial Public Class TubingSystem
             End If
 
             For Each u As IndoorUnit In IndoorUnits
-                Dim fdata As FixedFlexAirConditionRange = FixedDatas.FlexAirConditionRanges.GetItem(u(False).Key, FixedFlexAirConditionRange.OutdoorBlowingType.Series2, id)
+                Dim fdata As FixedFlexAirConditionRange = FixedDatas.FlexAirConditionRanges.GetItem(u.Master(False).Key, FixedFlexAirConditionRange.OutdoorBlowingType.Series2, id)
                 If fdata IsNot Nothing Then
                     If fdata.DataType = FixedFlexAirConditionRange.ConditionDataType.TempCheck Then
                         Return True
@@ -413,8 +413,8 @@ OtherCase:
             ' the outdoor unit's own minimum applies. Otherwise 50 applies, unless the all-sync
             ' case has SetFlag, no Z-bypass fan-volume-1 units and at least one sync unit.
             If allsync OrElse allasync Then
-                Dim nosync As Integer = _indoorUnits.Where(Function(x) Not x(False).IsSync).Count
-                Dim zBypass1Fan As Integer = _indoorUnits.Where(Function(x) x.IsZbypass AndAlso x(False).Fan3Volume.KeyValue = 1).Count
+                Dim nosync As Integer = _indoorUnits.Where(Function(x) Not x.Master(False).IsSync).Count
+                Dim zBypass1Fan As Integer = _indoorUnits.Where(Function(x) x.IsZbypass AndAlso x.Master(False).Fan3Volume.KeyValue = 1).Count
 
                 If nosync = 0 Then
                     Return ou.CapacityRatioMin
@@ -507,7 +507,7 @@ OtherCase:
                 ' replaces the category value above. A zoning control not listed keeps the earlier
                 ' value.
                 For Each idu In _indoorUnits
-                    If idu(False).SpecialActionKey = 16 Then
+                    If idu.Master(False).SpecialActionKey = 16 Then
                         If idu.MasterDivision.TypeEnum = 3 Then
                             Select Case ZoningTemperatureControl
                                 Case ZoningTempControls.TA

@@ -141,7 +141,7 @@ Partial Public Class TubingSystem
                         ' so main-tube capping and the later rules never apply to it.
                         If _systemDivision IsNot Nothing AndAlso Me._systemDivision.SystemCategoryKey = SystemTypeKeys.MiNi_SMMS_7 AndAlso
                             _outdoorUnits.Count = 1 AndAlso _indoorUnits.Count = 1 AndAlso downerObjType = ObjectTypeKeys.室内機 Then
-                            indoorCapacity = CType(downerObj, IndoorUnit)(False).CapacityCode
+                            indoorCapacity = CType(downerObj, IndoorUnit).Master(False).CapacityCode
                             For Each fipk As FixedPiping_IndoorunitConnect In FixedDatas.Piping_IndoorunitConnect.Values
                                 If fipk.PipingTableKey = pipingTableKey AndAlso
                                     indoorCapacity < fipk.CapacityHP Then
@@ -242,8 +242,8 @@ Partial Public Class TubingSystem
 
                         ' Without a model the capacity stays 0, so the smallest positive row
                         ' applies.
-                        If iu(False) IsNot Nothing Then
-                            indoorCapacity = iu(False).CapacityCode
+                        If iu.Master(False) IsNot Nothing Then
+                            indoorCapacity = iu.Master(False).CapacityCode
                         End If
 
                         ' flg True means a table was chosen here and the indoor-connect scan is
@@ -268,7 +268,7 @@ Partial Public Class TubingSystem
                                 Case FirstRegionKeys.NorthAmerica
                                     '168案件の folder 3006 様を参考にした対応
                                     '168未満
-                                    If iu(False).CapacityCode < 168D AndAlso
+                                    If iu.Master(False).CapacityCode < 168D AndAlso
                                         iu.GetDxValveCount <= 1 Then
                                         '304案件を参考にした対応
                                     ElseIf iu.GetDxValveCount = 0 Then
@@ -281,7 +281,7 @@ Partial Public Class TubingSystem
                                     'JIRA 304,305の対応
                                 Case FirstRegionKeys.Europe, FirstRegionKeys.MiddleEast, FirstRegionKeys.Global, FirstRegionKeys.India, FirstRegionKeys.Africa
                                     '追加指定時
-                                    If iu(False) IsNot Nothing AndAlso iu(False).SpecialActionKey = SpecialActionKeys.DX追加可能な接続 Then
+                                    If iu.Master(False) IsNot Nothing AndAlso iu.Master(False).SpecialActionKey = SpecialActionKeys.DX追加可能な接続 Then
                                         ' The DX valve rows are capped at the main tube sizes.
                                         ' Without a main tube nothing is set here and the scan
                                         ' falls through.

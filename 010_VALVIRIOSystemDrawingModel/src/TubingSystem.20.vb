@@ -277,7 +277,7 @@ Condition15:
                 ' Only the first unit with special action 16 decides, and its zoning control
                 ' can raise the ratio back to 110 or lower it to 100.
                 For Each iu As IndoorUnit In _indoorUnits
-                    If iu(False).SpecialActionKey = 16 Then
+                    If iu.Master(False).SpecialActionKey = 16 Then
                         If iu.MasterDivision.TypeEnum = 3 Then
                             Select Case ZoningTemperatureControl
                                 Case ZoningTempControls.TA
@@ -445,7 +445,7 @@ Condition15:
     Public Function IsAllSameCapacityIndoorunits(ByVal capacityCode As Decimal) As Boolean
         If IndoorUnits IsNot Nothing AndAlso
             IndoorUnits.Any AndAlso
-            IndoorUnits.All(Function(iu) iu(False).CapacityCode = capacityCode) Then
+            IndoorUnits.All(Function(iu) iu.Master(False).CapacityCode = capacityCode) Then
 
             Return True
         Else
@@ -487,8 +487,8 @@ Condition15:
             temp = emf.TotalRankOver15
         Else
             Dim iuCapacityRank As Decimal = 0
-            For Each iu As IndoorUnit In _indoorUnits.Where(Function(iuFind) iuFind(False).CapacityRank > 0)
-                iuCapacityRank += iu(False).CapacityRank
+            For Each iu As IndoorUnit In _indoorUnits.Where(Function(iuFind) iuFind.Master(False).CapacityRank > 0)
+                iuCapacityRank += iu.Master(False).CapacityRank
             Next
             If emf.TotalRankLess15_2 >= iuCapacityRank Then
                 temp = emf.TotalRankLess15_2
@@ -560,7 +560,7 @@ Condition15:
             Return rtn
         End If
         Dim findMixedAfa = From iu In _indoorUnits
-                           Where iu(False).IsSmallFreshAirInfluence
+                           Where iu.Master(False).IsSmallFreshAirInfluence
         If findMixedAfa.Any AndAlso _indoorUnits.Count > findMixedAfa.Count Then
             If _systemDivision IsNot Nothing Then
                 Select Case _systemDivision.SystemCategoryKey
@@ -670,8 +670,8 @@ Condition15:
         Dim capacityList As New SortedList(Of Decimal, FixedOutdoorUnit)
         Dim iuMaxCapa As Decimal = 0
         For Each iu As IndoorUnit In _indoorUnits
-            If iu(False) IsNot Nothing Then
-                iuMaxCapa = Math.Max(iuMaxCapa, iu(False).CapacityCode)
+            If iu.Master(False) IsNot Nothing Then
+                iuMaxCapa = Math.Max(iuMaxCapa, iu.Master(False).CapacityCode)
             End If
         Next
         For Each ouitem In findOuModel

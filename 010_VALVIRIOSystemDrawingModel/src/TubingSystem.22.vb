@@ -125,9 +125,9 @@ Partial Public Class TubingSystem
                         ' layer setting is unchanged.
                         Dim isVisible As Boolean = _sdoPage.Shapes.Layers(ConvertToActiveFloorLayerKey(GlobalModule.ReservedLayerKeys.Accessories)).Visible
                         _sdoPage.Shapes.Layers(ConvertToActiveFloorLayerKey(GlobalModule.ReservedLayerKeys.Accessories)).Visible = True
-                        Dim shape = SearchSdoShapeEx(_sdoPage, newVertex, GlobalModule.ReservedLayerKeys.Accessories, SdoShapeTypes.Triple, Nothing, 1)
+                        Dim shape = SearchSdoShapeEx(_sdoPage, newVertex, GlobalModule.ReservedLayerKeys.Accessories, SdoShapeTypes.イメージ, Nothing, 1)
                         Do While shape IsNot Nothing
-                            If shape.ShapeType = SdoShapeTypes.Triple Then
+                            If shape.ShapeType = SdoShapeTypes.イメージ Then
                                 If TypeOf shape.Tag Is Branch Then
                                     Exit Do
                                 ElseIf TypeOf shape.Tag Is Riser Then
@@ -141,7 +141,7 @@ Partial Public Class TubingSystem
                             End If
                             ' Passing the previous hit continues the search to the next match;
                             ' the loop ends with a shape or with Nothing.
-                            shape = SearchSdoShapeEx(_sdoPage, newVertex, GlobalModule.ReservedLayerKeys.Accessories, SdoShapeTypes.Triple, shape, 1)
+                            shape = SearchSdoShapeEx(_sdoPage, newVertex, GlobalModule.ReservedLayerKeys.Accessories, SdoShapeTypes.イメージ, shape, 1)
                         Loop
 
                         _sdoPage.Shapes.Layers(ConvertToActiveFloorLayerKey(GlobalModule.ReservedLayerKeys.Accessories)).Visible = isVisible
@@ -156,7 +156,7 @@ Partial Public Class TubingSystem
                             list.Add(newVertex)
 
                             Dim branchImg = _sdoPage.Shapes.AddImage(newVertex, img, ConvertToActiveFloorLayerKey(GlobalModule.ReservedLayerKeys.Accessories))
-                            branchImg.PinType = SdoShapePinTypes.VertexPin
+                            branchImg.PinType = SdoShapePinTypes.CenterMiddle
                             branchImg.Width = 20
                             branchImg.Height = 20
                             ' One edge function point is added per tube touching the junction,
@@ -164,7 +164,7 @@ Partial Public Class TubingSystem
                             Dim linkTubes = From parentShape In _sdoPage.Shapes.GetLayerShapeList(ConvertToActiveFloorLayerKey(GlobalModule.ReservedLayerKeys.RefrigerantTubing)) Where Tube.IsTubeShape(parentShape, newVertex)
                             For Each parentShape As SdoShape In linkTubes
                                 Dim cuttingIndex As Integer = parentShape.Vertexes.GetNearPointIndex(newVertex)
-                                branchImg.FunctionPoints.Add(New SdoFunctionPoint(SdoFunctionPointTypes.Edge, parentShape.Vertexes.Item(cuttingIndex)))
+                                branchImg.FunctionPoints.Add(New SdoFunctionPoint(SdoFunctionPointTypes.ConnectPoint, parentShape.Vertexes.Item(cuttingIndex)))
                             Next
                             branchImg.MoveLocked = True
                             branchImg.SizeLocked = True
@@ -365,7 +365,7 @@ Partial Public Class TubingSystem
                                     Dim shape = SpgAddSdoImageShape(Me._sdoPage.Shapes, pmvStartPin, New SdoSize(7, 7), img, ObjectTypeKeys.PMVキット, ConvertToFloorLayerKey(GlobalModule.ReservedLayerKeys.Accessories, floorKey), "")
                                     shape.MoveLocked = True
                                     shape.Tag = addPMVKit
-                                    shape.PinType = SdoShapePinTypes.VertexPin
+                                    shape.PinType = SdoShapePinTypes.CenterMiddle
                                     addPMVKit.Shape = shape
                                     shape.Refresh()
 
@@ -400,7 +400,7 @@ Partial Public Class TubingSystem
                                             roomObj.OwnerObject = addPMVKit
                                             parentIndoorUnit.PMVRoomNameText = roomObj
                                             roomNameText.Tag = roomObj
-                                            roomNameText.PinType = SdoShapePinTypes.CenterPoint
+                                            roomNameText.PinType = SdoShapePinTypes.CenterMiddle
 
                                             roomNameText.TextFontName = "Arial"
                                             roomNameText.TextFontHeight = 10

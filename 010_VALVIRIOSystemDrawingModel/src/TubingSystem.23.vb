@@ -85,7 +85,7 @@ Partial Public Class TubingSystem
 
 
             Dim bt As Branch = Nothing
-            Dim jmShape As SdoShape = SearchSdoShapeEx(Me._sdoPage, pt, ReservedLayerKeys.Branch, SdoShapeTypes.Arc + SdoShapeTypes.Ellipse + SdoShapeTypes.Polyline, Nothing, 1.0R)
+            Dim jmShape As SdoShape = SearchSdoShapeEx(Me._sdoPage, pt, ReservedLayerKeys.Branch, SdoShapeTypes.円弧 + SdoShapeTypes.楕円 + SdoShapeTypes.ポリライン, Nothing, 1.0R)
             If Not (jmShape Is Nothing) Then
                 If TypeOf jmShape.Tag Is Branch Then
                     bt = CType(jmShape.Tag, Branch)

@@ -64,12 +64,12 @@ Partial Public Class TubingSystem
         For Each shp As Belnedex.DrawingObjects.SdoShape In sdoSelection
             ' Only ArcText shapes tagged with an indoor unit or ventilator take part. Other
             ' selected shapes are ignored.
-            If shp.ShapeType = Belnedex.DrawingObjects.SdoShapeTypes.ArcText AndAlso TypeOf shp.Tag Is IndoorUnit Then
+            If shp.ShapeType = Belnedex.DrawingObjects.SdoShapeTypes.イメージ AndAlso TypeOf shp.Tag Is IndoorUnit Then
                 Dim poIU As IndoorUnit = shp.Tag
                 lstIU.Add(poIU)
             End If
 
-            If shp.ShapeType = Belnedex.DrawingObjects.SdoShapeTypes.ArcText AndAlso TypeOf shp.Tag Is Ventilator Then
+            If shp.ShapeType = Belnedex.DrawingObjects.SdoShapeTypes.イメージ AndAlso TypeOf shp.Tag Is Ventilator Then
                 Dim poVentilator As Ventilator = shp.Tag
                 lstACW.Add(New AutoWiringTarget(Of Ventilator)(poVentilator))
             End If
@@ -155,7 +155,7 @@ Partial Public Class TubingSystem
         Dim lstTB As New List(Of TubingSystem)
 
         Dim enumIU = (From item In _sdoPage.Selection Where item Is Nothing = False)
-        Dim enum2 = (From item In enumIU Where item.ShapeType = Belnedex.DrawingObjects.SdoShapeTypes.ArcText AndAlso TypeOf item.Tag Is IndoorUnit)
+        Dim enum2 = (From item In enumIU Where item.ShapeType = Belnedex.DrawingObjects.SdoShapeTypes.イメージ AndAlso TypeOf item.Tag Is IndoorUnit)
         Dim enumMaster = (From item In enum2 Where DirectCast(item.Tag, IndoorUnit).GroupControl = GroupControlStats.Header)
 
         Dim autoGroupNameList As New List(Of String)
@@ -245,7 +245,7 @@ Partial Public Class TubingSystem
             Next shp
         Else
             'リモコン以外は解除
-            For Each shp In _sdoPage.Selection.Where(Function(item) item.ShapeType = Belnedex.DrawingObjects.SdoShapeTypes.ArcText AndAlso
+            For Each shp In _sdoPage.Selection.Where(Function(item) item.ShapeType = Belnedex.DrawingObjects.SdoShapeTypes.イメージ AndAlso
                                                          item.Tag IsNot Nothing AndAlso
                                                          TypeOf (item.Tag) Is IndoorUnit)
 
@@ -277,7 +277,7 @@ Partial Public Class TubingSystem
             Next shp
         End If
 
-        Dim enum3 = (From item In _sdoPage.Selection Where item.ShapeType = Belnedex.DrawingObjects.SdoShapeTypes.ArcText AndAlso TypeOf item.Tag Is Ventilator)
+        Dim enum3 = (From item In _sdoPage.Selection Where item.ShapeType = Belnedex.DrawingObjects.SdoShapeTypes.イメージ AndAlso TypeOf item.Tag Is Ventilator)
         Dim enum4 = (From item In enum3 Where DirectCast(item.Tag, Ventilator).GroupControl = GroupControlStats.Header)
         ' A ventilator header dissolves only ventilators with its group name. Indoor units sharing
         ' that name are reset only if they are selected.
@@ -304,7 +304,7 @@ Partial Public Class TubingSystem
         ' The final pass resets selected members that the group passes above did not reach. Units
         ' already Individual are skipped, so running the reset twice changes nothing.
         For Each shp As Belnedex.DrawingObjects.SdoShape In _sdoPage.Selection
-            If shp.ShapeType = Belnedex.DrawingObjects.SdoShapeTypes.ArcText AndAlso TypeOf shp.Tag Is IndoorUnit Then
+            If shp.ShapeType = Belnedex.DrawingObjects.SdoShapeTypes.イメージ AndAlso TypeOf shp.Tag Is IndoorUnit Then
 
                 Dim indoorUnit As IndoorUnit = CType(shp.Tag, IndoorUnit)
 
@@ -321,7 +321,7 @@ Partial Public Class TubingSystem
 
             End If
 
-            If shp.ShapeType = Belnedex.DrawingObjects.SdoShapeTypes.ArcText AndAlso TypeOf shp.Tag Is Ventilator Then
+            If shp.ShapeType = Belnedex.DrawingObjects.SdoShapeTypes.イメージ AndAlso TypeOf shp.Tag Is Ventilator Then
 
                 Dim ventilator As Ventilator = CType(shp.Tag, Ventilator)
 
@@ -384,7 +384,7 @@ Partial Public Class TubingSystem
                 pos = wire.Shape.Vertexes.Item(wire.Shape.Vertexes.Count - 1)
             End If
 
-            Dim shp As Belnedex.DrawingObjects.SdoShape = SearchSdoShapeEx(SdoPage, pos, GlobalModule.ReservedLayerKeys.None, Belnedex.DrawingObjects.SdoShapeTypes.ArcText, Nothing, 1.0)
+            Dim shp As Belnedex.DrawingObjects.SdoShape = SearchSdoShapeEx(SdoPage, pos, GlobalModule.ReservedLayerKeys.None, Belnedex.DrawingObjects.SdoShapeTypes.イメージ, Nothing, 1.0)
 
             If shp IsNot Nothing AndAlso shp.Tag IsNot Nothing Then
                 Dim oType As ObjectTypeKeys = GetObjectType(shp.Tag)

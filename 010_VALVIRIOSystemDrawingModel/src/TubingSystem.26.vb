@@ -134,10 +134,10 @@ Partial Public Class TubingSystem
                         ' Here both LC and RAC masters are counted. The group-member loop
                         ' below counts only LC masters, and the other-systems loop counts
                         ' every master.
-                        If iuType0(False) IsNot Nothing Then
+                        If iuType0.Master(False) IsNot Nothing Then
                             'マスタが選択されている場合、判定
-                            If iuType0(False).isLC OrElse iuType0(False).isRAC Then
-                                Select Case iuType0(False).AgeNumber
+                            If iuType0.Master(False).isLC OrElse iuType0.Master(False).isRAC Then
+                                Select Case iuType0.Master(False).AgeNumber
                                     Case AgeNumber.TypeNew
                                         inInstanceNew += 1
                                     Case Else
@@ -174,9 +174,9 @@ Partial Public Class TubingSystem
                             ' the group, so a group shared by several units here is tallied
                             ' more than once.
                             For Each newitem As IndoorUnit In Me._ownerCollection.Document.IndoorUnitGroups.GetIndoorUnitList(iuType0.GroupName, Me._key)
-                                If newitem(False) IsNot Nothing Then
-                                    If newitem(False).isLC Then
-                                        Select Case newitem(False).AgeNumber
+                                If newitem.Master(False) IsNot Nothing Then
+                                    If newitem.Master(False).isLC Then
+                                        Select Case newitem.Master(False).AgeNumber
                                             Case AgeNumber.TypeNew
                                                 inInstanceNew += 1
                                             Case Else
@@ -245,9 +245,9 @@ Partial Public Class TubingSystem
                         If Integer.TryParse(addrkey.SystemKey, addrkeyk) AndAlso addrkeyk <> Me._key AndAlso Me._ownerCollection.Contains(addrkeyk) Then
                             Dim tubeSystemItem As TubingSystem = Me._ownerCollection(addrkeyk)
                             For Each iuItem As IndoorUnit In tubeSystemItem.IndoorUnits
-                                If iuItem(False) IsNot Nothing Then
-                                    If iuItem(False) IsNot Nothing Then
-                                        Select Case iuItem(False).AgeNumber
+                                If iuItem.Master(False) IsNot Nothing Then
+                                    If iuItem.Master(False) IsNot Nothing Then
+                                        Select Case iuItem.Master(False).AgeNumber
                                             Case AgeNumber.TypeNew
                                                 inInstanceNew += 1
                                             Case Else
@@ -461,7 +461,7 @@ Partial Public Class TubingSystem
             Return False
         End If
         ' This passes only if every indoor unit is a Follower. An empty indoor list passes.
-        If Me._indoorUnits.Where(Function(iu) iu.GroupControl <> GroupControlStats.Follower).Any Then
+        If Me._indoorUnits.Where(Function(iu) iu.GroupControl <> GroupControlStats.Follwer).Any Then
             Return False
         End If
         If Me.GroupHasOldFactor() Then

@@ -290,8 +290,8 @@ Partial Public Class TubingSystem
           textShape.TextFontName = SpgDrawingConfig.InformationFontName
           textShape.TextFontHeight = 10
           textShape.PinType = SdoShapePinTypes.LeftBottom
-          textShape.TextHAligin = SdoTextHAlignTypes.Left
-          textShape.TextVAligin = SdoTextVAlignTypes.Bottom
+          textShape.TextHAligin = SdoTextHAlignTypes.左揃え
+          textShape.TextVAligin = SdoTextVAlignTypes.下詰め
           textShape.LayerKey = layerKey
           textShape.Refresh()
           u1u2TextData.Shape = textShape

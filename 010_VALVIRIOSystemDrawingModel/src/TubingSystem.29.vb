@@ -19,15 +19,15 @@ Partial Public Class TubingSystem
            Dim shape As SdoImageShape = shapes.AddImage(pt, size, image, -1)
 
            With shape
-               .PinType = SdoShapePinTypes.Bottom
+               .PinType = SdoShapePinTypes.CenterBottom
                Select Case shapeType
                    Case ObjectTypeKeys.室外機
-                       .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X, pt.Y, 0, False, False, "")
+                       .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X, pt.Y, 0, False, False, "")
                    Case ObjectTypeKeys.室内機
-                       .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X, pt.Y, 0, False, False, "")
+                       .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X, pt.Y, 0, False, False, "")
                    Case ObjectTypeKeys.全熱交換ユニット, ObjectTypeKeys.ERVKit
 
-                       .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X, pt.Y, 0, False, False, "")
+                       .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X, pt.Y, 0, False, False, "")
                    Case ObjectTypeKeys.氷蓄熱ユニット
                        Dim division As FixedSystemDivision = Nothing
                        ' The division comes from the set outdoor unit when there is one;
@@ -40,10 +40,10 @@ Partial Public Class TubingSystem
                        ' With a storage mode set there is one centre point. With mode None, or no
                        ' division at all, there are two points 10 to either side of pt.
                        If division IsNot Nothing AndAlso division.IceThemalStorageUnitModeKey <> GlobalModule.IceThermalStorageUnitPatternKeys.None Then
-                           .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X, pt.Y, 0, False, False, "")
+                           .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X, pt.Y, 0, False, False, "")
                        Else
-                           .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X - 10, pt.Y, 0, False, False, "")
-                           .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X + 10, pt.Y, 0, False, False, "")
+                           .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X - 10, pt.Y, 0, False, False, "")
+                           .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X + 10, pt.Y, 0, False, False, "")
                        End If
                    Case ObjectTypeKeys.ヘッダー
                        Dim offsetY As Integer = 5
@@ -51,22 +51,22 @@ Partial Public Class TubingSystem
                        ' offset 5 in Y, and 8 ports at pt.X - 35 through pt.X + 35, step 10, at
                        ' pt.Y - 15. Any other width adds no points.
                        If size.Width = 90 Then
-                           .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X - 45, pt.Y + offsetY, 0, False, False, "")
-                           .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X + 45, pt.Y + offsetY, 0, False, False, "")
+                           .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X - 45, pt.Y + offsetY, 0, False, False, "")
+                           .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X + 45, pt.Y + offsetY, 0, False, False, "")
                            For i As Integer = 0 To 7
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X - 45 + 10 * (1 + i), pt.Y - 10 - offsetY, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X - 45 + 10 * (1 + i), pt.Y - 10 - offsetY, 0, False, False, "")
                            Next
                        ElseIf size.Width = 50 Then
-                           .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X - 25, pt.Y + offsetY, 0, False, False, "")
-                           .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X + 25, pt.Y + offsetY, 0, False, False, "")
+                           .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X - 25, pt.Y + offsetY, 0, False, False, "")
+                           .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X + 25, pt.Y + offsetY, 0, False, False, "")
                            For i As Integer = 0 To 3
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X - 25 + 10 * (i + 1), pt.Y - 10 - offsetY, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X - 25 + 10 * (i + 1), pt.Y - 10 - offsetY, 0, False, False, "")
                            Next
                        ElseIf size.Width = 40 Then
-                           .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X - 20, pt.Y + offsetY, 0, False, False, "")
-                           .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X + 20, pt.Y + offsetY, 0, False, False, "")
+                           .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X - 20, pt.Y + offsetY, 0, False, False, "")
+                           .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X + 20, pt.Y + offsetY, 0, False, False, "")
                            For i As Integer = 0 To 2
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X - 20 + 10 * (i + 1), pt.Y - 10 - offsetY, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X - 20 + 10 * (i + 1), pt.Y - 10 - offsetY, 0, False, False, "")
                            Next
                        End If
                    Case ObjectTypeKeys.電磁弁
@@ -75,102 +75,102 @@ Partial Public Class TubingSystem
                        ' gives one point at pt.X - 35 and 6 ports at pt.X - 25 through pt.X + 25
                        ' at pt.Y - 10.
                        If .Width = 70 Then '幅が70の場合入り口が3本の電磁弁になる
-                           .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X - .Width / 2, pt.Y, 0, False, False, "")
+                           .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X - .Width / 2, pt.Y, 0, False, False, "")
                            For i As Integer = 0 To 5
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X - .Width / 2 + 10 * (i + 1), pt.Y - 10, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X - .Width / 2 + 10 * (i + 1), pt.Y - 10, 0, False, False, "")
                            Next
                        ' Width 50 gives one point at pt.X - 25 and 4 ports at pt.X - 15 through
                        ' pt.X + 15.
                        ElseIf .Width = 50 Then '幅が50の場合入り口が2本の電磁弁になる
-                           .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X - .Width / 2, pt.Y, 0, False, False, "")
+                           .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X - .Width / 2, pt.Y, 0, False, False, "")
                            For i As Integer = 0 To 3
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X - .Width / 2 + 10 * (i + 1), pt.Y - 10, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X - .Width / 2 + 10 * (i + 1), pt.Y - 10, 0, False, False, "")
                            Next
                        Else '入り口が1本の電磁弁
-                           .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X, pt.Y, 0, False, False, "")
+                           .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X, pt.Y, 0, False, False, "")
                        End If
                    Case ObjectTypeKeys.シャットオフバルブ
-                       .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X, pt.Y, 0, False, False, "")
+                       .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X, pt.Y, 0, False, False, "")
                    Case ObjectTypeKeys.分岐菅
                        ' Each branch key puts one point 20 from pt on one side and two on the
                        ' opposite side, 10 apart. The key's direction and flip decide which side
                        ' is which and where the side outlet goes.
                        Select Case imageKey
                            Case "branchy_left"
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X - 20, pt.Y, 0, False, False, "")
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X + 20, pt.Y, 0, False, False, "")
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X + 20, pt.Y - 10, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X - 20, pt.Y, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X + 20, pt.Y, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X + 20, pt.Y - 10, 0, False, False, "")
                            Case "branchy_leftflip"
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X - 20, pt.Y, 0, False, False, "")
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X + 20, pt.Y + 10, 0, False, False, "")
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X + 20, pt.Y, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X - 20, pt.Y, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X + 20, pt.Y + 10, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X + 20, pt.Y, 0, False, False, "")
                            Case "branchy_right"
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X + 20, pt.Y, 0, False, False, "")
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X - 20, pt.Y, 0, False, False, "")
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X - 20, pt.Y - 10, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X + 20, pt.Y, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X - 20, pt.Y, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X - 20, pt.Y - 10, 0, False, False, "")
                            Case "branchy_rightflip"
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X + 20, pt.Y, 0, False, False, "")
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X - 20, pt.Y + 10, 0, False, False, "")
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X - 20, pt.Y, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X + 20, pt.Y, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X - 20, pt.Y + 10, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X - 20, pt.Y, 0, False, False, "")
                            Case "branchy_top"
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X, pt.Y + 20, 0, False, False, "")
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X, pt.Y - 20, 0, False, False, "")
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X - 10, pt.Y - 20, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X, pt.Y + 20, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X, pt.Y - 20, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X - 10, pt.Y - 20, 0, False, False, "")
                            Case "branchy_topflip"
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X, pt.Y + 20, 0, False, False, "")
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X, pt.Y - 20, 0, False, False, "")
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X + 10, pt.Y - 20, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X, pt.Y + 20, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X, pt.Y - 20, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X + 10, pt.Y - 20, 0, False, False, "")
                            Case "branchy_bottomflip"
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X, pt.Y - 20, 0, False, False, "")
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X, pt.Y + 20, 0, False, False, "")
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X - 10, pt.Y + 20, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X, pt.Y - 20, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X, pt.Y + 20, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X - 10, pt.Y + 20, 0, False, False, "")
                            Case "branchy_bottom"
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X, pt.Y - 20, 0, False, False, "")
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X, pt.Y + 20, 0, False, False, "")
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X + 10, pt.Y + 20, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X, pt.Y - 20, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X, pt.Y + 20, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X + 10, pt.Y + 20, 0, False, False, "")
                            ' This uses the same geometry as a width-40 header: ends at ± 20 and 3
                            ' ports at pt.X - 10, 0 and + 10, at pt.Y - 15.
                            Case "tc_header3_d"
                                Dim offsetY As Integer = 5
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X - 20, pt.Y + offsetY, 0, False, False, "")
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X + 20, pt.Y + offsetY, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X - 20, pt.Y + offsetY, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X + 20, pt.Y + offsetY, 0, False, False, "")
                                For i As Integer = 0 To 2
-                                   .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X - 20 + 10 + i * 10, pt.Y - 10 - offsetY, 0, False, False, "")
+                                   .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X - 20 + 10 + i * 10, pt.Y - 10 - offsetY, 0, False, False, "")
                                Next
                            Case Else
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X, pt.Y, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X, pt.Y, 0, False, False, "")
                        End Select
                    Case ObjectTypeKeys.立ち管
-                       .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X, pt.Y, 0, False, False, "")
+                       .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X, pt.Y, 0, False, False, "")
                    Case ObjectTypeKeys.トリプル
                        ' With no Case Else, an unrecognised triple image key leaves the shape
                        ' with no function points. Each key gives one point 20 from pt and three
                        ' at 10 spacing on the far side.
                        Select Case imageKey
                            Case "triple_left"
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X - 20, pt.Y, 0, False, False, "")
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X + 20, pt.Y + 10, 0, False, False, "")
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X + 20, pt.Y, 0, False, False, "")
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X + 20, pt.Y - 10, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X - 20, pt.Y, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X + 20, pt.Y + 10, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X + 20, pt.Y, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X + 20, pt.Y - 10, 0, False, False, "")
                            Case "triple_top"
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X, pt.Y + 20, 0, False, False, "")
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X - 10, pt.Y - 20, 0, False, False, "")
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X, pt.Y - 20, 0, False, False, "")
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X + 10, pt.Y - 20, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X, pt.Y + 20, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X - 10, pt.Y - 20, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X, pt.Y - 20, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X + 10, pt.Y - 20, 0, False, False, "")
                            Case "triple_right"
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X + 20, pt.Y, 0, False, False, "")
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X - 20, pt.Y + 10, 0, False, False, "")
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X - 20, pt.Y, 0, False, False, "")
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X - 20, pt.Y - 10, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X + 20, pt.Y, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X - 20, pt.Y + 10, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X - 20, pt.Y, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X - 20, pt.Y - 10, 0, False, False, "")
                            Case "triple_bottom"
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X, pt.Y - 20, 0, False, False, "")
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X - 10, pt.Y + 20, 0, False, False, "")
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X, pt.Y + 20, 0, False, False, "")
-                               .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X + 10, pt.Y + 20, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X, pt.Y - 20, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X - 10, pt.Y + 20, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X, pt.Y + 20, 0, False, False, "")
+                               .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X + 10, pt.Y + 20, 0, False, False, "")
                        End Select
 
                    Case ObjectTypeKeys.電源開閉器
-                       .FunctionPoints.Add(SdoFunctionPointTypes.Input, pt.X, pt.Y, 0, False, False, "")
+                       .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X, pt.Y, 0, False, False, "")
                End Select
 
                ' Layer and size lock are applied after the points are added, and Refresh runs

@@ -97,9 +97,9 @@ Partial Public Class TubingSystem
                 Connection.GetBottomConnectedTubes(fs, lTubeList)
                 ' Applies only when exactly one indoor unit and exactly one tube sit below the
                 ' flow selector.
-                If iuList.Count = 1 AndAlso Not iuList.Item(0)(False) Is Nothing AndAlso lTubeList.Count = 1 Then
+                If iuList.Count = 1 AndAlso Not iuList.Item(0).Master(False) Is Nothing AndAlso lTubeList.Count = 1 Then
                     Dim lNewKey2 = New With {.lNewKey = lNewKey}
-                    Dim firstIu = iuList.Item(0)(False)
+                    Dim firstIu = iuList.Item(0).Master(False)
                     Dim val1 = If(iskW = True, CDec(firstIu.CapacityRank), firstIu.CapacityCode)
                     ' The table depends on iskW, and the row is the first whose CapacityRange_0
                     ' equals tblKey. With no matching row, pc stays Nothing and the result is

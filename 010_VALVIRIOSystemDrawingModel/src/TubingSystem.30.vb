@@ -1,7 +1,7 @@
 Imports VALVIRIO.ElectronicCatalog
 
 Partial Public Class TubingSystem
-    Inherits Belnedex.ExBook.EC.DocumentDataCountKeyObjectItemBase(Of TubingSystems, TubingSystem)
+    Inherits DocumentDataCountKeyObjectItemBase(Of TubingSystems, TubingSystem)
 
 #Region "Private Field"
 
@@ -463,7 +463,7 @@ Partial Public Class TubingSystem
             Dim inputModeByLine As InputModeTypes = _inputMode
             ' A freehand refrigerant line is recreated in the slanted refrigerant mode, so the
             ' new piece is the same kind of line.
-            If _inputMode = InputModeTypes.冷媒配管 AndAlso polyline.ShapeType = Belnedex.DrawingObjects.SdoShapeTypes.sdoShapeTypeFreeLine Then
+            If _inputMode = InputModeTypes.冷媒配管 AndAlso polyline.ShapeType = Belnedex.DrawingObjects.SdoShapeTypes.ポリライン Then
                 inputModeByLine = InputModeTypes.冷媒配管_斜め
             End If
             Dim newShape As Belnedex.DrawingObjects.SdoPolylineShape = SpgAddSdoPolylineShape(shapes, inputModeByLine, 0)
@@ -503,7 +503,7 @@ Partial Public Class TubingSystem
             If isFirstIndividual Then
                 ' The update entry is added while the polyline still holds its full vertex
                 ' list, before it is cleared.
-                undo.AddShape(Belnedex.DrawingObjects.SdoUndoActionTypes.sdoUndoActionUpdate, polyline.Key, False, False)
+                undo.AddShape(Belnedex.DrawingObjects.SdoUndoActionTypes.Edit, polyline.Key, False, False)
                 polyline.Vertexes.Clear()
                 ' When the split point is a vertex, that vertex ends one piece and starts the
                 ' other, so both pieces share it and no extra point is added.
@@ -522,7 +522,7 @@ Partial Public Class TubingSystem
                     newShape.Vertexes.Add(splitPt)
                 End If
                 newShape.Refresh()
-                undo.AddShape(Belnedex.DrawingObjects.SdoUndoActionTypes.sdoUndoActionCreate, newShape.Key, False, False)
+                undo.AddShape(Belnedex.DrawingObjects.SdoUndoActionTypes.Add, newShape.Key, False, False)
             Else
                 If pointOnVertex Then
                     newShape.Vertexes.Add(polyVertexes.Item(pointOnPolyIndex))
@@ -533,9 +533,9 @@ Partial Public Class TubingSystem
                     newShape.Vertexes.Add(polyVertexes.Item(i))
                 Next
                 newShape.Refresh()
-                undo.AddShape(Belnedex.DrawingObjects.SdoUndoActionTypes.sdoUndoActionCreate, newShape.Key, False, False)
+                undo.AddShape(Belnedex.DrawingObjects.SdoUndoActionTypes.Add, newShape.Key, False, False)
                 ' Here too the update entry comes before the vertices are cleared.
-                undo.AddShape(Belnedex.DrawingObjects.SdoUndoActionTypes.sdoUndoActionUpdate, polyline.Key, False, False)
+                undo.AddShape(Belnedex.DrawingObjects.SdoUndoActionTypes.Edit, polyline.Key, False, False)
                 polyline.Vertexes.Clear()
                 For i As Integer = 0 To pointOnPolyIndex
                     polyline.Vertexes.Add(polyVertexes.Item(i))
@@ -568,9 +568,9 @@ Partial Public Class TubingSystem
                 ' found for its key is switched to Create, or one is added if none exists.
                 Dim bufNewControlWire As Belnedex.DrawingObjects.SdoUndoBufferItem = undo.Where(Function(d) d.ShapeKey = newShape.Key).FirstOrDefault
                 If Not bufNewControlWire Is Nothing Then
-                    bufNewControlWire.Action = Belnedex.DrawingObjects.SdoUndoActionTypes.sdoUndoActionCreate
+                    bufNewControlWire.Action = Belnedex.DrawingObjects.SdoUndoActionTypes.Add
                 Else
-                    undo.AddShape(Belnedex.DrawingObjects.SdoUndoActionTypes.sdoUndoActionCreate, newShape.Key, False, False)
+                    undo.AddShape(Belnedex.DrawingObjects.SdoUndoActionTypes.Add, newShape.Key, False, False)
                 End If
             End If
 
@@ -610,7 +610,7 @@ Partial Public Class TubingSystem
         ' When a user-defined shape is joined with a freehand line, the freehand line is
         ' always kept as the base and the other shape is removed, whichever order they are
         ' passed in.
-        If srcShape.ShapeType = Belnedex.DrawingObjects.SdoShapeTypes.sdoShapeTypeUserDefined AndAlso srcCombineShape.ShapeType = Belnedex.DrawingObjects.SdoShapeTypes.sdoShapeTypeFreeLine Then
+        If srcShape.ShapeType = Belnedex.DrawingObjects.SdoShapeTypes.直角ポリライン AndAlso srcCombineShape.ShapeType = Belnedex.DrawingObjects.SdoShapeTypes.ポリライン Then
             srcShape = shape2
             srcCombineShape = shape1
         End If
@@ -643,14 +643,14 @@ Partial Public Class TubingSystem
         ' removals do not shift items not yet visited.
         For i As Integer = undo.Count - 1 To 0 Step -1
             Dim shapeUndo As Belnedex.DrawingObjects.SdoUndoBufferItem = undo.Item(i)
-            If shapeUndo.Action = Belnedex.DrawingObjects.SdoUndoActionTypes.sdoUndoActionCreate AndAlso shapeUndo.ShapeKey = srcCombineShape.Key Then
+            If shapeUndo.Action = Belnedex.DrawingObjects.SdoUndoActionTypes.Add AndAlso shapeUndo.ShapeKey = srcCombineShape.Key Then
                 '結合後、undoアクションが作成が一つ減るように
                 undo.Remove(shapeUndo)
                 existMergeInUndo = True
             End If
         Next
         ' The update entry is added before the base's vertices are cleared.
-        If Not undo Is Nothing Then undo.AddShape(Belnedex.DrawingObjects.SdoUndoActionTypes.sdoUndoActionUpdate, srcShape.Key, False, False)
+        If Not undo Is Nothing Then undo.AddShape(Belnedex.DrawingObjects.SdoUndoActionTypes.Edit, srcShape.Key, False, False)
         srcShape.Vertexes.Clear()
         For i As Integer = addStartIndex To addEndIndex Step addStep
             srcShape.Vertexes.Add(baseVertexes.Item(i))
@@ -687,7 +687,7 @@ Partial Public Class TubingSystem
             AddBaseTube.Length += AddCombineTube.Length
         End If
 
-        If Not existMergeInUndo AndAlso Not undo Is Nothing Then undo.AddShape(Belnedex.DrawingObjects.SdoUndoActionTypes.sdoUndoActionDelete, srcCombineShape.Key, False, False)
+        If Not existMergeInUndo AndAlso Not undo Is Nothing Then undo.AddShape(Belnedex.DrawingObjects.SdoUndoActionTypes.Delete, srcCombineShape.Key, False, False)
 
         ' The absorbed shape's connections are removed before the shape leaves the collection.
         RemoveLineConnectedObject(srcCombineShape)

@@ -1,7 +1,7 @@
 Imports Belnedex
 
 Partial Public Class TubingSystem
-  Inherits ACET.SystemDrawing.Model.DocumentDataCountKeyObjectItemBase(Of TubingSystems, TubingSystem)
+  Inherits DocumentDataCountKeyObjectItemBase(Of TubingSystems, TubingSystem)
 
 #Region " 線や連結配線、管を取り除く "
 
@@ -81,8 +81,8 @@ Partial Public Class TubingSystem
         Dim oFn As Integer = oSp.Vertexes.Count - 1
         ' Both shapes are recorded as Modify before any vertex changes, so the whole move undoes
         ' together.
-        undo.AddShape(DrawingObjects.SdoUndoActionTypes.Modify, iSp.Key, False, False)
-        undo.AddShape(DrawingObjects.SdoUndoActionTypes.Modify, oSp.Key, False, False)
+        undo.AddShape(DrawingObjects.SdoUndoActionTypes.Edit, iSp.Key, False, False)
+        undo.AddShape(DrawingObjects.SdoUndoActionTypes.Edit, oSp.Key, False, False)
         Dim pin As New DrawingObjects.SdoPoint(0, 0)
         Dim drt As Boolean = True
         ' drt is always True, so each branch only checks which end of the in-pipe meets which
@@ -148,8 +148,8 @@ Partial Public Class TubingSystem
         Dim iFn As Integer = iSp.Vertexes.Count - 1
         Dim oSt As Integer = 0
         Dim oFn As Integer = oSp.Vertexes.Count - 1
-        undo.AddShape(DrawingObjects.SdoUndoActionTypes.Modify, iSp.Key, False, False)
-        undo.AddShape(DrawingObjects.SdoUndoActionTypes.Modify, oSp.Key, False, False)
+        undo.AddShape(DrawingObjects.SdoUndoActionTypes.Edit, iSp.Key, False, False)
+        undo.AddShape(DrawingObjects.SdoUndoActionTypes.Edit, oSp.Key, False, False)
         Dim pin As New DrawingObjects.SdoPoint(0, 0)
         Dim drt As Boolean = True
         ' The endpoint matching and result rule are the same as in MoveFlowSelector.
@@ -351,8 +351,8 @@ Partial Public Class TubingSystem
         result = False
         For Each sp As DrawingObjects.SdoShape In shapes
           '分岐管
-          If sp.ShapeType = DrawingObjects.SdoShapeTypes.Round AndAlso sp.LayerKey = ConvertToActiveFloorLayerKey(ReservedLayerKeys.Accessories) Then
-            Dim otyp As GlobalModule.ObjectTypeKeys = GlobalModule.GetObjectType(sp.Tag)
+          If sp.ShapeType = DrawingObjects.SdoShapeTypes.イメージ AndAlso sp.LayerKey = ConvertToActiveFloorLayerKey(ReservedLayerKeys.Accessories) Then
+            Dim otyp As ObjectTypeKeys = GlobalModule.GetObjectType(sp.Tag)
             '分岐管なら切断処理を続ける
             If otyp = ObjectTypeKeys.電磁弁 OrElse otyp = ObjectTypeKeys.立ち管 Then
               Dim cPt As DrawingObjects.SdoPoint = sp.Pin
@@ -489,8 +489,8 @@ Partial Public Class TubingSystem
                 ' Overlap is checked only when both tags are 配管. A pair involving a decoration
                 ' line is always treated as overlapping, so it is neither split nor counted for
                 ' joining.
-                If GlobalModule.GetObjectType(sp.Tag) = GlobalModule.ObjectTypeKeys.配管 AndAlso
-                   GlobalModule.GetObjectType(dsp.Tag) = GlobalModule.ObjectTypeKeys.配管 Then
+                If GlobalModule.GetObjectType(sp.Tag) = ObjectTypeKeys.配管 AndAlso
+                   GlobalModule.GetObjectType(dsp.Tag) = ObjectTypeKeys.配管 Then
                   chkTubeOverlapRet = CheckTubeOverlap(sp, dsp)
                 End If
                 'コアPJ　装飾線　配管との重なり文字　追加対応（重なっている場合は分離しない）
@@ -541,7 +541,7 @@ Partial Public Class TubingSystem
               ' 電磁弁, レデューサー, PMVキット, 立ち管 or シャットオフバルブ, so those fittings keep a separate tube on
               ' each side.
               If inputMode = GlobalModule.InputModeTypes.冷媒配管 Then
-                Dim chngSp As DrawingObjects.SdoShape = SearchSdoShapeEx(_sdoPage, crossPt, ReservedLayerKeys.Accessories, DrawingObjects.SdoShapeTypes.Round, Nothing, 1)
+                Dim chngSp As DrawingObjects.SdoShape = SearchSdoShapeEx(_sdoPage, crossPt, ReservedLayerKeys.Accessories, DrawingObjects.SdoShapeTypes.イメージ, Nothing, 1)
                 Dim b As Boolean = True
                 If IsNothing(chngSp) = False Then
                   Select Case GlobalModule.GetObjectType(chngSp.Tag)
@@ -589,7 +589,7 @@ Partial Public Class TubingSystem
           End If
           If i <= sp.Vertexes.Count - 1 Then
             If sp.Vertexes.Item(i).Identical(sp.Vertexes.Item(i - 1)) Then
-              ud.AddShape(DrawingObjects.SdoUndoActionTypes.Modify, sp.Key, False, False)
+              ud.AddShape(DrawingObjects.SdoUndoActionTypes.Edit, sp.Key, False, False)
               sp.Vertexes.Remove(i)
               sp.Refresh()
               If TypeOf sp.Tag Is Tube Then
@@ -603,7 +603,7 @@ Partial Public Class TubingSystem
                 ' becomes (0,0),(5,0).
                 If (sp.Vertexes.Item(i - 1).X = sp.Vertexes.Item(i).X And sp.Vertexes.Item(i).X = sp.Vertexes.Item(i + 1).X) _
                     Or (sp.Vertexes.Item(i - 1).Y = sp.Vertexes.Item(i).Y And sp.Vertexes.Item(i).Y = sp.Vertexes.Item(i + 1).Y) Then
-                  ud.AddShape(DrawingObjects.SdoUndoActionTypes.Modify, sp.Key, False, False)
+                  ud.AddShape(DrawingObjects.SdoUndoActionTypes.Edit, sp.Key, False, False)
                   sp.Vertexes.Remove(i)
                   sp.Refresh()
                   If TypeOf sp.Tag Is Tube Then

@@ -217,7 +217,7 @@ Partial Public Class TubingSystem
                 ' inputMode argument. A refrigerant polyline gets the diagonal mode for the
                 ' new piece.
                 Dim iType As GlobalModule.InputModeTypes = _inputMode
-                If iType = GlobalModule.InputModeTypes.冷媒配管 AndAlso polyline.ShapeType = SdoShapeTypes.PolyLine Then
+                If iType = GlobalModule.InputModeTypes.冷媒配管 AndAlso polyline.ShapeType = SdoShapeTypes.ポリライン Then
                     iType = GlobalModule.InputModeTypes.冷媒配管_斜め
                 End If
 
@@ -367,7 +367,7 @@ Partial Public Class TubingSystem
         Dim pipeMarkShapeList As New SdoShapeList
         Dim retFlg As Boolean = False
         For Each shape In shapes
-            If shape.ShapeType = SdoShapeTypes.MechanicalSymbol Then
+            If shape.ShapeType = SdoShapeTypes.イメージ Then
                 pipeMarkShapeList.Add(shape)
             End If
         Next
@@ -506,7 +506,7 @@ Partial Public Class TubingSystem
         ' Every tube of the system gets round corners of radius 10, not only the tubes in
         ' shapes.
         For Each tubeItem As Tube In Me.Tubes
-            tubeItem.Shape.VertexCornerType = SdoVertexCornerTypes.Round
+            tubeItem.Shape.VertexCornerType = SdoVertexCornerTypes.丸
             tubeItem.Shape.VertexCornerRadius = 10
             tubeItem.Shape.Refresh()
         Next
@@ -553,7 +553,7 @@ Partial Public Class TubingSystem
     Public Shared Sub InitializeSdoPage(ByVal sdoPage As SdoPage, Optional ByVal initializeBackground As Boolean = True)
 
         '図面ページの初期設定 --------------------------------------------
-        sdoPage.PaperKey = SdoPaperKeys.None
+        sdoPage.PaperKey = SdoPaperKeys.Original
         sdoPage.PaperScale = 1
         sdoPage.PaperAnchor = AnchorStyles.Left Or AnchorStyles.Top Or AnchorStyles.Right Or AnchorStyles.Bottom
         InitializeLayers(sdoPage)

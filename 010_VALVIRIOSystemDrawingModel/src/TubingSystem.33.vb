@@ -338,7 +338,7 @@ Partial Public Class TubingSystem
         ' Centre lines are drawn only when a centre colour is configured.
         If Not SpgDrawingConfig.PageCenterColor = Color.Empty Then
             For j As Integer = 0 To 1
-                line = CType(page.Shapes.Add(SdoShapeTypes.Line, shpKey, -1), SdoLineShape)
+                line = CType(page.Shapes.Add(SdoShapeTypes.線分, shpKey, -1), SdoLineShape)
                 If (j = 0 And Not (currentSystem Is Nothing)) Then
                     ' LastGridShape records the vertical centre line, the first line drawn.
                     currentSystem.LastGridShape = line
@@ -381,7 +381,7 @@ Partial Public Class TubingSystem
                     ' Minor lines skip multiples of 200 so they never overdraw a major line;
                     ' on an 1800-unit side that is 10 major and 171 minor lines.
                     If (i = 0) Or (i = 1 And d Mod 200 > 0) Then
-                        line = CType(page.Shapes.Add(SdoShapeTypes.Line, shpKey, -1), SdoLineShape)
+                        line = CType(page.Shapes.Add(SdoShapeTypes.線分, shpKey, -1), SdoLineShape)
                         With line
                             .LayerKey = ReservedLayerKeys.Grid
                             .Closed = False

@@ -184,7 +184,7 @@ Partial Public Class TubingSystem
                 Dim iu As IndoorUnit = CType(startObj, IndoorUnit)
                 ' Units with no master, and total heat exchange units, are left out of the list,
                 ' but the walk still continues through them.
-                If iu(False) IsNot Nothing AndAlso Not iu(False).IsTotalHeadExchangeUnit Then
+                If iu.Master(False) IsNot Nothing AndAlso Not iu.Master(False).IsTotalHeadExchangeUnit Then
                     iList.Add(iu)
                 End If
                 If iu.PWOutItems.Count > 0 Then
@@ -247,7 +247,7 @@ Partial Public Class TubingSystem
                                 End If
                                 Dim img As System.Drawing.Image = Me.Document.ImageManager.GetImage(joint.GetShapeFileName())
                                 joint.Shape = SdoPage.Shapes.AddImage(newPin, img, 11)
-                                joint.Shape.PinType = SdoShapePinTypes.Center
+                                joint.Shape.PinType = SdoShapePinTypes.CenterMiddle
                                 joint.Shape.SizeLocked = True
                                 joint.Shape.MoveLocked = True
                                 joint.Shape.Tag = joint
@@ -343,26 +343,26 @@ Partial Public Class TubingSystem
         ' existing function points untouched.
         If Me.IndoorUnits.Count = 2 Then
             ouShape.FunctionPoints.Clear()
-            ouShape.FunctionPoints.Add(SdoFunctionPointTypes.Normal, pin.X, baseY, 0, False, False, "")
-            ouShape.FunctionPoints.Add(SdoFunctionPointTypes.Normal, pin.X, baseY + 10, 0, False, False, "")
+            ouShape.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pin.X, baseY, 0, False, False, "")
+            ouShape.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pin.X, baseY + 10, 0, False, False, "")
         ElseIf Me.IndoorUnits.Count = 3 Then
             ouShape.FunctionPoints.Clear()
-            ouShape.FunctionPoints.Add(SdoFunctionPointTypes.Normal, pin.X, baseY, 0, False, False, "")
-            ouShape.FunctionPoints.Add(SdoFunctionPointTypes.Normal, pin.X, baseY + 10, 0, False, False, "")
-            ouShape.FunctionPoints.Add(SdoFunctionPointTypes.Normal, pin.X, baseY + 20, 0, False, False, "")
+            ouShape.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pin.X, baseY, 0, False, False, "")
+            ouShape.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pin.X, baseY + 10, 0, False, False, "")
+            ouShape.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pin.X, baseY + 20, 0, False, False, "")
         ElseIf Me.IndoorUnits.Count = 4 Then
             ouShape.FunctionPoints.Clear()
-            ouShape.FunctionPoints.Add(SdoFunctionPointTypes.Normal, pin.X, baseY, 0, False, False, "")
-            ouShape.FunctionPoints.Add(SdoFunctionPointTypes.Normal, pin.X, baseY + 10, 0, False, False, "")
-            ouShape.FunctionPoints.Add(SdoFunctionPointTypes.Normal, pin.X, baseY + 20, 0, False, False, "")
-            ouShape.FunctionPoints.Add(SdoFunctionPointTypes.Normal, pin.X, baseY + 30, 0, False, False, "")
+            ouShape.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pin.X, baseY, 0, False, False, "")
+            ouShape.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pin.X, baseY + 10, 0, False, False, "")
+            ouShape.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pin.X, baseY + 20, 0, False, False, "")
+            ouShape.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pin.X, baseY + 30, 0, False, False, "")
         ElseIf Me.IndoorUnits.Count = 5 Then
             ouShape.FunctionPoints.Clear()
-            ouShape.FunctionPoints.Add(SdoFunctionPointTypes.Normal, pin.X, baseY, 0, False, False, "")
-            ouShape.FunctionPoints.Add(SdoFunctionPointTypes.Normal, pin.X, baseY + 10, 0, False, False, "")
-            ouShape.FunctionPoints.Add(SdoFunctionPointTypes.Normal, pin.X, baseY + 20, 0, False, False, "")
-            ouShape.FunctionPoints.Add(SdoFunctionPointTypes.Normal, pin.X, baseY + 30, 0, False, False, "")
-            ouShape.FunctionPoints.Add(SdoFunctionPointTypes.Normal, pin.X, baseY + 40, 0, False, False, "")
+            ouShape.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pin.X, baseY, 0, False, False, "")
+            ouShape.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pin.X, baseY + 10, 0, False, False, "")
+            ouShape.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pin.X, baseY + 20, 0, False, False, "")
+            ouShape.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pin.X, baseY + 30, 0, False, False, "")
+            ouShape.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pin.X, baseY + 40, 0, False, False, "")
         End If
         Return ouShape
     End Function
@@ -500,7 +500,7 @@ Partial Public Class TubingSystem
             ' the indoor unit at Y 400.
             If pinIU1.Y = 0 Then pinIU1.Y = y_1 - 100 * _largePACDetail.SystemCount
             Dim oui = _indoorUnits.Add
-            oui(False) = _largePACDetail.Indoorunit
+            oui.Master(False) = _largePACDetail.Indoorunit
             oui.MasterDivision = _largePACDetail.Indoorunit.Division
             Dim im = SpgAddSdoImageShape(_sdoPage.Shapes, pinIU1, _largePACDetail.Indoorunit.ImageName, ObjectTypeKeys.室内機, ReservedLayerKeys.Unit, False)
             oui.Shape = im

@@ -465,9 +465,9 @@ Partial Public Class TubingSystem
             textShape.TextColor = txtColor
             textShape.TextFontName = SpgDrawingConfig.InformationFontName
             textShape.TextFontHeight = 10
-            textShape.PinType = SdoShapePinTypes.Center   '値表示中央
-            textShape.TextHAligin = SdoTextHAlignTypes.Center
-            textShape.TextVAligin = SdoTextVAlignTypes.Center
+            textShape.PinType = SdoShapePinTypes.CenterMiddle   '値表示中央
+            textShape.TextHAligin = SdoTextHAlignTypes.中央揃え
+            textShape.TextVAligin = SdoTextVAlignTypes.中央揃え
             ' The text always goes on base layer 2 of the active floor.
             textShape.LayerKey = ConvertToFloorLayerKey(2, activeFloorKey)
             textShape.Refresh()
@@ -500,9 +500,9 @@ Partial Public Class TubingSystem
             textShape.TextColor = txtColor
             textShape.TextFontName = SpgDrawingConfig.InformationFontName
             textShape.TextFontHeight = 10
-            textShape.PinType = SdoShapePinTypes.Center   '値表示中央
-            textShape.TextHAligin = SdoTextHAlignTypes.Center
-            textShape.TextVAligin = SdoTextVAlignTypes.Center
+            textShape.PinType = SdoShapePinTypes.CenterMiddle   '値表示中央
+            textShape.TextHAligin = SdoTextHAlignTypes.中央揃え
+            textShape.TextVAligin = SdoTextVAlignTypes.中央揃え
             textShape.LayerKey = ConvertToFloorLayerKey(2, floorKey)
             textShape.Refresh()
 

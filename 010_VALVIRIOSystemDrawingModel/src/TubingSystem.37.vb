@@ -509,7 +509,7 @@ Partial Public Class TubingSystem
         ''' must not be 未接続, and its first segment must be at least 60 long.
         ''' </summary>
         Public Shared Function IsAbleDrawShape(ByVal checkShape As SdoShape) As Boolean
-            If checkShape.ShapeType <> Belnedex.DrawingObjects.SdoShapeTypes.sdoShapeTypePolyline Then
+            If checkShape.ShapeType <> Belnedex.DrawingObjects.SdoShapeTypes.ポリライン Then
                 Return False
             End If
 

@@ -15,6 +15,12 @@ Partial Public Class TubingSystem
             End Set
         End Property
 
+        ''' <summary>選択された室外機</summary>
+        Public Property SetUnit As FixedOutdoorUnit
+        Public Property Units As OutdoorUnits
+        Public Property OuTubes As Tubes
+        Public Property OuBranches As Branches
+
         ''' <summary>
         ''' ts must not be Nothing, because its Document is read to build each collection. The unit,
         ''' tube and branch collections start empty and bound to ts.

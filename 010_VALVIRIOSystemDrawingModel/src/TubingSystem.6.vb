@@ -6,7 +6,7 @@ Imports ST.Common.GeneralTools
 Imports C1.Win.C1FlexGrid
 Imports ST.Common.CommonTools
 Partial Public Class TubingSystem
-    Inherits ST.Common.DocumentDataCountKeyObjectItemBase(Of TubingSystems, TubingSystem)
+    Inherits DocumentDataCountKeyObjectItemBase(Of TubingSystems, TubingSystem)
     ''' <summary>
     ''' Sets the gas, liquid and, for 3-way tubes, discharge sizes of a vertical tube from the
     ''' master piping tables, based on what sits above and below its riser. Most paths stop at the
@@ -103,8 +103,8 @@ Partial Public Class TubingSystem
                 Case downType = ObjectTypeKeys.室内機
                     Dim iu As IndoorUnit = CType(BottomObject, IndoorUnit)
                     Dim DxCheck As Boolean = False
-                    If iu.Item(False) IsNot Nothing Then
-                        CapacityHP = iu.Item(False).CapacityCode
+                    If iu.Master(False) IsNot Nothing Then
+                        CapacityHP = iu.Master(False).CapacityCode
 
                         If iu.IsDxKit = True Then
                             Select Case GetBuildRegionKey()
@@ -112,14 +112,14 @@ Partial Public Class TubingSystem
                                     ' Below 168 with at most one valve, the normal indoor
                                     ' connection table is used. Otherwise the main pipe table
                                     ' sizes the tube.
-                                    If iu.Item(False).CapacityCode < New Decimal(168) AndAlso iu.GetDxValveCount <= 1 Then
+                                    If iu.Master(False).CapacityCode < New Decimal(168) AndAlso iu.GetDxValveCount <= 1 Then
                                     Else
                                         pTable = FixedDatas.Piping_Mainpipe
                                         DxCheck = True
                                     End If
                                 Case FirstRegionKeys.Europe, FirstRegionKeys.MiddleEast, FirstRegionKeys.[Global], FirstRegionKeys.Africa, FirstRegionKeys.India
-                                    If Not iu.Item(False) Is Nothing Then
-                                        Dim sTypeKey As Integer = iu.Item(False).SpecialActionKey
+                                    If Not iu.Master(False) Is Nothing Then
+                                        Dim sTypeKey As Integer = iu.Master(False).SpecialActionKey
                                         If sTypeKey = 16 Then
                                             Dim qrs = From pp In FixedDatas.Piping_DxValveConnect.Values
                                                       Where pp.PipingTableKey = pTableKey

@@ -113,21 +113,21 @@ Partial Public Class TubingSystem
                 Dim piping_mainpipe As Boolean = False
 
                 Dim capacityRank As Integer = 0
-                If dst.Item(False) IsNot Nothing Then
-                    capacityRank = dst.Item(False).CapacityRank
+                If dst.Master(False) IsNot Nothing Then
+                    capacityRank = dst.Master(False).CapacityRank
                     If dst.IsDxKit Then
                         '蒸発器対応時
                         Select Case GetBuildRegionKey()
                             Case FirstRegionKeys.NorthAmerica
                                 ' Capacity stays 0 on this path, so the scan below takes the
                                 ' first row with a positive capacity.
-                                If dst.Item(False).CapacityCode >= 168 OrElse dst.GetDxValveCount() > 1 Then
+                                If dst.Master(False).CapacityCode >= 168 OrElse dst.GetDxValveCount() > 1 Then
                                     MainTubePipeingDictionary = FixedDatas.Piping_Mainpipe_kW
                                     piping_mainpipe = True
                                 End If
                             Case FirstRegionKeys.Europe, FirstRegionKeys.MiddleEast, FirstRegionKeys.Global, FirstRegionKeys.India, FirstRegionKeys.Africa
                                 '蒸発器対応時に容量が大きいモデルの場合は小さいものでもプルダウンに載せてほしいと要望あり
-                                If dst.Item(False) IsNot Nothing AndAlso dst.Item(False).SpecialActionKey = SpecialActionKeys.蒸発器 AndAlso
+                                If dst.Master(False) IsNot Nothing AndAlso dst.Master(False).SpecialActionKey = SpecialActionKeys.蒸発器 AndAlso
                                     FixedDatas.Piping_DxValveConnect.Values.Where(
                                         Function(c) c.PipingTableKey = selectTable).Count > 0 Then
 

@@ -102,7 +102,7 @@ Partial Public Class AutoPowerSupply
                     Dim outsidetexty As Double = vp1.Y + boxOffsetY
                     ' The label sits 60 left of the box and 5 off its line. Text comes from the
                     ' first unit's master on this floor.
-                    drawPowerSupplyText(TubingSystem.PowerBaseData.ColorType.特殊, CInt(outsidetextx), CInt(outsidetexty), getOutdoorSupplyText(outdoors.First.Master, Nothing), layer, color, floorKey, centerPinCenter, False, 0)
+                    drawPowerSupplyText(TubingSystem.PowerBaseData.ColorType.特殊, CInt(outsidetextx), CInt(outsidetexty), getOutdoorSupplyText(outdoors.First.Master, Nothing), layer, color, floorKey, SdoShapePinTypes.CenterMiddle, False, 0)
 
                 Case 3
                     ''COXのＰＣ計算時自動配管と重複するため
@@ -161,7 +161,7 @@ Partial Public Class AutoPowerSupply
 
                     Dim outsidetextx As Double = vp1.X - 60
                     Dim outsidetexty As Double = vp1.Y + boxOffsetY
-                    drawPowerSupplyText(TubingSystem.PowerBaseData.ColorType.特殊, CInt(outsidetextx), CInt(outsidetexty), getOutdoorSupplyText(outdoors.First.Master, Nothing), layer, color, floorKey, centerPinCenter, False, 0)
+                    drawPowerSupplyText(TubingSystem.PowerBaseData.ColorType.特殊, CInt(outsidetextx), CInt(outsidetexty), getOutdoorSupplyText(outdoors.First.Master, Nothing), layer, color, floorKey, SdoShapePinTypes.CenterMiddle, False, 0)
 
                 Case 4
                     Dim OUForeachAuto As Double = CType(outdoors.First.Shape, SdoShape).Width / 2
@@ -234,7 +234,7 @@ Partial Public Class AutoPowerSupply
 
                     Dim outsidetextx As Double = vp1.X - 60
                     Dim outsidetexty As Double = vp1.Y + boxOffsetY
-                    drawPowerSupplyText(TubingSystem.PowerBaseData.ColorType.特殊, CInt(outsidetextx), CInt(outsidetexty), getOutdoorSupplyText(outdoors.First.Master, Nothing), layer, color, floorKey, centerPinCenter, False, 0)
+                    drawPowerSupplyText(TubingSystem.PowerBaseData.ColorType.特殊, CInt(outsidetextx), CInt(outsidetexty), getOutdoorSupplyText(outdoors.First.Master, Nothing), layer, color, floorKey, SdoShapePinTypes.CenterMiddle, False, 0)
                 Case Else
 
             End Select
@@ -590,7 +590,7 @@ Partial Public Class AutoPowerSupply
                 activeFieldText.Y += pattern(5)
             End If
             Dim text As String = ResourceUtility.GetInstance.GetString("D0001F1273")
-            drawPowerSupplyText(TubingSystem.PowerBaseData.ColorType.アクティブフィルタ, CInt(activeFieldText.X), CInt(activeFieldText.Y), text, layer, color, floorKey, LeftCenterPinCenter, False, 0)
+            drawPowerSupplyText(TubingSystem.PowerBaseData.ColorType.アクティブフィルタ, CInt(activeFieldText.X), CInt(activeFieldText.Y), text, layer, color, floorKey, SdoShapePinTypes.LeftMiddle, False, 0)
         End If
 
         ' 0 for 1–2 units and 1 for 3 or more, adding 15. For 4 units the label Y is pin+70+15+15

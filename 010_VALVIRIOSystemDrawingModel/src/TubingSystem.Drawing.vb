@@ -373,7 +373,7 @@ Partial Public Class TubingSystemDrawing
                         ' at its pin.
                         If .FunctionPoints.Count <= 1 Then
                             .FunctionPoints.Clear()
-                            .FunctionPoints.Add(SdoFunctionPointTypes.Junction0, .Pin.X, .Pin.Y, 0, False, False, "")
+                            .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, .Pin.X, .Pin.Y, 0, False, False, "")
                             .Refresh()
                         Else
                             ' With more points, reset happens only for LC or RAC masters in a
@@ -381,7 +381,7 @@ Partial Public Class TubingSystemDrawing
                             If Not _tubingSystem.SystemDivision Is Nothing AndAlso _tubingSystem.SystemDivision.IsCustom AndAlso Not ou.Master Is Nothing Then
                                 If ou.Master.IsLC OrElse ou.Master.IsRAC Then
                                     .FunctionPoints.Clear()
-                                    .FunctionPoints.Add(SdoFunctionPointTypes.Junction0, .Pin.X, .Pin.Y, 0, False, False, "")
+                                    .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, .Pin.X, .Pin.Y, 0, False, False, "")
                                     .Refresh()
                                 Else
                                     If ou.Master.IsIMS Then
@@ -400,7 +400,7 @@ Partial Public Class TubingSystemDrawing
                         With ou.Shape
                             If .FunctionPoints.Count <= 1 Then
                                 .FunctionPoints.Clear()
-                                .FunctionPoints.Add(SdoFunctionPointTypes.Junction0, .Pin.X, .Pin.Y, 0, False, False, "")
+                                .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, .Pin.X, .Pin.Y, 0, False, False, "")
                                 .Refresh()
                             End If
                         End With
@@ -418,19 +418,19 @@ Partial Public Class TubingSystemDrawing
                         If iu.IsLargePAC AndAlso Not _tubingSystem.LargePACDetail Is Nothing Then
                             Select Case _tubingSystem.LargePACDetail.SystemCount
                                 Case 1
-                                    .FunctionPoints.Add(SdoFunctionPointTypes.Junction0, .Pin.X, .Pin.Y, 0, False, False, "")
+                                    .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, .Pin.X, .Pin.Y, 0, False, False, "")
                                 Case 2
                                     ' Points are spread 20 apart and centred on the pin: two
                                     ' at +10 and -10, three at +20, 0 and -20.
-                                    .FunctionPoints.Add(SdoFunctionPointTypes.Junction0, .Pin.X, .Pin.Y + 10, 0, False, False, "")
-                                    .FunctionPoints.Add(SdoFunctionPointTypes.Junction0, .Pin.X, .Pin.Y - 10, 0, False, False, "")
+                                    .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, .Pin.X, .Pin.Y + 10, 0, False, False, "")
+                                    .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, .Pin.X, .Pin.Y - 10, 0, False, False, "")
                                 Case 3
-                                    .FunctionPoints.Add(SdoFunctionPointTypes.Junction0, .Pin.X, .Pin.Y + 20, 0, False, False, "")
-                                    .FunctionPoints.Add(SdoFunctionPointTypes.Junction0, .Pin.X, .Pin.Y, 0, False, False, "")
-                                    .FunctionPoints.Add(SdoFunctionPointTypes.Junction0, .Pin.X, .Pin.Y - 20, 0, False, False, "")
+                                    .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, .Pin.X, .Pin.Y + 20, 0, False, False, "")
+                                    .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, .Pin.X, .Pin.Y, 0, False, False, "")
+                                    .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, .Pin.X, .Pin.Y - 20, 0, False, False, "")
                             End Select
                         Else
-                            .FunctionPoints.Add(SdoFunctionPointTypes.Junction0, .Pin.X, .Pin.Y, 0, False, False, "")
+                            .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, .Pin.X, .Pin.Y, 0, False, False, "")
                         End If
                         .Refresh()
                     End With
@@ -451,7 +451,7 @@ Partial Public Class TubingSystemDrawing
         ' 反映処理
         Dim refrectionItem As Boolean = False
         For Each sf In _tubingSystem.SdoPage.Shapes
-            If sf.ShapeType = SdoShapeTypes.Text AndAlso sf.Tag IsNot Nothing AndAlso TypeOf sf.Tag Is Comment Then
+            If sf.ShapeType = SdoShapeTypes.テキスト AndAlso sf.Tag IsNot Nothing AndAlso TypeOf sf.Tag Is Comment Then
                 Dim cmt As Comment = CType(sf.Tag, Comment)
                 Dim txt As SdoTextShape = CType(sf, SdoTextShape)
 

@@ -426,7 +426,7 @@ Partial Public Class TubingSystemConnection
                 End If
 
             Case ObjectTypeKeys.ヘッダー
-                Dim header As Devices.HeaderJoint = CType(startObj, Devices.HeaderJoint)
+                Dim header As HeaderJoint = CType(startObj, HeaderJoint)
                 If header.InItems.Count > 0 Then
                     If Not checkedList.ContainsKey(type) Then
                         checkedList.Add(type, New List(Of Integer))

@@ -144,7 +144,7 @@ Partial Public Class TubingSystemConnection
                 ' Cycle is Hz50, otherwise the 60 Hz value.
                 Dim inUnit As IndoorUnit = CType(startObj, IndoorUnit)
                 '室内機が下流にあるケースは、接続する室内機を起点にした場合であり、この場合は自身の消費電流も足します。
-                res += If(Me._tubingSystem.Document.Properties.Cycle = CycleKeys.Hz50, inUnit(False).MaxElectricCurrent50Hz, inUnit(False).MaxElectricCurrent60Hz)
+                res += If(Me._tubingSystem.Document.Properties.Cycle = CycleKeys.Hz50, inUnit.Master(False).MaxElectricCurrent50Hz, inUnit.Master(False).MaxElectricCurrent60Hz)
 
                 If inUnit.PWOutItems.Count > 0 Then
                     If checkedList.ContainsKey(objType) = False Then

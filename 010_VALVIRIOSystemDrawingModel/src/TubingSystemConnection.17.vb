@@ -210,8 +210,8 @@ Partial Public Class TubingSystemConnection
                 cw.InItems.Clear()
                 cw.OutItems.Clear()
                 If cw.Shape IsNot Nothing Then
-                    cw.Shape.ClearLineTipConnectedInfo(SdoLineTipConnectionInfo.TipTypes.Start)
-                    cw.Shape.ClearLineTipConnectedInfo(SdoLineTipConnectionInfo.TipTypes.End)
+                    cw.Shape.ClearLineTipConnectedInfo(SdoLineTipConnectionInfo.TipTypes.始点)
+                    cw.Shape.ClearLineTipConnectedInfo(SdoLineTipConnectionInfo.TipTypes.終点)
                 End If
             Next
 

@@ -31,8 +31,8 @@ Partial Public Class TubingSystemConnection
                     wire.InItems.Clear()
                     wire.OutItems.Clear()
                     If wire.Shape Is Nothing = False Then
-                        wire.Shape.ClearLineTipConnectedInfo(SdoLineTipConnectionInfo.TipTypes.StartTip)
-                        wire.Shape.ClearLineTipConnectedInfo(SdoLineTipConnectionInfo.TipTypes.EndTip)
+                        wire.Shape.ClearLineTipConnectedInfo(SdoLineTipConnectionInfo.TipTypes.始点)
+                        wire.Shape.ClearLineTipConnectedInfo(SdoLineTipConnectionInfo.TipTypes.終点)
                     End If
                 Next
                 For Each sys As GlobalModule.LargePACSysPos In [Enum].GetValues(GetType(GlobalModule.LargePACSysPos))
@@ -150,7 +150,7 @@ Partial Public Class TubingSystemConnection
                                 Next
                                 ' Risers count as targets only in a building floor structure, and
                                 ' only when no indoor unit was hit.
-                                If chk = False AndAlso .FloorStructure = ST.Common.GlobalModule.FloorStructureKey.Building Then
+                                If chk = False AndAlso .FloorStructure = GlobalModule.FloorStructureKey.Building Then
                                     Dim actRisers = (From item In .Risers Where item.FloorKey = .ActiveFloorKey)
                                     If actRisers.Any Then
                                         For Each iu In actRisers

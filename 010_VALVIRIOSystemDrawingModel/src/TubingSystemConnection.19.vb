@@ -135,8 +135,8 @@ Partial Public Class TubingSystemConnection
             pw.InItems.Clear()
             pw.OutItems.Clear()
             If pw.Shape IsNot Nothing Then
-                pw.Shape.ClearLineTipConnectedInfo(SdoLineTipConnectionInfo.TipTypes.Start)
-                pw.Shape.ClearLineTipConnectedInfo(SdoLineTipConnectionInfo.TipTypes.[End])
+                pw.Shape.ClearLineTipConnectedInfo(SdoLineTipConnectionInfo.TipTypes.始点)
+                pw.Shape.ClearLineTipConnectedInfo(SdoLineTipConnectionInfo.TipTypes.[終点])
             End If
             ' Colour types that CheckNotMoveColorType accepts keep both their colour and
             ' SetOrderBack. Every other wire is reset to unprocessed so the pass below recolours

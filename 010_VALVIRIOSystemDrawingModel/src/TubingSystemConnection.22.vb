@@ -245,9 +245,9 @@ Partial Public Class TubingSystemConnection
 
 							'　consider historical item
 							If Not rcd Is Nothing Then
-								rcd.Action = SdoUndoActionTypes.Modify
+								rcd.Action = SdoUndoActionTypes.Edit
 							Else
-								undo.AddShape(SdoUndoActionTypes.Modify, s.Key, False, False)
+								undo.AddShape(SdoUndoActionTypes.Edit, s.Key, False, False)
 							End If
 						End If
 					End If

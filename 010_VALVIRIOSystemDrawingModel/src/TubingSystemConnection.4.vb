@@ -19,7 +19,7 @@ Partial Public Class TubingSystemConnection
         ' same indoor size.
         Dim id As IndoorUnit = _tubingSystem.IndoorUnits.First()
         If id.Shape Is Nothing Then Exit Sub
-        If id(False) Is Nothing Then Exit Sub
+        If id.Master(False) Is Nothing Then Exit Sub
 
         ' Each layer's visibility is saved before forcing it visible and is put back after
         ' RefreshModelNumbers. Keep these four save and force pairs matched with the four restores
@@ -122,8 +122,8 @@ Partial Public Class TubingSystemConnection
                             End If
                         End If
                         ' Master
-                        If id(False).Key <> 0 Then
-                            Dim oItem As FixedDatas.LCDetailData = FixedDatas.GetLCDetailItem(Me._tubingSystem, od.Master.Key, id(False).Key)
+                        If id.Master(False).Key <> 0 Then
+                            Dim oItem As FixedDatas.LCDetailData = FixedDatas.GetLCDetailItem(Me._tubingSystem, od.Master.Key, id.Master(False).Key)
                             If oItem Is Nothing = False Then
                                 pMainTube.BasePipes.Gaz = oItem.MainPipeGas
                                 pMainTube.BasePipes.Liquid = oItem.MainPipeLiquid
@@ -200,8 +200,8 @@ Partial Public Class TubingSystemConnection
                     ' the branch may be Nothing here.
                     SetLCTees(b, p1, od.Shape.Pin, pw, id.Shape.Pin, p2, id2.Shape.Pin)
 
-                    If id(False).Key <> 0 Then
-                        Dim oItem As FixedDatas.LCDetailData = FixedDatas.GetLCDetailItem(Me._tubingSystem, od.Master.Key, id(False).Key)
+                    If id.Master(False).Key <> 0 Then
+                        Dim oItem As FixedDatas.LCDetailData = FixedDatas.GetLCDetailItem(Me._tubingSystem, od.Master.Key, id.Master(False).Key)
                         If oItem Is Nothing = False Then
                             If p1 Is Nothing = False Then
                                 p1.BasePipes.Gaz = oItem.MainPipeGas
@@ -333,8 +333,8 @@ Partial Public Class TubingSystemConnection
                         p3.Type = TubeTypes._2Way
                     End If
 
-                    If id(False).Key <> 0 Then
-                        Dim oItem As FixedDatas.LCDetailData = FixedDatas.GetLCDetailItem(Me._tubingSystem, od.Master.Key, id(False).Key)
+                    If id.Master(False).Key <> 0 Then
+                        Dim oItem As FixedDatas.LCDetailData = FixedDatas.GetLCDetailItem(Me._tubingSystem, od.Master.Key, id.Master(False).Key)
                         If oItem Is Nothing = False Then
                             If p1 Is Nothing = False Then
                                 p1.BasePipes.Gaz = oItem.MainPipeGas
@@ -522,8 +522,8 @@ Partial Public Class TubingSystemConnection
                         End If
                     End If
                     'Master definitions
-                    If id(False).Key <> 0 Then
-                        Dim oItem As FixedDatas.LCDetailData = FixedDatas.GetLCDetailItem(Me._tubingSystem, od.Master.Key, id(False).Key)
+                    If id.Master(False).Key <> 0 Then
+                        Dim oItem As FixedDatas.LCDetailData = FixedDatas.GetLCDetailItem(Me._tubingSystem, od.Master.Key, id.Master(False).Key)
                         If oItem Is Nothing = False Then
                             If p1 Is Nothing = False Then
                                 p1.BasePipes.Gaz = oItem.MainPipeGas

@@ -122,7 +122,7 @@ Partial Public Class TubingSystemConnection
             ' indoor unit.
             Idu = _tubingSystem.IndoorUnits.First
 
-            If Not Idu.Shape Is Nothing AndAlso Not Idu(False) Is Nothing Then
+            If Not Idu.Shape Is Nothing AndAlso Not Idu.Master(False) Is Nothing Then
                 ' Each layer's visibility is saved before being forced on for the relink.
                 isOnDisplay1 = _tubingSystem.SdoPage.Layers.Item(_tubingSystem.ConvertToActiveFloorLayerKey(1)).Visible
                 _tubingSystem.SdoPage.Layers.Item(_tubingSystem.ConvertToActiveFloorLayerKey(1)).Visible = True

@@ -291,7 +291,7 @@ Partial Public Class TubingSystemConnection
                                         For Each shape As SdoShape In _tubingSystem.SdoPage.Shapes
                                             ' Only indoor unit shapes on the Unit layer are
                                             ' searched for the tube's far end.
-                                            If shape.LayerKey = GlobalModule.ReservedLayerKeys.Unit AndAlso shape.ShapeType = SdoShapeTypes.IndoorUnit Then
+                                            If shape.LayerKey = GlobalModule.ReservedLayerKeys.Unit AndAlso shape.ShapeType = SdoShapeTypes.イメージ Then
                                                 For Each shapeFp As SdoFunctionPoint In shape.FunctionPoints
                                                     If shapeFp.Location.Identical(endPoint) Then
                                                         partShape = shape
@@ -398,7 +398,7 @@ Partial Public Class TubingSystemConnection
                 End If
 
                 indoorUnitShape = _tubingSystem.SearchSdoShapeEx(_tubingSystem.SdoPage,
-                    connectStartpint, GlobalModule.ReservedLayerKeys.Unit, SdoShapeTypes.IndoorUnit, Nothing, 1.0)
+                    connectStartpint, GlobalModule.ReservedLayerKeys.Unit, SdoShapeTypes.イメージ, Nothing, 1.0)
 
                 If indoorUnitShape IsNot Nothing AndAlso TypeOf indoorUnitShape.Tag Is IndoorUnit Then
                     Dim indoorUnit As IndoorUnit = DirectCast(indoorUnitShape.Tag, IndoorUnit)

@@ -22,10 +22,10 @@ Partial Public Class TubingSystemConnection
 			' several tube-layer curves have a point at pt, the last one in page order is
 			' used.
 			For Each s As SdoShape In _tubingSystem.SdoPage.Shapes
-				If s.ShapeType = SdoShapeTypes.sdsCadCurve Then
+				If s.ShapeType = SdoShapeTypes.イメージ Then
 					GetObjectType(s.Tag)
 				End If
-				If s.ShapeType = SdoShapeTypes.sdsCadCurve AndAlso s.LayerKey = _tubingSystem.ConvertToActiveFloorLayerKey(ObjectTypeKeys.配管) Then
+				If s.ShapeType = SdoShapeTypes.イメージ AndAlso s.LayerKey = _tubingSystem.ConvertToActiveFloorLayerKey(ObjectTypeKeys.配管) Then
 					For Each fp As SdoFunctionPoint In s.FunctionPoints
 						If fp.Location.Identical(pt) Then
 							ShapeUnderTube = s

@@ -179,7 +179,7 @@ Partial Public Class TubingSystemDrawing
                    ' shapes among the labels collected for this unit, so the second pass can line
                    ' the columns up.
                    For Each commentShape In newItems
-                       If commentShape.ShapeType = SdoShapeTypes.TextShape Then
+                       If commentShape.ShapeType = SdoShapeTypes.テキスト Then
                            Select Case CType(commentShape.Tag, Comment).Status
                                Case CommentStatusKeys.OU_CoolCapacity, CommentStatusKeys.OU_RequiredCooling, CommentStatusKeys.OU_CorrectedCooling ' 冷房列
                                    targetMaxWidthCooling = Math.Max(targetMaxWidthCooling, commentShape.Width)
@@ -195,7 +195,7 @@ Partial Public Class TubingSystemDrawing
                    ' entry must come before any heating or kW entry, because basePointCooling is
                    ' only assigned in the cooling case and the later columns are placed from it.
                    For Each commentShape In newItems
-                       If commentShape.ShapeType = SdoShapeTypes.TextShape Then
+                       If commentShape.ShapeType = SdoShapeTypes.テキスト Then
                            Dim comment As Comment = CType(commentShape.Tag, Comment)
                            Dim valueTextShape As SdoTextShape = comment.Shape
                            Select Case comment.Status
@@ -212,7 +212,7 @@ Partial Public Class TubingSystemDrawing
                                        addLeftMarginCooling = 0
                                    End If
                                    ' 右揃え設定
-                                   valueTextShape.TextHAligin = SdoTextHAlignTypes.Right
+                                   valueTextShape.TextHAligin = SdoTextHAlignTypes.右揃え
                                    commentShape.Refresh()
                                    basePointCooling = commentShape.Pin
                                Case CommentStatusKeys.OU_HeatCapacity, CommentStatusKeys.OU_RequiredHeating, CommentStatusKeys.OU_CorrectedHeating ' 暖房列
@@ -227,7 +227,7 @@ Partial Public Class TubingSystemDrawing
                                        addLeftMarginHeating = 0
                                    End If
                                    ' 右揃え設定
-                                   valueTextShape.TextHAligin = SdoTextHAlignTypes.Right
+                                   valueTextShape.TextHAligin = SdoTextHAlignTypes.右揃え
                                    commentShape.Refresh()
                                Case CommentStatusKeys.OU_Kw, CommentStatusKeys.OU_RequiredKw, CommentStatusKeys.OU_CorrectedKw ' 力率列
                                    ' The kW column follows both value columns with a total gap of
@@ -522,7 +522,7 @@ Partial Public Class TubingSystemDrawing
 
            For Each indoorUnit As IndoorUnit In _tubingSystem.IndoorUnits
                '再描画
-               If Not indoorUnit.Shape Is Nothing And Not indoorUnit(False) Is Nothing Then
+               If Not indoorUnit.Shape Is Nothing And Not indoorUnit.Master(False) Is Nothing Then
                    '室内機ダンパー選択時には前に持ってくる。
                    If _tubingSystem.IsLC OrElse _tubingSystem.IsRAC Then
                        ' For LC or RAC systems, a unit whose TCC link is connected has its shape
@@ -560,7 +560,7 @@ Partial Public Class TubingSystemDrawing
                        ' "A", then "/B" on the next line.
                        strText &= _tubingSystem.LargePACDetail.PACModelName.Replace("/", ControlChars.NewLine & "/")
                    Else
-                       strText &= indoorUnit(False).ModelName
+                       strText &= indoorUnit.Master(False).ModelName
                    End If
 
                    i = _tubingSystem.ConvertToFloorLayerKey(tmpIUModelLayerkey, indoorUnit.FloorKey)
@@ -687,7 +687,7 @@ Partial Public Class TubingSystemDrawing
                    Dim targetMaxWidthCoolingSensible As Double = 0 ' 顕熱列
                    Dim targetMaxWidthHeating As Double = 0 ' 暖房列
                    For Each commentShape In newItems
-                       If commentShape.ShapeType = SdoShapeTypes.TextShape Then
+                       If commentShape.ShapeType = SdoShapeTypes.テキスト Then
                            Select Case CType(commentShape.Tag, Comment).Status
                                Case CommentStatusKeys.IU_CoolCapacity, CommentStatusKeys.IU_RequiredCooling, CommentStatusKeys.IU_CapabilityCooling, CommentStatusKeys.IU_CorrectedCooling ' 冷房能力列
                                    targetMaxWidthCoolingCapacity = Math.Max(targetMaxWidthCoolingCapacity, commentShape.Width)
@@ -706,7 +706,7 @@ Partial Public Class TubingSystemDrawing
                    ' precede the sensible, heating and kW entries in newItems, because
                    ' basePointCoolingCapacity is only set in the first case.
                    For Each commentShape In newItems
-                       If commentShape.ShapeType = SdoShapeTypes.TextShape Then
+                       If commentShape.ShapeType = SdoShapeTypes.テキスト Then
                            Dim comment As Comment = CType(commentShape.Tag, Comment)
                            Dim valueTextShape As SdoTextShape = comment.Shape
                            Select Case comment.Status
@@ -718,7 +718,7 @@ Partial Public Class TubingSystemDrawing
                                        addLeftMarginCoolingCapacity = 0
                                    End If
                                    ' 右揃え設定
-                                   valueTextShape.TextHAligin = SdoTextHAlignTypes.Right
+                                   valueTextShape.TextHAligin = SdoTextHAlignTypes.右揃え
                                    commentShape.Refresh()
                                    basePointCoolingCapacity = commentShape.Pin
                                Case CommentStatusKeys.IU_SensCapacity, CommentStatusKeys.IU_RequiredSensible, CommentStatusKeys.IU_CapabilitySensible, CommentStatusKeys.IU_CorrectedSensible ' 顕熱列
@@ -733,7 +733,7 @@ Partial Public Class TubingSystemDrawing
                                        addLeftMarginCoolingSensible = 0
                                    End If
                                    ' 右揃え設定
-                                   valueTextShape.TextHAligin = SdoTextHAlignTypes.Right
+                                   valueTextShape.TextHAligin = SdoTextHAlignTypes.右揃え
                                    commentShape.Refresh()
                                Case CommentStatusKeys.IU_HeatCapacity, CommentStatusKeys.IU_RequiredHeating, CommentStatusKeys.IU_CapabilityHeating, CommentStatusKeys.IU_CorrectedHeating ' 暖房列
                                    ' The heating column comes after both cooling columns with a
@@ -747,7 +747,7 @@ Partial Public Class TubingSystemDrawing
                                        addLeftMarginHeating = 0
                                    End If
                                    ' 右揃え設定
-                                   valueTextShape.TextHAligin = SdoTextHAlignTypes.Right
+                                   valueTextShape.TextHAligin = SdoTextHAlignTypes.右揃え
                                    commentShape.Refresh()
                                Case CommentStatusKeys.IU_Kw, CommentStatusKeys.IU_RequiredKw, CommentStatusKeys.IU_CapabilityKw, CommentStatusKeys.IU_CorrectedKw ' 力率列
                                    ' The kW column comes after all three value columns with a
@@ -1239,7 +1239,7 @@ Partial Public Class TubingSystemDrawing
                If indoorUnit.FloorKey = _tubingSystem.ActiveFloorKey Then
                    Dim img As Image
                    img = _tubingSystem.Document.ImageManager.GetImage("iuback")
-                   Dim backImage As SdoImageShape = _tubingSystem.SdoPage.ViewMidShapes.Add(SdoShapeTypes.ImageShape, -1, -1)
+                   Dim backImage As SdoImageShape = _tubingSystem.SdoPage.ViewMidShapes.Add(SdoShapeTypes.イメージ, -1, -1)
 
                    backImage.Image = img
                    ' The background is 15 larger in each direction and centered on the unit.
@@ -1247,7 +1247,7 @@ Partial Public Class TubingSystemDrawing
                    backImage.Height = indoorUnit.Shape.Height + 15
                    backImage.Width = indoorUnit.Shape.Width + 15
                    backImage.Pin = indoorUnit.Shape.Pin
-                   backImage.PinType = SdoShapePinTypes.CenterCenter
+                   backImage.PinType = SdoShapePinTypes.CenterMiddle
                    backImage.Tag = "iuback"
                    backImage.Refresh()
                End If
@@ -1322,11 +1322,11 @@ Partial Public Class TubingSystemDrawing
                                Dim img As Image = _tubingSystem.Document.ImageManager.GetImage("exerror")
                                Dim tmpSize As New SdoSize(15, 15)
                                Dim backImage As SdoImageShape = _tubingSystem.SdoPage.ViewFrontShapes.AddImage(tmpPoint, tmpSize, img, -1)
-                               backImage.PinType = SdoShapePinTypes.CenterCenter
+                               backImage.PinType = SdoShapePinTypes.CenterMiddle
 
                                ' The marker's tag records the primary flags, not the
                                ' corrected-value shortfalls.
-                               backImage.Tag = New ERROR_INFORMATION(ERROR_INFORMATION.ERROR_TYPE.LoadSharing) With {
+                               backImage.Tag = New ERROR_INFORMATION(ERROR_INFORMATION.ERROR_TYPE.LoadInfomation) With {
                                    .LS_RequiredCooling = coolingLoadError,
                                    .LS_Sensible = sensibleLoadError,
                                    .LS_HeatingLoads = heatingLoadError
@@ -2016,7 +2016,7 @@ Partial Public Class TubingSystemDrawing
                    Dim tubeSizeText As SdoTextShape = pipeItem.SizeText.Shape
                    ' As a side effect of the scan, every existing size text is set to centered
                    ' alignment.
-                   tubeSizeText.TextHAligin = SdoTextHAlignTypes.Center
+                   tubeSizeText.TextHAligin = SdoTextHAlignTypes.中央揃え
                    If tubeSizeText.TextFontName <> pipeMarginX _
                        OrElse tubeSizeText.TextFontHeight <> pipeMarginY _
                        OrElse tubeSizeText.TextFontStyle <> pipeFontStyle _
@@ -2225,7 +2225,7 @@ Partial Public Class TubingSystemDrawing
                        textShape.TextFontHeight = pipeMarginY
                        textShape.TextColor = If(isTubeError, pipeErrorColor, pipeFontColor)
                        textShape.TextFontStyle = pipeFontStyle
-                       textShape.TextHAligin = SdoTextHAlignTypes.Center
+                       textShape.TextHAligin = SdoTextHAlignTypes.中央揃え
 
                        Dim isTubeUnderText = False
                        ' A pipe that starts at an outdoor unit gets its text placed by the unit.
@@ -2493,7 +2493,7 @@ Partial Public Class TubingSystemDrawing
                                            Else
                                                textShape.Pin = New SdoPoint(tmpShutOffValve.Pin.X + (10 / 3), tmpShutOffValve.Pin.Y - diff / 2)
                                            End If
-                                           textShape.PinType = SdoShapePinTypes.LeftCenter
+                                           textShape.PinType = SdoShapePinTypes.LeftMiddle
                                            tmpselVtx = Nothing
                                        Else
                                            textShape.Pin = New SdoPoint(centerPoint.X, centerPoint.Y - 2.5)
@@ -2507,7 +2507,7 @@ Partial Public Class TubingSystemDrawing
                                ElseIf tmp = isDirectOpen Then
                                    textShape.Pin = New SdoPoint(centerPoint.X, centerPoint.Y + 5)
                                    textShape.PinType = SdoShapePinTypes.LeftBottom
-                                   textShape.TextVAligin = SdoTextVAlignTypes.StringTop
+                                   textShape.TextVAligin = SdoTextVAlignTypes.上詰め
                                Else
                                    Dim isFsSvConnection As Boolean = False
                                    If pipeItem.InItems.Count > 0 Then
@@ -2607,7 +2607,7 @@ Conti:
                        ' near-vertical segment, between 45 and 135 or 225 and 315 degrees, moves
                        ' it half a width in X; any other angle moves it half a height in Y. Only
                        ' the first crossing is handled.
-                       If pipeItem.Shape.ShapeType = SdoShapeTypes.PolylineShape Then
+                       If pipeItem.Shape.ShapeType = SdoShapeTypes.ポリライン Then
                            textShape.Refresh()
                            For Each tmpItem As SdoLine In pipeItem.Shape.GetAllLineList
                                If SdoTools.LineInRect(textShape.RectRegion, tmpItem.P1, tmpItem.P2) Then
@@ -2646,7 +2646,7 @@ Conti:
                        End If
                        textShape.TextFontStyle = pipeFontStyle
                        textShape.Text = newText
-                       textShape.TextHAligin = SdoTextHAlignTypes.Center
+                       textShape.TextHAligin = SdoTextHAlignTypes.中央揃え
                    End If
 
                    textShape.Refresh()
@@ -2728,7 +2728,7 @@ Conti:
                            If ccModelNumber.Split(vbCrLf).Count = 1 Then
                                ccModelShape.PinType = SdoShapePinTypes.LeftBottom
                            Else
-                               ccModelShape.PinType = SdoShapePinTypes.LeftCenter
+                               ccModelShape.PinType = SdoShapePinTypes.LeftMiddle
                            End If
                            ccModelShape.TextFontName = packageCommentModelFont
                            ccModelShape.TextFontHeight = packageCommentModelFontHeight
@@ -2982,7 +2982,7 @@ Conti:
            Do
                ccFindFlg = False
                For Each tmpShape As SdoShape In _tubingSystem.SdoPage.Shapes
-                   If tmpShape.ShapeType = SdoShapeTypes.TextShape Then
+                   If tmpShape.ShapeType = SdoShapeTypes.テキスト Then
                        '102のやつインフォメーションテキスト、果たして120は
                        If tmpShape.LayerKey Mod 1000 = 102 OrElse tmpShape.LayerKey Mod 1000 = 120 Then
                            If TypeOf tmpShape.Tag Is Comment Then
@@ -3005,7 +3005,7 @@ Conti:
            ' Gives each moved size or joint label a drawer line back to its owner. Group shapes
            ' are collected here for the fill pass below.
            For Each groupShapes In _tubingSystem.SdoPage.Shapes
-               If groupShapes.ShapeType = SdoShapeTypes.TextShape Then
+               If groupShapes.ShapeType = SdoShapeTypes.テキスト Then
                    Dim CommentText As SdoTextShape = groupShapes
                    Dim tmpFlg As Boolean = False
                    If Not groupShapes.Tag Is Nothing Then
@@ -3125,12 +3125,12 @@ Conti:
                        CommentText.TextDrawerLineColor = Color.DarkGray
                        CommentText.TextDrawerLineBasePointMoveLock = True
                        CommentText.TextDrawerLineStyle = Drawing2D.DashStyle.Solid
-                       CommentText.TextDrawerLineType = SdoTextDrawerLineTypes.Solid
+                       CommentText.TextDrawerLineType = SdoTextDrawerLineTypes.UnderLine
                        CommentText.TextDrawerLinePrintWidth.Items.Clear()
                        CommentText.TextDrawerLineWidth = 0.1!
                        groupShapes.Refresh()
                    End If
-               ElseIf groupShapes.ShapeType = SdoShapeTypes.GroupShape Then
+               ElseIf groupShapes.ShapeType = SdoShapeTypes.グループ Then
                    groups.Add(groupShapes)
                End If
            Next
@@ -3142,7 +3142,7 @@ Conti:
                    sdoSubShapeItem = _tubingSystem.SdoPage.Shapes(subShapeItem)
                    Dim shapeType As SdoShapeTypes
                    shapeType = sdoSubShapeItem.ShapeType
-                   If shapeType = SdoShapeTypes.TextShape Then
+                   If shapeType = SdoShapeTypes.テキスト Then
                        Dim sdoTextShape As SdoTextShape = sdoSubShapeItem
                        If Not sdoSubShapeItem.Tag Is Nothing AndAlso TypeOf sdoSubShapeItem.Tag Is Comment Then
                            Dim strCode As CommentStatusKeys
@@ -3183,7 +3183,7 @@ Conti:
            ' Matches layer key 108 exactly, not by Mod 1000, so only image shapes whose key
            ' equals 108 are checked.
            For Each sdoShape In _tubingSystem.SdoPage.Shapes.
-               Where(Function(usp) usp.LayerKey = 108 AndAlso usp.ShapeType = SdoShapeTypes.ImageShape AndAlso Not usp.Tag Is Nothing AndAlso TypeOf usp.Tag Is Comment)
+               Where(Function(usp) usp.LayerKey = 108 AndAlso usp.ShapeType = SdoShapeTypes.イメージ AndAlso Not usp.Tag Is Nothing AndAlso TypeOf usp.Tag Is Comment)
                Dim ptItm As Comment = DirectCast(sdoShape.Tag, Comment)
                ' An image shape still tagged with a Comment that is no longer in Comments is
                ' removed. The shapes are collected first and removed after the enumeration ends.

@@ -42,7 +42,7 @@ Partial Public Class TubingSystemDrawing
                     powerStatusKey = CommentStatusKeys.IU_Kw
 
                     titleImage = My.Resources.d_rated
-                    Dim tempHeatRatedCapacity As Decimal = iu(False)(Me._tubingSystem.UseHeatMax)
+                    Dim tempHeatRatedCapacity As Decimal = iu.Master(False).HeatCapacity(Me._tubingSystem.UseHeatMax)
                     If Me._tubingSystem.isLargePAC AndAlso Me._tubingSystem.LargePACDetail IsNot Nothing Then
                         tempHeatRatedCapacity = Me._tubingSystem.LargePACDetail.HeatRated
                     End If
@@ -59,8 +59,8 @@ Partial Public Class TubingSystemDrawing
                                                   unitSet.BaseUnitToUnitText(PhysicalUnitType.Capacity, Me._tubingSystem.IMSCombination.IuRatedHeats(iu.Key), True, False),
                                                   UnitSetting.PhysicalUnitText(unitSet.GetUnitType(PhysicalUnitType.Capacity))}
                     Else
-                        unitTexts = New String() {unitSet.BaseUnitToUnitText(PhysicalUnitType.Capacity, iu(False).CoolCapacity, True, False),
-                                                  unitSet.BaseUnitToUnitText(PhysicalUnitType.Capacity, iu(False).SenesibleCapacity, True, False),
+                        unitTexts = New String() {unitSet.BaseUnitToUnitText(PhysicalUnitType.Capacity, iu.Master(False).CoolCapacity, True, False),
+                                                  unitSet.BaseUnitToUnitText(PhysicalUnitType.Capacity, iu.Master(False).SenesibleCapacity, True, False),
                                                   unitSet.BaseUnitToUnitText(PhysicalUnitType.Capacity, tempHeatRatedCapacity, True, False),
                                                   UnitSetting.PhysicalUnitText(unitSet.GetUnitType(PhysicalUnitType.Capacity))}
                     End If
@@ -138,12 +138,12 @@ Partial Public Class TubingSystemDrawing
             offsetX += 0
             If coolComment Is Nothing Then
                 titleImageShape = Me._tubingSystem.SdoPage.Shapes.AddImage(New SdoPoint(textPin.X + offsetX, textPin.Y), titleImage, floorLayerKey)
-                titleImageShape.PinType = SdoShapePinTypes.BottomLeft
+                titleImageShape.PinType = SdoShapePinTypes.LeftBottom
                 titleImageShape.Height = 10
                 titleImageShape.Width = 10
 
                 textShape = Me._tubingSystem.SdoPage.Shapes.AddText(textPin.X + offsetX + titleImageShape.Width, textPin.Y, unitText, floorLayerKey)
-                textShape.PinType = SdoShapePinTypes.BottomLeft
+                textShape.PinType = SdoShapePinTypes.LeftBottom
                 textShape.TextFontName = "Arial"
                 textShape.TextFontHeight = 10
                 textShape.TextFontStyle = System.Drawing.FontStyle.Regular
@@ -165,7 +165,7 @@ Partial Public Class TubingSystemDrawing
                     titleImageShape = coolComment.ImageShape
                 Else
                     titleImageShape = Me._tubingSystem.SdoPage.Shapes.AddImage(New SdoPoint(textPin.X + offsetX, textPin.Y), titleImage, floorLayerKey)
-                    titleImageShape.PinType = SdoShapePinTypes.BottomLeft
+                    titleImageShape.PinType = SdoShapePinTypes.LeftBottom
                     titleImageShape.Height = 10
                     titleImageShape.Width = 10
 
@@ -195,7 +195,7 @@ Partial Public Class TubingSystemDrawing
                 offsetX += textShape.Width + titleImageShape.Width
                 If sensibleComment Is Nothing Then
                     textShape = Me._tubingSystem.SdoPage.Shapes.AddText(textPin.X + offsetX + titleImageShape.Width, textPin.Y, unitText, floorLayerKey)
-                    textShape.PinType = SdoShapePinTypes.BottomLeft
+                    textShape.PinType = SdoShapePinTypes.LeftBottom
                     textShape.TextFontName = "Arial"
                     textShape.TextFontHeight = 10
                     textShape.TextFontStyle = System.Drawing.FontStyle.Regular
@@ -240,7 +240,7 @@ Partial Public Class TubingSystemDrawing
                 offsetX += textShape.Width
                 If heatComment Is Nothing Then
                     textShape = Me._tubingSystem.SdoPage.Shapes.AddText(textPin.X + offsetX, textPin.Y, unitText, floorLayerKey)
-                    textShape.PinType = SdoShapePinTypes.BottomLeft
+                    textShape.PinType = SdoShapePinTypes.LeftBottom
                     textShape.TextFontName = "Arial"
                     textShape.TextFontHeight = 10
                     textShape.TextFontStyle = System.Drawing.FontStyle.Regular
@@ -270,7 +270,7 @@ Partial Public Class TubingSystemDrawing
             offsetX += textShape.Width
             If powerComment Is Nothing Then
                 textShape = Me._tubingSystem.SdoPage.Shapes.AddText(textPin.X + offsetX, textPin.Y, powerText, floorLayerKey)
-                textShape.PinType = SdoShapePinTypes.BottomLeft
+                textShape.PinType = SdoShapePinTypes.LeftBottom
                 textShape.TextFontName = "Arial"
                 textShape.TextFontHeight = 10
                 textShape.TextFontStyle = System.Drawing.FontStyle.Regular
@@ -332,7 +332,7 @@ Partial Public Class TubingSystemDrawing
 
             If comment Is Nothing Then
                 textShape = Me._tubingSystem.SdoPage.Shapes.AddText(textPin.X, textPin.Y, comText, floorKey)
-                textShape.PinType = SdoShapePinTypes.BottomLeft
+                textShape.PinType = SdoShapePinTypes.LeftBottom
                 textShape.TextFontName = "Arial"
                 textShape.TextFontHeight = 10
                 textShape.TextFontStyle = System.Drawing.FontStyle.Regular
@@ -500,29 +500,29 @@ Partial Public Class TubingSystemDrawing
                 If pt.Y > minOutdoorRect.Bottom AndAlso pt.Y < minOutdoorRect.Top Then
                     ' Labels on 3-way tubes are shifted 10 along X.
                     textShape.Pin = New SdoPoint(If(tb.Type = GlobalModule.TubeTypes._3Way, pt.X + 10, pt.X), pt.Y + 5)
-                    textShape.PinType = SdoShapePinTypes.Centered
+                    textShape.PinType = SdoShapePinTypes.CenterMiddle
                 Else
                     textShape.Pin = New SdoPoint(pt.X, pt.Y - 5)
-                    textShape.PinType = SdoShapePinTypes.Top
+                    textShape.PinType = SdoShapePinTypes.CenterTop
                 End If
             Else
                 textShape.Pin = New SdoPoint(pt.X + 5, pt.Y)
-                textShape.PinType = SdoShapePinTypes.Left
+                textShape.PinType = SdoShapePinTypes.LeftMiddle
             End If
         ElseIf minOutdoorRect.Top <= minIndoorRect.Bottom Then
             If lineDir = GlobalModule.LineDirectionKeys.Horizontal Then
                 textShape.Pin = New SdoPoint(If(tb.Type = GlobalModule.TubeTypes._3Way, pt.X + 10, pt.X), pt.Y + 5)
-                textShape.PinType = SdoShapePinTypes.Centered
+                textShape.PinType = SdoShapePinTypes.CenterMiddle
             Else
                 textShape.Pin = New SdoPoint(pt.X, minOutdoorRect.Top)
-                textShape.PinType = SdoShapePinTypes.BottomLeft
+                textShape.PinType = SdoShapePinTypes.LeftBottom
             End If
         Else
             ' The boxes overlap in Y. Only a horizontal line with equal bottoms gets a new
             ' pin; otherwise textShape keeps its current pin and pin type.
             If minOutdoorRect.Bottom = minIndoorRect.Bottom AndAlso lineDir = GlobalModule.LineDirectionKeys.Horizontal Then
                 textShape.Pin = New SdoPoint(pt.X, pt.Y - 5)
-                textShape.PinType = SdoShapePinTypes.Top
+                textShape.PinType = SdoShapePinTypes.CenterTop
             End If
         End If
     End Sub

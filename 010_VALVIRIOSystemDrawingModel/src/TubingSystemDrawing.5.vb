@@ -35,7 +35,7 @@ Partial Public Class TubingSystemDrawing
                 If imgUnitController IsNot Nothing Then
                     Dim pinPoint As New SdoPoint()
                     Dim shapeIdc As SdoShape = CType(_tubingSystem.SdoPage.Shapes.AddImage(pinPoint, locationImgSize, imgUnitController, SdoAddImageMode.sdoImageKeepFormat), SdoShape)
-                    shapeIdc.PinType = SdoShapePinTypes.sdoPercent50
+                    shapeIdc.PinType = SdoShapePinTypes.CenterMiddle
                     shapeIdc.Refresh()
                 End If
             End If

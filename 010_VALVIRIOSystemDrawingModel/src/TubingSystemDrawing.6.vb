@@ -46,7 +46,7 @@ Partial Public Class TubingSystemDrawing
             For Each branchItem In _tubingSystem.Branches
                 If branchItem.NameText IsNot Nothing Then
                     With branchItem.NameText.Shape
-                        .TextHAligin = SdoTextHAlignTypes.teCenterAligned
+                        .TextHAligin = SdoTextHAlignTypes.中央揃え
                         If .TextFontName <> branchNameFont _
                         OrElse .TextFontHeight <> branchFontHeight _
                         OrElse .TextColor <> branchTextColor _
@@ -107,10 +107,10 @@ Partial Public Class TubingSystemDrawing
                             Case ManualBranchDirectionKeys.LeftDown
                                 pinPoint.Y += 3
                                 pinPoint.X -= branchItem.Shape.Width / 1.5
-                                myText.PinType = SdoShapePinTypes.teSdoShapeLeftBottomPin
+                                myText.PinType = SdoShapePinTypes.LeftBottom
                             Case ManualBranchDirectionKeys.Triple
                                 pinPoint.Y += 20
-                                myText.PinType = SdoShapePinTypes.teSdoShapeTopCenterPin
+                                myText.PinType = SdoShapePinTypes.CenterTop
                         End Select
                         Dim isJoint As Boolean = False
                         Dim isJoint1 As Boolean = False
@@ -156,9 +156,9 @@ Partial Public Class TubingSystemDrawing
                         If isJoint Then
                             pinPoint.X += 5
                             pinPoint.Y += 3
-                            myText.PinType = SdoShapePinTypes.teSdoShapeLeftBottomPin
+                            myText.PinType = SdoShapePinTypes.LeftBottom
                         Else
-                            myText.PinType = SdoShapePinTypes.teSdoShapeRightCenterPin
+                            myText.PinType = SdoShapePinTypes.RightMiddle
                             If isJoint1 Then
                                 pinPoint.Y += Math.Abs(branchItem.Shape.ViewRectRegion.Y2 - branchItem.Shape.ViewRectRegion.Y1) / 2
                             Else
@@ -168,7 +168,7 @@ Partial Public Class TubingSystemDrawing
 
                         Dim pinPointY As Double = branchItem.Shape.Pin.X
 
-                        myText.TextHAligin = SdoTextHAlignTypes.teCenterAligned
+                        myText.TextHAligin = SdoTextHAlignTypes.中央揃え
                         myText.Pin = pinPoint
                         ' The Status, OwnerObject and Tag links tie the text to its branch.
                         ' InitialPoint records the placed position.
@@ -207,7 +207,7 @@ Partial Public Class TubingSystemDrawing
             For Each headerJointItem In _tubingSystem.HeaderJoints
                 If headerJointItem.NameText IsNot Nothing Then
                     With headerJointItem.NameText.Shape
-                        .TextHAligin = SdoTextHAlignTypes.teCenterAligned
+                        .TextHAligin = SdoTextHAlignTypes.中央揃え
                         If .TextFontName <> headerJointNameFont _
                         OrElse .TextFontHeight <> headerJointFontHeight _
                         OrElse .TextColor <> headerJointTextColor _
@@ -246,16 +246,16 @@ Partial Public Class TubingSystemDrawing
                             Select Case headerJointItem.Direction
                                 Case HeaderJointDirectionKeys.down
                                     myText.Pin = New SdoPoint(pinPoint.X, pinPoint.Y + headerJointItem.Shape.Height / 2)
-                                    myText.PinType = SdoShapePinTypes.teSdoShapeLeftBottomPin
+                                    myText.PinType = SdoShapePinTypes.LeftBottom
                                 Case HeaderJointDirectionKeys.up
                                     myText.Pin = New SdoPoint(pinPoint.X, pinPoint.Y - headerJointItem.Shape.Height / 2)
-                                    myText.PinType = SdoShapePinTypes.teSdoShapeRightBottonPin
+                                    myText.PinType = SdoShapePinTypes.RightBottom
                                 Case HeaderJointDirectionKeys.left
                                     myText.Pin = New SdoPoint(pinPoint.X + headerJointItem.Shape.Width / 2, pinPoint.Y)
-                                    myText.PinType = SdoShapePinTypes.teSdoShapeLeftCenterPin
+                                    myText.PinType = SdoShapePinTypes.LeftMiddle
                                 Case HeaderJointDirectionKeys.right
                                     myText.Pin = New SdoPoint(pinPoint.X - headerJointItem.Shape.Width / 2, pinPoint.Y)
-                                    myText.PinType = SdoShapePinTypes.teSdoShapeLeftTopPin
+                                    myText.PinType = SdoShapePinTypes.LeftTop
                             End Select
 
                             headerJointNamedComment = _tubingSystem.Comments.Add() ' 添加标注信息
@@ -266,7 +266,7 @@ Partial Public Class TubingSystemDrawing
                             myText.Tag = headerJointNamedComment
                             headerJointItem.NameText = headerJointNamedComment ' 添加上对于标注的引用
 
-                            myText.TextHAligin = SdoTextHAlignTypes.teCenterAligned
+                            myText.TextHAligin = SdoTextHAlignTypes.中央揃え
                         Else
                             myText = headerJointItem.NameText.Shape
                             myText.Text = myCaption
@@ -299,7 +299,7 @@ Partial Public Class TubingSystemDrawing
             For Each flowSelectorItem In _tubingSystem.FlowSelectors
                 If flowSelectorItem.NameText IsNot Nothing Then
                     With flowSelectorItem.NameText.Shape
-                        .TextHAligin = SdoTextHAlignTypes.teCenterLeftAligned
+                        .TextHAligin = SdoTextHAlignTypes.左揃え
                         If .TextFontName <> flowSelectorNameFont _
                         OrElse .TextFontHeight <> flowSelectorFontHeight _
                         OrElse .TextColor <> flowSelectorTextColor _
@@ -370,7 +370,7 @@ Partial Public Class TubingSystemDrawing
                         myText.Tag = flowSelectorNamedComment
 
                         flowSelectorItem.NameText = flowSelectorNamedComment ' 添加上对于标注的引用
-                        myText.TextHAligin = SdoTextHAlignTypes.teCenterAligned
+                        myText.TextHAligin = SdoTextHAlignTypes.中央揃え
 
                         ' The 5-unit offset pulls the label back toward the shape. For example,
                         ' direction down with pin (100,50), width 20 and height 10 gives (105,55).
@@ -378,16 +378,16 @@ Partial Public Class TubingSystemDrawing
                         Select Case flowSelectorItem.Direction
                             Case FlowSelectorDirectionKeys.down
                                 myText.Pin = New SdoPoint(pinPoint.X - SVTextWidth + flowSelectorItem.Shape.Width / 2, pinPoint.Y + flowSelectorItem.Shape.Height / 2)
-                                myText.PinType = SdoShapePinTypes.teSdoShapeLeftBottomPin
+                                myText.PinType = SdoShapePinTypes.LeftBottom
                             Case FlowSelectorDirectionKeys.up
                                 myText.Pin = New SdoPoint(pinPoint.X + SVTextWidth - flowSelectorItem.Shape.Width / 2, pinPoint.Y - flowSelectorItem.Shape.Height / 2)
-                                myText.PinType = SdoShapePinTypes.teSdoShapeRightBottonPin
+                                myText.PinType = SdoShapePinTypes.RightBottom
                             Case FlowSelectorDirectionKeys.left
                                 myText.Pin = New SdoPoint(pinPoint.X + flowSelectorItem.Shape.Width / 2, pinPoint.Y - SVTextWidth - flowSelectorItem.Shape.Height / 2)
-                                myText.PinType = SdoShapePinTypes.teSdoShapeLeftBottomPin
+                                myText.PinType = SdoShapePinTypes.LeftBottom
                             Case FlowSelectorDirectionKeys.right
                                 myText.Pin = New SdoPoint(pinPoint.X - flowSelectorItem.Shape.Width / 2, pinPoint.Y - SVTextWidth - flowSelectorItem.Shape.Height / 2)
-                                myText.PinType = SdoShapePinTypes.teSdoShapeLeftTopPin
+                                myText.PinType = SdoShapePinTypes.LeftTop
                         End Select
 
                         ' InitialPoint was taken from the pin before placement. It is reassigned
@@ -397,7 +397,7 @@ Partial Public Class TubingSystemDrawing
                         myText = flowSelectorItem.NameText.Shape
                         ' This sets the alignment back to centred, replacing the centre-left
                         ' alignment applied during the style scan.
-                        myText.TextHAligin = SdoTextHAlignTypes.teCenterAligned
+                        myText.TextHAligin = SdoTextHAlignTypes.中央揃え
                         myText.Text = myCaption
                         myText.LayerKey = layerKey
                     End If
@@ -431,7 +431,7 @@ Partial Public Class TubingSystemDrawing
                             roomText.Tag = flowSelectorRoomNamedComment
                             flowSelectorItem.RoomNameText = flowSelectorRoomNamedComment
                             flowSelectorItem.RoomNameShapeKey = flowSelectorRoomNamedComment.Key
-                            roomText.TextHAligin = SdoTextHAlignTypes.teCenterAligned
+                            roomText.TextHAligin = SdoTextHAlignTypes.中央揃え
 
                             Dim offsetRoomTextX As Integer = 10
                             Dim offsetRoomTextY As Integer = 5
@@ -442,25 +442,25 @@ Partial Public Class TubingSystemDrawing
                                 Select Case flowSelectorItem.Direction
                                     Case FlowSelectorDirectionKeys.down
                                         roomText.Pin = New SdoPoint(pinPoint.X - offsetRoomTextY + flowSelectorItem.Shape.Width / 2, pinPoint.Y - flowSelectorItem.Shape.Height / 2)
-                                        roomText.PinType = SdoShapePinTypes.teSdoShapeLeftBottomPin
+                                        roomText.PinType = SdoShapePinTypes.LeftBottom
                                     Case FlowSelectorDirectionKeys.up
                                         roomText.Pin = New SdoPoint(pinPoint.X + offsetRoomTextY - flowSelectorItem.Shape.Width / 2, pinPoint.Y + flowSelectorItem.Shape.Height / 2)
-                                        roomText.PinType = SdoShapePinTypes.teSdoShapeRightBottonPin
+                                        roomText.PinType = SdoShapePinTypes.RightBottom
                                     Case FlowSelectorDirectionKeys.left
                                         roomText.Pin = New SdoPoint(pinPoint.X - offsetRoomTextX - flowSelectorItem.Shape.Width / 2, pinPoint.Y - offsetRoomTextY - flowSelectorItem.Shape.Height / 2)
-                                        roomText.PinType = SdoShapePinTypes.teSdoShapeLeftBottomPin
+                                        roomText.PinType = SdoShapePinTypes.LeftBottom
                                     Case FlowSelectorDirectionKeys.right
                                         roomText.Pin = New SdoPoint(pinPoint.X - flowSelectorItem.Shape.Width / 2, pinPoint.Y - offsetRoomTextY + flowSelectorItem.Shape.Height / 2)
-                                        roomText.PinType = SdoShapePinTypes.teSdoShapeLeftTopPin
+                                        roomText.PinType = SdoShapePinTypes.LeftTop
                                 End Select
                             Else
                                 roomText.Pin = New SdoPoint(pinPoint.X - offsetRoomTextY + flowSelectorItem.Shape.Width / 2, pinPoint.Y - offsetRoomTextY - flowSelectorItem.Shape.Height)
-                                roomText.PinType = SdoShapePinTypes.teSdoShapeLeftBottomPin
+                                roomText.PinType = SdoShapePinTypes.LeftBottom
                             End If
                             flowSelectorItem.RoomNameText.InitialPoint = roomText.Pin
                         Else
                             roomText = flowSelectorItem.RoomNameText.Shape
-                            roomText.TextHAligin = SdoTextHAlignTypes.teCenterAligned
+                            roomText.TextHAligin = SdoTextHAlignTypes.中央揃え
                             roomText.Text = RoomCapiton
                         End If
                         ' The room label takes its font from the scanned name style, but its
@@ -500,7 +500,7 @@ Partial Public Class TubingSystemDrawing
             For Each shutoffValveItem In _tubingSystem.ShutoffValves
                 If shutoffValveItem.NameText IsNot Nothing Then
                     With shutoffValveItem.NameText.Shape
-                        .TextHAligin = SdoTextHAlignTypes.teCenterLeftAligned
+                        .TextHAligin = SdoTextHAlignTypes.左揃え
                         If .TextFontName <> shutoffValveNameFont _
                         OrElse .TextFontHeight <> shutoffValveFontHeight _
                         OrElse .TextColor <> shutoffValveTextColor _
@@ -534,19 +534,19 @@ Partial Public Class TubingSystemDrawing
                         myText.Tag = shutoffValveNamedComment
 
                         shutoffValveItem.NameText = shutoffValveNamedComment ' 添加上对于标注的引用
-                        myText.TextHAligin = SdoTextHAlignTypes.teCenterAligned
+                        myText.TextHAligin = SdoTextHAlignTypes.中央揃え
 
                         Dim SVTextWidth As Integer = 5
 
                         ' Valves have no direction, so the label is always placed at the lower
                         ' right, 5 units in from the shape's right half.
                         myText.Pin = New SdoPoint(pinPoint.X - SVTextWidth + shutoffValveItem.Shape.Width / 2, pinPoint.Y + shutoffValveItem.Shape.Height / 2)
-                        myText.PinType = SdoShapePinTypes.teSdoShapeLeftBottomPin
+                        myText.PinType = SdoShapePinTypes.LeftBottom
 
                         shutoffValveItem.NameText.InitialPoint = myText.Pin
                     Else
                         myText = shutoffValveItem.NameText.Shape
-                        myText.TextHAligin = SdoTextHAlignTypes.teCenterAligned
+                        myText.TextHAligin = SdoTextHAlignTypes.中央揃え
                         myText.Text = myCaption
                         myText.LayerKey = layerKey
                     End If
@@ -575,14 +575,14 @@ Partial Public Class TubingSystemDrawing
                             roomText.Tag = shutoffValveRoomNamedComment
                             shutoffValveItem.RoomNameText = shutoffValveRoomNamedComment
                             shutoffValveItem.RoomNameShapeKey = shutoffValveRoomNamedComment.Key
-                            roomText.TextHAligin = SdoTextHAlignTypes.teCenterAligned
+                            roomText.TextHAligin = SdoTextHAlignTypes.中央揃え
 
                             ' The room label is placed above the valve the same way as for a
                             ' single flow selector.
                             Dim offsetRoomTextY As Integer = 5
 
                             roomText.Pin = New SdoPoint(pinPoint.X - offsetRoomTextY + shutoffValveItem.Shape.Width / 2, pinPoint.Y - offsetRoomTextY - shutoffValveItem.Shape.Height)
-                            roomText.PinType = SdoShapePinTypes.teSdoShapeLeftBottomPin
+                            roomText.PinType = SdoShapePinTypes.LeftBottom
 
                             shutoffValveItem.RoomNameText.InitialPoint = roomText.Pin
 
@@ -594,7 +594,7 @@ Partial Public Class TubingSystemDrawing
                             roomText.Refresh()
                         Else
                             roomText = shutoffValveItem.RoomNameText.Shape
-                            roomText.TextHAligin = SdoTextHAlignTypes.teCenterAligned
+                            roomText.TextHAligin = SdoTextHAlignTypes.中央揃え
                             roomText.Text = RoomCapiton
                             roomText.TextFontName = shutoffValveNameFont
                             roomText.TextFontHeight = shutoffValveFontHeight

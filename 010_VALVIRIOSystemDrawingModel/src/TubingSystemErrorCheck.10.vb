@@ -735,8 +735,8 @@ Partial Public Class TubingSystemErrorCheck
 
         For Each iu As IndoorUnit In _tubingSystem.IndoorUnits
             'HWMを除く
-            If iu(False) IsNot Nothing AndAlso iu.IsHotWaterModule = False Then
-                hwmLikeIuHpSum += iu(False).CapacityCode
+            If iu.Master(False) IsNot Nothing AndAlso iu.IsHotWaterModule = False Then
+                hwmLikeIuHpSum += iu.Master(False).CapacityCode
             End If
         Next
 
@@ -772,11 +772,11 @@ Partial Public Class TubingSystemErrorCheck
 
         For Each iu As IndoorUnit In _tubingSystem.IndoorUnits
             'HWMを除く
-            If iu(False) IsNot Nothing Then
+            If iu.Master(False) IsNot Nothing Then
                 If iu.IsHotWaterModule = False Then
-                    hwmLikeIuHpSum += iu(False).CapacityCode
+                    hwmLikeIuHpSum += iu.Master(False).CapacityCode
                 End If
-                iuHpSum += iu(False).CapacityCode
+                iuHpSum += iu.Master(False).CapacityCode
             End If
         Next
 

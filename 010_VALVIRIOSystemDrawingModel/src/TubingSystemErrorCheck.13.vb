@@ -19,15 +19,15 @@ Partial Public Class TubingSystemErrorCheck
 
         For Each iu As IndoorUnit In _tubingSystem.IndoorUnits
 
-            Dim idx As Integer = iu(False).DivisionKey
+            Dim idx As Integer = iu.Master(False).DivisionKey
 
-            If iu(False) Is Nothing Then
+            If iu.Master(False) Is Nothing Then
                 Continue For
             End If
             If iu.MasterDivision Is Nothing Then
                 Continue For
             End If
-            If iu(False).NotCombinedTypes.Count <= 0 Then
+            If iu.Master(False).NotCombinedTypes.Count <= 0 Then
                 Continue For
             End If
 
@@ -50,7 +50,7 @@ Partial Public Class TubingSystemErrorCheck
                 If (CType(target, Object) Is CType(iu, Object)) = True Then
                     Continue For
                 End If
-                If target(False) Is Nothing Then
+                If target.Master(False) Is Nothing Then
                     Continue For
                 End If
                 If target.MasterDivision Is Nothing Then
@@ -66,11 +66,11 @@ Partial Public Class TubingSystemErrorCheck
                     Select Case _tubingSystem.SystemDivision.SystemCategoryKey
                         Case GlobalModule.SystemTypeKeys.SMMS_e
                             If idx = 20 Then
-                                targetBoolean = (target(False).DivisionKey = 26)
+                                targetBoolean = (target.Master(False).DivisionKey = 26)
                             End If
                     End Select
                 Else
-                    targetBoolean = iu(False).NotCombinedTypes.Contains(CType(target.MasterDivision.TypeEnum, GlobalModule.IndoorunitTypes))
+                    targetBoolean = iu.Master(False).NotCombinedTypes.Contains(CType(target.MasterDivision.TypeEnum, GlobalModule.IndoorunitTypes))
                 End If
 
                 If targetBoolean = False Then
@@ -286,7 +286,7 @@ Partial Public Class TubingSystemErrorCheck
                                errorIU,
                                "D0063M0250",
                                "D0001M0168",
-                               String.Format(fmtStr, errorIU(False).ModelName, errorIU.UnitName),
+                               String.Format(fmtStr, errorIU.Master(False).ModelName, errorIU.UnitName),
                                "", "")
 
         End If

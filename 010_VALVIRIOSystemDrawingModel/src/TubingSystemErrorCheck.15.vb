@@ -22,7 +22,7 @@ Partial Public Class TubingSystemErrorCheck
                 ' outdoor master and first indoor unit succeeds. Otherwise the rated items below
                 ' keep their previous Value.
                 idf = _tubingSystem.GetLCDetailData(dataLc, _tubingSystem.OutdoorUnits.Typical.Master.Key,
-                                                    _tubingSystem.IndoorUnits.First()(False).Key)
+                                                    _tubingSystem.IndoorUnits.First().Master(False).Key)
             End If
         End If
         Select Case itemKey

@@ -90,9 +90,9 @@ Partial Public Class TubingSystemErrorCheck
                 target.Value = outUnit.CapacityCode
             Case SystemCheckKeys.室内外容量比
                 ' The cooling capacity ratio is scaled by 100, so 1.15 becomes 115.
-                target.Value = _tubingSystem(GlobalModule.CoolHeatKeys.冷房) * 100
+                target.Value = _tubingSystem.CapacityRatio(GlobalModule.CoolHeatKeys.冷房) * 100
             Case SystemCheckKeys.CapacityRatio_HP_日本用
-                target.Value = _tubingSystem(GlobalModule.CoolHeatKeys.冷房) * 100
+                target.Value = _tubingSystem.CapacityRatio(GlobalModule.CoolHeatKeys.冷房) * 100
             Case SystemCheckKeys.CapacityRatio_Rank_日本用
                 ' Only indoor units with a capacity-ratio target other than NONE add their
                 ' rank.

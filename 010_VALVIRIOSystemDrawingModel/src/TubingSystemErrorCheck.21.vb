@@ -114,7 +114,7 @@ Partial Public Class TubingSystemErrorCheck
         ' passes this step.
         For Each iu In _tubingSystem.IndoorUnits()
             '6. Verificați capacitatea fiecărei unități interioare PCF(D) ≧ 4HP
-            If iu(GlobalModule.CoolHeatKeys.冷房).CapacityCode < 4D Then
+            If iu.Master(GlobalModule.CoolHeatKeys.冷房).CapacityCode < 4D Then
                 Return False
             End If
         Next

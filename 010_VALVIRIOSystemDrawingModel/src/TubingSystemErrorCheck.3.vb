@@ -119,7 +119,7 @@ Partial Public Class TubingSystemErrorCheck
                                         If ru.TubingSystem IsNot Nothing AndAlso ru.TubingSystem.GetSystemOuMaster.AgeNumber <> 0 Then
                                             nOld = True
                                             Exit For
-                                        ElseIf ru(False) IsNot Nothing AndAlso ru(False).AgeNumber <> 0 Then
+                                        ElseIf ru.Master(False) IsNot Nothing AndAlso ru.Master(False).AgeNumber <> 0 Then
                                             nOld = True
                                             Exit For
                                         ElseIf ru.RemoteControllers.Any(Function(rc) rc.AgeNumber <> 0) OrElse

@@ -233,7 +233,7 @@ Partial Public Class TubingSystemErrorCheck
                 ' at most 1.05 and the outdoor SetFlag must be set. Every PMV-connected indoor
                 ' unit must be shorter than 5.0. No Type 0 or 2 unit may have System above 2,
                 ' and no Type 3 unit may be present. Any other case takes Limit2.
-                Dim isCOOL As Boolean = (_tubingSystem(CoolHeatKeys.冷房) <= 1.05)
+                Dim isCOOL As Boolean = (_tubingSystem.CapacityRatio(CoolHeatKeys.冷房) <= 1.05)
                 If mainsize < target.LimitItem.Condi1 Then '100φ未満
                     Dim isSetOu As Boolean = ou.SetFlag
                     Dim isPmvShort As Boolean = False

@@ -226,14 +226,14 @@ Partial Public Class TubingSystemErrorCheck
                         If area = OuPositions.Upper Then   '位置が上
                             ' The value for the cooling key is scaled by 100 and compared with
                             ' 105. For example, 1.05 gives 105, which still takes Limit1.
-                            If _tubingSystem(CoolHeatKeys.冷房) * 100.0# <= 105.0# Then
+                            If _tubingSystem.CapacityRatio(CoolHeatKeys.冷房) * 100.0# <= 105.0# Then
                                 target.Limit = target.LimitItem.Limit1
                             Else
                                 target.Limit = target.LimitItem.Limit4
                             End If
                         ElseIf _tubingSystem.OutdoorUnits.Count = 3 Then '三段重ねの場合
                             target.Limit = target.LimitItem.Limit3
-                        ElseIf _tubingSystem(CoolHeatKeys.冷房) * 100.0# <= 105.0# Then
+                        ElseIf _tubingSystem.CapacityRatio(CoolHeatKeys.冷房) * 100.0# <= 105.0# Then
                             target.Limit = target.LimitItem.Limit2
                         Else
                             target.Limit = target.LimitItem.Limit5

@@ -191,7 +191,7 @@ Partial Public Class TubingSystemErrorCheck
                                 ' All three conditions must hold for Limit1, and the 1.05
                                 ' comparison is inclusive. This check requires SetFlag to be
                                 ' True, while the below-Ou check requires it to be False.
-                                If _tubingSystem(GlobalModule.CoolHeatKeys.冷房) <= 1.05 AndAlso ouMst.SetFlag AndAlso dt Then
+                                If _tubingSystem.CapacityRatio(GlobalModule.CoolHeatKeys.冷房) <= 1.05 AndAlso ouMst.SetFlag AndAlso dt Then
                                     '20220927 冷暖フラグもとOu室内機間の落差が15m未満 ⇒ Down対象外
                                     '20220927 冷暖フラグもとOu室内機間の落差が15m以上 ⇒ Down対象　（変更なし）
                                     target.Limit = target.LimitItem.Limit1
@@ -245,7 +245,7 @@ Partial Public Class TubingSystemErrorCheck
                                 End If
                                 ' Limit1 needs the ratio at or below 1.05, SetFlag False, and
                                 ' a matching main liquid size.
-                                If _tubingSystem(GlobalModule.CoolHeatKeys.冷房) <= 1.05 AndAlso Not ouMst.SetFlag AndAlso dt Then
+                                If _tubingSystem.CapacityRatio(GlobalModule.CoolHeatKeys.冷房) <= 1.05 AndAlso Not ouMst.SetFlag AndAlso dt Then
 
                                     target.Limit = target.LimitItem.Limit1
                                 Else

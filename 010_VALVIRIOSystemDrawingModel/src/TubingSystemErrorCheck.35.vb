@@ -21,7 +21,7 @@ Partial Public Class TubingSystemErrorCheck
     ''' <param name="target"></param>
     ''' <param name="itemKey"></param>
     ''' <remarks></remarks>
-    Private Sub SystemCheckByKey_SMMSiFlex_2000(ByRef target As GlobalModule.SystemCheckList.CheckItem, itemKey As SystemCheckKeys)
+    Private Sub SystemCheckByKey_SMMSiFlex_2000(ByRef target As SystemCheckList.CheckItem, itemKey As SystemCheckKeys)
 
         ' Without an outdoor unit master, the item is neither evaluated nor written back.
         Dim oumaster = _tubingSystem.GetSystemOuMaster
@@ -29,7 +29,7 @@ Partial Public Class TubingSystemErrorCheck
             Dim isIuPorts As Boolean = False
             Dim branchRange As Decimal = 0
             Dim ouIuSum As Decimal = 0
-            Dim di As GlobalModule.SystemCheckList.CheckItem = Nothing
+            Dim di As SystemCheckList.CheckItem = Nothing
             ' These two values come from items already in _results, so those items must be
             ' evaluated before this one. If an item is absent, its value stays 0.
             If _results.GetItemByItemKey(SystemCheckKeys.実長条件枝管範囲内, di) Then
@@ -341,12 +341,12 @@ Partial Public Class TubingSystemErrorCheck
     ''' <param name="target"></param>
     ''' <param name="itemKey"></param>
     ''' <remarks></remarks>
-    Private Sub SystemCheckByKey_SuperMultiMini_3000(ByRef target As GlobalModule.SystemCheckList.CheckItem, itemKey As SystemCheckKeys)
+    Private Sub SystemCheckByKey_SuperMultiMini_3000(ByRef target As SystemCheckList.CheckItem, itemKey As SystemCheckKeys)
 
         ' ouIuSum is read before the master check and is 0 when the item is absent, which changes
         ' the maximum capacity ratio.
         Dim ouIuSum As Decimal = 0
-        Dim di As GlobalModule.SystemCheckList.CheckItem = Nothing
+        Dim di As SystemCheckList.CheckItem = Nothing
         _results.GetItemByItemKey(SystemCheckKeys.実長条件枝管範囲内, di)
 
         di = Nothing
@@ -536,10 +536,10 @@ Partial Public Class TubingSystemErrorCheck
     ''' <param name="target">検証項目</param>
     ''' <param name="itemKey">検証項目ごとのキー</param>
     ''' <remarks></remarks>
-    Private Sub SystemCheckByKey_SuperMultiMini1fan_3001(ByRef target As GlobalModule.SystemCheckList.CheckItem, itemKey As SystemCheckKeys)
+    Private Sub SystemCheckByKey_SuperMultiMini1fan_3001(ByRef target As SystemCheckList.CheckItem, itemKey As SystemCheckKeys)
 
         Dim ouIuSum As Decimal = 0
-        Dim di As GlobalModule.SystemCheckList.CheckItem = Nothing
+        Dim di As SystemCheckList.CheckItem = Nothing
         _results.GetItemByItemKey(SystemCheckKeys.実長条件枝管範囲内, di)
 
         di = Nothing

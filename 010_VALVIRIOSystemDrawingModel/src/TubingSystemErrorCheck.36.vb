@@ -123,7 +123,7 @@ Partial Public Class TubingSystemErrorCheck
             Case SystemCheckKeys.Iu間落差_H2
                 ' The indexed value is scaled by 100 and compared with 105. For example, 1.10
                 ' gives 110, so Limit2 is used, while exactly 1.05 gives 105, so Limit1 is used.
-                If _tubingSystem(GlobalModule.CoolHeatKeys.冷房) * 100 > 105 Then
+                If _tubingSystem.CapacityRatio(GlobalModule.CoolHeatKeys.冷房) * 100 > 105 Then
                     target.Limit = target.LimitItem.Limit2
                 Else
                     target.Limit = target.LimitItem.Limit1

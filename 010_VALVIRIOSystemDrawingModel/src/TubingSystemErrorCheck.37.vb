@@ -273,7 +273,7 @@ Partial Public Class TubingSystemErrorCheck
             Case SystemCheckKeys.室内外容量比
                 ' The value is scaled by 100 to match the percentage limit. For example, 1.05
                 ' gives 105, which is over the limit of 100.
-                target.Value = _tubingSystem(GlobalModule.CoolHeatKeys.冷房) * 100 'HP合計室外機100%に対する室内機
+                target.Value = _tubingSystem.CapacityRatio(GlobalModule.CoolHeatKeys.冷房) * 100 'HP合計室外機100%に対する室内機
             Case SystemCheckKeys.メイン配管最大実長
                 ' This is the longest of up to three main tubes. Absent tubes are skipped, and the
                 ' result is 0 when none exist.

@@ -510,7 +510,7 @@ Partial Public Class TubingSystemErrorCheck
     Private Sub ErrorCheck_SpecificUnitCombinations()
         Dim errorKey As Integer = 0
         Dim eqObj As Object = Nothing
-        Dim buildRegion As GlobalModule.BuildRegionKeys = GlobalModule.GetBuildRegionKey()
+        Dim buildRegion As GlobalModule.FirstRegionKeys = GlobalModule.GetBuildRegionKey()
         If errorKey <> 0 Then
             _tubingSystem.ErrorLists.Add(ErrorListTypeKeys.SystemError, Me._descStr, ErrorLevelKeys.Critical, eqObj).SubMessage = Me._advStr
         End If

@@ -216,7 +216,7 @@ Partial Public Class TubingSystemErrorCheck
         Return result
     End Function
 
-    Private Function GetValueSystemCheck_FSInfoHiddenSetting(ByRef target As CheckItem, itemKey As SystemCheckKeys) As Boolean
+    Private Function GetValueSystemCheck_FSInfoHiddenSetting(ByRef target As SystemCheckList.CheckItem, itemKey As SystemCheckKeys) As Boolean
 
         Dim isSkipped As Boolean = False
         ' Integer.MaxValue marks keys that are never counted, so they are never skipped.

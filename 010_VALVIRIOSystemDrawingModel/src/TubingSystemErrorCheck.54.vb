@@ -243,7 +243,7 @@ Partial Public Class TubingSystemErrorCheck
                 ' never reach the diaMaster loop below.
                 Case (downerType = ObjectTypeKeys.室内機)
 
-                    rayOU = CType(downerObject, IndoorUnit)(False).CapacityCode
+                    rayOU = CType(downerObject, IndoorUnit).Master(False).CapacityCode
                     Dim iu As IndoorUnit = CType(downerObject, IndoorUnit)
 
                     '2021/10/20 Mod
@@ -268,7 +268,7 @@ Partial Public Class TubingSystemErrorCheck
                     If flgRayOu = True Then
                         ' rayOU becomes 0 when iu(False) is Nothing, so every row with
                         ' positive capacity qualifies.
-                        rayOU = If(iu(False) IsNot Nothing, iu(False).CapacityRank, 0)
+                        rayOU = If(iu.Master(False) IsNot Nothing, iu.Master(False).CapacityRank, 0)
                     End If
                     If CBool(iu.IsDxKit) Then
                     End If

@@ -34,7 +34,7 @@ Partial Public Class TubingSystemErrorCheck
         トータル = 1001
         ''' <summary>
         ''' Codes are compared by number, and VB accepts duplicate values in an enum without
-        ''' complaint. A new member therefore needs an unused number. 1092 is the next free code
+        ''' complaint. A new member therefore needs an unused number. 1186 is the next free code
         ''' below HideOffset, and 10023 is the next one above the 10020 group.
         ''' </summary>
         Ou_台数 = 1002
@@ -205,6 +205,173 @@ Partial Public Class TubingSystemErrorCheck
         最遠配管長_実長_上下限制限 = 1090
 
         最遠配管_最短配管_差分 = 1091
+
+        Iu_合計容量比 = 1092
+        Ou_Iu間落差_H1_下 = 1093
+        Ou_Iu間落差_H1_上 = 1094
+        FS配管重量負荷バランス = 1095
+        Ou_分岐配管_最大実長_LGHGN2 = 1096
+        Ou_分岐配管_最大実長_LGHGN3 = 1097
+        Ou_分岐配管_最大実長_LG = 1098
+        Ou_分岐配管_最大実長_LH = 1099
+        Ou_分岐配管_最大実長_LGHGN1 = 1100
+        MultiNoOutdoor_RefrigLevel_Max_L1 = 1101
+        MultiNoOutdoor_RefrigLevel_Max_L2 = 1102
+        MultiNoOutdoor_RefrigLevel_Max_L3 = 1103
+        MultiNoOutdoor_RefrigLevel_Min_L1 = 1104
+        MultiNoOutdoor_RefrigLevel_Min_L2 = 1105
+        TU間長さl1_実長 = 1106
+        TU間長さl10_実長 = 1107
+        座標補正用距離_y1 = 1108
+        座標補正用距離_x1 = 1109
+        TU間最大長L1_ALL外調機用 = 1110
+        TU間最大長L2_ALL外調機用 = 1111
+        TU間最大長L3_ALL外調機用 = 1112
+        TU間最大長L4_ALL外調機用 = 1113
+        Ou_種類 = 1114
+        全外調用_Iu最大実長 = 1115
+        全外調用_Iu落差最大値 = 1116
+        全外調用_Iu落差最小値 = 1117
+        全外調用_Iu最小実長 = 1118
+        Iu間落差_H4_ALL外調機用 = 1119
+        全外調用_隣接するIU間の距離 = 1120
+        全外調用_ULB台数 = 1121
+        集計機器の冷房補正kWの合計 = 1122
+        ＦＳコモンから下位分岐までの管台数制限 = 1123
+        ＦＳコモンから下位分岐までの総実長制限 = 1124
+        ＦＳユニットの接続条件 = 1125
+        ＦＳ接続Ou間総実長 = 1126
+        ＦＳ接続Ou間総高低差 = 1127
+        分岐枝管_最大相当長L20 = 1128
+        分岐枝管_最大相当長L18 = 1129
+        分岐枝管_最大相当長L16 = 1130
+        分岐枝管_最大相当長L14 = 1131
+        分岐枝管_最大相当長L12 = 1132
+        第一分岐後の間の落差Ex制限値_OUより上 = 1133
+        第一分岐後の間の落差Ex制限値_OUより下 = 1134
+        Ou_接続配管_最大相当長Lst1 = 1135
+        Ex過酷条件下での定格冷房能力_Ou1 = 1136
+        Ex過酷条件下での定格冷房能力_Ou2 = 1137
+        リニア途中制御弁間最大実長_L1実 = 1138
+        リニア途中制御弁間最大実長_L1相当 = 1139
+        リニア途中制御弁間最大実長_L2R1実 = 1140
+        リニア途中制御弁間最大実長_L2R2実 = 1141
+        リニア途中制御弁間最大実長_L2R1R2実 = 1142
+        リニア途中制御弁間最大実長_L2R1相当 = 1143
+        リニア途中制御弁間最大実長_L2R2相当 = 1144
+        リニア途中制御弁間最大実長_L2R1R2相当 = 1145
+        Ou_接続配管_実長 = 1146
+        第一分岐前の室内機容量の最大値 = 1147
+        第一分岐前の室内機容量の最小値 = 1148
+        実長条件枝管範囲内 = 1149
+        室内外馬力合計は室内機範囲最大値以内 = 1150
+        Iu_間曲げからベンド支持台まで = 1151
+        接続管の最大相当長 = 1152
+        Iu_落差最大値_標準システム_Ratio30OVER = 1153
+        Iu_落差最大値_標準システム = 1154
+        Iu_落差最大値_CityMulti_Ratio30OVER = 1155
+        Iu_落差最大値_CityMulti = 1156
+        Iu_落差最小値_標準システム = 1157
+        Iu_落差最小値_CityMulti = 1158
+        小分岐後端から室内ユニットまでの最大実長_700クラスのKP = 1159
+        小分岐後端から室内ユニットまでの最大実長_算式結果_700クラスのKP = 1160
+        小分岐後端から室内ユニットまでの最大実長_1400_2240クラスのKP = 1161
+        小分岐後端から室内ユニットまでの最大実長_算式結果_1400_2240クラスのKP = 1162
+        CapacityRatio_kW_InOut = 1163
+        CapacityRatio_InOut = 1164
+        CapacityRatio_HpStable_InOut = 1165
+        CapacityRatio_kWStable_InOut = 1166
+        TotalCapacityDensity = 1167
+        TotalLengthMain = 1168
+        TotalLengthSub = 1169
+        CapacityRatioR1 = 1170
+        TotalCapaIuDivR1Max = 1171
+        TotalCapaIuDivR2Max = 1172
+        TotalIMSIuVolMax = 1173
+        RoomAirconIuMinQty = 1174
+        TotalRelevance = 1175
+        TotalRelevanceSub = 1176
+        DuctType = 1177
+        DuctTypeSub = 1178
+        AddChargeGW = 1179
+        ControlBoardCount = 1180
+        TubingSystem = 1181
+        H1実長 = 1182
+        落差_エリア内最低機器_他エリア内最低機器 = 1183
+        室内機と室外機の高低差_相当長 = 1184
+        室内機と室外機の高低差_実長 = 1185
+    End Enum
+
+    ''' <summary>
+    ''' Error check items by their check number; each name ends in its number (Total_HP is 1004).
+    ''' </summary>
+    Public Enum ErrorCheckItemKeys As Integer
+        Total_HP = 1004
+        Capacity_in_Outdoor_input_kW_1005 = 1005
+        Capacity_in_Outdoor_input_kW_nominal_1006 = 1006
+        ER_III_input_Power_1007 = 1007
+        ER_III_cooling_capacity_1008 = 1008
+        ER_III_heating_capacity_1009 = 1009
+        Capacity_of_all_indoor_unit_standard_1010 = 1010
+        No_of_connected_Indoor_unit_not_divided_by_100_1011 = 1011
+        Outdoor_unit_Total_connected_length_actual_length_1012 = 1012
+        HP_Rate1_1013 = 1013
+        Piping_Size_main1_1014 = 1014
+        Piping_Size_main2_1015 = 1015
+        Piping_Size_main3_1016 = 1016
+        Piping_Size_main4_1017 = 1017
+        Piping_Size_main5_1018 = 1018
+        Piping_Size_main6_1019 = 1019
+        Piping_Size_main7_1020 = 1020
+        Piping_Size_main8_1021 = 1021
+        Piping_Size_main9_1022 = 1022
+        Piping_Size_main10_1023 = 1023
+        Piping_Size_main11_1024 = 1024
+        Piping_Size_branch1_1025 = 1025
+        Piping_Size_branch2_1026 = 1026
+        Piping_Size_branch3_1027 = 1027
+        Piping_Size_branch4_1028 = 1028
+        Piping_Size_branch5_1029 = 1029
+        Piping_Size_branch6_1030 = 1030
+        Piping_Size_branch7_1031 = 1031
+        Piping_Size_branch8_1032 = 1032
+        Piping_Size_branch9_1033 = 1033
+        Piping_Size_branch10_1034 = 1034
+        Piping_Size_branch11_1035 = 1035
+        Piping_Size_branch12_1036 = 1036
+        Piping_Size_branch13_1037 = 1037
+        Re_L_L_1039 = 1039
+        f_refrigerant_charged_in_the_indoor_units_1040 = 1040
+        Re_L_L0_1041 = 1041
+        Re_L_L1_1042 = 1042
+        Re_L_Lm_1043 = 1043
+        Re_L_Ln_1044 = 1044
+        Re_L_L2_1045 = 1045
+        Re_L_L2_1046 = 1046
+        Re_L_L3_1047 = 1047
+        L_ReAcc_1048 = 1048
+        Piping_size_about_ME_side_branch_1049 = 1049
+        Piping_size_about_IU_side_branch_1050 = 1050
+        Re_L_L6_1051 = 1051
+        Re_L_L7_1052 = 1052
+        KH_Check_SMMS_K_1053 = 1053
+        Re_L_L_acc_1059 = 1059
+        Re_L_PipingSize_1062 = 1062
+        Re_G_PipingSize_1063 = 1063
+        Piping_Size_Cool_Check_1067 = 1067
+        Piping_Size_branch_1068 = 1068
+        Piping_Size_main_1069 = 1069
+        HP_Rank_Rate1_1078 = 1078
+        HP_Rank_Rate2_1079 = 1079
+        Piping_size_Ball_valve_size_1081 = 1081
+        Piping_size_Ball_valve_size_set_1082 = 1082
+        Piping_size_main_Ball_valve_tube_size_set_1083 = 1083
+        Pipesize_after_Ball_valve_in_ME_side_branch_1084 = 1084
+        Pipesize_after_Ball_valve_in_IU_side_branch_1085 = 1085
+        Pipesize_LEV_side_tube_size_1086 = 1086
+        Pipesize_HPC_side_tube_size_1089 = 1089
+        Pipesize_HPC_and_bypass_tube_size_1090 = 1090
+        Pipesize_Suction_tube_size_1091 = 1091
     End Enum
 
 #End Region

@@ -55,7 +55,7 @@ Partial Public Class TubingSystemErrorCheck
                     ' imgSize is scaled by 10: 5 gives a 50x50 icon, 10 gives 100x100.
                     iconSize = New SdoSize(10 * imgSize, 10 * imgSize)
                     Dim warnIcon As SdoImageShape = _tubingSystem.SdoPage.ViewFrontShapes.AddImage(iconPoint, iconSize, warnImg, -1)
-                    warnIcon.PinType = SdoShapePinTypes.ZoomAlws
+                    warnIcon.PinType = SdoShapePinTypes.CenterMiddle
                     ' The tag carries the shape key, and for controllers the controller key, so
                     ' the icon can be traced back to the object in error. centralControlImageKey
                     ' stays Nothing for plain image shapes.

@@ -30,7 +30,7 @@ Partial Public Class TubingSystemErrorCheck
         ' list checked for Nothing.
         For Each iu As IndoorUnit In iuList
             '内機の場合
-            If iu(False).AgeNumber <> AgeNumbers.Conventional Then
+            If iu.Master(False).AgeNumber <> AgeNumber.TypeOld_1 Then
                 ret(MixedLinkElement.IndoorUnit) = True
                 oldAgeOK = True
             Else
@@ -49,7 +49,7 @@ Partial Public Class TubingSystemErrorCheck
             ' central controllers to be visited again for each unit. Flags only ever change from
             ' False to True, so the result does not change.
             For Each ou As OutdoorUnit In iu.TubingSystem.OutdoorUnits
-                If ou.Master.AgeNumber <> AgeNumbers.Conventional Then
+                If ou.Master.AgeNumber <> AgeNumber.TypeOld_1 Then
                     ret(MixedLinkElement.OutdoorUnit) = True
                     oldAgeOK = True
                 Else
@@ -58,7 +58,7 @@ Partial Public Class TubingSystemErrorCheck
             Next
 
             For Each rc As FixedRemoteController In iu.RemoteControllers
-                If rc.AgeNumber <> AgeNumbers.Conventional Then
+                If rc.AgeNumber <> AgeNumber.TypeOld_1 Then
                     ret(MixedLinkElement.RemoteController) = True
                     oldAgeOK = True
                 Else
@@ -67,7 +67,7 @@ Partial Public Class TubingSystemErrorCheck
             Next
             For Each siu As IndoorUnit In iu.TubingSystem.IndoorUnits
                 For Each rc As FixedRemoteController In siu.RemoteControllers
-                    If rc.AgeNumber <> AgeNumbers.Conventional Then
+                    If rc.AgeNumber <> AgeNumber.TypeOld_1 Then
                         ret(MixedLinkElement.RemoteController) = True
                         oldAgeOK = True
                     Else
@@ -99,14 +99,14 @@ Partial Public Class TubingSystemErrorCheck
         ' because they do not belong to any indoor unit.
         If vnList IsNot Nothing Then
             For Each vn As Ventilator In vnList
-                If vn.Master.AgeNumber <> AgeNumbers.Conventional Then
+                If vn.Master.AgeNumber <> AgeNumber.TypeOld_1 Then
                     ret(MixedLinkElement.Ventilator) = True
                     oldAgeOK = True
                 Else
                     newAgeOK = True
                 End If
                 For Each rc As FixedRemoteController In vn.RemoteControllers
-                    If rc.AgeNumber <> AgeNumbers.Conventional Then
+                    If rc.AgeNumber <> AgeNumber.TypeOld_1 Then
                         ret(MixedLinkElement.RemoteController) = True
                         oldAgeOK = True
                     Else
@@ -114,7 +114,7 @@ Partial Public Class TubingSystemErrorCheck
                     End If
                 Next
                 If vn.ScheduleTimer IsNot Nothing Then
-                    If vn.ScheduleTimer.AgeNumber <> AgeNumbers.Conventional Then
+                    If vn.ScheduleTimer.AgeNumber <> AgeNumber.TypeOld_1 Then
                         ret(MixedLinkElement.ScheduleTimer) = True
                         oldAgeOK = True
                     Else

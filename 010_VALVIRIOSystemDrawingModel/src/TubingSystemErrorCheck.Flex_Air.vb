@@ -399,14 +399,6 @@ Partial Public Class TubingSystemErrorCheck
         Return connectIUMax
     End Function
     ''' <summary>
-    ''' OU_And_IU checks outdoor and indoor temperatures together. IU checks the indoor temperature
-    ''' alone.
-    ''' </summary>
-    Private Enum FlexAirTempAreaCheck
-        OU_And_IU
-        IU
-    End Enum
-    ''' <summary>
     ''' Returns the flex-air temperature range index (0 to 5) for one unit from the outdoor DB and
     ''' the indoor DB. It returns -1 when the unit has no condition range. Without isExtension it
     ''' also returns -1 when a temperature is outside the given limits. Callers in this file pass

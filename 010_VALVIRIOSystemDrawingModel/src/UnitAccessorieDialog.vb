@@ -391,8 +391,8 @@ Public Class UnitAccessorieDialog
         ' SaveData then finds no selection in any box and saves no connector accessories.
         Dim unEditable As Boolean = False
         '編集可不可（RACはRAC用のUnitAccessorie引数以外受け付けない）
-        If _targetIu(False) IsNot Nothing Then
-            If _targetIu(False).isRAC OrElse _targetIu(False).isIMS Then
+        If _targetIu.Master(False) IsNot Nothing Then
+            If _targetIu.Master(False).isRAC OrElse _targetIu.Master(False).isIMS Then
                 unEditable = True
                 Me._topPanel.Enabled = False
             End If

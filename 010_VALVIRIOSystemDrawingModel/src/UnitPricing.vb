@@ -1160,7 +1160,7 @@ Public Class UnitPricing
 
                         ' outdoorData(True) is written as the model number of a second,
                         ' anti-corrosion row; an empty value means the unit gets only one row.
-                        Dim antiCorrosionFlag As Boolean = If(outdoorData(True) = "", False, True)
+                        Dim antiCorrosionFlag As Boolean = If(outdoorData.ModelName(True) = "", False, True)
 
                         If outdoorData.HideFlag = True Then Continue For
 
@@ -1177,7 +1177,7 @@ Public Class UnitPricing
                             ' CheckisAntiCorrosion, sends its price to antiCorrosionPrice.
                             sheet.SetValueByAddress(row + 1, ExcelCols.Key, outdoorData.Key)
                             sheet.SetValueByAddress(row + 1, ExcelCols.ObjectType, GlobalModule.UnitPriceObjectKeys.Outdoorunit)
-                            sheet.SetValueByAddress(row + 1, ExcelCols.ModelNumber, outdoorData(True))
+                            sheet.SetValueByAddress(row + 1, ExcelCols.ModelNumber, outdoorData.ModelName(True))
                             sheet.SetValueByAddress(row + 1, ExcelCols.Type, outdoorData.TypeName)
                             sheet.SetValueByAddress(row + 1, ExcelCols.Description, outdoorData.Division.DivisionName)
 
@@ -1874,12 +1874,12 @@ Public Class UnitPricing
             Me._setGridData.Add(dataRow)
 
             ' This skips only the anti-corrosion row; the base row has already been added.
-            If String.IsNullOrWhiteSpace(outdoorData(True)) Then Continue For
+            If String.IsNullOrWhiteSpace(outdoorData.ModelName(True)) Then Continue For
             dataRow = New GridData
             dataRow.DataType = DataTypes.Unit
             dataRow.ObjectKey = GlobalModule.UnitPriceObjectKeys.Outdoorunit
             dataRow.MasterKey = outdoorData.Key
-            dataRow.ModelNumber = outdoorData(True)
+            dataRow.ModelNumber = outdoorData.ModelName(True)
             dataRow.Type = outdoorData.TypeName
             dataRow.Description = outdoorData.Division.DivisionName
             dataRow.AntiCorrosionType = AntiCorrosionTypes.AntiCorrosion
@@ -3024,7 +3024,7 @@ Public Class UnitPricing
                 For Each outdoorData In Me._outdoorUnitList
                     If outdoorData.Key = excelMasterKey Then
 
-                        If Not (outdoorData(True) = excelModelNumber) Then
+                        If Not (outdoorData.ModelName(True) = excelModelNumber) Then
                             Exit For
                         End If
 

@@ -213,10 +213,10 @@ Partial Public Class UnitPropertiesCreator
             End Select
             str = _resourceUtilInstance.GetString("D0019F0051")
             ' Every phase value other than Single is shown as three-phase.
-            If ou.Phase = PhaseKeys.Single Then
-                propertyList.Add(New UnitProperties(1, str, PhaseKeys.Single, 0))
+            If ou.Phase = PhaseKeys.SinglePhase Then
+                propertyList.Add(New UnitProperties(1, str, PhaseKeys.SinglePhase, 0))
             Else
-                propertyList.Add(New UnitProperties(1, str, PhaseKeys.Three, 0))
+                propertyList.Add(New UnitProperties(1, str, PhaseKeys.TriplePhase, 0))
             End If
             str = _resourceUtilInstance.GetString("D0001F0341")
             propertyList.Add(New UnitProperties(1, str, FixedOutdoorUnitProperty.Neutral, 0))

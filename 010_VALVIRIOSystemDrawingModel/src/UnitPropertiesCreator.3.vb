@@ -39,7 +39,7 @@ Partial Public Class UnitPropertiesCreator
 			Dim id As String = String.Empty
 
 			'室内機名用データ
-			Dim master = iu(False)
+			Dim master = iu.Master(False)
 			' Matches on ModelName and takes the first hit, so a duplicated model name shows the
 			' first record's data.
 			Dim fid As FixedIndoorUnitProperty2 = (From item In FixedDatas.IndoorUnitProperties2 Where item.ModelName = master.ModelName).FirstOrDefault
@@ -85,7 +85,7 @@ Partial Public Class UnitPropertiesCreator
 				' UseHeatMax, so one unit can show different heating values in different systems.
 				' Both capacities are rounded to 2 decimals after conversion, e.g. 5.6049 becomes
 				' 5.6.
-				Dim textHeatCapacity = getNumericValueText(Math.Round(_unitSetting.BaseUnitToUnit(PhysicalUnitType.Capacity, master(activeSystem.UseHeatMax)), 2))
+				Dim textHeatCapacity = getNumericValueText(Math.Round(_unitSetting.BaseUnitToUnit(PhysicalUnitType.Capacity, master.HeatCapacity(activeSystem.UseHeatMax)), 2))
 				id = _resourceUtilInstance.GetString("D0001F0334")
 				result.Add(New UnitProperties(0, id, String.Format("{0} / {1}", textCoolCapacity, textHeatCapacity), 1, True))
 				id = _resourceUtilInstance.GetString("D0001F0335")
@@ -288,7 +288,7 @@ Partial Public Class UnitPropertiesCreator
 				Dim controllerType As String = Nothing
 				Dim valveType As String = Nothing
 
-				Dim dCon = FixedDatas.DXKit_Details.GetItem(iu(False).Key)
+				Dim dCon = FixedDatas.DXKit_Details.GetItem(iu.Master(False).Key)
 				If dCon IsNot Nothing Then
 					' Identical controllers are counted, not repeated. Controllers A, A, B give "A
 					' / 2, B / 1". Equality of the detail objects decides what counts as

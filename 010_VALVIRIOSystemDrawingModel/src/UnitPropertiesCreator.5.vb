@@ -76,7 +76,7 @@ Partial Public Class UnitPropertiesCreator
             ' Only the first indoor unit is described. It must exist, because First throws on an
             ' empty collection.
             Dim indoorUnit As IndoorUnit = activeSystem.IndoorUnits.First
-            Dim indoorProperty = indoorUnit(False)
+            Dim indoorProperty = indoorUnit.Master(False)
 
             ' CInt throws if FixedId is DBNull or not numeric. A missing match falls back to a
             ' property over an empty table, as for the outdoor unit.

@@ -42,7 +42,7 @@ Partial Public Class UnitPropertiesCreator
             Dim PhaseName As String = String.Empty
 
             ' 固定部分のMainUnitを含むレコードを取得
-            Dim indoorUnitItem = iu(False)
+            Dim indoorUnitItem = iu.Master(False)
 
             ' A missing record is replaced with one built on an empty DataSet list, so indoorUnit2
             ' is never Nothing after this block.

@@ -128,13 +128,13 @@ Public Class VentilatorProperty
             Me.Close()
         End If
         _root = root
-        _ts = aez.ActiveSystem
-        _unitSet = aez.UnitSetting
+        _ts = CurrentDocument.ActiveSystem
+        _unitSet = CurrentDocument.UnitSetting
         '系統区分をリストにしておく
         _sysDivList = New List(Of Integer)()
         ' Collects division keys of every tubing system that has one.
-        If aez IsNot Nothing Then
-            For Each sy As TubingSystem In aez.TubingSystems
+        If CurrentDocument IsNot Nothing Then
+            For Each sy As TubingSystem In CurrentDocument.TubingSystems
                 If sy.SystemDivision IsNot Nothing Then
                     _sysDivList.Add(sy.SystemDivision.Key)
                 End If
@@ -361,7 +361,7 @@ Public Class VentilatorProperty
         '選択ユニットの静音区分をキーにして 部屋の数だけ列を構築する
         ' 再構築の場合は一度クリア
         _roomList.Clear()
-        For Each rm As Room In aez.ActiveSystem.Rooms
+        For Each rm As Room In CurrentDocument.ActiveSystem.Rooms
             _roomComboBox.Items.Add(rm.RoomName)
             _roomList.Add(rm.RoomName, rm)
         Next
@@ -386,7 +386,7 @@ Public Class VentilatorProperty
                 Dim _isFind As Boolean = False
                 For Each unit As FixedVentilator In FixedDatas.Ventilators
                     If unit.HideFlag = False Then
-                        If unit.RegionKeys.Contains(aez.Properties.SecondRegion) Then
+                        If unit.RegionKeys.Contains(CurrentDocument.Properties.SecondRegion) Then
                             If unit.DivisionKey = item.Key Then
                                 _isFind = True
                                 Exit For
@@ -418,7 +418,7 @@ Public Class VentilatorProperty
                 'モデルリストの項目追加
                 For Each item As FixedVentilator In FixedDatas.Ventilators
                     If item.HideFlag = False Then
-                        If item.RegionKeys.Contains(aez.Properties.SecondRegion) Then
+                        If item.RegionKeys.Contains(CurrentDocument.Properties.SecondRegion) Then
                             If item.DivisionKey = _selectedType.Key Then
                                 _modelComboBox.Items.Add(item.ModelName)
                                 _modelList.Add(item.ModelName, item)
@@ -482,10 +482,10 @@ Public Class VentilatorProperty
         Dim _targetProduct As GlobalModule.ProductEnum = GlobalModule.ProductEnum.None
         Dim _targetSecondRegion As GlobalModule.SecondRegionKeys = GlobalModule.SecondRegionKeys.None
         Dim _targetCycle As CycleKeys = CycleKeys.none
-        If aez IsNot Nothing Then
-            _targetSecondRegion = aez.Properties.SecondRegion
-            If aez.ActiveSystem IsNot Nothing Then
-                _targetProduct = aez.ActiveSystem.Product
+        If CurrentDocument IsNot Nothing Then
+            _targetSecondRegion = CurrentDocument.Properties.SecondRegion
+            If CurrentDocument.ActiveSystem IsNot Nothing Then
+                _targetProduct = CurrentDocument.ActiveSystem.Product
             End If
         End If
 
@@ -583,10 +583,10 @@ Public Class VentilatorProperty
         Dim _targetProduct As GlobalModule.ProductEnum = GlobalModule.ProductEnum.None
         Dim _targetSecondRegion As GlobalModule.SecondRegionKeys = GlobalModule.SecondRegionKeys.None
         Dim _targetCycle As CycleKeys = CycleKeys.none
-        If aez IsNot Nothing Then
-            _targetSecondRegion = aez.Properties.SecondRegion
-            If aez.ActiveSystem IsNot Nothing Then
-                _targetProduct = aez.ActiveSystem.Product
+        If CurrentDocument IsNot Nothing Then
+            _targetSecondRegion = CurrentDocument.Properties.SecondRegion
+            If CurrentDocument.ActiveSystem IsNot Nothing Then
+                _targetProduct = CurrentDocument.ActiveSystem.Product
             End If
         End If
 
@@ -608,7 +608,7 @@ Public Class VentilatorProperty
                 If _followerRadio.Checked Then
 
                     Dim _groupName As String = _groupComboBox.Text
-                    Dim _indoors As List(Of IndoorUnit) = aez.IndoorUnitGroups.GetIndoorUnitList(_groupName, -1)
+                    Dim _indoors As List(Of IndoorUnit) = CurrentDocument.IndoorUnitGroups.GetIndoorUnitList(_groupName, -1)
                     For Each _unit As IndoorUnit In _indoors
                         If _unit.GroupControl = GroupControlStats.Header Then
                             If _unit.RemoteControllers.Count >= 1 Then
@@ -628,7 +628,7 @@ Public Class VentilatorProperty
                     Next
 
                     If _1stRemocon Is Nothing OrElse _2ndRemocon Is Nothing Then
-                        Dim _flexairs As List(Of IndoorUnit.FlexAirUnit) = aez.IndoorUnitGroups.GetFlexAirInnerUnits(_groupName, -1)
+                        Dim _flexairs As List(Of IndoorUnit.FlexAirUnit) = CurrentDocument.IndoorUnitGroups.GetFlexAirInnerUnits(_groupName, -1)
                         For Each _unit As IndoorUnit.FlexAirUnit In _flexairs
                             If _1stRemocon Is Nothing AndAlso _unit.GroupState = GroupControlStats.Header Then
                                 If _unit.Remocon1st IsNot Nothing Then
@@ -646,7 +646,7 @@ Public Class VentilatorProperty
                         Next
                     End If
                     If _1stRemocon Is Nothing OrElse _2ndRemocon Is Nothing Then
-                        Dim _vents As List(Of Ventilator) = aez.IndoorUnitGroups.GetVentilatorList(_groupName, -1)
+                        Dim _vents As List(Of Ventilator) = CurrentDocument.IndoorUnitGroups.GetVentilatorList(_groupName, -1)
                         For Each _vent As Ventilator In _vents
                             If _1stRemocon Is Nothing AndAlso _vent.GroupControl = GroupControlStats.Header Then
                                 If _vent.RemoteControllers.Count >= 1 Then
@@ -772,7 +772,7 @@ Public Class VentilatorProperty
         _imagePictureBox.Image = Nothing
         If _modelComboBox.SelectedItem IsNot Nothing Then
             If _modelComboBox.SelectedItem IsNot _itemNone Then
-                _imagePictureBox.Image = aez.ImageManager.GetImage(_modelList(CStr(_modelComboBox.SelectedItem)).ImageName)
+                _imagePictureBox.Image = CurrentDocument.ImageManager.GetImage(_modelList(CStr(_modelComboBox.SelectedItem)).ImageName)
             End If
         End If
     End Sub
@@ -815,11 +815,11 @@ Public Class VentilatorProperty
             Dim _product As GlobalModule.ProductEnum = GlobalModule.ProductEnum.None
             Dim _region As GlobalModule.SecondRegionKeys = GlobalModule.SecondRegionKeys.None
             Dim _sysDiv As Integer = 0
-            If aez IsNot Nothing Then
-                _region = aez.Properties.SecondRegion
-                If aez.ActiveSystem IsNot Nothing Then
-                    _product = aez.ActiveSystem.Product
-                    _sysDiv = aez.ActiveSystem.SystemDivisionKey
+            If CurrentDocument IsNot Nothing Then
+                _region = CurrentDocument.Properties.SecondRegion
+                If CurrentDocument.ActiveSystem IsNot Nothing Then
+                    _product = CurrentDocument.ActiveSystem.Product
+                    _sysDiv = CurrentDocument.ActiveSystem.SystemDivisionKey
                 End If
             End If
 
@@ -1080,15 +1080,15 @@ Public Class VentilatorProperty
 
             ''2台目の追加処理　グループユニットかもち、リモコンを持っている時
             '#6286 No1
-            If ((target.GroupControl = GroupControlStats.Header) OrElse (target.GroupControl = GroupControlStats.Follwer)) AndAlso aez.IndoorUnitGroups.ContaintsName(target.GroupName) Then
+            If ((target.GroupControl = GroupControlStats.Header) OrElse (target.GroupControl = GroupControlStats.Follwer)) AndAlso CurrentDocument.IndoorUnitGroups.ContaintsName(target.GroupName) Then
                 ' If nothing is stored, a header or follower takes the group's second remote from
                 ' whichever unit owns it. Indoor units are checked first, then ventilators. If
                 ' that unit is a follower, its remote is shown, the combo is locked and
                 ' _useGroupRm2nd is set. SaveData then does not copy it onto this unit.
-                Dim _oneUseRm2Unit As Object = aez.IndoorUnitGroups.GetHas2ndRemoteUnit(target.GroupName, ObjectTypeKeys.室内機, -1)
+                Dim _oneUseRm2Unit As Object = CurrentDocument.IndoorUnitGroups.GetHas2ndRemoteUnit(target.GroupName, ObjectTypeKeys.室内機, -1)
                 If _oneUseRm2Unit Is Nothing Then
                     '全熱交換機の処理追加 2018/10/11
-                    _oneUseRm2Unit = aez.IndoorUnitGroups.GetHas2ndRemoteUnit(target.GroupName, ObjectTypeKeys.全熱交換ユニット, -1)
+                    _oneUseRm2Unit = CurrentDocument.IndoorUnitGroups.GetHas2ndRemoteUnit(target.GroupName, ObjectTypeKeys.全熱交換ユニット, -1)
                 End If
 
                 If _oneUseRm2Unit IsNot Nothing Then
@@ -1204,12 +1204,12 @@ Public Class VentilatorProperty
                             End If
                             Dim lindoors As List(Of IndoorUnit) = Nothing
                             If (Not lunitCount = -1) Then
-                                lindoors = aez.IndoorUnitGroups.GetIndoorUnitList(target.GroupName, lunitCount)
+                                lindoors = CurrentDocument.IndoorUnitGroups.GetIndoorUnitList(target.GroupName, lunitCount)
                             End If
                             ' Both lists are fetched by the old name, because target.GroupName
                             ' still holds it until the assignment below. Reordering these lines
                             ' would fetch the new, empty group.
-                            Dim lvents As List(Of Ventilator) = aez.IndoorUnitGroups.GetVentilatorList(target.GroupName, -1)
+                            Dim lvents As List(Of Ventilator) = CurrentDocument.IndoorUnitGroups.GetVentilatorList(target.GroupName, -1)
 
                             ' 先にデータを更新する処理を行う必要あり
                             ' 複数台選択なので、このタイミングだと内部のデータは削除できない "_groupNameBack"
@@ -1239,7 +1239,7 @@ Public Class VentilatorProperty
                             Next
 
                             'グループ名の削除
-                            aez.IndoorUnitGroups.Remove(_groupNameBack)
+                            CurrentDocument.IndoorUnitGroups.Remove(_groupNameBack)
 
                         Else
                             ' The unit was not a header at open, so it joins or creates this
@@ -1281,10 +1281,10 @@ Public Class VentilatorProperty
         If _isGroupNameChange = True Then
 
             'HEADERのデータがlistで消されているのでBACKデータを使って処理
-            aez.IndoorUnitGroups.ResetGroupControl(_groupNameBack)
+            CurrentDocument.IndoorUnitGroups.ResetGroupControl(_groupNameBack)
 
             'IndoorUnitGroupsから、対象名のデータを室内機データに移し 各データのグループ設定を更新
-            Dim indoors As List(Of IndoorUnit) = aez.IndoorUnitGroups.GetIndoorUnitList(_groupNameBack, target.OwnerCollection.TubingSystem.Key)
+            Dim indoors As List(Of IndoorUnit) = CurrentDocument.IndoorUnitGroups.GetIndoorUnitList(_groupNameBack, target.OwnerCollection.TubingSystem.Key)
 
             'フォロワーを取り出しておく
             For Each idunit As IndoorUnit In target.OwnerCollection.TubingSystem.IndoorUnits
@@ -1326,7 +1326,7 @@ Public Class VentilatorProperty
             Next
 
             'グループ名の削除
-            aez.IndoorUnitGroups.Remove(_groupNameBack)
+            CurrentDocument.IndoorUnitGroups.Remove(_groupNameBack)
 
         End If
 
@@ -1398,12 +1398,12 @@ Public Class VentilatorProperty
                 '                   ▲同じグループ名のヘッダを選択している時は、チェックを行わない
                 '2015/07/17 #3470
                 ' 同じグループ名を持つボックスは削除
-                If aez.IndoorUnitGroups.ContaintsName(_groupComboBox.Text) Then
+                If CurrentDocument.IndoorUnitGroups.ContaintsName(_groupComboBox.Text) Then
                     ' Any existing header among the group's indoor units in this system, or among
                     ' its ventilators, rejects the name.
-                    Dim lindoors As List(Of IndoorUnit) = aez.IndoorUnitGroups.GetIndoorUnitList(_newGroupName, _ts.Key)
+                    Dim lindoors As List(Of IndoorUnit) = CurrentDocument.IndoorUnitGroups.GetIndoorUnitList(_newGroupName, _ts.Key)
                     '2017/5/12 #3708 Ventilator(全熱交換)を追加対応
-                    Dim lvents As List(Of Ventilator) = aez.IndoorUnitGroups.GetVentilatorList(_newGroupName, If(_groupNameBack = String.Empty, -1, _ts.Key))
+                    Dim lvents As List(Of Ventilator) = CurrentDocument.IndoorUnitGroups.GetVentilatorList(_newGroupName, If(_groupNameBack = String.Empty, -1, _ts.Key))
                     Dim _chkCounter As Integer = 0
                     For Each indoor As IndoorUnit In lindoors
                         If indoor.GroupControl = GlobalModule.GroupControlStats.Header Then
@@ -1426,7 +1426,7 @@ Public Class VentilatorProperty
                         ' A new name is registered only from the OK path, so the group-info button
                         ' never creates a group.
                         If isOkButton Then
-                            aez.IndoorUnitGroups.AddNewName(_newGroupName)
+                            CurrentDocument.IndoorUnitGroups.AddNewName(_newGroupName)
                         End If
                     Else
                         MsgBox(getString("D0020M0007"), vbExclamation, Me.Name)
@@ -1497,9 +1497,9 @@ Public Class VentilatorProperty
 
                 ' Followers may pick any group with a header unit, except the one this unit
                 ' headed. Groups headed by another object type are not listed.
-                For Each nm As String In (aez.IndoorUnitGroups.Dict.Keys)
+                For Each nm As String In (CurrentDocument.IndoorUnitGroups.Dict.Keys)
                     If nm <> _groupNameBack Then
-                        Dim unit As Object = aez.IndoorUnitGroups.GetHeaderUnit(nm, -1)
+                        Dim unit As Object = CurrentDocument.IndoorUnitGroups.GetHeaderUnit(nm, -1)
                         If unit IsNot Nothing Then
                             GetObjectType(unit)
                             Select Case GetObjectType(unit)
@@ -1609,7 +1609,7 @@ Public Class VentilatorProperty
             Dim _groupUseHeadRm2nd As Boolean = False
             Dim _groupTimer As String = ""
 
-            Dim _indoors As List(Of IndoorUnit) = aez.IndoorUnitGroups.GetIndoorUnitList(_createGroup, -1)
+            Dim _indoors As List(Of IndoorUnit) = CurrentDocument.IndoorUnitGroups.GetIndoorUnitList(_createGroup, -1)
             For Each _unit As IndoorUnit In _indoors
                 If _unit.GroupControl = GlobalModule.GroupControlStats.Header Then
                     If _unit.RemoteControllers.Count > 0 Then
@@ -1631,7 +1631,7 @@ Public Class VentilatorProperty
                 End If
             Next
             If String.IsNullOrEmpty(_groupHead1stRemocon) OrElse String.IsNullOrEmpty(_groupHead2ndRemocon) Then
-                Dim _flexairs As List(Of IndoorUnit.FlexAirUnit) = aez.IndoorUnitGroups.GetFlexAirInnerUnits(_createGroup, -1)
+                Dim _flexairs As List(Of IndoorUnit.FlexAirUnit) = CurrentDocument.IndoorUnitGroups.GetFlexAirInnerUnits(_createGroup, -1)
                 For Each _unit As IndoorUnit.FlexAirUnit In _flexairs
                     If String.IsNullOrEmpty(_groupHead1stRemocon) AndAlso _unit.GroupState = GroupControlStats.Header Then
                         If _unit.Remocon1st IsNot Nothing Then
@@ -1650,7 +1650,7 @@ Public Class VentilatorProperty
                 Next
             End If
             If String.IsNullOrEmpty(_groupHead1stRemocon) OrElse String.IsNullOrEmpty(_groupHead2ndRemocon) OrElse String.IsNullOrEmpty(_groupTimer) Then
-                Dim _vents As List(Of Ventilator) = aez.IndoorUnitGroups.GetVentilatorList(_createGroup, 0)
+                Dim _vents As List(Of Ventilator) = CurrentDocument.IndoorUnitGroups.GetVentilatorList(_createGroup, 0)
                 For Each _vent As Ventilator In _vents
                     Dim _unit As Ventilator = _vent     '2022/03/22
                     If String.IsNullOrEmpty(_groupHead1stRemocon) AndAlso _unit.GroupControl = GlobalModule.GroupControlStats.Header Then
@@ -2020,7 +2020,7 @@ Public Class VentilatorProperty
         Dim _groupHead2ndRemocon As String = ""
         Dim _groupUseRm2nd As Boolean = False
         Dim _groupUseHeadRm2nd As Boolean = False
-        Dim _indoors As List(Of IndoorUnit) = aez.IndoorUnitGroups.GetIndoorUnitList(_groupName, 0)
+        Dim _indoors As List(Of IndoorUnit) = CurrentDocument.IndoorUnitGroups.GetIndoorUnitList(_groupName, 0)
         For Each _unit As IndoorUnit In _indoors
             If Not (_ts Is Nothing) AndAlso Not (_unit.TubingSystem Is Nothing) Then
                 If _unit.GroupControl = GlobalModule.GroupControlStats.Header Then
@@ -2044,7 +2044,7 @@ Public Class VentilatorProperty
         ' Ventilators are searched for a header only when no indoor header has a first remote;
         ' otherwise only their followers count.
         If _groupHead1stRemocon = "" Then
-            Dim _vents As List(Of Ventilator) = aez.IndoorUnitGroups.GetVentilatorList(_groupName, 0)
+            Dim _vents As List(Of Ventilator) = CurrentDocument.IndoorUnitGroups.GetVentilatorList(_groupName, 0)
             For Each _unit As Ventilator In _vents
                 If _unit.GroupControl = GlobalModule.GroupControlStats.Header Then
                     If _unit.RemoteControllers.Count > 0 Then
@@ -2064,7 +2064,7 @@ Public Class VentilatorProperty
 
             Next
         Else
-            Dim _vents As List(Of Ventilator) = aez.IndoorUnitGroups.GetVentilatorList(_groupName, 0)
+            Dim _vents As List(Of Ventilator) = CurrentDocument.IndoorUnitGroups.GetVentilatorList(_groupName, 0)
             For Each _unit As Ventilator In _vents
                 If _unit.GroupControl = GlobalModule.GroupControlStats.Follwer Then
                     If _unit.RemoteControllers.Count > 0 Then
@@ -2106,7 +2106,7 @@ Public Class VentilatorProperty
         End If
 
         'ダイアログを開く
-        Dim infoForm As New FileProperty(_root, PropertyMode.Room, aez, Nothing, Nothing)
+        Dim infoForm As New FileProperty(_root, PropertyMode.Room, CurrentDocument, Nothing, Nothing)
         ' Opens the dialog on tab index 4.
         infoForm._propertyTab.SelectedIndex = 4
         infoForm.ShowDialog(Me)
@@ -2120,8 +2120,8 @@ Public Class VentilatorProperty
 
         ' With no room selected before, the rebuilt combo is left with no selection.
         If _brm <> -1 Then
-            If aez.ActiveSystem.Rooms.Contains(_brm) Then
-                _roomComboBox.SelectedItem = aez.ActiveSystem.Rooms(_brm).RoomName
+            If CurrentDocument.ActiveSystem.Rooms.Contains(_brm) Then
+                _roomComboBox.SelectedItem = CurrentDocument.ActiveSystem.Rooms(_brm).RoomName
             Else
                 _roomComboBox.SelectedItem = _itemNone
             End If
@@ -2181,21 +2181,21 @@ Public Class VentilatorProperty
                     ' all remotes. The one exception is staying header of the same group with a
                     ' first remote kept and the second cleared. _tarGetUnit.GroupName is still the
                     ' value before SaveData at this point.
-                    For Each idunit As IndoorUnit In aez.IndoorUnitGroups.GetIndoorUnitList(_changeHeadRm2ndGroupName, 0)
+                    For Each idunit As IndoorUnit In CurrentDocument.IndoorUnitGroups.GetIndoorUnitList(_changeHeadRm2ndGroupName, 0)
                         'データがグループである
                         If idunit.GroupControl = GlobalModule.GroupControlStats.Follwer Then
                             idunit.RemoteControllers.Clear()
                         End If
                     Next
 
-                    For Each iVoUnit As Ventilator In aez.IndoorUnitGroups.GetVentilatorList(_changeHeadRm2ndGroupName, 0)
+                    For Each iVoUnit As Ventilator In CurrentDocument.IndoorUnitGroups.GetVentilatorList(_changeHeadRm2ndGroupName, 0)
                         'データがグループである
                         If iVoUnit.GroupControl = GlobalModule.GroupControlStats.Follwer Then
                             iVoUnit.RemoteControllers.Clear()
                         End If
                     Next
 
-                    For Each iErvUnit As ERVKit In aez.IndoorUnitGroups.GetERVKitList(_changeHeadRm2ndGroupName, 0)
+                    For Each iErvUnit As ERVKit In CurrentDocument.IndoorUnitGroups.GetERVKitList(_changeHeadRm2ndGroupName, 0)
                         'データがグループである
                         If iErvUnit.GroupControl = GlobalModule.GroupControlStats.Follwer Then
                             iErvUnit.RemoteControllers.Clear()

@@ -27,18 +27,18 @@ Public Class actualCapacity_Dialog
         Me._resultGrid2.Cols(0).Width = 0
         Me._resultGrid2.Rows(0).Height = 0
 
-        ' aez must be set before an item is selected below. That selection loads the grid, and
-        ' dataLoad reads aez.UnitSetting.
-        Me.aez = document
+        ' CurrentDocument must be set before an item is selected below. That selection loads the grid, and
+        ' dataLoad reads CurrentDocument.UnitSetting.
+        Me.CurrentDocument = document
 
         ' Without a system passed in, the list holds only systems that have outdoor and indoor
         ' units, have actual capacity not cancelled and have a SystemDivision. The active system
         ' is kept in _ts even if it fails this filter.
         If ts Is Nothing Then
-            _ts = Me.aez.ActiveSystem
+            _ts = Me.CurrentDocument.ActiveSystem
 
-            For i As Integer = 0 To Me.aez.TubingSystems.Count - 1
-                Dim sel As TubingSystem = Me.aez.TubingSystems.ItemAt(i)
+            For i As Integer = 0 To Me.CurrentDocument.TubingSystems.Count - 1
+                Dim sel As TubingSystem = Me.CurrentDocument.TubingSystems.ItemAt(i)
 
                 If sel.OutdoorUnits.Count > 0 AndAlso sel.IndoorUnits.GetIndoorUnits.Count > 0 AndAlso _
                     Not sel.IsCancelActualCapacity AndAlso Not sel.SystemDivision Is Nothing Then
@@ -282,7 +282,7 @@ Public Class actualCapacity_Dialog
                 Dim modelName As String = String.Empty
                 ' The model name is read from the set unit through the anti-corrosion setting of
                 ' the typical outdoor unit.
-                modelName = OU(calc.TubingSystem.OutdoorUnits.Typical.AntiCorrosion)
+                modelName = OU.ModelName(calc.TubingSystem.OutdoorUnits.Typical.AntiCorrosion)
 
                 grid(row, 3) = "OU-1"
                 grid(row, 4) = modelName
@@ -315,13 +315,13 @@ Public Class actualCapacity_Dialog
                     grid(row + index, 7) = index.ToString
 
 
-                    grid(row + index, 8) = aez.UnitSetting.BaseUnitToUnitMaxDecText(PhysicalUnitType.Length, _
+                    grid(row + index, 8) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecText(PhysicalUnitType.Length, _
                                                                     calc.TubingSystem.GetOutdoorUnitConnectLength(ouItem, False))
 
-                    grid(row + index, 9) = aez.UnitSetting.BaseUnitToUnitMaxDecText(PhysicalUnitType.Length, _
+                    grid(row + index, 9) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecText(PhysicalUnitType.Length, _
                                                                     calc.TubingSystem.GetOutdoorUnitConnectLength(ouItem, True))
 
-                    grid(row + index, 11) = aez.UnitSetting.BaseUnitToUnitMaxDecText(PhysicalUnitType.Length, ouItem.Elevation)
+                    grid(row + index, 11) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecText(PhysicalUnitType.Length, ouItem.Elevation)
 
                     index += 1
                 Next
@@ -353,10 +353,10 @@ Public Class actualCapacity_Dialog
 
                 grid(row, 6) = "-"
                 grid(row, 7) = "-"
-                grid(row, 8) = aez.UnitSetting.BaseUnitToUnitMaxDecText(PhysicalUnitType.Length, _
+                grid(row, 8) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecText(PhysicalUnitType.Length, _
                                                                 calc.TubingSystem.Connection.GetOutdoorUnitFarthestLength(False))
 
-                grid(row, 9) = aez.UnitSetting.BaseUnitToUnitMaxDecText(PhysicalUnitType.Length, _
+                grid(row, 9) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecText(PhysicalUnitType.Length, _
                                                                 calc.TubingSystem.Connection.GetOutdoorUnitFarthestLength(True))
 
                 grid(row, 11) = ""
@@ -405,17 +405,17 @@ Public Class actualCapacity_Dialog
                 End If
 
                 grid(rowIndex, 7) = If(IsNumeric(de.Value.H_室外_室内_配管相当長), _
-                            aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, de.Value.H_室外_室内_配管相当長), "")
+                            CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, de.Value.H_室外_室内_配管相当長), "")
                 grid(rowIndex, 8) = If(IsNumeric(de.Value.J_室外_室内_落差考慮配管長), _
-                            aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, de.Value.J_室外_室内_落差考慮配管長), "")
+                            CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, de.Value.J_室外_室内_落差考慮配管長), "")
 
                 grid(rowIndex, 11) = If(IsNumeric(de.Value.I_室外上_室内下_落差), _
-                            aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, de.Value.I_室外上_室内下_落差), "")
+                            CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, de.Value.I_室外上_室内下_落差), "")
 
                 ' These sums include every indoor unit, cooling-only ones too, and feed the
                 ' Capacity Sum rows of the cooling and heating blocks.
-                sumIU_Cool += de.Value.iu(False).coolCapacity
-                sumIU_Heat += de.Value.iu(False)(calc.TubingSystem.UseHeatMax)
+                sumIU_Cool += de.Value.iu.Master(False).coolCapacity
+                sumIU_Heat += de.Value.iu.Master(False).HeatCapacity(calc.TubingSystem.UseHeatMax)
 
                 row += 1
             Next
@@ -436,8 +436,8 @@ Public Class actualCapacity_Dialog
                 For Each sel As Tube In calc.TubingSystem.Tubes
                     rowIndex = col + row
                     grid(rowIndex, 2) = "Tube-" & sel.Key.ToString
-                    grid(rowIndex, 3) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, sel.Length)
-                    grid(rowIndex, 4) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, sel.EquivalentLength)
+                    grid(rowIndex, 3) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, sel.Length)
+                    grid(rowIndex, 4) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, sel.EquivalentLength)
                     row += 1
                 Next
 
@@ -458,8 +458,8 @@ Public Class actualCapacity_Dialog
                 For Each sel As Tube In calc.TubingSystem.OuConnectTubes
                     rowIndex = col + row
                     grid(rowIndex, 2) = "OuTube-" & sel.Key.ToString
-                    grid(rowIndex, 3) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, sel.Length)
-                    grid(rowIndex, 4) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, sel.EquivalentLength)
+                    grid(rowIndex, 3) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, sel.Length)
+                    grid(rowIndex, 4) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, sel.EquivalentLength)
                     row += 1
                 Next
 
@@ -481,7 +481,7 @@ Public Class actualCapacity_Dialog
                     rowIndex = col + row
                     grid(rowIndex, 2) = "Branch" & sel.Key.ToString
                     grid(rowIndex, 4) = sel.ModelName
-                    grid(rowIndex, 6) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, calc.TubingSystem.Connection.GetObjectEquivalentLength(sel))
+                    grid(rowIndex, 6) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, calc.TubingSystem.Connection.GetObjectEquivalentLength(sel))
                     row += 1
                 Next
 
@@ -502,7 +502,7 @@ Public Class actualCapacity_Dialog
                     rowIndex = col + row
                     grid(rowIndex, 2) = "OuBranch" & sel.Key.ToString
                     grid(rowIndex, 4) = sel.ModelName
-                    grid(rowIndex, 6) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, calc.TubingSystem.Connection.GetObjectEquivalentLength(sel))
+                    grid(rowIndex, 6) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, calc.TubingSystem.Connection.GetObjectEquivalentLength(sel))
                     row += 1
                 Next
 
@@ -523,7 +523,7 @@ Public Class actualCapacity_Dialog
                     rowIndex = col + row
                     grid(rowIndex, 2) = "Header-" & sel.Key.ToString
                     grid(rowIndex, 4) = sel.ModelName
-                    grid(rowIndex, 5) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, calc.TubingSystem.Connection.GetObjectEquivalentLength(sel))
+                    grid(rowIndex, 5) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, calc.TubingSystem.Connection.GetObjectEquivalentLength(sel))
                     row += 1
                 Next
 
@@ -544,7 +544,7 @@ Public Class actualCapacity_Dialog
                     rowIndex = col + row
                     grid(rowIndex, 2) = "FSUnit-" & sel.Key.ToString
                     grid(rowIndex, 4) = sel.ModelName
-                    grid(rowIndex, 5) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, calc.TubingSystem.Connection.GetObjectEquivalentLength(sel))
+                    grid(rowIndex, 5) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, calc.TubingSystem.Connection.GetObjectEquivalentLength(sel))
                     row += 1
                 Next
 
@@ -569,10 +569,10 @@ Public Class actualCapacity_Dialog
 
                 grid(rowIndex, 2) = "IndoorUnit-" & row.ToString
                 Dim maxLen As Decimal = calc.TubingSystem.GetIndoorUnitFarthestRealLength(de.Value.iu)
-                grid(rowIndex, 3) = aez.UnitSetting.BaseUnitToUnitMaxDecText(PhysicalUnitType.Length, maxLen)
+                grid(rowIndex, 3) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecText(PhysicalUnitType.Length, maxLen)
 
                 grid(rowIndex, 4) = If(IsNumeric(de.Value.H_室外_室内_配管相当長), _
-                            aez.UnitSetting.BaseUnitToUnitMaxDecText(PhysicalUnitType.Length, de.Value.H_室外_室内_配管相当長), "")
+                            CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecText(PhysicalUnitType.Length, de.Value.H_室外_室内_配管相当長), "")
 
                 ' Route items fill columns from 6 rightwards. The loop stops at the last grid
                 ' column, so a longer route is cut off there.
@@ -638,7 +638,7 @@ Public Class actualCapacity_Dialog
                                     piping = calc.TubingSystem.Connection.GetObjectEquivalentLength(obj)
                                 End If
 
-                                grid(rowIndex + 1, colIndex) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, piping)
+                                grid(rowIndex + 1, colIndex) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, piping)
 
                                 colIndex += 1
                             End If
@@ -648,7 +648,7 @@ Public Class actualCapacity_Dialog
 
                     ElseIf Not calc.TubingSystem.MainTube Is Nothing Then
                         grid(rowIndex, 6) = "Tube-" & calc.TubingSystem.MainTube.Key.ToString
-                        grid(rowIndex + 1, 6) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, calc.TubingSystem.MainTube.EquivalentLength)
+                        grid(rowIndex + 1, 6) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, calc.TubingSystem.MainTube.EquivalentLength)
                     Else
                         grid(rowIndex, 6) = "Direct To OU"
                     End If
@@ -657,7 +657,7 @@ Public Class actualCapacity_Dialog
                     ' if there is one, otherwise a direct connection.
                     If Not calc.TubingSystem.MainTube Is Nothing Then
                         grid(rowIndex, 6) = "Tube-" & calc.TubingSystem.MainTube.Key.ToString
-                        grid(rowIndex + 1, 6) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, calc.TubingSystem.MainTube.EquivalentLength)
+                        grid(rowIndex + 1, 6) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, calc.TubingSystem.MainTube.EquivalentLength)
                     Else
                         grid(rowIndex, 6) = "Direct To OU"
                     End If
@@ -687,7 +687,7 @@ Public Class actualCapacity_Dialog
                 End If
             Next
 
-            grid(col, 4) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText _
+            grid(col, 4) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText _
                             (PhysicalUnitType.Length, Math.Abs(en - ex))
 
             col += 2
@@ -731,7 +731,7 @@ Public Class actualCapacity_Dialog
 
                 str = ""
                 ' A unit with no cooling capacity gets only a "-" marker inside its five rows.
-                If 0 < de.Value.iu(False).coolCapacity Then
+                If 0 < de.Value.iu.Master(False).coolCapacity Then
 
 
                     If _ts.SystemDivision.IsFreshAir Then
@@ -749,15 +749,15 @@ Public Class actualCapacity_Dialog
                     rowIndex += 1
 
                     grid(rowIndex, 2) = ""
-                    grid(rowIndex, 3) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Temperature, de.Value.E_室内温度)
+                    grid(rowIndex, 3) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Temperature, de.Value.E_室内温度)
                     grid(rowIndex, 4) = de.Value.室内温度FactorNoSoft.ToString("0.00000")
-                    grid(rowIndex, 5) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, de.Value.iu(False).coolCapacity)
-                    grid(rowIndex, 6) = de.Value.iu(False).capacityRank
+                    grid(rowIndex, 5) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, de.Value.iu.Master(False).coolCapacity)
+                    grid(rowIndex, 6) = de.Value.iu.Master(False).capacityRank
 
                     grid(rowIndex, 9) = de.Value.配管Factor.ToString("0.00000")
                     grid(rowIndex, 10) = de.Value.FanFactor.ToString("0.00000")
                     grid(rowIndex, 11) = de.Value.AltitudeFactor.ToString("0.00000")
-                    grid(rowIndex, 12) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, de.Value.iu.capabilityCooling)
+                    grid(rowIndex, 12) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, de.Value.iu.capabilityCooling)
 
                     rowIndex += 1
                 Else
@@ -772,7 +772,7 @@ Public Class actualCapacity_Dialog
             col += (calc.Result_Cool.Count * 5)
 
             grid(col, 4) = "Capacity Sum"
-            grid(col, 5) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, sumIU_Cool)
+            grid(col, 5) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, sumIU_Cool)
 
             If Not isCoolOnlyMode Then
 
@@ -815,7 +815,7 @@ Public Class actualCapacity_Dialog
 
                         grid(rowIndex, 2) = "Indoor Unit-" & row.ToString
 
-                        If Not de.Value.iu.IsCoolingOnly AndAlso Decimal.Zero < de.Value.iu(False)(calc.TubingSystem.UseHeatMax) Then
+                        If Not de.Value.iu.IsCoolingOnly AndAlso Decimal.Zero < de.Value.iu.Master(False).HeatCapacity(calc.TubingSystem.UseHeatMax) Then
 
 
                             str = ""
@@ -834,16 +834,16 @@ Public Class actualCapacity_Dialog
                             rowIndex += 1
 
                             grid(rowIndex, 2) = ""
-                            grid(rowIndex, 3) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Temperature, de.Value.E_室内温度)
+                            grid(rowIndex, 3) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Temperature, de.Value.E_室内温度)
                             grid(rowIndex, 4) = de.Value.室内温度FactorOrg.ToString("0.00000")
-                            grid(rowIndex, 5) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, de.Value.iu(False)(calc.TubingSystem.UseHeatMax))
-                            grid(rowIndex, 6) = de.Value.iu(False).capacityRank
+                            grid(rowIndex, 5) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, de.Value.iu.Master(False).HeatCapacity(calc.TubingSystem.UseHeatMax))
+                            grid(rowIndex, 6) = de.Value.iu.Master(False).capacityRank
 
                             grid(rowIndex, 9) = de.Value.配管Factor.ToString("0.00000")
                             grid(rowIndex, 10) = de.Value.FanFactor.ToString("0.00000")
                             grid(rowIndex, 11) = de.Value.AltitudeFactor.ToString("0.00000")
 
-                            grid(rowIndex, 12) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, de.Value.iu.capabilityHeating)
+                            grid(rowIndex, 12) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, de.Value.iu.capabilityHeating)
 
                             rowIndex += 1
                         Else
@@ -862,7 +862,7 @@ Public Class actualCapacity_Dialog
                 col += (calc.Result_Cool.Count * 5)
 
                 grid(col, 4) = "Capacity Sum"
-                grid(col, 5) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, sumIU_Heat)
+                grid(col, 5) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, sumIU_Heat)
 
             Else
                 col += 1
@@ -902,7 +902,7 @@ Public Class actualCapacity_Dialog
 
                 grid(rowIndex, 2) = "Indoor Unit-" & row.ToString
 
-                If 0 < de.Value.iu(False).coolCapacity Then
+                If 0 < de.Value.iu.Master(False).coolCapacity Then
                     grid(rowIndex, 4) = "formulaDZ[" & OU.FormulaDZ & "]"
                     str = ""
                     ' The DZ row is fed the equivalent length and the outdoor-above-indoor
@@ -945,10 +945,10 @@ Public Class actualCapacity_Dialog
                     End If
 
                     grid(rowIndex, 2) = ""
-                    grid(rowIndex, 3) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, de.Value.H_室外_室内_配管相当長)
-                    grid(rowIndex, 4) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, de.Value.I_室外上_室内下_落差)
+                    grid(rowIndex, 3) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, de.Value.H_室外_室内_配管相当長)
+                    grid(rowIndex, 4) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, de.Value.I_室外上_室内下_落差)
                     grid(rowIndex, 5) = de.Value.I_室外上_室内下_落差補正.ToString("0.00000")
-                    grid(rowIndex, 6) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, de.Value.J_室外_室内_落差考慮配管長)
+                    grid(rowIndex, 6) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, de.Value.J_室外_室内_落差考慮配管長)
 
                     grid(rowIndex, 7) = de.Value.配管FactorOrg.ToString("0.00000")
                 Else
@@ -983,7 +983,7 @@ Public Class actualCapacity_Dialog
 
                         grid(rowIndex, 2) = "Indoor Unit-" & row.ToString
 
-                        If Not de.Value.iu.IsCoolingOnly AndAlso Decimal.Zero < de.Value.iu(False)(calc.TubingSystem.UseHeatMax) Then
+                        If Not de.Value.iu.IsCoolingOnly AndAlso Decimal.Zero < de.Value.iu.Master(False).HeatCapacity(calc.TubingSystem.UseHeatMax) Then
 
 
                             grid(rowIndex, 4) = "formulaIZ[" & OU.FormulaIZ & "]"
@@ -1006,10 +1006,10 @@ Public Class actualCapacity_Dialog
                             rowIndex += 1
 
                             grid(rowIndex, 2) = ""
-                            grid(rowIndex, 3) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, de.Value.H_室外_室内_配管相当長)
-                            grid(rowIndex, 4) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, de.Value.I_室外上_室内下_落差)
+                            grid(rowIndex, 3) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, de.Value.H_室外_室内_配管相当長)
+                            grid(rowIndex, 4) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, de.Value.I_室外上_室内下_落差)
                             grid(rowIndex, 5) = de.Value.I_室外上_室内下_落差補正.ToString("0.00000")
-                            grid(rowIndex, 6) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, de.Value.J_室外_室内_落差考慮配管長)
+                            grid(rowIndex, 6) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, de.Value.J_室外_室内_落差考慮配管長)
                             grid(rowIndex, 7) = de.Value.配管FactorNoSoft.ToString("0.00000")
 
                             rowIndex += 1
@@ -1126,7 +1126,7 @@ Public Class actualCapacity_Dialog
                 col += 1
                 grid.Rows.Count += 1
 
-                grid(col, 3) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Temperature, calc.TubingSystem.InnerDesignCondition.WB.Cooling)
+                grid(col, 3) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Temperature, calc.TubingSystem.InnerDesignCondition.WB.Cooling)
                 grid(col, 4) = calc.ResultOU_Cool.SystemSensibleFactor
 
                 col += 2
@@ -1151,7 +1151,7 @@ Public Class actualCapacity_Dialog
             grid(col, 4) = "Factor"
             col += 1
 
-            grid(col, 3) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Temperature, calc.TubingSystem.OuterDesignCondition.DB.Cooling)
+            grid(col, 3) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Temperature, calc.TubingSystem.OuterDesignCondition.DB.Cooling)
             ' ODB_Factor goes in as the raw value, without the five-decimal format used by the
             ' other factors.
             grid(col, 4) = calc.ResultOU_Cool.ODB_Factor
@@ -1183,7 +1183,7 @@ Public Class actualCapacity_Dialog
                 grid(col, 4) = "Factor"
                 col += 1
 
-                grid(col, 3) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Temperature, calc.TubingSystem.OuterDesignCondition.WB.Heating)
+                grid(col, 3) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Temperature, calc.TubingSystem.OuterDesignCondition.WB.Heating)
                 ' The heating row shows ODB_FactorOrg, while the total correction table below
                 ' shows ODB_Factor.
                 grid(col, 4) = calc.ResultOU_Heat.ODB_FactorOrg
@@ -1214,9 +1214,9 @@ Public Class actualCapacity_Dialog
 
             ' Reads the _calc field, not the calc parameter. Both callers set _calc to
             ' _ts.Calculation and pass that same object as calc, so the two agree.
-            grid(col, 5) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, _calc.ResultOU_Cool.PipeLengthMax)
-            grid(col, 6) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, _calc.ResultOU_Cool.PipeH2)
-            grid(col, 7) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, _calc.ResultOU_Cool.PipeLengthCorrected)
+            grid(col, 5) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, _calc.ResultOU_Cool.PipeLengthMax)
+            grid(col, 6) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, _calc.ResultOU_Cool.PipeH2)
+            grid(col, 7) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, _calc.ResultOU_Cool.PipeLengthCorrected)
             col += 1
 
             grid(col, 4) = "DZ Formula"
@@ -1280,9 +1280,9 @@ Public Class actualCapacity_Dialog
                 grid(col, 7) = "Length(Height Completed)"
                 col += 1
 
-                grid(col, 5) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, _calc.ResultOU_Heat.PipeLengthMax)
-                grid(col, 6) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, _calc.ResultOU_Heat.PipeH2)
-                grid(col, 7) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, _calc.ResultOU_Heat.PipeLengthCorrected)
+                grid(col, 5) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, _calc.ResultOU_Heat.PipeLengthMax)
+                grid(col, 6) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, _calc.ResultOU_Heat.PipeH2)
+                grid(col, 7) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Length, _calc.ResultOU_Heat.PipeLengthCorrected)
 
                 col += 1
 
@@ -1339,7 +1339,7 @@ Public Class actualCapacity_Dialog
                 grid(col, 4) = "Factor"
                 col += 1
 
-                grid(col, 3) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Temperature, calc.TubingSystem.OuterDesignCondition.WB.Heating)
+                grid(col, 3) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Temperature, calc.TubingSystem.OuterDesignCondition.WB.Heating)
                 grid(col, 4) = calc.ResultOU_Heat.Defrost_Factor.ToString("0.00000")
                 col += 2
             End If
@@ -1396,12 +1396,12 @@ Public Class actualCapacity_Dialog
                 Dim res As CalculationActualCapacity.calcIUResult = calc.Result_Cool(iu.Key.ToString)
                 Dim resHeat As CalculationActualCapacity.calcIUResult = calc.Result_Heat(iu.Key.ToString)
 
-                sumIUStd_Cool += iu(False).coolCapacity
-                sumIUCorr_COOL += (iu(False).coolCapacity * res.室内温度Factor * res.配管Factor * res.FanFactor)
+                sumIUStd_Cool += iu.Master(False).coolCapacity
+                sumIUCorr_COOL += (iu.Master(False).coolCapacity * res.室内温度Factor * res.配管Factor * res.FanFactor)
 
                 If Not iu.IsCoolingOnly Then
-                    sumIUStd_Heat += iu(False)(calc.TubingSystem.UseHeatMax)
-                    sumIUCorr_Heat += (iu(False)(calc.TubingSystem.UseHeatMax) * resHeat.室内温度Factor * resHeat.配管Factor * resHeat.FanFactor)
+                    sumIUStd_Heat += iu.Master(False).HeatCapacity(calc.TubingSystem.UseHeatMax)
+                    sumIUCorr_Heat += (iu.Master(False).HeatCapacity(calc.TubingSystem.UseHeatMax) * resHeat.室内温度Factor * resHeat.配管Factor * resHeat.FanFactor)
                 End If
 
 
@@ -1410,23 +1410,23 @@ Public Class actualCapacity_Dialog
             ' Standard outdoor capacity comes from the set unit when present, otherwise from the
             ' master of the typical outdoor unit.
             If calc.TubingSystem.SetOutdoorUnit IsNot Nothing Then
-                grid(col, 3) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, calc.TubingSystem.SetOutdoorUnit.coolCapacity)
+                grid(col, 3) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, calc.TubingSystem.SetOutdoorUnit.coolCapacity)
                 If Not isCoolOnlyMode Then
-                    grid(col, 5) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, calc.TubingSystem.SetOutdoorUnit.heatCapacity(calc.TubingSystem.UseHeatMax))
+                    grid(col, 5) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, calc.TubingSystem.SetOutdoorUnit.heatCapacity(calc.TubingSystem.UseHeatMax))
                 End If
             Else
-                grid(col, 3) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, calc.TubingSystem.OutdoorUnits.Typical().Master.coolCapacity)
+                grid(col, 3) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, calc.TubingSystem.OutdoorUnits.Typical().Master.coolCapacity)
                 If Not isCoolOnlyMode Then
-                    grid(col, 5) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, calc.TubingSystem.OutdoorUnits.Typical().Master.heatCapacity(calc.TubingSystem.UseHeatMax))
+                    grid(col, 5) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, calc.TubingSystem.OutdoorUnits.Typical().Master.heatCapacity(calc.TubingSystem.UseHeatMax))
                 End If
             End If
-            grid(col, 4) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, sumIUStd_Cool)
-            grid(col, 6) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, sumIUStd_Heat)
+            grid(col, 4) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, sumIUStd_Cool)
+            grid(col, 6) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, sumIUStd_Heat)
 
-            grid(col, 7) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, calc.ResultOU_Cool.Corrected)
-            grid(col, 8) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, calc.ResultOU_Cool.CorrectedIUSum)
-            grid(col, 9) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, calc.ResultOU_Heat.Corrected)
-            grid(col, 10) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, calc.ResultOU_Heat.CorrectedIUSum)
+            grid(col, 7) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, calc.ResultOU_Cool.Corrected)
+            grid(col, 8) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, calc.ResultOU_Cool.CorrectedIUSum)
+            grid(col, 9) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, calc.ResultOU_Heat.Corrected)
+            grid(col, 10) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, calc.ResultOU_Heat.CorrectedIUSum)
 
             col += 1
 
@@ -1461,12 +1461,12 @@ Public Class actualCapacity_Dialog
             ix += 1
 
             grid(ix, 3) = "Std Diversity"
-            grid(ix, 4) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, calc.ResultOU_Cool.Corrected)
+            grid(ix, 4) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, calc.ResultOU_Cool.Corrected)
 
             If calc.TubingSystem.IsUseMaximumBuildingDiversity Then
-                grid(ix, 5) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, sumIUCorr_COOL)
+                grid(ix, 5) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, sumIUCorr_COOL)
             Else
-                grid(ix, 5) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, sumIUStd_Cool)
+                grid(ix, 5) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, sumIUStd_Cool)
             End If
 
             If calc.TubingSystem.IsUseMaximumBuildingDiversity Then
@@ -1545,11 +1545,11 @@ Public Class actualCapacity_Dialog
                 grid(ix, 6) = "Bld. Diversity"
                 ix += 1
 
-                grid(ix, 4) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, calc.ResultOU_Heat.Corrected)
+                grid(ix, 4) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, calc.ResultOU_Heat.Corrected)
                 If calc.TubingSystem.IsUseMaximumBuildingDiversity Then
-                    grid(ix, 5) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, sumIUCorr_Heat)
+                    grid(ix, 5) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, sumIUCorr_Heat)
                 Else
-                    grid(ix, 5) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, sumIUStd_Heat)
+                    grid(ix, 5) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, sumIUStd_Heat)
                 End If
                 If calc.TubingSystem.IsUseMaximumBuildingDiversity Then
                     grid(ix, 6) = Me._ts.MaximumBuildingDiversity.ToString("0.00000")
@@ -1617,13 +1617,13 @@ Public Class actualCapacity_Dialog
 
             grid(col, 2) = "Cooling"
             ' OU is the set unit or the first unit's master, as chosen at the top of this method.
-            grid(col, 3) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, OU.CoolCapacity)
+            grid(col, 3) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, OU.CoolCapacity)
             grid(col, 4) = calc.ResultOU_Cool.IT_Factor.ToString("0.00000")
             grid(col, 5) = calc.ResultOU_Cool.ODB_Factor.ToString("0.00000")
             grid(col, 6) = calc.ResultOU_Cool.Pipe_Factor.ToString("0.00000")
             grid(col, 7) = calc.ResultOU_Cool.DiversityDashFactor.ToString("0.00000")
             grid(col, 9) = calc.ResultOU_Cool.Altitude_Factor.ToString("0.00000")
-            grid(col, 12) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, calc.ResultOU_Cool.Corrected)
+            grid(col, 12) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, calc.ResultOU_Cool.Corrected)
             col += 1
 
             If Not isCoolOnlyMode Then
@@ -1640,7 +1640,7 @@ Public Class actualCapacity_Dialog
                 col += 1
 
                 grid(col, 2) = "Heating"
-                grid(col, 3) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, OU.heatCapacity(calc.TubingSystem.UseHeatMax))
+                grid(col, 3) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, OU.heatCapacity(calc.TubingSystem.UseHeatMax))
                 grid(col, 4) = calc.ResultOU_Heat.IT_Factor.ToString("0.00000")
                 grid(col, 5) = calc.ResultOU_Heat.ODB_Factor.ToString("0.00000")
                 grid(col, 6) = calc.ResultOU_Heat.Pipe_Factor.ToString("0.00000")
@@ -1649,7 +1649,7 @@ Public Class actualCapacity_Dialog
                 grid(col, 8) = calc.ResultOU_Heat.Defrost_Factor.ToString("0.00000")
 
                 grid(col, 9) = calc.ResultOU_Heat.Altitude_Factor.ToString("0.00000")
-                grid(col, 12) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, calc.ResultOU_Heat.Corrected)
+                grid(col, 12) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, calc.ResultOU_Heat.Corrected)
                 col += 2
 
             Else
@@ -1689,9 +1689,9 @@ Public Class actualCapacity_Dialog
                 rowIndex = col + row - 1
 
                 grid(rowIndex, 2) = "IndoorUnit-" & row.ToString
-                grid(rowIndex, 3) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, de.Value.iu(False).SenesibleCapacity)
-                grid(rowIndex, 4) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Temperature, de.Value.iu.Temperature.DB.Cooling)
-                grid(rowIndex, 5) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Temperature, de.Value.iu.Temperature.WB.Cooling)
+                grid(rowIndex, 3) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, de.Value.iu.Master(False).SenesibleCapacity)
+                grid(rowIndex, 4) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Temperature, de.Value.iu.Temperature.DB.Cooling)
+                grid(rowIndex, 5) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Temperature, de.Value.iu.Temperature.WB.Cooling)
                 grid(rowIndex, 6) = de.Value.SHC.ToString("0.00000")
                 grid(rowIndex, 7) = de.Value.SHF.ToString("0.00000")
 
@@ -1699,7 +1699,7 @@ Public Class actualCapacity_Dialog
                 ' 5.0 kW, fan 1.0, altitude 0.98 and SHF 0.75: 5.0 / 1.0 / 0.98 * 0.75 ≈ 3.827 kW.
                 ' A zero FanFactor or AltitudeFactor raises DivideByZeroException.
                 Dim seups As Decimal = de.Value.iu.capabilityCooling / de.Value.FanFactor / de.Value.AltitudeFactor * de.Value.SHF
-                grid(rowIndex, 8) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, seups)
+                grid(rowIndex, 8) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, seups)
                 ' The proportion applies only without building diversity. With building diversity,
                 ' or with zero capability, the proportion shown is 1 and the share is the
                 ' corrected sensible value itself.
@@ -1710,15 +1710,15 @@ Public Class actualCapacity_Dialog
                     Dim iud As Decimal = Decimal.Round((de.Value.iu.CorrectedCooling / de.Value.iu.CapabilityCooling))
 
                     grid(rowIndex, 9) = iud.ToString("0.00000")
-                    grid(rowIndex, 10) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, de.Value.iu.CorrectedSensible * iud)
+                    grid(rowIndex, 10) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, de.Value.iu.CorrectedSensible * iud)
                 Else
                     grid(rowIndex, 9) = "1.00000"
-                    grid(rowIndex, 10) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, de.Value.iu.CorrectedSensible)
+                    grid(rowIndex, 10) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, de.Value.iu.CorrectedSensible)
                 End If
 
                 ' FinalValue always shows CorrectedSensible, whichever branch ran above.
-                grid(rowIndex, 11) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, de.Value.iu.CorrectedSensible)
-                grid(rowIndex, 12) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, de.Value.iu.RequiredSensible)
+                grid(rowIndex, 11) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, de.Value.iu.CorrectedSensible)
+                grid(rowIndex, 12) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, de.Value.iu.RequiredSensible)
 
                 row += 1
                 rowIndex += 1
@@ -1755,17 +1755,17 @@ Public Class actualCapacity_Dialog
                 rowIndex = col + row - 1
 
                 grid(rowIndex, 2) = "IndoorUnit-" & row.ToString
-                grid(rowIndex, 3) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, de.Value.iu(False).coolCapacity)
-                grid(rowIndex, 4) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, de.Value.iu.CapabilityCooling)
+                grid(rowIndex, 3) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, de.Value.iu.Master(False).coolCapacity)
+                grid(rowIndex, 4) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, de.Value.iu.CapabilityCooling)
                 ' Proportional share is standard capacity times the final SLC. For example 5.6 kW
                 ' * 0.9 gives 5.04 kW.
-                grid(rowIndex, 5) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, de.Value.iu(False).coolCapacity * calc.ResultOU_Cool.FinalSLC)
-                grid(rowIndex, 6) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, de.Value.iu.CorrectedCooling)
-                grid(rowIndex, 8) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, de.Value.iu.RequiredCooling)
+                grid(rowIndex, 5) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, de.Value.iu.Master(False).coolCapacity * calc.ResultOU_Cool.FinalSLC)
+                grid(rowIndex, 6) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, de.Value.iu.CorrectedCooling)
+                grid(rowIndex, 8) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, de.Value.iu.RequiredCooling)
 
                 ' totalSHC_C and totalSHC_H sum corrected cooling and heating capacity, not
                 ' sensible capacity. These are the totals shown in the header label at the end.
-                totalCapa_C += de.Value.iu(False).coolCapacity
+                totalCapa_C += de.Value.iu.Master(False).coolCapacity
                 totalSHC_C += de.Value.iu.CorrectedCooling
                 row += 1
                 rowIndex += 1
@@ -1775,8 +1775,8 @@ Public Class actualCapacity_Dialog
             col += ((row - 1))
 
             grid(col, 2) = "Sum"
-            grid(col, 3) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, totalCapa_C)
-            grid(col, 6) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, totalSHC_C)
+            grid(col, 3) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, totalCapa_C)
+            grid(col, 6) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, totalSHC_C)
 
             If Not isCoolOnlyMode Then
                 col += 2
@@ -1803,13 +1803,13 @@ Public Class actualCapacity_Dialog
                         rowIndex = col + row - 1
 
                         grid(rowIndex, 2) = "IndoorUnit-" & row.ToString
-                        grid(rowIndex, 3) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, de.Value.iu(False)(calc.TubingSystem.UseHeatMax))
-                        grid(rowIndex, 4) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, de.Value.iu.CapabilityHeating)
-                        grid(rowIndex, 5) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, de.Value.iu(False)(calc.TubingSystem.UseHeatMax) * calc.ResultOU_Heat.FinalSLC)
-                        grid(rowIndex, 6) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, de.Value.iu.CorrectedHeating)
-                        grid(rowIndex, 8) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, de.Value.iu.RequiredHeating)
+                        grid(rowIndex, 3) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, de.Value.iu.Master(False).HeatCapacity(calc.TubingSystem.UseHeatMax))
+                        grid(rowIndex, 4) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, de.Value.iu.CapabilityHeating)
+                        grid(rowIndex, 5) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, de.Value.iu.Master(False).HeatCapacity(calc.TubingSystem.UseHeatMax) * calc.ResultOU_Heat.FinalSLC)
+                        grid(rowIndex, 6) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, de.Value.iu.CorrectedHeating)
+                        grid(rowIndex, 8) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, de.Value.iu.RequiredHeating)
 
-                        totalCapa_H += de.Value.iu(False)(calc.TubingSystem.UseHeatMax)
+                        totalCapa_H += de.Value.iu.Master(False).HeatCapacity(calc.TubingSystem.UseHeatMax)
                         totalSHC_H += de.Value.iu.CorrectedHeating
                         row += 1
                         rowIndex += 1
@@ -1820,8 +1820,8 @@ Public Class actualCapacity_Dialog
                 col += ((row - 1))
 
                 grid(col, 2) = "Sum"
-                grid(col, 3) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, totalCapa_H)
-                grid(col, 6) = aez.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, totalSHC_H)
+                grid(col, 3) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, totalCapa_H)
+                grid(col, 6) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, totalSHC_H)
             End If
 
             ' Columns are sized to content only on screen; the Excel grid keeps its own widths for
@@ -1845,11 +1845,11 @@ Public Class actualCapacity_Dialog
             _facilityNameDataLabel.Text = _ts.Text
             ' Shows corrected cooling / corrected heating totals. In cool-only mode the heating
             ' total is never accumulated and shows as 0.
-            _indoorUnitCapacityDataLabel.Text = aez.UnitSetting.BaseUnitToUnitMaxDecText _
+            _indoorUnitCapacityDataLabel.Text = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecText _
                             (PhysicalUnitType.Capacity, totalSHC_C) & " / " & _
-                            aez.UnitSetting.BaseUnitToUnitMaxDecText _
+                            CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecText _
                             (PhysicalUnitType.Capacity, totalSHC_H) & " " & _
-                            aez.UnitSetting.GetUnitText(PhysicalUnitType.Capacity, False)
+                            CurrentDocument.UnitSetting.GetUnitText(PhysicalUnitType.Capacity, False)
 
         End If
     End Sub

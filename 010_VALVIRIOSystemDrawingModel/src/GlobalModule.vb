@@ -1,0 +1,2560 @@
+Imports Belnedex.DrawingObjects
+
+''' <summary>
+''' The model's shared keys and helpers: the enums the documents, master data and dialogs
+''' share, the drawing settings, and small helpers used across the model and the program.
+''' </summary>
+Public Module GlobalModule
+
+#Region "Constants"
+    ''' <summary>Side of one drawing block; the canvas is a grid of these blocks.</summary>
+    Private Const BlockSize As Double = 200
+
+    ''' <summary>Marks a master-data decimal that was left unset.</summary>
+    Public Const UNFIXED_DECIMAL_VALUE As Decimal = Decimal.MinValue
+#End Region
+
+#Region "Classes"
+    ''' <summary>Drawing colours and settings shared by every page. AppConfig reads and writes them.</summary>
+    Public Class SpgDrawingConfig
+        Public Shared PaperColor As Color = Color.White
+        Public Shared MarginColor As Color = Color.Gray
+        Public Shared GridColor As Color = Color.Silver
+        Public Shared GridLightColor As Color = Color.Gainsboro
+        Public Shared PageCenterColor As Color = Color.LightSkyBlue
+        Public Shared SystemBorderColor As Color = Color.Blue
+        Public Shared DialogFormColor As Color = SystemColors.Control
+        Public Shared InitTopViewBackColor As Color = Color.White
+        Public Shared InitTopViewLineColor As Color = Color.Black
+        Public Shared RefrigerantTube_2way As Color = Color.Blue
+        Public Shared RefrigerantTube_3way As Color = Color.Red
+        Public Shared InitRefrigerantTube_2way As Color = Color.Blue
+        Public Shared ControlWire As Color = Color.Green
+        Public Shared ControlWire_U3U4 As Color = Color.Green
+        Public Shared ControlWire_U5U6 As Color = Color.DarkGreen
+        Public Shared ControlWire_RS485 As Color = Color.Olive
+        Public Shared ControlWire_シリアル As Color = Color.Teal
+        Public Shared ControlWire_CentralControl_TccLink As Color = Color.DarkCyan
+        Public Shared ControlWire_CentralControl_ScheduleTimerWiring As Color = Color.DarkOliveGreen
+        Public Shared ControlWire_CentralControl_RS485 As Color = Color.Olive
+        Public Shared ControlWire_CentralControl_Ethernet As Color = Color.SeaGreen
+        Public Shared GroupingWire As Color = Color.Magenta
+        Public Shared PowerSupplyWire_Single As Color = Color.Orange
+        Public Shared PowerSupplyWire_Multiple As Color = Color.DarkOrange
+        Public Shared PowerSupplyWire_OutIn As Color = Color.Brown
+        Public Shared PowerSupplyWire_IndoorUnits As Color = Color.Chocolate
+        Public Shared TubeError_LengthZero As Color = Color.Red
+        Public Shared TubeError_LoopConnect1 As Color = Color.Red
+        Public Shared TubeError_LoopConnect2 As Color = Color.OrangeRed
+        Public Shared IuCoolErrorColor As Color = Color.Red
+        Public Shared IuHeatErrorColor As Color = Color.Red
+        Public Shared IuSensErrorColor As Color = Color.Red
+        Public Shared InformationFontName As String = "Arial"
+        Public Shared PrintItemBlockCount As Integer = 1
+    End Class
+
+    ''' <summary>Report font and the labels of the special system tabs.</summary>
+    Public Class SpgConstants
+        Public Const ReportFont As String = "Arial"
+        Public Const TabCentralControl As String = "Central Controls"
+        Public Const TabHeatExchange As String = "Ventilators"
+        Public Const TabIsometric As String = "3D View"
+    End Class
+
+    ''' <summary>A rectangle in page coordinates; Y grows upwards, so Top is above Bottom.</summary>
+    Public Class SdoRectangle
+        Public Left As Double
+        Public Top As Double
+        Public Right As Double
+        Public Bottom As Double
+
+        Public ReadOnly Property Height As Double
+            Get
+                Return Top - Bottom
+            End Get
+        End Property
+
+        Public Sub New(left As Double, top As Double, right As Double, bottom As Double)
+            Me.Left = left
+            Me.Top = top
+            Me.Right = right
+            Me.Bottom = bottom
+        End Sub
+    End Class
+
+    ''' <summary>Tag of a print-item shape; ItemType tells what the shape stands for.</summary>
+    Public Class ShapeTagItem
+        Public Property ItemType As ObjectTypeKeys
+    End Class
+
+    ''' <summary>Tag of an accessory icon drawn beside an indoor or outdoor unit.</summary>
+    Public Class IuAccIcon
+        Public Property Type As IuAccType
+        Public Property OwnerIU As IndoorUnit
+        Public Property OwnerOU As OutdoorUnit
+    End Class
+
+    ''' <summary>Tag of an accessory icon drawn beside a leak detector interface.</summary>
+    Public Class LdIFAccIcon
+        Public Property Type As LdIFAccType
+        Public Property OwnerLdIF As LeakDetectorIF
+    End Class
+
+    ''' <summary>Tag of an accessory icon drawn beside a flow selector or shut-off valve.</summary>
+    Public Class FsSvAccIcon
+        Public Property Type As FsSvAccType
+        Public Property OwnerIU As IndoorUnit
+        Public Property OwnerFS As FlowSelector
+        Public Property OwnerSV As ShutoffValve
+    End Class
+
+    ''' <summary>Tag of a flow selector / shut-off valve icon.</summary>
+    Public Class FsSvIconAttribute
+        Public Property IsSingle As Boolean
+    End Class
+
+    ''' <summary>Tag of the address label shared by several flow selectors / shut-off valves.</summary>
+    Public Class MultiFsSvAddressAttribute
+    End Class
+
+    ''' <summary>Additional refrigerant of one large PAC outdoor unit.</summary>
+    Public Class LargePAC_SplitRefInfo
+        Public Property OuModelName As String = String.Empty
+        Public Property OuInithiaiCharge As Decimal
+        Public Property AddCharge As Decimal
+    End Class
+
+    ''' <summary>Tag of an error marker on the page.</summary>
+    Public Class ERROR_INFORMATION
+        Public Enum ERROR_TYPE
+            None = 0
+            LoadInfomation
+        End Enum
+
+        Public Sub New(errorType As ERROR_TYPE)
+            Me.ErrorType = errorType
+        End Sub
+
+        Public Property ErrorType As ERROR_TYPE
+        Public Property LS_RequiredCooling As Boolean
+        Public Property LS_Sensible As Boolean
+        Public Property LS_HeatingLoads As Boolean
+    End Class
+#End Region
+
+#Region "Region"
+    ''' <summary>The region this build is made for; like AppConfig.FirstRegiron it is Europe.</summary>
+    Public Function GetBuildRegionKey() As FirstRegionKeys
+        Return FirstRegionKeys.Europe
+    End Function
+
+    ''' <summary>DX kits can be chosen only in the Japanese build.</summary>
+    Public Function SelectableDxRegion() As Boolean
+        Return GetBuildRegionKey() = FirstRegionKeys.Japanese
+    End Function
+
+    ''' <summary>Refrigerant saving is offered in the Japanese build.</summary>
+    Public Function IsRefrigerantSavingRegion() As Boolean
+        Return GetBuildRegionKey() = FirstRegionKeys.Japanese
+    End Function
+
+    ''' <summary>Capacities may be chosen in kW everywhere but in the Japanese build.</summary>
+    Public Function kWSelectSupport() As Boolean
+        Return GetBuildRegionKey() <> FirstRegionKeys.Japanese
+    End Function
+
+    ''' <summary>SEER/SCOP applies in Europe and Africa, and in the Middle East in pro mode.</summary>
+    Public Function IsSeerRegion(isProMode As Boolean) As Boolean
+        Select Case GetBuildRegionKey()
+            Case FirstRegionKeys.Europe, FirstRegionKeys.Africa
+                Return True
+            Case FirstRegionKeys.MiddleEast
+                Return isProMode
+        End Select
+        Return False
+    End Function
+
+    Public Function IsJapanLanguage() As Boolean
+        Return MultiLanguageUtility.ResourceUtility.GetInstance().GetLanguageResource() = MultiLanguageUtility.ResourceUtility.LanguageResources.Japanese
+    End Function
+
+    ''' <summary>Pipe size down for U-type systems.</summary>
+    Public Function AllowPipeSizeDown_Utype(division As FixedSystemDivision) As Boolean
+        Return division IsNot Nothing AndAlso division.IsUtypeSystem
+    End Function
+
+    ''' <summary>Pipe size down for R32 systems of the Japanese build.</summary>
+    Public Function AllowPipeSizeDown_R32JP(division As FixedSystemDivision) As Boolean
+        Return division IsNot Nothing AndAlso division.RefrigerantType = RefrigerantTypeKeys.R32 AndAlso GetBuildRegionKey() = FirstRegionKeys.Japanese
+    End Function
+#End Region
+
+#Region "Objects and shapes"
+    ''' <summary>The type of a shape's tag; None for anything that is not a system object.</summary>
+    Public Function GetObjectType(obj As Object) As ObjectTypeKeys
+        If TypeOf obj Is ISystemObject Then Return CType(obj, ISystemObject).ObjectType
+        If TypeOf obj Is ShapeTagItem Then Return ObjectTypeKeys.TagItem
+        Return ObjectTypeKeys.None
+    End Function
+
+    ''' <summary>The block that holds the point. Example: (350, 420) lies in Left 200, Bottom 400, Right 400, Top 600.</summary>
+    Public Function GetBlockRect(pt As SdoPoint) As SdoRectangle
+        Dim left As Double = Math.Floor(pt.X / BlockSize) * BlockSize
+        Dim bottom As Double = Math.Floor(pt.Y / BlockSize) * BlockSize
+        Return New SdoRectangle(left, bottom + BlockSize, left + BlockSize, bottom)
+    End Function
+
+    ''' <summary>The centre of the block that holds the point. Example: (350, 420) gives (300, 500).</summary>
+    Public Function GetBlockCenter(pt As SdoPoint) As SdoPoint
+        Dim rect As SdoRectangle = GetBlockRect(pt)
+        Return New SdoPoint(rect.Left + BlockSize / 2, rect.Bottom + BlockSize / 2)
+    End Function
+
+    ''' <summary>Which way a line leaves basePoint towards nextPoint; the longer axis decides.</summary>
+    Public Function GetLineDirection(pin As SdoPoint, basePoint As SdoPoint, nextPoint As SdoPoint) As TubeDirectionKeys
+        Dim dx As Double = nextPoint.X - basePoint.X
+        Dim dy As Double = nextPoint.Y - basePoint.Y
+        If Math.Abs(dx) >= Math.Abs(dy) Then
+            Return If(dx < 0, TubeDirectionKeys.Left, TubeDirectionKeys.Right)
+        End If
+        Return If(dy > 0, TubeDirectionKeys.Top, TubeDirectionKeys.Bottom)
+    End Function
+
+    ''' <summary>Removes the shape when it is still on the page; True when it was removed.</summary>
+    Public Function SafelyRemoveShape(shapes As SdoShapeCollection, shape As SdoShape) As Boolean
+        If shape Is Nothing OrElse Not shapes.Contains(shape) Then Return False
+        shapes.Remove(shape, True)
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Label of a control line for the age of the units on it. Example: U3U4_Uh gives "U3,U4" when new,
+    ''' "Uh(U3,U4)" when mixed and "Uh" when old.
+    ''' </summary>
+    Public Function CtrlLineName(line As LineType, age As AgeNumber) As String
+        Dim newName As String
+        Dim oldName As String
+        Select Case line
+            Case LineType.U1U2_Uv
+                newName = "U1,U2"
+                oldName = "Uv"
+            Case LineType.U3U4_Uh
+                newName = "U3,U4"
+                oldName = "Uh"
+            Case Else
+                newName = "U5,U6"
+                oldName = "Uc"
+        End Select
+        Select Case age
+            Case AgeNumber.TypeNew
+                Return newName
+            Case AgeNumber.Mixed0and1
+                Return String.Format("{0}({1})", oldName, newName)
+        End Select
+        Return oldName
+    End Function
+
+    Public Function GetInstanceCC(ts As TubingSystem) As CentralControl
+        Return CentralControl.GetInstance(ts)
+    End Function
+#End Region
+
+#Region "Controls"
+    ''' <summary>Removes the tab at the index when there is one.</summary>
+    Public Sub SafelyRemoveTab(tabPages As TabControl.TabPageCollection, index As Integer)
+        If index >= 0 AndAlso index < tabPages.Count Then tabPages.RemoveAt(index)
+    End Sub
+
+    Public Sub BeginControlUpdate(ctrl As Control)
+        IndoorUnitProperty.SuspendRedraw(ctrl)
+    End Sub
+
+    Public Sub EndControlUpdate(ctrl As Control)
+        IndoorUnitProperty.ResumeRedraw(ctrl)
+    End Sub
+
+    ''' <summary>Enables or disables the control and its children; a colour given becomes their back colour.</summary>
+    Public Sub SetCtrlEnabled(ctrl As Control, enabled As Boolean, Optional backColor As Color = Nothing)
+        ctrl.Enabled = enabled
+        For Each child As Control In ctrl.Controls
+            child.Enabled = enabled
+            If Not backColor.IsEmpty Then child.BackColor = backColor
+        Next
+    End Sub
+
+    ''' <summary>Cut texts that do not fit with an ellipsis.</summary>
+    Public Sub SetC1FlexGridEllipsisCharacter(grid As C1.Win.C1FlexGrid.C1FlexGrid)
+        grid.Styles.Normal.Trimming = StringTrimming.EllipsisCharacter
+    End Sub
+#End Region
+
+#Region "Data"
+    Public Function ReadDBInteger(dr As IDataRecord, colName As String) As Integer
+        If IsDBNull(dr(colName)) Then Return 0
+        Return CInt(dr(colName))
+    End Function
+
+    Public Function ReadDBDecimal(dr As IDataRecord, colName As String) As Decimal
+        If IsDBNull(dr(colName)) Then Return 0D
+        Return CDec(dr(colName))
+    End Function
+
+    Public Function ReadDBDouble(dr As IDataRecord, colName As String) As Double
+        If IsDBNull(dr(colName)) Then Return 0.0
+        Return CDbl(dr(colName))
+    End Function
+#End Region
+
+#Region "Enums"
+    Public Enum PhysicalUnitType
+        None = 0
+        Temperature
+        Capacity
+        Length
+        Diameter
+        Weight
+        AirFlow
+        Pressure
+        absolute_temperature
+        kW
+        Dimension
+        KiloWatt
+        c
+        Dencity
+        Power
+        Temp
+        RuleOfThumb
+        Currency
+        m
+        m3_min
+        RefrigerantAmount
+        MassOrWeight
+        SmallLength
+        AirVolumePerTime
+        m2kW
+        kPa
+        mm
+        Refrigerant_Capacity
+        Distance
+        CapacityIndoorSide
+        kg
+        PhysicalLength
+        Heat
+        AirVolume
+        Volume
+        TsrRateKw
+        CapKw
+        Density
+        UnitOfPipeDiameter
+        UnitOfPipeLength
+        StaticPressure
+        LengthSmall
+        LengthUnit
+        RefrigerantDensity
+        Celsius
+        Temperature_Fahrenheit
+    End Enum
+
+    Public Enum ReservedLayerKeys
+        None = 0
+        Accessories
+        Unit
+        RefrigerantTubing
+        Tube
+        TubeLine
+        ControlWiringDecoration
+        LocalUnit
+        OtherLocalUnit
+        FieldUnit
+        Grid
+        ControlWiring
+        FreeEffect
+        PowerSupplyWiringDecoration
+        GroupControlWire
+        CircuitBreaker
+        OutdoorUnit
+        PowerSupplyWiring
+        Branch
+        RefrigerantInformation
+        TubingLength
+        SystemBorder
+        JointsInforMation
+        LeadLine
+        Icon
+        PipingAccessories
+        Information
+        FreeText_ControlWiring
+        TubeAccessories
+        UnitComment
+        圧力損失計算基準
+        電源配線ID16
+        Piping
+        PipingText
+        IndoorUnit
+        IndoorUnitText
+        OutdoorUnitText
+        BranchText
+        ControlWire
+        ControlConnector
+        CentralControl
+        PowerSupplyWire
+        WiringText
+        ControlWireU3U4
+        ControlWireCoreU3U4
+        HeaderJoint
+        TubingSize
+        Elevation
+        Debug
+        Controllers
+        BackGroundImage
+        IndoorUnitSymbol
+        Background
+        DrawingNormal
+        ReservedLayer04
+        WidthDimension
+        Caption
+        FreeText_RefrigerantTubing
+        FreeText_PowerSupplyWiring
+        ThumbnailBack
+        Original_Image
+        AutoConnectionsRefrigerant
+        FrameData
+        Layer0
+        Legend
+        ZK_LEGEND
+        D_DEVICE_LEGEND
+        ZKD_LEGEND
+        ControlWireU1U2
+        ReservedLayer108
+        ReservedLayer02
+        ReservedLayer03
+        OptionBox
+        配管露出
+        FreeText
+        BlackBox
+        IndoorUnitCommentDetails
+        Tubing
+        Wiring
+        PowerSupply
+        MeasurementLayer
+        IndoorUnits
+        OthersSymbol
+        FixedOutdoorunit
+        FixedIndoorunit
+        ReservedLayer10
+        ReservedLayer01
+        ReservedLayer102
+        ReservedLayer270
+        ReservedLayer05
+        Polygon
+        CentralControls
+        Hatch
+        indoorUnitComment
+        IndoorUnitAddress
+        FreeLine
+        TubingSystemName
+        UserInterface
+        Equipment
+        Indoor_LeakDetectorIF
+        WiredLine
+        PullBox
+        操作配線
+        電源配線
+        備考
+        情報シンボル内蔵記号
+        文消しの四角
+        Riser
+    End Enum
+
+    Public Enum FirstRegionKeys
+        None = -1
+        Europe = 1
+        MiddleEast
+        NorthAmerica
+        [Global]
+        China
+        Japanese
+        India
+        Africa
+        Africa_French
+        Chekoslovakia
+        Australia_Europe
+        Singapore
+        Other
+        SouthAfricaA
+        Oceania
+        Norway
+        Unknow
+        Sweden
+        Finland
+        Middle_East_Asia
+        Oversea
+        UsAc
+        Russia
+        Turkey
+        IA_METRIC
+        Asia
+        ASEAN
+        Japan = Japanese
+        Mideast = MiddleEast
+    End Enum
+
+    Public Enum PhysicalUnit
+        None = 0
+        feet
+        Celsius
+        FahrenHeit
+        metre
+        kg
+        kW
+        inch
+        kBTU_h
+        lbs
+        mm
+        m3_h
+        cfm
+        kcal_h
+        Ton
+        Pa
+        In_WG
+        m3_min
+        l_sec
+        cfh
+        DBT_RH
+        DBT_WBT
+        WBT_RH
+        Temperature
+        PowerConsumption
+        AirFlowRateHour
+        Meter
+    End Enum
+
+    Public Enum ReportNo
+        InstrumentationDiagram
+        No_25
+        Rpt26
+        Rpt27
+        Rpt29
+        Rpt38
+        LeedReport
+        InstrumentDiagram
+        No_38
+        Rpt04
+        Rpt05
+        Rpt06
+        Rpt07
+        Rpt08
+        RptSPC01
+        Rpt09
+        Rpt10
+        Rpt11
+        Rpt12
+        Rpt14
+        Rpt16
+        Rpt17
+        Rpt19
+        Rpt20
+        Rpt21
+        Rpt22
+        Rpt25
+        Rpt28
+        Rpt32
+        Rpt33
+        Rpt34
+        Rpt35
+        Rpt36
+        Rpt37
+        Rpt39
+        Rpt40
+        Submittal
+        SalesAssist
+        CertificateReport
+        FlexAirStand
+        PartLoadTable
+        SystemOverview
+        No_33
+        No_1
+        Rpt01
+        Rpt02
+        Rpt03
+        Rpt15
+        Rpt41
+        Lighting
+        InstDiagSDO
+        RefrigerantPipingSchematicDiagram
+        OutdoorIndoorProfile
+        No16
+        ParameterHiddenSheet
+        ProjectSummary
+        DecisionTree
+        CoolingReport
+        HeatingReport
+        CoefficientDerateReport
+        EnergyConsumptionReport
+        OtherSystemAirCOEDS
+        TCEDReportCoolingMaximum
+        TCEDReportHeatingRegionalMaximum
+        TCEDReport
+        RSTable
+        DXDrawing
+        SystemTCGDrawing
+        SystemDetailDrawing
+        OtherSystemAirAreaAndFlowRate
+        OtherSystemAirDuct
+        OtherSystemAirSummary
+        IndoorReport
+        OutdoorReport
+        OutdoorIndoorTable
+        OutdoorIndoorSiteRepresentative
+        CircuitSchematicChart
+        TypicalSchematicChart
+        RefrigerantPipeSizing
+        SelectionPipeSize
+        OtherSystemSchematicChart
+        ReportOutput_Prm31
+        ReportOutput_Prm32
+        ReportOutput_Prm33
+        InstallationDiagram
+        SOV_FSEnginring
+        SOV_THSSCharge
+        SOV_THSSOtherCharge
+        OLD_SXD
+        SXDV2_PSEL
+        SOV_SalesOther
+        SOV_SDLD
+        SOV_ES
+        SCG_ES
+        PLD
+        CHK_Outdoor
+        SMMS
+        RAC
+        PEL
+        SEL
+        SD
+        SCSW
+        SPC
+        SO
+        SWD
+        PAWD
+        PWD
+        PWRWD
+        OPX_IPX
+        CadPiping
+        CadWiring
+        CadSystem
+        OptionMultiSheet
+        IndoorOutdoorProfile
+        Cover
+        Notes
+        Index
+        EquipmentList
+        OutdoorUnitList
+        UnitSpecification
+        SystemDiagram
+        OtherSystemList
+        BranchPipeList
+        PipingDiagram
+        PipeSizeList
+        WiringDiagram
+        DXKit
+        EquipmentSchedule
+        RefrigerantAmount
+        NoiseCalculation
+        ESPCalculation
+        Accessories
+        ControlList
+        FloorPlan
+        PerspectiveView
+        IsometricView
+        CapacityCalculation
+        EnergyConsumption
+        SeasonalPowerConsumption
+        CalculationSheet
+        MaterialList
+        PipeMaterialList
+        WiringMaterialList
+        OtherSystemMaterialList
+        MultiSystem
+        RegionalCertificate
+        No_4
+        No_5
+        No_7
+        No_8
+        No_23
+        No_9
+        No_12
+        No_11
+        No_37
+        No_14
+        No_15
+        No_32
+        No_34
+        No_41
+        Rpt24
+        Rpt30
+        Rpt31
+        ParamDataSheet
+    End Enum
+
+    Public Enum UnitPriceObjectKeys
+        None = 0
+        InnerOption
+        iu_opt
+        FixedRemoteController
+        RemoteController
+        iu_rcd
+        FixedIndoorUnit_Option
+        OutdoorUnit
+        LCDetail_JP
+        LargePACDetail
+        Piping
+        tube
+        Piping_Diameters
+        Ventilator
+        FixedBranch
+        Branch
+        bc
+        Indoorunit
+        DXKit_Details
+        ERVKits
+        LargePAC_ModelName
+        Indoorunit_Options
+        Outdoorunit_Options
+        CentralControllers
+        RemoteControllers
+        Branches
+        HeaderBranches
+        FlowSelectors
+        PMVKits
+        ShutoffValves
+        LeakDetectorIF
+        FixedOutdoorUnit_Option
+        LargePAC
+        ou
+        noneCustom
+        FixedDXKit_Detail
+        FixedHeaderBranch
+        FixedFlowSelector
+        OutdoorOption
+        SubCooling
+        YJoint
+        InnerFlowSelector
+        ou_opt1
+        dc
+        iu
+        hj
+        mfs
+        UnableToGetObjectType
+        FixedLCDetail_JP
+        FixedLargePACDetail
+        FixedOutdoorUnit
+        FixedIndoorUnit
+        FixedVentilator
+        FixedERVKit
+        FixedLeakDetectorIF
+        FixedPMVKit
+        FixedShutoffValve
+        FixedCentralController
+        ERV
+        PMV
+        Valve
+        ou_largePac
+        vent
+        ervkit
+        sv
+        cc
+        IndoorUnitOption
+        LCUnitJP
+    End Enum
+
+    Public Enum GroupControlStats
+        None = 0
+        Header
+        Follwer
+        Individual
+        Group
+        Independent
+        Subordinate
+        grp_Y
+        MasterOfGroup
+        GroupControl
+        Controlled
+        ServiceMode
+        MasterUnit
+        GroupsTotalHeatEx
+        親機
+        子機
+        Undefined
+        Start
+        FollowedDevice
+        ControlDevice
+        ONOFFANDFAN
+        FAN
+        SingleMode
+        Disconnect
+        ControlTarget
+        SingleOrMaster
+        Grouping
+        AllUnits
+        Leader
+        grFree
+        Normal
+        Follower = Follwer
+    End Enum
+
+    Public Enum SystemTypeKeys
+        None = 0
+        SHRM_e
+        SHRM_Advance_3pipe
+        SHRM_Advance_2pipe
+        SHRM_u
+        SMMS_e
+        SMMS_u_Classic_SystemCategory
+        SMMS_u_SystemCategory
+        SMMS_i
+        XCT_HeatPump
+        Side_blow_VRF
+        MiNi_SMMS_R32_2series
+        SMMS_i_Flex
+        XCT_HeatRecovery
+        SMMS_Infinity_SystemCategory
+        XCT_CoolingOnly
+        XCT_Mini2FAN_3ph
+        MiNi_SMMS_e_08_10HP
+        MiNi_SMMS
+        SM_MiniR32_1fan
+        FlexAir_2Series_SideBlow
+        MiNi_SMMS_R32
+        SMMS_i_Renewal
+        SMMS_u2series_Renewal
+        SMMS_u2series_Renewal_HiCOP
+        SHRMe
+        SMMS_e_SaveRefrigerant
+        SMMS_u_HiCOP_SystemCategory
+        SMMS_u2series
+        SMMS_u2series_HiCOP
+        MiNi_SMMS_e
+        SMMSi_1
+        XCT_Mini1FAN
+        SMMS_7
+        SMMS_u
+        FlexAir_SideBlow
+        TCC
+        SMMS_u_HiCOP
+        TCEU
+        Simultaneous_series_AllFreshAir
+        Simultaneous_series_OuterAir
+        Aero
+        Aero_Multi
+        MiNi_SMMS_7
+        LargePAC
+        SuperMultiMini_1fan
+        SMMS_u_SystemCategory_Manager
+        SMMS_u_HiCOP_SystemCategory_Manager
+        SMMS_u2series_Renewal_Manager
+        XCT_Mini2FAN
+        SMMS_u_HiCOP_SE
+        SMMS_u_FlexAir_u10of20
+        SMMS_u_FlexAir_u10series
+        SMMS_u_FlexAir_u10series_HiCOP
+        MiniSplit_u
+        MiniMultiSplit_u
+        SMMSi_2
+        AERV
+        AHU_A1
+        AHU_A2
+        AHU_HWS
+        AHU_RZ
+        AHU_SA
+        AHU_SW
+        HeaderHRHC
+        LCP_Cassette_LCP_Ducted
+        LCP_Cassette_LCP_Ducted_2WAY_MIDDLE
+        FlexAir
+        JPMini
+        JPMini_2Series_SideBlow
+        SuperMultiMini
+        SHRM_5_Model
+        SHRM_8_Model
+        SHRM_e_DX
+        SMMS_u_L2_Center
+        SMMS_u_L2_Trunk
+        SMMS_u_R77_Center
+        SMMS_u_R77_Center_Eu
+        SMMS_u_SE_Basic
+        SMMSu
+        SMMSe
+        SMMS_i_FlexAir_u10of20
+        SMMS_i_FlexAir_u10series_HiCOP
+        SMMS_u_R410A
+        SM_u_Flex_HiEff
+        SM_u_Flex_HiEff_S
+        SM_u_Flex_ColdRegion
+        SHRM_e_SaveRefrigerant
+        SHRM_Advance
+        SMMS_u_NA
+        MiniR32OU小容量_MINI
+        MiniR32OU大容量_MINI
+        CITY_MULTI_SHRMe
+        AIR_NET_S_1_e
+        AIR_NET_S_FAN_e
+        SMMS_P
+        SMMS_S
+        DC_Inverter
+        AC_Inverter
+        DC_Inverter_Plus
+        AC_Inverter_Plus
+        AC_i_Flex
+        City_Multi
+        Mini_SMMS_R32_BCU
+        Mini_SMMS_R32_CH_BOX_VAM
+        Fresh_SHRM_Advance
+        U_Fresh_SMMSInfinity
+        U_Fresh_SMMS_u
+        MiNi_SMMS_Standard
+        MiNi_SMMS_Flexi
+        U_SMMS_u
+        Fresh_SMMS_u
+        Cassette_4way
+    End Enum
+
+    Public Enum DxInnerMark
+        None = 0
+        Connect_Kit1
+        TCC4_LiqBranchUpToLiqBranchDown
+        BranchToBranch1
+        Connect_Kit2
+        TCC4_LiqConnect_Kit1
+        TCC4_LiqConnect_Kit2
+        TCC4_LiqConnect_Kit3
+        TCTC5_Br1_to_Br2_Liq
+        TCTC6_Br1_to_Br2_Liq
+        TCC2_LiqConnect_Kit1
+        TCC2_LiqConnect_Kit2
+        TCC3_LiqConnect_Kit1
+        TCC3_LiqConnect_Kit2
+        TCTC5_Br2_to_Dx5_Liq
+        TCTC6_Br3_to_Dx6_Liq
+        TCTC5_Br1_to_Br3_Liq
+        TCTC5_Br2_to_Br4_Liq
+        TCTC6_Br1_to_Br4_Liq
+        TCTC6_Br2_to_Br3_Liq
+        TCTC6_Br2_to_Br5_Liq
+        Connect_Kit3
+        V4TCTC_Br1_to_Br2_liq
+        TCTC5_Br3_to_Dx1_Liq
+        TCTC5_Br3_to_Dx2_Liq
+        TCTC5_Br4_to_Dx3_Liq
+        TCTC5_Br4_to_Dx4_Liq
+        TCTC6_Br4_to_Dx1_Liq
+        TCTC6_Br4_to_Dx2_Liq
+        TCTC6_Br5_to_Dx3_Liq
+        TCTC6_Br5_to_Dx4_Liq
+        TCTC6_Br3_to_Dx5_Liq
+        BranchToFS1
+        BranchToBranch2
+        TCTC5_Br1_to_Br2_Gas
+        Connect_Kit4
+        V4TCTC_Br2_to_Br3_liq
+        TCTC6_Br1_to_Br2_Gas
+        BranchToFS2
+        BranchToBranch3
+        TCC4_GasBranchUpToAhu1
+        TCC4_GasBranchDownToAhu3
+        TCTC5_Br1_to_Br3_Gas
+        TCTC5_Br2_to_Br4_Gas
+        TCTC6_Br2_to_Br3_Gas
+        TCTC6_Br1_to_Br4_Gas
+        TCTC6_Br2_to_Br5_Gas
+        suction1
+        Connect_Kit5
+        BranchToFS3
+        TCC2_AhuToBranch
+        TCC4_GasBranchDownToAhu2
+        TCC3_BranchToAhu1
+        TCC3_BranchToAhu2
+        TCC4_GasBranchUpToBranchDown
+        V4TCTC_Br3_to_Dx4
+        BranchToFS4
+        BranchToBranch4
+        TCC1_AhuToKit
+        TCC4_GasConnect_Kit1
+        TCC4_GasConnect_Kit2
+        TCC4_GasConnect_Kit3
+        TCTC5_Br3_to_AHU1_Gas
+        TCTC6_Br4_to_AHU1_Gas
+        V4TCTC_Br1_to_AHU1
+        TCTC5_Dx1_to_AHU1_Liq
+        TCTC6_Dx1_to_AHU1_Liq
+        TCTC5_Dx5_to_AHU5_Liq
+        TCTC6_Dx6_to_AHU6_Liq
+        Connect_Kit6
+        BranchToFS5
+        V4TCTC_Br1_to_Br2_gas
+        V4TCTC_Br2_to_Br3_gas
+        TCC2_GasConnect_Kit1
+        TCC2_GasConnect_Kit2
+        TCC3_GasConnect_Kit1
+        TCC3_GasConnect_Kit2
+        TCTC5_Br3_to_AHU2_Gas
+        TCTC6_Br4_to_AHU2_Gas
+        TCTC5_Br4_to_AHU3_Gas
+        TCTC6_Br5_to_AHU3_Gas
+        TCTC5_Br4_to_AHU4_Gas
+        TCTC6_Br5_to_AHU4_Gas
+        TCTC5_Br2_to_AHU5_Gas
+        TCTC6_Br3_to_AHU5_Gas
+        TCTC6_Br3_to_AHU6_Gas
+        V4TCTC_Br1_to_Dx1
+        TCTC5_Dx2_to_AHU2_Liq
+        TCTC6_Dx2_to_AHU2_Liq
+        TCTC5_Dx3_to_AHU3_Liq
+        TCTC6_Dx3_to_AHU3_Liq
+        TCTC5_Dx4_to_AHU4_Liq
+        TCTC6_Dx4_to_AHU4_Liq
+        TCTC6_Dx5_to_AHU5_Liq
+        discharge1
+        BranchToFS6
+        BranchToBranchBD
+        TCTC4_Br1_to_Br2
+        TCTC4_Br1_to_Br3
+        TCTC4_Br2_to_Dx1_Liq
+        TCTC4_Br2_to_Dx2_Liq
+        TCTC4_Br3_to_Dx3_Liq
+        TCTC4_Br3_to_Dx4_Liq
+        V4TCTC_Br2_to_Dx2
+        V4TCTC_Br3_to_DX3
+        SubcoolHE
+        SlideAdjust
+        ConnectExtB4
+        connection1
+        Pt1_AhuToKit
+        Pt2_AhuToBranch
+        Pt2_GasToKit1
+        Pt2_GasToKit2
+        Pt2_LiqToKit1
+        Pt2_LiqToKit2
+        Pt3_BranchToAhu1
+        Pt3_BranchToAhu2
+        Pt3_GasToKit1
+        Pt3_GasToKit2
+        Pt3_LiqToKit1
+        Pt3_LiqToKit2
+        Pt4_GasBranchUpToAhu1
+        Pt4_GasBranchUpToBranchDown
+        Pt4_GasBranchDownToAhu2
+        Pt4_GasBranchDownToAhu3
+        Pt4_LiqBranchUpToLiqBranchDown
+        Pt4_GasToKit1
+        Pt4_GasToKit2
+        Pt4_GasToKit3
+        Pt4_LiqToKit1
+        Pt4_LiqToKit2
+        Pt4_LiqToKit3
+        V4TCTC_Br_to_AHU1
+        V4TCTC_Br_to_AHU2
+        V4TCTC_Br_to_AHU3
+        V4TCTC_Br_to_AHU4
+        V4TCTC_Br_to_Dx1
+        V4TCTC_Br_to_Dx2
+        V4TCTC_Br_to_Dx3
+        V4TCTC_Br_to_Dx4
+        V4TCTC_AHU_to_Dx1
+        V4TCTC_AHU_to_Dx2
+        V4TCTC_AHU_to_Dx3
+        V4TCTC_AHU_to_Dx4
+        TCTC6_Br_to_AHU1
+        TCTC6_Br_to_AHU2
+        TCTC6_Br_to_AHU3
+        TCTC6_Br_to_AHU4
+        TCTC6_Br_to_AHU5
+        TCTC6_Br_to_Br_gas1
+        TCTC6_Br_to_Br_gas2
+        TCTC6_Br_to_Br_gas3
+        TCTC6_Br_to_Dx1
+        TCTC6_Br_to_Dx2
+        TCTC6_Br_to_Dx3
+        TCTC6_Br_to_Dx4
+        TCTC6_Br_to_Dx5
+        TCTC6_Br_to_Br_liq1
+        TCTC6_Br_to_Br_liq2
+        TCTC6_Br_to_Br_liq3
+        TCTC6_Dx_to_AHU1
+        TCTC6_Dx_to_AHU2
+        TCTC6_Dx_to_AHU3
+        TCTC6_Dx_to_AHU4
+        TCTC6_Dx_to_AHU5
+        TCTC6_Bl_Br_to_AHU1
+        TCTC6_Bl_Br_to_AHU2
+        TCTC6_Bl_Br_to_AHU3
+        TCTC6_Bl_Br_to_AHU4
+        TCTC6_Bl_Br_to_AHU5
+        TCTC6_Bl_Br_to_AHU6
+        TCTC6_Bl_Br_to_Br_gas1
+        TCTC6_Bl_Br_to_Br_gas2
+        TCTC6_Bl_Br_to_Br_gas3
+        TCTC6_Bl_Br_to_Br_gas4
+        TCTC6_Bl_Br_to_Dx1
+        TCTC6_Bl_Br_to_Dx2
+        TCTC6_Bl_Br_to_Dx3
+        TCTC6_Bl_Br_to_Dx4
+        TCTC6_Bl_Br_to_Dx5
+        TCTC6_Bl_Br_to_Dx6
+        TCTC6_Bl_Br_to_Br_liq1
+        TCTC6_Bl_Br_to_Br_liq2
+        TCTC6_Bl_Br_to_Br_liq3
+        TCTC6_Bl_Br_to_Br_liq4
+        TCTC6_Bl_Dx_to_AHU1
+        TCTC6_Bl_Dx_to_AHU2
+        TCTC6_Bl_Dx_to_AHU3
+        TCTC6_Bl_Dx_to_AHU4
+        TCTC6_Bl_Dx_to_AHU5
+        TCTC6_Bl_Dx_to_AHU6
+        NonDefineMark
+        DX1_TC_EU
+        DX2_TC_EU
+        DX3_TC_EU
+        DX4_TC_EU
+        DX5_TC_EU
+        DX6_TC_EU
+        DX1_TCTC_EU
+        DX2_TCTC_EU
+        DX3_TCTC_EU
+        DX4_TCTC_EU
+        DX5_TCTC_EU
+        DX6_TCTC_EU
+        TC_EU_DX1_TC_EU_4Pipe
+        TC_EU_DX2_TC_EU_4Pipe
+        TC_EU_DX3_TC_EU_4Pipe
+        TC_EU_DX4_TC_EU_4Pipe
+        V4TCTC_Br2_to_AHU2
+        V4TCTC_Br3_to_AHU3
+        V4TCTC_Br3_to_AHU4
+        V4TCTC_AHU4_to_Dx1
+        V4TCTC_AHU3_to_Dx2
+        V4TCTC_AHU2_to_Dx3
+        V4TCTC_AHU1_to_Dx4
+        V4TCTC_Br1_to_AHU2_gas
+        TCC4_LiqBranchUp_AhuToBranchDown
+        TCC4_LiqBranchDown_ToAhu2
+        TCC4_LiqBranchDown_ToAhu3
+        TCTC5_Br4_to_Dx5_Liq
+        Line_Seal
+        V4TCTC_Dx4_to_AHU4_Liq
+        TCTC4_Br2_to_AHU1_Gas
+        TCTC4_Dx1_to_AHU1_Liq
+        TCTC4_Br2_to_AHU2_Gas
+        TCTC4_Dx2_to_AHU2_Liq
+        TCTC4_Br3_to_AHU3_Gas
+        TCTC4_Dx3_to_AHU3_Liq
+        TCTC4_Br3_to_AHU4_Gas
+        TCTC4_Dx4_to_AHU4_Liq
+        TCC2_DxToBranch1
+        TCC2_DxToBranch3
+        TCC2_DxToBranch2
+        TCC2_DxToBranch4
+        TCC3_inToBranchGas
+        TCC3_DxGasToBranchGas1
+        TCC3_DxLiqToBranchLiq1
+        TCC3_DxGasToBranchGas2
+        TCC3_DxLiqToBranchLiq2
+    End Enum
+
+    Public Enum InputModeTypes
+        None = 0
+        冷媒配管
+        操作配線
+        電源配線
+        ControlWire
+        Pipe
+        Refrigerant
+        ControlWiring
+        PowerSupplyWiring
+        FloorEdit
+        Piping
+        Wiring
+        InputWiring
+        Tube
+        冷媒配管_斜め
+        [Select]
+        PowerWiring
+        InputPowerWiring
+        CentralPipe
+        PowerDrawing
+        LayerEdit
+        instUnit
+        SingleDrawing_Easy
+        SingleDrawing_Normal
+        PowerWire
+        Component
+        IMS
+        Drawing
+        CoolingPipe
+        PowerSupplyLine
+        Normal
+        Move
+        LargePacRiser
+        CCM
+        Airflow
+        InitMode
+        PowerSupplyWire
+        Symbol
+        wire
+        RemoteUnit
+        Line
+        LightSensor
+        ObjectPipeConnection
+        Magic
+        WiringType
+        LargePacBranch
+        BlockEdit
+        EditIndoorOutdoor
+        EditIndoorPipeing
+        InsertDuctSystem
+        InsertPipingSystem
+        InputTubing
+        Pipings
+        PipingsSlant
+        Wires
+        PowerWires
+        TextBox
+        LinkLine
+        DecorationLine
+        冷媒配管_操作配線
+    End Enum
+
+    Public Enum FanSpeeds
+        None = 0
+        Medium = 1
+        MediumPlus = 2
+        MediumHigh = 3
+        LowPlus = 4
+        Low = 5
+        High = 6
+        MEDIUM1
+        MEDIUM2
+        MEDIUM3
+        LowMedium
+        SpeedHI = High
+        SpeedMediumPlus = MediumPlus
+        SpeedMedium = Medium
+        SpeedLowPlus = LowPlus
+        SpeedLOW = Low
+    End Enum
+
+    Public Enum ProductEnum
+        None = 0
+        ' SystemModelKey of the master data compares with these (101 VRF, 102 LC, 103 IMS, 104 RAC).
+        VRF = 101
+        LC = 102
+        IMS = 103
+        SingleSplit = 105
+        MultiSplit
+        PACKAGE
+        VRV
+        LanewayDMS
+        MultiDMS
+        SplitPLFY
+        [Nothing]
+        PAC
+        HomePAC
+        スーパーエコキュート
+        マルチタイプ
+        ACP
+        FreshAir
+        Cooling
+        MULTI
+        RELAY
+        Simple
+        GMF
+        R2Series
+    End Enum
+
+    Public Enum LCType
+        None = 0
+        SplitSingle = 1
+        SplitTwin = 2
+        SplitTriple = 3
+        SplitDoubleTwin = 4
+        SiteSplit
+        GroupSplit
+        ZoneSplit
+        distributedSplit
+        [Single]
+        Twin
+        Triple
+        LC
+        T1
+        T2
+        T3
+        T4
+        MRFAN
+        Quads
+        Commercial
+        Heat_MP
+        Heat_LP
+        DoubleTwin
+        NoneLC
+        InnerPanelAir
+        Non
+        Package
+        MultiFreon
+        MultiYPod
+    End Enum
+
+    Public Enum SecondRegionKeys
+        None = 0
+        [Global]
+        Turkey
+        FarEast
+        UK
+        GeneralEurope
+        Northeurope
+        UnitedKingdom
+        ItalyAndGreece
+        Switzerland
+        RestOfEurope
+    End Enum
+
+    Public Enum AgeNumber
+        None = -1
+        TypeNew = 0
+        TypeOld_1 = 1
+        Mixed0and1 = 2
+        TypeOld_2 = 3
+        OutScope
+        TypeNothing
+        NotMixed
+        [NEW]
+        OLD
+        One
+        AgeOne
+        State_2
+        State_1
+        AQ
+        New_0
+        AGE_NULL
+        AgelessControlType
+        NonSet
+        AgeNonSet
+        Heritage
+        Current
+        New_Series
+        AW
+        Standard
+        Zero
+    End Enum
+
+    Public Enum OuPositions
+        None = 0
+        Upper
+        Lower
+        Mixed
+        Top
+        CenterTop
+        DOWN
+        UP
+        AboveLower
+        AboveLevel
+        DownLU
+        DownRU
+    End Enum
+
+    Public Enum LargePACSysPos
+        None = 0
+        System1
+        System3
+        System2
+        iuSys1
+        iuSys3
+        iuSys2
+        Primary
+        Low
+        High
+        TOP
+        SysLeft
+        SysRight
+        SystemA
+        Thrid
+        Horizontal
+        First
+        Second
+        Third
+        Mid
+    End Enum
+
+    Public Enum DesignConditionTypes
+        None = 0
+        IndoorWBCooling
+        IndoorDBCooling
+        IntakeAirDBHeating
+        IndoorDBHeating
+        IndoorRHCooling
+        OutDoorDBCooling
+        IntakeAirWBCooling
+        IntakeAirDBCooling
+        IntakeAirRHCooling
+        OutDoorWBHeating
+        TeveCooling
+        OutDoorWBCooling
+        OutDoorDBHeating
+        FreshAirTemperatureCelsiusDBHeatingMax
+        AirVolume
+        StaticPressure
+        OUTemperatureCelsiusCoolingMax
+        OUTemperatureCelsiusWBHeatingMax
+        FreshAirTemperatureCelsiusDBCoolingMax
+        IndoorTemperatureCelsiusCooling
+        IndoorTemperatureCelsiusWBCooling
+        IndoorHum
+        IndoorTemperatureCelsiusHeating
+        IntakeAirWBHeating
+    End Enum
+
+    Public Enum FloorStructureKey
+        None = 0
+        Building
+        [Single]
+        Floor
+        Vertical_VRF
+        Elevation_along_Floor
+        Underfloor
+        Large
+        Separate
+        Selected
+        Room_Floor
+        CeilingSuspended
+        MultiLevel
+        TwoOrMoreFloorStructure
+        MultiUnit
+        Stack
+        CommonDrawing
+        SeparateDrawing
+        SpecifiedFloor
+        NoFloor
+        Multiple
+        SingleFloor
+        StoryPolicy
+        MultiFloor
+        SystemFloor
+        FloorSystem
+        Basement
+        StorageKey
+        FloorStructureH
+        FIT
+        Diff_System
+        Multi
+    End Enum
+
+    Public Enum CoolHeatKeys
+        冷房
+        Notdef
+        暖房
+        Cool = 冷房
+    End Enum
+
+    Public Enum DxIFType
+        None = 0
+        TCTC
+        TCC
+        TCEU
+        R2
+        TCCN
+        DX
+        TC
+        ACETC
+        TcTcEf
+        Switch
+        Rtu
+        jyoutankaki
+    End Enum
+
+    Public Enum UseFsUnits
+        None = 0
+        Multiport
+        Multiport_UVseries
+        Multiport_Useries
+        Singleport_3series
+        Singleport_UVseries
+        Singleport_Useries
+        Singleport_4series
+        AMulti
+        PW
+        C
+        A
+        B
+        ContainsSeries1
+        ContainsSeries2
+        ContainsSeries3
+        ContainsSingleModule
+        ContainsSPfanExtended
+        DUC
+        PWC
+        Auto
+        Indoor
+        Outdoor
+        FSNotSaleInUSA
+        FSNotSaleInChina
+        FSNotSaleInCE
+        FSNotSaleInMiddleEast
+        FSNotSaleInOthers
+    End Enum
+
+    Public Enum HeaderJointDirectionKeys
+        None = 0
+        Left
+        Right
+        down
+        Up
+        Top
+        Bottom
+    End Enum
+
+    Public Enum UnitDirectionKeys
+        UnitDirection_Left
+        UnitDirection_Right
+        UnitDirection_Default
+        Left = UnitDirection_Left
+        Right = UnitDirection_Right
+        [Default] = UnitDirection_Default
+    End Enum
+
+    Public Enum TextTempIndex
+        TitleComment = 0
+        Note1
+        Note2
+        Note3
+        Note4
+        Note8
+        Free1
+    End Enum
+
+    Public Enum AutoSizeOptionKey
+        None = 0
+        V208_230
+        V208_230_Single
+        Nodefine
+        Age
+        V460
+        CoolCodeComparison
+        Three_One
+        One_PW1
+        _460
+        _230V
+        _230V_Single_Phase
+        _460V
+    End Enum
+
+    Public Enum AnglKeys
+        Angl_15
+        Angl_30
+        Angl_45
+        Angl_60
+        Angl_75
+        Angl_90
+        Angl_105
+        Angl_120
+        Angl_135
+        Angl_150
+        Angl_165
+        Angl_180
+        Angl_Default
+        _15 = Angl_15
+        _30 = Angl_30
+        _45 = Angl_45
+        _60 = Angl_60
+        _75 = Angl_75
+        _90 = Angl_90
+        _105 = Angl_105
+        _120 = Angl_120
+        _135 = Angl_135
+        _150 = Angl_150
+        _165 = Angl_165
+        _180 = Angl_180
+        [Default] = Angl_Default
+    End Enum
+
+    Public Enum AccessoriesEnum
+        FlowSelectorMaster_Elbow45
+        FlowSelectorBallValveMaster_MULTI_Elbow45
+        FlowSelectorBallValveMaster_MULTI_Elbow90
+        FlowSelectorBallValveMaster_MULTI_Puffy
+        FlowSelectorMaster_MULTI_Straight
+        FlowSelectorMaster_MULTI_Elbow45
+        FlowSelectorMaster_MULTI_Elbow90
+        FlowSelectorMaster_MULTI_Puffy
+        FlowSelectorBallValve_Straight
+        FlowSelectorBallValve_Elbow45
+        FlowSelectorBallValve_Elbow90
+        FlowSelectorBallValve_Puffy
+        FlowSelectorMaster_Straight
+        FlowSelectorMaster_Elbow90
+        FlowSelectorMaster_Puffy
+        FlowSelectorBallValveMaster_MULTI_Straight
+        Riser_Type_B
+        BallValve
+        EndCap
+        PageBreak
+        Riser_Type_A
+        PMVKit
+        HeaderBranch_1branch_4tubes
+        HeaderBranch_1branch_8tubes
+        Riser_Up
+        Riser_Down
+        Riser_Through
+        shutoffValve
+        LeakDetectorIF
+        Riser_Type_A_B
+        StoryPolicyUpperLower
+        ChangeInternalDiameterWithoutConnection
+        StoryPolicyUpper
+        StoryPolicyLower
+        ThroughRiser
+        UpwardRiser
+        DownwardRiser
+    End Enum
+
+    Public Enum OutputMode
+        Excel
+        PDF
+        Print
+        SaveAsSetting
+        Investigation
+        SaveAsPDF
+        DetailedSpecification
+    End Enum
+
+    Public Enum TubeTypes
+        None = 0
+        _3Way
+        _2Way
+        Liquid
+        twoWays
+        DischargeLine
+        Fitting
+        HeaderJoint
+        SuctionGas
+        Vapor
+    End Enum
+
+    Public Enum AddChargePatternKeys
+        None = 0
+        SMMS_e
+        SideblowR32VRF
+        SMMS_7
+        RefrigerantSaving
+        SMMS_u
+        SHRM_A_2pipe
+        SHRM_A_3pipe
+        [Nothing]
+        Mini
+        Sideblow
+        SHRM_e
+        Mini_MCY_MAP
+        SMMS_Infinity
+        LargePAC
+        SHRMu_Euro
+        SMu_R32JP
+        SMMS_Flexi
+        SMmini_R32
+    End Enum
+
+    Public Enum PhaseKeys
+        SinglePhase
+        TriplePhase
+        [Single] = SinglePhase
+        Single_Phase = SinglePhase
+        One = SinglePhase
+        Three = TriplePhase
+        Triple = TriplePhase
+    End Enum
+
+    Public Enum InstDiagramViewOption
+        None = 0
+        DrawingOut
+        ABwire
+        RemoteController
+        ServiceReport
+        BalloonOnly
+        Comment
+    End Enum
+
+    Public Enum WireKinds
+        Uh
+        Uv
+        RS485
+        UhU3U4
+        U3U4
+        UvU1U2
+        U1U2
+        C_N
+        C_S
+        C_T
+        R_L_I
+        R_L_O
+        R_L_L
+        AB_N
+        U_D
+        U_D_C
+        U_D_R
+        U_D_A
+        U_D_U
+        AB
+        Pipe
+        ABWire
+        GasPipe
+        UhMain
+        UhBranch
+        UvMain
+        UvBranch
+        LightPipe
+        UvDeco
+        AbDeco
+        UhDeco
+        UserDecoLine
+        Line
+        User_Line
+        Uv_Deco
+        AB_Deco
+        Uh_Deco
+        User_Deco
+    End Enum
+
+    Public Enum SEERModes
+        Average
+        Warm
+        Cold
+        Cool
+        Standard
+        Control
+        WARMBOOST
+        Non
+    End Enum
+
+    Public Enum ControlWireTypeKeys
+        CentralControl_TccLink
+        U3U4
+        CentralControl_ScheduleTimerWiring
+        U1U2
+        CentralControl_Ethernet
+        CentralControl_RS485
+        CentralControl_ConnectNetRelayWire
+        U5U6
+        RS485
+        シリアル
+    End Enum
+
+    Public Enum ToolMode
+        TubingSystem
+        InstrumentationDiagram
+        InstrumentDiag
+        SystemDrawing
+        mode_DrawingArea
+        mode_InstrumentArea
+        InstrumentDiagramTool
+        Design
+        SelectionTool
+    End Enum
+
+    Public Enum FlowSelectorFunctionPointKeys
+        in1 = 0
+        out1 = 1
+        out2 = 2
+        out3 = 3
+        out4 = 4
+        out5 = 5
+        out6 = 6
+        out7 = 7
+        out8 = 8
+        out9 = 9
+        out10 = 10
+        out11 = 11
+        out12 = 12
+        p1A1
+        ConnectionIn
+        ConnectionOut
+        [In]
+        Out
+        p1A2
+    End Enum
+
+    Public Enum SystemSubCategoryKeys
+        Standard
+        RefrigerantSave
+        RefrigerantSavingR2
+        DxKit
+        MBS_AllAir
+        AllFreshAir
+        AQHV
+        AERV_F2
+        SMMS_us
+        SMMS_Nu
+    End Enum
+
+    Public Enum CapacityKinds
+        None = 0
+        ByHorsePower
+        BykW
+        ByMaxkW
+        Load_Cooling
+        Coll
+        Code
+        BySizeRank
+    End Enum
+
+    Public Enum AddChargePipePosition
+        None = 0
+    End Enum
+
+    Public Enum LanguageKeys
+        Japanese = 0
+        English = 1
+        English_NorthAmerica
+        en
+    End Enum
+
+    Public Enum UnitIndex
+        OU
+        IU1
+        IU2
+        IU3
+        IU4
+        IU5
+    End Enum
+
+    Public Enum EndCapDirectionKeys
+        up
+        down
+        Left
+        Right
+    End Enum
+
+    Public Enum FrequencyKeys
+        None = 0
+        Hz50 = 1
+        Hz60 = 2
+        All = 3
+        _Mix
+        Both
+        b50Hz = Hz50
+    End Enum
+
+    Public Enum ZoningTempControls
+        None = 0
+        DDC_TF
+        TF
+        DDC
+        TA
+        CheckSameCapa
+        Individual
+        SeparateType_DC_1MPa
+    End Enum
+
+    Public Enum InputSubModeTypes
+        None = 0
+        NORMAL
+        Yet
+        RiserAddStart
+        RiserAddChain
+        RiserAddMoving
+        RiserDragMode
+        RoomDirectAdd
+        ConstructionMode
+    End Enum
+
+    Public Enum DxDrawPatterns
+        None = 0
+        Pt2_Normal32to40
+        Pt4_Split48to60
+        Utype_4Valve
+        Utype_5Valve
+        Utype_6Valve
+        Pt3_Split16to40
+        TCEU
+        Pt1_Normal08to20
+        Pattern1
+        Pattern2
+        Pattern3
+        Pattern4
+        U_Normal_Pt
+        PatternEF1
+        PatternEF2
+        PatternEF3
+        PatternV4_TCTC
+        PatternTCTC6
+        PatternTCTC6_Bl
+        DX1_Main_Sub1
+        DX2_Main_Sub1
+        DX3_Main_Sub1
+        DX4_Main_Sub1
+        DX5_Main_Sub1
+        DX6_Main_Sub1
+        DX_Main_Sub1_3Row
+        No_Main
+        TCC2_Linked_Ahu
+        TCC3_Linked_Ahu
+        TCC4_Linked_Ahu
+        Pattern12
+        Pattern34
+        Ntype_2Valve
+        Ntype_3Valve
+        Utype_2Valve
+        Utype_3Valve
+    End Enum
+
+    Public Enum ReducerDirectionKeys
+        None = 0
+        Top
+        Right
+        Bottom
+        Left
+    End Enum
+
+    Public Enum PipingFactors
+        HP
+        CoolKW
+        MoreThin
+    End Enum
+
+    Public Enum OperationModeKeys
+        None = 0
+        Quotation
+        Master
+        Custom
+        Singles
+        All
+        OperationModeTypeAllRefrigeration
+        QuotationMode
+        DragAndDropMode
+        Tubing
+        DESIGN
+        Added
+        AutoMode
+        Cooling
+        DragDrop
+        Normal
+        FromVisioExchange
+        HEX
+        DD
+        Editing
+        EXC_COOLING
+        Vrf
+        LC100
+        OperationModeTypeAllRefrigerationTotalHeatExchange
+        リニューアル
+    End Enum
+
+    Public Enum HWMCombinationState
+        None = 0
+        MiddleOnly
+        HighOnly
+        Mixed
+        NormalOnly
+        NormalMid
+    End Enum
+
+    Public Enum JPMini_RenewalType
+        None = 0
+        OtherRef
+        R410A
+        Custom
+        NewPipe
+        Replace
+        MainBeautification
+        GasInlet
+        SameRef
+    End Enum
+
+    Public Enum FlowSelectorDirectionKeys
+        None = 0
+        down
+        left
+        up
+        right
+        Top
+        Bottom
+    End Enum
+
+    Public Enum DxkitDDCMode
+        None = 0
+        HighAmbient
+        Standard
+        Basic
+    End Enum
+
+    Public Enum WiroptionTypes
+        OPEN_CLOSED
+        OPEN
+        U5U6
+        RS485
+        ETHERNET
+        TCCLINK
+        CC_RS485
+        SCHE_TIME
+        SERIAL
+        CLOSED
+        MULTIPLE
+        OUT_IN
+        Indoor
+    End Enum
+
+    Public Enum LineDirectionKeys
+        None = 0
+        Horizontal
+        Vertical
+        Slant
+        Left
+    End Enum
+
+    Public Enum R454B_CalcType
+        None = 0
+        ASHRE150_tr1_not120
+        ASHRE152
+        ASHRE150_tr1_120
+    End Enum
+
+    Public Enum PmvSeriesKey
+        None = 0
+        Series2
+        Series3
+        Mini_PMVD
+        Medium_PMV
+        VRFBDisable
+        Dual
+        SeriesU
+        Series1
+        DualMedium_PMV
+        Large_PMV
+    End Enum
+
+    Public Enum FlexAirTubePos
+        ConnectUnit1
+        BrabchToBranchUpper
+        BrabchToBranchLower
+        ConnectUnit4
+        ConnectUnit2
+        ConnectUnit3
+        To1pm
+        To3pm
+        To1am
+        To3am
+        BranchToYbr1am
+        BranchToYbr3am
+    End Enum
+
+    Public Enum BranchDirectionKeys
+        None = 0
+        Right
+        Top
+        Bottom
+        Left
+    End Enum
+
+    Public Enum TubeDirectionKeys
+        Right
+        Left
+        Top
+        Bottom
+        Up
+        Down
+        All
+    End Enum
+
+    Public Enum R32GraphAreas
+        None = 0
+        AreaB
+        AreaA
+        AreaD
+        AreaC
+    End Enum
+
+    Public Enum HeatSources
+        HeatMaster1TypeMid
+        HeatMaster1TypeHigh
+    End Enum
+
+    Public Enum PipingPattern
+        None = 0
+        Branch
+        Above
+        Straight
+        normal
+        [Not]
+        Periferal
+    End Enum
+
+    Public Enum LineType
+        U1U2_Uv = 0
+        U3U4_Uh = 1
+        U5U6_Uc = 2
+        Pri = U1U2_Uv
+        Sec = U3U4_Uh
+        Ter = U5U6_Uc
+        ControlLine1 = U1U2_Uv
+        ControlLine2 = U3U4_Uh
+        ControlLine3 = U5U6_Uc
+        SingleWire = U1U2_Uv
+        DoubleWire = U3U4_Uh
+        ElectricThermometer = U5U6_Uc
+    End Enum
+
+    Public Enum OuOptionCategory
+        None = 0
+        Power_supply_unit
+        Power_supply_wiring_branch_kit
+        Active_filter
+    End Enum
+
+    Public Enum ManualBranchDirectionKeys
+        None = 0
+        Tees_Top
+        Triple
+        Tees_Bottom
+        Tees_Left
+        Tees_Right
+        LeftDown
+        RightDown
+        LeftUp
+        RightUp
+        TopLeft
+        BottomLeft
+        TopRight
+        BottomRight
+        Right
+    End Enum
+
+    Public Enum LayerKeyTypes
+        BG_Text
+        BG_TsDimension
+        BG_CoolingPipeDes
+        CB_ZoneName
+        CB_SPACE
+        CB_SPACE_NAME
+    End Enum
+
+    Public Enum IndoorunitTypes
+        None = 0
+        HotWaterModule
+        FreshAirUnit
+        AC_Indoor_ModuleSP
+        天井埋込カセット形
+        RemoteControllerSensor
+        AC_Indoor_Cassette
+        AC_Indoor_DuctConcealed
+        everyTypeUnits
+        VRFIndoorUnit
+        FreshAirIntake
+        DXMaster
+        DX20_50Master
+        DX60_80Master
+        AirconverterMaster
+    End Enum
+
+    Public Enum FlexAirInternalBranch
+        BranchY
+        Header4way
+        Header8way
+        Niny
+        UseInnerBranch
+        Hachi
+        Yon
+    End Enum
+
+    Public Enum R32SafetyMeasurements
+        None = 0
+        Individual
+        PumpDown
+        SizeTwo
+    End Enum
+
+    Public Enum FlexAirUnitPos
+        None = 0
+        Unit4
+        Unit3
+        OneAm
+        ThreeAm
+        Unit1
+        OnePm
+        Unit2
+        ThreePm
+    End Enum
+
+    Public Enum DefaultValueKeys
+        EquivalentLengthRatio = 1
+        室内設計温度_冷房O_DB = 2
+        室内設計温度_冷房O_WB = 3
+        室内設計温度_暖房O_DB = 4
+        外気設計温度_冷房O_DB = 5
+        外気設計温度_暖房O_WB = 6
+        AppliedEER_A = 20
+        AppliedEER_B = 21
+        AppliedEER_C = 22
+        AppliedEER_D = 23
+        AppliedCOP_A = 24
+        AppliedCOP_B = 25
+        AppliedCOP_C = 26
+        AppliedCOP_D = 27
+        LimitDensity = 28
+        通風_全熱交換機_冷房_DB = 65
+        通風_全熱交換機_冷房_WB = 66
+        通風_全熱交換機_暖房_DB = 67
+        LimitDensityR32 = 133
+    End Enum
+
+    Public Enum BaseStringsID4
+        St_Ten_LowerLeftLine_Layer
+        St_Ten_UpperRightLine_Layer
+    End Enum
+
+    Public Enum SpcRegionEnum
+        None = 0
+    End Enum
+
+    Public Enum PowerSupplyWiringTypeKeys
+        None = 0
+        電源配線3線式
+    End Enum
+
+    Public Enum IndoorUnitCoolingControl
+        送風
+        空調
+    End Enum
+
+    Public Enum AutomaticBranchDirectionKeys
+        None = 0
+        Right
+        Up
+        Down
+        Left
+        Rise
+        Descent
+    End Enum
+
+    Public Enum SystemDivisionKeys
+        FLEXAIR_GHP
+        FLEXAIR_XHP
+        FLEXAIR_XHP_R410Hq
+    End Enum
+
+    Public Enum ReportBGDrawType
+        背景図全体
+        機器設置範囲
+        ブロック全体
+        手動設定
+        全表示物が映る範囲
+        ReportBGDrawTypeOff
+        ReportBGDrawTypeAllTS
+        ReportBGDrawTypeSameImage
+        ReportBGDrawTypeUserDraw
+        ReportBGDrawTypeSameImage_Around50pixel
+    End Enum
+
+    Public Enum PacCategories
+        None = 0
+        FlexAir
+    End Enum
+
+    Public Enum LdIFAccType
+        LeakDetector
+        BatteryKit
+        Ventilation
+    End Enum
+
+    Public Enum IuOp_Specifics
+        None = 0
+        LeakDetectorViaIF
+        LeakDetector
+        BatteryKit
+        LeakDetectorInterface
+        TCC_LinkIF
+    End Enum
+
+    Public Enum UnitTypeEnum
+        DX套件_3
+        DX套件_4
+        TU套件
+    End Enum
+
+    Public Enum JointSeriesKeys
+        None = 0
+    End Enum
+
+    Public Enum DefaultLayers
+        TubingLine
+        TubingLine_Lock
+        CNTNLine
+    End Enum
+
+    Public Enum CategoriesEnum_CentralControl
+        AttachedObject
+        CentralControllers
+        OpenNetworkControllers
+    End Enum
+
+    Public Enum CalcPressureLostPos
+        None = 0
+        IndoorUnit
+        BetweenBranch
+        MainTube
+        Main
+    End Enum
+
+    Public Enum VoltageKeys
+        _230V
+        _460V
+        V230
+        V460
+        V200
+        V400
+    End Enum
+
+    Public Enum OuInstallPositions
+        Normal
+        SemiBasement
+        ConfinedSpace
+        MachineRoom
+    End Enum
+
+    Public Enum BtoBLimitTypes
+        None = 0
+        SHRMu_Sizedown
+        SHRMu_Sizeup
+        ItSelf
+        H1
+    End Enum
+
+    Public Enum SeriesKeys
+        SC_M2O_2pipe
+        FXMQ_On_Off_Constant_Volume
+        SRR_35
+        Fsnq
+        Fjt
+        KitBS4Y14
+        BCCG
+        TBILE
+        TBDCI
+    End Enum
+
+    Public Enum SEERIndoorGroups
+        None = 0
+        Group03
+        Group02
+        Group01
+        Group04
+        Group05
+        Group06
+        Group20
+        Group07
+        Group08
+        Group09
+        Group10
+        Group11
+        Group12
+        Group13
+        Group14
+        Group15
+        Group16
+        Group17
+        Group18
+        Group19
+    End Enum
+
+    Public Enum HWMTypes
+        None = 0
+        HWM
+        Middle
+        High
+    End Enum
+
+    Public Enum HWMHeightDifferences
+        H2
+        H4
+        H5
+    End Enum
+
+    Public Enum BusinessLogicSystemTypes
+        DD
+        FreeComb
+        IMS
+    End Enum
+
+    Public Enum TubingOptionTypes
+        ONE_PATTERN
+    End Enum
+
+    Public Enum TCC_Positions
+        Right
+        Left
+        Top
+        Bottom
+    End Enum
+
+    Public Enum SpecialActionKey
+        ValveMove
+        ValveMoveCross
+    End Enum
+
+    Public Enum SoftingLevel2
+        Import
+        Upgrade
+    End Enum
+
+    Public Enum PowerWireTypeKeys
+        単相
+    End Enum
+
+    Public Enum OutdoorUnitType
+        Standard
+        Standard_Colder
+    End Enum
+
+    Public Enum ObjectCategory_CentralControllerImage
+        制御_操作盤
+        表示系
+    End Enum
+
+    Public Enum IuAccType
+        Iu_LeacDetectorr
+        Iu_RemoteController
+        Iu_BatteryKit
+        Iu_LeacDetectorInterface
+    End Enum
+
+    Public Enum IsLeakDetectorIFOpen
+        Closed
+        Opened
+    End Enum
+
+    Public Enum FixedDivisionTypeKeys
+        MasterIU
+    End Enum
+
+    Public Enum ExceptKeys
+        IduOnly
+        RegionORDataNothing
+    End Enum
+
+    Public Enum DivisionEnum
+        Terminal
+        Unknown
+    End Enum
+
+    Public Enum AgeNumberKey
+        Ver1
+    End Enum
+
+    Public Enum ZoningTemperatureControlKind
+        ControlZoneLevel
+    End Enum
+
+    Public Enum UnitDigit
+        NoDigit
+    End Enum
+
+    Public Enum SystemDivisionSubCategoryKeys
+        SC
+    End Enum
+
+    Public Enum SpecialAction
+        ExceptCapa
+        Fixed_Low_Static_Pressure_Duct_Connect_Type_F
+    End Enum
+
+    Public Enum SpActionKeys
+        DxCoil
+    End Enum
+
+    Public Enum SdoLayerKey
+        Insulation_Optional
+        ComputerLineWiring
+        RemoteSwitchWiring
+        PowerWiring
+        CircuitMCBWiring
+        Pipe
+        Wire_Accessory
+        Unit
+        ElectricTerminal
+        Insulation
+    End Enum
+
+    Public Enum OutdoorUnitTypes
+        MINISMMSe
+    End Enum
+
+    Public Enum LimitHeaderPorts
+        限定なし
+    End Enum
+
+    Public Enum IndoorUnitCategoryKeys
+        None = 0
+        ERV
+        Empty
+        天井埋込型全熱交換器
+        天井カセット形４方向
+        天井カセット形２方向
+        天井カセット形１方向
+        高天井用１方向カセット形
+        天井ビルトインカセット形
+        ビルトインオールダクト形
+        天井埋込形
+        天井吊形
+        天井吊形厨房用
+        壁掛形_マルチ
+    End Enum
+
+    Public Enum IduType
+        Cassette
+    End Enum
+
+    Public Enum IceThermalStorageUnitPatternKeys
+        None = 0
+    End Enum
+
+    Public Enum FreshAirMixState
+        None = 0
+        AllFreshAir
+        Mixed
+    End Enum
+
+    Public Enum FlexAirConectPattern
+        Connection
+    End Enum
+
+    Public Enum DxKitTypeKeys
+        OnboardKit
+    End Enum
+
+    Public Enum CapacityUnits
+        None = 0
+        BTU
+        kW
+    End Enum
+
+    Public Enum HeaderJointFunctionPointKeys
+        in1 = 0
+        out1 = 1
+        out2 = 2
+        out3 = 3
+        out4 = 4
+        out5 = 5
+        out6 = 6
+        out7 = 7
+        out8 = 8
+        ConnectionIn
+        ConnectionOut
+        [In]
+        Out
+    End Enum
+
+    Public Enum LargePACTypes
+        None = 0
+    End Enum
+
+    Public Enum FsSvAccType
+        LeakDetectorInterface
+        BatteryKit
+        LeakDetector
+    End Enum
+#End Region
+
+End Module
