@@ -34,7 +34,7 @@ Partial Public Class Application_Option
         ' select.
         _productComboBox.Items.Add(GlobalModule.ProductEnum.VRF)
         Dim fixedOUList As IEnumerable(Of FixedOutdoorUnit) =
-                FixedDatas.OutdoorUnits.Where(Function(alias01) alias01.CheckCombined(secondRegion, cycle))
+                FixedDatas.OutdoorUnits.Where(Function(alias01) alias01.EnableOu(CStr(secondRegion), CStr(cycle), "", ""))
         ' The LC product is offered only if at least one outdoor unit valid for this region and
         ' cycle is an LC unit.
         If fixedOUList.Where(Function(alias01) alias01.IsLC).Count > 0 Then

@@ -149,7 +149,7 @@ Partial Public Class AutoPowerSupply
     If drawMode >= DrawModes.Report Then
       '電源系統図
       Dim maxPhaseCount As Integer = 4
-      If firstIndoorUnit IsNot Nothing AndAlso firstIndoorUnit.GetMaster.NonuseNewtralPoint = True Then maxPhaseCount -= 1
+      If firstIndoorUnit IsNot Nothing AndAlso firstIndoorUnit.Master.NonuseNewtralPoint = True Then maxPhaseCount -= 1
       ' Example for report mode with the box at X=100: marks at X=70, 66, 62, 58 and 54, all
       ' inside the stub that ends at 50.
       For index = 0 To maxPhaseCount
@@ -160,7 +160,7 @@ Partial Public Class AutoPowerSupply
     Else
       '詳細図
       Dim maxPhaseCount As Integer = 2
-      If firstIndoorUnit IsNot Nothing AndAlso firstIndoorUnit.GetMaster.NonuseNewtralPoint = True Then maxPhaseCount -= 1
+      If firstIndoorUnit IsNot Nothing AndAlso firstIndoorUnit.Master.NonuseNewtralPoint = True Then maxPhaseCount -= 1
       ' Large PAC always gets 3 marks in detail mode, whatever the neutral setting.
       If _ts.isLargePAC = True Then maxPhaseCount = 2
       For index = 0 To maxPhaseCount
@@ -202,7 +202,7 @@ Partial Public Class AutoPowerSupply
             indoorTag = TryCast(indoorShape.Tag, IndoorUnit)
             If indoorTag Is Nothing = True Then Continue For
             Dim fixedIndoorUnit As FixedIndoorUnit
-            fixedIndoorUnit = indoorTag.GetMaster
+            fixedIndoorUnit = indoorTag.Master
             If fixedIndoorUnit Is Nothing Then Continue For
             mcaValue += fixedIndoorUnit.GetMCAValue(_ts.Document.Properties.Cycle)
             mocpValue = Math.Max(mocpValue, fixedIndoorUnit.GetMOCPValue(_ts.Document.Properties.Cycle))
@@ -307,7 +307,7 @@ Partial Public Class AutoPowerSupply
     If drawMode >= DrawModes.Report Then
       '電源系統図
       Dim maxPhaseCount As Integer = 4
-      If firstIndoorUnit IsNot Nothing AndAlso firstIndoorUnit.GetMaster.NonuseNewtralPoint = True Then maxPhaseCount -= 1
+      If firstIndoorUnit IsNot Nothing AndAlso firstIndoorUnit.Master.NonuseNewtralPoint = True Then maxPhaseCount -= 1
       For index = 0 To maxPhaseCount
         Dim plData2 = _ts.SdoPage.Shapes.AddPolyline(layer)
         plData2.Vertexes.Add(fineWireWiringPosMove.X + rotateAdjustX, fineWireWiringPosMove.Y + rotateAdjustY)
@@ -323,7 +323,7 @@ Partial Public Class AutoPowerSupply
       '詳細図
       Dim maxPhaseCount As Integer = 2
       ' Unlike drawIndoorSupply, large PAC does not force 3 marks here.
-      If firstIndoorUnit IsNot Nothing AndAlso firstIndoorUnit.GetMaster.NonuseNewtralPoint = True Then maxPhaseCount -= 1
+      If firstIndoorUnit IsNot Nothing AndAlso firstIndoorUnit.Master.NonuseNewtralPoint = True Then maxPhaseCount -= 1
       For index = 0 To maxPhaseCount
         Dim plData2 = _ts.SdoPage.Shapes.AddPolyline(layer)
         plData2.Vertexes.Add(fineWireWiringPosMove.X + rotateAdjustX, fineWireWiringPosMove.Y + rotateAdjustY)
@@ -366,7 +366,7 @@ Partial Public Class AutoPowerSupply
             indoorTag = TryCast(indoorShape.Tag, IndoorUnit)
             If indoorTag Is Nothing = True Then Continue For
             Dim fixedIndoorUnit As FixedIndoorUnit
-            fixedIndoorUnit = indoorTag.GetMaster
+            fixedIndoorUnit = indoorTag.Master
             If fixedIndoorUnit Is Nothing Then Continue For
             mcaValue += fixedIndoorUnit.GetMCAValue(_ts.Document.Properties.Cycle)
             mocpValue = Math.Max(mocpValue, fixedIndoorUnit.GetMOCPValue(_ts.Document.Properties.Cycle))
@@ -401,7 +401,7 @@ Partial Public Class AutoPowerSupply
     'LCはMCA MOCP
     If ts.IsLC Then
       Dim cycleType As CycleKeys = ts.Document.Properties.Cycle
-      ret = iu.GetMaster().FanPowerText(cycleType)
+      ret = iu.Master().FanPowerText(cycleType)
     Else
       Dim masterItem As FixedIndoorUnitProperty2 = Nothing
       If iu IsNot Nothing Then

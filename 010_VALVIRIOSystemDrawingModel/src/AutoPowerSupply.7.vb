@@ -206,7 +206,7 @@ Partial Public Class AutoPowerSupply
                 End If
 
                 If oderBack Then
-                    sdops.ZOrder(SdoShape.ZOrderTypes.kZOrderBackMost)
+                    sdops.ZOrder(0)
                 End If
 
                 sdops.Refresh()

@@ -504,8 +504,8 @@ Partial Public Class AutoTubing
                             If (_ts.UseFsUnit <> 0 AndAlso
                                 _ts.UseFsUnit <> UseFsUnits.Multiport_UVseries AndAlso
                                 _ts.UseFsUnit <> UseFsUnits.Multiport_Useries) OrElse
-                                (iu.GetKerPort(False).CapacityCode >= _maxCapacityCode6Port AndAlso
-                                iu.GetKerPort(False).CapacityCode >= _maxCapacityCode4Port) Then
+                                (iu.Master(False).CapacityCode >= _maxCapacityCode6Port AndAlso
+                                iu.Master(False).CapacityCode >= _maxCapacityCode4Port) Then
                                 Exit For
                             Else
                                 iuCount += 1
@@ -533,10 +533,10 @@ Partial Public Class AutoTubing
                     If (_ts.UseFsUnit = 0 OrElse
                         _ts.UseFsUnit = UseFsUnits.Multiport_UVseries OrElse
                         _ts.UseFsUnit = UseFsUnits.Multiport_Useries) AndAlso
-                        (targetIU.GetKerPort(False).CapacityCode < _maxCapacityCode6Port OrElse
-                         targetIU.GetKerPort(False).CapacityCode < _maxCapacityCode4Port OrElse
-                         targetIU.GetKerPort(False).CapacityCode < _maxCapacityCode8Port OrElse
-                         targetIU.GetKerPort(False).CapacityCode < _maxCapacityCode12Port) Then
+                        (targetIU.Master(False).CapacityCode < _maxCapacityCode6Port OrElse
+                         targetIU.Master(False).CapacityCode < _maxCapacityCode4Port OrElse
+                         targetIU.Master(False).CapacityCode < _maxCapacityCode8Port OrElse
+                         targetIU.Master(False).CapacityCode < _maxCapacityCode12Port) Then
 
                         needAdd = True
                     End If

@@ -97,7 +97,7 @@ Partial Public Class AutoTubing
         For Each shape In _ts.SdoPage.Selection
             If TypeOf shape.Tag Is IndoorUnit Then
                 Dim indoor = DirectCast(shape.Tag, IndoorUnit)
-                If Not indoor.Connection(False) Is Nothing AndAlso Not indoor.Connection(False).IsTotalHeadExchangeUnit Then
+                If Not indoor.Master(False) Is Nothing AndAlso Not indoor.Master(False).IsTotalHeadExchangeUnit Then
                     ' Units are keyed by pin coordinate, so a second unit sharing an X or Y is
                     ' dropped from that list. The count checks below rely on this to detect
                     ' units in the same column or row.

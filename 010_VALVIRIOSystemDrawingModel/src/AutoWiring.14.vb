@@ -180,8 +180,8 @@ Partial Public Class AutoWiring
     If Not _ts.PacMainTube_1 Is Nothing AndAlso Not _ts.PacMainTube_1.Shape Is Nothing Then
       Dim rootus As SdoShape = rootList(0)
       Dim pacMainTubes As SdoShape = _ts.PacMainTube_1.Shape
-      Dim startPoint As SdoPoint = pacMainTubes.Vertexes(0)
-      Dim endPoint As SdoPoint = pacMainTubes.Vertexes(pacMainTubes.Vertexes.Count - 1)
+      Dim startPoint As SdoPoint = pacMainTubes.Vertexes.Item(0)
+      Dim endPoint As SdoPoint = pacMainTubes.Vertexes.Item(pacMainTubes.Vertexes.Count - 1)
       Dim retPoints As New List(Of Point)
 
       Dim rvs As Boolean = False
@@ -199,7 +199,7 @@ Partial Public Class AutoWiring
 
       Dim addvalue As Integer = If(rvs, -1, 1)
       For index = startIndex To endIndex Step addvalue
-        Dim sp As SdoPoint = pacMainTubes.Vertexes(index)
+        Dim sp As SdoPoint = pacMainTubes.Vertexes.Item(index)
         ' The wire is drawn 10 right of and 10 above the tube so it runs beside the pipe instead
         ' of on top of it.
         sp.X += 10
@@ -251,8 +251,8 @@ Partial Public Class AutoWiring
       ' System3 order.
       Dim rootus2 As SdoShape = rootList(1)
       Dim pacMainTubes As SdoShape = _ts.PacMainTube_2.Shape
-      Dim startPoint As SdoPoint = pacMainTubes.Vertexes(0)
-      Dim endPoint As SdoPoint = pacMainTubes.Vertexes(pacMainTubes.Vertexes.Count - 1)
+      Dim startPoint As SdoPoint = pacMainTubes.Vertexes.Item(0)
+      Dim endPoint As SdoPoint = pacMainTubes.Vertexes.Item(pacMainTubes.Vertexes.Count - 1)
       Dim retPoints As New List(Of Point)
 
       Dim rvs As Boolean = False
@@ -267,7 +267,7 @@ Partial Public Class AutoWiring
 
       Dim addvalue As Integer = If(rvs, -1, 1)
       For index = startIndex To endIndex Step addvalue
-        Dim sp As SdoPoint = pacMainTubes.Vertexes(index)
+        Dim sp As SdoPoint = pacMainTubes.Vertexes.Item(index)
         sp.X += 10
         sp.Y -= 10
         retPoints.Add(sp.ToPoint)
@@ -312,8 +312,8 @@ Partial Public Class AutoWiring
     If _ts.LargePACDetail.SystemCount = 3 AndAlso Not _ts.PacMainTube_3 Is Nothing AndAlso Not _ts.PacMainTube_3.Shape Is Nothing Then
       Dim rootus3 As SdoShape = rootList(2)
       Dim pacMainTubes As SdoShape = _ts.PacMainTube_3.Shape
-      Dim startPoint As SdoPoint = pacMainTubes.Vertexes(0)
-      Dim endPoint As SdoPoint = pacMainTubes.Vertexes(pacMainTubes.Vertexes.Count - 1)
+      Dim startPoint As SdoPoint = pacMainTubes.Vertexes.Item(0)
+      Dim endPoint As SdoPoint = pacMainTubes.Vertexes.Item(pacMainTubes.Vertexes.Count - 1)
       Dim retPoints As New List(Of Point)
 
       Dim rvs As Boolean = False
@@ -328,7 +328,7 @@ Partial Public Class AutoWiring
 
       Dim addvalue As Integer = If(rvs, -1, 1)
       For index = startIndex To endIndex Step addvalue
-        Dim sp As SdoPoint = pacMainTubes.Vertexes(index)
+        Dim sp As SdoPoint = pacMainTubes.Vertexes.Item(index)
         ' System3 shifts left instead of right, so its wire sits on the opposite side of its
         ' tube.
         sp.X -= 10

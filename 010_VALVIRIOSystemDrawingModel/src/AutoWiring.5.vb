@@ -53,7 +53,7 @@ Partial Public Class AutoWiring
 
         ' Risers come in descending Type order, so the first one is the one that takes the outdoor
         ' unit's place further down.
-        Dim riserList = From item In _ts.Risers Where item.Shape.Layer = CInt(unitLayerKey) Order By item.Type Descending
+        Dim riserList = From item In _ts.Risers Where item.Shape.LayerKey = CInt(unitLayerKey) Order By item.Type Descending
 
         If includeRiserAtIndoors Then
             For Each r In riserList
@@ -61,7 +61,7 @@ Partial Public Class AutoWiring
             Next
         End If
 
-        For Each s As SdoShape In (From item As SdoShape In _ts.SdoPage.Shapes Where item.Layer = CInt(unitLayerKey))
+        For Each s As SdoShape In (From item As SdoShape In _ts.SdoPage.Shapes Where item.LayerKey = CInt(unitLayerKey))
             If IsNothing(s.Tag) Then
                 Continue For
             End If
@@ -100,7 +100,7 @@ Partial Public Class AutoWiring
             End If
         Next
 
-        Dim LeakDetectorIFdata As IEnumerable(Of LeakDetectorIF) = From item In _ts.LeakDetectorIFs Where item.Shape.Layer = CInt(unitLayerKey)
+        Dim LeakDetectorIFdata As IEnumerable(Of LeakDetectorIF) = From item In _ts.LeakDetectorIFs Where item.Shape.LayerKey = CInt(unitLayerKey)
 
         '漏洩検知器のリストを生成
         Dim LDIs As New List(Of SdoShape)
@@ -119,7 +119,7 @@ Partial Public Class AutoWiring
         ' A flow selector or shut-off valve is not wired by its own shape. A new point 15 units
         ' left of its leak detector position is added to the decoration layer and wired instead.
         ' Every call adds more of these points to the page, even for ventilators.
-        Dim fsList As IEnumerable(Of FlowSelector) = From item As FlowSelector In _ts.FlowSelectors Where item.Shape.Layer = CInt(unitLayerKey)
+        Dim fsList As IEnumerable(Of FlowSelector) = From item As FlowSelector In _ts.FlowSelectors Where item.Shape.LayerKey = CInt(unitLayerKey)
         For Each fs As FlowSelector In fsList
             Dim pt As SdoPoint = getLeakDetectorIFPoint(fs.Shape)
             pt.X -= 15
@@ -130,7 +130,7 @@ Partial Public Class AutoWiring
             End If
         Next
 
-        Dim shutlist As IEnumerable(Of ShutoffValve) = From item As ShutoffValve In _ts.ShutoffValves Where item.Shape.Layer = CInt(unitLayerKey)
+        Dim shutlist As IEnumerable(Of ShutoffValve) = From item As ShutoffValve In _ts.ShutoffValves Where item.Shape.LayerKey = CInt(unitLayerKey)
         For Each sv As ShutoffValve In shutlist
             Dim pt As SdoPoint = getLeakDetectorIFPoint(sv.Shape)
             pt.X -= 15

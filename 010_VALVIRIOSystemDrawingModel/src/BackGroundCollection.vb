@@ -265,7 +265,7 @@ Public Class BackGroundCollection
         ' its SystemKey. Other tool modes are always kept. Unused files are deleted, but the items
         ' stay in the collection.
         Dim usedImageList As New List(Of String)
-        For Each item In items
+        For Each item As BackGroundObject In items
             Dim bp As BackGroundObject = DirectCast(item, BackGroundObject)
             Dim isUnused As Boolean = False
             If bp.ToolMode = GlobalModule.ToolMode.TubingSystem Then

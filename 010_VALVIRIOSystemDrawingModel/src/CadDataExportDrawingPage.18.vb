@@ -368,7 +368,7 @@ Partial Public Class CadDataExportDrawingPage
 
         Private _key As Integer = 0
 
-        Public ReadOnly Property Key() As Integer
+        Public ReadOnly Property Key() As Integer Implements ISystemObject.Key
             Get
                 Return _key
             End Get

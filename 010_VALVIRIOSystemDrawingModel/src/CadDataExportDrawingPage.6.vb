@@ -166,12 +166,12 @@ Partial Class CadDataExportDrawingPage
         ' 室内機チェック
         If ts.OutdoorUnits.Where(Function(out As OutdoorUnit)
                                      ' しゃくしゃの範囲内化ﾁｪｯｸ
-                                     Return pin.Y >= out.Pin.Y AndAlso
-                                            (pin.X <= out.Pin.X AndAlso out.Pin.X <= nextIndoorShape.Pin.X)
+                                     Return pin.Y >= out.Shape.Pin.Y AndAlso
+                                            (pin.X <= out.Shape.Pin.X AndAlso out.Shape.Pin.X <= nextIndoorShape.Shape.Pin.X)
                                  End Function).Any(Function(out As OutdoorUnit)
                                                        ' 室外機が他の室内機のまたいで存在する
-                                                       Return ((out.Pin.X < nextIndoorShape.Pin.X AndAlso out.Pin.X > pin.X) OrElse
-                                                                                           (out.Pin.X < pin.X AndAlso out.Pin.X > nextIndoorShape.Pin.X))
+                                                       Return ((out.Shape.Pin.X < nextIndoorShape.Shape.Pin.X AndAlso out.Shape.Pin.X > pin.X) OrElse
+                                                                                           (out.Shape.Pin.X < pin.X AndAlso out.Shape.Pin.X > nextIndoorShape.Shape.Pin.X))
                                                    End Function) Then
             ' An outdoor unit lying strictly between the two units on the X axis, at or below the
             ' current pin's Y, breaks the pair into separate stubs.
@@ -185,7 +185,7 @@ Partial Class CadDataExportDrawingPage
                                          (pin.X <= su.Pin.X AndAlso su.Pin.X <= nextIndoorShape.Pin.X))
                               End Function).Any(Function(su As SdoShape)
                                                     ' なんでBox??
-                                                    Dim bx As SdoBoxShape = CType(su, SdoBoxShape)
+                                                    Dim bx As SdoRectangleShape = CType(su, SdoRectangleShape)
                                                 End Function) Then
             Return True
 
@@ -510,7 +510,7 @@ Partial Class CadDataExportDrawingPage
             Next
         End If
         ' システムNoの順序で、配線があるシステムを取得
-        For Each system In _systemItem.OwnerCollection.Where(Function(ts As TubingSystem) ts.IndoorUnits.Where(Function(iu As IndoorUnit) iu.GroupID = Me._systemItem.GroupID).Any()).OrderBy(Function(ts As TubingSystem) ts.IndexOf)
+        For Each system As TubingSystem In _systemItem.OwnerCollection.Where(Function(ts As TubingSystem) ts.IndoorUnits.Where(Function(iu As IndoorUnit) iu.GroupID = Me._systemItem.GroupID).Any()).OrderBy(Function(ts As TubingSystem) ts.IndexOf)
             Dim targetIndoorUnits = system.IndoorUnits.Where(Function(iu As IndoorUnit) iu.GroupID = Me._systemItem.GroupID)
             If Not targetIndoorUnits.Any() Then Continue For
 
@@ -524,7 +524,7 @@ Partial Class CadDataExportDrawingPage
 
         ' The fixed name Ventilators is appended last, after all systems. It can be a previous
         ' name for nothing and has no next name.
-        If _systemItem.OwnerCollection.ItemOfText("Ventilators").Ventilators.Where(Function(item As Ventilator) item.GroupID = Me._systemItem.GroupID AndAlso item.GroupState <> GlobalModule.GroupControlStats.Follwer).Any() Then
+        If _systemItem.OwnerCollection.ItemOfText("Ventilators").Ventilators.Where(Function(item As Ventilator) item.GroupID = Me._systemItem.GroupID AndAlso item.GroupControl <> GlobalModule.GroupControlStats.Follwer).Any() Then
             result.Add("Ventilators")
         End If
 

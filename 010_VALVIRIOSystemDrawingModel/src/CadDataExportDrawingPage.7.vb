@@ -190,7 +190,7 @@ Partial Public Class CadDataExportDrawingPage
                         End If
                         ' The stub's end point is collected so the stubs can be joined into one
                         ' balance line.
-                        outdoorTubeBasePoints.Add(outdoorParallelTubeNew.Vertexes(outdoorParallelTubeNew.Vertexes.Count - 1))
+                        outdoorTubeBasePoints.Add(outdoorParallelTubeNew.Vertexes.Item(outdoorParallelTubeNew.Vertexes.Count - 1))
 
                         shapes.Add(outdoorParallelTubeNew)
                     End If
@@ -204,7 +204,7 @@ Partial Public Class CadDataExportDrawingPage
                         End If
                         Dim modelName As String = String.Empty
                         If ou.Master IsNot Nothing Then
-                            modelName = ou.Master.GetAntiModelName(ou.AntiCorrosion)
+                            modelName = ou.Master.ModelName(ou.AntiCorrosion)
                             If ouName.Length > 0 Then
                                 ouName += Environment.NewLine + modelName
                             Else
@@ -362,7 +362,7 @@ Partial Public Class CadDataExportDrawingPage
         If ouMainTube IsNot Nothing Then
             Dim index = 0
             Dim checkIndex = 1
-            Dim ouMainTubePoint = ouMainTube.Shape.Vertexes(index)
+            Dim ouMainTubePoint = ouMainTube.Shape.Vertexes.Item(index)
             ' The main tube may run toward or away from the unit. If its first vertex is not at
             ' the typical unit's pin, the last vertex and the one before it are used, so the angle
             ' is always measured leaving the unit.
@@ -370,7 +370,7 @@ Partial Public Class CadDataExportDrawingPage
                 index = ouMainTube.Shape.Vertexes.Count - 1
                 checkIndex = index - 1
             End If
-            Dim mainTubeAngle = SdoMath.Degrees(SdoTools.GetLineAngle(ouMainTube.Shape.Vertexes(index), ouMainTube.Shape.Vertexes(checkIndex)))
+            Dim mainTubeAngle = SdoMath.Degrees(SdoTools.GetLineAngle(ouMainTube.Shape.Vertexes.Item(index), ouMainTube.Shape.Vertexes.Item(checkIndex)))
             Dim parallelTubeToBranch = page.Shapes.AddPolyline(-1)
             InitializeShape(parallelTubeToBranch, PipeLayerName)
 

@@ -134,7 +134,7 @@ Partial Public Class CadDataExportDrawingPage
     ''' IsRAC or IsIMS set still counts as VRF. A system with none of these flags set also counts as
     ''' VRF.
     ''' </summary>
-    Protected ReadOnly Property IsVRF(ts As TubingSystem) As Boolean
+    Default Protected ReadOnly Property IsVRF(ts As TubingSystem) As Boolean
         Get
             If ts IsNot Nothing Then
                 If ts.IsVRF Then

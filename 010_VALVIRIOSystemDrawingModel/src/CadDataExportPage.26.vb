@@ -298,7 +298,7 @@ Partial Public Class CadDataExportPage
 
             ' When a set outdoor unit exists, only its single model is counted and the individual
             ' outdoor units add no rows.
-            modelname = ts.SetOutdoorUnit(ts.AntiCorrosion)
+            modelname = ts.SetOutdoorUnit.ModelName(ts.AntiCorrosion)
             modelouttypes.Add(modelname, 1)
             For Each setname In ts.OutdoorUnits
                 Dim is3way As Boolean = setname.MasterDivision.Is3way
@@ -310,7 +310,7 @@ Partial Public Class CadDataExportPage
 
                 ' Outdoor units that lack Master or MasterDivision are skipped and add no row.
                 If outdoor.Master IsNot Nothing AndAlso outdoor.MasterDivision IsNot Nothing Then
-                    modelname = outdoor.Master(ts.AntiCorrosion)
+                    modelname = outdoor.Master.ModelName(ts.AntiCorrosion)
                     If modelouttypes.ContainsKey(modelname) Then
                         modelouttypes(modelname) += 1
                     Else

@@ -35,7 +35,7 @@ Partial Public Class CadDataExportPage
                 Dim strModelName As String = String.Empty
                 ' The model name is picked from the master by the system's AntiCorrosion
                 ' value.
-                strModelName = ts.SetOutdoorUnit.Item(ts.AntiCorrosion)
+                strModelName = ts.SetOutdoorUnit.ModelName(ts.AntiCorrosion)
                 dicOut.Add(strModelName, 1)
                 For Each outdoor As OutdoorUnit In ts.OutdoorUnits
                     If (outdoor.MasterDivision.Is3way) Then
@@ -46,7 +46,7 @@ Partial Public Class CadDataExportPage
                     ' Units lacking a master or master division are left out of the count.
                     If outdoor.Master IsNot Nothing AndAlso outdoor.MasterDivision IsNot Nothing Then
                         Dim strModelName As String = String.Empty
-                        strModelName = outdoor.Master.Item(ts.AntiCorrosion)
+                        strModelName = outdoor.Master.ModelName(ts.AntiCorrosion)
                         If dicOut.ContainsKey(strModelName) Then
                             dicOut.Item(strModelName) += 1
                         Else

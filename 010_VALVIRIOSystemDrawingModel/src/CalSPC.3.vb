@@ -558,7 +558,7 @@ Partial Public Class CalSPC
         'Calculating Alpha and Beta
         Dim alphasum As Boolean = False
 
-        Dim defaultAlphaCooling_Value As Decimal = FixedDatas.DefaultValues()(59).Value
+        Dim defaultAlphaCooling_Value As Decimal = FixedDatas.DefaultValues(59).Value
 
         Dim alpha As Decimal
         ' Alpha is fixed at 1 only when the outdoor temperature equals entry 59 of
@@ -709,7 +709,7 @@ Partial Public Class CalSPC
         Alpha_Heating = CalcAlphaOrBeta(CC, ODBtoOWB, True, 1)
 
         ' 適用係数 = 1
-        Dim default_alpha_cooling As Decimal = FixedDatas.DefaultValues()(59).Value
+        Dim default_alpha_cooling As Decimal = FixedDatas.DefaultValues(59).Value
         ' Same rule as hourly cooling: alpha is 1 when the cooling design temperature equals entry
         ' 59 and CC is exactly 1.
         If (_designTemperatureCooling = default_alpha_cooling AndAlso CC = 1) Then

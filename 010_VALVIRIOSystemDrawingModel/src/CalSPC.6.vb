@@ -53,7 +53,7 @@ Partial Public Class CalSPC
             ' With several candidate rows, keep those whose WaterDeviceClass equals alphaOrBeta -
             ' 1 (1 selects class 0). If none match, the whole list is kept.
             If fixdDatas2.Count > 1 Then
-                fixdDatas = fixdDatas2.Where(Function(data) data.WaterDeviceClass = (alphaOrBeta - 1))
+                fixdDatas = fixdDatas2.Where(Function(data) data.AlphaOrBeta = (alphaOrBeta - 1))
                 If fixdDatas.Any = True Then
                     fixdDatas2 = fixdDatas.ToList()
                 End If
@@ -155,7 +155,7 @@ Partial Public Class CalSPC
     ''' </summary>
     Private Function GetCoefficientUsingFixdData(ByVal hp As Decimal, ByVal fixdDatas As List(Of FixedCalcSpcData), ByVal weatherData As Decimal, ByRef pattern As Integer)
         Dim coeffStru As New CoefficientUsingFixdCalcSpc
-        Dim fixdData As List(Of FixedCalcSpcData) = fixdDatas.Where(Function(data) (data.AppendableType = hp)).ToList()
+        Dim fixdData As List(Of FixedCalcSpcData) = fixdDatas.Where(Function(data) (data.Hp = hp)).ToList()
         If fixdData.Count > 0 Then
             For Each fd In fixdData
                 Dim lowerValue As Decimal

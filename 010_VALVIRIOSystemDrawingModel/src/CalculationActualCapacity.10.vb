@@ -615,7 +615,7 @@ Partial Public Class CalculationActualCapacity
 							Ccap += Math.Min(iudata.iu.CapabilityCooling, iudata.iu.Master(False).CoolCapacity)
 							Scap += Math.Min(iudata.iu.CapabilitySensible, iudata.iu.Master(False).SenesibleCapacity)
 							If Not isCooling AndAlso Not iudata.iu.IsCoolingOnly Then
-								Hcap += Math.Min(iudata.iu.CapabilityHeating, iudata.iu.Master(False).Item(_ts.UseHeatMax))
+								Hcap += Math.Min(iudata.iu.CapabilityHeating, iudata.iu.Master(False).HeatCapacity(_ts.UseHeatMax))
 							End If
 						Next
 						' Cooling-only systems check only the cooling and sensible loads, and
@@ -672,7 +672,7 @@ RETRY:
 								iu.RequiredSensible = 0
 								iuCSCount -= 1
 							End If
-							If iu.iu.Master(False).Item(_ts.UseHeatMax) = 0 OrElse iu.iu.IsCoolingOnly Then
+							If iu.iu.Master(False).HeatCapacity(_ts.UseHeatMax) = 0 OrElse iu.iu.IsCoolingOnly Then
 								iu.RequiredHeating = 0
 								iuHCount -= 1
 							End If

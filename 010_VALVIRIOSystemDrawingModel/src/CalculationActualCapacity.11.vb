@@ -9,7 +9,7 @@ Partial Public Class CalculationActualCapacity
     ''' </summary>
     Private Function CalcOutdoorUnitSMMSu(ts As TubingSystem, fou As FixedOutdoorUnit) As Boolean
 
-        Dim isStandard As Boolean = ts.SystemDivision
+        Dim isStandard As Boolean = ts.IsSMMS_u_Standard
 
         _resultOuCool.Initialize()
         _resultOuHeat.Initialize()

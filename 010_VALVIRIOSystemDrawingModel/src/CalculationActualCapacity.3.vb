@@ -19,7 +19,7 @@ Partial Public Class CalculationActualCapacity
         Dim region = Me._ts.Document.Properties.SecondRegion
         Dim cycle = Me._ts.Document.Properties.Cycle
 
-        Dim ous = FixedDatas.OutdoorUnits.Where(Function(fou) fou.SystemDivision.Key = skey AndAlso
+        Dim ous = FixedDatas.OutdoorUnits.Where(Function(fou) fou.Division.Key = skey AndAlso
                                                                 fou.Region = region AndAlso
                                                                 fou.Cycle = cycle).OrderBy(Function(fou) fou.Order)
         If ous.Any Then
@@ -92,10 +92,10 @@ Partial Public Class CalculationActualCapacity
             For Each iu In Me._ts.IndoorUnits
                 ' Units with no Atype add nothing to the code total but still count in iusCount
                 ' for the UnitCount check.
-                If iu.Atype(False) Is Nothing Then
+                If iu.Master(False) Is Nothing Then
                     'nop
                 Else
-                    capacityCodeTotal += iu.Atype(False).CapacityCode
+                    capacityCodeTotal += iu.Master(False).CapacityCode
                 End If
             Next
 
@@ -209,7 +209,7 @@ Partial Public Class CalculationActualCapacity
 
         Dim ldd As LCDetailData = Nothing
         If Not Me.TubingSystem _
-               .GetLCDetailData(ldd, Me.TubingSystem.OutdoorUnits.Typical.Master.Key, Me.TubingSystem.IndoorUnits.First.Atype(False).Key) Then
+               .GetLCDetailData(ldd, Me.TubingSystem.OutdoorUnits.Typical.Master.Key, Me.TubingSystem.IndoorUnits.First.Master(False).Key) Then
             Return
         End If
 
@@ -433,7 +433,7 @@ Partial Public Class CalculationActualCapacity
 
         Dim ldd As LCDetailData = Nothing
         If Not Me.TubingSystem _
-               .GetLCDetailData(ldd, Me.TubingSystem.OutdoorUnits.Typical.Master.Key, Me.TubingSystem.IndoorUnits.First.Atype(False).Key) Then
+               .GetLCDetailData(ldd, Me.TubingSystem.OutdoorUnits.Typical.Master.Key, Me.TubingSystem.IndoorUnits.First.Master(False).Key) Then
             Return
         End If
 

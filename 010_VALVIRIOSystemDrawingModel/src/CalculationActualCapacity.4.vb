@@ -133,9 +133,9 @@ Partial Public Class CalculationActualCapacity
 			End If
 
 			resultC.室内外ユニットNo = iu.Key
-			If iu.ConnectOutdoorUnit IsNot Nothing Then
-				resultC.室内外機器名称 = iu.ConnectOutdoorUnit.ModelName
-				resultC.室内機形名 = iu.ConnectOutdoorUnit.ModelName
+			If iu.Master IsNot Nothing Then
+				resultC.室内外機器名称 = iu.Master.ModelName
+				resultC.室内機形名 = iu.Master.ModelName
 			Else
 				resultC.室内外機器名称 = ""
 				resultC.室内機形名 = ""
@@ -181,9 +181,9 @@ Partial Public Class CalculationActualCapacity
 			'SOLVIMEX専用
 			iu.CapabilityHeating = Me.TubingSystem.IMSCombination.IuRatedHeats(iu.Key) * cep_h
 
-			If iu.ConnectOutdoorUnit IsNot Nothing Then
-				resultH.室内外機器名称 = iu.ConnectOutdoorUnit.ModelName
-				resultH.室内機形名 = iu.ConnectOutdoorUnit.ModelName
+			If iu.Master IsNot Nothing Then
+				resultH.室内外機器名称 = iu.Master.ModelName
+				resultH.室内機形名 = iu.Master.ModelName
 			Else
 				resultH.室内外機器名称 = ""
 				resultH.室内機形名 = ""

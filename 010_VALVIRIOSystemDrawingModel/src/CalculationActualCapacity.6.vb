@@ -466,7 +466,7 @@ Partial Public Class CalculationActualCapacity
                     For Each i As CalculationActualCapacity.RoomGroup.iuData In g.iuList.Values
                         If i.iu.Master(False).CoolCapacity() <> 0 Then coolUnitCount += 1
                         If i.iu.Master(False).SenesibleCapacity() <> 0 Then sensibleUnitCount += 1
-                        If i.iu.Master(False).HeatCapacityMax(tubingSystem.UseHeatMax) <> 0 AndAlso i.iu.IsCoolingOnly = False Then heatUnitCount += 1
+                        If i.iu.Master(False).HeatCapacity(tubingSystem.UseHeatMax) <> 0 AndAlso i.iu.IsCoolingOnly = False Then heatUnitCount += 1
                     Next
                     For Each i As CalculationActualCapacity.RoomGroup.iuData In g.iuList.Values
                         If i.iu.Master(False).CoolCapacity() <> 0 Then
@@ -485,7 +485,7 @@ Partial Public Class CalculationActualCapacity
                                 i.RequiredSensible = g.Room.LoadSensible / CDec(g.iuList.Count)
                             End If
                         End If
-                        If i.iu.Master(False).HeatCapacityMax(tubingSystem.UseHeatMax) <> 0 AndAlso i.iu.IsCoolingOnly = False Then
+                        If i.iu.Master(False).HeatCapacity(tubingSystem.UseHeatMax) <> 0 AndAlso i.iu.IsCoolingOnly = False Then
                             If heatUnitCount <> 0 Then
                                 i.RequiredHeating = g.Room.LoadHeating / CDec(heatUnitCount)
                             Else
@@ -553,7 +553,7 @@ Partial Public Class CalculationActualCapacity
                             If it.iu.Master(False).SenesibleCapacity() <> 0 Then
                                 iuSensibleCount += 1
                             End If
-                            If it.iu.Master(False).HeatCapacityMax(tubingSystem.UseHeatMax) <> 0 AndAlso it.iu.IsCoolingOnly = False Then
+                            If it.iu.Master(False).HeatCapacity(tubingSystem.UseHeatMax) <> 0 AndAlso it.iu.IsCoolingOnly = False Then
                                 iuHeatCount += 1
                             End If
 
@@ -581,7 +581,7 @@ Partial Public Class CalculationActualCapacity
                             Else
                                 iu.RequiredSensible = 0
                             End If
-                            If iu.iu.Master(False).HeatCapacityMax(tubingSystem.UseHeatMax) <> 0 AndAlso iu.iu.IsCoolingOnly = False Then
+                            If iu.iu.Master(False).HeatCapacity(tubingSystem.UseHeatMax) <> 0 AndAlso iu.iu.IsCoolingOnly = False Then
                                 If iuHeatCount <> 0 Then
                                     iu.RequiredHeating = requiredHeating / CDec(iuHeatCount)
                                 Else
@@ -779,7 +779,7 @@ Partial Public Class CalculationActualCapacity
                             coolRes = coolRes + Math.Min(iu.iu.CapabilityCooling, iu.iu.Master(False).CoolCapacity)
                             sensRes = sensRes + Math.Min(iu.iu.CapabilitySensible, iu.iu.Master(False).SenesibleCapacity)
                             If isOnlyCoolerdSystem = False AndAlso iu.iu.IsCoolingOnly = False Then
-                                heatRes = heatRes + Math.Min(iu.iu.CapabilityHeating, iu.iu.Master(False).HeatCapacityMax(_ts.UseHeatMax))
+                                heatRes = heatRes + Math.Min(iu.iu.CapabilityHeating, iu.iu.Master(False).HeatCapacity(_ts.UseHeatMax))
                             End If
                         Next
 
@@ -833,7 +833,7 @@ Partial Public Class CalculationActualCapacity
                                 iu.RequiredSensible = 0
                                 iuSensibleCount -= 1
                             End If
-                            If iu.iu.Master(False).HeatCapacityMax(_ts.UseHeatMax) = 0 OrElse iu.iu.IsCoolingOnly = True Then
+                            If iu.iu.Master(False).HeatCapacity(_ts.UseHeatMax) = 0 OrElse iu.iu.IsCoolingOnly = True Then
                                 iu.RequiredHeating = 0
                                 iuHeatCount -= 1
                             End If

@@ -303,7 +303,7 @@ Partial Public Class CalculationActualCapacity
         For Each iu As IndoorUnit In Me.TubingSystem.IndoorUnits
 
             'IUマスター取得
-            Dim iuMaster As FixedIndoorUnit = iu.MasterDivision
+            Dim iuMaster As FixedIndoorUnit = iu.Master
 
             Dim HI_配管相当長 As Decimal = 1D            ' 配管長補正係数F　用
             Dim J_OUIU配管相当長補正 As Decimal = 1D     ' 冷房用

@@ -361,7 +361,7 @@ Partial Public Class CalculationActualCapacity
                     sizingMaxCapacity = 52
                 ElseIf _ts.IsMixedDxInterFace Then
                     '混合か否か
-                    If _ts.IndoorUnits.Where(Function(x) x.IsFresh).Any AndAlso iuCapacityCode > 60 Then
+                    If _ts.IndoorUnits.Where(Function(x) x.IsAllFreshAir).Any AndAlso iuCapacityCode > 60 Then
                         sizingMaxCapacity = 60
                     End If
                 End If
@@ -455,7 +455,7 @@ Partial Public Class CalculationActualCapacity
                     ElseIf _ts.isUtypeAllFresh_SMMSinfinity AndAlso iuCapacityCode > 52 Then
                         Exit Do
                     ElseIf _ts.IsMixedDxInterFace Then
-                        If _ts.IndoorUnits.Where(Function(x) x.IsFresh).Any AndAlso
+                        If _ts.IndoorUnits.Where(Function(x) x.IsAllFreshAir).Any AndAlso
                         iuCapacityCode > 60 Then
                             Exit Do
                         End If

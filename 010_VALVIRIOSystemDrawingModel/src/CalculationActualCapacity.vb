@@ -294,7 +294,7 @@ Partial Public Class CalculationActualCapacity
                 ' Header branch kits are left out of the connected capacity, but their
                 ' required loads still count.
                 If Not iu.IsHeaderBranchKit(False) Then
-                    IuCapacity_cool += iu.Capacity(False).CapacityCode
+                    IuCapacity_cool += iu.Master(False).CapacityCode
                 End If
                 If iu.Room Is Nothing Then
                     SumOfRequiredCooling += iu.RequiredCooling
@@ -329,7 +329,7 @@ Partial Public Class CalculationActualCapacity
                         If Me._ts.IsSMMS_u_Standard OrElse Me._ts.IsSMMS_Infinity_Standard Then
                             ' Systems with a CTS R600 header branch search for outdoor units
                             ' sized for 60 at most.
-                            If Me._ts.IndoorUnits.Where(Function(hu) hu.Capacity(False).IsHeaderBranchCTSR600r).Any() AndAlso IuCapacity_cool > 60 Then
+                            If Me._ts.IndoorUnits.Where(Function(hu) hu.Master(False).IsHeaderBranchCTSR600r).Any() AndAlso IuCapacity_cool > 60 Then
                                 reqCapa = 60
                             End If
                         End If
@@ -416,7 +416,7 @@ Partial Public Class CalculationActualCapacity
                     Else
                         If Me._ts.OutdoorunitAutoSize AndAlso Not Me._isRequiredOverMaxIuCapacity AndAlso Me._ts.IsMixedDxInterFace() Then
                             If Me._ts.IsSMMS_u_Standard OrElse Me._ts.IsSMMS_Infinity_Standard Then
-                                If Me._ts.IndoorUnits.Where(Function(hu) hu.Capacity(False).IsHeaderBranchCTSR600r).Any() AndAlso IuCapacity_cool > 60 Then
+                                If Me._ts.IndoorUnits.Where(Function(hu) hu.Master(False).IsHeaderBranchCTSR600r).Any() AndAlso IuCapacity_cool > 60 Then
                                     Me._isBusy = False
                                     Return ' 60を超える場合、CTSは非対応
                                 End If

@@ -35,7 +35,7 @@ Partial Public Class CentralControl
                                 Case SystemTypes.TubingSystem
                                     Dim tblSystem As TubingSystem = _
                                         (From tbl As TubingSystem In _thumbnailGroups.TubingSystem.OwnerCollection
-                                         Where tbl.SystemKey = thumb.SystemKey).FirstOrDefault
+                                         Where tbl.Key = thumb.SystemKey).FirstOrDefault
                                     If tblSystem IsNot Nothing Then
                                         For Each idu In tblSystem.IndoorUnits
                                             ' Rows are matched by AddressKey against the unit's
@@ -173,7 +173,7 @@ Partial Public Class CentralControl
                             Case SystemTypes.TubingSystem
                                 Dim tblSystem As TubingSystem = _
                                     (From tbl As TubingSystem In _thumbnailGroups.TubingSystem.OwnerCollection
-                                     Where tbl.SystemKey = thumb.SystemKey).FirstOrDefault
+                                     Where tbl.Key = thumb.SystemKey).FirstOrDefault
                                 If tblSystem IsNot Nothing Then
                                     ' IndoorUnits
                                     For Each idu In tblSystem.IndoorUnits

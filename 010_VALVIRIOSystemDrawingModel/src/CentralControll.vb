@@ -121,7 +121,7 @@ Partial Public Class CentralControl
                         Dim colls As TubingSystems = _thumbnailGroups.TubingSystem.OwnerCollection
                         If colls.Contains(x) Then
                             Dim ts As TubingSystem = colls.Item(x)
-                            For Each data In getReportDataTs(ts, controller.AddressKey, no, i, item.Key)
+                            For Each data As ReportAddressData In getReportDataTs(ts, controller.AddressKey, no, i, item.Key)
                                 ' The same tubing system can be reached through several groups, so
                                 ' a row is skipped when its unit object and outdoor name are
                                 ' already listed.
@@ -331,9 +331,9 @@ Partial Public Class CentralControl
         ' The name from SetOutdoorUnit, when present, takes precedence over the unit's master
         ' name. Both are indexed by the anti-corrosion setting.
         If ts.SetOutdoorUnit IsNot Nothing Then
-            outerUnitName = ts.SetOutdoorUnit.Item(outerUnit.AntiCorrosion)
+            outerUnitName = ts.SetOutdoorUnit.ModelName(outerUnit.AntiCorrosion)
         Else
-            outerUnitName = outerUnit.Master.Item(outerUnit.AntiCorrosion)
+            outerUnitName = outerUnit.Master.ModelName(outerUnit.AntiCorrosion)
         End If
         Dim colls As IEnumerable(Of IndoorUnit) = (From item As IndoorUnit In ts.IndoorUnits
                                                    Where Not item.Shape() Is Nothing)

@@ -64,7 +64,7 @@ Partial Public Class CentralControllerImages
         Next
 
         If maxCount(ControllerTypes.RELAYIF) > 0 Then
-            Dim relayIfList As IEnumerable(Of CentralControllerImage) = Me.Where(Of CentralControllerImage)(Function(item) item.IsInterfaceDrawHorizon AndAlso
+            Dim relayIfList As IEnumerable(Of CentralControllerImage) = Me.Where(Function(item) item.IsInterfaceDrawHorizon AndAlso
                                                                                      item.ParentKeys.Where(Function(key) Me(key).IsNetRelayInterface).Any)
             ' n horizontal interfaces under a net relay interface add n - 1 rows.
             If relayIfList.Any Then
@@ -193,7 +193,7 @@ Partial Public Class CentralControllerImages
                         Dim offset As Integer = 0
                         For Each img As CentralControllerImage In targetImages.Where(Function(item) item.IsManager)
                             relayIFKeys.Add(img.Key)
-                            Dim rifs As IEnumerable(Of CentralControllerImage) = Me.Where(Function(item) item.IsInterfaceDrawHorizon AndAlso item.Owners.Contains(img.Key))
+                            Dim rifs As IEnumerable(Of CentralControllerImage) = Me.Where(Function(item) item.IsInterfaceDrawHorizon AndAlso item.ParentKeys.Contains(img.Key))
                             If rifs.Any Then
                                 ' リレーIFを追加
                                 relayIFKeys.Add(rifs.First.Key)

@@ -25,7 +25,7 @@ Partial Public Class CentralControllerImages
             Return False
         End If
 
-        For Each item In history
+        For Each item As CentralControllerImage In history
             ' 移動先座標を設定する
             item.ImageShape.Pin = New SdoPoint(item.ImageShape.Pin.X, baseY)
             For Each childKey In item.ChildKeys
@@ -295,7 +295,7 @@ Partial Public Class CentralControllerImages
     ''' the controller rows.
     ''' </summary>
     Private Function checkExistsManagerUp(ByVal groupKey As Integer) As Boolean
-        For Each item In Me
+        For Each item As CentralControllerImage In Me
             If item.GroupKey = groupKey Then
                 If item.IsManager OrElse item.IsInterface OrElse item.IsNetRelayInterface OrElse item.IsTouchScreen OrElse
                     item.IsOldBacNet OrElse item.IsHubSwitch OrElse item.IsPC Then

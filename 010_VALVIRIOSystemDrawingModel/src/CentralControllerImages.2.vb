@@ -33,7 +33,7 @@ Partial Public Class CentralControllerImages
         Dim moveItemByWireParentKey = From item In Me Where item.ParentKeys.Any AndAlso Not Me.Contains(item.ParentKeys(0))
         ' Controllers whose first parent is no longer in this collection lose all parent
         ' links, so they are placed again as free items.
-        For Each item In moveItemByWireParentKey.ToList
+        For Each item As CentralControllerImage In moveItemByWireParentKey.ToList
             item.ParentKeys.Clear()
         Next
 
@@ -120,7 +120,7 @@ Partial Public Class CentralControllerImages
 
                     '此群RS485 以下的控制器 另外按放 其餘排序同一群組
                     Dim rs485Controllers = From immage In Me Where immage.ParentKeys.Any AndAlso rs485IF.Contains(immage.ParentKeys(0))
-                    For Each item In rs485Controllers
+                    For Each item As CentralControllerImage In rs485Controllers
                         Dim parentItem = Me(item.ParentKeys(0))
                         item.ImageShape.Pin = New SdoPoint(parentItem.ImageShape.Pin.X + 200, parentItem.ImageShape.Pin.Y)
                         item.ImageShape.Refresh()
@@ -156,14 +156,14 @@ Partial Public Class CentralControllerImages
             ' Keys are removed only after the loop because JoinList is a deferred query over
             ' the dictionary's values, and changing the dictionary while it is enumerated
             ' would throw.
-            For Each item In jointedRS485Keys
+            For Each item As Integer In jointedRS485Keys
                 _joinRs485Setting.Remove(item)
             Next
 
         End If
 
         Dim schedules = (From item In Me Where item.IsScheduleTimerDrawHorizon AndAlso item.ParentKeys.Any AndAlso Me.Contains(item.ParentKeys(0))).OrderBy(Function(item) Me(item.ParentKeys(0)).ImageShape.Pin.Y)
-        For Each item In schedules
+        For Each item As CentralControllerImage In schedules
             Dim parentItem = Me(item.ParentKeys(0)).ImageShape
             ' The timer goes 200 right of its parent and 200 above it. A parent at (1000,3000)
             ' gives (1200,2800).
@@ -193,7 +193,7 @@ Partial Public Class CentralControllerImages
         Dim rs485Keys = (From keyValue In _joinRs485Setting Select keyValue.Value).Distinct.ToList
         Dim netRelayInterfaceKeys = (From item In Me Where item.IsNetRelayInterface Select item.Key).ToList
         Dim InterfaceHeight As Integer = 0
-        For Each item In netRelayInterfaces.OrderBy(Function(net) net.ImageShape.Pin.X)
+        For Each item As CentralControllerImage In netRelayInterfaces.OrderBy(Function(net) net.ImageShape.Pin.X)
             If netRelayInterfaceKeys.Contains(item.Key) Then
                 ' Each RS485 group is handled once, by its leftmost interface. A later member
                 ' whose group key was already removed from rs485Keys is skipped.

@@ -14,7 +14,7 @@ Partial Public Class CentralControllerImages
     ''' child. Each child key must be in this collection.
     ''' </summary>
     Private Sub moveLabel(target As CentralControllerImage, moveX As Double)
-        Dim wireLabels = Me.TubingSystem.Comments.Where(Function(d) d.Shape.ParentKey = target.ImageShapeKey)
+        Dim wireLabels = Me.TubingSystem.Comments.Where(Function(d) d.Shape.ParentShapeKey = target.ImageShapeKey)
         If wireLabels.Any = True Then
             wireLabels.First.Shape.MoveOffset(moveX, 0)
         End If

@@ -359,7 +359,7 @@ Partial Public Class CentralControllerImages
 
         '取り除く場合前を後ろに繋げる
         If pinFromX > pinToX Then
-            For Each item In Me
+            For Each item As CentralControllerImage In Me
                 If item.GroupKeyLineSetting.HasValue = True Then
                     If item.GroupKeyLineSetting.HasValue Then
                         If item.GroupKeyLineSetting.Value = groupKey Then
@@ -499,7 +499,7 @@ Partial Public Class CentralControllerImages
             ' The start is the leftmost interface-horizon X, capped at the canvas width. If
             ' there is no such item the cap is used, but the loop below then moves nothing.
             Dim moveLengthStartX As Integer = Me._tubingSystem.CanvasBlockCount_X * 200
-            For Each item In Me
+            For Each item As CentralControllerImage In Me
                 If item.IsInterfaceDrawHorizon = True AndAlso moveLengthStartX > item.ImageShape.Pin.X Then
                     moveLengthStartX = item.ImageShape.Pin.X
                 End If

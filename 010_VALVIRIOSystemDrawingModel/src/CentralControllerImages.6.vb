@@ -323,12 +323,12 @@ Partial Public Class CentralControllerImages
             delKeys.Clear()
             ' Collect the keys first and delete them afterwards, because a Dictionary cannot
             ' be changed while it is being enumerated.
-            For Each item In _joinRs485Setting
+            For Each item As KeyValuePair(Of Integer, Integer) In _joinRs485Setting
                 If item.Value = groupKey Then
                     delKeys.Add(item.Key)
                 End If
             Next
-            For Each item In delKeys
+            For Each item As Integer In delKeys
                 _joinRs485Setting.Remove(item)
             Next
         End If

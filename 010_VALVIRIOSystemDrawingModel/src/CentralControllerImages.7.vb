@@ -21,7 +21,7 @@ Partial Public Class CentralControllerImages
         Dim exceptItem As CentralControllerImage = Nothing
         Dim exceptY As Double = Double.MaxValue
         Dim exceptKeyDargKey = 0
-        For Each input In _joinRs485Setting.Where(Function(row) row.Value = groupValue)  '一定組數只要抓第一組就好
+        For Each input As KeyValuePair(Of Integer, Integer) In _joinRs485Setting.Where(Function(row) row.Value = groupValue)  '一定組數只要抓第一組就好
             Dim exceptHead As CentralControllerImage = SearchControllerKey(input.Key)
             If exceptHead IsNot Nothing Then
                 If Not exceptItems.Contains(exceptHead.GroupKey) Then
@@ -176,8 +176,8 @@ Partial Public Class CentralControllerImages
         If targetManager IsNot Nothing Then
             pendingRepairManager.Add(targetManager)
         Else
-            pendingRepairManager.AddRange(Me.Where(Function(row) row.Category = enumACET_MASTER_CATEGORY.CATEGORY_SMART_COMPLIANT_SERVER))
-            pendingRepairManager.AddRange(Me.Where(Function(row) row.Category = enumACET_MASTER_CATEGORY.CATEGORY_CC_SERVER))
+            pendingRepairManager.AddRange(Me.Where(Function(row) row.Master.Category = enumACET_MASTER_CATEGORY.CATEGORY_SMART_COMPLIANT_SERVER))
+            pendingRepairManager.AddRange(Me.Where(Function(row) row.Master.Category = enumACET_MASTER_CATEGORY.CATEGORY_CC_SERVER))
         End If
 
         ' Works from the smallest Y upward. The keys come from pendingRepairManager, not Me,

@@ -264,7 +264,7 @@ Partial Public Class CentralControllerImages
                 sdoPointY = parentcontroller.ImageShape.Pin.Y + 200
 
                 ' The shift is called once per manager found on the target row.
-                For Each item In Me
+                For Each item As CentralControllerImage In Me
                     If item.ImageShape.Pin.Y = sdoPointY AndAlso item.IsManager = True Then
                         MoveObjectAddRow(sdoPointY, 200)
                     End If
@@ -370,7 +370,7 @@ Partial Public Class CentralControllerImages
                 Dim rs485Interface = From keyValue In _joinRs485Setting
                                      Where keyValue.Value = joinWireKey
                                      Select Me(keyValue.Key)
-                For Each item In rs485Interface
+                For Each item As CentralControllerImage In rs485Interface
                     tsController = (From childKey In item.ChildKeys
                                     Where tsInterface.Contains(childKey)
                                     Select Me(childKey)).FirstOrDefault

@@ -98,7 +98,7 @@ Partial Public Class CentralControllerImages
             If newParent IsNot Nothing AndAlso newParent.IsManager Then
                 ' Only plain children are shifted by -200. Relay interfaces, category 35003
                 ' items and unknown controllers stay in place.
-                For Each key As Integer In newParent.ChildKeys.Where(Function(controllerKey) Me(controllerKey).IsRelayInterface = False AndAlso Me(controllerKey).Master.Category <> 35003 AndAlso Not Me(controllerKey).IsUnknownController)
+                For Each key As Integer In newParent.ChildKeys.Where(Function(controllerKey) Me(controllerKey).IsNetRelayInterface = False AndAlso Me(controllerKey).Master.Category <> 35003 AndAlso Not Me(controllerKey).IsUnknownController)
                     MoveHorizon(key, -200, True)
                 Next
             End If

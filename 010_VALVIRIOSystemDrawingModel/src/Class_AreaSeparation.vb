@@ -116,7 +116,7 @@ Public Class PageBreaks
     End Function
     Public Sub DisposeItems()
         If Me.disposed Then Exit Sub
-        For Each item In Me.items
+        For Each item As PageBreak In Me.items
             ' The shape reference is dropped before each Dispose, so disposal no longer
             ' reaches the shape through the item.
             item.Shape = Nothing

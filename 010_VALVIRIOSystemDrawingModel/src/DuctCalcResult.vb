@@ -78,7 +78,7 @@ Public Class DuctCalcResult
                     _calcPressure = pressure
                     _pressuresetting = factor.PressureSetting
                     _minQ = factor.MinimumQ
-                    _maxQ = factor(hiSensible)
+                    _maxQ = factor.MaximumQ(hiSensible)
                     _dnCode = factor.DNCode
                     _jumper = factor.JumperSetting
                 End If

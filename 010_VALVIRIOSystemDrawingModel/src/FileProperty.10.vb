@@ -55,12 +55,12 @@ Partial Public Class FileProperty
                 _tabChangedRoomSens.Clear()
                 _tabChangedRoomHeat.Clear()
                 For i As Integer = .Rows.Fixed To .Rows.Count - 1
-                    Dim room As Room = .GetUserData(i, RoomCols.userData)
+                    Dim room As Room = .GetUserData(i, RoomCols.ROT)
 
                     ' A row with an empty id is treated as deleted: its Room is unlinked from
                     ' every indoor unit and removed from _activeRooms instead of being saved.
-                    If Not .Item(i, RoomCols.id) Is Nothing Then
-                        room.RoomName = .Item(i, RoomCols.id).ToString()
+                    If Not .Item(i, RoomCols.Room) Is Nothing Then
+                        room.RoomName = .Item(i, RoomCols.Room).ToString()
                         _tabChangedRoomCool.Add(room, -1)
                         _tabChangedRoomSens.Add(room, -1)
                         _tabChangedRoomHeat.Add(room, -1)
@@ -114,38 +114,38 @@ Partial Public Class FileProperty
                         room.Volume = GetBaseVolume(oldVolumeNum)
 
                         oldRoomLoadCooling = 0
-                        Decimal.TryParse(.Item(i, RoomCols.RoomLoadCooling), oldRoomLoadCooling)
+                        Decimal.TryParse(.Item(i, RoomCols.LoadCool), oldRoomLoadCooling)
                         room.LoadCooling = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Capacity, oldRoomLoadCooling)
                         If (_tabChangedRoomCool.Item(room) = -1) Then
                             _tabChangedRoomCool.Item(room) = oldRoomLoadCooling
                         End If
 
                         oldRoomLoadSensible = 0
-                        Decimal.TryParse(.Item(i, RoomCols.RoomLoadSensible), oldRoomLoadSensible)
+                        Decimal.TryParse(.Item(i, RoomCols.LoadSens), oldRoomLoadSensible)
                         room.LoadSensible = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Capacity, oldRoomLoadSensible)
                         If (_tabChangedRoomSens.Item(room) = -1) Then
                             _tabChangedRoomSens.Item(room) = oldRoomLoadSensible
                         End If
 
                         oldRoomLoadHeating = 0
-                        Decimal.TryParse(.Item(i, RoomCols.RoomLoadHeating), oldRoomLoadHeating)
+                        Decimal.TryParse(.Item(i, RoomCols.LoadHeat), oldRoomLoadHeating)
                         room.LoadHeating = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Capacity, oldRoomLoadHeating)
                         If (_tabChangedRoomHeat.Item(room) = -1) Then
                             _tabChangedRoomHeat.Item(room) = oldRoomLoadHeating
                         End If
 
                         'ROT率(0.2,0.3,0.4)
-                        room.ROTCheck = CBool(.Item(i, RoomCols.ROTCheck))
+                        room.ROTCheck = CBool(.Item(i, RoomCols.ROT))
 
                         ' R32 flags are read only for R32 VRF systems; otherwise Lowest and
                         ' Ventilation are forced False, while the other R32 fields keep their
                         ' current values.
                         If _isR32VRF Then
                             room.HeightLessThan2_2m = (.GetCellCheck(i, RoomCols.LessThan2_2m) = CheckEnum.Checked)
-                            room.LowestCheck = (.GetCellCheck(i, RoomCols.Lowest) = CheckEnum.Checked)
+                            room.LowestCheck = (.GetCellCheck(i, RoomCols.RoomLoc_Check) = CheckEnum.Checked)
                             room.MoveRestricted = (.GetCellCheck(i, RoomCols.MoveRestricted) = CheckEnum.Checked)
                             room.Ventilation = (.GetCellCheck(i, RoomCols.Ventilation) = CheckEnum.Checked)
-                            Dim ud = .GetUserData(i, RoomCols.R32Safety)
+                            Dim ud = .GetUserData(i, RoomCols.SafetyMeasurement)
                             ' R32Safety is replaced only when the cell's user data holds an
                             ' R32SafetyMeasurements object.
                             If ud IsNot Nothing AndAlso TypeOf ud Is R32SafetyMeasurements Then
@@ -209,35 +209,35 @@ Partial Public Class FileProperty
             ' editor.
             targetCellRange.StyleNew.Editor = MakeAreaNumEditor()
             .Item(irow, RoomCols.Volume) = 0
-            .Item(irow, RoomCols.Height) = 0
+            .Item(irow, RoomCols.InstallHeight) = 0
 
-            .Item(irow, RoomCols.LessThan2_2mLabel) = _lessThan2_2mLabel
+            .Item(irow, RoomCols.RoomHeight) = _lessThan2_2mLabel
             .SetCellCheck(irow, RoomCols.LessThan2_2m, CheckEnum.Unchecked)
-            .Item(irow, RoomCols.LowestLabel) = MyBase.getString("D0005F0208")
-            .SetCellCheck(irow, RoomCols.Lowest, CheckEnum.Unchecked)
-            .Item(irow, RoomCols.MoveRestrictedLabel) = _moveOfPepleLabel
+            .Item(irow, RoomCols.RoomLocation) = MyBase.getString("D0005F0208")
+            .SetCellCheck(irow, RoomCols.RoomLoc_Check, CheckEnum.Unchecked)
+            .Item(irow, RoomCols.MoveOfPeple) = _moveOfPepleLabel
             .SetCellCheck(irow, RoomCols.MoveRestricted, CheckEnum.Unchecked)
-            .Item(irow, RoomCols.VentilationLabel) = MyBase.getString("D0005F0232")
+            .Item(irow, RoomCols.Ventilation) = MyBase.getString("D0005F0232")
             .SetCellCheck(irow, RoomCols.Ventilation, CheckEnum.Unchecked)
 
-            .Item(irow, RoomCols.BaseDensity) = 0
-            .Item(irow, RoomCols.RoomLoadCooling) = 0
-            .Item(irow, RoomCols.RoomLoadSensible) = 0
-            .Item(irow, RoomCols.RoomLoadHeating) = 0
+            .Item(irow, RoomCols.RoomDensity) = 0
+            .Item(irow, RoomCols.LoadCool) = 0
+            .Item(irow, RoomCols.LoadSens) = 0
+            .Item(irow, RoomCols.LoadHeat) = 0
             ' New rows follow the "all ROT" checkbox.
-            .SetCellCheck(irow, RoomCols.ROTCheck, If(_allROTCheckBox.Checked, CheckEnum.Checked, CheckEnum.Unchecked))
+            .SetCellCheck(irow, RoomCols.ROT, If(_allROTCheckBox.Checked, CheckEnum.Checked, CheckEnum.Unchecked))
 
             '行の最後にRoomオブジェクトを追加する
             room = _activeRooms.Add()
             'UserDataにもRoomオブジェクトを追加する
-            .SetUserData(irow, RoomCols.userData, room)
+            .SetUserData(irow, RoomCols.ROT, room)
         End With
 
         ' Selects the new row and moves to the id column so the user types the name first.
         ' Focus is only requested when the grid can take it.
         _roomsGrid.Row = _roomsGrid.Rows.Count - 1
         If _roomsGrid.CanFocus Then
-            _roomsGrid.Col = RoomCols.id
+            _roomsGrid.Col = RoomCols.Room
             _roomsGrid.Focus()
         End If
 
@@ -255,7 +255,7 @@ Partial Public Class FileProperty
             ' Kept from before the removal because Rows.Remove changes .Row.
             Dim currentRow As Integer = .Row
             If .Row >= .Rows.Fixed Then
-                Dim room As Room = .GetUserData(.Row, RoomCols.userData)
+                Dim room As Room = .GetUserData(.Row, RoomCols.ROT)
                 If _activeRooms.Contains(room) Then
                     _activeRooms.Remove(room)
                 End If
@@ -293,20 +293,20 @@ Partial Public Class FileProperty
                 ' R32pattern..R32Safety range, so this relies on the declared order of
                 ' RoomCols; adding a column outside that order changes what is copied. Only
                 ' cell data is copied, and the row gets its own new Room below.
-                For roomCol As RoomCols = RoomCols.button To RoomCols.userData
+                For roomCol As RoomCols = RoomCols.button To RoomCols.ROT
 
-                    If roomCol >= RoomCols.R32pattern AndAlso roomCol <= RoomCols.R32Safety Then Continue For
+                    If roomCol >= RoomCols.RoomHeight AndAlso roomCol <= RoomCols.SafetyMeasurement Then Continue For
 
                     .Item(targetRow, roomCol) = .Item(baseRow, roomCol)
                 Next
                 ' Appends the suffix even when the source is already a copy, giving names such
                 ' as "A(copy)(copy)". An empty source name becomes just "(copy)".
-                .Item(targetRow, RoomCols.id) &= "(copy)"
+                .Item(targetRow, RoomCols.Room) &= "(copy)"
                 '行の最後にRoomオブジェクトを追加する
                 room = _activeRooms.Add()
 
                 'UserDataにもRoomオブジェクトを追加する
-                .SetUserData(targetRow, RoomCols.userData, room)
+                .SetUserData(targetRow, RoomCols.ROT, room)
 
                 targetCellRange = .GetCellRange(targetRow, RoomCols.Area)
                 targetCellRange.StyleNew.Editor = MakeAreaNumEditor()
@@ -456,11 +456,11 @@ Partial Public Class FileProperty
             RoomLoad = Math.Round(RoomLoad, areaScale.DecimalPlaces, MidpointRounding.AwayFromZero)
 
             If (RoomLoad > areaScale.Maximum) Then
-                .Item(row, RoomCols.RoomLoadCooling) = areaScale.Maximum
+                .Item(row, RoomCols.LoadCool) = areaScale.Maximum
             ElseIf (RoomLoad < areaScale.Minimum) Then
-                .Item(row, RoomCols.RoomLoadCooling) = areaScale.Minimum
+                .Item(row, RoomCols.LoadCool) = areaScale.Minimum
             Else
-                .Item(row, RoomCols.RoomLoadCooling) = RoomLoad
+                .Item(row, RoomCols.LoadCool) = RoomLoad
             End If
 
             RoomLoadBase = areaNumeric * room.ROTValue.Sensible '面積[m2]*負荷[kWm2]=負荷[w]
@@ -469,11 +469,11 @@ Partial Public Class FileProperty
             RoomLoad = Math.Round(RoomLoad, areaScale.DecimalPlaces, MidpointRounding.AwayFromZero)
 
             If (RoomLoad > areaScale.Maximum) Then
-                .Item(row, RoomCols.RoomLoadSensible) = areaScale.Maximum
+                .Item(row, RoomCols.LoadSens) = areaScale.Maximum
             ElseIf (RoomLoad < areaScale.Minimum) Then
-                .Item(row, RoomCols.RoomLoadSensible) = areaScale.Minimum
+                .Item(row, RoomCols.LoadSens) = areaScale.Minimum
             Else
-                .Item(row, RoomCols.RoomLoadSensible) = RoomLoad
+                .Item(row, RoomCols.LoadSens) = RoomLoad
             End If
 
             RoomLoadBase = areaNumeric * room.ROTValue.Heating '面積[m2]*負荷[kWm2]=負荷[w]
@@ -482,11 +482,11 @@ Partial Public Class FileProperty
             RoomLoad = Math.Round(RoomLoad, areaScale.DecimalPlaces, MidpointRounding.AwayFromZero)
 
             If (RoomLoad > areaScale.Maximum) Then
-                .Item(row, RoomCols.RoomLoadHeating) = areaScale.Maximum
+                .Item(row, RoomCols.LoadHeat) = areaScale.Maximum
             ElseIf (RoomLoad < areaScale.Minimum) Then
-                .Item(row, RoomCols.RoomLoadHeating) = areaScale.Minimum
+                .Item(row, RoomCols.LoadHeat) = areaScale.Minimum
             Else
-                .Item(row, RoomCols.RoomLoadHeating) = RoomLoad
+                .Item(row, RoomCols.LoadHeat) = RoomLoad
             End If
         End With
 
@@ -498,7 +498,7 @@ Partial Public Class FileProperty
         Dim exists = New List(Of String)()
         With _roomsGrid
             For i As Integer = .Rows.Fixed To .Rows.Count - 1
-                Dim roomName = CStr(.GetData(i, RoomCols.id))
+                Dim roomName = CStr(.GetData(i, RoomCols.Room))
                 If exists.Contains(roomName) Then Return True
                 exists.Add(roomName)
             Next
@@ -512,7 +512,7 @@ Partial Public Class FileProperty
 
         ' With no outdoor units the column is hidden and no cell is recalculated or restyled.
         If _activeSystem.OutdoorUnits.Count <= 0 Then
-            roomFlexgrid.Cols(RoomCols.BaseDensity).Visible = False
+            roomFlexgrid.Cols(RoomCols.RoomDensity).Visible = False
             Return False
         End If
 
@@ -557,18 +557,18 @@ Partial Public Class FileProperty
                         ' imperial mode the metric value is rounded to 4 places before
                         ' conversion.
                         baseDensity = Math.Round(CDec(outInfoDensity / wBase), 3, MidpointRounding.AwayFromZero)
-                        roomFlexgrid.Cols(RoomCols.BaseDensity).Format = "0.000"
+                        roomFlexgrid.Cols(RoomCols.RoomDensity).Format = "0.000"
                     Else
                         baseDensity = Math.Round(CDec(outInfoDensity / wBase), 4, MidpointRounding.AwayFromZero)
                         baseDensity = ConvertValue.DensityKgmeter_to_LbFeet(baseDensity)
-                        roomFlexgrid.Cols(RoomCols.BaseDensity).Format = "0.0000"
+                        roomFlexgrid.Cols(RoomCols.RoomDensity).Format = "0.0000"
                     End If
                 End If
             End If
-            roomFlexgrid.Item(row, RoomCols.BaseDensity) = baseDensity
+            roomFlexgrid.Item(row, RoomCols.RoomDensity) = baseDensity
 
             '密度が範囲を越えた時はセル背景は赤色にする
-            Dim cellRange As C1.Win.C1FlexGrid.CellRange = roomFlexgrid.GetCellRange(row, RoomCols.BaseDensity, row, RoomCols.BaseDensity)
+            Dim cellRange As C1.Win.C1FlexGrid.CellRange = roomFlexgrid.GetCellRange(row, RoomCols.RoomDensity, row, RoomCols.RoomDensity)
             ' The EN 378 flags saved on the system apply unless the general tab is shown, in
             ' which case its checkboxes, which may not be saved yet, decide.
             Dim legislCompEN378 As Boolean = _activeSystem.LegislCompEN378 OrElse _activeSystem.LegislCompEN378_Tox
@@ -595,7 +595,7 @@ Partial Public Class FileProperty
             baseDensity = 0
         Next row
 
-        roomFlexgrid.Cols(RoomCols.BaseDensity).Visible = validValue
+        roomFlexgrid.Cols(RoomCols.RoomDensity).Visible = validValue
 
         Return validValue
     End Function

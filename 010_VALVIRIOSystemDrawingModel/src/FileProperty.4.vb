@@ -228,7 +228,7 @@ Partial Public Class FileProperty
                 ' indoor WB table.
                 If isTw081S1Enable Then
                     For Each idu As IndoorUnit In _activeSystem.IndoorUnits
-                        If FixedDatas.GetGetMaxParamsFlexAirIDB_ODB(fdiv, ou, idu.DescriptiveIndoorUnit(False).Key,
+                        If FixedDatas.GetGetMaxParamsFlexAirIDB_ODB(fdiv, ou, idu.Master(False).Key,
                                                              cDBInternal, cMin, cMax) Then
                             ' Raising min and lowering max for each indoor unit leaves only the
                             ' range that every unit accepts. cMin and cMax are applied only when
@@ -239,7 +239,7 @@ Partial Public Class FileProperty
                     Next
 
                     For Each idu As IndoorUnit In _activeSystem.IndoorUnits
-                        If FixedDatas.GetGetMaxParamsFlexAirIWB_ODB(fdiv, ou, idu.DescriptiveIndoorUnit(False).Key,
+                        If FixedDatas.GetGetMaxParamsFlexAirIWB_ODB(fdiv, ou, idu.Master(False).Key,
                                                              cWBInternal, cMin, cMax) Then
                             min = If(min < Convert.ToDouble(cMin), Convert.ToDouble(cMin), min)
                             max = If(max > Convert.ToDouble(cMax), Convert.ToDouble(cMax), max)
@@ -251,7 +251,7 @@ Partial Public Class FileProperty
                 Dim cDBExternal As Decimal = TextTools.GetNumValue(_outCoolDBNumeric, False)
                 If isTw081S1Enable Then
                     For Each idu As IndoorUnit In _activeSystem.IndoorUnits
-                        If FixedDatas.GetGetMaxParamsFlexAirODB_IDB(fdiv, ou, idu.DescriptiveIndoorUnit(False).Key,
+                        If FixedDatas.GetGetMaxParamsFlexAirODB_IDB(fdiv, ou, idu.Master(False).Key,
                                                              cDBExternal, cMin, cMax) Then
                             min = If(min < Convert.ToDouble(cMin), Convert.ToDouble(cMin), min)
                             max = If(max > Convert.ToDouble(cMax), Convert.ToDouble(cMax), max)
@@ -265,7 +265,7 @@ Partial Public Class FileProperty
 
                 If isTw081S1Enable Then
                     For Each idu As IndoorUnit In _activeSystem.IndoorUnits
-                        If FixedDatas.GetGetMaxParamsFlexAirODB_IWB(fdiv, ou, idu.DescriptiveIndoorUnit(False).Key,
+                        If FixedDatas.GetGetMaxParamsFlexAirODB_IWB(fdiv, ou, idu.Master(False).Key,
                                                              cWBExternal, cMin, cMax) Then
                             min = If(min < Convert.ToDouble(cMin), Convert.ToDouble(cMin), min)
                             max = If(max > Convert.ToDouble(cMax), Convert.ToDouble(cMax), max)

@@ -95,7 +95,7 @@ Partial Public Class FileProperty
         Dim freq50, freq60 As Boolean
         freq50 = False
         freq60 = False
-        For Each region In _secondRegions.Values
+        For Each region As SecondRegionKeys In _secondRegions.Values
             Dim Model As FixedRegion_ModelEnum = Region_ModelEnums(CInt(region))
 
             ' Cycle value 1 stands for 50Hz and 2 for 60Hz.

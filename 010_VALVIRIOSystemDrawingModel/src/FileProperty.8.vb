@@ -31,7 +31,7 @@ Partial Public Class FileProperty
         End If
 
         With _roomsGrid
-            .Cols.Count = RoomCols.MaxCol
+            .Cols.Count = RoomCols.Last
             ' The first two columns stay in view on horizontal scroll and keep the normal
             ' background so they do not look like headers.
             .Cols.Frozen = 2
@@ -56,7 +56,7 @@ Partial Public Class FileProperty
 
             Dim cellRange As New C1.Win.C1FlexGrid.CellRange
             ' This span over the identity columns gets no caption and only blanks row 0 there.
-            cellRange = .GetCellRange(row1:=.Rows.Fixed - 2, col1:=RoomCols.bookMark, row2:=.Rows.Fixed - 2, col2:=RoomCols.RoomVolume)
+            cellRange = .GetCellRange(row1:=.Rows.Fixed - 2, col1:=RoomCols.button, row2:=.Rows.Fixed - 2, col2:=RoomCols.Volume)
             cellRange.Style = tmpStyle
 
             .MergedRanges.Add(cellRange)
@@ -68,17 +68,17 @@ Partial Public Class FileProperty
             .MergedRanges.Add(cellRange)
 
             ' Heating DB is a single cell, so its caption is set without a merged range.
-            cellRange = .GetCellRange(row1:=.Rows.Fixed - 2, col1:=RoomCols.HDB, row2:=.Rows.Fixed - 2, col2:=RoomCols.HDB)
+            cellRange = .GetCellRange(row1:=.Rows.Fixed - 2, col1:=RoomCols.DBHeat, row2:=.Rows.Fixed - 2, col2:=RoomCols.DBHeat)
             cellRange.Style = tmpStyle
             cellRange.Data = getString("D0005F0151") '容積
 
-            cellRange = .GetCellRange(row1:=.Rows.Fixed - 2, col1:=RoomCols.afaCDB, row2:=.Rows.Fixed - 2, col2:=RoomCols.afaRH)
+            cellRange = .GetCellRange(row1:=.Rows.Fixed - 2, col1:=RoomCols.AFADB_C, row2:=.Rows.Fixed - 2, col2:=RoomCols.afaRH)
             cellRange.Style = tmpStyle
             cellRange.Data = getString("D0027F0011") & " " & getString("D0005F0147") '天井高さ  
 
             .MergedRanges.Add(cellRange)
 
-            cellRange = .GetCellRange(row1:=.Rows.Fixed - 2, col1:=RoomCols.afaHDB, row2:=.Rows.Fixed - 2, col2:=RoomCols.afaHDB)
+            cellRange = .GetCellRange(row1:=.Rows.Fixed - 2, col1:=RoomCols.AFADB_H, row2:=.Rows.Fixed - 2, col2:=RoomCols.AFADB_H)
             cellRange.Style = tmpStyle
             cellRange.Data = getString("D0005F0151") '容積
 
@@ -96,17 +96,17 @@ Partial Public Class FileProperty
             .Cols(RoomCols.RoomHeight).Visible = False
             .Cols(RoomCols.LessThan2_2m).Visible = False
 
-            cellRange = .GetCellRange(row1:=.Rows.Fixed - 2, col1:=RoomCols.RoomLocation, row2:=.Rows.Fixed - 2, col2:=RoomCols.Ventilation_Check)
+            cellRange = .GetCellRange(row1:=.Rows.Fixed - 2, col1:=RoomCols.RoomLocation, row2:=.Rows.Fixed - 2, col2:=RoomCols.Venti_Check)
             cellRange.Style = tmpStyle
             cellRange.Data = getString("D0005F0192") 'VRF計算用
             .MergedRanges.Add(cellRange)
 
-            cellRange = .GetCellRange(row1:=.Rows.Fixed - 2, col1:=RoomCols.Underfloor, row2:=.Rows.Fixed - 2, col2:=RoomCols.BalconyCity)
+            cellRange = .GetCellRange(row1:=.Rows.Fixed - 2, col1:=RoomCols.Area_A, row2:=.Rows.Fixed - 2, col2:=RoomCols.Area_C)
             cellRange.Style = tmpStyle
             cellRange.Data = getString("D0005F0193") 'ﾊｯﾁの取り扱い
             .MergedRanges.Add(cellRange)
 
-            cellRange = .GetCellRange(row1:=.Rows.Fixed - 2, col1:=RoomCols.Basement, row2:=.Rows.Fixed - 2, col2:=RoomCols.WindowPosition)
+            cellRange = .GetCellRange(row1:=.Rows.Fixed - 2, col1:=RoomCols.GraphArea, row2:=.Rows.Fixed - 2, col2:=RoomCols.SafetyMeasurement)
             cellRange.Style = tmpStyle
             cellRange.Data = getString("D0005F0201") 'ﾙｰﾑｴｱｺﾝの納品条件
             .MergedRanges.Add(cellRange)
@@ -116,12 +116,12 @@ Partial Public Class FileProperty
             Dim activeSetting As UnitSetting = _activeSystem.Document.UnitSetting
 
             ' The density caption spans both header rows, with its unit on a second line.
-            cellRange = .GetCellRange(row1:=.Rows.Fixed - 2, col1:=RoomCols.LimitDensity, row2:=.Rows.Fixed - 1, col2:=RoomCols.LimitDensity)
+            cellRange = .GetCellRange(row1:=.Rows.Fixed - 2, col1:=RoomCols.RoomDensity, row2:=.Rows.Fixed - 1, col2:=RoomCols.RoomDensity)
             cellRange.Style = tmpStyle
             cellRange.Data = getString("D0005F0187") & vbCrLf & "(" & activeSetting.LimitDensityUnit & ")" '許容冷媒密度
             .MergedRanges.Add(cellRange)
 
-            cellRange = .GetCellRange(row1:=.Rows.Fixed - 2, col1:=RoomCols.RoomLoad, row2:=.Rows.Fixed - 2, col2:=RoomCols.CoolingOnly)
+            cellRange = .GetCellRange(row1:=.Rows.Fixed - 2, col1:=RoomCols.LoadCool, row2:=.Rows.Fixed - 2, col2:=RoomCols.ROT)
             cellRange.Style = tmpStyle
             cellRange.Data = getString("D0005F0155") & "(" & UnitSetting.PhysicalUnitLongText(UnitSetting.GetUnitType(GlobalModule.PhysicalUnitType.Capacity)) & ")"
 
@@ -131,7 +131,7 @@ Partial Public Class FileProperty
             ' Fills row 1 captions. Columns Underfloor to WindowPosition take the dictionary text
             ' as it is, and all other columns pass it through getString as a resource key. The
             ' Case range depends on RoomCols order.
-            For Each val In _roomStrKey
+            For Each val As KeyValuePair(Of RoomCols, String) In _roomStrKey
                 .SetCellStyle(1, val.Key, tmpStyle)
 
                 Select Case val.Key
@@ -149,10 +149,10 @@ Partial Public Class FileProperty
                         tmpCellRange.Data = val.Value
                         .MergedRanges.Add(tmpCellRange)
                     Case RoomCols.Ventilation
-                        tmpCellRange = .GetCellRange(1, RoomCols.Ventilation, 1, RoomCols.Ventilation_Check)
+                        tmpCellRange = .GetCellRange(1, RoomCols.Ventilation, 1, RoomCols.Venti_Check)
                         tmpCellRange.Data = val.Value
                         .MergedRanges.Add(tmpCellRange)
-                    Case RoomCols.Underfloor To RoomCols.WindowPosition
+                    Case RoomCols.Area_A To RoomCols.SafetyMeasurement
                         .Item(1, val.Key) = val.Value
                     Case Else
                         .Item(1, val.Key) = getString(val.Value)
@@ -162,7 +162,7 @@ Partial Public Class FileProperty
 
             ' Set after the loop so the Room caption covers the bookmark column too. _roomStrKey
             ' must contain RoomCols.Room, or the dictionary indexer throws.
-            cellRange = .GetCellRange(row1:=1, col1:=RoomCols.bookMark, row2:=1, col2:=RoomCols.Room)
+            cellRange = .GetCellRange(row1:=1, col1:=RoomCols.button, row2:=1, col2:=RoomCols.Room)
             cellRange.Style = tmpStyle
             cellRange.Data = getString(_roomStrKey(RoomCols.Room))
             .MergedRanges.Add(cellRange)
@@ -170,11 +170,11 @@ Partial Public Class FileProperty
             .Cols(RoomCols.Room).TextAlign = C1.Win.C1FlexGrid.TextAlignEnum.LeftCenter
 
             ' "..." gives the bookmark cell an ellipsis button instead of a drop-down list.
-            .Cols(RoomCols.bookMark).ComboList = "..."
-            .Cols(RoomCols.bookMark).TextAlign = C1.Win.C1FlexGrid.TextAlignEnum.CenterCenter
-            .Cols(RoomCols.bookMark).ShowButtons = C1.Win.C1FlexGrid.ShowButtonsEnum.WhenEditing
+            .Cols(RoomCols.button).ComboList = "..."
+            .Cols(RoomCols.button).TextAlign = C1.Win.C1FlexGrid.TextAlignEnum.CenterCenter
+            .Cols(RoomCols.button).ShowButtons = C1.Win.C1FlexGrid.ShowButtonsEnum.WhenEditing
 
-            .Cols(RoomCols.RoomVolume).ShowButtons = C1.Win.C1FlexGrid.ShowButtonsEnum.WhenEditing
+            .Cols(RoomCols.Volume).ShowButtons = C1.Win.C1FlexGrid.ShowButtonsEnum.WhenEditing
 
             ' With InterceptArrowKeys off, Up and Down do not step the value. The limits for this
             ' editor come from roomTabCoolingDBMinMaxReset, not from the initializer.
@@ -294,18 +294,18 @@ Partial Public Class FileProperty
             .Cols(RoomCols.DB).Style = colCoolingDB
             .Cols(RoomCols.WB).Style = colCoolingWB
             .Cols(RoomCols.RH).Style = styleCoolingRh
-            .Cols(RoomCols.HDB).Style = colHeatingDB
-            .Cols(RoomCols.afaCDB).Style = styleafaCDB
-            .Cols(RoomCols.afaCWB).Style = styleafaCWB
+            .Cols(RoomCols.DBHeat).Style = colHeatingDB
+            .Cols(RoomCols.AFADB_C).Style = styleafaCDB
+            .Cols(RoomCols.AFAWB).Style = styleafaCWB
             .Cols(RoomCols.afaRH).Style = styleafaRH
-            .Cols(RoomCols.afaHDB).Style = styleafaHDB
+            .Cols(RoomCols.AFADB_H).Style = styleafaHDB
             .Cols(RoomCols.Area).Style = styleArea
             .Cols(RoomCols.InstallHeight).Style = styleinstallHeight
             .Cols(RoomCols.Volume).Style = styleDefault
-            .Cols(RoomCols.RoomLoad).Style = styleRoomLoad
+            .Cols(RoomCols.LoadCool).Style = styleRoomLoad
             ' All three load columns share one style, so any change to it affects all of them.
-            .Cols(RoomCols.FCU1Load).Style = styleRoomLoad
-            .Cols(RoomCols.FCU2Load).Style = styleRoomLoad
+            .Cols(RoomCols.LoadSens).Style = styleRoomLoad
+            .Cols(RoomCols.LoadHeat).Style = styleRoomLoad
 
 
             ' Relies on every column from DB to Volume being contiguous in RoomCols. All of them
@@ -332,7 +332,7 @@ Partial Public Class FileProperty
                         .Cols(cnt).Format = "0.00"
                     ' The allowed-range columns show integers, to match their editors with zero
                     ' decimals.
-                    Case RoomCols.afaCDB To RoomCols.afaHDB
+                    Case RoomCols.AFADB_C To RoomCols.AFADB_H
                         .Cols(cnt).Format = "0"
                     Case Else
                         .Cols(cnt).Format = "0.0"
@@ -378,8 +378,8 @@ Partial Public Class FileProperty
             Next
 
             ' The density column is display only.
-            .Cols(RoomCols.LimitDensity).AllowEditing = False
-            .Cols(RoomCols.CoolingOnly).DataType = GetType(Boolean)
+            .Cols(RoomCols.RoomDensity).AllowEditing = False
+            .Cols(RoomCols.ROT).DataType = GetType(Boolean)
             ' With no rooms there is no data row, so the cursor goes to the last header row
             ' instead.
             If _activeRooms.Any Then
@@ -396,11 +396,11 @@ Partial Public Class FileProperty
             R32RoomColumnSet()
             ' Autosized after the density update and R32RoomColumnSet, so the widths fit the final
             ' content.
-            .AutoSizeCol(RoomCols.LimitDensity)
-            .AutoSizeCol(RoomCols.RoomLoad)
-            .AutoSizeCol(RoomCols.FCU1Load)
-            .AutoSizeCol(RoomCols.FCU2Load)
-            .AutoSizeCol(RoomCols.CoolingOnly)
+            .AutoSizeCol(RoomCols.RoomDensity)
+            .AutoSizeCol(RoomCols.LoadCool)
+            .AutoSizeCol(RoomCols.LoadSens)
+            .AutoSizeCol(RoomCols.LoadHeat)
+            .AutoSizeCol(RoomCols.ROT)
 
             ' 手動入力を選択済み
 

@@ -74,12 +74,12 @@ Partial Public Class FileProperty
         End If
 
         Dim selectedDivisions = From fxD As FixedSystemDivision In FixedDatas.SystemDivisions _
-                                Where fxD.Product = targetProduct _
+                                Where fxD.SystemModelKey = targetProduct _
                                 AndAlso fxD.CanSelectRefrigerantType(targetRefrigrantType)
         ' Hidden divisions count only in custom selection.
         If IsSelectCustom() = False Then
             selectedDivisions = From fxD As FixedSystemDivision In selectedDivisions _
-                                Where fxD.IsHideFlag = False
+                                Where fxD.HideFlag = False
         End If
 
         ' Existing Division check 
@@ -136,11 +136,11 @@ Partial Public Class FileProperty
             targetPhase = PhaseKeys.TriplePhase
         End If
         Dim selectedDivisions = From fxD As FixedSystemDivision In FixedDatas.SystemDivisions _
-                                Where fxD.Product = targetProduct _
+                                Where fxD.SystemModelKey = targetProduct _
                                 AndAlso fxD.CanSelectRefrigerantType(targetRefrigrantType)
         If IsSelectCustom() = False Then
             selectedDivisions = From fxD As FixedSystemDivision In selectedDivisions _
-                                Where fxD.IsHideFlag = False
+                                Where fxD.HideFlag = False
         End If
         Dim systemExist As Boolean = False
         If selectedDivisions IsNot Nothing Then
@@ -305,13 +305,13 @@ Partial Public Class FileProperty
             If _coolOnlyVisible AndAlso _coolOnlyCheckBox.Checked Then
                 If _coolOnlyCheckBox.Checked Then
                     unitsList = From uData As FixedOutdoorUnit In canSelectOduList
-                                Where coolOnlyUnitTypeKeyList.Contains(uData.UnitTypeKeys)
+                                Where coolOnlyUnitTypeKeyList.Contains(uData.TypeEnum)
                 Else
                     unitsList = canSelectOduList
                 End If
             Else
                 unitsList = From uData As FixedOutdoorUnit In canSelectOduList
-                            Where uData.UnitTypeKeys <> UnitTypeKeys.CoolOnly AndAlso uData.UnitTypeKeys <> UnitTypeKeys.CoolOnly_with_HighEfficiency
+                            Where uData.TypeEnum <> UnitTypeKeys.CoolOnly AndAlso uData.TypeEnum <> UnitTypeKeys.CoolOnly_with_HighEfficiency
             End If
             If unitsList IsNot Nothing Then
                 existanyFlg = (From alias01 As FixedOutdoorUnit In unitsList Where alias01.IsAntiCorrosion).Any

@@ -168,7 +168,7 @@ Public Class FixedControllers
     End Sub
 
     Public Sub RefreshSetModelRelations()
-        For Each item In Me
+        For Each item As FixedControllerBase In Me
             If item.SetKeys.Length > 0 Then
                 Dim val() = item.SetKeys.Split(","c)
                 ' Only items with SetKeys are cleared; the others keep their current SetItems.

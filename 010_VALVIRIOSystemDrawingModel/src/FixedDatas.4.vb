@@ -90,14 +90,14 @@ Partial Public Module FixedDatas
         Return IndoorUnits.Where(Function(fxIdu)
                                      ' With noIuDivChk False, indoor units that have no division
                                      ' are dropped. With True, the division is not checked at all.
-                                     Return (noIuDivChk OrElse (fxIdu.FixedIndoorUnitDivision IsNot Nothing AndAlso fxIdu.FixedIndoorUnitDivision.Key = iuDivKey)) AndAlso '室内機区分が対象室内機区分と同じか
+                                     Return (noIuDivChk OrElse (fxIdu.Division IsNot Nothing AndAlso fxIdu.Division.Key = iuDivKey)) AndAlso '室内機区分が対象室内機区分と同じか
                                          fxIdu.HideFlag = False AndAlso
                                          fxIdu.HideFromIduSelect = False AndAlso
                                          fxIdu.FixedSystemDivision IsNot Nothing AndAlso
                                          fxIdu.FixedSystemDivision.Key = sysDivKey AndAlso
                                          (ageNum = GlobalModule.AgeNumber.Mixed0and1 OrElse
                                             GetFixedStandardConnectionCapacity(fxIdu.FixedAgeNumbers, ageNum) IsNot Nothing) AndAlso
-                                         (regionKey = GlobalModule.SecondRegionKeys.Global OrElse fxIdu.getRegions.Contains(regionKey)) AndAlso
+                                         (regionKey = GlobalModule.SecondRegionKeys.Global OrElse fxIdu.RegionKeys.Contains(regionKey)) AndAlso
                                          (fxIdu.GetIFCycleKeys.Contains(cycle)) AndAlso
                                          (fxIdu.IndoorType <> GlobalModule.IduType.Cassette OrElse
                                             fxCassetteType OrElse
@@ -121,8 +121,8 @@ Partial Public Module FixedDatas
         ' DivisionKey, so a unit must pass both.
         For Each fxOdu In OutdoorUnits.Where(Function(fxIdu)
                                                  Return fxIdu.HideFlag = False AndAlso
-                                                        fxIdu.FixedSystemDivision IsNot Nothing AndAlso
-                                                        fxIdu.FixedSystemDivision.Key = sysDivisionKey AndAlso
+                                                        fxIdu.Division IsNot Nothing AndAlso
+                                                        fxIdu.Division.Key = sysDivisionKey AndAlso
                                                          fxIdu.StandardConnectionCapacity IsNot Nothing AndAlso
                                                         (ageNum = GlobalModule.AgeNumber.Mixed0and1 OrElse fxIdu.StandardConnectionCapacity.AgeNum = ageNum) AndAlso
                                                          (secRegionKeys = GlobalModule.SecondRegionKeys.Global OrElse fxIdu.FixedFixedRegion.SelectableRegionKey = secRegionKeys) AndAlso
@@ -200,8 +200,8 @@ Partial Public Module FixedDatas
         ' and their indoor units are checked with Mixed0and1.
         For Each fxOdu In OutdoorUnits.Where(Function(fxIdu)
                                                  Return fxIdu.HideFlag = False AndAlso
-                                                        fxIdu.FixedSystemDivision IsNot Nothing AndAlso
-                                                        fxIdu.FixedSystemDivision.Key = sysDivisionKey AndAlso
+                                                        fxIdu.Division IsNot Nothing AndAlso
+                                                        fxIdu.Division.Key = sysDivisionKey AndAlso
                                                          fxIdu.StandardConnectionCapacity IsNot Nothing AndAlso
                                                          (secRegionKeys = GlobalModule.SecondRegionKeys.Global OrElse fxIdu.FixedFixedRegion.SelectableRegionKey = secRegionKeys) AndAlso
                                                          (fxIdu.IFCycleKey = cycleKey)
@@ -274,8 +274,8 @@ Partial Public Module FixedDatas
         ' interface argument, so cassette handling depends only on the build region.
         For Each fxOdu In OutdoorUnits.Where(Function(fxIdu)
                                                  Return fxIdu.HideFlag = False AndAlso
-                                                        fxIdu.FixedSystemDivision IsNot Nothing AndAlso
-                                                        fxIdu.FixedSystemDivision.Key = sysDivisionKey AndAlso
+                                                        fxIdu.Division IsNot Nothing AndAlso
+                                                        fxIdu.Division.Key = sysDivisionKey AndAlso
                                                          fxIdu.StandardConnectionCapacity IsNot Nothing AndAlso
                                                          (secRegionKeys = GlobalModule.SecondRegionKeys.Global OrElse fxIdu.FixedFixedRegion.SelectableRegionKey = secRegionKeys) AndAlso
                                                          (fxIdu.IFCycleKey = cycleKey)

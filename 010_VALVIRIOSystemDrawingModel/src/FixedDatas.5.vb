@@ -24,7 +24,7 @@ Partial Public Module FixedDatas
 
         ' Usable outdoor units are sorted by division and then by their Order, which sets the
         ' order of the rows joined below.
-        Dim QryUsableOdus = From fxOdu In OutdoorUnits.Where(Function(fxOdu) fxOdu.IsUsableIn(secRegionKeys, frequencyKey)) _
+        Dim QryUsableOdus = From fxOdu In OutdoorUnits.Where(Function(fxOdu) fxOdu.EnableOu(CStr(secRegionKeys), CStr(frequencyKey), "", "")) _
                             Order By fxOdu.DivisionKey, fxOdu.Order _
                             Select fxOdu.DivisionKey, fxOdu.Key, Name = fxOdu.ModelName, fxOdu.Order
 
@@ -403,7 +403,7 @@ Partial Public Module FixedDatas
 
         ' The first filter is by division, region and cycle. It is narrowed further only when
         ' isCustom is set.
-        Dim QryUsableOdus As IEnumerable(Of FixedOutdoorUnit) = OutdoorUnits.Where(Function(fxOdu) fxOdu.IsUsableInLC(sysDivKey, rgn2ndkey, cycleKey))
+        Dim QryUsableOdus As IEnumerable(Of FixedOutdoorUnit) = OutdoorUnits.Where(Function(fxOdu) fxOdu.EnableOu(CStr(rgn2ndkey), CStr(cycleKey), CStr(sysDivKey), ""))
 
         '' 冷媒自動分岐管の性能表での指定がある場合
         If isCustom AndAlso QryUsableOdus.Any Then

@@ -106,7 +106,7 @@ Partial Public Module FixedDatas
             Case ProductEnum.SingleSplit
                 ' Single split needs exact equality, so a region or cycle key of 0 is not a
                 ' wildcard here. It matches only units whose own key is 0.
-                outdoorUnitDatas = OutdoorUnits.Where(Function(odu) odu.SysDivKey = sysDivKey _
+                outdoorUnitDatas = OutdoorUnits.Where(Function(odu) odu.DivisionKey = sysDivKey _
                 AndAlso odu.OuKey = rgn2ndkey _
                 AndAlso odu.Cycle = cycleKey)
             Case Else
@@ -114,7 +114,7 @@ Partial Public Module FixedDatas
                 ' to the argument) or argument <= 0". For example, rgn2ndkey = 0 keeps units of
                 ' every region, while rgn2ndkey = 2 keeps only units whose OuKey is 2. Cycle works
                 ' the same way.
-                outdoorUnitDatas = OutdoorUnits.Where(Function(odu) odu.SysDivKey = sysDivKey _
+                outdoorUnitDatas = OutdoorUnits.Where(Function(odu) odu.DivisionKey = sysDivKey _
                 AndAlso ((0 < odu.OuKey) AndAlso (odu.OuKey = rgn2ndkey) OrElse (rgn2ndkey = 0) OrElse (rgn2ndkey < 0)) _
                 AndAlso ((0 < odu.Cycle) AndAlso (odu.Cycle = cycleKey) OrElse (cycleKey = 0) OrElse (cycleKey < 0)))
         End Select
@@ -260,7 +260,7 @@ Partial Public Module FixedDatas
 
         ' lcDetailList is typed as Object, so it must be enumerable at run time. Each element is
         ' read through srcType's properties.
-        For Each data In lcDetailList
+        For Each data As Object In lcDetailList
             Try
                 Dim newData = New LCDetailData
 

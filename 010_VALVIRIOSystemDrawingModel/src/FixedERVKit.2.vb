@@ -41,7 +41,7 @@ Public Class FixedERVKits
     ''' 関連性を登録する
     ''' </summary>
     Public Sub ReLinkRelation()
-        For Each item In Me
+        For Each item As FixedERVKit In Me
             item.ReLinkRelation()
         Next
     End Sub

@@ -418,7 +418,7 @@ Public Class FixedFlexAirConditionRanges
         End If
     End Sub
     Sub ReLinkRelation()
-        For Each item In Me
+        For Each item As FixedFlexAirConditionRange In Me
             item.ReLinkRelation()
         Next
     End Sub
@@ -463,7 +463,7 @@ Public Class FixedFlexAirConditionRanges
         ' The first match in collection order wins. A row with no outdoor keys listed matches
         ' every outdoor unit, so such a row placed earlier hides later rows with the same
         ' indoor key and blow type that do list specific keys.
-        For Each item In Me
+        For Each item As FixedFlexAirConditionRange In Me
             If iuKey = item.IndoorunitKey AndAlso blowType = item.BlowingType Then
                 If item.OutdoorKeys.Count < 1 OrElse (ouKey > 0 AndAlso item.OutdoorKeys.Contains(ouKey) = True) Then
                     Return item

@@ -434,6 +434,12 @@ Public Class FixedIndoorUnit
 
     End Property
 
+    Public ReadOnly Property ContainsPanels As Boolean
+        Get
+            Return _panels IsNot Nothing AndAlso _panels.Count > 0
+        End Get
+    End Property
+
     Public ReadOnly Property DefaultPanelKey As Integer
         Get
             Return _defaultPanelKey
@@ -461,6 +467,13 @@ Public Class FixedIndoorUnit
             Else
                 Return _remoteControllers
             End If
+        End Get
+    End Property
+
+    Public ReadOnly Property ContainsRemoteControllers(div As FixedSystemDivision) As Boolean
+        Get
+            Dim rcs As Dictionary(Of Integer, FixedRemoteController) = RemoteControllers(div)
+            Return rcs IsNot Nothing AndAlso rcs.Count > 0
         End Get
     End Property
     ''' <summary>
@@ -803,6 +816,14 @@ Public Class FixedIndoorUnit
         WiredOnly
         WireLessOnly
         Both
+    End Enum
+
+    ''' <summary>風速段数 (FanSpeeds)</summary>
+    Public Enum FanSpeedTypeEnums
+        High = 1
+        HighToLow = 2
+        HighMediumLow = 3
+        Five = 5
     End Enum
 
 

@@ -140,6 +140,32 @@ Public Class FixedIndoorUnitDivision
     End Get
   End Property
 
+  ''' <summary>TypeEnum の値 (2:全熱交)</summary>
+  Public Enum Types
+    全熱交換器 = 2
+    温水 = 6
+    エアカーテン = 7
+  End Enum
+
+  ''' <summary>TypeEnum の値 (1:U形 3,4:V-dx キット)</summary>
+  Public Enum CassetTypes
+    天吊自動首振り形 = 1
+    天井カセットパッケージ形 = 3
+    天吊形 = 4
+    角型カセット形 = 5
+  End Enum
+
+  ''' <summary>TypeEnum の値 (1:外気 2:全熱交)</summary>
+  Public Enum TypeEnums
+    Fresh = 1
+    Ventilation = 2
+    VentilationWithHeater = 8
+    Carryins = 9
+    ExceptPools = 10
+    HeatpumpEliminationOfMainSpaceHeatingLoad = 12
+    HeatpumpHeatingPurpose = 13
+  End Enum
+
   ''' <summary>TCC/XCC改では使用停止フラグ</summary>
   Public ReadOnly Property HideFlag As Boolean
     Get

@@ -152,7 +152,7 @@ Public Class FixedLargePACDetail
     ''' </summary>
     Public ReadOnly Property HeatMax As Decimal
         Get
-            Return Me._indoorunit.HeatMaxCapacity
+            Return Me._indoorunit.HeatCapacity(True)
         End Get
     End Property
 

@@ -23,7 +23,7 @@ Public Class FixedLeakDetectorIFs
 
     Public Sub ReLinkRelation()
 
-        For Each item In Me
+        For Each item As FixedLeakDetectorIF In Me
             item.ReLinkRelation()
         Next
 

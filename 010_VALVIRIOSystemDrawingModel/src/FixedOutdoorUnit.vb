@@ -1536,6 +1536,10 @@ Public Class FixedOutdoorUnit
         End Get
     End Property
 
+    Public Function IsPhazeUsable(ByVal phaseKey As GlobalModule.PhaseKeys) As Boolean
+        Return Me._phase = phaseKey
+    End Function
+
     ''' <summary>電圧キー</summary>
     Public ReadOnly Property Voltage() As Integer
         Get
@@ -2466,6 +2470,11 @@ Public Class FixedOutdoorUnit
                 Return True
             End If
             Return False
+        End Get
+    End Property
+    Public ReadOnly Property IsColdResionSpecmodel() As Boolean
+        Get
+            Return _typeEnum = UnitTypeKeys.ColdRegionSpec
         End Get
     End Property
 

@@ -191,6 +191,10 @@ Public Class FixedSystemDivision
         End Get
     End Property
 
+    Public Function CanSelectRefrigerantType(ByVal refrigerantType As RefrigerantTypeKeys) As Boolean
+        Return Me._refrigerantType = refrigerantType
+    End Function
+
     Public ReadOnly Property AddChargeCalcCoef() As Decimal           '*H4
         Get
             Return Me._addChargeCalcCoef
@@ -746,7 +750,7 @@ Public Class FixedSystemDivision
                 ' Units without a master division are not checked. A system with no indoor
                 ' units passes this step.
                 If iu.MasterDivision IsNot Nothing _
-                        AndAlso Not iu.ModelData.SystemDivisions.ContainsKey(sdk) Then
+                        AndAlso Not iu.Master.SystemDivisions.ContainsKey(sdk) Then
                     result = False
                     Exit For
                 End If

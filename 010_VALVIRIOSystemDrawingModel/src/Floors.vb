@@ -102,7 +102,7 @@ Public Class Floors
             Hash.Add(Convert.ToInt32(fl.Elevation), fl.Key)
         Next
         ' SortedList enumerates in ascending key order, so the lowest elevation comes first.
-        For Each item In Hash
+        For Each item As KeyValuePair(Of Integer, Integer) In Hash
             storedKeyList.Add(item.Value)
         Next
 

@@ -204,19 +204,19 @@ Public Class FreeOutdoorComb
                 If setOu.SetUnit1 IsNot Nothing Then
                     ' This builds the same key as _ouList uses, with the same corrosion flags, so
                     ' SelectedItem can match an existing entry.
-                    _combo1.SelectedItem = setOu.SetUnit1.item(_ts.AntiCorrosion, _ts.HeavyAntiCorrosion)
+                    _combo1.SelectedItem = setOu.SetUnit1.ModelName(_ts.AntiCorrosion, _ts.HeavyAntiCorrosion)
                 End If
                 If setOu.SetUnit2 IsNot Nothing Then
-                    _combo2.SelectedItem = setOu.SetUnit2.item(_ts.AntiCorrosion, _ts.HeavyAntiCorrosion)
+                    _combo2.SelectedItem = setOu.SetUnit2.ModelName(_ts.AntiCorrosion, _ts.HeavyAntiCorrosion)
                 End If
                 If setOu.SetUnit3 IsNot Nothing Then
-                    _combo3.SelectedItem = setOu.SetUnit3.item(_ts.AntiCorrosion, _ts.HeavyAntiCorrosion)
+                    _combo3.SelectedItem = setOu.SetUnit3.ModelName(_ts.AntiCorrosion, _ts.HeavyAntiCorrosion)
                 End If
                 If setOu.SetUnit4 IsNot Nothing Then
-                    _combo4.SelectedItem = setOu.SetUnit4.item(_ts.AntiCorrosion, _ts.HeavyAntiCorrosion)
+                    _combo4.SelectedItem = setOu.SetUnit4.ModelName(_ts.AntiCorrosion, _ts.HeavyAntiCorrosion)
                 End If
                 If setOu.SetUnit5 IsNot Nothing Then
-                    _combo5.SelectedItem = setOu.SetUnit5.item(_ts.AntiCorrosion, _ts.HeavyAntiCorrosion)
+                    _combo5.SelectedItem = setOu.SetUnit5.ModelName(_ts.AntiCorrosion, _ts.HeavyAntiCorrosion)
                 End If
 
             End If
@@ -251,7 +251,7 @@ Public Class FreeOutdoorComb
                                (Not cold OrElse ou.TypeEnum = UnitTypeKeys.ColdRegionSpec)
         ).OrderBy(Function(od) od.Order)
 
-            Dim key As String = unit.Item(_ts.AntiCorrosion, _ts.HeavyAntiCorrosion)
+            Dim key As String = unit.ModelName(_ts.AntiCorrosion, _ts.HeavyAntiCorrosion)
             ' The first unit in Order with a given key wins, and later duplicates are dropped.
             If Not _ouList.ContainsKey(key) Then
                 _ouList.Add(key, unit)

@@ -1420,7 +1420,7 @@ Public Class GraphDialog_2
 
                     Next
                     ' The currency unit text is appended to the Y axis title.
-                    Dim unitString As String = _tubingSystem.Document.UnitSetting("(", ")")
+                    Dim unitString As String = _tubingSystem.Document.UnitSetting.CurrencyUnitBracketedText("(", ")")
                     _chart.ChartAreas(0).AxisY.Title = getString("D0066F0038") & unitString
                     _chart.ChartAreas(0).AxisX.Title = getString("D0066F0035")
 
@@ -1540,7 +1540,7 @@ Public Class GraphDialog_2
                         _chart.Series(temp).YValueMembers = temp
 
                     Next
-                    Dim unitString As String = _tubingSystem.Document.UnitSetting("(", ")")
+                    Dim unitString As String = _tubingSystem.Document.UnitSetting.CurrencyUnitBracketedText("(", ")")
                     _chart.ChartAreas(0).AxisY.Title = getString("D0066F0038") & unitString
                     _chart.ChartAreas(0).AxisX.Title = getString("D0066F0036")
 

@@ -3,6 +3,7 @@
 ''' </summary>
 Public Interface ISystemObject
 
+    ReadOnly Property Key As Integer
     ReadOnly Property ObjectType() As ObjectTypeKeys
     ReadOnly Property InItems As ArrayList
     ReadOnly Property OutItems As ArrayList

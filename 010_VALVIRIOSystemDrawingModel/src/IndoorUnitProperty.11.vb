@@ -505,7 +505,7 @@ Partial Public Class IndoorUnitProperty
             If _calcTubingSystem IsNot Nothing Then
                 For Each iu As IndoorUnit In _calcTubingSystem.IndoorUnits
                     If iu.Key = _thisUnitKey Then
-                        iu.MasterAndCounted = fiu
+                        iu.Master = fiu
                         calcedUnit = iu
                         calcTargetList.Add(iu)
                         Exit For
@@ -513,14 +513,14 @@ Partial Public Class IndoorUnitProperty
                 Next
 
             Else
-                _indoorUnit.MasterAndCounted = fiu
+                _indoorUnit.Master = fiu
                 calcedUnit = _indoorUnit
                 calcTargetList.Add(_indoorUnit)
             End If
 
             Dim dataBackDivModelKey As Integer = -1
             If calcedUnit IsNot Nothing Then
-                dataBackDivModelKey = calcedUnit.ModelKey
+                dataBackDivModelKey = calcedUnit.Master.Key
             Else
                 calcedUnit = _calcTubingSystem.IndoorUnits.Add()
                 calcTargetList.Add(calcedUnit)
@@ -568,22 +568,22 @@ Partial Public Class IndoorUnitProperty
                         resultCapacity = FixedIndoorUnits.GetNextMinimumCapacity(_root.Properties.SecondRegion, fiu.Division.Key, _root.Properties.Cycle,
                                                                                calcedUnit.RequiredCooling, calcedUnit.RequiredSensible, calcedUnit.RequiredHeating, factor, systemDiv, False, calcedUnit.SensibleMargin, calcedUnit.CoolingCapasityMargin)
                         If resultCapacity.Count > 0 Then
-                            calcedUnit.MasterAndCounted = resultCapacity(0)
+                            calcedUnit.Master = resultCapacity(0)
                         Else
-                            calcedUnit.MasterAndCounted = Nothing
+                            calcedUnit.Master = Nothing
                         End If
                     End If
                 End If
             End If
             ' The combos are touched only when the model actually changed. The key must be built
             ' exactly like the keys of _modelList; if it is not found, the model combo is cleared.
-            If calcedUnit IsNot Nothing AndAlso calcedUnit.MasterAndCounted IsNot Nothing AndAlso Not dataBackDivModelKey = calcedUnit.MasterAndCounted.Key Then
-                _indoorUnit.MasterDivision = calcedUnit.MasterAndCounted.Division
-                _indoorUnit.MasterAndCounted = calcedUnit.MasterAndCounted
-                _typeComboBox.SelectedItem = calcedUnit.MasterAndCounted.Division
+            If calcedUnit IsNot Nothing AndAlso calcedUnit.Master IsNot Nothing AndAlso Not dataBackDivModelKey = calcedUnit.Master.Key Then
+                _indoorUnit.MasterDivision = calcedUnit.Master.Division
+                _indoorUnit.Master = calcedUnit.Master
+                _typeComboBox.SelectedItem = calcedUnit.Master.Division
                 Dim cap As String = String.Format("{0} ({1})",
-                                                  calcedUnit.MasterAndCounted.ModelName,
-                                                  BtoDCapaText(calcedUnit.MasterAndCounted.CoolCapacity))
+                                                  calcedUnit.Master.ModelName,
+                                                  BtoDCapaText(calcedUnit.Master.CoolCapacity))
 
                 If _modelList.ContainsKey(cap) Then
                     _modelComboBox.SelectedItem = cap

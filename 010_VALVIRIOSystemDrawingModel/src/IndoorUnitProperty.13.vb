@@ -56,7 +56,7 @@ Partial Public Class IndoorUnitProperty
                 targetIu.Room.RefreshR32Info(_activeSystem)
             End If
             targetIu.MasterDivision = oriIu.MasterDivision
-            targetIu.IsGroupHeader = oriIu.IsGroupHeader
+            targetIu.GroupControl = oriIu.GroupControl
             targetIu.UnitName = oriIu.UnitName
             targetIu.FanSpeed = oriIu.FanSpeed
             targetIu.FanSpeedDetail = oriIu.FanSpeedDetail
@@ -309,7 +309,7 @@ Partial Public Class IndoorUnitProperty
                 equipmentcapabillitySum = Me._calcTubingSystem.GetTotalInDoorUnitCapacity(TubingSystem.GetCapacityKinds.冷房kW) 'システムkW
                 '機器容量のパーセント
                 If equipmentcapabillitySum <> 0 Then
-                    target1 = iu.RatedCooling / equipmentcapabillitySum
+                    target1 = iu.Master.CoolCapacity / equipmentcapabillitySum
                 End If
                 '他の補正後を足す
                 For Each targetIU In _calcTubingSystem.IndoorUnits
@@ -342,7 +342,7 @@ Partial Public Class IndoorUnitProperty
                     ' 1.0086 + 0.202, which is about 1.000.
                     Dim fanWbcDefault As Decimal = -0.0005833333 * tempWbcDouble * tempWbcDouble + 0.0530833333 * tempWbcDouble + 0.202
                     Dim shcFactorDouble As Decimal = ConvertValue.ShcFactor(_calcTubingSystem.Document.Properties.FirstRegion, tempWbcDouble, tempDbcDouble)
-                    Dim Ratio As Decimal = (iu.SenesibleCapacity * shcFactorDouble) / (iu.CoolCapacity * fanWbcDefault)
+                    Dim Ratio As Decimal = (iu.Master.SenesibleCapacity * shcFactorDouble) / (iu.Master.CoolCapacity * fanWbcDefault)
                     Dim tempSen As Decimal = requireCool * Ratio
                     Dim equipmentcapabillitySum As Decimal
                     Dim currentcapabillitySum As Decimal = 0
@@ -354,7 +354,7 @@ Partial Public Class IndoorUnitProperty
                     equipmentcapabillitySum = Me._calcTubingSystem.GetTotalInDoorUnitCapacity(TubingSystem.GetCapacityKinds.冷房kW) 'システムkW
                     '機器容量のパーセント
                     If equipmentcapabillitySum <> 0 Then
-                        target1 = iu.RatedCooling / equipmentcapabillitySum
+                        target1 = iu.Master.CoolCapacity / equipmentcapabillitySum
                     End If
                     '他の補正後を足す
                     For Each targetIU In _calcTubingSystem.IndoorUnits
@@ -395,7 +395,7 @@ Partial Public Class IndoorUnitProperty
                     If equipmentHeatcapabillitySum <> 0 Then
                         ' Heating uses the rated heating chosen by UseHeatMax. Its surplus falls
                         ' back to the low fan speed heating value.
-                        target1 = iu.RatedHeating(_calcTubingSystem.UseHeatMax) / equipmentHeatcapabillitySum
+                        target1 = iu.Master.HeatCapacity(_calcTubingSystem.UseHeatMax) / equipmentHeatcapabillitySum
                     End If
                     '他の補正後を足す
                     For Each targetIU In _calcTubingSystem.IndoorUnits

@@ -85,12 +85,12 @@ Partial Public Class IndoorUnitProperty
         AddHandler _modelComboBox.SelectedIndexChanged, AddressOf _iuModelComboBox_SelectedIndexChanged
 
         ''型番
-        If _indoorUnit.SameModel(False) IsNot Nothing Then
-            Dim modelText As String = _indoorUnit.SameModel(False).ModelName
+        If _indoorUnit.Master(False) IsNot Nothing Then
+            Dim modelText As String = _indoorUnit.Master(False).ModelName
             ' For VRF and FlexAIR, the model combo keys are the model name plus " (capacity)". The
             ' text built here must match _modelList keys exactly.
             If _utype.VRF OrElse _utype.FlexAIR Then
-                modelText &= " (" & BtoDCapaText(_indoorUnit.SameModel(False).CoolCapacity) & ")"
+                modelText &= " (" & BtoDCapaText(_indoorUnit.Master(False).CoolCapacity) & ")"
             End If
 
             If _modelList.ContainsKey(modelText) Then
@@ -200,10 +200,10 @@ Partial Public Class IndoorUnitProperty
                     If _1stRmList.ContainsValue(_indoorUnit.RemoteControllers(0)) Then
                         _rmHeaderC1Combo.Text = _indoorUnit.RemoteControllers(0).ModelNumber
                         'DX連動ING
-                        If _indoorUnit.SameModel(False) IsNot Nothing Then
+                        If _indoorUnit.Master(False) IsNot Nothing Then
                             ' The first remote combo is locked only when the remote is the one
                             ' bundled with the model and the unit is a DX kit.
-                            If _indoorUnit.RemoteControllers(0) Is _indoorUnit.SameModel(False).IncludeRemoteController Then
+                            If _indoorUnit.RemoteControllers(0) Is _indoorUnit.Master(False).IncludeRemoteController Then
                                 SetC1ComboEnabled(_rmHeaderC1Combo, Not _indoorUnit.IsDxKit)
                             Else
                                 SetC1ComboEnabled(_rmHeaderC1Combo, True)

@@ -227,7 +227,7 @@ Partial Public Class IndoorUnitProperty
                 ' 設計条件の設定
                 If FAflg = True Then
                     ' 外調機：Room⇒AFAC
-                    If Me._activeSystem.GetBuildRegionKey = FirstRegionKeys.ASEAN OrElse Me._activeSystem.GetBuildRegionKey = FirstRegionKeys.China Then
+                    If GetBuildRegionKey() = FirstRegionKeys.ASEAN OrElse GetBuildRegionKey() = FirstRegionKeys.China Then
                         Me._dbCoolingUpDown.Value = BtoDTemp(Me._indoorUnit.Room.AFACDB)
                         Me._wbCoolingUpDown.Value = BtoDTemp(Me._indoorUnit.Room.AFACWB)
                         Me._rhCoolingUpDown.Value = Me._indoorUnit.Room.AFARH

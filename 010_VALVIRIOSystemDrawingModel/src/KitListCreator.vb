@@ -1055,9 +1055,9 @@ Public Class KitListCreator
                 ' from the unit's own master, indexed by its AntiCorrosion value. A unit with
                 ' neither adds to the empty-key row.
                 If activeSystem.SetOutdoorUnit IsNot Nothing Then
-                    key = activeSystem.SetOutdoorUnit.Item(ou.AntiCorrosion)
+                    key = activeSystem.SetOutdoorUnit.ModelName(ou.AntiCorrosion)
                 ElseIf ou.Master IsNot Nothing Then
-                    key = ou.Master.Item(ou.AntiCorrosion)
+                    key = ou.Master.ModelName(ou.AntiCorrosion)
                 End If
 
                 If kitList.ContainsKey(key) Then

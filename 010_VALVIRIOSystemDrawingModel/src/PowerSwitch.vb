@@ -133,7 +133,7 @@ Public Class PowerSwitches
     Public Sub DisposeItems()
         ' Does nothing once the collection is disposed.
         If Me.disposed = False Then
-            For Each item In Me.items
+            For Each item As PowerSwitch In Me.items
                 item.Shape = Nothing
                 item.Dispose()    ' ﾘｽﾄから個別削除されるので必要になる。
             Next

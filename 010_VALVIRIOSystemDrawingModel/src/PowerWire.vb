@@ -481,7 +481,7 @@ Public Class PowerWires
     Public Sub DisposeItems()
         ' Does nothing once the collection is disposed.
         If Me.disposed = False Then
-            For Each item In Me.items
+            For Each item As PowerWire In Me.items
                 item.Shape = Nothing
                 item.Dispose()    ' ﾘｽﾄから個別削除されるので必要になる。
             Next

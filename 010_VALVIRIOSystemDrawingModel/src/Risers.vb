@@ -233,7 +233,7 @@ Partial Public Class Risers
                 tempFlag = True
                 ' OrderBy reads the whole query before returning the first item, so removing
                 ' risers inside this loop does not disturb it.
-                For Each item In list.OrderBy(Function(row) row.Key)
+                For Each item As Riser In list.OrderBy(Function(row) row.Key)
                     If tempFlag Then
                         item.Type = RISER_TYPE_ENUM.Rise
                         downHeight = item.Shape.Pin
@@ -244,7 +244,7 @@ Partial Public Class Risers
                 Next
             ElseIf floorIndex = maxFloor - 1 Then
                 tempFlag = True
-                For Each item In list.OrderBy(Function(row) row.Key)
+                For Each item As Riser In list.OrderBy(Function(row) row.Key)
                     If tempFlag Then
                         item.Type = RISER_TYPE_ENUM.Descent
                         item.Shape.Pin = downHeight
@@ -778,12 +778,12 @@ Partial Public Class Risers
                             Dim plShape As SdoPolylineShape = inTube.Shape
                             Dim pinpt As SdoPoint
                             Dim nextpt As SdoPoint
-                            If riser.Shape.Pin.Identical(plShape.Vertexes(0)) Then
-                                pinpt = plShape.Vertexes(0)
-                                nextpt = plShape.Vertexes(1)
+                            If riser.Shape.Pin.Identical(plShape.Vertexes.Item(0)) Then
+                                pinpt = plShape.Vertexes.Item(0)
+                                nextpt = plShape.Vertexes.Item(1)
                             Else
-                                pinpt = plShape.Vertexes(plShape.Vertexes.Count - 1)
-                                nextpt = plShape.Vertexes(plShape.Vertexes.Count - 2)
+                                pinpt = plShape.Vertexes.Item(plShape.Vertexes.Count - 1)
+                                nextpt = plShape.Vertexes.Item(plShape.Vertexes.Count - 2)
                             End If
                             Select Case GetLineDirection(riser.Shape.Pin, pinpt, nextpt)
                                 Case TubeDirectionKeys.Left

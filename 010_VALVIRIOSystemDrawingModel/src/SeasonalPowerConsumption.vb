@@ -267,6 +267,20 @@ Public Class SeasonalPowerConsumption
     End Property
 
     ''' <summary>
+    ''' 計算定数の条件一致（システム区分・冷暖・地域）
+    ''' </summary>
+    Public Function MatchCondOfCalution(ByVal data As FixedCalcSpcData, ByVal fou As FixedOutdoorUnit, ByVal processMode As Integer, ByVal targetReg As GlobalModule.SpcRegionEnum) As Boolean
+        Return data.DivisionKey = fou.DivisionKey AndAlso data.CoolingOrHeating = processMode AndAlso data.SpcRegionEnumList.Contains(targetReg)
+    End Function
+
+    ''' <summary>
+    ''' 計算定数の条件一致（地域は±10）
+    ''' </summary>
+    Public Function MatchCondOfCalutionPlusMinus10(ByVal data As FixedCalcSpcData, ByVal fou As FixedOutdoorUnit, ByVal processMode As Integer, ByVal targetReg As GlobalModule.SpcRegionEnum) As Boolean
+        Return data.DivisionKey = fou.DivisionKey AndAlso data.CoolingOrHeating = processMode AndAlso data.SpcRegionEnumList.Any(Function(reg) Math.Abs(reg - targetReg) <= 10)
+    End Function
+
+    ''' <summary>
     ''' コンストラクタ
     ''' <param name="document">図面クラス</param>
     ''' </summary>

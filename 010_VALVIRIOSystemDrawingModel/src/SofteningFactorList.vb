@@ -1445,7 +1445,7 @@ Public Class SofteningFactorList
         rg.StyleNew.BackColor = _rowColor1
         If _ActiveTs.SetOutdoorUnit IsNot Nothing Then
             Dim modelName As String = String.Empty
-            modelName = _ActiveTs.SetOutdoorUnit(_ActiveTs.AntiCorrosion)
+            modelName = _ActiveTs.SetOutdoorUnit.ModelName(_ActiveTs.AntiCorrosion)
             rg.Data = modelName
         Else
             If 0 < _ActiveTs.OutdoorUnits.Count Then

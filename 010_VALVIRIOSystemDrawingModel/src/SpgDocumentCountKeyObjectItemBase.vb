@@ -28,7 +28,7 @@ Public MustInherit Class SpgDocumentCountKeyObjectItemBase(Of TCollection As Spg
 #End Region
 
 #Region "Properties"
-    Public Overrides ReadOnly Property Key As Integer
+    Public Overrides ReadOnly Property Key As Integer Implements ISystemObject.Key
         Get
             Return MyBase.Key
         End Get

@@ -156,7 +156,7 @@ Public Class ThumbnailImageGroups
                 For Each controllerRef In grpBfr.Controllers
                     Dim controller As CentralControllerImage = Nothing
                     If controllerRef.TryGetTarget(controller) Then
-                        For Each item In controller.OwnerCollection.Where(Function(c) c.GroupKey = grpBfr.Key)
+                        For Each item As CentralControllerImage In controller.OwnerCollection.Where(Function(c) c.GroupKey = grpBfr.Key)
                             item.GroupKey = grpAfr.Key
                         Next
 
@@ -174,7 +174,7 @@ Public Class ThumbnailImageGroups
         ' Built before target is added, so target is not respaced twice. SortedList.Add throws
         ' if two items share an X.
         Dim sl As New SortedList(Of Double, ThumbnailImage)
-        For Each item In grpAfr.Items
+        For Each item As ThumbnailImage In grpAfr.Items
             If item.X > newX Then
                 sl.Add(item.X, item)
             End If
@@ -187,7 +187,7 @@ Public Class ThumbnailImageGroups
         target.tagetObject.Pin = New SdoPoint(newX, target.tagetObject.Pin.Y)
 
         Dim dx As Integer = 1
-        For Each item In sl.Values
+        For Each item As ThumbnailImage In sl.Values
             Dim nextX As Double = newX + padding * dx
             item.tagetObject.Pin = New SdoPoint(nextX, item.tagetObject.Pin.Y)
             dx += 1
@@ -211,7 +211,7 @@ Public Class ThumbnailImageGroups
                 If srcGroup Is leftThumGroup Then
                     '自分と左隣が同じグループの場合、左隣と右隣を並べる
                     Dim rightThum_sl As New SortedList(Of Double, ThumbnailImage)
-                    For Each item In leftThumGroup.Items
+                    For Each item As ThumbnailImage In leftThumGroup.Items
                         If (item.X >= rightThum.X) Then
                             rightThum_sl.Add(item.X, item)
                         End If
@@ -223,7 +223,7 @@ Public Class ThumbnailImageGroups
                     target.X = newX
 
                     Dim dx As Integer = 1
-                    For Each item In rightThum_sl.Values
+                    For Each item As ThumbnailImage In rightThum_sl.Values
                         If item Is target Then
                             Continue For
                         End If
@@ -254,7 +254,7 @@ Public Class ThumbnailImageGroups
                     ' The items that were left of the target's old position are respaced 600
                     ' apart to the right of the target, which takes the right neighbour's X.
                     Dim leftThum_sl As New SortedList(Of Double, ThumbnailImage)
-                    For Each item In target.group.Items
+                    For Each item As ThumbnailImage In target.group.Items
                         If item IsNot target AndAlso item.X < target.BeforeX Then
                             leftThum_sl.Add(item.X, item)
                         End If
@@ -265,7 +265,7 @@ Public Class ThumbnailImageGroups
                     target.X = newX
 
                     Dim dx As Integer = 1
-                    For Each item In leftThum_sl.Values
+                    For Each item As ThumbnailImage In leftThum_sl.Values
                         If item Is target Then
                             Continue For
                         End If
@@ -294,7 +294,7 @@ Public Class ThumbnailImageGroups
                     ' its old position are placed 600 apart to its left, highest X nearest.
                     ' For example, newX 3000 gives 2400, then 1800.
                     Dim rightThum_sl As New SortedList(Of Double, ThumbnailImage)
-                    For Each item In target.group.Items
+                    For Each item As ThumbnailImage In target.group.Items
                         If item IsNot target AndAlso item.X > target.BeforeX Then
                             rightThum_sl.Add(item.X, item)
                         End If
@@ -305,7 +305,7 @@ Public Class ThumbnailImageGroups
                     target.X = newX
 
                     Dim dx As Integer = 1
-                    For Each item In rightThum_sl.Values.Reverse
+                    For Each item As ThumbnailImage In rightThum_sl.Values.Reverse
                         If item Is target Then
                             Continue For
                         End If
@@ -343,7 +343,7 @@ Public Class ThumbnailImageGroups
     Public Function FindThumbnailImage(shape As Belnedex.DrawingObjects.SdoImageShape) As ThumbnailImage
         Dim key As String = Convert.ToString(shape.Tag)
         For Each group In items
-            For Each item In group.Items
+            For Each item As ThumbnailImage In group.Items
                 If item.SystemKey = key Then
                     Return item
                 End If
@@ -448,7 +448,7 @@ Public Class ThumbnailImageGroups
         If xList.Any Then
             Dim cc As CentralControl = CentralControl.GetInstance(TubingSystem)
             Dim removeList As New List(Of CentralControllerImage)
-            For Each item In cc.ControllerImages
+            For Each item As CentralControllerImage In cc.ControllerImages
                 If item.ParentKeys.Any Then
                     Continue For
                 End If
@@ -536,7 +536,7 @@ Public Class ThumbnailImageGroups
                     hitGroup = group
                 End If
             End If
-            For Each item In group.Items
+            For Each item As ThumbnailImage In group.Items
                 If hitTarget Is Nothing AndAlso item.ContaintsX(pt.X) Then
                     hitTarget = item
                     Exit For
@@ -709,7 +709,7 @@ Public Class ThumbnailImageGroups
                 For Each controllerRef In srcGroup.Controllers
                     Dim controller As CentralControllerImage = Nothing
                     If controllerRef.TryGetTarget(controller) Then
-                        For Each item In controller.OwnerCollection.Where(Function(c) c.GroupKey = srcGroup.Key)
+                        For Each item As CentralControllerImage In controller.OwnerCollection.Where(Function(c) c.GroupKey = srcGroup.Key)
                             item.GroupKey = descGroup.Key
                         Next
 

@@ -422,7 +422,7 @@ Partial Public Class TubingSystem
 
         ' Ratio(冷房) is treated as a fraction and scaled to a percentage, so 0.85 becomes 85.
         ' Every band below is written in percent.
-        Dim rs As Decimal = CType(Me.Ratio(GlobalModule.CoolHeatKeys.冷房) * 100, Decimal)
+        Dim rs As Decimal = CType(Me.CapacityRatio(GlobalModule.CoolHeatKeys.冷房) * 100, Decimal)
         Dim wk As Boolean = True ' True
         ' Select Case True runs the first case whose condition is True, so the bands must not
         ' overlap. At 95 percent or above no case matches and the correction stays 0. For
@@ -446,7 +446,7 @@ Partial Public Class TubingSystem
     Private Function AdditionalChargeAmount_SHRM_u_Table4(Optional isEuro As Boolean = False) As Decimal
         Dim rt As Decimal = 0
 
-        Dim rs As Decimal = CType(Me.Ratio(GlobalModule.CoolHeatKeys.冷房) * 100, Decimal)
+        Dim rs As Decimal = CType(Me.CapacityRatio(GlobalModule.CoolHeatKeys.冷房) * 100, Decimal)
         If isEuro Then
             Dim wk As Boolean = True ' True
             ' In the Euro table, a cooling share below 50 percent matches no band and returns
@@ -487,7 +487,7 @@ Partial Public Class TubingSystem
     Private Function AdditionalChargeAmount_SMMS_Flexi_Table3() As Decimal
         Dim rt As Decimal = 0
 
-        Dim rs As Decimal = CType(Me.Ratio(GlobalModule.CoolHeatKeys.冷房) * 100, Decimal)
+        Dim rs As Decimal = CType(Me.CapacityRatio(GlobalModule.CoolHeatKeys.冷房) * 100, Decimal)
 
         Dim wk As Boolean = True ' True
         ' Below 80 percent no band matches and the result is 0. The explicit 0 at 95 and above
@@ -507,7 +507,7 @@ Partial Public Class TubingSystem
         Dim rt As Decimal = 0
 
         ' Any cooling share below 95 percent takes one flat -0.5 kg. There are no bands.
-        If CType(Me.Ratio(GlobalModule.CoolHeatKeys.冷房) * 100, Decimal) < 95 Then
+        If CType(Me.CapacityRatio(GlobalModule.CoolHeatKeys.冷房) * 100, Decimal) < 95 Then
             rt = -0.5
         End If
         Return rt
@@ -516,7 +516,7 @@ Partial Public Class TubingSystem
     Private Function AddCharge_SMminiR32_Table4() As Decimal
         Dim rt As Decimal = 0
 
-        Dim rs As Decimal = CType(Me.Ratio(GlobalModule.CoolHeatKeys.冷房) * 100, Decimal)
+        Dim rs As Decimal = CType(Me.CapacityRatio(GlobalModule.CoolHeatKeys.冷房) * 100, Decimal)
 
         Dim wk As Boolean = True ' True
         ' Both below 80 and at 130 percent or above, no band matches and the result is 0.

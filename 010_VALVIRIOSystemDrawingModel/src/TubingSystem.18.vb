@@ -155,7 +155,7 @@ Partial Public Class TubingSystem
 		Dim retDictionary As New Dictionary(Of FixedBranch, Integer)
 		For Each iu As IndoorUnit In _indoorUnits
 			If iu.IsDxKit Then
-				Dim dkit As FixedDXKit_Detail = FixedDatas.DXKit_Details.GetItem(iu.ItemV.Key)
+				Dim dkit As FixedDXKit_Detail = FixedDatas.DXKit_Details.GetItem(iu.Master.Key)
 				' Units with no DX kit detail record add nothing.
 				If dkit Is Nothing Then
 					Continue For
@@ -227,8 +227,8 @@ Partial Public Class TubingSystem
 		targetSPKey = GlobalModule.SpActionKeys.DxCoil
 		Dim iRet As Boolean = False
 		For Each iu As IndoorUnit In _indoorUnits
-			If iu.ItemV IsNot Nothing Then
-				If iu.ItemV.SpecialActionKey = targetSPKey Then
+			If iu.Master IsNot Nothing Then
+				If iu.Master.SpecialActionKey = targetSPKey Then
 					iRet = True
 					Exit For
 				End If
@@ -279,13 +279,13 @@ Partial Public Class TubingSystem
 		Dim totalCapacity As Decimal = 0
 		For Each iu As IndoorUnit In _indoorUnits
 			' Units without ItemV are left out of both sums, so they do not dilute the ratio.
-			If iu.ItemV Is Nothing = True Then
+			If iu.Master Is Nothing = True Then
 				Continue For
 			End If
 			If iu.IsAllFreshAir = True Then
-				targetCapaCity += iu.ItemV.CapacityCode
+				targetCapaCity += iu.Master.CapacityCode
 			End If
-			totalCapacity += iu.ItemV.CapacityCode
+			totalCapacity += iu.Master.CapacityCode
 		Next
 		If totalCapacity <> 0 Then
 			' This is a percentage of capacity code, rounded to 2 places away from zero. For
@@ -301,13 +301,13 @@ Partial Public Class TubingSystem
 		Dim targetCapaCity As Decimal = 0
 		Dim totalCapacity As Decimal = 0
 		For Each iu As IndoorUnit In _indoorUnits
-			If iu.ItemV Is Nothing = True Then
+			If iu.Master Is Nothing = True Then
 				Continue For
 			End If
 			If iu.IsAllFreshAir_Utype = True Then
-				targetCapaCity += iu.ItemV.CapacityCode
+				targetCapaCity += iu.Master.CapacityCode
 			End If
-			totalCapacity += iu.ItemV.CapacityCode
+			totalCapacity += iu.Master.CapacityCode
 		Next
 		If totalCapacity <> 0 Then
 			returnValue = Math.Round(targetCapaCity / totalCapacity * 100, 2, MidpointRounding.AwayFromZero)

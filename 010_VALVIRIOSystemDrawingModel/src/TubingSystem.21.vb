@@ -23,7 +23,7 @@ Partial Public Class TubingSystem
             And (sdv.MaxCoolCapacity > o.CoolCapacity) And (sdv.MinCoolCapacity <= o.CoolCapacity) _
             And ((isCoolingOnly AndAlso o.IsCoolingOnly) OrElse Not isCoolingOnly) _
             And (secondRegion <> SecondRegionKeys.FarEast AndAlso Not isColdRegionSpec AndAlso Not o.IsColdResionSpecmodel OrElse secondRegion = SecondRegionKeys.FarEast OrElse isColdRegionSpec AndAlso o.IsColdResionSpecmodel) _
-            And (((Not isHighEfficienty AndAlso Not o.IsHighEfficiency OrElse isHighEfficienty AndAlso o.IsHighEfficiency)) OrElse ((Not isHighEfficienty AndAlso Not o.IsHighEfficiency OrElse isHighEfficienty AndAlso o.IsHighEfficiency) AndAlso sdv.MaxCoolCapacity > o.CoolCapacity AndAlso (Not autoSizeOptionKey = AutoSizeOptionKey.CoolCodeComparison OrElse Not (sdv.MaxCoolCapacity > CalculateAutoSizeNextMinimumCapacity(secondRegion, isHighEfficienty, o.CoolCapacity, o.HeatCapacity, iuCoolCodeSum, autoSizeRatio, H2, isAntiCorrosion)))) _
+            And (((Not isHighEfficienty AndAlso Not o.IsHighEfficienty OrElse isHighEfficienty AndAlso o.IsHighEfficienty)) OrElse ((Not isHighEfficienty AndAlso Not o.IsHighEfficienty OrElse isHighEfficienty AndAlso o.IsHighEfficienty) AndAlso sdv.MaxCoolCapacity > o.CoolCapacity AndAlso (Not autoSizeOptionKey = AutoSizeOptionKey.CoolCodeComparison OrElse Not (sdv.MaxCoolCapacity > CalculateAutoSizeNextMinimumCapacity(secondRegion, isHighEfficienty, o.CoolCapacity, o.HeatCapacity, iuCoolCodeSum, autoSizeRatio, H2, isAntiCorrosion)))) _
                         OrElse (isColdRegionSpec AndAlso o.IsColdResionSpecmodel AndAlso sdv.MaxCoolCapacity > o.CoolCapacity AndAlso (Not autoSizeOptionKey = AutoSizeOptionKey.CoolCodeComparison OrElse Not (sdv.MaxCoolCapacity > CalculateAutoSizeNextMinimumCapacity(secondRegion, isHighEfficienty, o.CoolCapacity, o.HeatCapacity, iuCoolCodeSum, autoSizeRatio, H2, isAntiCorrosion)))))).ToList
 
         ' The smallest CapacityCode comes first, then the lower CoolCapacity, with the
@@ -174,8 +174,8 @@ Partial Public Class TubingSystem
             End If
 
             If ret Then
-                If checkIUMaster.GetRemoteControllers(Me._systemDivision).Count > 0 Then
-                    ret = checkIUMaster.GetRemoteControllers(Me._systemDivision).ContainsKey(remoteController.Key)
+                If checkIUMaster.RemoteControllers(Me._systemDivision).Count > 0 Then
+                    ret = checkIUMaster.RemoteControllers(Me._systemDivision).ContainsKey(remoteController.Key)
                 Else
                     ret = myDivision.RemoteControllersNew.ContainsKey(remoteController.Key)
 

@@ -302,7 +302,7 @@ Partial Public Class TubingSystem
         '分離サーキットの場合、PMV有りなら全ての室外機系統に配置
         '過去、全系統の1系統目にだけ配置していた
         For Each parentIndoorUnit As IndoorUnit In _indoorUnits
-            Dim indrUnit As FixedIndoorUnit = parentIndoorUnit.IndoorUnit(False)
+            Dim indrUnit As FixedIndoorUnit = parentIndoorUnit.Master(False)
             If indrUnit IsNot Nothing Then
                 If indrUnit.ConnectablePMV(SystemDivision) Then
                     'PmvConnect:PMV取り付け位置指定>SetPmvMenu
@@ -322,7 +322,7 @@ Partial Public Class TubingSystem
                                     pmvSeries = GlobalModule.PmvSeriesKey.Series3
                                 End If
 
-                                Select Case parentIndoorUnit.IndoorUnit(False).SpecificPMV
+                                Select Case parentIndoorUnit.Master(False).SpecificPMV
                                     Case 1
                                         pmvSeries = GlobalModule.PmvSeriesKey.Series3
                                     Case 4
@@ -529,7 +529,7 @@ Partial Public Class TubingSystem
             If isOuter = False Then
                 ' This uses the tube the cap was attached to on the previous refresh, not the
                 ' tube found above.
-                If Me.IndoorUnits.Where(Function(n) n.IndoorUnit(False).IsConnectable(CType(parentCap.OwnerTube, Tube))).Any = True Then
+                If Me.IndoorUnits.Where(Function(n) n.Master(False).IsConnectable(CType(parentCap.OwnerTube, Tube))).Any = True Then
                     isOuter = True
                 End If
             End If

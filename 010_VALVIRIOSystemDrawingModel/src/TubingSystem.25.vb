@@ -199,7 +199,7 @@ Partial Public Class TubingSystem
 
                     ' A DX kit with a built-in remote controller gets that controller back after
                     ' the clear, so it is never left without one.
-                    Dim ia As FixedIndoorUnit = indoorUnitFollower.Actual(False)
+                    Dim ia As FixedIndoorUnit = indoorUnitFollower.Master(False)
                     If ia IsNot Nothing AndAlso ia.IncludeRemoteController IsNot Nothing AndAlso ia.IsDxKit Then
                         Dim fRCtr As FixedRemoteController = ia.IncludeRemoteController
 
@@ -259,7 +259,7 @@ Partial Public Class TubingSystem
                 indoorUnit.Address.CentralizationAddress = String.Empty
                 CentralControl.UpdateControllerAddress(indoorUnit)
 
-                Dim ia As FixedIndoorUnit = indoorUnit.Actual(False)
+                Dim ia As FixedIndoorUnit = indoorUnit.Master(False)
                 If ia IsNot Nothing AndAlso ia.IncludeRemoteController IsNot Nothing AndAlso ia.IsDxKit Then
                     Dim fRCtr As FixedRemoteController = ia.IncludeRemoteController
 

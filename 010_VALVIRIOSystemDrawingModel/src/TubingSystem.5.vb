@@ -88,7 +88,7 @@ Partial Public Class TubingSystem
 
         ''主管
         If tb.IsMainTube Then
-            For Each p In FixedDatas.Piping_Mainpipe.Values.Where(Function(i) i.PipeTableType = epi)
+            For Each p In FixedDatas.Piping_Mainpipe.Values.Where(Function(i) i.PipingTableKey = epi)
                 Dim ptr = False
 				' The first row in enumeration order whose capacity strictly exceeds the unit's is
 				' taken, so a capacity equal to a row's HP moves on to the next row. A zero save
@@ -116,7 +116,7 @@ Partial Public Class TubingSystem
             If outdoor.Master IsNot Nothing Then
                 Dim masterCpc = outdoor.Master.CapacityCode
 
-                For Each p In FixedDatas.Piping_OutdoorunitConnects.Values.Where(Function(i) i.PipeTableType = epi)
+                For Each p In FixedDatas.Piping_OutdoorunitConnects.Values.Where(Function(i) i.PipingTableKey = epi)
                     ' Compares the master unit's capacity code against the table's HP column with
                     ' a strict greater-than.
                     If p.CapacityHP > masterCpc Then
@@ -133,7 +133,7 @@ Partial Public Class TubingSystem
         If inBranch IsNot Nothing Then
             ' Sized by the cooling HP of the outdoor units above this branch.
             Dim thisAbove As Decimal = _connection.GetTopConnectedOutdoorUnitsCapacity(inBranch, GlobalModule.CapacityKinds.ByHorsePower, GlobalModule.CoolHeatKeys.冷房, Nothing)
-            For Each p In FixedDatas.Piping_BetweenOutdoorunits.Values.Where(Function(i) i.PipeTableType = epi)
+            For Each p In FixedDatas.Piping_BetweenOutdoorunits.Values.Where(Function(i) i.PipingTableKey = epi)
                 If p.CapacityHP > thisAbove Then
                     tb.BasePipes.Gaz = p.GasPipesize
                     tb.BasePipes.Liquid = p.Liquidsize

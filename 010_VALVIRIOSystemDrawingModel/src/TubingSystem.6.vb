@@ -213,7 +213,7 @@ Partial Public Class TubingSystem
                                         ' test only qualifies the _jpmini_RenewalType item.
                                         ' IsRenewal or _renewalMode alone take this branch for any
                                         ' tube.
-                                        If _systemDivision.IsRenewal OrElse _renewalMode OrElse _systemDivision.Item(_jpmini_RenewalType) AndAlso mainTubeList.Contains(tb) Then
+                                        If _systemDivision.IsRenewal OrElse _renewalMode OrElse _systemDivision.isRenewalMainPipeOnly(_jpmini_RenewalType) AndAlso mainTubeList.Contains(tb) Then
                                             If fp.IsDefault Then
                                                 ' In renewal, sizes are written only when both are 0
                                                 ' or the diameter is still standard. The standard
@@ -361,7 +361,7 @@ Partial Public Class TubingSystem
 
                                 If fp.IsDefault Then
 
-                                    If _systemDivision IsNot Nothing AndAlso (_systemDivision.IsRenewal OrElse _renewalMode OrElse _systemDivision.Item(_jpmini_RenewalType) AndAlso mainTubeList.Contains(tb)) Then       '2016/08/26 Renewalの時主管と同じ場合に管サイズそのままに
+                                    If _systemDivision IsNot Nothing AndAlso (_systemDivision.IsRenewal OrElse _renewalMode OrElse _systemDivision.isRenewalMainPipeOnly(_jpmini_RenewalType) AndAlso mainTubeList.Contains(tb)) Then       '2016/08/26 Renewalの時主管と同じ場合に管サイズそのままに
                                         If Not tb.Renewal_ManualSized Then
                                             ' A manually sized tube, or one whose sizes differ
                                             ' from standard, keeps its sizes. The standard sizes
@@ -510,7 +510,7 @@ Partial Public Class TubingSystem
                         ElseIf tb.Type = TubeTypes._3Way AndAlso fp.GasPipesize > 0 AndAlso fp.Liquidsize > 0 AndAlso fp.DischargeSize > 0 Then
 
                             If fp.IsDefault Then
-                                If _systemDivision IsNot Nothing AndAlso (_systemDivision.IsRenewal OrElse _renewalMode OrElse _systemDivision.Item(_jpmini_RenewalType) AndAlso mainTubeList.Contains(tb)) Then       '2016/08/26 Renewalの時主管と同じ場合に管サイズそのままに
+                                If _systemDivision IsNot Nothing AndAlso (_systemDivision.IsRenewal OrElse _renewalMode OrElse _systemDivision.isRenewalMainPipeOnly(_jpmini_RenewalType) AndAlso mainTubeList.Contains(tb)) Then       '2016/08/26 Renewalの時主管と同じ場合に管サイズそのままに
                                     ' AndAlso binds tighter than OrElse, so sizes are written when
                                     ' all three are 0 or when the diameter is still standard.
                                     If tb.BasePipes.Gaz = 0 AndAlso tb.BasePipes.Discharge = 0 AndAlso tb.BasePipes.Liquid = 0 OrElse tb.DiameterIsStandard Then  '2015/06/15 配管径を変更している場合は上書きしない。

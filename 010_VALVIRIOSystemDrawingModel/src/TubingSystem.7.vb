@@ -205,7 +205,7 @@ Partial Public Class TubingSystem
                                         ' AndAlso binds tighter than OrElse, so the main-path
                                         ' check applies only to Renewal_Detail; IsRenewal or
                                         ' _renewalMode alone is enough.
-                                        If (_systemDivision.IsRenewal OrElse _renewalMode OrElse _systemDivision.Renewal_Detail(_jpmini_RenewalType) AndAlso lTubes.Contains(tb)) Then
+                                        If (_systemDivision.IsRenewal OrElse _renewalMode OrElse _systemDivision.isRenewalMainPipeOnly(_jpmini_RenewalType) AndAlso lTubes.Contains(tb)) Then
                                             If ist.IsDefault Then
                                                 If Not tb.Renewal_ManualSized Then
                                                     ' The user's base sizes are replaced only when both
@@ -362,7 +362,7 @@ Partial Public Class TubingSystem
                             If items.IsDefault Then
 
                                 If _systemDivision IsNot Nothing AndAlso
-                                    (_systemDivision.IsRenewal OrElse _renewalMode OrElse _systemDivision.Renewal_Detail(_jpmini_RenewalType) AndAlso lTubes.Contains(tb)) Then
+                                    (_systemDivision.IsRenewal OrElse _renewalMode OrElse _systemDivision.isRenewalMainPipeOnly(_jpmini_RenewalType) AndAlso lTubes.Contains(tb)) Then
                                     If Not tb.Renewal_ManualSized Then
                                         If (tb.BasePipes.Gaz = 0 AndAlso tb.BasePipes.Liquid = 0) OrElse tb.DiameterIsStandard Then
                                             tempSize.Gaz = items.GasPipesize

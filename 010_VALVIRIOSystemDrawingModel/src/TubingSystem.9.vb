@@ -639,8 +639,8 @@ Partial Public Class TubingSystem
 
                 '室内機全ての能力を足していく
                 For Each item As IndoorUnit In _indoorUnits.GetIndoorUnits()
-                    If item.MasterFixedIndoorUnit IsNot Nothing Then
-                        indoorUnitTotalCapa = CDbl(item.MasterFixedIndoorUnit.CapacityCode) + indoorUnitTotalCapa
+                    If item.Master IsNot Nothing Then
+                        indoorUnitTotalCapa = CDbl(item.Master.CapacityCode) + indoorUnitTotalCapa
                     End If
                 Next
             End If
@@ -1148,7 +1148,7 @@ Partial Public Class TubingSystem
                     ' A unit counts if it is flagged IsFresh under a Standard sub-category, or if
                     ' its master division has TypeEnum 1. This test reads the SystemDivision
                     ' property, which can refresh the stored division while the filter runs.
-                    If ind.IsFresh AndAlso SystemDivision.SystemSubCategoryKey = SystemSubCategoryKeys.Standard Then
+                    If ind.IsAllFreshAir AndAlso SystemDivision.SystemSubCategoryKey = SystemSubCategoryKeys.Standard Then
                         Return True
                     ElseIf ind.MasterDivision IsNot Nothing AndAlso ind.MasterDivision.TypeEnum = 1 Then
                         Return True

@@ -151,13 +151,13 @@ Partial Public Class TubingSystemConnection
         With CType(startObj, IndoorUnit)
           ' An indoor unit with no IndoorItem adds 0. Indoor units are leaves and are never put
           ' in checkedList.
-          If .IndoorItem IsNot Nothing Then
+          If .Master IsNot Nothing Then
             '能力[kW/馬力]取得
             Select Case GetKind
               Case CapacityKinds.ByHorsePower
                 ' The horsepower total is the sum of each unit's CapacityCode converted to
                 ' Double.
-                GetBottomConnectedIndoorUnitsCapacity += Convert.ToDouble(.IndoorItem.CapacityCode)
+                GetBottomConnectedIndoorUnitsCapacity += Convert.ToDouble(.Master.CapacityCode)
               Case CapacityKinds.BykW, CapacityKinds.ByMaxkW
                 If .MasterDivision IsNot Nothing AndAlso .MasterDivision.TypeEnum = DivisionTypes.ESCO Then
 
@@ -166,15 +166,15 @@ Partial Public Class TubingSystemConnection
                 Else
                   ' Maximum cooling capacity is used only when asked for and greater than 0.
                   ' Otherwise rated cooling capacity is used.
-                  If GetKind = CapacityKinds.ByMaxkW AndAlso .IndoorItem.CoolCapacityMax > 0 Then
+                  If GetKind = CapacityKinds.ByMaxkW AndAlso .Master.CoolCapacityMax > 0 Then
                     '最大能力（最大能力がある場合）
-                    GetBottomConnectedIndoorUnitsCapacity += Convert.ToDouble(.IndoorItem.CoolCapacityMax)
+                    GetBottomConnectedIndoorUnitsCapacity += Convert.ToDouble(.Master.CoolCapacityMax)
                   Else
-                    GetBottomConnectedIndoorUnitsCapacity += Convert.ToDouble(.IndoorItem.CoolCapacity)
+                    GetBottomConnectedIndoorUnitsCapacity += Convert.ToDouble(.Master.CoolCapacity)
                   End If
                 End If
               Case CapacityKinds.BySizeRank
-                GetBottomConnectedIndoorUnitsCapacity += .IndoorItem.CapacityRank
+                GetBottomConnectedIndoorUnitsCapacity += .Master.CapacityRank
             End Select
           End If
         End With

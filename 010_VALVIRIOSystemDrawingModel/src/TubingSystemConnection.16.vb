@@ -427,10 +427,10 @@ Partial Public Class TubingSystemConnection
                 ' (A,71).
                 If curRank > maxRank Then
                     maxRank = curRank
-                    maxRankIndoorUnitCapa = iu.IU(False).UnitSize
+                    maxRankIndoorUnitCapa = iu.Master(False).UnitSize
                     maxRankIndoorUnit = iu
-                ElseIf curRank = maxRank AndAlso iu.IU(False).UnitSize > maxRankIndoorUnitCapa Then
-                    maxRankIndoorUnitCapa = iu.IU(False).UnitSize
+                ElseIf curRank = maxRank AndAlso iu.Master(False).UnitSize > maxRankIndoorUnitCapa Then
+                    maxRankIndoorUnitCapa = iu.Master(False).UnitSize
                     maxRankIndoorUnit = iu
                 End If
             End If
@@ -457,10 +457,10 @@ Partial Public Class TubingSystemConnection
                 Dim curRank As Integer = _ranks(iu.MasterDivision.CategoryKey)
                 If curRank > maxRank Then
                     maxRank = curRank
-                    maxRankIndoorUnitCapa = iu.IU(False).UnitSize
+                    maxRankIndoorUnitCapa = iu.Master(False).UnitSize
                     maxRankIndoorUnit = iu
-                ElseIf curRank = maxRank AndAlso iu.IU(False).UnitSize > maxRankIndoorUnitCapa Then
-                    maxRankIndoorUnitCapa = iu.IU(False).UnitSize
+                ElseIf curRank = maxRank AndAlso iu.Master(False).UnitSize > maxRankIndoorUnitCapa Then
+                    maxRankIndoorUnitCapa = iu.Master(False).UnitSize
                     maxRankIndoorUnit = iu
                 End If
             End If

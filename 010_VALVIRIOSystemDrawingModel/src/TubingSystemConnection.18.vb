@@ -54,8 +54,8 @@ Partial Public Class TubingSystemConnection
                         '操作配線の先端が対象機器の回転後の位置にあるものにその位置を設定
                         For Each wire In flrWires
                             If wire.Shape Is Nothing = False Then
-                                Dim wp1 As SdoPoint = wire.Shape.Vertexes(0)
-                                Dim wp2 As SdoPoint = wire.Shape.Vertexes(wire.Shape.Vertexes.Count - 1)
+                                Dim wp1 As SdoPoint = wire.Shape.Vertexes.Item(0)
+                                Dim wp2 As SdoPoint = wire.Shape.Vertexes.Item(wire.Shape.Vertexes.Count - 1)
                                 If outdoorShape Is Nothing = False Then
                                     ' The unit's box is widened by 10 on each side, so X 100..200
                                     ' becomes 90..210 and an end drawn just outside still counts
@@ -110,7 +110,7 @@ Partial Public Class TubingSystemConnection
                             ' Only chain ends are examined here: wires with one incoming link and
                             ' nothing linked beyond them yet.
                             If wire.InItems.Count = 1 AndAlso wire.OutItems.Count = 0 Then
-                                Dim nextP As SdoPoint = wire.Shape.Vertexes(0)
+                                Dim nextP As SdoPoint = wire.Shape.Vertexes.Item(0)
                                 ' Wires that touch the source already know their far end from the
                                 ' first pass.
                                 If dic.ContainsKey(wire) Then
@@ -124,9 +124,9 @@ Partial Public Class TubingSystemConnection
                                         ' wire, the wire runs away from it and its free end is the
                                         ' last vertex. Otherwise the wire is drawn reversed and
                                         ' the start vertex stays the free end.
-                                        If nextP.Identical(iwire.Shape.Vertexes(0)) OrElse _
-                                        nextP.Identical(iwire.Shape.Vertexes(iwire.Shape.Vertexes.Count - 1)) Then
-                                            nextP = wire.Shape.Vertexes(wire.Shape.Vertexes.Count - 1)
+                                        If nextP.Identical(iwire.Shape.Vertexes.Item(0)) OrElse _
+                                        nextP.Identical(iwire.Shape.Vertexes.Item(iwire.Shape.Vertexes.Count - 1)) Then
+                                            nextP = wire.Shape.Vertexes.Item(wire.Shape.Vertexes.Count - 1)
                                         End If
                                     End If
 
@@ -190,7 +190,7 @@ Partial Public Class TubingSystemConnection
                                 ' incoming wire or lies near the outdoor unit (margin 1) or riser
                                 ' (margin 15). In those cases it moves to the start vertex.
                                 If wire.OutItems.Count >= 2 Then
-                                    Dim nextP As SdoPoint = wire.Shape.Vertexes(wire.Shape.Vertexes.Count - 1)
+                                    Dim nextP As SdoPoint = wire.Shape.Vertexes.Item(wire.Shape.Vertexes.Count - 1)
                                     Dim chg As Boolean = True
                                     Dim chkr As New SdoRectRegion
                                     Dim chkf As Double = 0
@@ -200,8 +200,8 @@ Partial Public Class TubingSystemConnection
                                             Dim swire As ControlWire = TryCast(wire.InItems(0), ControlWire)
                                             If swire Is Nothing = False AndAlso swire.Shape Is Nothing = False Then
 
-                                                Dim p1 As SdoPoint = swire.Shape.Vertexes(0)
-                                                Dim p2 As SdoPoint = swire.Shape.Vertexes(swire.Shape.Vertexes.Count - 1)
+                                                Dim p1 As SdoPoint = swire.Shape.Vertexes.Item(0)
+                                                Dim p2 As SdoPoint = swire.Shape.Vertexes.Item(swire.Shape.Vertexes.Count - 1)
                                                 If nextP.Identical(p1) = True OrElse nextP.Identical(p2) = True Then chg = False
 
                                             End If
@@ -278,8 +278,8 @@ Partial Public Class TubingSystemConnection
             Dim wire1 As ControlWire = item
             If wire1 Is wire = False AndAlso _
             wire1.Shape Is Nothing = False Then
-                Dim lp As SdoPoint = wire1.Shape.Vertexes(0)
-                Dim ep As SdoPoint = wire1.Shape.Vertexes(wire1.Shape.Vertexes.Count - 1)
+                Dim lp As SdoPoint = wire1.Shape.Vertexes.Item(0)
+                Dim ep As SdoPoint = wire1.Shape.Vertexes.Item(wire1.Shape.Vertexes.Count - 1)
                 Dim chk As Boolean = False
                 Dim getp As New SdoPoint
 
@@ -356,10 +356,10 @@ Partial Public Class TubingSystemConnection
                     If wiret2 Is Nothing = False Then
 
                         '２統合(横線)
-                        Dim p1 As SdoPoint = wiret1.Shape.Vertexes(0)
-                        Dim p2 As SdoPoint = wiret1.Shape.Vertexes(1)
-                        Dim p3 As SdoPoint = wiret2.Shape.Vertexes(0)
-                        Dim p4 As SdoPoint = wiret2.Shape.Vertexes(1)
+                        Dim p1 As SdoPoint = wiret1.Shape.Vertexes.Item(0)
+                        Dim p2 As SdoPoint = wiret1.Shape.Vertexes.Item(1)
+                        Dim p3 As SdoPoint = wiret2.Shape.Vertexes.Item(0)
+                        Dim p4 As SdoPoint = wiret2.Shape.Vertexes.Item(1)
                         ' The pair merges only when all four points share one Y (horizontal) or
                         ' one X (vertical).
                         If p1.IdenticalY(p2.Y) = True AndAlso p1.IdenticalY(p3.Y) = True AndAlso p1.IdenticalY(p4.Y) = True Then
@@ -376,25 +376,25 @@ Partial Public Class TubingSystemConnection
             End If
         Next
         For Each items In dic
-            Dim wire0p1 As SdoPoint = items(0).Shape.Vertexes(0)
-            Dim wire0p2 As SdoPoint = items(0).Shape.Vertexes(1)
-            Dim wire1p1 As SdoPoint = items(1).Shape.Vertexes(0)
-            Dim wire1p2 As SdoPoint = items(1).Shape.Vertexes(1)
+            Dim wire0p1 As SdoPoint = items(0).Shape.Vertexes.Item(0)
+            Dim wire0p2 As SdoPoint = items(0).Shape.Vertexes.Item(1)
+            Dim wire1p1 As SdoPoint = items(1).Shape.Vertexes.Item(0)
+            Dim wire1p2 As SdoPoint = items(1).Shape.Vertexes.Item(1)
             Dim rtno As Boolean = True
             ' rtno is always True, so each test only checks whether two ends coincide. The shared
             ' end of the first wire is replaced by the far end of the second, so (0,0)-(10,0) plus
             ' (10,0)-(25,0) gives (0,0)-(25,0).
             If rtno = wire0p1.Identical(wire1p1) Then
-                items(0).Shape.Vertexes(0) = wire1p2
+                items(0).Shape.Vertexes.Item(0) = wire1p2
                 items(0).Shape.Refresh()
             ElseIf rtno = wire0p1.Identical(wire1p2) Then
-                items(0).Shape.Vertexes(0) = wire1p1
+                items(0).Shape.Vertexes.Item(0) = wire1p1
                 items(0).Shape.Refresh()
             ElseIf rtno = wire0p2.Identical(wire1p1) Then
-                items(0).Shape.Vertexes(1) = wire1p2
+                items(0).Shape.Vertexes.Item(1) = wire1p2
                 items(0).Shape.Refresh()
             ElseIf rtno = wire0p2.Identical(wire1p2) Then
-                items(0).Shape.Vertexes(1) = wire1p1
+                items(0).Shape.Vertexes.Item(1) = wire1p1
                 items(0).Shape.Refresh()
             End If
             ' The merged wire takes over the second wire's outgoing links, and the second wire is

@@ -199,13 +199,13 @@ Partial Public Class TubingSystemConnection
 
         For Each pw As PowerWire In filteredPowerWires
             If pw.Shape IsNot Nothing Then
-                Dim st As Vertex = pw.Shape.Vertexes(0)
-                Dim ed As Vertex = pw.Shape.Vertexes(pw.Shape.Vertexes.Count - 1)
+                Dim st As SdoPoint = pw.Shape.Vertexes.Item(0)
+                Dim ed As SdoPoint = pw.Shape.Vertexes.Item(pw.Shape.Vertexes.Count - 1)
 
                 For Each pw2 As PowerWire In filteredPowerWires
                     If ((pw2.Shape IsNot Nothing) AndAlso (pw IsNot pw2)) Then
-                        Dim st2 As Vertex = pw2.Shape.Vertexes(0)
-                        Dim ed2 As Vertex = pw2.Shape.Vertexes(pw2.Shape.Vertexes.Count - 1)
+                        Dim st2 As SdoPoint = pw2.Shape.Vertexes.Item(0)
+                        Dim ed2 As SdoPoint = pw2.Shape.Vertexes.Item(pw2.Shape.Vertexes.Count - 1)
                         ' A wire whose first and last vertex are equal is never linked as a
                         ' neighbour. It can still be linked to breakers and devices.
                         If st2.Equals(ed2) = False Then
@@ -520,7 +520,7 @@ Partial Public Class TubingSystemConnection
                 For Each pw In filteredPowerWires
                     ' Only the first segment of each line is compared. The decoration takes the
                     ' colour of the first wire it touches.
-                    If SdoTools.LineContactLine(pdd.Shape.Vertexes(0), pdd.Shape.Vertexes(1), pw.Shape.Vertexes(0), pw.Shape.Vertexes(1)) = True Then
+                    If SdoTools.LineContactLine(pdd.Shape.Vertexes.Item(0), pdd.Shape.Vertexes.Item(1), pw.Shape.Vertexes.Item(0), pw.Shape.Vertexes.Item(1)) = True Then
                         pdd.DrawColorType = pw.DrawColorType
                         Exit For
                     End If

@@ -73,7 +73,7 @@ Partial Public Class TubingSystemConnection
                     ' out instead of a second one being added. Otherwise a Delete is recorded.
                     Dim delActItem = (From bufItem In undoBuf
                     Where bufItem.Action = SdoUndoActionTypes.Delete AndAlso
-                              bufItem.Shapes.Item(0).Key = fsShapeKey).FirstOrDefault()
+                              bufItem.ShapeKey = fsShapeKey).FirstOrDefault()
                     If delActItem IsNot Nothing Then
                         undoBuf.Remove(delActItem)
                     Else
@@ -135,10 +135,10 @@ Partial Public Class TubingSystemConnection
     ''' and gives the second-to-last vertex. The shape needs at least two vertices.
     ''' </summary>
     Public Function GetNextVertexesPoint(ByVal tb As Tube, ByVal pt As SdoPoint) As SdoPoint
-        If tb.Shape.Vertexes(0).Identical(pt) Then
-            Return tb.Shape.Vertexes(1)
+        If tb.Shape.Vertexes.Item(0).Identical(pt) Then
+            Return tb.Shape.Vertexes.Item(1)
         Else
-            Return tb.Shape.Vertexes(tb.Shape.Vertexes.Count - 2)
+            Return tb.Shape.Vertexes.Item(tb.Shape.Vertexes.Count - 2)
         End If
     End Function
 

@@ -96,8 +96,8 @@ Partial Public Class TubingSystemConnection
                     ' the outdoor pin. The first match wins.
                     For Each tEntry As Tube In .Tubes
                         ' Main
-                        Dim oVertex As SdoPoint = tEntry.Shape.Vertexes(0)
-                        Dim oVertexEnd As SdoPoint = tEntry.Shape.Vertexes(tEntry.Shape.Vertexes.Count - 1)
+                        Dim oVertex As SdoPoint = tEntry.Shape.Vertexes.Item(0)
+                        Dim oVertexEnd As SdoPoint = tEntry.Shape.Vertexes.Item(tEntry.Shape.Vertexes.Count - 1)
                         If oVertex.Identical(od.Shape.Pin) = True OrElse _
                            oVertexEnd.Identical(od.Shape.Pin) = True Then
                             pMainTube = tEntry
@@ -151,8 +151,8 @@ Partial Public Class TubingSystemConnection
                     ' tube touching a pin wins, and one tube touching two pins takes both roles.
                     For Each tEntry As Tube In .Tubes
                         'Tube 1
-                        Dim oVertex As SdoPoint = tEntry.Shape.Vertexes(0)
-                        Dim oVertexEnd As SdoPoint = tEntry.Shape.Vertexes(tEntry.Shape.Vertexes.Count - 1)
+                        Dim oVertex As SdoPoint = tEntry.Shape.Vertexes.Item(0)
+                        Dim oVertexEnd As SdoPoint = tEntry.Shape.Vertexes.Item(tEntry.Shape.Vertexes.Count - 1)
                         If oVertex.Identical(od.Shape.Pin) = True OrElse _
                            oVertexEnd.Identical(od.Shape.Pin) = True Then
                             p1 = tEntry
@@ -239,8 +239,8 @@ Partial Public Class TubingSystemConnection
                     Dim h As HeaderJoint = .HeaderJoints.First()
                     For Each tEntry As Tube In .Tubes
                         'Tube 1
-                        Dim oVertex As SdoPoint = tEntry.Shape.Vertexes(0)
-                        Dim oVertexEnd As SdoPoint = tEntry.Shape.Vertexes(tEntry.Shape.Vertexes.Count - 1)
+                        Dim oVertex As SdoPoint = tEntry.Shape.Vertexes.Item(0)
+                        Dim oVertexEnd As SdoPoint = tEntry.Shape.Vertexes.Item(tEntry.Shape.Vertexes.Count - 1)
                         If oVertex.Identical(od.Shape.Pin) = True OrElse _
                            oVertexEnd.Identical(od.Shape.Pin) = True Then
                             p1 = tEntry
@@ -377,8 +377,8 @@ Partial Public Class TubingSystemConnection
                         ' Unlike the twin and triple cases, links are added during the scan
                         ' itself. Every tube is typed 2-way whether it matched a pin or not.
                         With tEntry
-                            Dim oVertex As SdoPoint = tEntry.Shape.Vertexes(0)
-                            Dim oVertexEnd As SdoPoint = tEntry.Shape.Vertexes(tEntry.Shape.Vertexes.Count - 1)
+                            Dim oVertex As SdoPoint = tEntry.Shape.Vertexes.Item(0)
+                            Dim oVertexEnd As SdoPoint = tEntry.Shape.Vertexes.Item(tEntry.Shape.Vertexes.Count - 1)
                             'Tube 1
                             If oVertex.Identical(od.Shape.Pin) = True OrElse _
                                oVertexEnd.Identical(od.Shape.Pin) = True Then

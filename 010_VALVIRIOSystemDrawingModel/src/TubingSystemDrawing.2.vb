@@ -113,7 +113,7 @@ Partial Public Class TubingSystemDrawing
                    ' When SetOutdoorUnit is present, every outdoor unit gets the text looked up
                    ' with the typical unit's AntiCorrosion value, not its own model name.
                    If (Not _tubingSystem.SetOutdoorUnit Is Nothing) Then
-                       strText += _tubingSystem.SetOutdoorUnit.Item(tmpOUType.AntiCorrosion)
+                       strText += _tubingSystem.SetOutdoorUnit.ModelName(tmpOUType.AntiCorrosion)
                    Else
                        strText &= outdoorUnit.GetModelName()
                    End If

@@ -34,7 +34,7 @@ Partial Public Class TubingSystemDrawing
                 Dim locationImgSize As New SdoSize()
                 If imgUnitController IsNot Nothing Then
                     Dim pinPoint As New SdoPoint()
-                    Dim shapeIdc As SdoShape = CType(_tubingSystem.SdoPage.Shapes.AddImage(pinPoint, locationImgSize, imgUnitController, SdoAddImageMode.sdoImageKeepFormat), SdoShape)
+                    Dim shapeIdc As SdoShape = CType(_tubingSystem.SdoPage.Shapes.AddImage(pinPoint, locationImgSize, imgUnitController), SdoShape)
                     shapeIdc.PinType = SdoShapePinTypes.CenterMiddle
                     shapeIdc.Refresh()
                 End If

@@ -109,7 +109,7 @@ Partial Public Class TubingSystemDrawing
         If Not targetShape Is Nothing Then
             For Each ln As SdoLine In targetShape.GetRegion.Points.ToLineList(True)
                 Dim intersectPoint As New SdoPoint
-                If SdoTools.GetLineIntersectPoint(ln.P1, ln.P2, lineShape.Vertexes(0), lineShape.Vertexes(1), intersectPoint) = True Then
+                If SdoTools.GetLineIntersectPoint(ln.P1, ln.P2, lineShape.Vertexes.Item(0), lineShape.Vertexes.Item(1), intersectPoint) = True Then
                     Dim l As Decimal = CDec(SdoTools.GetPointDistance(intersectPoint, lineShape.Vertexes.Item(0)))
                     ' Despite the variable name, this keeps the intersection farthest from
                     ' vertex 0. For example, edges crossed at distances 4 and 10 move the end

@@ -239,7 +239,7 @@ Partial Public Class TubingSystemErrorCheck
 		End If
 
 		Dim tbData = From item As FixedPipingBase In FixedDatas.Piping_Mainpipe.Values
-					 Where item.PipeTableKey = pipingTableKey
+					 Where item.PipingTableKey = pipingTableKey
 
 		If tbData Is Nothing Then Return hmflag
 		' With no matching row for the key, no size-down is reported.
@@ -269,7 +269,7 @@ Partial Public Class TubingSystemErrorCheck
         If _tubingSystem.IndoorUnits.Count = 0 Then Return rtnFlg
 
         Dim cf = From item As IndoorUnit In _tubingSystem.IndoorUnits
-                 Where item.Type = iduType
+                 Where item.MasterDivision.TypeEnum = iduType
 
         If cf.Count > 0 Then
             rtnFlg = True

@@ -164,7 +164,7 @@ Partial Public Class TubingSystemErrorCheck
                 If (useFsIu IsNot Nothing) Then
                     cnt_useFsIu = useFsIu.Count
                     cnt_useFsIuPipeSizeOK = (From row As IndoorUnit In useFsIu _
-                    Where row.IucEquip IsNot Nothing _
+                    Where row.Master IsNot Nothing _
                         AndAlso row.ActualSumCapacity_ForFittings() < 14).Count()
                 End If
                 ' GoodMainPipe becomes True only if at least one fresh-air-intake unit exists
@@ -619,7 +619,7 @@ Partial Public Class TubingSystemErrorCheck
 
         '3.エラーメッセージ出力
         Dim deny_RSVs As List(Of IndoorUnit) = (From _row As IndoorUnit In Me._tubingSystem.IndoorUnits
-                                                    Where _row.IucEquip IsNot Nothing AndAlso rsv_MiniSmmseDenyErrs.Contains(_row.IucEquip.Key)
+                                                    Where _row.Master IsNot Nothing AndAlso rsv_MiniSmmseDenyErrs.Contains(_row.Master.Key)
                                                     Select _row).ToList()
         If (deny_RSVs IsNot Nothing AndAlso deny_RSVs.Count <> 0) Then
             Const ErrDesc As String = "省冷媒SMMS-e単体モデルとの接続不可チェック"
@@ -662,7 +662,7 @@ Partial Public Class TubingSystemErrorCheck
         Dim strConflictName_Iu As New List(Of String)
         Dim bConflictIu_Exists = False
         For Each _idu As IndoorUnit In Me._tubingSystem.IndoorUnits
-            If _idu.IucEquip Is Nothing Then Continue For
+            If _idu.Master Is Nothing Then Continue For
             If _idu.MasterDivision Is Nothing Then Continue For
             ' The TypeEnum value is converted to Integer to look up the dictionary keys 1 to
             ' 5.
@@ -683,10 +683,10 @@ Partial Public Class TubingSystemErrorCheck
             ' by DivisionKey.
             Dim _RefrPoints As IEnumerable(Of IndoorUnit) = _
                 Me._tubingSystem.IndoorUnits.Where(Function(row)
-                                                       If (row.IucEquip Is Nothing) Then
+                                                       If (row.Master Is Nothing) Then
                                                            Return False
                                                        End If
-                                                       Return dicConflict_Iu.ContainsKey(row.IucEquip.DivisionKey)
+                                                       Return dicConflict_Iu.ContainsKey(row.Master.DivisionKey)
                                                    End Function)
             ' The error is placed on the matching unit with the lowest Order.
             Dim firstHwm As IndoorUnit = _RefrPoints.OrderBy(Function(row) row.Order).FirstOrDefault

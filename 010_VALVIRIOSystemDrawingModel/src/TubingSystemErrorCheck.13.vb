@@ -164,7 +164,7 @@ Partial Public Class TubingSystemErrorCheck
         Dim targetTypeList As New List(Of ObjectTypeKeys)({ObjectTypeKeys.分岐菅, ObjectTypeKeys.ヘッダー})
 
         ' FS(1,2,L,M)が一つ以上接続された場合エラー
-        For Each ms In _tubingSystem.FlowSelectors.Where(Function(mltFS) mltFS.Master.IsMulti = True).Concat(
+        For Each ms As FlowSelector In _tubingSystem.FlowSelectors.Where(Function(mltFS) mltFS.Master.IsMulti = True).Concat(
                             _tubingSystem.FlowSelectors.Where(Function(snglFS) snglFS.Master.IsMulti = False _
                                                                 AndAlso snglFS.Master.SeriesKey <> 3 _
                                                                 AndAlso snglFS.Master.SeriesKey <> 1 _

@@ -97,7 +97,7 @@ Partial Public Class TubingSystemErrorCheck
                 ' Only indoor units with a capacity-ratio target other than NONE add their
                 ' rank.
                 For Each iu As IndoorUnit In _tubingSystem.IndoorUnits.Where(Function(unit) unit.GetCapacityRatioTargetKey <> FixedIndoorUnit.CapacityRatioTargetKey.NONE)
-                    target.Value += iu.MasterUnit(False).CapacityRank
+                    target.Value += iu.Master(False).CapacityRank
                 Next
             Case SystemCheckKeys.液管総延長_実長, SystemCheckKeys.MiNi7用_液管総延実長_最大, SystemCheckKeys.MiNi7用_液管総延実長_最小, SystemCheckKeys.液管総延長_実長_上下限制限
                 For Each tubeItem As Tube In _tubingSystem.Tubes
@@ -1131,12 +1131,12 @@ Partial Public Class TubingSystemErrorCheck
                 Dim allIDU As Decimal = 0
                 Dim idutypeDX As Decimal = 0
                 For Each iu As IndoorUnit In _tubingSystem.IndoorUnits
-                    allIDU += iu.MasterUnit(False).CapacityCode
+                    allIDU += iu.Master(False).CapacityCode
                     ' Units whose division key is 15 or 16 count toward the share. The master
                     ' capacity code is the weight.
                     If iu.MasterDivision.Key = 15 OrElse iu.MasterDivision.Key = 16 Then
 
-                        idutypeDX += iu.MasterUnit(False).CapacityCode
+                        idutypeDX += iu.Master(False).CapacityCode
                     End If
                 Next
                 If allIDU <> 0 Then

@@ -142,10 +142,10 @@ Partial Public Class TubingSystemErrorCheck
                 End If
 
                 'RS確認メッセージを出力しない加算台数情報
-                Dim sumInUnitsByLine As Integer = Aggregate cc In centralControllerImages Where cc.GroupKeyLine = centralControllerImage.GroupKeyLine Into Sum(GetCentralControllerLimitedValue(CheckParamType.OutUnitsByLine, cc))
-                Dim sumOutUnitsByLine As Integer = Aggregate cc In centralControllerImages Where cc.GroupKeyLine = centralControllerImage.GroupKeyLine Into Sum(GetCentralControllerLimitedValue(CheckParamType.InUnitsByLine, cc))
-                Dim sumInUnitsByLineLDCC As Integer = Aggregate cc In centralControllerImages Where cc.GroupKeyLine = centralControllerImage.GroupKeyLine Into Sum(GetCentralControllerLimitedValue(CheckParamType.OutUnitsByLine, cc, , True))
-                Dim sumOutUnitsByLineLDCC As Integer = Aggregate cc In centralControllerImages Where cc.GroupKeyLine = centralControllerImage.GroupKeyLine Into Sum(GetCentralControllerLimitedValue(CheckParamType.InUnitsByLine, cc, , True))
+                Dim sumInUnitsByLine As Integer = Aggregate cc In centralControllerImages Where cc.GroupKeyLineSetting = centralControllerImage.GroupKeyLineSetting Into Sum(GetCentralControllerLimitedValue(CheckParamType.OutUnitsByLine, cc))
+                Dim sumOutUnitsByLine As Integer = Aggregate cc In centralControllerImages Where cc.GroupKeyLineSetting = centralControllerImage.GroupKeyLineSetting Into Sum(GetCentralControllerLimitedValue(CheckParamType.InUnitsByLine, cc))
+                Dim sumInUnitsByLineLDCC As Integer = Aggregate cc In centralControllerImages Where cc.GroupKeyLineSetting = centralControllerImage.GroupKeyLineSetting Into Sum(GetCentralControllerLimitedValue(CheckParamType.OutUnitsByLine, cc, , True))
+                Dim sumOutUnitsByLineLDCC As Integer = Aggregate cc In centralControllerImages Where cc.GroupKeyLineSetting = centralControllerImage.GroupKeyLineSetting Into Sum(GetCentralControllerLimitedValue(CheckParamType.InUnitsByLine, cc, , True))
 
                 ' A summed limit of 0 turns the check off. The count compared is the VRF
                 ' outdoor count from the main walk, not countOutdoorUnit.

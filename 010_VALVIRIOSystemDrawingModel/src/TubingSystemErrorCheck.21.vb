@@ -76,7 +76,7 @@ Partial Public Class TubingSystemErrorCheck
         End If
 
         '3. Verifică 90%≦(COP(D)/(COP(N)))×100≦105%  
-        Dim coolHeatRate = _tubingSystem.ProductsCoolHeatRate(GlobalModule.CoolHeatKeys.冷房) * 100
+        Dim coolHeatRate = _tubingSystem.CapacityRatio(GlobalModule.CoolHeatKeys.冷房) * 100
 
         ' The rate is scaled to percent, so 0.95 gives 95 and passes, while 1.06 gives 106 and
         ' fails.

@@ -519,7 +519,7 @@ Partial Public Class TubingSystemErrorCheck
 
         ' Ratio is scaled to percent: 0.95 gives 95, which passes. The accepted range is 90 to 100
         ' inclusive.
-        Dim rate As Double = _tubingSystem.Ratio(CoolHeatKeys.冷房) * 100
+        Dim rate As Double = _tubingSystem.CapacityRatio(CoolHeatKeys.冷房) * 100
         '0040002 冷房負荷率 (<=100%) 表示条件を連系にあわせる 2011/11/06
         If rate < 90 OrElse rate > 100 Then Exit Function
 

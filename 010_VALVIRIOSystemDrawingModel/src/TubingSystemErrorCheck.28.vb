@@ -389,7 +389,7 @@ Partial Public Class TubingSystemErrorCheck
             Case SystemCheckKeys.Iu_落差最大値_Ouより上 'H_IU_OU_Above
                 ' Limit1 requires all five conditions below, and only when the line diameter value
                 ' is under Condi1. Otherwise Limit2 applies, and from Condi1 up Limit3 applies.
-                Dim bl_IsTCOnly = _tubingSystem.Item(GlobalModule.CoolHeatKeys.冷房) <= 1.05
+                Dim bl_IsTCOnly = _tubingSystem.CapacityRatio(GlobalModule.CoolHeatKeys.冷房) <= 1.05
                 If val_LineDiameter < target.LimitItem.Condi1 Then
                     Dim bl_MainSetAndSameLevelFills As Boolean = False
                     Dim bl_In_Or_Ex_Exists As Boolean = False
@@ -421,7 +421,7 @@ Partial Public Class TubingSystemErrorCheck
                     Utype_Usg.Add(3)
                     Dim bl_isNoUsgDxKit = True
                     If Utype_Usg.Any Then
-                        If _tubingSystem.IndoorUnits.Where(Function(iu As IndoorUnit) Utype_Usg.Contains(iu.GetDxKitValue())).Any Then
+                        If _tubingSystem.IndoorUnits.Where(Function(iu As IndoorUnit) Utype_Usg.Contains(iu.MasterDivision.TypeEnum())).Any Then
                             bl_isNoUsgDxKit = False
                         End If
                     End If

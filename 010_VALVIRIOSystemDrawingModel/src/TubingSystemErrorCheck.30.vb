@@ -242,18 +242,18 @@ Partial Public Class TubingSystemErrorCheck
                     Dim shortCount As Integer = 0
                     If pmvUnits IsNot Nothing Then
                         pmvCount = pmvUnits.Count
-                        shortCount = pmvUnits.Where(Function(iu) iu.Length < 5.0).Count
+                        shortCount = pmvUnits.Where(Function(iu) iu.PMVtoIULength < 5.0).Count
                     End If
                     ' With no PMV-connected unit, pmvCount is 0, so isPmvShort stays False and
                     ' Limit2 is used.
                     If pmvCount > 0 AndAlso pmvCount = shortCount Then
                         isPmvShort = True
                     End If
-                    Dim noMultiSystem As Boolean = Not _tubingSystem.IndoorUnits.Where(Function(iu) (iu.Type = 0 OrElse iu.Type = 2) AndAlso iu.System > 2).Any
+                    Dim noMultiSystem As Boolean = Not _tubingSystem.IndoorUnits.Where(Function(iu) (iu.MasterDivision.TypeEnum = 0 OrElse iu.MasterDivision.TypeEnum = 2) AndAlso iu.System > 2).Any
                     Dim noExcludedType As Boolean = True
                     Dim excludeTypes As New List(Of Integer)
                     excludeTypes.Add(3)
-                    If excludeTypes.Any AndAlso _tubingSystem.IndoorUnits.Where(Function(iu) excludeTypes.Contains(iu.Type)).Any Then
+                    If excludeTypes.Any AndAlso _tubingSystem.IndoorUnits.Where(Function(iu) excludeTypes.Contains(iu.MasterDivision.TypeEnum)).Any Then
                         noExcludedType = False
                     End If
                     If isCOOL AndAlso isSetOu AndAlso isPmvShort AndAlso noMultiSystem AndAlso noExcludedType Then

@@ -200,7 +200,7 @@ Partial Public Class TubingSystemErrorCheck
                 'OU接続配管の設定時のチェック未実装
             Case SystemCheckKeys.Iu間落差_H2
                 'Iu間落差の判定基準が変わる
-                If _tubingSystem.Capacity(GlobalModule.CoolHeatKeys.冷房) * 100 > 105 Then
+                If _tubingSystem.CapacityRatio(GlobalModule.CoolHeatKeys.冷房) * 100 > 105 Then
                     target.Limit = target.LimitItem.Limit3
                 Else
                     If _systemOUCapLC < target.LimitItem.Condi1 Then
@@ -459,7 +459,7 @@ Partial Public Class TubingSystemErrorCheck
                 'OU接続配管の設定時のチェック未実装
             Case SystemCheckKeys.Iu間落差_H2
                 'Iu間落差の判定基準が変わる
-                If _tubingSystem.Capacity(GlobalModule.CoolHeatKeys.冷房) * 100 > 105 Then
+                If _tubingSystem.CapacityRatio(GlobalModule.CoolHeatKeys.冷房) * 100 > 105 Then
                     target.Limit = target.LimitItem.Limit2
 
                 Else

@@ -169,7 +169,7 @@ Partial Public Class TubingSystemErrorCheck
         If _tubingSystem.isFlexAir Then
             ' Units whose special action key is 9 count as AHU interlocked.
             Dim ahuInterLockKey As Integer = 9
-            If _tubingSystem.IndoorUnits.Where(Function(x) x.TotalCapacitySub(False) IsNot Nothing AndAlso x.TotalCapacitySub(False).SpecialActionKey = ahuInterLockKey).Any Then
+            If _tubingSystem.IndoorUnits.Where(Function(x) x.Master(False) IsNot Nothing AndAlso x.Master(False).SpecialActionKey = ahuInterLockKey).Any Then
                 Dim isError As Boolean = False
                 Dim keys As Integer() = {18, 19, 20, 21}
                 Dim iuKeys As Integer() = {24, 25, 26, 27, 28, 29, 30, 31}
@@ -182,7 +182,7 @@ Partial Public Class TubingSystemErrorCheck
                 For Each _iu As IndoorUnit In _tubingSystem.IndoorUnits
                     ' allCap sums every indoor unit's capacity code, including the interlocked
                     ' ones, so autoCap/allCap is a share of the whole system.
-                    allCap += _iu.TotalCapacitySub(False).CapacityCode
+                    allCap += _iu.Master(False).CapacityCode
 
                     ' A single unit whose division key is in exKeys clears allAutoOpenFlg, and
                     ' that skips the share check entirely.
@@ -190,9 +190,9 @@ Partial Public Class TubingSystemErrorCheck
                         allAutoOpenFlg = False
                     End If
 
-                    If _iu.TotalCapacitySub(False) IsNot Nothing AndAlso _iu.MasterDivision IsNot Nothing Then
-                        If _iu.TotalCapacitySub(False).SpecialActionKey = ahuInterLockKey Then
-                            autoCap += _iu.TotalCapacitySub(False).CapacityCode
+                    If _iu.Master(False) IsNot Nothing AndAlso _iu.MasterDivision IsNot Nothing Then
+                        If _iu.Master(False).SpecialActionKey = ahuInterLockKey Then
+                            autoCap += _iu.Master(False).CapacityCode
                         Else
                             ' A unit that is not AHU interlocked but has a division key in
                             ' keys raises the critical error. That error replaces the share
@@ -461,7 +461,7 @@ Partial Public Class TubingSystemErrorCheck
         Dim flexZoneKey As Integer = 0
         If flexZoneKey <> 0 Then
             If _tubingSystem.ZoningTemperatureControl = ZoningTempControls.TF OrElse _tubingSystem.ZoningTemperatureControl = ZoningTempControls.DDC_TF Then
-                Dim list = _tubingSystem.IndoorUnits.Where(Function(x) x.TotalCapacitySub(False) IsNot Nothing AndAlso x.TotalCapacitySub(False).SpecialActionKey = flexZoneKey)
+                Dim list = _tubingSystem.IndoorUnits.Where(Function(x) x.Master(False) IsNot Nothing AndAlso x.Master(False).SpecialActionKey = flexZoneKey)
                 ' An error is raised only for a mix, where some but not all indoor units use
                 ' the flex zone key.
                 If list.Any AndAlso list.Count <> _tubingSystem.IndoorUnits.Count Then
@@ -477,10 +477,10 @@ Partial Public Class TubingSystemErrorCheck
                 Dim _allValue As Decimal = 0
                 Dim _flexValue As Decimal = 0
                 For Each _iu As IndoorUnit In _tubingSystem.IndoorUnits
-                    If _iu.TotalCapacitySub(False) IsNot Nothing Then
-                        _allValue += _iu.TotalCapacitySub(False).CapacityCode
-                        If _iu.TotalCapacitySub(False).SpecialActionKey = flexZoneKey Then
-                            _flexValue += _iu.TotalCapacitySub(False).CapacityCode
+                    If _iu.Master(False) IsNot Nothing Then
+                        _allValue += _iu.Master(False).CapacityCode
+                        If _iu.Master(False).SpecialActionKey = flexZoneKey Then
+                            _flexValue += _iu.Master(False).CapacityCode
                         End If
                     End If
                 Next

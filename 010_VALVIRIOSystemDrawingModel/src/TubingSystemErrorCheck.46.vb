@@ -47,7 +47,7 @@ Partial Public Class TubingSystemErrorCheck
 
             '********************************************************************************************
             For Each _indoor As IndoorUnit In _tubingSystem.IndoorUnits
-                If FixedDatas.GetGetMaxParamsFlexAirIDB_ODB(_FrexAirType, _OutdoorMaster, _indoor.IndoorUnitMaster.Key,
+                If FixedDatas.GetGetMaxParamsFlexAirIDB_ODB(_FrexAirType, _OutdoorMaster, _indoor.Master.Key,
                                                                _indoor.Temperature.DB.Cooling, lo_fa_db, hi_fa_db) = True Then
                     ' Each indoor unit keeps the intersection of the ranges found for it: the
                     ' larger lower bound and the smaller upper bound. Example: 12.0–43.0 followed
@@ -69,7 +69,7 @@ Partial Public Class TubingSystemErrorCheck
             ' no entry and is not checked.
             For Each _indoor As IndoorUnit In _tubingSystem.IndoorUnits
 
-                If FixedDatas.GetGetMaxParamsFlexAirIWB_ODB(_FrexAirType, _OutdoorMaster, _indoor.IndoorUnitMaster.Key,
+                If FixedDatas.GetGetMaxParamsFlexAirIWB_ODB(_FrexAirType, _OutdoorMaster, _indoor.Master.Key,
                                                              _indoor.Temperature.WB.Cooling, lo_fa_db, hi_fa_db) = True Then
                     If flexairiduct.ContainsKey(_indoor.Key) = False Then
                         flexairiduct.Add(_indoor.Key, New Decimal() {lo_fa_db, hi_fa_db})
@@ -606,7 +606,7 @@ Partial Public Class TubingSystemErrorCheck
                         ' unit would land on 20000, inside the WB band.
                         _type = CType(10000 + flexairiduct.Count, TemperaTypes)
                         _outOndition = _unitSet.BaseUnitToUnit(PhysicalUnitType.Temperature, _temp.DB.Cooling)
-                        If FixedDatas.GetGetMaxParamsFlexAirODB_IDB(_FrexAirType, _OutdoorMaster, _indoor.IndoorUnitMaster.Key, _tubingSystem.OuterDesignCondition.DB.Cooling, _lowOver, _highOver) = True Then
+                        If FixedDatas.GetGetMaxParamsFlexAirODB_IDB(_FrexAirType, _OutdoorMaster, _indoor.Master.Key, _tubingSystem.OuterDesignCondition.DB.Cooling, _lowOver, _highOver) = True Then
                             If _outOndition < _lowOver OrElse _outOndition > _highOver Then
                                 If lo_items.ContainsKey(_type) = False Then
                                     lo_items.Add(_type, _indoor)
@@ -640,7 +640,7 @@ Partial Public Class TubingSystemErrorCheck
                         _type = CType(20000 + flexairiwb.Count, TemperaTypes)
                         _outOndition = _unitSet.BaseUnitToUnit(PhysicalUnitType.Temperature, _temp.WB.Cooling)
                         If FixedDatas.GetGetMaxParamsFlexAirODB_IWB(_FrexAirType, _OutdoorMaster,
-                                    _indoor.IndoorUnitMaster.Key, _tubingSystem.OuterDesignCondition.DB.Cooling, _lowOver, _highOver) = True _
+                                    _indoor.Master.Key, _tubingSystem.OuterDesignCondition.DB.Cooling, _lowOver, _highOver) = True _
                            AndAlso (_outOndition < _lowOver OrElse _outOndition > _highOver) Then
                             If lo_items.ContainsKey(_type) = False Then
                                 lo_items.Add(_type, _indoor)
@@ -739,8 +739,8 @@ Partial Public Class TubingSystemErrorCheck
 
                         If GlobalModule.GetBuildRegionKey() = GlobalModule.FirstRegionKeys.MiddleEast Then
 
-                            If _indoor.SpecificationMaster IsNot Nothing Then
-                                If _indoor.SpecificationMaster.SpecialActionKey = 17 Then
+                            If _indoor.Master IsNot Nothing Then
+                                If _indoor.Master.SpecialActionKey = 17 Then
                                     IsRunNewCheck_J082 = True
                                 End If
                             End If
@@ -876,7 +876,7 @@ Partial Public Class TubingSystemErrorCheck
                                 End If
 
                                 If _tubingSystem.DxIfType = GlobalModule.DxIFType.TCTC AndAlso
-                               _indoor.SpecificationMaster IsNot Nothing AndAlso _indoor.SpecificationMaster.SpecialActionKey = 16 Then
+                               _indoor.Master IsNot Nothing AndAlso _indoor.Master.SpecialActionKey = 16 Then
 
                                     ' The DX-kit range is used only if it was supplied. Otherwise
                                     ' the type chosen above stays in force.
@@ -891,7 +891,7 @@ Partial Public Class TubingSystemErrorCheck
                                 ' cooling DB replaces the indoor value only when a room is
                                 ' assigned. Without a room, the indoor value is compared against
                                 ' the duct-sensible range.
-                                If _indoor.SpecificationMaster IsNot Nothing AndAlso _indoor.SpecificationMaster.DuctSensibleFormula <> "" Then
+                                If _indoor.Master IsNot Nothing AndAlso _indoor.Master.DuctSensibleFormula <> "" Then
                                     If postions.ContainsKey(TemperaTypes.DuctSensibleDBCooling) Then
                                         _type = TemperaTypes.DuctSensibleDBCooling
                                         If _indoor.Room IsNot Nothing Then
@@ -934,7 +934,7 @@ Partial Public Class TubingSystemErrorCheck
                                 End If
 
                                 If _tubingSystem.DxIfType = GlobalModule.DxIFType.TCTC AndAlso
-                                  _indoor.SpecificationMaster IsNot Nothing AndAlso _indoor.SpecificationMaster.SpecialActionKey = 16 Then
+                                  _indoor.Master IsNot Nothing AndAlso _indoor.Master.SpecialActionKey = 16 Then
 
                                     If postions.ContainsKey(TemperaTypes.IndoorWBCoolingUSeriesDxKitOffset) Then
                                         _type = TemperaTypes.IndoorWBCoolingUSeriesDxKitOffset
@@ -984,7 +984,7 @@ Partial Public Class TubingSystemErrorCheck
                     End If
                 End If
 
-                If _indoor.SpecificationMaster IsNot Nothing AndAlso _indoor.SpecificationMaster.DuctSensibleFormula <> "" Then
+                If _indoor.Master IsNot Nothing AndAlso _indoor.Master.DuctSensibleFormula <> "" Then
                     If postions.ContainsKey(TemperaTypes.DuctSensibleRHCooling) Then
                         _type = TemperaTypes.DuctSensibleRHCooling
                         If _indoor.Room IsNot Nothing Then
@@ -1031,7 +1031,7 @@ Partial Public Class TubingSystemErrorCheck
                     End If
 
                     If _tubingSystem.DxIfType = GlobalModule.DxIFType.TCTC AndAlso
-                      _indoor.SpecificationMaster IsNot Nothing AndAlso _indoor.SpecificationMaster.SpecialActionKey = 16 Then
+                      _indoor.Master IsNot Nothing AndAlso _indoor.Master.SpecialActionKey = 16 Then
 
                         If postions.ContainsKey(TemperaTypes.IndoorDBHeatingUSeriesDxKitOffset) Then
                             _type = TemperaTypes.IndoorDBHeatingUSeriesDxKitOffset

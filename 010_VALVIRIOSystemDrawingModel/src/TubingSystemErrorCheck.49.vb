@@ -50,7 +50,7 @@ Partial Public Class TubingSystemErrorCheck
                 ' unit is one, the error is added with no unit.
                 Dim targetIU As IndoorUnit = Nothing
                 For Each iu As IndoorUnit In _tubingSystem.IndoorUnits
-                    If iu.DxDataBase IsNot Nothing AndAlso iu.DxDataBase.SpecialActionKey = 16 Then
+                    If iu.Master IsNot Nothing AndAlso iu.Master.SpecialActionKey = 16 Then
                         Continue For
                     End If
                     targetIU = iu
@@ -83,11 +83,11 @@ Partial Public Class TubingSystemErrorCheck
                 'TCEU-TCC 混合型 TCEU側の配管長チェック
                 If iu.MasterDivision.TypeEnum = VALVIRIO.SystemDrawing.Model.SystemTypeKeys.TCC Then
                     'TCC
-                    If iu.DxDataBase.CapacityCode > 10 Then
+                    If iu.Master.CapacityCode > 10 Then
                         '接続タイプによってキット能力が設定される為10以下だとZero
                         If TCC_Check() = True Then
                             '容量コード
-                            Select Case iu.DxDataBase.CapacityCode
+                            Select Case iu.Master.CapacityCode
                                 ' Case Else takes every other code above 10, so a code such as
                                 ' 12 or 22 lands in MaxIus_Whole_TCC_Over25 as well.
                                 Case 16
@@ -110,14 +110,14 @@ Partial Public Class TubingSystemErrorCheck
                     Else
                         ' TCC units with code 10 or less go into no bucket and never count
                         ' toward the capacity-mix check.
-                        max_Whole_TCC += iu.DxDataBase.CapacityCode
+                        max_Whole_TCC += iu.Master.CapacityCode
                         If masterIUWhole_TCEU Is Nothing Then
                             masterIUWhole_TCEU = iu
                         End If
                     End If
                 Else
                     'TCEU
-                    max_Whole_TCEU += iu.DxDataBase.CapacityCode
+                    max_Whole_TCEU += iu.Master.CapacityCode
                     iuCount_Whole_TCEU += 1
                 End If
 #Region "TCTC混合型 TCEU情報設定"
@@ -129,12 +129,12 @@ Partial Public Class TubingSystemErrorCheck
                     '混合型TCTCの場合、TCEU情報も設定する
                     If iu.MasterDivision.TypeEnum = VALVIRIO.SystemDrawing.Model.SystemTypeKeys.TCC Then
                         If iu.MasterDivision.Key = 29 OrElse iu.MasterDivision.Key = 32 Then
-                            MaxIusCC_TCTC_Base.AddItem(iu.DxDataBase.CapacityCode, iu)
+                            MaxIusCC_TCTC_Base.AddItem(iu.Master.CapacityCode, iu)
                         Else
-                            MaxIusCC_TCTC_Branch1.AddItem(iu.DxDataBase.CapacityCode, iu)
+                            MaxIusCC_TCTC_Branch1.AddItem(iu.Master.CapacityCode, iu)
                         End If
                     ElseIf iu.MasterDivision.TypeEnum <> VALVIRIO.SystemDrawing.Model.SystemTypeKeys.TCEU Then
-                        MaxIusCC_TCTC_Branch2_Over.AddItem(iu.DxDataBase.CapacityCode, iu)
+                        MaxIusCC_TCTC_Branch2_Over.AddItem(iu.Master.CapacityCode, iu)
                     End If
                 End If
 #End Region
@@ -169,9 +169,9 @@ Partial Public Class TubingSystemErrorCheck
                     ' empty if none has valves.
                     Dim DoubleFlow4CSSV As String = ""
                     For Each iu As IndoorUnit In _tubingSystem.IndoorUnits
-                        If iu.DxDataBase IsNot Nothing AndAlso iu.DxDataBase.SpecialActionKey = 16 Then
+                        If iu.Master IsNot Nothing AndAlso iu.Master.SpecialActionKey = 16 Then
                             ' A kit whose detail is not found counts in none of the tallies.
-                            Dim dxKitDetail As FixedDXKit_Detail = FixedDatas.DXKit_Details.GetItem(iu.DxDataBase.Key)
+                            Dim dxKitDetail As FixedDXKit_Detail = FixedDatas.DXKit_Details.GetItem(iu.Master.Key)
                             If dxKitDetail Is Nothing Then
                                 Continue For
                             End If
@@ -267,9 +267,9 @@ Partial Public Class TubingSystemErrorCheck
                     For Each iu As IndoorUnit In _tubingSystem.IndoorUnits
                         ' Every kit unit here must have a DXKit_Details entry, since the
                         ' lookup result is used without a Nothing check.
-                        If iu.DxDataBase IsNot Nothing AndAlso iu.DxDataBase.SpecialActionKey = 16 Then
+                        If iu.Master IsNot Nothing AndAlso iu.Master.SpecialActionKey = 16 Then
                             '制御配管が2個以上ある場合
-                            If FixedDatas.DXKit_Details.GetItem(iu.DxDataBase.Key).Controllers.Count >= 2 Then
+                            If FixedDatas.DXKit_Details.GetItem(iu.Master.Key).Controllers.Count >= 2 Then
                                 _descStr = _langUty.GetString("D0063M0086")
                                 _advStr = _langUty.GetString("D0063M0087")
                                 ' A kit may hold one controller, and "1" fills the second
@@ -286,9 +286,9 @@ Partial Public Class TubingSystemErrorCheck
                     For Each iu As IndoorUnit In _tubingSystem.IndoorUnits
                         ' This is the same controller rule as in the TF branch, so keep both
                         ' blocks in step.
-                        If iu.DxDataBase IsNot Nothing AndAlso iu.DxDataBase.SpecialActionKey = 16 Then
+                        If iu.Master IsNot Nothing AndAlso iu.Master.SpecialActionKey = 16 Then
                             '制御配管が2個以上ある場合
-                            If FixedDatas.DXKit_Details.GetItem(iu.DxDataBase.Key).Controllers.Count >= 2 Then
+                            If FixedDatas.DXKit_Details.GetItem(iu.Master.Key).Controllers.Count >= 2 Then
                                 _descStr = _langUty.GetString("D0063M0086")
                                 _advStr = _langUty.GetString("D0063M0087")
                                 _advStr = ReplaceErrorText(_advStr, "", "1")

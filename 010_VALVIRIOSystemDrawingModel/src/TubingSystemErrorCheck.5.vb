@@ -14,7 +14,7 @@ Partial Public Class TubingSystemErrorCheck
             ' A unit matches when its Type's first character equals TypeCode's text; an empty
             ' Type throws.
             If FixedDatas.IndoorUnits.Where(
-                Function(indoor) indoor.Type.Substring(0, 1) = row.TypeCode.ToString()).Count > 0 Then
+                Function(indoor) indoor.TypeName.Substring(0, 1) = row.TypeCode.ToString()).Count > 0 Then
 
                 result = True
                 Exit For

@@ -216,19 +216,19 @@ Partial Public Class TubingSystemErrorCheck
                     For Each iu As IndoorUnit In unitList
                         ' Units without an AccessoryFS add no capacity. DX kits with more than one
                         ' valve are also left out of the sum.
-                        If iu.AccessoryFS Is Nothing Then Continue For
+                        If iu.Master Is Nothing Then Continue For
                         If iu.IsDxKit AndAlso iu.GetDxValveCount > 1 Then
                             Continue For
                         End If
                         If output_kW Then
                             ' In kW the sum is cooling capacity plus hot water capacity for hot
                             ' water modules. In HP only the capacity code is added.
-                            currentCapacity = currentCapacity + iu.AccessoryFS.CoolCapacity
+                            currentCapacity = currentCapacity + iu.Master.CoolCapacity
                             If iu.IsHotWaterModule Then
-                                currentCapacity = currentCapacity + iu.AccessoryFS.HotWaterCapacityHP
+                                currentCapacity = currentCapacity + iu.Master.HotWaterCapacityHP
                             End If
                         Else
-                            currentCapacity = currentCapacity + iu.AccessoryFS.CapacityCode
+                            currentCapacity = currentCapacity + iu.Master.CapacityCode
                         End If
                     Next
                     ' A single FS is checked on the sum over all its units against the master
@@ -491,7 +491,7 @@ Partial Public Class TubingSystemErrorCheck
             For Each iu As IndoorUnit In Me._tubingSystem.IndoorUnits
                 ' DX kits are excluded. Only the first indoor unit over the limit is reported,
                 ' because of the Exit For below.
-                If iu.AccessoryFS IsNot Nothing AndAlso Not iu.IsDxKit AndAlso iu.AccessoryFS.CapacityCode > ouMst.MaxIndoorCapCode Then
+                If iu.Master IsNot Nothing AndAlso Not iu.IsDxKit AndAlso iu.Master.CapacityCode > ouMst.MaxIndoorCapCode Then
                     _descStr = Me._langUty.GetString("D0063M0281")
                     With Me._tubingSystem.ErrorLists.Add(ErrorListTypeKeys.SystemError, _descStr, ErrorLevelKeys.Critical, iu)
                         _advStr = Me._langUty.GetString("D0063M0282")

@@ -36,14 +36,14 @@ Partial Public Class TubingSystemErrorCheck
     Friend Function IsFloorStandingHotWaterModule(ByVal alias01 As IndoorUnit) As Boolean
       ' Only the floor's division key decides this. Units on any other division key are counted
       ' as neither floor-standing nor suspended.
-      Return alias01.IsHotWaterModule AndAlso alias01.Floor.DivisionKey = 20
+      Return alias01.IsHotWaterModule AndAlso alias01.Master.DivisionKey = 20
     End Function
 
     ''' <summary>
     ''' 吊り台数
     ''' </summary>
     Friend Function IsSuspendedHotWaterModule(ByVal alias01 As IndoorUnit) As Boolean
-      Return alias01.IsHotWaterModule AndAlso alias01.Floor.DivisionKey = 26
+      Return alias01.IsHotWaterModule AndAlso alias01.Master.DivisionKey = 26
     End Function
 
     ''' <summary>
@@ -162,7 +162,7 @@ Partial Public Class TubingSystemErrorCheck
     End Function
 
     Friend Function HasPiping(ByVal idu As IndoorUnit) As Boolean
-      Return idu.Piping IsNot Nothing
+      Return idu.Master IsNot Nothing
     End Function
 
     ''' <summary>
@@ -170,7 +170,7 @@ Partial Public Class TubingSystemErrorCheck
     ''' exactly 3 matches.
     ''' </summary>
     Friend Function IsCapacity3OrMore(ByVal idu As IndoorUnit) As Boolean
-      Return idu.Piping.CapacityCode >= 3D
+      Return idu.Master.CapacityCode >= 3D
     End Function
 
     Friend Function GetOrder(ByVal row As IndoorUnit) As Integer
@@ -182,34 +182,34 @@ Partial Public Class TubingSystemErrorCheck
     End Function
 
     Friend Function IsNotHotWaterModuleWithPiping(ByVal row As IndoorUnit) As Boolean
-      Return Not row.IsHotWaterModule AndAlso row.Piping IsNot Nothing
+      Return Not row.IsHotWaterModule AndAlso row.Master IsNot Nothing
     End Function
 
     Friend Function IsHotWaterModuleWithPiping(ByVal row As IndoorUnit) As Boolean
-      Return row.IsHotWaterModule AndAlso row.Piping IsNot Nothing
+      Return row.IsHotWaterModule AndAlso row.Master IsNot Nothing
     End Function
 
     Friend Function HasSpecialAction10(ByVal x As IndoorUnit) As Boolean
-      Return x.Piping IsNot Nothing AndAlso x.Piping.SpecialActionKey = 10
+      Return x.Master IsNot Nothing AndAlso x.Master.SpecialActionKey = 10
     End Function
 
     Friend Function IsHotWaterModuleWithPiping2(ByVal row As IndoorUnit) As Boolean
-      Return row.IsHotWaterModule AndAlso row.Piping IsNot Nothing
+      Return row.IsHotWaterModule AndAlso row.Master IsNot Nothing
     End Function
 
     ''' <summary>
     ''' Piping must be non-null, so use this only on units that passed a "WithPiping" check.
     ''' </summary>
     Friend Function GetCapacityCode(ByVal row As IndoorUnit) As Decimal
-      Return row.Piping.CapacityCode
+      Return row.Master.CapacityCode
     End Function
 
     Friend Function IsNotHotWaterModuleWithPiping2(ByVal row As IndoorUnit) As Boolean
-      Return Not row.IsHotWaterModule AndAlso row.Piping IsNot Nothing
+      Return Not row.IsHotWaterModule AndAlso row.Master IsNot Nothing
     End Function
 
     Friend Function GetCapacityCode2(ByVal row As IndoorUnit) As Decimal
-      Return row.Piping.CapacityCode
+      Return row.Master.CapacityCode
     End Function
 
     ''' <summary>
@@ -234,7 +234,7 @@ Partial Public Class TubingSystemErrorCheck
     End Function
 
     Friend Function HasPiping2(ByVal i As IndoorUnit) As Boolean
-      Return i.Piping IsNot Nothing
+      Return i.Master IsNot Nothing
     End Function
 
     Friend Function IsTccDxKit(ByVal iu As IndoorUnit) As Boolean
@@ -258,14 +258,14 @@ Partial Public Class TubingSystemErrorCheck
     End Function
 
     Friend Function HasPiping3(ByVal idu As IndoorUnit) As Boolean
-      Return idu.Piping IsNot Nothing
+      Return idu.Master IsNot Nothing
     End Function
 
     ''' <summary>
     ''' Piping must be non-null, so filter with HasPiping3 first. A code of exactly 3 matches.
     ''' </summary>
     Friend Function IsCapacity3OrMore2(ByVal idu As IndoorUnit) As Boolean
-      Return idu.Piping.CapacityCode >= 3D
+      Return idu.Master.CapacityCode >= 3D
     End Function
 
     Friend Function IsCassetteOrFreshAirUtype(ByVal iu As IndoorUnit) As Boolean
@@ -275,26 +275,26 @@ Partial Public Class TubingSystemErrorCheck
 
     Friend Function IsLargeDxKit(ByVal dx As IndoorUnit) As Boolean
       ' The bound is strict: a DX kit with a capacity code of exactly 96 is not counted.
-      Return dx.IsDxKit AndAlso dx.Piping IsNot Nothing AndAlso dx.Piping.CapacityCode > 96
+      Return dx.IsDxKit AndAlso dx.Master IsNot Nothing AndAlso dx.Master.CapacityCode > 96
     End Function
 
     Friend Function HasPiping4(ByVal idu As IndoorUnit) As Boolean
-      Return idu.Piping IsNot Nothing
+      Return idu.Master IsNot Nothing
     End Function
 
     ''' <summary>
     ''' Piping must be non-null, so filter with HasPiping4 first. A code of exactly 27 matches.
     ''' </summary>
     Friend Function IsCapacity27OrMore(ByVal idu As IndoorUnit) As Boolean
-      Return idu.Piping.CapacityCode >= 27D
+      Return idu.Master.CapacityCode >= 27D
     End Function
 
     Friend Function HasPiping5(ByVal idu As IndoorUnit) As Boolean
-      Return idu.Piping IsNot Nothing
+      Return idu.Master IsNot Nothing
     End Function
 
     Friend Function IsCapacity3OrMore3(ByVal idu As IndoorUnit) As Boolean
-      Return idu.Piping.CapacityCode >= 3D
+      Return idu.Master.CapacityCode >= 3D
     End Function
 
     Friend Function IsCassetteOrFreshAirUtype2(ByVal iu As IndoorUnit) As Boolean
@@ -314,27 +314,27 @@ Partial Public Class TubingSystemErrorCheck
     End Function
 
     Friend Function HasPiping6(ByVal idu As IndoorUnit) As Boolean
-      Return idu.Piping IsNot Nothing
+      Return idu.Master IsNot Nothing
     End Function
 
     Friend Function IsCapacity3OrMore4(ByVal idu As IndoorUnit) As Boolean
-      Return idu.Piping.CapacityCode >= 3D
+      Return idu.Master.CapacityCode >= 3D
     End Function
 
     Friend Function HasPiping7(ByVal idu As IndoorUnit) As Boolean
-      Return idu.Piping IsNot Nothing
+      Return idu.Master IsNot Nothing
     End Function
 
     Friend Function IsCapacity3OrMore5(ByVal idu As IndoorUnit) As Boolean
-      Return idu.Piping.CapacityCode >= 3D
+      Return idu.Master.CapacityCode >= 3D
     End Function
 
     Friend Function HasPiping8(ByVal idu As IndoorUnit) As Boolean
-      Return idu.Piping IsNot Nothing
+      Return idu.Master IsNot Nothing
     End Function
 
     Friend Function IsCapacity3OrMore6(ByVal idu As IndoorUnit) As Boolean
-      Return idu.Piping.CapacityCode >= 3D
+      Return idu.Master.CapacityCode >= 3D
     End Function
 
     Friend Function HasNoRoom(ByVal iu As IndoorUnit) As Boolean
@@ -377,7 +377,7 @@ Partial Public Class TubingSystemErrorCheck
     End Function
 
     Friend Function HasSpecialAction16(ByVal iu As IndoorUnit) As Boolean
-      Return iu.Piping IsNot Nothing AndAlso iu.Piping.SpecialActionKey = 16
+      Return iu.Master IsNot Nothing AndAlso iu.Master.SpecialActionKey = 16
     End Function
 
     Friend Function GetDivisionOrder(ByVal param As FixedIndoorUnitDivision) As Integer
@@ -506,7 +506,7 @@ Partial Public Class TubingSystemErrorCheck
     Friend Function ContainsActionKey(ByVal alias01 As IndoorUnit) As Boolean
       ' Piping and ActionKeys must both be set. Unlike HasNamedActionKey, a unit without Piping
       ' throws instead of returning False.
-      Return ActionKeys.Contains(alias01.Piping.SpecialActionKey)
+      Return ActionKeys.Contains(alias01.Master.SpecialActionKey)
     End Function
 
   End Class
@@ -522,7 +522,7 @@ Partial Public Class TubingSystemErrorCheck
 
     Friend Function HasNamedActionKey(ByVal row As IndoorUnit) As Boolean
       ' ActionKeyNames must be set. A unit without Piping returns False instead of throwing.
-      Return row.Piping IsNot Nothing AndAlso ActionKeyNames.ContainsKey(row.Piping.SpecialActionKey)
+      Return row.Master IsNot Nothing AndAlso ActionKeyNames.ContainsKey(row.Master.SpecialActionKey)
     End Function
 
   End Class
@@ -601,7 +601,7 @@ Partial Public Class TubingSystemErrorCheck
     End Sub
 
     Friend Function HasActionKey(ByVal iu As IndoorUnit) As Boolean
-      Return iu.Piping IsNot Nothing AndAlso ActionKeys.Contains(iu.Piping.SpecialActionKey)
+      Return iu.Master IsNot Nothing AndAlso ActionKeys.Contains(iu.Master.SpecialActionKey)
     End Function
 
   End Class
@@ -620,7 +620,7 @@ Partial Public Class TubingSystemErrorCheck
     End Sub
 
     Friend Function HasActionKey(ByVal iu As IndoorUnit) As Boolean
-      Return iu.Piping IsNot Nothing AndAlso ActionKeys.Contains(iu.Piping.SpecialActionKey)
+      Return iu.Master IsNot Nothing AndAlso ActionKeys.Contains(iu.Master.SpecialActionKey)
     End Function
 
   End Class
@@ -824,7 +824,7 @@ Partial Public Class TubingSystemErrorCheck
 
     Friend Function HasActionKey(ByVal iu As IndoorUnit) As Boolean
       ' A unit without Piping is excluded instead of throwing.
-      Return iu.Piping IsNot Nothing AndAlso iu.Piping.SpecialActionKey = ActionKey
+      Return iu.Master IsNot Nothing AndAlso iu.Master.SpecialActionKey = ActionKey
     End Function
 
   End Class
@@ -839,7 +839,7 @@ Partial Public Class TubingSystemErrorCheck
     End Sub
 
     Friend Function HasActionKey(ByVal ziu As IndoorUnit) As Boolean
-      Return ziu.Piping IsNot Nothing AndAlso ziu.Piping.SpecialActionKey = ActionKey
+      Return ziu.Master IsNot Nothing AndAlso ziu.Master.SpecialActionKey = ActionKey
     End Function
 
   End Class
@@ -912,7 +912,7 @@ Partial Public Class TubingSystemErrorCheck
     Friend Function HasOtherActionKey(ByVal hwmM As IndoorUnit) As Boolean
       ' Piping must be non-null here. A unit with no Piping throws NullReferenceException
       ' instead of being excluded.
-      Return hwmM.Piping.SpecialActionKey <> ActionKey
+      Return hwmM.Master.SpecialActionKey <> ActionKey
     End Function
 
   End Class

@@ -218,7 +218,7 @@ Partial Public Class TubingSystemErrorCheck
                 Dim systemDivision As SystemDivision = ts.SystemDivision
                 For Each iu As IndoorUnit In ts.IndoorUnits
                     ' Indoor units without IuMaster are not counted.
-                    If iu.IuMaster IsNot Nothing AndAlso iu.IuMaster.AgeNumber <> 0 Then
+                    If iu.Master IsNot Nothing AndAlso iu.Master.AgeNumber <> 0 Then
                         count += 1
                     End If
                 Next
@@ -328,7 +328,7 @@ Partial Public Class TubingSystemErrorCheck
         Dim count As Integer = 0
         Dim systemDivision As SystemDivision = ts.SystemDivision
         For Each iu As IndoorUnit In ts.IndoorUnits
-            If iu.IuMaster IsNot Nothing AndAlso iu.IuMaster.AgeNumber <> 0 Then
+            If iu.Master IsNot Nothing AndAlso iu.Master.AgeNumber <> 0 Then
                 count += 1
             End If
         Next
@@ -380,7 +380,7 @@ Partial Public Class TubingSystemErrorCheck
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Shared Function IsIUAllNewType(ByVal iu As IndoorUnit) As Boolean
-        If IsNothing(iu) OrElse IsNothing(iu.IuMaster) OrElse iu.IuMaster.AgeNumber <> 0 Then Return False
+        If IsNothing(iu) OrElse IsNothing(iu.Master) OrElse iu.Master.AgeNumber <> 0 Then Return False
         For Each rc As FixedRemoteController In iu.RemoteControllers
             ' A Nothing entry in RemoteControllers counts as not new.
             If IsNothing(rc) OrElse rc.AgeNumber <> 0 Then Return False
@@ -572,7 +572,7 @@ Partial Public Class TubingSystemErrorCheck
                 'If New Type OU is Exist, Use MaxIndoorunits.
                 Dim allIsNew As Boolean = True
                 For Each iu As IndoorUnit In ou.TubingSystem.IndoorUnits
-                    If iu.IuMaster.AgeNumber <> 0 Then
+                    If iu.Master.AgeNumber <> 0 Then
                         allIsNew = False
                     End If
                     For Each rc As FixedRemoteController In iu.RemoteControllers
@@ -616,7 +616,7 @@ Partial Public Class TubingSystemErrorCheck
         Dim limit As FixedControllerLimit = FixedDatas.ControllerLimits.GetItem(1, 0)
         For Each iu As IndoorUnit In iuList
             'IU is Old
-            If iu.IuMaster.AgeNumber <> 0 Then
+            If iu.Master.AgeNumber <> 0 Then
                 Return If(IsNothing(limit), 8, limit.GroupByAB)
             End If
             'Old IDU > 0

@@ -224,7 +224,7 @@ Partial Public Class TubingSystemErrorCheck
             For Each iu As IndoorUnit In _tubingSystem.IndoorUnits
                 ' Only units fitted with the Type F low static pressure duct special action count
                 ' here. Other units do not limit the maximum.
-                If iu.Attached IsNot Nothing AndAlso iu.Attached.SpecialActionKey = GlobalModule.SpecialAction.Fixed_Low_Static_Pressure_Duct_Connect_Type_F.Code Then
+                If iu.Master IsNot Nothing AndAlso iu.Master.SpecialActionKey = GlobalModule.SpecialAction.Fixed_Low_Static_Pressure_Duct_Connect_Type_F.Code Then
                     ' These temperatures are compared in base units against the band limits below,
                     ' without _unitSet conversion.
                     Dim oduValue As Decimal = _tubingSystem.OuterDesignCondition.DB.Cooling

@@ -1455,7 +1455,7 @@ Public Class UnitAccessorieDialog
     Private Sub LoadOptionsData()
         Me._optionsGrid.Rows.Count = Me._optionsGrid.Rows.Fixed
 
-        For Each val In [Enum].GetValues(GetType(OptionsKey))
+        For Each val As OptionsKey In [Enum].GetValues(GetType(OptionsKey))
             With Me._optionsGrid
                 Dim ck As Boolean = False
                 Dim dispVal As String = ""

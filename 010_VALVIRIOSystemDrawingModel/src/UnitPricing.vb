@@ -378,7 +378,7 @@ Public Class UnitPricing
         Me._priceFlexGrid.Cols(Cols.ModelNumber).Caption = Me.getString("D0026F0012")
         Me._priceFlexGrid.Cols(Cols.Type).Caption = Me.getString("D0026F0013")
         Me._priceFlexGrid.Cols(Cols.Description).Caption = Me.getString("D0026F0014")
-        Me._priceFlexGrid.Cols(Cols.ItemPrice).Caption = Me.getString("D0026F0015") + Me._root.AppConfig.UnitSetting(" ( ", " ) ")
+        Me._priceFlexGrid.Cols(Cols.ItemPrice).Caption = Me.getString("D0026F0015") + Me._root.AppConfig.UnitSetting.CurrencyUnitBracketedText(" ( ", " ) ")
         Me.colorSampleLabel.BackColor = Me._color
 
         HighDpiInitialize.InitFlexGrid(Me._priceFlexGrid)
@@ -1043,7 +1043,7 @@ Public Class UnitPricing
                     Dim row As Integer = ExcelCols.CompanyStart
 
                     Dim i As Integer = 1
-                    For Each companyName In Me._unitPricingDic.Keys.ToList
+                    For Each companyName As String In Me._unitPricingDic.Keys.ToList
 
                         ' Company names go in column Description + i with i starting at 1. That is
                         ' 4 + 1 = 5 = ExcelCols.CompanyStart for the first company and 6 for the

@@ -87,19 +87,19 @@ Partial Public Class UnitPropertiesCreator
             propertyList.Add(New UnitProperties(0, str, min & " " & _lengthUnit, 0))
 
             str = _resourceUtilInstance.GetString("D0033F0017")
-            propertyList.Add(New UnitProperties(0, str, ou.CapacityCode, 0))
+            propertyList.Add(New UnitProperties(0, str, ou.Master.CapacityCode, 0))
 
             str = _resourceUtilInstance.GetString("D0001F0333")
             propertyList.Add(New UnitProperties(0, str, FixedOutdoorUnitProperty.RegionCode, 0))
 
-            Dim ocCodeStr As String = ou.CapacityCode
+            Dim ocCodeStr As String = ou.Master.CapacityCode
             ' Capacities are converted to the display unit and then rounded to two decimals.
             ' Math.Round sends midpoints to the even digit, so 12.345 as a Decimal becomes 12.34.
             ' The same rounded text feeds the summary row and both child rows.
-            Dim coolText As String = getNumericValueText(Math.Round(_unitSetting.BaseUnitToUnit(PhysicalUnitType.Capacity, ou.CoolCapacity), 2))
+            Dim coolText As String = getNumericValueText(Math.Round(_unitSetting.BaseUnitToUnit(PhysicalUnitType.Capacity, ou.Master.CoolCapacity), 2))
             ' Heat capacity depends on activeSystem.UseHeatMax, so the shown value changes with
             ' that system setting.
-            Dim heatText As String = getNumericValueText(Math.Round(_unitSetting.BaseUnitToUnit(PhysicalUnitType.Capacity, ou.HeatCapacity(activeSystem.UseHeatMax)), 2))
+            Dim heatText As String = getNumericValueText(Math.Round(_unitSetting.BaseUnitToUnit(PhysicalUnitType.Capacity, ou.Master.HeatCapacity(activeSystem.UseHeatMax)), 2))
             str = _resourceUtilInstance.GetString("D0001F0334")
             propertyList.Add(New UnitProperties(0, str, String.Format("{0} / {1} / {2}", ocCodeStr, coolText, heatText), 1))
 
@@ -192,11 +192,11 @@ Partial Public Class UnitPropertiesCreator
             propertyList.Add(New UnitProperties(0, str, powerStr, 1))
 
             str = _resourceUtilInstance.GetString("D0001F0340")
-            propertyList.Add(New UnitProperties(1, str, ou.ErectricalCaptionOU, 0))
+            propertyList.Add(New UnitProperties(1, str, ou.Master.ErectricalCaptionOU, 0))
 
             str = _resourceUtilInstance.GetString("D0019F0049")
             ' Voltages other than V200 and V400 add no voltage row.
-            Select Case ou.Voltage
+            Select Case ou.Master.Voltage
                 Case VoltageKeys.V200
                     propertyList.Add(New UnitProperties(1, str, _resourceUtilInstance.GetString("D0019F0058"), 0))
                 Case VoltageKeys.V400
@@ -213,7 +213,7 @@ Partial Public Class UnitPropertiesCreator
             End Select
             str = _resourceUtilInstance.GetString("D0019F0051")
             ' Every phase value other than Single is shown as three-phase.
-            If ou.Phase = PhaseKeys.SinglePhase Then
+            If ou.Master.Phase = PhaseKeys.SinglePhase Then
                 propertyList.Add(New UnitProperties(1, str, PhaseKeys.SinglePhase, 0))
             Else
                 propertyList.Add(New UnitProperties(1, str, PhaseKeys.TriplePhase, 0))
@@ -353,10 +353,10 @@ Partial Public Class UnitPropertiesCreator
             propertyList.Add(New UnitProperties(0, str, FixedOutdoorUnitProperty.HeatExchanger))
 
             '－－－－－ 冷媒量 －－－－－
-            Dim refrigerant As String = FixedDatas.Region_ModelEnums(CInt(ou.Division.RefrigerantType)).SystemModelShort
+            Dim refrigerant As String = FixedDatas.Region_ModelEnums(CInt(ou.MasterDivision.RefrigerantType)).SystemModelShort
 
             ' The refrigerant charge keeps three decimals after conversion to the weight unit.
-            Dim refri_str = getNumericValueText(Math.Round(_unitSetting.BaseUnitToUnit(PhysicalUnitType.Weight, ou.InitialRefrigerant), 3))
+            Dim refri_str = getNumericValueText(Math.Round(_unitSetting.BaseUnitToUnit(PhysicalUnitType.Weight, ou.Master.InitialRefrigerant), 3))
             str = _resourceUtilInstance.GetString("D0050F0015")
             propertyList.Add(New UnitProperties(0, str, String.Format("{0} / {1}", refrigerant, refri_str), 1))
 
@@ -375,8 +375,8 @@ Partial Public Class UnitPropertiesCreator
             '-----------------
             'MCA　/　MOCAP
             '-----------------
-            Dim mca As String = ou.MCA.ToString()
-            Dim mocap As String = ou.MOCAP.ToString()
+            Dim mca As String = ou.Master.MCA.ToString()
+            Dim mocap As String = ou.Master.MOCAP.ToString()
 
             str = _resourceUtilInstance.GetString("D0001F0371")
             propertyList.Add(New UnitProperties(0, str, String.Format("{0} / {1}", mca, mocap), 1))
@@ -460,7 +460,7 @@ Partial Public Class UnitPropertiesCreator
             ' When the check results give no limit, the outdoor unit's own maximum is used. This
             ' row therefore always appears, unlike the liquid and main-pipe rows below, which are
             ' skipped when their limit is missing.
-            If Not maxEquivalentLength.HasValue Then maxEquivalentLength = ou.MaxEquivalentLength
+            If Not maxEquivalentLength.HasValue Then maxEquivalentLength = ou.Master.MaxEquivalentLength
             Dim maxEquivalentLength_str = _unitSetting.BaseUnitToUnitText(PhysicalUnitType.Length, maxEquivalentLength.Value, False, False)
             str = _resourceUtilInstance.GetString("D0001F0383")
             propertyList.Add(New UnitProperties(1, str, String.Format("{0} {1}", maxEquivalentLength_str, _lengthUnit)))
@@ -468,7 +468,7 @@ Partial Public Class UnitPropertiesCreator
             '* 最遠配管長　実長 *
             Dim maxRealLength As Nullable(Of Decimal) = getUnitPropetiesLimitValue(activeSystem, TubingSystemErrorCheck.SystemCheckKeys.最遠配管長_実長)
 
-            If Not maxRealLength.HasValue Then maxRealLength = ou.MaxRealLength
+            If Not maxRealLength.HasValue Then maxRealLength = ou.Master.MaxRealLength
             Dim maxRealLength_str = _unitSetting.BaseUnitToUnitText(PhysicalUnitType.Length, maxRealLength.Value, False, False)
             str = _resourceUtilInstance.GetString("D0001F0384")
             propertyList.Add(New UnitProperties(1, str, String.Format("{0} {1}", maxRealLength_str, _lengthUnit)))
@@ -526,9 +526,9 @@ Partial Public Class UnitPropertiesCreator
             End If
 
             '－－－－－ 騒音値(dB) －－－－－ 
-            Dim cool_str As String = getNumericValueText(ou.SoundPressureC)
+            Dim cool_str As String = getNumericValueText(ou.Master.SoundPressureC)
 
-            Dim heat_str As String = getNumericValueText(ou.SoundPressureH)
+            Dim heat_str As String = getNumericValueText(ou.Master.SoundPressureH)
 
             str = _resourceUtilInstance.GetString("D0001F0398")
             propertyList.Add(New UnitProperties(0, str, String.Format("{0} / {1}", cool_str, heat_str), 1))
@@ -540,9 +540,9 @@ Partial Public Class UnitPropertiesCreator
             propertyList.Add(New UnitProperties(1, str, getCombineValueAndUnitText(heat_str, _decibelUnit), 2))
 
             '－－－－－ 音響パワー値(dB) －－－－－
-            Dim cool_str1 As String = getNumericValueText(ou.SoundPowerC)
+            Dim cool_str1 As String = getNumericValueText(ou.Master.SoundPowerC)
 
-            Dim heat_str1 As String = getNumericValueText(ou.SoundPowerH)
+            Dim heat_str1 As String = getNumericValueText(ou.Master.SoundPowerH)
 
             str = _resourceUtilInstance.GetString("D0001F0400")
             propertyList.Add(New UnitProperties(0, str, String.Format("{0} / {1}", cool_str1, heat_str1), 1))
@@ -572,21 +572,21 @@ Partial Public Class UnitPropertiesCreator
             ' the limit stays 0 and is still converted and shown.
             Dim coDbMin As Decimal = Nothing
 
-            If ou.Division.CoolOuDBMin <> 999999 Then coDbMin = ou.Division.CoolOuDBMin
-            If ou.CoolOuDBMin <> 999999 Then coDbMin = ou.CoolOuDBMin
+            If ou.MasterDivision.CoolOuDBMin <> 999999 Then coDbMin = ou.MasterDivision.CoolOuDBMin
+            If ou.Master.CoolOuDBMin <> 999999 Then coDbMin = ou.Master.CoolOuDBMin
 
             Dim coDbMax As Decimal = Nothing
-            If ou.Division.CoolOuDBMax <> 999999 Then coDbMax = ou.Division.CoolOuDBMax
-            If ou.CoolOuDBMax <> 999999 Then coDbMax = ou.CoolOuDBMax
+            If ou.MasterDivision.CoolOuDBMax <> 999999 Then coDbMax = ou.MasterDivision.CoolOuDBMax
+            If ou.Master.CoolOuDBMax <> 999999 Then coDbMax = ou.Master.CoolOuDBMax
 
             ' Heating limits follow the same override order, read from the HeatOuWB fields.
             Dim hoDbMin As Decimal = Nothing
-            If ou.Division.HeatOuWBMin <> 999999 Then hoDbMin = ou.Division.HeatOuWBMin
-            If ou.HeatOuWBMin <> 999999 Then hoDbMin = ou.HeatOuWBMin
+            If ou.MasterDivision.HeatOuWBMin <> 999999 Then hoDbMin = ou.MasterDivision.HeatOuWBMin
+            If ou.Master.HeatOuWBMin <> 999999 Then hoDbMin = ou.Master.HeatOuWBMin
 
             Dim hoDbMax As Decimal = Nothing
-            If ou.Division.HeatOuWBMax <> 999999 Then hoDbMax = ou.Division.HeatOuWBMax
-            If ou.HeatOuWBMax <> 999999 Then hoDbMax = ou.HeatOuWBMax
+            If ou.MasterDivision.HeatOuWBMax <> 999999 Then hoDbMax = ou.MasterDivision.HeatOuWBMax
+            If ou.Master.HeatOuWBMax <> 999999 Then hoDbMax = ou.Master.HeatOuWBMax
 
 
             Dim cool_str_min As String = activeSystem.Document.UnitSetting.BaseUnitToUnitText(PhysicalUnitType.Temperature, coDbMin, False, False)
@@ -622,7 +622,7 @@ Partial Public Class UnitPropertiesCreator
             str = _resourceUtilInstance.GetString("D0001F0407")
             propertyList.Add(New UnitProperties(1, str, If(isCoolOnly, "", String.Format("{0} {1}", heat_str_max, _temperatureUnit)), 2))
 
-            Dim maxindoorunits As Integer = ou.MaxIndoorunits
+            Dim maxindoorunits As Integer = ou.Master.MaxIndoorunits
 
             ' The pattern removes every character except digits, '.' and '|', because '|' inside a
             ' character class is a literal, not alternation. For example "22.4kW" becomes "22.4".
@@ -641,7 +641,7 @@ Partial Public Class UnitPropertiesCreator
             str = _resourceUtilInstance.GetString("D0001F0410")
             ' The percent sign is fixed text, and CapacityRatioMin is shown in its own ToString
             ' format.
-            propertyList.Add(New UnitProperties(1, str, String.Format("{0} %", ou.CapacityRatioMin.ToString), 0))
+            propertyList.Add(New UnitProperties(1, str, String.Format("{0} %", ou.Master.CapacityRatioMin.ToString), 0))
 
 
             str = _resourceUtilInstance.GetString("D0001F0411")
@@ -649,7 +649,7 @@ Partial Public Class UnitPropertiesCreator
 
 
             str = _resourceUtilInstance.GetString("D0001F0412")
-            propertyList.Add(New UnitProperties(1, str, String.Format("{0} %", ou.CapacityRatioLess15.ToString), 0))
+            propertyList.Add(New UnitProperties(1, str, String.Format("{0} %", ou.Master.CapacityRatioLess15.ToString), 0))
 
             str = _resourceUtilInstance.GetString("D0001F0413")
             propertyList.Add(New UnitProperties(1, str, FixedOutdoorUnitProperty.MaxTotalIndoorCapacity, 2))

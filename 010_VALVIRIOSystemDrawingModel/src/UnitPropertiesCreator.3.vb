@@ -140,7 +140,7 @@ Partial Public Class UnitPropertiesCreator
 				' Every option whose IndoorUnitModelNumber equals the unit's ModelNumber is
 				' listed, joined with " / ". The text is empty when there is none.
 				Dim f2 = FixedDatas.IndoorUnit_Options.Where(
-									Function(item) item.IndoorUnitModelNumber = master.ModelNumber _
+									Function(item) item.IndoorUnitModelNumber = master.ModelName _
 									AndAlso item.FixedOptionModelNumber.package_category_id = item.FixedOptionModelNumber.package_category_id _
 									)
 				If f2.Any Then

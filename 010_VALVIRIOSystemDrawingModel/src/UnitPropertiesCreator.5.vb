@@ -56,7 +56,7 @@ Partial Public Class UnitPropertiesCreator
             ' The system must have at least one outdoor unit, because First throws
             ' InvalidOperationException on an empty collection.
             Dim outdoorUnit As OutdoorUnit = activeSystem.OutdoorUnits.First
-            Dim outdoorProperty As OutdoorUnitProperty
+            Dim outdoorProperty As FixedOutdoorUnit
             ' default outdoor property.
             If activeSystem.SetOutdoorUnit Is Nothing Then
                 outdoorProperty = outdoorUnit.Master
@@ -249,7 +249,7 @@ Partial Public Class UnitPropertiesCreator
 
                 ' Add outdoor type source
                 Dim strPropertyValue As String = String.Empty
-                strPropertyValue = outdoorProperty(outdoorUnit.AntiCorrosion)
+                strPropertyValue = outdoorProperty.ModelName(outdoorUnit.AntiCorrosion)
                 strItemCaption = _resourceUtilInstance.GetString("D0001F0332")
                 result.Add(New UnitProperties(1, strItemCaption, strPropertyValue, 0, True))
 

@@ -56,7 +56,7 @@ Partial Public Class UnitPropertiesCreator
             If idm_ou Is Nothing Then Return propList
 
             Dim strCaption As String = String.Empty
-            Dim _MergedOuUnit As OutdoorUnit
+            Dim _MergedOuUnit As FixedOutdoorUnit
             ' First throws when the system has no outdoor units, so at least one is required here.
             Dim FirstOudoorUnit As OutdoorUnit = activeSystem.OutdoorUnits.First
 
@@ -181,7 +181,7 @@ Partial Public Class UnitPropertiesCreator
                 Dim strAntiCorrosion As String = String.Empty
                 ' The anti-corrosion text is read from the merged unit, not from the IMS property
                 ' row.
-                strAntiCorrosion = _MergedOuUnit(FirstOudoorUnit.AntiCorrosion)
+                strAntiCorrosion = _MergedOuUnit.ModelName(FirstOudoorUnit.AntiCorrosion)
 
                 '耐腐食性
                 strCaption = _resourceUtilInstance.GetString("D0001F0332")

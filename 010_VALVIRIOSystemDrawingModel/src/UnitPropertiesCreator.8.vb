@@ -466,10 +466,10 @@ Partial Public Class UnitPropertiesCreator
             Dim _Division As FixedSystemDivision = _SystemOuMaster.Division
             ' A missing temperature limit is shown as 0 in the user's temperature unit, not
             ' left blank.
-            Dim _MinCoolD As Decimal = GetNotNullValue(Of Decimal)(0D, _Division.CoolOuDBMin)
-            Dim _MaxCoolD As Decimal = GetNotNullValue(Of Decimal)(0D, _Division.CoolOuDBMax)
-            Dim _MinHeatW As Decimal = GetNotNullValue(Of Decimal)(0D, _Division.HeatOuWBMin)
-            Dim _MaxHeatW As Decimal = GetNotNullValue(Of Decimal)(0D, _Division.HeatOuWBMax)
+            Dim _MinCoolD As Decimal = GetNotNullValue(0D, _Division.CoolOuDBMin)
+            Dim _MaxCoolD As Decimal = GetNotNullValue(0D, _Division.CoolOuDBMax)
+            Dim _MinHeatW As Decimal = GetNotNullValue(0D, _Division.HeatOuWBMin)
+            Dim _MaxHeatW As Decimal = GetNotNullValue(0D, _Division.HeatOuWBMax)
 
             Dim tp As PhysicalUnitType = PhysicalUnitType.Temperature
 

@@ -539,7 +539,7 @@ Public Class Ventilators
     Public Sub DisposeItems()
         ' Repeated calls after the collection is disposed do nothing.
         If disposed Then Exit Sub
-        For Each item In items
+        For Each item As Ventilator In items
             ' The shape reference is cleared before Dispose, so disposing the unit does not go
             ' through its shape.
             item.Shape = Nothing

@@ -36,9 +36,9 @@ Public Class WeatherGraphDialog
         dtChartData.Columns.Add("Temperature", Type.GetType("System.Decimal"))
 
         'Starting from January 1st to December 31st
-        For Each month In Me._weatherData
+        For Each month As KeyValuePair(Of Integer, Dictionary(Of Integer, Dictionary(Of Integer, Decimal))) In Me._weatherData
             xVal = month.Key
-            For Each day In month.Value
+            For Each day As KeyValuePair(Of Integer, Dictionary(Of Integer, Decimal)) In month.Value
                 Dim yVal As Integer = day.Key
                 ' The X value is text such as "3/14", so the chart places points by position,
                 ' not by date. Points appear in the order the dictionaries enumerate, so
@@ -149,8 +149,8 @@ Public Class WeatherGraphDialog
         dtChartData.Columns.Add("Hours", Type.GetType("System.Int32"))
 
         'Starting from January 1st to December 31st
-        For Each month In Me._weatherData
-            For Each day In month.Value
+        For Each month As KeyValuePair(Of Integer, Dictionary(Of Integer, Dictionary(Of Integer, Decimal))) In Me._weatherData
+            For Each day As KeyValuePair(Of Integer, Dictionary(Of Integer, Decimal)) In month.Value
                 Me.TotalTemperatureHours(calResult, day.Value)
             Next
         Next

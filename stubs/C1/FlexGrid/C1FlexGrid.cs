@@ -228,7 +228,7 @@ namespace C1.Win.C1FlexGrid
         public bool IsCellHighlighted(int row, int col) => IsSelectedCell(row, col);
 
         public CellRange GetCellRange(int row, int col) => new CellRange(this, row, col, row, col);
-        public CellRange GetCellRange(int r1, int c1, int r2, int c2) => new CellRange(this, r1, c1, r2, c2);
+        public CellRange GetCellRange(int row1, int col1, int row2, int col2) => new CellRange(this, row1, col1, row2, col2);
         public CellRange GetCellRange(int row, int col, bool expandMerged) => expandMerged ? GetMergedRange(row, col) : GetCellRange(row, col);
 
         /// <summary>Text shown for a cell: data map, format string, or the value's text.</summary>
