@@ -7,7 +7,7 @@ Partial Public Class AddressSettingDialog
     Private Const CentralMaxAddressOld As Integer = 64
     Private Const CentralMaxAddressNew As Integer = 128
 
-    Public Overloads Sub Initialize(outdoorUnit As OutdoorUnit)
+    Public Sub Initialize(outdoorUnit As OutdoorUnit) Implements IAddressSettingDialog.Initialize
 
         MyBase._document.RefreshLinkSystemNumbers()
 

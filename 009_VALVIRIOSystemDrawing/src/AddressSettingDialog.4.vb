@@ -283,7 +283,7 @@ Partial Public Class AddressSettingDialog
     ''' </summary>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public ReadOnly Property DataList() As System.Collections.Generic.List(Of addresData) Implements Model.IAddressSettingDialog.DataList
+    Public ReadOnly Property DataList() As System.Collections.Generic.List(Of addresData)
         Get
             ' The list is built only on first access. Later changes to the address items show up
             ' only after makeControllerAddressList is called again.

@@ -10,7 +10,7 @@ Public Class BatteryKitDialog
     Private _sv As ShutoffValve = Nothing
     Private _ldif As LeakDetectorIF = Nothing
 
-    Public Sub New(ByVal unit As Object, ByVal root As VALVIRIO.SystemDrawing.Model.Root)
+    Public Sub New(ByVal unit As Object, ByVal root As VALVIRIO.SystemDrawing.Root)
         MyBase.New(root)
         InitializeComponent()
 

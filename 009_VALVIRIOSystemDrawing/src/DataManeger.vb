@@ -160,6 +160,7 @@ Partial Public Class LC_QuotationDialog
         Public Enum UCAvailability
             Unusable = 0
             Usable = 1
+            Unselected
         End Enum
 
         Private _allAttributes As List(Of UCAttribute)
@@ -177,7 +178,8 @@ Partial Public Class LC_QuotationDialog
                     ' Rows with no valid grid cell only lose their Use flag. Their checkbox is not
                     ' touched.
                     If attr.CellRange.IsValid Then
-                        attr.CellRange.Checkbox = C1.Win.C1FlexGrid.CheckEnum.Unchecked
+                        Dim attrRange As C1.Win.C1FlexGrid.CellRange = attr.CellRange
+                        attrRange.Checkbox = C1.Win.C1FlexGrid.CheckEnum.Unchecked
                     End If
                 Next
             End If

@@ -26,7 +26,7 @@ Partial Public Class DesignDialog
             End If
         End If
 
-        destTs.Import(sourceTs, , , )
+        destTs.Import(sourceTs, False, True, )
 
         ' The top-view setting picks which image name each unit reports; names for the top
         ' view end in "@TopView".
@@ -81,7 +81,7 @@ Partial Public Class DesignDialog
                     _root.ImageManager.TopViewBackColor = _root.ActiveDocument.Properties.TopViewBackColor
                     _root.ImageManager.TopViewLineColor = _root.ActiveDocument.Properties.TopViewLineColor
                 End If
-                DialogBase.RefreshImageShapeImage(_document.ImageManager, destDivision.Shape, imageName, destTs.OutdoorUnitZoom)
+                SdoWrapperBase.RefreshImageShapeImage(_document.ImageManager, destDivision.Shape, imageName, destTs.OutdoorUnitZoom)
             End If
         Next
         Dim sourceIds As New List(Of Integer)
@@ -106,7 +106,7 @@ Partial Public Class DesignDialog
                     _root.ImageManager.TopViewBackColor = _root.ActiveDocument.Properties.TopViewBackColor
                     _root.ImageManager.TopViewLineColor = _root.ActiveDocument.Properties.TopViewLineColor
                 End If
-                DialogBase.RefreshImageShapeImage(_document.ImageManager, destIndoor.Shape, imageName, destTs.IndoorUnitZoom)
+                SdoWrapperBase.RefreshImageShapeImage(_document.ImageManager, destIndoor.Shape, imageName, destTs.IndoorUnitZoom)
             End If
             ' Keys added here are the source keys, since target units are found or created by
             ' the source key.

@@ -5,6 +5,15 @@ Partial Public Class DialogBase
 
 
   Protected _root As Root
+
+  Protected Property _document As Document
+    Get
+      Return _adoc
+    End Get
+    Set(value As Document)
+      _adoc = value
+    End Set
+  End Property
   Public Sub New()
 
   End Sub

@@ -140,7 +140,7 @@ Partial Public Class InstDiagSdoTool
 
                         Next
                     Next
-					_undoRedoManager.NormalizationShapes()
+					_undoRedoManager.RemoveGhostCollection()
 				End If
             End If
         End If
@@ -395,5 +395,41 @@ Partial Public Class InstDiagSdoTool
     Private Sub SdoPage_ShapeAdded(sender As Object, e As Belnedex.DrawingObjects.SdoShapesEventArgs) Handles _sdoActivePage.ShapeAdded
     End Sub
 
+
+    ''' <summary>
+    ''' Shape Pastingイベント：システム・凡例・コントローラの貼り付けを各処理に渡す
+    ''' </summary>
+    Private Sub SdoPage_ShapePasting(ByVal sender As Object, ByVal e As SdoCancelShapesEventArgs)
+        If e.ShapeList.Count = 0 Then Return
+        If ShapePasting_System(e) OrElse ShapePasting_Legend(e) Then Return
+        ShapePasting_CCtrlr(e)
+    End Sub
+
+    ''' <summary>
+    ''' 線の文字位置：最も長い線分の中点と、線分の向きに合わせたピン種別、その線分の両端
+    ''' </summary>
+    Public Sub getTextPos(ByVal shape As SdoShape, ByRef pos As SdoPoint, ByRef pinType As SdoShapePinTypes, Optional ByVal points As List(Of SdoPoint) = Nothing)
+        Dim baseLen As Double = -1
+        Dim p1 As SdoPoint = shape.Vertexes.Item(0)
+        Dim p2 As SdoPoint = p1
+        For idx As Integer = 0 To shape.Vertexes.Count - 2
+            Dim len As Double = SdoTools.GetPointDistance(shape.Vertexes.Item(idx), shape.Vertexes.Item(idx + 1))
+            If len > baseLen Then
+                baseLen = len
+                p1 = shape.Vertexes.Item(idx)
+                p2 = shape.Vertexes.Item(idx + 1)
+            End If
+        Next
+        pos = New SdoPoint((p1.X + p2.X) / 2, (p1.Y + p2.Y) / 2)
+        If p1.X = p2.X Then
+            pinType = SdoShapePinTypes.LeftMiddle
+        Else
+            pinType = SdoShapePinTypes.CenterBottom
+        End If
+        If points IsNot Nothing Then
+            points.Add(p1)
+            points.Add(p2)
+        End If
+    End Sub
 
 End Class

@@ -321,7 +321,7 @@ Partial Public Class InstDiagSdoTool
                         TreatInstDiagComments(foundComments)
 
                         For Each cmt As InstDiagComment In _instDiaglam.ActiveInstrumentDiagram.CtrlComments.Where _
-                            (Function(cmt) cmt.OwnerSdoIdf Is shp)
+                            (Function(c) c.OwnerSdoIdf Is shp)
                             For Each txt As SdoTextShape In cmt.CommentShapes
                                 ' If any text of a moved comment fails the position check, the
                                 ' move is cancelled.

@@ -3,6 +3,7 @@ Option Strict Off
 Imports System.Drawing.Printing
 Imports Belnedex.Win.Drawing
 
+Imports VALVIRIO.SystemDrawing.Model
 Imports VALVIRIO.SystemDrawing.Model.GlobalModule
 Imports Belnedex.DrawingObjects
 Imports Belnedex.CadDrawing

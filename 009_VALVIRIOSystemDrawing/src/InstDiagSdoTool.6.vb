@@ -36,7 +36,7 @@ Partial Public Class InstDiagSdoTool
         ''' instrument shape left on the page. Despite its name, deletedShapes holds those remaining
         ''' shapes.
         ''' </summary>
-        Private Sub RemoveGhostCollection()
+        Public Sub RemoveGhostCollection()
 
             Dim deletedShapes = New List(Of SdoShape)
 
@@ -272,7 +272,7 @@ Partial Public Class InstDiagSdoTool
                 End Try
 
                 'データとPAGEに残った図形のSYNC
-                NormalizationShapes()
+                RemoveGhostCollection()
 
             Finally
                 ' 選択クリア
@@ -320,7 +320,7 @@ Partial Public Class InstDiagSdoTool
                     Me.MyUndoBuffers.Clear()
                 End Try
 
-                NormalizationShapes()
+                RemoveGhostCollection()
                 ' Unlike undo, drawing here happens only on the normal path.
                 Me.MySdoPage.Draw()
             Finally

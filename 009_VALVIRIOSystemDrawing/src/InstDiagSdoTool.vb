@@ -82,8 +82,8 @@ Partial Public Class InstDiagSdoTool
         sdoPage.PaperScale = 1.0
         sdoPage.PaperAnchor = AnchorStyles.Top Or AnchorStyles.Bottom Or AnchorStyles.Right Or AnchorStyles.Left
         sdoPage.IsRAPolylineMoveEndpointsAddVertexesMode = True
-        sdoPage.IsPinHandleHidden() = True
-        sdoPage.IsResizeHandleHidden() = True
+        sdoPage.IsPinHandleHidden = True
+        sdoPage.IsResizeHandleHidden = True
         sdoPage.AllowShapeControlCopy = False
         sdoPage.ZoomAll()
     End Sub

@@ -126,7 +126,7 @@ Public Class InstdiagDisplays
     End Sub
 
     Private Sub LoadData()
-        Dim doc As IDocument = _document
+        Dim doc As Model.Document = _document
 
         _remoteCheck.Checked = ViewRemote
         _abCheck.Checked = ViewABwire

@@ -16,6 +16,7 @@ Partial Class LC_QuotationDialog
     Public Enum CustomCalleds
         [System]
         Button
+        Quotation
     End Enum
 
     Public Enum ChangeStates

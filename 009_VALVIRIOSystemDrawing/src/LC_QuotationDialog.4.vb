@@ -197,7 +197,7 @@ Partial Public Class LC_QuotationDialog
             Select Case ucAttribute.Availability
                 ' Only the text boxes are disabled here; the panel and the labels are left as they
                 ' were.
-                Case DataManeger.UCAvailability.Unavailable
+                Case DataManeger.UCAvailability.Unusable
                     '非対象
                     '配管 無効設定
                     _mainPipeText.Enabled = False

@@ -195,7 +195,7 @@ Partial Public Class LC_QuotationDialog
 
         Select Case attr.Availability
 
-            Case LC_QuotationDialog.DataManeger.UCAvailability.NotAvailable
+            Case LC_QuotationDialog.DataManeger.UCAvailability.Unusable
 
             Case LC_QuotationDialog.DataManeger.UCAvailability.Usable
 
@@ -320,7 +320,7 @@ Partial Public Class LC_QuotationDialog
 
             Select Case DirectCast(obj, LC_QuotationDialog.DataManeger.UCAttribute).Availability
 
-                Case LC_QuotationDialog.DataManeger.UCAvailability.NotAvailable
+                Case LC_QuotationDialog.DataManeger.UCAvailability.Unusable
                     e.Cancel = True
 
                 Case LC_QuotationDialog.DataManeger.UCAvailability.Usable
@@ -412,7 +412,7 @@ Partial Public Class LC_QuotationDialog
 
                 Select Case DirectCast(obj, LC_QuotationDialog.DataManeger.UCAttribute).Availability
 
-                    Case LC_QuotationDialog.DataManeger.UCAvailability.NotAvailable
+                    Case LC_QuotationDialog.DataManeger.UCAvailability.Unusable
                         e.Cancel = True
 
                     Case LC_QuotationDialog.DataManeger.UCAvailability.Usable
@@ -659,7 +659,7 @@ Partial Public Class LC_QuotationDialog
     ''' <param name="objAry">比較先のオブジェクト配列</param>
     ''' <returns>布尔值</returns>
     ''' <remarks></remarks>
-    Private Function IsInclude(obj As Object, ParamArray objAry() As Object) As Boolean
+    Friend Shared Function IsInclude(obj As Object, ParamArray objAry() As Object) As Boolean
 
         ' A null value, null list or empty list gives False. Matching uses each element's Equals.
         If obj Is Nothing Then

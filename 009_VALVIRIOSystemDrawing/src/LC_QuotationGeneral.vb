@@ -471,13 +471,13 @@ Public Class LC_QuotationGeneral
             If de.Value.Any Then
                 Dim first = Me._grid.Cols.Count
                 Dim end_ = first
-                For Each val In de.Value
+                For Each colVal In de.Value
                     Dim newCol = Me._grid.Cols.Count
                     Me._grid.Cols.Count += 1
                     Me._grid.Cols(newCol).Width = Me._colWidth
                     Dim range = Me._grid.GetCellRange(Rowkey.Head2, newCol)
                     range.StyleNew.TextAlign = TextAlignEnum.CenterCenter
-                    range.Data = val
+                    range.Data = colVal
                     end_ += 1
                 Next
                 Dim mergeRange = Me._grid.GetCellRange(Rowkey.Head1, first, Rowkey.Head1, end_ - 1)
@@ -544,10 +544,10 @@ Public Class LC_QuotationGeneral
                 range.Image = img
                 For Each de In Me._colList
 
-                    For Each val In de.Value
-                        Dim c = Me.GetColIndex(de.Key, val)
+                    For Each colVal In de.Value
+                        Dim c = Me.GetColIndex(de.Key, colVal)
                         range = Me._grid.GetCellRange(rowFirst, c)
-                        Dim detail = _rowFactors.GetDetail(rowSys, idu, de.Key, val, sType)
+                        Dim detail = _rowFactors.GetDetail(rowSys, idu, de.Key, colVal, sType)
                         If detail Is Nothing Then
                             range.Style = If(flg, Me._objWhite, Me._objCyan)
                         Else
@@ -859,12 +859,12 @@ Public Class LC_QuotationGeneral
                 Dim img = Me._document.ImageManager.GetImage(idu.ImageName)
                 cr.Image = img
                 For Each de In Me._colList
-                    For Each val In de.Value
+                    For Each colVal In de.Value
 
-                        Dim c = Me.GetColIndex(de.Key, val)
+                        Dim c = Me.GetColIndex(de.Key, colVal)
                         cr = Me._grid.GetCellRange(rowFirst, c)
 
-                        Dim detail = _rowFactors.GetDetail(rowSys, idu, de.Key, val, sType)
+                        Dim detail = _rowFactors.GetDetail(rowSys, idu, de.Key, colVal, sType)
                         If detail Is Nothing Then
                             cr.Style = If(flg, Me._objWhite, Me._objCyan)
                             If Me._selectDetail IsNot Nothing AndAlso Me._selectDetail.Equals(detail) Then

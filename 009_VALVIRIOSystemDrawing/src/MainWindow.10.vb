@@ -111,7 +111,7 @@ Partial Public Class MainWindow
                     dialogSelect.Dispose()
                     ' The window state captured before the dialog is restored only for
                     ' quotation-only users.
-                    If RootConstants.IsQuotationOnlyUser() Then
+                    If RootConstants.IsQuotationOnlyUser Then
                         Me.WindowState = bkWinState
                     End If
             End Select
@@ -136,7 +136,7 @@ Partial Public Class MainWindow
                 Call ChangeDDMode()
 
             Case Else 'DialogResult.Ignore, DialogResult.Cancel
-                If RootConstants.IsQuotationOnlyUser() Then
+                If RootConstants.IsQuotationOnlyUser Then
                     Me.WindowState = bkWinState
                 End If
                 If _activeDocument IsNot Nothing Then

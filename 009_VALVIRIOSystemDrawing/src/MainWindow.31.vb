@@ -1257,6 +1257,11 @@ Continue_ACC2:
 
     End Sub
 
+    ''' <summary>コントロールの表示・非表示</summary>
+    Private Sub SetCtrlVisible(ByVal ctrl As Control, ByVal visible As Boolean)
+        ctrl.Visible = visible
+    End Sub
+
 #End Region
 
 End Class

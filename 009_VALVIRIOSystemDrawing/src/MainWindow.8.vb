@@ -118,7 +118,7 @@ Partial Public Class MainWindow
                     Dim [global] As New LocalFuncDataBase
                     [global].IsMultiUnit = _root.AppConfig.DefaultProDuct = ProductEnum.MULTI
                     [global].IsRelay = _root.AppConfig.DefaultProDuct = ProductEnum.RELAY
-                    Dim list = OutdoorUnits.Where(AddressOf [global].ActiveOUs)
+                    Dim list = FixedDatas.OutdoorUnits.Where(AddressOf [global].ActiveOUs)
                     If list IsNot Nothing AndAlso list.Count > 0 Then
                         defOutdoorUnit = list.First
                     End If
@@ -168,15 +168,15 @@ Partial Public Class MainWindow
             ' 0, then 2, then no sub-type, and finally any system restricted to VRF products,
             ' stopping at the first hit.
             If newSys.IsVRF Then
-                defOutdoorUnit = OutdoorUnits.GetFirstFixedOutdootUnit(_activeDocument.Properties.SecondRegion, _activeDocument.Properties.Cycle, _root.AppConfig.DefaultSystem, 0, _activeDocument.AgeNumber)
+                defOutdoorUnit = FixedDatas.OutdoorUnits.GetFirstFixedOutdootUnit(_activeDocument.Properties.SecondRegion, _activeDocument.Properties.Cycle, _root.AppConfig.DefaultSystem, 0, _activeDocument.AgeNumber)
                 If defOutdoorUnit Is Nothing Then
-                    defOutdoorUnit = OutdoorUnits.GetFirstFixedOutdootUnit(_activeDocument.Properties.SecondRegion, _activeDocument.Properties.Cycle, _root.AppConfig.DefaultSystem, 2, _activeDocument.AgeNumber)
+                    defOutdoorUnit = FixedDatas.OutdoorUnits.GetFirstFixedOutdootUnit(_activeDocument.Properties.SecondRegion, _activeDocument.Properties.Cycle, _root.AppConfig.DefaultSystem, 2, _activeDocument.AgeNumber)
                 End If
                 If defOutdoorUnit Is Nothing Then
-                    defOutdoorUnit = OutdoorUnits.GetFirstFixedOutdootUnit(_activeDocument.Properties.SecondRegion, _activeDocument.Properties.Cycle, _root.AppConfig.DefaultSystem, String.Empty, _activeDocument.AgeNumber)
+                    defOutdoorUnit = FixedDatas.OutdoorUnits.GetFirstFixedOutdootUnit(_activeDocument.Properties.SecondRegion, _activeDocument.Properties.Cycle, _root.AppConfig.DefaultSystem, String.Empty, _activeDocument.AgeNumber)
                 End If
                 If defOutdoorUnit Is Nothing Then
-                    defOutdoorUnit = OutdoorUnits.GetFirstFixedOutdootUnit(_activeDocument.Properties.SecondRegion, _activeDocument.Properties.Cycle, String.Empty, String.Empty, _activeDocument.AgeNumber, ProductEnum.VRF)
+                    defOutdoorUnit = FixedDatas.OutdoorUnits.GetFirstFixedOutdootUnit(_activeDocument.Properties.SecondRegion, _activeDocument.Properties.Cycle, String.Empty, String.Empty, _activeDocument.AgeNumber, ProductEnum.VRF)
                 End If
             End If
 

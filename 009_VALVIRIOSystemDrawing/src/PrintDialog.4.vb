@@ -185,9 +185,9 @@ Partial Public Class PrintDialog
             _headerImagePath = .HeaderImagePath
 
             Select Case .AddPdfPosition
-                Case AddPdfPositionKeys.StartOfExport
+                Case AddPdfPositionKeys.StartPosition
                     startOfExportRadioButton.Checked = True
-                ' Any value other than StartOfExport selects end of export.
+                ' Any value other than StartPosition selects end of export.
                 Case Else
                     endOfExportRadioButton.Checked = True
             End Select
@@ -219,9 +219,9 @@ Partial Public Class PrintDialog
             .HeaderImagePath = _headerImagePath
 
             If startOfExportRadioButton.Checked Then
-                .AddPdfPosition = AddPdfPositionKeys.StartOfExport
+                .AddPdfPosition = AddPdfPositionKeys.StartPosition
             Else
-                .AddPdfPosition = AddPdfPositionKeys.EndOfExport
+                .AddPdfPosition = AddPdfPositionKeys.EndPosition
             End If
 
             If addPdfList.Items.Count > 0 Then

@@ -460,8 +460,8 @@ Partial Public Class PrintDialog
         Next
 
         Dim controllerDatas = CentralControl.GetReportControllerData(_document)
-        For Each data In controllerDatas
-            GetPDFpath(Controller, submittalDataPath, data.ModelNumber)
+        For Each controllerData In controllerDatas
+            GetPDFpath(Controller, submittalDataPath, controllerData.ModelNumber)
         Next
 
 

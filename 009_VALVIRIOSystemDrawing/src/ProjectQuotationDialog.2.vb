@@ -35,7 +35,7 @@ Partial Public Class ProjectQuotationDialog
             ' An outdoor unit can fill two grid rows, one for its normal model and one for its
             ' anti-corrosion model, and both share one UnitPricingData. When the entry is already
             ' in the list, the price is written into that entry instead of adding a second one.
-            If _quotationData.UnitPricingDatas.Count > 0 AndAlso IsInclude(unitPricingData.objectKey, UnitPriceObjectKeys.OutdoorUnit, UnitPriceObjectKeys.LCDetail_JP, UnitPriceObjectKeys.LargePACDetail) Then
+            If _quotationData.UnitPricingDatas.Count > 0 AndAlso LC_QuotationDialog.IsInclude(unitPricingData.objectKey, UnitPriceObjectKeys.OutdoorUnit, UnitPriceObjectKeys.LCDetail_JP, UnitPriceObjectKeys.LargePACDetail) Then
                 For k As Integer = 0 To _quotationData.UnitPricingDatas.Count - 1
 
                     If _quotationData.UnitPricingDatas(k).masterDataKey = unitPricingData.masterDataKey AndAlso _quotationData.UnitPricingDatas(k).objectKey = unitPricingData.objectKey Then
@@ -92,7 +92,7 @@ Partial Public Class ProjectQuotationDialog
             ' canAdd is True only when the row was merged above. Every other row adds its own
             ' object once.
             If canAdd = False Then
-                If IsInclude(unitPricingData.objectKey, UnitPriceObjectKeys.OutdoorUnit, UnitPriceObjectKeys.LCDetail_JP, UnitPriceObjectKeys.LargePACDetail) Then
+                If LC_QuotationDialog.IsInclude(unitPricingData.objectKey, UnitPriceObjectKeys.OutdoorUnit, UnitPriceObjectKeys.LCDetail_JP, UnitPriceObjectKeys.LargePACDetail) Then
 
                     Select Case unitPricingData.objectKey
                         Case UnitPriceObjectKeys.OutdoorUnit

@@ -162,11 +162,11 @@ Partial Public Class ProjectQuotationDialog
                     End If
 
                     'INDOOR_OPTION
-                    For Each io In indoorUnit.Accessories
+                    For Each ioItem In indoorUnit.Accessories
                         ' Accessories for which IsJpCustomAccPanel is true for this system are not
                         ' priced here.
-                        If io.IsJpCustomAccPanel(tubingSystem) = False Then
-                            AddComponentItemList(getString("D0020F0044"), io.ModelNumber, io.Name, GlobalModule.UnitPriceObjectKeys.FixedIndoorUnit_Option, io.Key, 1)
+                        If ioItem.IsJpCustomAccPanel(tubingSystem) = False Then
+                            AddComponentItemList(getString("D0020F0044"), ioItem.ModelNumber, ioItem.Name, GlobalModule.UnitPriceObjectKeys.FixedIndoorUnit_Option, ioItem.Key, 1)
                         End If
                     Next
                     'リモコンはRemoteControllers(すべて表示)から削除されているので、ここに表示されない

@@ -24,7 +24,7 @@ Partial Class ProjectQuotationDialog
             item.description = description
             item.Type = type
             item.Item = GetPriceItem(_quotationData.UnitPricingDatas, objectKey, key.ToString(), description, 0)
-            If IsInclude(objectKey, GlobalModule.UnitPriceObjectKeys.OutdoorUnit,
+            If LC_QuotationDialog.IsInclude(objectKey, GlobalModule.UnitPriceObjectKeys.OutdoorUnit,
                        GlobalModule.UnitPriceObjectKeys.LCDetail_JP,
                        GlobalModule.UnitPriceObjectKeys.LargePACDetail) Then
                 Select Case objectKey

@@ -1,5 +1,5 @@
 Imports System.Windows.Forms
-Imports MELRERO.Common.ProductManageArgs
+Imports ST.Common.ProductManageArgs
 Imports VALVIRIO.SystemDrawing.Model
 
 Public Class ProxyOptionDialog

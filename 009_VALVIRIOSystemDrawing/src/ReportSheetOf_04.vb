@@ -521,8 +521,8 @@ Public Class ReportSheetOf_04
         ' エラー不執行説明 
         If OverflowDescriptionList.Any() Then
             Dim outputText As String = ""
-            For Each text In OverflowDescriptionList
-                outputText += text + vbCrLf
+            For Each descriptionText In OverflowDescriptionList
+                outputText += descriptionText + vbCrLf
             Next
             allValus.Add(outputText)
         End If

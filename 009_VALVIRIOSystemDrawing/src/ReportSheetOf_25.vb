@@ -15,7 +15,7 @@ Public Class ReportSheetOf_25
 
     Private Const _HeadRowCnt As Integer = 5
 
-    Private _root As SystemDrawing.Model.Root = Nothing
+    Private _root As SystemDrawing.Root = Nothing
 
     Private _IsOutput As Boolean = False
     Public Property IsOutput() As Boolean
@@ -37,7 +37,7 @@ Public Class ReportSheetOf_25
         Title001 = 1
         Title10001 = 10001
     End Enum
-    Public Sub New(ByVal root As SystemDrawing.Model.Root, ByVal pi As SystemDrawing.Model.SystemDiaglamPrintItem, ByVal document As Model.Document, ByVal pageNumber As PageNumber)
+    Public Sub New(ByVal root As SystemDrawing.Root, ByVal pi As SystemDrawing.Model.SystemDiaglamPrintItem, ByVal document As Model.Document, ByVal pageNumber As PageNumber)
         MyBase.New(document, pageNumber)
         Me._root = root
 

@@ -65,7 +65,7 @@ Partial Public Class SPGDSSdoWrapper : Inherits SdoWrapperBase
                 Dim saShape As Belnedex.DrawingObjects.SdoShape = removeTarget(0).Shape
                 ' Each shape keeps one undo item. If the shape is already registered, its
                 ' action is overwritten instead of adding a second entry.
-                Dim savedUndo As Belnedex.DrawingObjects.SdoUndoBufferItem = undo.Where(Function(x) x.Shape Is saShape).FirstOrDefault
+                Dim savedUndo As Belnedex.DrawingObjects.SdoUndoBufferItem = undo.Where(Function(x) x.ShapeKey = saShape.Key).FirstOrDefault
                 If savedUndo IsNot Nothing Then
                     savedUndo.Action = Belnedex.DrawingObjects.SdoUndoActionTypes.Edit
                 Else
@@ -121,7 +121,7 @@ Partial Public Class SPGDSSdoWrapper : Inherits SdoWrapperBase
                     If undo IsNot Nothing Then
                         'v2.99.00 ADD
                         '削除対象図形と同一のSPGShapeObjectが既に登録されていればUndo追加しない
-                        Dim savedUndo As Belnedex.DrawingObjects.SdoUndoBufferItem = undo.Where(Function(x) x.Shape Is removeShape).FirstOrDefault
+                        Dim savedUndo As Belnedex.DrawingObjects.SdoUndoBufferItem = undo.Where(Function(x) x.ShapeKey = removeShape.Key).FirstOrDefault
                         If savedUndo IsNot Nothing Then
                             savedUndo.Action = Belnedex.DrawingObjects.SdoUndoActionTypes.Delete
                         Else

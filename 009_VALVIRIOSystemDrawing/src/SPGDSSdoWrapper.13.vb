@@ -647,4 +647,339 @@ Partial Public Class SPGDSSdoWrapper
 
 #End Region
 
+#Region "図形位置チェック"
+
+    ''' <summary>検索する図形の種類（ユニット）</summary>
+    Private Const ArcType As SdoShapeTypes = SdoShapeTypes.円弧
+    ''' <summary>検索する図形の種類（配管）</summary>
+    Private Const LineType As SdoShapeTypes = SdoShapeTypes.線分
+
+    ''' <summary>
+    ''' ユニット図形の位置チェック：移動・追加先で他のユニット図形と重なる場合はFalse
+    ''' </summary>
+    Private Function UnitShapePositionCheck(ByVal e As SdoCancelShapesEventArgs) As Boolean
+        Dim isUnitTag = Function(tag As Object) TypeOf tag Is OutdoorUnit OrElse TypeOf tag Is IndoorUnit OrElse TypeOf tag Is Ventilator OrElse TypeOf tag Is ERVKit
+        Dim offset As New SdoPoint(0, 0)
+        If TypeOf e Is SdoOffsetCancelShapesEventArgs Then
+            offset = CType(e, SdoOffsetCancelShapesEventArgs).Offset
+        End If
+        For Each shape As SdoShape In e.ShapeList
+            If Not isUnitTag(shape.Tag) Then Continue For
+            Dim rect As New SdoRectRegion(shape.RectRegion)
+            rect.X1 += offset.X
+            rect.X2 += offset.X
+            rect.Y1 += offset.Y
+            rect.Y2 += offset.Y
+            For Each other As SdoShape In _sdoActivePage.Shapes
+                If other IsNot shape AndAlso other.Tag IsNot shape.Tag AndAlso Not e.ShapeList.Contains(other) AndAlso other.LayerKey = shape.LayerKey _
+                    AndAlso isUnitTag(other.Tag) AndAlso SdoTools.RectInRect(rect, other.RectRegion) Then
+                    Return False
+                End If
+            Next
+        Next
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' 大容量PAC：まとめて移動しない場合、ユニット図形が他のユニット図形と重ならなければTrue
+    ''' </summary>
+    Private Function PAC_ShapePositionCheck(ByVal shapeList As SdoShapeList, ByVal isPackageMove As Boolean) As Boolean
+        If isPackageMove Then
+            Return True
+        End If
+        Dim isUnitTag = Function(tag As Object) TypeOf tag Is OutdoorUnit OrElse TypeOf tag Is IndoorUnit OrElse TypeOf tag Is Ventilator OrElse TypeOf tag Is ERVKit
+        For Each shape As SdoShape In shapeList
+            If Not isUnitTag(shape.Tag) Then Continue For
+            For Each other As SdoShape In _sdoActivePage.Shapes
+                If other IsNot shape AndAlso other.Tag IsNot shape.Tag AndAlso Not shapeList.Contains(other) AndAlso other.LayerKey = shape.LayerKey _
+                    AndAlso isUnitTag(other.Tag) AndAlso SdoTools.RectInRect(shape.RectRegion, other.RectRegion) Then
+                    Return False
+                End If
+            Next
+        Next
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' 配管（ポリライン）図形の位置チェック：追加・移動先の頂点で図形との重なりを調べる
+    ''' </summary>
+    Private Function ShapePositionCheckByShape(ByVal e As SdoCancelShapesEventArgs) As Boolean
+        Dim offsetEvent As SdoOffsetCancelShapesEventArgs = TryCast(e, SdoOffsetCancelShapesEventArgs)
+        For Each shape As SdoShape In e.ShapeList
+            If TypeOf shape Is SdoPolylineShape AndAlso TypeOf shape.Tag Is Tube AndAlso shape.Vertexes.Count >= 2 Then
+                Dim points As New SdoPointCollection
+                points.Import(shape.Vertexes)
+                If offsetEvent IsNot Nothing Then
+                    points.Offset(offsetEvent.Offset.X, offsetEvent.Offset.Y)
+                End If
+                If Not SdoPointCollectionPositionCheckByShape(points, offsetEvent Is Nothing) Then
+                    Return False
+                End If
+            End If
+        Next
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' 入力モードのチェック：描いた線を受け付ける入力モードでない場合はTrue（追加をキャンセル）
+    ''' </summary>
+    Private Function CheckShapeInputMode(ByVal e As SdoCancelShapesEventArgs) As Boolean
+        If e.ActionType <> ShapeEventActionTypes.Input OrElse _inputMode <> GlobalModule.InputModeTypes.None Then
+            Return False
+        End If
+        Return e.ShapeList.Any(Function(shape As SdoShape) TypeOf shape Is SdoPolylineShape AndAlso shape.Tag Is Nothing)
+    End Function
+
+    ''' <summary>
+    ''' 貼り付けに室外機の図形が含まれるか
+    ''' </summary>
+    Private Function OutdoorUnitShapePasteCheckOnly(ByVal e As SdoCancelShapesEventArgs) As Boolean
+        Return e.ActionType = ShapeEventActionTypes.Paste AndAlso e.ShapeList.Any(Function(shape As SdoShape) TypeOf shape.Tag Is OutdoorUnit)
+    End Function
+
+    ''' <summary>
+    ''' フローセレクタの配管接続チェック：ピンが配管の線上にあればTrue
+    ''' </summary>
+    Private Function FSPipingConnectingCheck(ByVal fsShape As SdoShape) As Boolean
+        For Each tubeItem As Tube In _activeSystem.Tubes
+            If tubeItem.Shape Is Nothing Then Continue For
+            For Each line As SdoLine In CType(tubeItem.Shape, SdoShape).Vertexes.ToLineList(False)
+                If SdoTools.PointOnLine(fsShape.Pin, line.P1, line.P2) Then
+                    Return True
+                End If
+            Next
+        Next
+        Return False
+    End Function
+
+    ''' <summary>
+    ''' 重なった線分の処理：端の線分が他の線と重なる場合は端点を重なりの手前に移して線をつなぎ、Falseを返す。
+    ''' それ以外の重なりはTrue
+    ''' </summary>
+    Private Function ProccessOverlapLineVertex(ByVal vertexes As SdoPointCollection, ByVal lineList As List(Of SdoLine), ByVal sourceLine As SdoLine, ByVal nearLine As SdoLine) As Boolean
+        Dim lineIndex As Integer = lineList.IndexOf(sourceLine)
+        Dim endIndex As Integer = -1
+        If lineIndex = 0 Then
+            endIndex = 0
+        ElseIf lineIndex = lineList.Count - 1 Then
+            endIndex = vertexes.Count - 1
+        End If
+        If endIndex < 0 Then
+            Return True
+        End If
+        For Each pt As SdoPoint In New SdoPoint() {nearLine.P1, nearLine.P2}
+            If SdoTools.PointOnLine(pt, sourceLine.P1, sourceLine.P2) AndAlso Not pt.Identical(vertexes.Item(endIndex)) Then
+                vertexes.Item(endIndex) = pt
+                Return False
+            End If
+        Next
+        Return True
+    End Function
+
+#End Region
+
+#Region "Undo/Redo・貼り付け"
+
+    ''' <summary>
+    ''' Undo/Redoで戻る図形から入力モードを設定する（配管・操作配線・電源配線）
+    ''' </summary>
+    Private Sub SetInputModeForUndoRedoShape(ByVal shapeList As SdoShapeList)
+        For Each shape As SdoShape In shapeList
+            If TypeOf shape.Tag Is Tube OrElse shape.LayerKey = 110 Then
+                InputMode = GlobalModule.InputModeTypes.Tube
+            ElseIf TypeOf shape.Tag Is ControlWire OrElse shape.LayerKey = 111 Then
+                InputMode = GlobalModule.InputModeTypes.ControlWire
+            ElseIf TypeOf shape.Tag Is PowerWire OrElse shape.LayerKey = 112 Then
+                InputMode = GlobalModule.InputModeTypes.PowerSupplyWire
+            Else
+                Continue For
+            End If
+            Exit For
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Y方向に追加したブロック分、Undoバッファの図形データを移動する
+    ''' </summary>
+    Private Sub moveUndoBuffer(ByVal undoBuff As SdoUndoBuffer, ByVal addYBlock As Integer)
+        For Each item As SdoUndoBufferItem In undoBuff
+            If item.ShapeSerializeDatas IsNot Nothing Then
+                Dim shape As SdoShape = SdoShape.FromSerializeData(item.ShapeSerializeDatas)
+                shape.MoveOffset(0, addYBlock * 200)
+                item.ShapeSerializeDatas = shape.Serialize(False)
+            End If
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' 貼り付けた室内機はコピー元のリモコングループに入らない
+    ''' </summary>
+    Private Sub CheckPasteGroupRMC(ByVal copiedIndoorUnit As IndoorUnit, ByVal newIndoorUnit As IndoorUnit)
+        If copiedIndoorUnit.GroupControl = GroupControlStats.Group OrElse copiedIndoorUnit.GroupControl = GroupControlStats.Subordinate Then
+            newIndoorUnit.GroupControl = GroupControlStats.None
+            newIndoorUnit.GroupName = ""
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' 連絡配管と図形を結び付ける
+    ''' </summary>
+    Private Sub RefreshLinkSystemShape(ByVal link As LinkSystem, ByVal shape As SdoShape, ByVal startPoint As SdoPoint)
+        link.Shape = CType(shape, SdoPolylineShape)
+        shape.Tag = link
+        shape.Refresh()
+    End Sub
+
+    ''' <summary>
+    ''' 削除したユニットが持つ図形（コメント）を削除する
+    ''' </summary>
+    Private Sub deleteUnitHaveShape(ByVal unitShape As SdoShape)
+        For Each commentItem As Comment In _activeSystem.Comments.Where(Function(c As Comment) c.OwnerObject Is unitShape.Tag).ToList
+            If commentItem.Shape IsNot Nothing Then
+                _activeSystem.SdoPage.Shapes.Remove(commentItem.Shape, True)
+                If commentItem.ImageShape IsNot Nothing Then
+                    _activeSystem.SdoPage.Shapes.Remove(commentItem.ImageShape, True)
+                End If
+            End If
+            _activeSystem.Comments.Remove(commentItem)
+        Next
+    End Sub
+
+#End Region
+
+#Region "配管長入力・ガイド"
+
+    ''' <summary>
+    ''' 配管長の入力
+    ''' </summary>
+    ''' <param name="shape">配管図形</param>
+    Private Sub EditTubingLength(ByVal shape As SdoShape)
+        Dim tubeItem As Tube = TryCast(shape.Tag, Tube)
+        If tubeItem Is Nothing Then
+            Exit Sub
+        End If
+        Dim length As Decimal
+        If Decimal.TryParse(InputBox("", Application.ProductName, tubeItem.Length.ToString), length) AndAlso length >= 0 AndAlso length <> tubeItem.Length Then
+            tubeItem.Length = length
+            _refreshResult = True
+            _refreshErrorList = True
+            AfterEditProcedure(False)
+            _sdoActivePage.Draw()
+        End If
+    End Sub
+
+    ''' <summary>間隔マーカー（ガイド）の描画</summary>
+    Private Sub drowGuide()
+        Dim bmp As New Bitmap(Math.Max(1, _picGuide.Width), Math.Max(1, _picGuide.Height))
+        Using g As Graphics = Graphics.FromImage(bmp)
+            g.DrawRectangle(Pens.Gray, 0, 0, bmp.Width - 1, bmp.Height - 1)
+        End Using
+        _picGuide.Image = bmp
+    End Sub
+
+#End Region
+
+#Region "配管入力の印・付属品"
+
+    ''' <summary>大容量PACの配管入力の印</summary>
+    Private _largePAC_PipeMarks As New List(Of SdoShape)
+
+    ''' <summary>IMS：配管入力中、室外ユニットの接続点に印を出す</summary>
+    Public Sub CreateIMSPipesMark(ByVal page As SdoPage)
+        DeleteIMSPipesMark()
+        Dim ou As OutdoorUnit = _activeSystem.OutdoorUnits.Typical
+        If ou Is Nothing OrElse ou.Shape Is Nothing Then Exit Sub
+        For Each fp As SdoFunctionPoint In ou.Shape.FunctionPoints
+            Dim mark As SdoShape = page.Shapes.AddCircle(fp.Location, 10, ou.Shape.LayerKey)
+            mark.LineColor = Color.Red
+            _activeSystem.IMSPipeMarkList.Add(mark)
+        Next
+        page.Draw()
+    End Sub
+
+    ''' <summary>IMSの配管入力の印を消す</summary>
+    Public Sub DeleteIMSPipesMark()
+        For Each mark As SdoShape In _activeSystem.IMSPipeMarkList
+            If _activeSystem.SdoPage.Shapes.Contains(mark) Then
+                _activeSystem.SdoPage.Shapes.Remove(mark, True)
+            End If
+        Next
+        _activeSystem.IMSPipeMarkList.Clear()
+    End Sub
+
+    ''' <summary>大容量PAC：配管入力中、各ユニットの接続点に印を出す</summary>
+    Public Sub CreateLargePAC_PipeMarks(ByVal page As SdoPage)
+        DeleteLargePAC_PipeMarks()
+        For Each pacUnit As TubingSystem.LargePACunit In _activeSystem.LargePACUnits.Values
+            For Each ou As OutdoorUnit In pacUnit.Units
+                If ou.Shape Is Nothing Then Continue For
+                For Each fp As SdoFunctionPoint In ou.Shape.FunctionPoints
+                    Dim mark As SdoShape = page.Shapes.AddCircle(fp.Location, 10, ou.Shape.LayerKey)
+                    mark.LineColor = Color.Red
+                    _largePAC_PipeMarks.Add(mark)
+                Next
+            Next
+        Next
+        page.Draw()
+    End Sub
+
+    ''' <summary>大容量PACの配管入力の印を消す</summary>
+    Public Sub DeleteLargePAC_PipeMarks()
+        For Each mark As SdoShape In _largePAC_PipeMarks
+            If _activeSystem.SdoPage.Shapes.Contains(mark) Then
+                _activeSystem.SdoPage.Shapes.Remove(mark, True)
+            End If
+        Next
+        _largePAC_PipeMarks.Clear()
+    End Sub
+
+    ''' <summary>
+    ''' 電源配線の線上から外れた装飾線を削除リストに集める
+    ''' </summary>
+    Public Sub DecoLineDelete4PowerWireing(ByVal deleteList As List(Of SdoShape))
+        For Each lineData As TubingSystem.PowerDecorationLineData In _activeSystem.PowerDecorationLineDataList
+            If lineData.Shape Is Nothing Then Continue For
+            Dim onWire As Boolean = False
+            For Each wire As PowerWire In _activeSystem.PowerWires
+                If wire.Shape Is Nothing Then Continue For
+                For Each line As SdoLine In CType(wire.Shape, SdoShape).Vertexes.ToLineList(False)
+                    If SdoTools.PointOnLine(lineData.Pin1, line.P1, line.P2) OrElse SdoTools.PointOnLine(lineData.Pin2, line.P1, line.P2) Then
+                        onWire = True
+                        Exit For
+                    End If
+                Next
+                If onWire Then Exit For
+            Next
+            If Not onWire Then
+                deleteList.Add(lineData.Shape)
+            End If
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' 付属品（ライザー）を指定階に追加する
+    ''' </summary>
+    Public Function AddShapeAccessory(ByVal page As SdoPage, ByVal accessory As GlobalModule.AccessoriesEnum, ByVal pin As SdoPoint, ByVal floorKey As Integer, ByVal undoBuffer As SdoUndoBuffer) As Riser
+        Dim imageShape As SdoImageShape = _activeSystem.SpgAddSdoImageShape(page.Shapes, pin, accessory.ToString, ObjectTypeKeys.RiserData)
+        Dim newRiser As Riser = _activeSystem.Risers.Add()
+        imageShape.Tag = newRiser
+        imageShape.LayerKey = _activeSystem.ConvertToFloorLayerKey(imageShape.LayerKey, floorKey)
+        imageShape.Refresh()
+        newRiser.Shape = imageShape
+        newRiser.FloorKey = floorKey
+        If accessory = GlobalModule.AccessoriesEnum.Riser_Type_A Then
+            newRiser.Type = RISER_TYPE_ENUM.TypeA
+        ElseIf accessory = GlobalModule.AccessoriesEnum.Riser_Type_B Then
+            newRiser.Type = RISER_TYPE_ENUM.TypeB
+        ElseIf accessory = GlobalModule.AccessoriesEnum.Riser_Type_A_B Then
+            newRiser.Type = RISER_TYPE_ENUM.TypeA_TypeB
+        End If
+        If undoBuffer IsNot Nothing Then
+            undoBuffer.AddShape(SdoUndoActionTypes.Add, imageShape.Key, False, False)
+        End If
+        Return newRiser
+    End Function
+
+#End Region
+
 End Class

@@ -197,10 +197,10 @@ Partial Public Class SPGDSSdoWrapper
                                         ' detail. Each unit's accessories, remote controllers,
                                         ' schedule timer and wireless sender are cleared.
                                         If systemMaster IsNot oldOutdoorUnit Then
-                                            Dim detail As LCDetail = Nothing
+                                            Dim detail As LCDetailData = Nothing
                                             If _activeSystem.GetLCDetailData(detail, CType(ouList(0).Master, FixedOutdoorUnit).Key, -1) Then
                                                 Dim indoorUnitMaster As FixedIndoorUnit = FixedDatas.IndoorUnits.Where(Function(indoor) indoor.Key = detail.IndoorUnitSeriesKey).FirstOrDefault
-                                                Dim rcType As GlobalModule.RcTypes = _activeSystem.LcType
+                                                Dim rcType As GlobalModule.LCType = _activeSystem.LcType
                                                 For Each iu In _activeSystem.IndoorUnits
                                                     iu.Master(False) = indoorUnitMaster
                                                     iu.MasterDivision = indoorUnitMaster.Division

@@ -241,7 +241,7 @@ Partial Public Class SPGDSSdoWrapper
 
                     ' An accessory bound to a gas must match the new refrigerant. An unbound
                     ' accessory still has to pass CheckCombined.
-                    If opt.CombiedGas <> GasTypeKeys.None Then
+                    If opt.CombiedGas <> RefrigerantTypeKeys.None Then
                         If opt.CombiedGas <> systemDivision.RefrigerantType Then
                             iu.Accessories.RemoveAt(i)
                             Continue For
@@ -469,7 +469,7 @@ Partial Public Class SPGDSSdoWrapper
                 ' Interfaces survive only with R410A refrigerant, and only when their master lists
                 ' no divisions or lists the new one. Any other refrigerant removes every
                 ' interface.
-                If systemDivision.RefrigerantType = RefrigerantTypes.R410A Then
+                If systemDivision.RefrigerantType = RefrigerantTypeKeys.R410A Then
                     If ld.Master.SystemDivisions.Count = 0 OrElse ld.Master.SystemDivisions.ContainsKey(systemDivision.Key) Then
                         Continue For
                     End If
@@ -510,7 +510,7 @@ Partial Public Class SPGDSSdoWrapper
 
             ' The 710 m flag is kept only for R410A refrigerant.
             If iu.RoomWithin710mofLD Then
-                If systemDivision Is Nothing OrElse systemDivision.RefrigerantType <> RefrigerantTypes.R410A Then
+                If systemDivision Is Nothing OrElse systemDivision.RefrigerantType <> RefrigerantTypeKeys.R410A Then
                     iu.RoomWithin710mofLD = False
                     otherLDwaring = True
                 End If

@@ -63,7 +63,7 @@ Partial Public Class SelectIndoorUnitDialog
         Dim coolingOnly As Boolean = False
 
         If FixedDatas.Region_ModelEnums.ContainsKey(_document.Properties.SecondRegion) Then
-            Dim region_model As FixedRegionModel = FixedDatas.Region_ModelEnums(_document.Properties.SecondRegion)
+            Dim region_model As FixedRegion_ModelEnum = FixedDatas.Region_ModelEnums(_document.Properties.SecondRegion)
 
             If region_model.PMVLess Then
                 coolingOnly = True

@@ -90,11 +90,11 @@ Partial Public Class SelectIndoorUnitDialog
                 'Is check PMV included
                 Dim IsIncludePMV As Boolean = False
 
-                If flexGrid.GetCellCheck(i, ColIdx.PMV) = CheckEnum.Checked Then
+                If flexGrid.GetCellCheck(i, ColKeys.PMV) = CheckEnum.Checked Then
                     IsIncludePMV = True
                 End If
 
-                For z As Integer = ColIdx.Model To flexGrid.Cols.Count - 1
+                For z As Integer = ColKeys.Capacity To flexGrid.Cols.Count - 1
 
                     Dim icModel As Object = flexGrid.GetUserData(i, z)
 

@@ -171,7 +171,7 @@ Partial Public Class SelectIndoorUnitDialog
             originPoint = New SdoPoint(100, targetSystem.CanvasBlockCount_Y * 200 - 100)
             ''(1)外形図の設置
             If targetSystem.OutdoorUnits.Any Then
-                Dim master As FixedOutdoorUnit = targetSystem.OutdoorUnits.Typical
+                Dim master As OutdoorUnit = targetSystem.OutdoorUnits.Typical
                 If master.Shape Is Nothing Then
                     Dim externalFigure As Boolean = targetSystem.SdoPage.Shapes.Where(Function(x1 As SdoShape)
                                                                                           Dim t = TryCast(x1.Tag, FixedOutdoorUnit)

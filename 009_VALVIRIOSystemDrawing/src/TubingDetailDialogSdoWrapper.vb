@@ -7,6 +7,11 @@ Imports VALVIRIO.SystemDrawing.Model
 Friend Class TubingDetailDialogSdoWrapper
     Inherits SdoWrapperBase
 
+    ''' <summary>表示順（0：最背面）</summary>
+    Private Enum ReservedZOrders
+        BackGround = 0
+    End Enum
+
     Public Sub New(ByVal root As Root)
         MyBase.New(root)
     End Sub

@@ -1151,5 +1151,31 @@ Partial Public Class printItemEditDialog
     End Sub
 #End Region
 
+    ''' <summary>ズーム選択項目（値0は全体表示）</summary>
+    Private Class ZoomItem
+        Public ReadOnly ZoomValue As Double
+        Private ReadOnly _text As String
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ByVal value As Double, ByVal text As String)
+            ZoomValue = value
+            _text = text
+        End Sub
+
+        Public ReadOnly Property ZoomAll As Boolean
+            Get
+                Return ZoomValue = 0
+            End Get
+        End Property
+
+        Public Overrides Function ToString() As String
+            If ZoomAll Then
+                Return _text
+            End If
+            Return ZoomValue.ToString & "%"
+        End Function
+    End Class
 
 End Class

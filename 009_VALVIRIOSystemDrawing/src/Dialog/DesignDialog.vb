@@ -217,8 +217,8 @@ Partial Public Class DesignDialog
                 For Each newTubingSystem In _document.TubingSystems
                     If _isCancelGroupHeatExchange AndAlso newTubingSystem.Key = ventilatorsKey Then
                         For Each newVentilator In newTubingSystem.Ventilators
-                            For Each cancelGroup In _cancelGroupList
-                                If newVentilator.GroupName.Equals(cancelGroup) Then
+                            For Each cancelGroupName In _cancelGroupList
+                                If newVentilator.GroupName.Equals(cancelGroupName) Then
                                     newVentilator.GroupName = ""
                                     newVentilator.GroupControl = GroupControlStats.None
                                 End If
@@ -227,8 +227,8 @@ Partial Public Class DesignDialog
                     End If
                     If _isCancelGroupERVkit AndAlso newTubingSystem.Key = centralControlKey Then
                         For Each newERV In newTubingSystem.ERVKits
-                            For Each cancelGroup In _cancelGroupList
-                                If newERV.GroupName.Equals(cancelGroup) Then
+                            For Each cancelGroupName In _cancelGroupList
+                                If newERV.GroupName.Equals(cancelGroupName) Then
                                     newERV.GroupName = ""
                                     newERV.GroupControl = GroupControlStats.None
                                 End If

@@ -15,6 +15,9 @@ Imports Belnedex.Win.Drawing
 
 #Region "Private Methods"
 
+        ''' <summary>除外するシステムキー（なし）</summary>
+        Private Const Ts_Ind As Integer = -1
+
         Private Function GetGrpMember(ByVal ts As TubingSystem) As List(Of Object)
             Dim members As New List(Of Object)
             Dim FullNumberFormat As String = "{0}-{1}"

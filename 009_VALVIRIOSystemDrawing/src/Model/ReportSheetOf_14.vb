@@ -101,7 +101,7 @@ Public Class ReportSheetOf_14 : Inherits ReportSheet
 
         Orientation = OrientationMode.Landscape
         BaseSheetName = GetSheetName(14)
-        Dim sheetTitle = GetTitleName(14, "")
+        GetTitleName(14, "")
         InsertAfterSheetName = BaseSheetName
         IndexName = GetString("D0053F0033").Trim
         SubIndexName = IndexName
@@ -499,8 +499,8 @@ Public Class ReportSheetOf_14 : Inherits ReportSheet
         Dim RectRegion As SdoRectRegion = shapeList.Last.RectRegion
         ' Each text row steps y down by 11, the row height.
         y -= _rowHeight
-        For Each text In legend.Details
-            shapeList.Add(SetText(page, x, y, text, color))
+        For Each detailText In legend.Details
+            shapeList.Add(SetText(page, x, y, detailText, color))
             y -= _rowHeight
         Next
         Return RectRegion

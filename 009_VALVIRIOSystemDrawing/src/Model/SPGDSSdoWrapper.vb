@@ -32,8 +32,8 @@ Imports VALVIRIO.SystemDrawing.Model.GlobalModule
                 If TypeOf Shape Is SdoPolylineShape Then
                     Dim ptLine As SdoPolylineShape = Shape
                     'Lines
-                    Dim ptLineA As SdoPoint = ptLine.Vertexes(0)
-                    Dim ptLineB As SdoPoint = ptLine.Vertexes(ptLine.Vertexes.Count - 1)
+                    Dim ptLineA As SdoPoint = ptLine.Vertexes.Item(0)
+                    Dim ptLineB As SdoPoint = ptLine.Vertexes.Item(ptLine.Vertexes.Count - 1)
                     ' The endpoint tests use ptLineA and ptLineB for every segment. So if the
                     ' polyline ends on a shape's pin or function point, no segment is tested
                     ' against that shape's rectangle, not even an interior one that crosses it.

@@ -281,8 +281,8 @@ Partial Public Class DesignDialog
 
     Private Sub _iuGrid_AfterRowColChange(ByVal sender As Object, ByVal e As RangeEventArgs) Handles _iuGrid.AfterRowColChange
 
-        If _processMode = ProcessMode.EditSubMode Then
-            ' Up/down buttons are updated only in EditSubMode and only when the current row is a
+        If _processMode = ProcessMode.ProcessEnd Then
+            ' Up/down buttons are updated only after loading has ended and only when the current row is a
             ' data row, not a fixed header row.
             If Me._iuGrid.Row >= Me._iuGrid.Rows.Fixed Then
                 If Me._iuGrid.Selection.TopRow <= Me._iuGrid.Rows.Count Then

@@ -326,7 +326,7 @@ Partial Public Class MainWindow
     Private Sub _wireVisCheck_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _wireVisCheck.CheckedChanged
         ' PowerWiring is stored on the document, so it changes for every system before the tab
         ' check below.
-        Dim visible = DirectCast(Me._wireVisCheck, C1.Win.C1Command.C1CommandCheckBox).Checked
+        Dim visible = DirectCast(Me._wireVisCheck, C1.Win.C1Ribbon.RibbonCheckBox).Checked
         Me._activeSystem.Document.PowerWiring = visible
 
         Dim systemText As String = Me._activeSystem.Text

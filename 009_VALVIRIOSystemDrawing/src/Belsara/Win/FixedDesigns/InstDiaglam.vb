@@ -191,7 +191,7 @@ Imports VALVIRIO.SystemDrawing.Model.GlobalModule
             Me._eventCancel = false
             
             '読み込み時にコントロールの正規化を行う
-            Me._sdoTool.UndoRedoManager.NormalizationShapes
+            Me._sdoTool.UndoRedoManager.RemoveGhostCollection
             
             '''''''''''''''''''''
             '  初期表示
