@@ -217,9 +217,9 @@ Partial Public Class Application_Option
 
         ' cycleType stays 0 when neither frequency radio is checked.
         If _50HzRadioBtn.Checked Then
-            cycleType = CycleKeys._50Hz
+            cycleType = CycleKeys.Hz50
         ElseIf _60HzRadioBtn.Checked Then
-            cycleType = CycleKeys._60Hz
+            cycleType = CycleKeys.Hz60
         End If
         Dim refType As RefrigerantTypeKeys = RefrigerantTypeKeys.R410A
         If _r32Radio.Checked Then
@@ -409,9 +409,9 @@ Partial Public Class Application_Option
         Dim selectProduct As GlobalModule.ProductEnum = GetSelectProdct()
         Dim selectCycle As Integer = 0
         If _50HzRadioBtn.Checked Then
-            selectCycle = CycleKeys._50Hz
+            selectCycle = CycleKeys.Hz50
         ElseIf _60HzRadioBtn.Checked Then
-            selectCycle = CycleKeys._60Hz
+            selectCycle = CycleKeys.Hz60
         End If
         ' The current selection is kept if it is still listed after the rebuild. Otherwise the
         ' first item is selected.
@@ -442,7 +442,7 @@ Partial Public Class Application_Option
                     ' region.
                     If division.SystemModelKey = selectProduct Then
                         Dim outdoorExist As Boolean = False
-                        For Each outdoor As FixedOutdoorUnit In OutdoorUnits
+                        For Each outdoor As FixedOutdoorUnit In FixedDatas.OutdoorUnits
                             If outdoor.HideFlag = False _
                             AndAlso outdoor.DivisionKey = division.Key _
                             AndAlso outdoor.Cycle.Contains(selectCycle) _
@@ -452,7 +452,7 @@ Partial Public Class Application_Option
                             End If
                         Next
                         Dim indoorExist As Boolean = False
-                        For Each indoor As FixedIndoorUnit In IndoorUnits
+                        For Each indoor As FixedIndoorUnit In FixedDatas.IndoorUnits
                             If (indoor.Division Is Nothing = False) AndAlso (indoor.Division.HideFlag = False) _
                             AndAlso (indoor.HideFlag = False) _
                             AndAlso indoor.SystemDivisions.ContainsKey(division.Key) _

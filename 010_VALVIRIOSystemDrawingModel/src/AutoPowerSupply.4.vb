@@ -192,7 +192,7 @@ Partial Public Class AutoPowerSupply
         For Each item In (From shape As SdoShape In _ts.SdoPage.Shapes Where shape.LayerKey = decorationLayer).ToList
             _ts.SdoPage.Shapes.Remove(item.Key, True)
         Next
-        For Each fs As FlowSelector In (From item As FlowSelector In _ts.FlowSelectors Where item.Shape.FloorID = floorkey)
+        For Each fs As FlowSelector In (From item As FlowSelector In _ts.FlowSelectors Where item.FloorKey = floorkey)
             ' The copy is created on Original_Image and then moved to the decoration layer, and
             ' its Tag links it back to the flow selector. Name text copies get no tag, while room
             ' name copies get "FS".
@@ -278,7 +278,7 @@ Partial Public Class AutoPowerSupply
         Dim layer As Integer = decorationLayer
         ' Copies are added without clearing the decoration layer. A later drawFSUnit or
         ' drawLeakDetectorIF call removes them.
-        For Each sv As ShutoffValve In (From item As ShutoffValve In _ts.ShutoffValves Where item.Shape.FloorID = floorkey)
+        For Each sv As ShutoffValve In (From item As ShutoffValve In _ts.ShutoffValves Where item.FloorKey = floorkey)
             Dim newShape As SdoShape = CType(_ts.SdoPage.Shapes.AddImage(sv.Shape.Pin, sv.Shape.Image, GlobalModule.ReservedLayerKeys.Original_Image), SdoShape)
             newShape.Tag = sv
             newShape.Width = sv.Shape.Width
@@ -314,7 +314,7 @@ Partial Public Class AutoPowerSupply
             _ts.SdoPage.Shapes.Remove(item.Key, True)
         Next
 
-        For Each ldIF As LeakDetectorIF In (From item As LeakDetectorIF In _ts.LeakDetectorIFs Where item.Shape.FloorID = floorkey)
+        For Each ldIF As LeakDetectorIF In (From item As LeakDetectorIF In _ts.LeakDetectorIFs Where item.FloorKey = floorkey)
             Dim newShape As SdoImageShape = _ts.SdoPage.Shapes.AddImage(ldIF.Shape.Pin, ldIF.Shape.Image, GlobalModule.ReservedLayerKeys.Original_Image)
             ' The copy and its texts are tagged with the string "LdIF", not the object. Unlike
             ' flow selector copies, they are not size-locked.

@@ -66,7 +66,7 @@ Partial Public Class AutoWiring
                 lineMarkPoint.X += (fsPart.X - lineMarkPoint.X) / 2
 
                 drawWiringText(fsPart.X + 10, fsPart.Y + 10, _
-                               wireText, targetLayer)
+                               wireText, targetLayer, Color.Red)
             Case FlowSelectorDirectionKeys.up
                 fsPart = (fsCenter - New Point(Convert.ToInt32(yIndoorOffset), 13))
 
@@ -88,7 +88,7 @@ Partial Public Class AutoWiring
                 lineMarkPoint.X += (fsPart.X - lineMarkPoint.X) / 2
 
                 drawWiringText(fsPart.X + 10, fsPart.Y + 10, _
-                               wireText, targetLayer)
+                               wireText, targetLayer, Color.Red)
             Case FlowSelectorDirectionKeys.left '2015/03/05 
                 fsPart = (fsCenter + New Point(Convert.ToInt32(xOffset), Convert.ToInt32(yOffset + 5)))
 
@@ -106,7 +106,7 @@ Partial Public Class AutoWiring
                 nLine.Add(fsPart)
                 lineMarkPoint.Y += (fsPart.Y - lineMarkPoint.Y) / 2
 
-                drawWiringVerticalText(fsPart.X - (10 / 1.5), fsPart.Y, wireText, targetLayer, , isReport)
+                drawWiringVerticalText(fsPart.X - (10 / 1.5), fsPart.Y, wireText, targetLayer, Color.Red, isReport)
             Case FlowSelectorDirectionKeys.right '2015/03/05
                 fsPart = (fsCenter - New Point(Convert.ToInt32(xOffset), Convert.ToInt32(yOffset + 5)))
 
@@ -124,7 +124,7 @@ Partial Public Class AutoWiring
                 nLine.Add(fsPart)
                 lineMarkPoint.Y += (fsPart.Y - lineMarkPoint.Y) / 2
 
-                drawWiringVerticalText(fsPart.X - (10 / 1.7), fsPart.Y, wireText, targetLayer, , isReport)
+                drawWiringVerticalText(fsPart.X - (10 / 1.7), fsPart.Y, wireText, targetLayer, Color.Red, isReport)
         End Select
 
         createLineMark(lineMarkPoint, lines, oLinMarkDirect)
@@ -269,11 +269,11 @@ Partial Public Class AutoWiring
 
 
                 Dim y As Double = indoorPart.Y + 15
-                drawWiringText(indoorPart.X + 10 + 5, y, ABStr, targetLayer)
-                drawWiringText(indoorPart.X + 10, y + 10, String.Format("{0}-{1}", flowSelectorInstance.Key, portNum), targetLayer)
+                drawWiringText(indoorPart.X + 10 + 5, y, ABStr, targetLayer, Color.Red)
+                drawWiringText(indoorPart.X + 10, y + 10, String.Format("{0}-{1}", flowSelectorInstance.Key, portNum), targetLayer, Color.Red)
             Else
-                drawWiringText(indoorPart.X + 10, indoorPart.Y + 10, ABStr, targetLayer)
-                drawWiringText(indoorPart.X, indoorPart.Y, String.Format("{0}-{1}", flowSelectorInstance.Key, portNum), targetLayer)
+                drawWiringText(indoorPart.X + 10, indoorPart.Y + 10, ABStr, targetLayer, Color.Red)
+                drawWiringText(indoorPart.X, indoorPart.Y, String.Format("{0}-{1}", flowSelectorInstance.Key, portNum), targetLayer, Color.Red)
             End If
             lines.Add(nLine)
         End If
@@ -363,8 +363,8 @@ Partial Public Class AutoWiring
         lineMarkPoint.X += (nWireText.X - lineMarkPoint.X) / 2
         createLineMark(lineMarkPoint, lines)
         ' The AB text goes 12 units in Y from the valve name, both placed at the mark point.
-        drawWiringText(lineMarkPoint.X, lineMarkPoint.Y + 12, ABStr, targetLayer)
-        drawWiringText(lineMarkPoint.X, lineMarkPoint.Y, svName, targetLayer)
+        drawWiringText(lineMarkPoint.X, lineMarkPoint.Y + 12, ABStr, targetLayer, Color.Red)
+        drawWiringText(lineMarkPoint.X, lineMarkPoint.Y, svName, targetLayer, Color.Red)
         lines.Add(nLine)
         'vrf end
 
@@ -389,8 +389,8 @@ Partial Public Class AutoWiring
         nLine.Add(nWireText)
         lineMarkPoint.X += (nWireText.X - lineMarkPoint.X) / 2
         createLineMark(lineMarkPoint, lines)
-        drawWiringText(lineMarkPoint.X, lineMarkPoint.Y + 12, ABStr, targetLayer)
-        drawWiringText(lineMarkPoint.X, lineMarkPoint.Y, svName, targetLayer)
+        drawWiringText(lineMarkPoint.X, lineMarkPoint.Y + 12, ABStr, targetLayer, Color.Red)
+        drawWiringText(lineMarkPoint.X, lineMarkPoint.Y, svName, targetLayer, Color.Red)
 
         lines.Add(nLine)
 
@@ -495,7 +495,7 @@ Partial Public Class AutoWiring
                 '2014/05/24
                 createLineMark(wirePoint, lines)
                 '2014/06/02 fix some line mark can' todo wiring text be convert to shape -S-
-                Dim tmpStr As SdoShape = drawWiringText(wirePoint.X, wirePoint.Y, ABStr, targetLayer)
+                Dim tmpStr As SdoShape = drawWiringText(wirePoint.X, wirePoint.Y, ABStr, targetLayer, Color.Red)
                 ' A right-bottom pin places the AB text before the mark point in both X and Y.
                 tmpStr.PinType = SdoShapePinTypes.RightBottom
                 tmpStr.Refresh()

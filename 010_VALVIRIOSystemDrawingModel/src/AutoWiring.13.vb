@@ -23,7 +23,7 @@ Partial Public Class AutoWiring
 
         Dim iduLcs As List(Of SdoShape) = (From query In _ts.IndoorUnits
                                            Where query.FloorKey = floorKey
-                                           Select query.Shape).ToList()
+                                           Select CType(query.Shape, SdoShape)).ToList()
         If iduLcs.Count = 0 Then Return res
 
         ' In this mode, any nonzero drawMode or a missing fan power text returns an empty list.

@@ -58,7 +58,7 @@ Partial Public Class AutoWiring
     ' An empty result makes createLinesForIMS return no lines.
     If outUnitList.Count = 0 Then Return obj
 
-    Dim shapeList As List(Of SdoShape) = _ts.IndoorUnits.Where(Function(q) q.FloorKey = floorKey).Select(Function(query) query.Shape).ToList()
+    Dim shapeList As List(Of SdoShape) = _ts.IndoorUnits.Where(Function(q) q.FloorKey = floorKey).Select(Function(query) CType(query.Shape, SdoShape)).ToList()
     If shapeList.Count = 0 Then Return obj
     ' Only the first outdoor unit on the floor becomes the root.
     Dim refShape As SdoShape = outUnitList.First.Shape

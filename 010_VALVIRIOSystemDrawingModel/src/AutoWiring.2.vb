@@ -170,7 +170,7 @@ Partial Public Class AutoWiring
                 _ts.SdoPage.Shapes.Remove(key, True)
             Next
             '単体FS
-            For Each singleFS As FlowSelector In _ts.FlowSelectors.Where(Function(fs) Not fs.IsMultiFS)
+            For Each singleFS As FlowSelector In _ts.FlowSelectors.Where(Function(fs) Not fs.Master.IsMulti)
                 ' The image is added with layer -1 and moved to the decoration layer only after
                 ' its size and pin type are copied.
                 Dim fsImage As SdoImageShape = _ts.SdoPage.Shapes.AddImage(singleFS.Shape.Pin, singleFS.Shape.Image, -1)

@@ -154,7 +154,7 @@ Partial Public Class AutoWiring
                 If Not shape.Tag Is Nothing Then
                     iu = TryCast(shape.Tag, IndoorUnit)
                     If Not iu Is Nothing AndAlso Not iu.Room Is Nothing AndAlso Not String.IsNullOrEmpty(iu.RoomName) Then
-                        Dim modelRn = _ts.Comments.Where(Function(c) c.Owner Is iu AndAlso c.BelongToRoom = True).FirstOrDefault
+                        Dim modelRn = _ts.Comments.Where(Function(c) c.OwnerObject Is iu AndAlso c.BelongToRoom = True).FirstOrDefault
                         If Not modelRn Is Nothing Then
                             If isIuReport = True Then
                                 ' This hides the whole layer of the room-name comment, which

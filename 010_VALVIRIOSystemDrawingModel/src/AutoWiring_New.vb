@@ -222,7 +222,7 @@ Partial Public Class AutoWiring
             lineList.Add(line)
 
             If pos IsNot Nothing Then
-                Me.createLineMark(CType(pos, Point), lineMarks, CType(If(posType = True, LineMarkType.Up, LineMarkType.Down), LineMarkType))
+                Me.createLineMark(CType(pos, Point), lineMarks, CType(If(posType = True, LineMarkType.Vertical, LineMarkType.Horizontal), LineMarkType))
             End If
         Next
 

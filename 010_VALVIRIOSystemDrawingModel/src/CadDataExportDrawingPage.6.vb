@@ -167,11 +167,11 @@ Partial Class CadDataExportDrawingPage
         If ts.OutdoorUnits.Where(Function(out As OutdoorUnit)
                                      ' しゃくしゃの範囲内化ﾁｪｯｸ
                                      Return pin.Y >= out.Shape.Pin.Y AndAlso
-                                            (pin.X <= out.Shape.Pin.X AndAlso out.Shape.Pin.X <= nextIndoorShape.Shape.Pin.X)
+                                            (pin.X <= out.Shape.Pin.X AndAlso out.Shape.Pin.X <= nextIndoorShape.Pin.X)
                                  End Function).Any(Function(out As OutdoorUnit)
                                                        ' 室外機が他の室内機のまたいで存在する
-                                                       Return ((out.Shape.Pin.X < nextIndoorShape.Shape.Pin.X AndAlso out.Shape.Pin.X > pin.X) OrElse
-                                                                                           (out.Shape.Pin.X < pin.X AndAlso out.Shape.Pin.X > nextIndoorShape.Shape.Pin.X))
+                                                       Return ((out.Shape.Pin.X < nextIndoorShape.Pin.X AndAlso out.Shape.Pin.X > pin.X) OrElse
+                                                                                           (out.Shape.Pin.X < pin.X AndAlso out.Shape.Pin.X > nextIndoorShape.Pin.X))
                                                    End Function) Then
             ' An outdoor unit lying strictly between the two units on the X axis, at or below the
             ' current pin's Y, breaks the pair into separate stubs.

@@ -155,7 +155,7 @@ Partial Public Class CadDataExportPage
     Private Function AddText(
                             page As SdoPage,
                             ByVal text As String, layerKey As String, ByVal pt As SdoPoint,
-                            ByVal pintype As SdoShapePinTypes, Optional scale As Double = 1) As Object
+                            Optional ByVal pintype As SdoShapePinTypes = SdoShapePinTypes.LeftTop, Optional scale As Double = 1) As Object
         Dim textShape As SdoTextShape = page.Shapes.AddText(pt, text)
         ' CInt rounds half to even, so a scale of 1.5 gives 22.5 and then 22.
         Dim fontHeight As Integer = CInt(15 * scale)

@@ -911,7 +911,7 @@ Partial Public Class CadDataExportPage
                                         ' to Y, or 164 when any PMV kit belongs to this unit. A
                                         ' valve uses the same point.
                                         Dim offsetY As Double = 56
-                                        If _systemItem.PMVKits.Where(Function(kit) kit.IndoorUnit Is indoorUnitItem).Any() Then
+                                        If _systemItem.PMVKits.Where(Function(kit) kit.OwnerIndoorUnit Is indoorUnitItem).Any() Then
                                             offsetY = 164
                                         End If
                                         flowSelectorShape = AddFlowSelectorWithInDoorUnits(sdoPage, New Belnedex.DrawingObjects.SdoPoint(unitShape.Pin.X - 45, unitShape.Pin.Y + offsetY), UnitLayerName, bc.NodeFlowSelectorDic(blockItem.UnitItem), unitShape)
@@ -920,7 +920,7 @@ Partial Public Class CadDataExportPage
                                     '止め弁がある場合
                                     If bc.NodeShutoffValveDic.ContainsKey(blockItem.UnitItem) Then
                                         Dim offsetY As Double = 56
-                                        If _systemItem.PMVKits.Where(Function(kit) kit.IndoorUnit Is indoorUnitItem).Any() Then
+                                        If _systemItem.PMVKits.Where(Function(kit) kit.OwnerIndoorUnit Is indoorUnitItem).Any() Then
                                             offsetY = 164
                                         End If
                                         Dim pipeShape As Belnedex.DrawingObjects.SdoShape = Nothing

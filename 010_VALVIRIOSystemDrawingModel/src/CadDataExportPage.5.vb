@@ -167,7 +167,7 @@ Partial Public Class CadDataExportPage
                             vtxList.Add(lastOuShape.FunctionPoints(2).Location)
                         End If
 
-                        Dim pTube As SdoPolylineShape = CreateTube(page, vtxList)
+                        Dim pTube As SdoPolylineShape = CreateTube(page, vtxList, Nothing, Nothing, True)
                         '号口描画
                         DrawLargePACTubeText(page, pTube, outUnitShapeDic(i), True)
 
@@ -180,7 +180,7 @@ Partial Public Class CadDataExportPage
                             vtxList.Add(tBranchShapeFr.FunctionPoints(2).Location)
                             vtxList.Add(tBranchShapeTo.FunctionPoints(1).Location)
 
-                            pTube = CreateTube(page, vtxList)
+                            pTube = CreateTube(page, vtxList, Nothing, Nothing, True)
                             '号口描画
                             DrawLargePACTubeText(page, pTube, branchList(i), True)
                         End If
@@ -209,7 +209,7 @@ Partial Public Class CadDataExportPage
                 End If
                 vtxList.Add(toPoint)
 
-                Dim tSecondTube As SdoPolylineShape = CreateTube(page, vtxList)
+                Dim tSecondTube As SdoPolylineShape = CreateTube(page, vtxList, Nothing, Nothing, True)
 
                 ' Spreads the systems' main tubes 40 apart where they reach the indoor unit:
                 ' vHeight = Pin.Y + 20*(count-1) - 40*key. With two systems keyed 0 and 1, the
@@ -228,7 +228,7 @@ Partial Public Class CadDataExportPage
 
                 ' The label goes on this second run, the one that reaches the indoor unit's X2
                 ' edge.
-                tSecondTube = CreateTube(page, vtxList)
+                tSecondTube = CreateTube(page, vtxList, Nothing, Nothing, True)
 
                 ''室内機
                 Dim pacMainTube As Tube = Nothing

@@ -221,9 +221,9 @@ Partial Public Class CadDataExportPage
             markLine2.Refresh()
             resultShape.Add(markLine2)
 
-            ' These checks compare enum values, so they rely on WireTypeKeys rising from mark1 to
-            ' mark3 in declared order. Reordering the enum changes how many marks are drawn.
-            If type > WireTypeKeys.mark1 Then
+            ' These checks compare enum values, so they rely on WireTypeKeys rising from 二本 to
+            ' 四本 in declared order. Reordering the enum changes how many marks are drawn.
+            If type > WireTypeKeys.二本 Then
                 Dim markLine3 = page.Shapes.AddLine(New SdoPoint(0, 0), New SdoPoint(shapeSize.Width, shapeSize.Height), -1)
                 InitializeShape(markLine3, layerKey)
                 markLine3.Pin = New SdoPoint(centerLocation.X, centerLocation.Y + shapeSize.Width)
@@ -232,7 +232,7 @@ Partial Public Class CadDataExportPage
                 resultShape.Add(markLine3)
             End If
 
-            If type > WireTypeKeys.mark2 Then
+            If type > WireTypeKeys.三本 Then
                 Dim markLine4 = page.Shapes.AddLine(New SdoPoint(0, 0), New SdoPoint(shapeSize.Width, shapeSize.Height), -1)
                 InitializeShape(markLine4, layerKey)
                 markLine4.Pin = New SdoPoint(centerLocation.X, centerLocation.Y + shapeSize.Width * 2)
@@ -241,7 +241,7 @@ Partial Public Class CadDataExportPage
                 resultShape.Add(markLine4)
             End If
 
-            If type > WireTypeKeys.mark3 Then
+            If type > WireTypeKeys.四本 Then
                 Dim markLine5 = page.Shapes.AddLine(New SdoPoint(0, 0), New SdoPoint(shapeSize.Width, shapeSize.Height), -1)
                 InitializeShape(markLine5, layerKey)
                 markLine5.Pin = New SdoPoint(centerLocation.X, centerLocation.Y - shapeSize.Width * 2)
@@ -265,7 +265,7 @@ Partial Public Class CadDataExportPage
             markLine2.Refresh()
             resultShape.Add(markLine2)
 
-            If type > WireTypeKeys.mark1 Then
+            If type > WireTypeKeys.二本 Then
                 Dim markLine3 = page.Shapes.AddLine(New SdoPoint(0, 0), New SdoPoint(shapeSize.Width, shapeSize.Height), -1)
                 InitializeShape(markLine3, layerKey)
                 markLine3.Pin = New SdoPoint(centerLocation.X, centerLocation.Y)
@@ -274,7 +274,7 @@ Partial Public Class CadDataExportPage
                 resultShape.Add(markLine3)
             End If
 
-            If type > WireTypeKeys.mark2 Then
+            If type > WireTypeKeys.三本 Then
                 Dim markLine4 = page.Shapes.AddLine(New SdoPoint(0, 0), New SdoPoint(shapeSize.Width, shapeSize.Height), -1)
                 InitializeShape(markLine4, layerKey)
                 markLine4.Pin = New SdoPoint(centerLocation.X + shapeSize.Width, centerLocation.Y)
@@ -283,7 +283,7 @@ Partial Public Class CadDataExportPage
                 resultShape.Add(markLine4)
             End If
 
-            If type > WireTypeKeys.mark3 Then
+            If type > WireTypeKeys.四本 Then
                 Dim markLine5 = page.Shapes.AddLine(New SdoPoint(0, 0), New SdoPoint(shapeSize.Width, shapeSize.Height), -1)
                 InitializeShape(markLine5, layerKey)
                 markLine5.Pin = New SdoPoint(centerLocation.X - shapeSize.Width, centerLocation.Y)

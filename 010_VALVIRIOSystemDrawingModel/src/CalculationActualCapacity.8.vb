@@ -294,7 +294,7 @@ Partial Public Class CalculationActualCapacity
         If ou_sensibleLCData.SensibleFactor <> String.Empty Then
             sensibleFactorFormula = ou_sensibleLCData.SensibleFactor
         End If
-        FixedActualCapacityCalculations.GetFactor(sensibleFactorFormula, Me.TubingSystem.InnerDesignCondition.WB.Cooling, OuSensibleLC_Factor)
+        FixedActualCapacityCalculations.GetFactor(sensibleFactorFormula, Me.TubingSystem.InnerDesignCondition.WB.Cooling, OuSensibleLC_Factor, Me.TubingSystem.InnerDesignCondition.WB.Cooling)
 
 
         '----------------------------------------------------------------
@@ -340,7 +340,7 @@ Partial Public Class CalculationActualCapacity
 
             ' Lookup: 配管長補正係数 F                                   [係数]
             '       「A.誘導式参照ＩＵ容量」       引数：A.誘導式参照ＩＵ容量     結果:F.配管長補正係数
-            If Not FixedActualCapacityCalculations.GetFactor(ouMaster.FormulaD, D_ActualTubeLength, HI_配管相当長) Then
+            If Not FixedActualCapacityCalculations.GetFactor(ouMaster.FormulaD, D_ActualTubeLength, HI_配管相当長, D_ActualTubeLength) Then
                 HI_配管相当長 = 1
             End If
             ' Capped at 1 so pipe length can only lower capacity, never raise it. A failed lookup
@@ -365,7 +365,7 @@ Partial Public Class CalculationActualCapacity
 
                 K_配管相当長 = I_OUIU配管相当長 + Math.Abs(J_落差相当長 * K_OUIU配管相当長補正)
 
-                If Not FixedActualCapacityCalculations.GetFactor(ouMaster.FormulaI, K_配管相当長, M_OU容量補正G) Then
+                If Not FixedActualCapacityCalculations.GetFactor(ouMaster.FormulaI, K_配管相当長, M_OU容量補正G, K_配管相当長) Then
                     M_OU容量補正G = 1
                 End If
                 '最大1.0

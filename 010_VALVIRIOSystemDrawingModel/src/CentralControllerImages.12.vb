@@ -69,7 +69,7 @@ Partial Public Class CentralControllerImages
                         ' either directly or under any RS-485 joined image.
                         If targetController.ChildKeys.Any(Function(childKey) Me.Contains(childKey) AndAlso
                                                           ((Me.Item(childKey).IsTouchScreen OrElse
-                                                            Me.Item(childKey).IsOldBacNet) AndAlso Item(childKey).Master.NetRelayAddress <> 0)) = True Then
+                                                            Me.Item(childKey).IsOldBacNet) AndAlso Item(childKey).NetRelayAddress <> 0)) = True Then
                             isConnect = True
                         End If
                         If isConnect = False Then
@@ -81,7 +81,7 @@ Partial Public Class CentralControllerImages
                                                                                  Select Me(keyValue.Key)
                                     If targetInfo.ChildKeys.Any(Function(childKey) Contains(childKey) AndAlso
                                                                 (Me.Item(childKey).IsTouchScreen OrElse
-                                                                 Me.Item(childKey).IsOldBacNet) AndAlso Item(childKey).Master.NetRelayAddress <> 0) Then
+                                                                 Me.Item(childKey).IsOldBacNet) AndAlso Item(childKey).NetRelayAddress <> 0) Then
                                         isConnect = True
                                         Exit For
                                     End If
@@ -100,7 +100,7 @@ Partial Public Class CentralControllerImages
                 If isDragOverThumbnail = True Then
                     ' サムネイルドラッグオーバー時
                     ' NetRelaySINoも同じだから一個でもあればおけない
-                    Dim count = Me.Where(Function(thm) thm.NetRelayAddress = targetController.Master.NetRelayAddress).Count
+                    Dim count = Me.Where(Function(thm) thm.NetRelayAddress = targetController.NetRelayAddress).Count
                     If count >= 1 Then
                         returnValue = False
                     Else
@@ -116,7 +116,7 @@ Partial Public Class CentralControllerImages
                 ' ドロップしようとしているもの(targetController)と同じネット・リレー番号を持っているものは、
                 ' 設置させない仕様
                 Dim guideTemp = From thm In Me
-                                Where thm.NetRelayAddress = targetController.Master.NetRelayAddress
+                                Where thm.NetRelayAddress = targetController.NetRelayAddress
                                 Where Not thm.IsBACNet = True
                 Dim relayTemp = (From thm In Me
                                  Where thm.IsTouchScreen OrElse thm.IsOldBacNet
@@ -451,7 +451,7 @@ Partial Public Class CentralControllerImages
         Dim centralControlInstance As CentralControl = CentralControl.GetInstance(centralTubingSystem)
 
         Dim thumbnailGroup As ThumbnailImageGroup = CentralControl.GetThumbnailGroups(
-            ).Where(Function(item) item.GroupKey = thmGroupKey).FirstOrDefault
+            ).Where(Function(item) item.Key = thmGroupKey).FirstOrDefault
         If thumbnailGroup Is Nothing Then
             Return GetNetRelayAddress
         End If

@@ -46,7 +46,7 @@ Partial Public Class CentralControllerImages
                 ' The group's first controller, in collection order, is shifted so its X
                 ' equals group.MinX. MinX 1000 and pin X 1150 give mvX -150.
                 Dim mvX = group.MinX - firstCc.ImageShape.Pin.X
-                moveObject(firstCc.Key, mvX)
+                moveObject(firstCc.Key, mvX, 0)
             End If
         Next
 

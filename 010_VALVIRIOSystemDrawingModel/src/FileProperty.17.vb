@@ -299,7 +299,7 @@ Partial Public Class FileProperty
 
             Dim ouList As IEnumerable(Of FixedOutdoorUnit) =
                 From ou In FixedDatas.OutdoorUnits
-                Where ou.GetSystemSubCategoryKey1 = syd.SystemSubCategoryKey
+                Where ou.Division.SystemSubCategoryKey = syd.SystemSubCategoryKey
 
             For Each ou In ouList
                 '室内ユニット

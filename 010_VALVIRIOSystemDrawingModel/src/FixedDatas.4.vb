@@ -128,29 +128,29 @@ Partial Public Module FixedDatas
                                                          (secRegionKeys = GlobalModule.SecondRegionKeys.Global OrElse fxIdu.FixedFixedRegion.SelectableRegionKey = secRegionKeys) AndAlso
                                                          (fxIdu.IFCycleKey = cycleKey)
                                              End Function).
-                                            OrderBy(Function(fxOdu)
-                                                        Return fxOdu.DivisionKey
+                                            OrderBy(Function(odu)
+                                                        Return odu.DivisionKey
                                                     End Function).ThenBy(
-                                                    Function(fxOdu)
-                                                        Return fxOdu.Order
+                                                    Function(odu)
+                                                        Return odu.Order
                                                     End Function).
                                             Join(SystemDivisions.Where(Function(fxOduDiv)
                                                                            Return fxOduDiv.HideFlag = False
                                                                        End Function),
-                                                 Function(fxOdu)
-                                                     Return fxOdu.DivisionKey
+                                                 Function(odu)
+                                                     Return odu.DivisionKey
                                                  End Function,
                                                  Function(fxOduDiv)
                                                      Return fxOduDiv.Key
                                                  End Function,
-                                                 Function(fxOdu, fxOduDiv)
-                                                     Return fxOdu
+                                                 Function(odu, fxOduDiv)
+                                                     Return odu
                                                  End Function).
-                                            OrderBy(Function(fxOdu)
-                                                        Return fxOdu.DivisionKey
+                                            OrderBy(Function(odu)
+                                                        Return odu.DivisionKey
                                                     End Function).ThenBy(
-                                                    Function(fxOdu)
-                                                        Return fxOdu.Order
+                                                    Function(odu)
+                                                        Return odu.Order
                                                     End Function)
 
             '確認中の室内機区分に組込可能な室内機が存在するか確認し，存在する場合，その室内機区分に対応する室外機があることを確認しているので，対象の室外機を利用できる
@@ -160,8 +160,8 @@ Partial Public Module FixedDatas
             ' unit whose standard connection capacities list this outdoor key; Exit For skips the
             ' remaining divisions. In the worst case each outdoor unit scans every visible
             ' division times every indoor unit.
-            For Each fxIduDiv In IndoorUnitDivisions.Where(Function(fxIduDiv)
-                                                                   Return fxIduDiv.HideFlag = False
+            For Each fxIduDiv In IndoorUnitDivisions.Where(Function(iduDiv)
+                                                                   Return iduDiv.HideFlag = False
                                                                End Function)
 
                 ' The same ageNum filters the indoor units here, so with a specific age number an
@@ -206,36 +206,36 @@ Partial Public Module FixedDatas
                                                          (secRegionKeys = GlobalModule.SecondRegionKeys.Global OrElse fxIdu.FixedFixedRegion.SelectableRegionKey = secRegionKeys) AndAlso
                                                          (fxIdu.IFCycleKey = cycleKey)
                                              End Function).
-                                               OrderBy(Function(fxOdu)
-                                                           Return fxOdu.DivisionKey
+                                               OrderBy(Function(odu)
+                                                           Return odu.DivisionKey
                                                        End Function).ThenBy(
-                                                       Function(fxOdu)
-                                                           Return fxOdu.Order
+                                                       Function(odu)
+                                                           Return odu.Order
                                                        End Function).
                                                Join(SystemDivisions.Where(Function(fxOduDiv)
                                                                               Return fxOduDiv.HideFlag = False
                                                                           End Function),
-                                                    Function(fxOdu)
-                                                        Return fxOdu.DivisionKey
+                                                    Function(odu)
+                                                        Return odu.DivisionKey
                                                     End Function,
                                                     Function(fxOduDiv)
                                                         Return fxOduDiv.Key
                                                     End Function,
-                                                    Function(fxOdu, fxOduDiv)
-                                                        Return fxOdu
+                                                    Function(odu, fxOduDiv)
+                                                        Return odu
                                                     End Function).
-                                               OrderBy(Function(fxOdu)
-                                                           Return fxOdu.DivisionKey
+                                               OrderBy(Function(odu)
+                                                           Return odu.DivisionKey
                                                        End Function).ThenBy(
-                                                       Function(fxOdu)
-                                                           Return fxOdu.Order
+                                                       Function(odu)
+                                                           Return odu.Order
                                                        End Function)
 
             '確認中の室内機区分に組込可能な室内機が存在するか確認し，存在する場合，その室内機区分に対応する室外機があることを確認しているので，対象の室外機を利用できる
             Dim inbool As Boolean = False
 
-            For Each fxIduDiv In IndoorUnitDivisions.Where(Function(fxIduDiv)
-                                                                   Return fxIduDiv.HideFlag = False
+            For Each fxIduDiv In IndoorUnitDivisions.Where(Function(iduDiv)
+                                                                   Return iduDiv.HideFlag = False
                                                                End Function)
 
                 ' The dxKitIFType argument still decides whether cassette indoor units can qualify
@@ -280,36 +280,36 @@ Partial Public Module FixedDatas
                                                          (secRegionKeys = GlobalModule.SecondRegionKeys.Global OrElse fxIdu.FixedFixedRegion.SelectableRegionKey = secRegionKeys) AndAlso
                                                          (fxIdu.IFCycleKey = cycleKey)
                                              End Function).
-                                               OrderBy(Function(fxOdu)
-                                                           Return fxOdu.DivisionKey
+                                               OrderBy(Function(odu)
+                                                           Return odu.DivisionKey
                                                        End Function).ThenBy(
-                                                       Function(fxOdu)
-                                                           Return fxOdu.Order
+                                                       Function(odu)
+                                                           Return odu.Order
                                                        End Function).
                                                Join(SystemDivisions.Where(Function(fxOduDiv)
                                                                               Return fxOduDiv.HideFlag = False
                                                                           End Function),
-                                                    Function(fxOdu)
-                                                        Return fxOdu.DivisionKey
+                                                    Function(odu)
+                                                        Return odu.DivisionKey
                                                     End Function,
                                                     Function(fxOduDiv)
                                                         Return fxOduDiv.Key
                                                     End Function,
-                                                    Function(fxOdu, fxOduDiv)
-                                                        Return fxOdu
+                                                    Function(odu, fxOduDiv)
+                                                        Return odu
                                                     End Function).
-                                               OrderBy(Function(fxOdu)
-                                                           Return fxOdu.DivisionKey
+                                               OrderBy(Function(odu)
+                                                           Return odu.DivisionKey
                                                        End Function).ThenBy(
-                                                       Function(fxOdu)
-                                                           Return fxOdu.Order
+                                                       Function(odu)
+                                                           Return odu.Order
                                                        End Function)
 
             '確認中の室内機区分に組込可能な室内機が存在するか確認し，存在する場合，その室内機区分に対応する室外機があることを確認しているので，対象の室外機を利用できる
             Dim inbool As Boolean = False
 
-            For Each fxIduDiv In IndoorUnitDivisions.Where(Function(fxIduDiv)
-                                                                   Return fxIduDiv.HideFlag = False
+            For Each fxIduDiv In IndoorUnitDivisions.Where(Function(iduDiv)
+                                                                   Return iduDiv.HideFlag = False
                                                                End Function)
 
                 ' Passing DxIFType.none means a cassette indoor unit can qualify a package outdoor

@@ -45,16 +45,16 @@ Partial Public Module FixedDatas
         Dim region As GlobalModule.FirstRegionKeys = GetBuildRegionKey()
         If region = FirstRegionKeys.Japanese Then
             '日本地域のLC組合せデータ取得時
-            datas = LCDetails_JP.Where(Function(lcDetail) lcDetail.SysDivKey = sysDivKey _
-                    AndAlso (type = LCType.none OrElse lcDetail.LCType = type))
+            datas = LCDetails_JP.Where(Function(lcDetail) lcDetail.DivisionKey = sysDivKey _
+                    AndAlso (type = LCType.none OrElse lcDetail.SplitType = type))
 
             ' Must stay the element type of LCDetails_JP, or GetValue fails for every record and
             ' the result is empty.
             srcType = GetType(FixedLCDetail_JP)
         Else
             '日本地域以外のLC組合せデータ取得時
-            datas = LC_Details.Where(Function(lcDetail) lcDetail.SysDivKey = sysDivKey _
-                    AndAlso (type = LCType.none OrElse lcDetail.LCType = type))
+            datas = LC_Details.Where(Function(lcDetail) lcDetail.DivisionKey = sysDivKey _
+                    AndAlso (type = LCType.none OrElse lcDetail.SplitType = type))
 
             ' Must stay the element type of LC_Details, for the same reason as the Japanese
             ' branch.
@@ -129,8 +129,8 @@ Partial Public Module FixedDatas
         ' of this sysDivKey.
         If isCustom AndAlso outdoorUnitDatas.Any Then
             'カスタム選択時記録用設定
-            Dim newLCDetailDatas = LCDetails_JP.Where(Function(lcDetail) lcDetail.SysDivKey = sysDivKey _
-                                AndAlso lcDetail.LCType = LCType.InnerPanelAir _
+            Dim newLCDetailDatas = LCDetails_JP.Where(Function(lcDetail) lcDetail.DivisionKey = sysDivKey _
+                                AndAlso lcDetail.SplitType = LCType.InnerPanelAir _
                                 ).GroupBy(Function(lcDetail) New With _
                                                              { _
                                                                .OutdoorKey = lcDetail.OutdoorKey, _

@@ -53,10 +53,10 @@ Partial Public Class IndoorUnitProperty
             _editIndex = _activeSystem.IndoorUnits.IndexOf(targetIu)
             targetIu.Room = oriIu.Room
             If Not targetIu.Room Is Nothing Then
-                targetIu.Room.RefreshR32Info(_activeSystem)
+                targetIu.Room.RefreshR32Info(_activeSystem, False)
             End If
             targetIu.MasterDivision = oriIu.MasterDivision
-            targetIu.GroupControl = oriIu.GroupControl
+            targetIu.Master = oriIu.Master
             targetIu.UnitName = oriIu.UnitName
             targetIu.FanSpeed = oriIu.FanSpeed
             targetIu.FanSpeedDetail = oriIu.FanSpeedDetail

@@ -43,7 +43,7 @@ Partial Public Class IndoorUnitProperty
                         ' them from _activeSystem.Comments while the Where query enumerates it
                         ' would break the enumeration.
                         Dim removeComments As New List(Of Comment)
-                        removeComments.AddRange(_activeSystem.Comments.Where(Function(cmt) cmt.Owner Is typicalUnits))
+                        removeComments.AddRange(_activeSystem.Comments.Where(Function(cmt) cmt.OwnerObject Is typicalUnits))
                         Dim page As Belnedex.DrawingObjects.SdoPage = _activeSystem.SdoPage
                         If page Is Nothing Then
                             ' When the system has no page, the method stops here and none of

@@ -420,7 +420,7 @@ Public Class KitListCreator
             If activeSystem.IsCustom Then
 
                 Dim lcData As FixedDatas.LCDetailData = Nothing
-                If activeSystem.GetLCDetailData(lcData) Then
+                If activeSystem.GetLCDetailData(lcData, -1, -1) Then
 
                     Dim wiredRCMo As Integer = lcData.WiredRC
                     Dim wirelessSenderMo As Integer = lcData.WirelessSender

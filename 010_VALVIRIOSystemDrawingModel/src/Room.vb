@@ -490,14 +490,14 @@ Public Class Room
             If callRoomTab Then
                 R32InformationJP.Calc_Room(Me, ts, typingInfo)
             Else
-                R32InformationJP.Calc_Room(Me, ts)
+                R32InformationJP.Calc_Room(Me, ts, Nothing)
             End If
 
         Else
             If callRoomTab Then
                 R32Information.RefreshInfo(Me, ts, typingInfo)
             Else
-                R32Information.RefreshInfo(Me, ts)
+                R32Information.RefreshInfo(Me, ts, Nothing)
             End If
 
         End If

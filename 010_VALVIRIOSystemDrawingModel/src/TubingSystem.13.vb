@@ -92,7 +92,7 @@ Partial Public Class TubingSystem
     End Property
 
     ''' <summary>
-    ''' Sums control boards over indoor units for which iu(, True) returns an object. With
+    ''' Sums control boards over indoor units for which iu.Master(True) returns an object. With
     ''' fromCentral and IsLC both set, LcType limits which units take part.
     ''' </summary>
     Public ReadOnly Property ControlBoardCount(Optional ByVal fromCentral As Boolean = False) As Integer
@@ -119,21 +119,21 @@ Partial Public Class TubingSystem
                             End If
                     End Select
 
-                    If getFlg = True AndAlso iu(, True) IsNot Nothing Then
+                    If getFlg = True AndAlso iu.Master(True) IsNot Nothing Then
                         ' A board count of 0 is taken as one board. Example: three counted units
                         ' with 0, 2 and 0 boards give 1 + 2 + 1 = 4.
-                        ctrlBoardCount += If(iu(, True).ControlBoardCount = 0, 1, iu(, True).ControlBoardCount)
+                        ctrlBoardCount += If(iu.Master(True).ControlBoardCount = 0, 1, iu.Master(True).ControlBoardCount)
                     End If
                 Next
             Else
-                ' Without central control every indoor unit for which iu(, True) returns an object
+                ' Without central control every indoor unit for which iu.Master(True) returns an object
                 ' is counted, whatever its group role.
                 For Each iu As IndoorUnit In _indoorUnits
-                    If iu(, True) IsNot Nothing Then
-                        If iu(, True).ControlBoardCount = 0 Then
+                    If iu.Master(True) IsNot Nothing Then
+                        If iu.Master(True).ControlBoardCount = 0 Then
                             ctrlBoardCount += 1
                         Else
-                            ctrlBoardCount += iu(, True).ControlBoardCount
+                            ctrlBoardCount += iu.Master(True).ControlBoardCount
                         End If
                     End If
                 Next

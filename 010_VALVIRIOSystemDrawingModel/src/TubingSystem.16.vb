@@ -178,7 +178,7 @@ Partial Public Class TubingSystem
 
         ' 2017.11.07
         ' Enhance for PAC S
-        AppendValue(parent, "RequestIDforLimitOverride", _requestID.ToString())
+        AppendValue(parent, "RequestIDforLimitOverride", _RequestIDforLimitOverride)
         ' 2017.11.07
         ' Enhance for PAC S
         node = AppendElement(parent, "LimitOverrides")

@@ -202,8 +202,8 @@ Partial Public Class TubingSystem
         ' taken, so 6 is returned and the count becomes 6.
         Dim no As Integer = Me._powerWiringCreateCount + 1
         Do While True
-            If Me._circuitBreakerDataList.Where(Function(d) d.Key = no).Count >= 1 OrElse
-               Me._powerSupplyTextDataList.Where(Function(d) d.Key = no).Count >= 1 Then
+            If Me._circuitBreakerDataList.Where(Function(d) d.UniqueKey = no).Count >= 1 OrElse
+               Me._powerSupplyTextDataList.Where(Function(d) d.UniqueKey = no).Count >= 1 Then
                 no = no + 1
             Else
                 Exit Do

@@ -115,11 +115,11 @@ Partial Public Class TubingSystem
 		Function(data)
 			' A unitClass of -1 matches every class. If several cached entries match, the
 			' first one added is returned.
-			Return sysDivKey = data.SystemDivisionKey AndAlso
+			Return sysDivKey = data.DivisionKey AndAlso
 			data.QueryOduKey = oduKey AndAlso
-			data.IduKey = iduKey AndAlso
+			data.QueryIduKey = iduKey AndAlso
 			splitType = CType(data.SplitType, LCType) AndAlso
-			(unitClass = -1 OrElse data.UnitClassKey = unitClass)
+			(unitClass = -1 OrElse data.UnitClass = unitClass)
 		End Function
 	   )
 		Dim dt As LCDetailData = Nothing

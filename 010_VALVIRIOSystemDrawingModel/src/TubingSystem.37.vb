@@ -792,6 +792,68 @@ Partial Public Class TubingSystem
                 Shape.Tag = Me
             End If
         End Sub
+
+        ''' <summary>SDO図形オブジェクトの作成</summary>
+        Public Function CreateShape(ByVal page As SdoPage, ByVal layer As Integer, ByVal targetPos As Point, ByVal drawColor As System.Drawing.Color, ByVal text As String) As SdoTextShape
+            Dim result As SdoTextShape = page.Shapes.AddText(targetPos.X, targetPos.Y, text, layer)
+            result.Tag = Me
+            result.TextColor = drawColor
+            result.Refresh()
+            Return result
+        End Function
+
+        ''' <summary>Shapeの情報をもとにプロパティを設定</summary>
+        Public Sub TakeInShapeParam()
+            If Me.Shape IsNot Nothing Then
+                Me.Pin = Me.Shape.Pin
+                Me.DrawColor = Me.Shape.TextColor
+                Me.DrawColorType = GetDrawColorType(Me.Shape.TextColor)
+                Me.Text = Me.Shape.Text
+                Me.PinType = Me.Shape.PinType
+            End If
+        End Sub
+
+#Region "xml"
+        Public Sub LoadXml(ByVal page As SdoPage, ByVal element As XmlElement)
+            Me.Pin = New SdoPoint(CDbl(XmlTools.GetAttributeValue(element, "x", "0")), CDbl(XmlTools.GetAttributeValue(element, "y", "0")))
+            Me.DrawColor = System.Drawing.Color.FromArgb(CInt(XmlTools.GetAttributeValue(element, "R", "0")), CInt(XmlTools.GetAttributeValue(element, "G", "0")), CInt(XmlTools.GetAttributeValue(element, "B", "0")))
+            Me.DrawColorType = CType(CInt(XmlTools.GetAttributeValue(element, "DrawColorType", "0")), PowerBaseData.ColorType)
+            Me.FloorKey = CInt(XmlTools.GetAttributeValue(element, "FloorKey", "0"))
+            Me.UniqueKey = CInt(XmlTools.GetAttributeValue(element, "UniqueKey", "0"))
+            Me.Text = XmlTools.GetAttributeValue(element, "Text", "")
+            Me.PinType = CType(CInt(XmlTools.GetAttributeValue(element, "PinType", "0")), SdoShapePinTypes)
+            Me.CircuitBreakerKey = CInt(XmlTools.GetAttributeValue(element, "CircuitBreakerKey", "0"))
+
+            Me.Shape = Nothing
+            If element.Item("Shape") IsNot Nothing Then
+                Me.Shape = CType(page.Shapes.Add(element.Item("Shape"), Nothing), SdoTextShape)
+                Me.Shape.Tag = Me
+            End If
+        End Sub
+
+        Public Function AppendXml(ByVal parent As XmlElement) As XmlElement
+            Dim element As XmlElement = XmlTools.AppendElement(parent, "Item")
+
+            XmlTools.AppendValue(element, "x", CStr(Me.Pin.X))
+            XmlTools.AppendValue(element, "y", CStr(Me.Pin.Y))
+            XmlTools.AppendValue(element, "R", Me.DrawColor.R.ToString())
+            XmlTools.AppendValue(element, "G", Me.DrawColor.G.ToString())
+            XmlTools.AppendValue(element, "B", Me.DrawColor.B.ToString())
+            XmlTools.AppendValue(element, "DrawColorType", CInt(Me.DrawColorType).ToString())
+            XmlTools.AppendValue(element, "FloorKey", CStr(Me.FloorKey))
+            XmlTools.AppendValue(element, "UniqueKey", CStr(Me.UniqueKey))
+            XmlTools.AppendValue(element, "Text", Me.Text)
+            XmlTools.AppendValue(element, "PinType", CInt(Me.PinType).ToString())
+            XmlTools.AppendValue(element, "CircuitBreakerKey", CStr(Me.CircuitBreakerKey))
+
+            If Me.Shape IsNot Nothing Then
+                Dim shapeElem As XmlElement = XmlTools.AppendElement(element, "Shape")
+                Me.Shape.AppendXml(shapeElem)
+            End If
+
+            Return element
+        End Function
+#End Region
     End Class
 
 

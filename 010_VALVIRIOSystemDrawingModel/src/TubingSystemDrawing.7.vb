@@ -439,7 +439,7 @@ Public Class ErrorListItems
         Return Nothing
     End Function
 
-    Public Function Add(errorTypeKey As ErrorListTypeKeys, message As String, Optional errorLevel As ErrorLevelKeys = ErrorLevelKeys.Alert, _
+    Public Overloads Function Add(errorTypeKey As ErrorListTypeKeys, message As String, Optional errorLevel As ErrorLevelKeys = ErrorLevelKeys.Alert, _
             Optional obj As Object = Nothing) As ErrorListItem
         Dim it As ErrorListItem = Me.Add()
         it.ErrorTypeKey = errorTypeKey

@@ -51,14 +51,14 @@ Partial Public Class TubingSystemErrorCheck
     ''' </summary>
     Friend Function HasHotWaterModuleController(ByVal row As IndoorUnit) As Boolean
       ' Any controller whose age is set matches, new or otherwise. Only TypeNothing is excluded.
-      Return row.IsHotWaterModule AndAlso row.Controller IsNot Nothing AndAlso row.Controller.AgeNumber <> AgeNumber.TypeNothing
+      Return row.IsHotWaterModule AndAlso row.Master IsNot Nothing AndAlso row.Master.AgeNumber <> AgeNumber.TypeNothing
     End Function
 
     ''' <summary>
     ''' コントローラー 新設
     ''' </summary>
     Friend Function HasNewHotWaterModuleController(ByVal row As IndoorUnit) As Boolean
-      Return row.IsHotWaterModule AndAlso row.Controller IsNot Nothing AndAlso row.Controller.AgeNumber = AgeNumber.TypeNew
+      Return row.IsHotWaterModule AndAlso row.Master IsNot Nothing AndAlso row.Master.AgeNumber = AgeNumber.TypeNew
     End Function
 
     ''' <summary>
@@ -67,7 +67,7 @@ Partial Public Class TubingSystemErrorCheck
     Friend Function HasHotWaterModuleControllerForReuse(ByVal row As IndoorUnit) As Boolean
       ' The body is identical to HasHotWaterModuleController, so it matches any controller with
       ' an age set, not only reused ones.
-      Return row.IsHotWaterModule AndAlso row.Controller IsNot Nothing AndAlso row.Controller.AgeNumber <> AgeNumber.TypeNothing
+      Return row.IsHotWaterModule AndAlso row.Master IsNot Nothing AndAlso row.Master.AgeNumber <> AgeNumber.TypeNothing
     End Function
 
     ''' <summary>
@@ -75,7 +75,7 @@ Partial Public Class TubingSystemErrorCheck
     ''' </summary>
     Friend Function HasNewHotWaterModuleControllerForReuse(ByVal row As IndoorUnit) As Boolean
       ' The body is identical to HasNewHotWaterModuleController.
-      Return row.IsHotWaterModule AndAlso row.Controller IsNot Nothing AndAlso row.Controller.AgeNumber = AgeNumber.TypeNew
+      Return row.IsHotWaterModule AndAlso row.Master IsNot Nothing AndAlso row.Master.AgeNumber = AgeNumber.TypeNew
     End Function
 
     ''' <summary>
@@ -83,14 +83,14 @@ Partial Public Class TubingSystemErrorCheck
     ''' </summary>
     Friend Function HasHotWaterModuleDisplay(ByVal row As IndoorUnit) As Boolean
       ' Any display whose age is set matches. Only TypeNothing is excluded.
-      Return row.IsHotWaterModule AndAlso row.DISPLAY IsNot Nothing AndAlso row.DISPLAY.AgeNumber <> AgeNumber.TypeNothing
+      Return row.IsHotWaterModule AndAlso row.Master IsNot Nothing AndAlso row.Master.AgeNumber <> AgeNumber.TypeNothing
     End Function
 
     ''' <summary>
     ''' 表示器 新設
     ''' </summary>
     Friend Function HasNewHotWaterModuleDisplay(ByVal row As IndoorUnit) As Boolean
-      Return row.IsHotWaterModule AndAlso row.DISPLAY IsNot Nothing AndAlso row.DISPLAY.AgeNumber = AgeNumber.TypeNew
+      Return row.IsHotWaterModule AndAlso row.Master IsNot Nothing AndAlso row.Master.AgeNumber = AgeNumber.TypeNew
     End Function
 
     ''' <summary>

@@ -116,7 +116,7 @@ Public Class UnitProperties
     ''' Maps nodeStatus to the three flags. Any value outside 0 to 4 gets the same flags as 0,
     ''' so an unknown status is treated as a node without children.
     ''' </summary>
-    Sub New(nodeLv As Integer, name As String, val As String, nodeStatus As Integer, Optional visible As Boolean = True)
+    Sub New(nodeLv As Integer, name As String, val As String, Optional nodeStatus As Integer = 0, Optional visible As Boolean = True)
 
         '状態を決定
         Select Case nodeStatus

@@ -25,9 +25,9 @@ Partial Public Class UnitPropertiesCreator
                 Return result
             End If
 
-            ' Matches on the system model name from the detail data. The first matching fixed row
+            ' Matches on the key of the detail data. The first matching fixed row
             ' wins if the table holds duplicates.
-            Dim LCProp = FixedDatas.LCunit_Properties.Where(Function(fixedP) fixedP.SystemUnitType = detailData("system_model_name")).FirstOrDefault()
+            Dim LCProp = FixedDatas.LCunit_Properties.Where(Function(fixedP) fixedP.LcDetailKey = detailData.Key).FirstOrDefault()
             ' make sure the model name can be found.
             If LCProp Is Nothing Then
                 Return result

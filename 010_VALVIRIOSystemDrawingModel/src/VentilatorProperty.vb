@@ -1840,7 +1840,7 @@ Public Class VentilatorProperty
         'メンバー表示
         'タイプと型式が選ばれている事
         If isGroupCheck(False) Then
-            Dim tempUnit As New Ventilator(Nothing)
+            Dim tempUnit As New Ventilator(Nothing, 0)
 
             If _headerRadio.Checked Then
                 tempUnit.GroupControl = GlobalModule.GroupControlStats.Header
