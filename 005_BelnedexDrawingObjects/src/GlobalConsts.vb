@@ -195,6 +195,7 @@ Public Enum SdoPaperKeys As Integer
     A2 = 66
     A3 = 8
     A4 = 9
+    B2 = -2
 End Enum
 
 

@@ -28,6 +28,10 @@ Public Class SdoFunctionPoint
     ''' sets it to True, and the XML and byte loaders read it from the data.
     ''' </summary>
     Public IsVisible As Boolean = False
+    ''' <summary>Set by the user of the point: whether a line is joined here. Not saved.</summary>
+    Public IsLinked As Boolean = False
+    ''' <summary>Set by the user of the point: the line joined here, or Nothing. Not saved.</summary>
+    Public WireShape As SdoPolylineShape = Nothing
     '---------------------------------------------------------------------------
     Public Sub New(pointType As SdoFunctionPointTypes, location As SdoPoint)
         Me.New(pointType, location, 0, False, False, "", Nothing)

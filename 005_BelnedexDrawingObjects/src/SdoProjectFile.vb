@@ -604,6 +604,7 @@ Public Class SdoPaperCollection
 		Add(SdoPaperKeys.A2, "A2", SdoPaperOrientations.Landscape, New Size(420, 594))
 		Add(SdoPaperKeys.A3, "A3", SdoPaperOrientations.Landscape, New Size(297, 420))
 		Add(SdoPaperKeys.A4, "A4", SdoPaperOrientations.Landscape, New Size(210, 297))
+		Add(SdoPaperKeys.B2, "B2", SdoPaperOrientations.Landscape, New Size(500, 707))
 		' Original has a 0×0 size, so GetSize returns 0×0 for either orientation until a size is
 		' set.
 		Add(SdoPaperKeys.Original, "カスタム", SdoPaperOrientations.Landscape, New Size(0, 0))

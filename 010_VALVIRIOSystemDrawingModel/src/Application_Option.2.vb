@@ -124,7 +124,7 @@ Partial Public Class Application_Option
     ''' </summary>
     Private Sub _remoconUpdateButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles _remoconUpdateButton.Click
 
-        If _model Is Nothing Then
+        If CurrentDocument Is Nothing Then
             Exit Sub
         End If
 
@@ -143,7 +143,7 @@ Partial Public Class Application_Option
         ' This pre-check means the confirmation is asked only when some ordinary tubing system has
         ' at least one indoor unit. The excluded names are matched by exact text and must stay the
         ' same as in the loop below.
-        For Each ts As TubingSystem In _model.TubingSystems
+        For Each ts As TubingSystem In CurrentDocument.TubingSystems
             Select Case ts.Text
                 Case "Central Controls"
                 Case "Ventilators"
@@ -166,7 +166,7 @@ Partial Public Class Application_Option
         End If
 
         '中央コントローラ以外に配置されたすべてのルームをチェック
-        For Each ts As TubingSystem In _model.TubingSystems
+        For Each ts As TubingSystem In CurrentDocument.TubingSystems
             ' Same exclusion list as the pre-check above; change both together.
             Select Case ts.Text
                 Case "Central Controls"
@@ -402,10 +402,10 @@ Partial Public Class Application_Option
             .LimitDensityR32 = densityR32
             ' An open project takes the new limits and their unit right away, not only new
             ' projects.
-            If _model IsNot Nothing AndAlso _model.Properties IsNot Nothing Then
-                _model.Properties.LimitDensity = .LimitDensity
-                _model.Properties.LimitDensityR32 = .LimitDensityR32
-                _model.UnitSetting.LimitDensityUnit = _sourceAppConfig.UnitSetting.LimitDensityUnit
+            If CurrentDocument IsNot Nothing AndAlso CurrentDocument.Properties IsNot Nothing Then
+                CurrentDocument.Properties.LimitDensity = .LimitDensity
+                CurrentDocument.Properties.LimitDensityR32 = .LimitDensityR32
+                CurrentDocument.UnitSetting.LimitDensityUnit = _sourceAppConfig.UnitSetting.LimitDensityUnit
             End If
 
             .AutoNamingIU = _autoNameIUCreatCheckBox.Checked

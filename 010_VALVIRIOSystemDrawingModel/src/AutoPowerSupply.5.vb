@@ -454,4 +454,15 @@ Partial Public Class AutoPowerSupply
 
   End Function
 
+  ''' <summary>Names of the special systems compared with SystemName as text.</summary>
+  Private Enum TubingSystemName
+    Ventilators
+    ERV
+  End Enum
+
+  ''' <summary>描画レベル: 1 is the system diagram (系統図).</summary>
+  Private Enum DrawModes
+    Report = 1
+  End Enum
+
 End Class

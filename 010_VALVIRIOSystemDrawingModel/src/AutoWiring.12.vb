@@ -211,7 +211,7 @@ Partial Public Class AutoWiring
 
         ' The label is built as number:group, for example "3:G1". A system name is put in
         ' front, giving "S:3:G1".
-        Dim driveCode As String = String.Format("{0}:{1}", groupNameList.Item(GroupName), GroupName)
+        Dim driveCode As String = String.Format("{0}:{1}", groupNameList(GroupName), GroupName)
         If Not String.IsNullOrEmpty(systemName) Then
             driveCode = systemName & ":" & driveCode
         End If

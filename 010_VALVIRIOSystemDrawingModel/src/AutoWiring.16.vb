@@ -363,7 +363,7 @@ Partial Public Class AutoWiring
                 If isVerticalBendPos Then
                     bendType = LineMarkType.Vertical
                 End If
-                createLineMark(bendPos, lineMarks, bendType)
+                createLineMark(bendPos.Value, lineMarks, bendType)
             End If
             ' process2 takes the previous side whenever the next unit crosses from one side of the
             ' last unit's Y level to the other.
@@ -512,7 +512,7 @@ Partial Public Class AutoWiring
                 If isVerticalBendPos Then
                     bendType = LineMarkType.Vertical
                 End If
-                createLineMark(bendPos, lineMarks, bendType)
+                createLineMark(bendPos.Value, lineMarks, bendType)
             End If
 
             If IsVRF Then
@@ -624,7 +624,7 @@ Partial Public Class AutoWiring
                 If isRiserOneSideBendVertical Then
                     bendType = LineMarkType.Vertical
                 End If
-                createLineMark(riserOneSideBend, lineMarks, bendType)
+                createLineMark(riserOneSideBend.Value, lineMarks, bendType)
             End If
             riserOneSideLinePos.Add(riserOneSideLine)
 

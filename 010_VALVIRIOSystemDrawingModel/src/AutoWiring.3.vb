@@ -151,7 +151,7 @@ Partial Public Class AutoWiring
             Throw ex
         End Try
     End Sub
-    Public Shared Sub DrawPowerSupply(ts As TubingSystem, isDrawOption As Boolean, Optional floorkey As Integer = -1, Optional isReport As Boolean = True, Optional instDiagShapes As List(Of SdoShape) = Nothing)
+    Public Shared Sub DrawPowerSupply(ts As TubingSystem, Optional isDrawOption As Boolean = False, Optional floorkey As Integer = -1, Optional isReport As Boolean = True, Optional instDiagShapes As List(Of SdoShape) = Nothing)
         Dim ap As New AutoPowerSupply(ts, False)
         Try
             ap.lineWidth = 1

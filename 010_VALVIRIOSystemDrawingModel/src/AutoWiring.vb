@@ -6,6 +6,7 @@ Partial Public Class AutoWiring
 
     Protected Const MAX_DEEP_COUNT As Integer = 10
     Protected Const PowerSupplyY As Integer = 10
+    Protected Const GRID_SIZE As Integer = 200
 
 
     ''' <summary>

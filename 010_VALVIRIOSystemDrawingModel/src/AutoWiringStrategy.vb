@@ -62,7 +62,7 @@ Partial Public Class AutoWiring
             For i = outdoorIn To outdoorIn
 
                 Dim risers = _ts.Risers.Where(
-                    Function(row) row.FloorKey = ret(i).FloorKey)
+                    Function(row) row.FloorKey = ret(i)._floorKey)
 
                 ' Where never returns Nothing; an empty result means the floor has no riser,
                 ' and the whole analysis then returns Nothing.
@@ -129,7 +129,7 @@ Partial Public Class AutoWiring
             For i = outdoorIn + 1 To _ts.Floors.Count - 1
 
                 Dim risers = _ts.Risers.Where(
-                    Function(row) row.FloorKey = ret(i).FloorKey)
+                    Function(row) row.FloorKey = ret(i)._floorKey)
 
                 If (risers Is Nothing OrElse risers.Count <= 0) Then
                     Return Nothing
@@ -193,7 +193,7 @@ Partial Public Class AutoWiring
             For i = outdoorIn - 1 To 0 Step -1
 
                 Dim risers = _ts.Risers.Where(
-                    Function(row) row.FloorKey = ret(i).FloorKey)
+                    Function(row) row.FloorKey = ret(i)._floorKey)
 
                 If (risers Is Nothing OrElse risers.Count <= 0) Then
                     Return Nothing
@@ -248,7 +248,7 @@ Partial Public Class AutoWiring
             For i = 0 To 0
 
                 Dim risers = _ts.Risers.Where(
-                    Function(row) row.FloorKey = ret(i).FloorKey)
+                    Function(row) row.FloorKey = ret(i)._floorKey)
 
                 If (risers Is Nothing OrElse risers.Count <= 0) Then
                     Return Nothing
@@ -266,7 +266,7 @@ Partial Public Class AutoWiring
             For i = 1 To _ts.Floors.Count - 1
 
                 Dim risers = _ts.Risers.Where(
-                    Function(row) row.FloorKey = ret(i).FloorKey)
+                    Function(row) row.FloorKey = ret(i)._floorKey)
 
                 If (risers Is Nothing OrElse risers.Count <= 0) Then
                     Return Nothing

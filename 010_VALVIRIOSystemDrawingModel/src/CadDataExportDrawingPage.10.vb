@@ -59,7 +59,7 @@ Partial Public Class CadDataExportDrawingPage
 
     Private Function AddBranch(ByVal page As SdoPage, ByVal br As Branch) As SdoShape
         Dim branchShape As SdoShape = Nothing
-        Dim master As Branch.IMaster = br.Master
+        Dim master As FixedBranch = br.Master
         ' The branch is drawn 10 units smaller than its source on each axis, e.g. 40x30 becomes
         ' 30x20.
         Dim size As SdoSize = New SdoSize(br.Shape.RectRegion.Width - 10, br.Shape.RectRegion.Height - 10)

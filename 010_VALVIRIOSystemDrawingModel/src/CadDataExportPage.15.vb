@@ -221,7 +221,7 @@ Partial Public Class CadDataExportPage
             Return
         End If
 
-        Dim cycle As Cycles = sys.Document.Properties.Cycle
+        Dim cycle As CycleKeys = sys.Document.Properties.Cycle
 
         Dim pagesLC As New Dictionary(Of SdoPage, List(Of SdoShape))
         For Each lcPage As SdoPage In firstPullBoxes.Keys

@@ -243,7 +243,7 @@ Partial Public Class CadDataExportPage
                     Next
                 Else
                     'Single
-                    Dim iuList As List(Of IndoorUnit) = sys.Connection.GetBottomConnectedIndoorUnits(CType(fs, IBranch), Nothing)
+                    Dim iuList As List(Of IndoorUnit) = sys.Connection.GetBottomConnectedIndoorUnits(fs, Nothing)
                     If iuList.Count > 1 Then
                         Dim targetIuObj As IndoorUnit = Nothing
 
@@ -640,9 +640,9 @@ Partial Public Class CadDataExportPage
                                     FSSVStringName = String.Format("{0}-1", tCnt + 1)
                                 End If
 
-                                VlabelA = AddText(sdopg, FSSVStringName,
+                                VlabelA = DirectCast(AddText(sdopg, FSSVStringName,
                                                   fsLayerName, New SdoPoint(pointList(pointList.Count - 1).X + 5, pointList(pointList.Count - 1).Y),
-                                                  SdoShapePinTypes.LeftMiddle, 1)
+                                                  SdoShapePinTypes.LeftMiddle, 1), SdoTextShape)
                                 VlabelA.Pin = New SdoPoint(VlabelA.Pin.X + VlabelA.Width / 2, VlabelA.Pin.Y)
                                 InitializeShape(VlabelA, fsLayerName)
 
@@ -667,7 +667,7 @@ Partial Public Class CadDataExportPage
                                     FSSVStringName = String.Format("{0}-2", tCnt + 1)
                                 End If
 
-                                VlabelA = AddText(sdopg, FSSVStringName, fsLayerName, New SdoPoint(pointList(pointList.Count - 1).X + 5, pointList(pointList.Count - 1).Y), SdoShapePinTypes.LeftMiddle, 1)
+                                VlabelA = DirectCast(AddText(sdopg, FSSVStringName, fsLayerName, New SdoPoint(pointList(pointList.Count - 1).X + 5, pointList(pointList.Count - 1).Y), SdoShapePinTypes.LeftMiddle, 1), SdoTextShape)
                                 VlabelA.Pin = New SdoPoint(VlabelA.Pin.X + VlabelA.Width / 2, VlabelA.Pin.Y)
                                 InitializeShape(VlabelA, fsLayerName)
 
@@ -697,7 +697,7 @@ Partial Public Class CadDataExportPage
                             Else
                                 FSSVStringName = String.Format("{0}-1", tCnt + 1)
                             End If
-                            VlabelA = AddText(sdopg, FSSVStringName, fsLayerName, New SdoPoint(pointList(pointList.Count - 1).X + 10, pointList(pointList.Count - 1).Y + 10), SdoShapePinTypes.LeftMiddle, 1)
+                            VlabelA = DirectCast(AddText(sdopg, FSSVStringName, fsLayerName, New SdoPoint(pointList(pointList.Count - 1).X + 10, pointList(pointList.Count - 1).Y + 10), SdoShapePinTypes.LeftMiddle, 1), SdoTextShape)
                             InitializeShape(VlabelA, fsLayerName)
 
                             'フロースライダーに出ている配線ライン
@@ -724,7 +724,7 @@ Partial Public Class CadDataExportPage
                             Else
                                 FSSVStringName = String.Format("{0}-2", tCnt + 1)
                             End If
-                            VlabelA = AddText(sdopg, FSSVStringName, fsLayerName, New SdoPoint(pointList(pointList.Count - 1).X + 10, pointList(pointList.Count - 1).Y + 10), SdoShapePinTypes.LeftMiddle, 1)
+                            VlabelA = DirectCast(AddText(sdopg, FSSVStringName, fsLayerName, New SdoPoint(pointList(pointList.Count - 1).X + 10, pointList(pointList.Count - 1).Y + 10), SdoShapePinTypes.LeftMiddle, 1), SdoTextShape)
                             InitializeShape(VlabelA, fsLayerName)
 
                             ' tCnt counts three-wire selectors across all pages. Two-wire
@@ -771,7 +771,7 @@ Partial Public Class CadDataExportPage
 
                                 AddMarkForPowerSupplyWiring(Vline, WireTypeKeys.二本, fsLayerName)
 
-                                VlabelA = AddText(fsyshape.OwnerCollection.Page, ABStr, fsLayerName, New SdoPoint(pointList(pointList.Count - 1).X - 10, pointList(pointList.Count - 1).Y + 15), SdoShapePinTypes.LeftMiddle, 1)
+                                VlabelA = DirectCast(AddText(fsyshape.OwnerCollection.Page, ABStr, fsLayerName, New SdoPoint(pointList(pointList.Count - 1).X - 10, pointList(pointList.Count - 1).Y + 15), SdoShapePinTypes.LeftMiddle, 1), SdoTextShape)
 
                                 InitializeShape(VlabelA, fsLayerName)
 
@@ -780,7 +780,7 @@ Partial Public Class CadDataExportPage
                                 Else
                                     FSSVStringName = String.Format("{0}", saCnt + 1)
                                 End If
-                                VlabelA = AddText(sdopg, FSSVStringName, fsLayerName, New SdoPoint(pointList(pointList.Count - 1).X + 5, pointList(pointList.Count - 1).Y), SdoShapePinTypes.LeftMiddle, 1)
+                                VlabelA = DirectCast(AddText(sdopg, FSSVStringName, fsLayerName, New SdoPoint(pointList(pointList.Count - 1).X + 5, pointList(pointList.Count - 1).Y), SdoShapePinTypes.LeftMiddle, 1), SdoTextShape)
                                 VlabelA.Pin = New SdoPoint(VlabelA.Pin.X + VlabelA.Width / 2, VlabelA.Pin.Y)
                                 InitializeShape(VlabelA, fsLayerName)
 
@@ -807,7 +807,7 @@ Partial Public Class CadDataExportPage
                             Dim sump As SdoPoint = New SdoPoint((pointList(pointList.Count - 1).X + pointList(pointList.Count - 2).X) / 2, (pointList(pointList.Count - 1).Y + pointList(pointList.Count - 2).Y) / 2)
                             AddMarkForPowerSupplyWiring(sdopg, sump, WireTypeKeys.二本, fsLayerName, True, 1)
 
-                            VlabelA = AddText(sdopg, ABStr, fsLayerName, New SdoPoint(pointList(pointList.Count - 1).X - 20, pointList(pointList.Count - 1).Y - 5), SdoShapePinTypes.LeftMiddle, 1)
+                            VlabelA = DirectCast(AddText(sdopg, ABStr, fsLayerName, New SdoPoint(pointList(pointList.Count - 1).X - 20, pointList(pointList.Count - 1).Y - 5), SdoShapePinTypes.LeftMiddle, 1), SdoTextShape)
                             InitializeShape(VlabelA, fsLayerName)
 
                             If fs.Name.Length > 0 Then
@@ -815,7 +815,7 @@ Partial Public Class CadDataExportPage
                             Else
                                 FSSVStringName = String.Format("{0}", saCnt + 1)
                             End If
-                            VlabelA = AddText(sdopg, FSSVStringName, fsLayerName, New SdoPoint(pointList(pointList.Count - 1).X, pointList(pointList.Count - 1).Y + 10), SdoShapePinTypes.LeftMiddle, 1)
+                            VlabelA = DirectCast(AddText(sdopg, FSSVStringName, fsLayerName, New SdoPoint(pointList(pointList.Count - 1).X, pointList(pointList.Count - 1).Y + 10), SdoShapePinTypes.LeftMiddle, 1), SdoTextShape)
                             InitializeShape(VlabelA, fsLayerName)
 
                             saCnt += 1
@@ -872,9 +872,9 @@ Partial Public Class CadDataExportPage
                                     FSSVStringName = String.Format("{0}-{1}", fs.IndexOf + 1, fsIndex + 1)
                                 End If
 
-                                VlabelA = AddText(fsyshape.OwnerCollection.Page, FSSVStringName,
+                                VlabelA = DirectCast(AddText(fsyshape.OwnerCollection.Page, FSSVStringName,
                                                   fsLayerName, New SdoPoint(pointList(pointList.Count - 1).X + 5, pointList(pointList.Count - 1).Y),
-                                                  SdoShapePinTypes.LeftMiddle, 1)
+                                                  SdoShapePinTypes.LeftMiddle, 1), SdoTextShape)
                                 VlabelA.Pin = New SdoPoint(VlabelA.Pin.X + VlabelA.Width / 2, VlabelA.Pin.Y)
 
                                 InitializeShape(VlabelA, fsLayerName)
@@ -901,9 +901,9 @@ Partial Public Class CadDataExportPage
 
                             AddMarkForPowerSupplyWiring(sdopg, sump, WireTypeKeys.二本, fsLayerName, True, 1)
 
-                            VlabelA = AddText(sdopg, ABStr, fsLayerName, New SdoPoint(pointList(pointList.Count - 1).X - 15, pointList(pointList.Count - 1).Y - 5), SdoShapePinTypes.LeftMiddle, 1)
+                            VlabelA = DirectCast(AddText(sdopg, ABStr, fsLayerName, New SdoPoint(pointList(pointList.Count - 1).X - 15, pointList(pointList.Count - 1).Y - 5), SdoShapePinTypes.LeftMiddle, 1), SdoTextShape)
                             InitializeShape(VlabelA, fsLayerName)
-                            VlabelA = AddText(sdopg, FSSVStringName, fsLayerName, New SdoPoint(pointList(pointList.Count - 1).X - 5, pointList(pointList.Count - 1).Y + 10), SdoShapePinTypes.LeftMiddle, 1)
+                            VlabelA = DirectCast(AddText(sdopg, FSSVStringName, fsLayerName, New SdoPoint(pointList(pointList.Count - 1).X - 5, pointList(pointList.Count - 1).Y + 10), SdoShapePinTypes.LeftMiddle, 1), SdoTextShape)
                             InitializeShape(VlabelA, fsLayerName)
 
                             Exit For
@@ -946,11 +946,11 @@ Partial Public Class CadDataExportPage
 
                                 AddMarkForPowerSupplyWiring(Vline, WireTypeKeys.二本, svLayerName)
 
-                                VlabelA = AddText(svshape.OwnerCollection.Page, ABStr, svLayerName, New SdoPoint(pointList(pointList.Count - 1).X - 10, pointList(pointList.Count - 1).Y + 15), SdoShapePinTypes.LeftMiddle, 1)
+                                VlabelA = DirectCast(AddText(svshape.OwnerCollection.Page, ABStr, svLayerName, New SdoPoint(pointList(pointList.Count - 1).X - 10, pointList(pointList.Count - 1).Y + 15), SdoShapePinTypes.LeftMiddle, 1), SdoTextShape)
                                 InitializeShape(VlabelA, svLayerName)
 
                                 SVStringName = String.Format("{0}", svCnt + 1)
-                                VlabelA = AddText(sdopg, SVStringName, svLayerName, New SdoPoint(pointList(pointList.Count - 1).X + 5, pointList(pointList.Count - 1).Y), SdoShapePinTypes.LeftMiddle, 1)
+                                VlabelA = DirectCast(AddText(sdopg, SVStringName, svLayerName, New SdoPoint(pointList(pointList.Count - 1).X + 5, pointList(pointList.Count - 1).Y), SdoShapePinTypes.LeftMiddle, 1), SdoTextShape)
                                 VlabelA.Pin = New SdoPoint(VlabelA.Pin.X + VlabelA.Width / 2, VlabelA.Pin.Y)
                                 InitializeShape(VlabelA, svLayerName)
 
@@ -974,11 +974,11 @@ Partial Public Class CadDataExportPage
                             Dim sump As SdoPoint = New SdoPoint((pointList(pointList.Count - 1).X + pointList(pointList.Count - 2).X) / 2, (pointList(pointList.Count - 1).Y + pointList(pointList.Count - 2).Y) / 2)
                             AddMarkForPowerSupplyWiring(sdopg, sump, WireTypeKeys.二本, svLayerName, True, 1)
 
-                            VlabelA = AddText(sdopg, ABStr, svLayerName, New SdoPoint(pointList(pointList.Count - 1).X - 20, pointList(pointList.Count - 1).Y - 5), SdoShapePinTypes.LeftMiddle, 1)
+                            VlabelA = DirectCast(AddText(sdopg, ABStr, svLayerName, New SdoPoint(pointList(pointList.Count - 1).X - 20, pointList(pointList.Count - 1).Y - 5), SdoShapePinTypes.LeftMiddle, 1), SdoTextShape)
                             InitializeShape(VlabelA, svLayerName)
 
                             SVStringName = String.Format("{0}", svCnt + 1)
-                            VlabelA = AddText(sdopg, SVStringName, svLayerName, New SdoPoint(pointList(pointList.Count - 1).X, pointList(pointList.Count - 1).Y + 10), SdoShapePinTypes.LeftMiddle, 1)
+                            VlabelA = DirectCast(AddText(sdopg, SVStringName, svLayerName, New SdoPoint(pointList(pointList.Count - 1).X, pointList(pointList.Count - 1).Y + 10), SdoShapePinTypes.LeftMiddle, 1), SdoTextShape)
                             InitializeShape(VlabelA, svLayerName)
 
                             svCnt += 1

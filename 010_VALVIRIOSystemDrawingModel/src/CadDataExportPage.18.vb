@@ -356,8 +356,8 @@ Partial Public Class CadDataExportPage
 
 						Dim ret_text As List(Of String) = New List(Of String)
 						Dim ovs As TubingSystems = sys.OwnerCollection
-						Dim oUnits As TubingSystemUnits = ovs.ItemOfText("Ventilators")
-						Dim oERV As TubingSystemUnits = ovs.ItemOfText("ERV")
+						Dim oUnits As TubingSystem = ovs.ItemOfText("Ventilators")
+						Dim oERV As TubingSystem = ovs.ItemOfText("ERV")
 
 						Dim typ As CentralControl.CADTCCLinkType
 
@@ -365,7 +365,7 @@ Partial Public Class CadDataExportPage
 						' are listed. The system's own key is skipped.
 						For Each ls As KeyValuePair(Of Integer, CentralControl.CADTCCLinkType) In kv_ls
 							typ = ls.Value
-							If typ = CentralControl.CADTCCLinkType.通信 Then
+							If typ = CentralControl.CADTCCLinkType.TubingSystem Then
 								If ovs.Contains(ls.Key) Then
 									If sys.Key <> ls.Key Then
 										ret_text.Add(ovs(ls.Key).Text)

@@ -348,7 +348,7 @@ Partial Public Class CadDataExportPage
                                         Exit For
                                     Else
                                         For Each node In GetNonTubeInItemList(b.BranchItems(bc))
-                                            Dim list(60) As CadNode
+                                            Dim list(60) As CadUnitLinkTree.CadNode
 
                                             Array.Copy(b.BranchItems, bc, list, brankNum, b.BranchItems.Length - bc)
                                             b.BranchItems = list

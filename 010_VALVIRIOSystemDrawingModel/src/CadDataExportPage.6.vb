@@ -101,7 +101,7 @@ Partial Public Class CadDataExportPage
         ' sl.Master is read here without a Nothing check, so it must be set. For FS3 the layer
         ' switch below carries into the next block, so the FS3 signal wire and its three-wire mark
         ' also land on LAYER006.
-        If sl.Master.SeriesKey = CommonUtility.eSeriesKey.FS3 AndAlso ViewWiring Then
+        If sl.Master.SeriesKey = FsSeriesKey.Series3 AndAlso ViewWiring Then
             '単独fs3機種のときは、電源AB線レイヤーはLAYER006ののレイヤーに描く。
             lineLayerName = SingleFS3WireLayerName
             Dim vWirePolyline = page.Shapes.AddPolyline()
@@ -132,8 +132,8 @@ Partial Public Class CadDataExportPage
             ' FS1, FS4 and FS5 drop from 3 inside the left edge straight to the indoor unit and
             ' end at its pin X + 26. Every other series runs from the right edge to pin X - 15,
             ' then down to the unit's Y2.
-            If sl.Master.SeriesKey = CommonUtility.eSeriesKey.FS4 OrElse sl.Master.SeriesKey = CommonUtility.eSeriesKey.FS1 _
-                OrElse sl.Master.SeriesKey = CommonUtility.eSeriesKey.FS5 Then
+            If sl.Master.SeriesKey = FsSeriesKey.Series4 OrElse sl.Master.SeriesKey = FsSeriesKey.Series1 _
+                OrElse sl.Master.SeriesKey = FsSeriesKey.Series5 Then
                 'FS１，FS４，FS5ABの系は黄銅色レイヤ
                 '電源AB線はFS位置から直接室内機位置に接続する。
                 listWirePt.Add(New SdoPoint(shape.WorkDatas.GetRectRegion.X1 + 3,
@@ -163,11 +163,11 @@ Partial Public Class CadDataExportPage
 
             ' Only FS3 and FS1, FS4 and FS5 get a mark. Any other series gets the line with no
             ' mark and no AB label.
-            If sl.Master.SeriesKey = CommonUtility.eSeriesKey.FS3 Then
+            If sl.Master.SeriesKey = FsSeriesKey.Series3 Then
                 Const wirekey As WireTypeKeys = WireTypeKeys.三本
                 AddMarkForPowerSupplyWiring(page, New SdoPoint(vWirePolyline.WorkDatas.GetRectRegion.Center.X, shape.WorkDatas.GetRectRegion.Center.Y - 10), wirekey, lineLayerName, False)
-            ElseIf sl.Master.SeriesKey = CommonUtility.eSeriesKey.FS4 OrElse sl.Master.SeriesKey = CommonUtility.eSeriesKey.FS1 _
-                OrElse sl.Master.SeriesKey = CommonUtility.eSeriesKey.FS5 Then
+            ElseIf sl.Master.SeriesKey = FsSeriesKey.Series4 OrElse sl.Master.SeriesKey = FsSeriesKey.Series1 _
+                OrElse sl.Master.SeriesKey = FsSeriesKey.Series5 Then
                 'FS１，FS４，FS5ABの系は黄銅色レイヤ
                 'マーク位置計算
                 Dim wsize As New SdoSize(5, 10)   'マーカーのデフォルトサイズ

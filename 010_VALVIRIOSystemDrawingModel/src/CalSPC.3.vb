@@ -850,7 +850,7 @@ Partial Public Class CalSPC
         Dim rate = 0D
 
         ' A uniform tariff uses Rate.High for every hour. An unmatched type gives a rate of 0.
-        If _selectRateType = ElectricityExpense.RateChargeType.Uniform Then
+        If _selectRateType = ElectricityExpense.RateChargeType.UniformRate Then
             rate = _electricityExpense.Rate.High
         Else
             Select Case typesToApply
@@ -940,7 +940,7 @@ Partial Public Class CalSPC
 
         ' A uniform tariff takes the block's Uniform rate whatever the hour type; an unmatched
         ' type gives 0.
-        If _selectRateType = ElectricityExpense.RateChargeType.Uniform Then
+        If _selectRateType = ElectricityExpense.RateChargeType.UniformRate Then
             rate = blockCharge.Uniform
         Else
             Select Case typesToApply

@@ -116,7 +116,7 @@ Partial Public Class CalculationActualCapacity
                 T_pipeLength += T_pipeLengthOuter
                 T_pipeLength += _ts.Connection.GetTopConnectedTubeLength(iu, _ts.MainTube, True, Nothing)
 
-                Dim masterDevision As DivisionValue = iu.MasterDivision
+                Dim masterDevision As FixedIndoorUnitDivision = iu.MasterDivision
                 '結果格納クラスの初期化
                 Dim addcalcIUResult As Decimal = 1
                 ' Every factor starts at 1, meaning no correction.

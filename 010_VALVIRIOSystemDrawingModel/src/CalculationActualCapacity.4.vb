@@ -89,7 +89,7 @@ Partial Public Class CalculationActualCapacity
 
 		For Each iu As IndoorUnit In Me.TubingSystem.IndoorUnits
 			'2014/10/23 #4333 冷房工程と暖房工程で顕熱補正を送信してしまう対応
-			Dim scd_division As DivisionsEnum = iu.MasterDivision
+			Dim scd_division As FixedIndoorUnitDivision = iu.MasterDivision
 			Dim h_ic_l As Decimal = 0D
 			Dim t As Tube = iu.GetConnectTube()
 

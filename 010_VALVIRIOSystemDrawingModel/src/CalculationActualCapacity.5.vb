@@ -153,7 +153,7 @@ Partial Public Class CalculationActualCapacity
         '*** O/D Heating Bakup Settings ***'
 
         Dim iu1 As IndoorUnit = Me.TubingSystem.IndoorUnits.First
-        Dim dsgn As IndoorUnitDesignCondition = iu1.MasterDivision
+        Dim dsgn As FixedIndoorUnitDivision = iu1.MasterDivision
 
         '********************************************************************************************************'
         '****                                  Calculate Indoor Units                                        ****'

@@ -88,7 +88,7 @@ Partial Public Class CalculationActualCapacity
         Dim isKitChangeWithWaterRelease As Boolean = False
 
         For Each iu As IndoorUnit In tubingSystem.IndoorUnits
-            Dim masterDivision As FixedDivision = iu.MasterDivision
+            Dim masterDivision As FixedIndoorUnitDivision = iu.MasterDivision
             ' Every factor starts at 1, the neutral multiplier, and is reset for each unit so one
             ' unit's values never carry into the next.
             Dim factorW As Decimal = 1

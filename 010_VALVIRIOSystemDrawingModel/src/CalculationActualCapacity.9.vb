@@ -32,7 +32,7 @@ Partial Public Class CalculationActualCapacity
 
         For Each iu In TubingSystem.IndoorUnits
 
-            Dim divI As ConnectionKeys = iu.MasterDivision
+            Dim divI As FixedIndoorUnitDivision = iu.MasterDivision
 
             Dim fact1 As Decimal = 1
             Dim fact2 As Decimal = 1

@@ -58,6 +58,22 @@ Partial Public Class CentralControl
     End Sub
 
     ''' <summary>
+    ''' Copies the centralization address of the unit (indoor unit, ventilator or ERV kit) into
+    ''' every address row, in every table, that points at it. Like the other shared members it
+    ''' does nothing until GetInstance has run.
+    ''' </summary>
+    Public Shared Sub UpdateControllerAddress(ByVal unit As Object)
+        If _instance Is Nothing Then Exit Sub
+        Dim address As ControllerAddressItem = unit.Address
+        If address Is Nothing Then Exit Sub
+        For Each items As ControllerAddressItems In _instance._controllerAddress
+            For Each row As ControllerAddressItem In items.Where(Function(item) unit.Equals(item.LinkedObject))
+                row.CentralizationAddress = address.CentralizationAddress
+            Next
+        Next
+    End Sub
+
+    ''' <summary>
     ''' Returns None for a null thumbnail, for an unknown prefix, and when the ventilator or ERV
     ''' kit named by the key cannot be found.
     ''' </summary>
@@ -174,7 +190,7 @@ Partial Public Class CentralControl
                     Dim idu As IndoorUnit = CType(item.LinkedObject, IndoorUnit)
 
                     ' The type is stored as the enum's integer value. On load it is matched
-                    ' against these same ObjectTypes values, so renumbering the enum breaks
+                    ' against these same ObjectTypeKeys values, so renumbering the enum breaks
                     ' files already saved.
                     linkedObjectType = CInt(idu.ObjectType)
                     linkedObjectKey = idu.Key
@@ -277,7 +293,7 @@ Partial Public Class CentralControl
                         Dim linkedKey = XmlTools.GetValue(item, "LinkedObjectKey")
                         Dim linkedType = XmlTools.GetValue(item, "linkedObjectType")
                         Select Case linkedType
-                        Case CInt(ObjectTypes.IndoorUnit)
+                        Case CInt(ObjectTypeKeys.室内機)
                             If ts.IndoorUnits.Contains(CInt(linkedKey)) Then
                                 linkedObject = ts.IndoorUnits.Item(CInt(linkedKey))
                                 ' Line number and relay address start at 0 and are overwritten
@@ -285,17 +301,17 @@ Partial Public Class CentralControl
                                 ' replace whatever the add function copied from the group.
                                 addr = _instance.addControllerAddressItem(itemsCntrl, CType(linkedObject, IndoorUnit), ts, 0, 0)
                             End If
-                        Case CInt(ObjectTypes.LeakDetector)
+                        Case CInt(ObjectTypeKeys.LeakDetectorIF)
                             If ts.LeakDetectorIFs.Contains(CInt(linkedKey)) Then
                                 linkedObject = ts.LeakDetectorIFs.Item(CInt(linkedKey))
                                 addr = _instance.addControllerAddressItemLeakDetectorIF(itemsCntrl, CType(linkedObject, LeakDetectorIF), ts, 0, 0)
                             End If
-                        Case CInt(ObjectTypes.Ventilator)
+                        Case CInt(ObjectTypeKeys.全熱交換ユニット)
                             If ts.Ventilators.Contains(CInt(linkedKey)) Then
                                 linkedObject = ts.Ventilators.Item(CInt(linkedKey))
                                 addr = _instance.addControllerAddressItemVentilator(itemsCntrl, CType(linkedObject, Ventilator), ts, 0, 0)
                             End If
-                        Case CInt(ObjectTypes.ERVKit)
+                        Case CInt(ObjectTypeKeys.ERVKit)
                             If ts.ERVKits.Contains(CInt(linkedKey)) Then
                                 linkedObject = ts.ERVKits.Item(CInt(linkedKey))
                                 addr = _instance.addControllerAddressItemERVKit(itemsCntrl, CType(linkedObject, ERVKit), ts, 0, 0)

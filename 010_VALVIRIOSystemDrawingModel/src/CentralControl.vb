@@ -460,7 +460,7 @@ Partial Public Class CentralControl
 		If _instance._controllerImages Is Nothing Then Return res
 
 		' 参照テーブルだけでグループリストを取得するためにドキュメントコレクションを取得
-		Dim docCollection As DocumentCollection = _instance._thumbnailGroups.TubingSystem.OwnerCollection
+		Dim docCollection As TubingSystems = _instance._thumbnailGroups.TubingSystem.OwnerCollection
 
 		' Returns the first group that holds an item with this SystemKey, or Nothing when none
 		' does.

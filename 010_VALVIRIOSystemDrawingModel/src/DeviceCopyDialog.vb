@@ -9,6 +9,7 @@ Public Class DeviceCopyDialog
     Private _iuList As List(Of IndoorUnit)
     Private _iu As IndoorUnit = Nothing
     Private _ts As TubingSystem = Nothing
+    Private Document As Document = Nothing
 
 #End Region
 

@@ -211,7 +211,7 @@ Partial Public Class FileProperty
             'テーブルに格納するオブジェクトとその構成を決定
             Select Case (product)
                 Case ProductEnum.VRF
-                    SetCtrlText(_sys_TypeTitlePanel)
+                    initializeWindow(_sys_TypeTitlePanel)
                     _sys_Row2LeftBasePanel.Controls.Add(_sys_TypeTitlePanel)
                     _sys_Row2RightBasePanel.Controls.Add(_sys_TypePanel)
                     _sys_Row3RightBasePanel.Controls.Add(_sys_SysTypeChkPanel)
@@ -232,7 +232,7 @@ Partial Public Class FileProperty
                         _lcTypeGroupBox.Show()
                     End If
                 Case ProductEnum.SingleSplit
-                    SetCtrlText(_sys_TypeTitlePanel)
+                    initializeWindow(_sys_TypeTitlePanel)
                     _sys_RefCombBasePanel.Controls.Add(_sys_GasPanel)
                     _sys_GasPanel.Show()
                     _sys_Row2RightBasePanel.Controls.Add(_sys_ACPanel)
@@ -245,7 +245,7 @@ Partial Public Class FileProperty
                         _lcTypeGroupBox.Show()
                     End If
                 Case ProductEnum.MultiSplit
-                    SetCtrlText(_sys_TypeTitlePanel)
+                    initializeWindow(_sys_TypeTitlePanel)
                     _sys_RefCombBasePanel.Controls.Add(_sys_GasPanel)
                     _sys_GasPanel.Show()
                     _sys_Row2RightBasePanel.Controls.Add(_sys_ACPanel)

@@ -34,7 +34,7 @@ Partial Public Class FileProperty
         Dim changeUnitValueByTemp As Boolean = False
         ' Unit values are converted by temperature only when the temperature unit setting is
         ' Celsius.
-        If cls_UnitConversion.UnitSetting.UnitSettingDict(PhysicalUnitType.Temperature) = PhysicalUnit.Celsius Then
+        If CurrentDocument.UnitSetting.UnitSettingDict(PhysicalUnitType.Temperature) = PhysicalUnit.Celsius Then
             changeUnitValueByTemp = True
         End If
         ' The same min and max variables are passed to every SetLimitTemp and
@@ -59,14 +59,14 @@ Partial Public Class FileProperty
             End If
         Else
             designConditionsKey = DesignConditionTypes.OutDoorDBCooling
-            unitString = cls_UnitConversion.UnitSetting.GetUnitText(PhysicalUnitType.Temperature, False)
+            unitString = CurrentDocument.UnitSetting.GetUnitText(PhysicalUnitType.Temperature, False)
             SetLimitTemp(sysDiv, designConditionsKey, min, max, False, _hAmbient)
             TextTools.CheckDesignConditions(_outCoolDBNumeric, designConditionsKey, unitString, changeUnitValueByTemp, min, max, False, 0D)
         End If
         ' The two indoor cooling checks run whether or not high ambient is selected.
         designConditionsKey = DesignConditionTypes.IndoorWBCooling
         ' unitString is assigned again here so that the indoor checks have it in both branches.
-        unitString = cls_UnitConversion.UnitSetting.GetUnitText(PhysicalUnitType.Temperature, False)
+        unitString = CurrentDocument.UnitSetting.GetUnitText(PhysicalUnitType.Temperature, False)
         SetLimitTemp(sysDiv, designConditionsKey, min, max, False, _hAmbient)
         TextTools.CheckDesignConditions(_intCoolWBNumeric, designConditionsKey, unitString, changeUnitValueByTemp, min, max, False, 0D)
 

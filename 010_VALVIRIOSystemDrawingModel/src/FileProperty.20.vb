@@ -60,7 +60,7 @@ Partial Public Class FileProperty
 
 #Region "初期化処理"
     Private Sub InitializeDialog()
-        With AppConfig
+        With CurrentDocument.AppConfig
             _firstRegionTextBox.Text = .FirstRegiron.ToString
         End With
 
@@ -112,8 +112,8 @@ Partial Public Class FileProperty
 
         ' When the region has no entry, the flag keeps its field value, False, and the PMV kit
         ' combo is refreshed.
-        If FixedDatas.Region_ModelEnums.ContainsKey(Properties.SecondRegion) Then
-            _regionModel_PMVLess = FixedDatas.Region_ModelEnums(Properties.SecondRegion).PMVLess
+        If FixedDatas.Region_ModelEnums.ContainsKey(CurrentDocument.Properties.SecondRegion) Then
+            _regionModel_PMVLess = FixedDatas.Region_ModelEnums(CurrentDocument.Properties.SecondRegion).PMVLess
         End If
 
         Dim pmvCombo_Enabled As Boolean = False
@@ -153,7 +153,7 @@ Partial Public Class FileProperty
                 _systemDetailGroupBox.Text = getString("DO001O0031")
                 ' With more than one system, not counting fixed ones, project details are locked.
                 ' Otherwise the title box gets focus at the end.
-                If TubingSystems.WithoutFixedCount > 1 Then
+                If CurrentDocument.TubingSystems.WithoutFixedCount > 1 Then
                     _projectDetalGroupBox.Enabled = False
 
                 Else
@@ -228,7 +228,7 @@ Partial Public Class FileProperty
                 floorInitialize()
                 roomTabInitialize()
 
-                If TubingSystems.WithoutFixedCount = 1 Then
+                If CurrentDocument.TubingSystems.WithoutFixedCount = 1 Then
                     isAdjustDefSize = True
                 Else
                     _projectDetalGroupBox.Enabled = False
@@ -430,7 +430,7 @@ Partial Public Class FileProperty
 
             If _properties Is Nothing Then
 
-                With AppConfig
+                With CurrentDocument.AppConfig
 
                     _productComboBox.SelectedItem = .DefaultProDuct
 
@@ -796,8 +796,8 @@ Partial Public Class FileProperty
 
         If IsUsableCustom() Then
 
-            Dim secR = Properties.SecondRegion
-            Dim cycleKey = Properties.Cycle
+            Dim secR = CurrentDocument.Properties.SecondRegion
+            Dim cycleKey = CurrentDocument.Properties.Cycle
             Dim aNum As AgeNumber = AgeNumber.Mixed0and1
             SetProductCBXList_LCRAC(secR, cycleKey, aNum)
 

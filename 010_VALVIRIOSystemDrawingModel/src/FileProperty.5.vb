@@ -212,7 +212,7 @@ Partial Public Class FileProperty
                             _activeSystem.CanvasBlockCount_X += 1
                             _activeSystem.SdoPage.Shapes.MoveOffset(200, 0)
                             For Each com As Comment In _activeSystem.Comments
-                                If com.InitialPoint <> Nothing Then com.InitialPoint = New SdoPoint(com.InitialPoint.X + 200, com.InitialPoint.Y)
+                                If Not com.InitialPoint.Identical(New SdoPoint) Then com.InitialPoint = New SdoPoint(com.InitialPoint.X + 200, com.InitialPoint.Y)
                             Next
                             _activeSystem.RefreshDrawArea()
                             _activeSystem.SdoPage.Shapes.RefreshAll()

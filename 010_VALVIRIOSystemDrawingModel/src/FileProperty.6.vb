@@ -349,7 +349,7 @@ Partial Public Class FileProperty
                     ' Asks for confirmation only when the floor structure has data and the floor
                     ' is the one the first outdoor unit sits on. Answering No leaves both the
                     ' model and the grid unchanged.
-                    If Me._activeSystem.Floors.Any AndAlso Me._activeSystem.FloorStructure <> Floors.FloorStructure.NoData AndAlso Me._activeSystem.OutdoorUnits.Any AndAlso Me._activeSystem.OutdoorUnits.First().FloorKey = floor.Key Then
+                    If Me._activeSystem.Floors.Any AndAlso Me._activeSystem.FloorStructure <> GlobalModule.FloorStructureKey.None AndAlso Me._activeSystem.OutdoorUnits.Any AndAlso Me._activeSystem.OutdoorUnits.First().FloorKey = floor.Key Then
                         If (MessageBox.Show(String.Format(getString("D0005M0003"), Me._floorsGrid.GetData(Me._floorsGrid.Row, 1)), Application.ProductName, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.No) Then
                             Exit Sub
                         End If

@@ -21,8 +21,8 @@ Partial Public Class FileProperty
             If _secondRegions.ContainsKey(CStr(_regionComboBox.SelectedItem)) Then
                 ret = _secondRegions(CStr(_regionComboBox.SelectedItem))
             End If
-        ElseIf Not (File Is Nothing) AndAlso Not (File.Properties Is Nothing) AndAlso _secondRegions.ContainsValue(File.Properties.SecondRegion) Then
-            ret = File.Properties.SecondRegion
+        ElseIf Not (CurrentDocument Is Nothing) AndAlso Not (CurrentDocument.Properties Is Nothing) AndAlso _secondRegions.ContainsValue(CurrentDocument.Properties.SecondRegion) Then
+            ret = CurrentDocument.Properties.SecondRegion
         End If
 
         Return ret
@@ -42,7 +42,7 @@ Partial Public Class FileProperty
             End If
         Else
             ' While the frequency group is hidden, the file's stored cycle is kept unchanged.
-            ret = File.Properties.Cycle
+            ret = CurrentDocument.Properties.Cycle
         End If
 
         Return ret

@@ -123,7 +123,7 @@ Partial Public Class FileProperty
 
             cellRange = .GetCellRange(row1:=.Rows.Fixed - 2, col1:=RoomCols.LoadCool, row2:=.Rows.Fixed - 2, col2:=RoomCols.ROT)
             cellRange.Style = tmpStyle
-            cellRange.Data = getString("D0005F0155") & "(" & UnitSetting.PhysicalUnitLongText(UnitSetting.GetUnitType(GlobalModule.PhysicalUnitType.Capacity)) & ")"
+            cellRange.Data = getString("D0005F0155") & "(" & CurrentDocument.UnitSetting.PhysicalUnitLongText(CurrentDocument.UnitSetting.GetUnitType(GlobalModule.PhysicalUnitType.Capacity)) & ")"
 
             .MergedRanges.Add(cellRange)
 

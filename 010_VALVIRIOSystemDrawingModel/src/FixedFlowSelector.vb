@@ -118,6 +118,16 @@ Public Class FixedFlowSelector
         End Get
     End Property
 
+    ''' <summary>True when the selector belongs to the given series.</summary>
+    Public Function Is1SeriesKey(ByVal series As FsSeriesKey) As Boolean
+        Return _seriesKey = series
+    End Function
+
+    ''' <summary>True when the multi selector has the given number of branches (4, 6, 8 or 12).</summary>
+    Public Function Is5SeriesKey(ByVal kind As Integer) As Boolean
+        Return _branchCount = kind
+    End Function
+
     ''' <summary>製品系</summary>
     Public ReadOnly Property SecondRegions() As List(Of Integer)
         Get

@@ -61,6 +61,22 @@ Public Module GlobalModule
         Public Const TabIsometric As String = "3D View"
     End Class
 
+    ''' <summary>Cursors of the drawing modes, built from resource bytes on first access and shared.</summary>
+    Public Class SpgCursors
+        Private Shared _modeBallvalveCursor As Cursor
+
+        Public Shared ReadOnly Property ModeBallvalveCursor() As Cursor
+            Get
+                If _modeBallvalveCursor Is Nothing Then
+                    Using st As New IO.MemoryStream(My.Resources.ModeBallvalve)
+                        _modeBallvalveCursor = New Cursor(st)
+                    End Using
+                End If
+                Return _modeBallvalveCursor
+            End Get
+        End Property
+    End Class
+
     ''' <summary>A rectangle in page coordinates; Y grows upwards, so Top is above Bottom.</summary>
     Public Class SdoRectangle
         Public Left As Double
@@ -190,10 +206,49 @@ Public Module GlobalModule
 #End Region
 
 #Region "Objects and shapes"
-    ''' <summary>The type of a shape's tag; None for anything that is not a system object.</summary>
+    ''' <summary>
+    ''' The type of a shape's tag. A tool-box tag (master object, AccessoriesEnum value or ShapeTagItem)
+    ''' gives the type of the unit it becomes when dropped; anything else gives None.
+    ''' </summary>
     Public Function GetObjectType(obj As Object) As ObjectTypeKeys
         If TypeOf obj Is ISystemObject Then Return CType(obj, ISystemObject).ObjectType
-        If TypeOf obj Is ShapeTagItem Then Return ObjectTypeKeys.TagItem
+        If TypeOf obj Is ShapeTagItem Then Return CType(obj, ShapeTagItem).ItemType
+        If TypeOf obj Is FixedOutdoorUnit Then Return ObjectTypeKeys.室外機
+        If TypeOf obj Is FixedIndoorUnit Then Return ObjectTypeKeys.室内機
+        If TypeOf obj Is FixedVentilator Then Return ObjectTypeKeys.全熱交換ユニット
+        If TypeOf obj Is FixedERVKit Then Return ObjectTypeKeys.ERVKit
+        If TypeOf obj Is FixedHeaderBranch Then Return ObjectTypeKeys.ヘッダー
+        If TypeOf obj Is FixedFlowSelector Then Return ObjectTypeKeys.電磁弁
+        If TypeOf obj Is FixedPMVKit Then Return ObjectTypeKeys.PMVキット
+        If TypeOf obj Is FixedShutoffValve Then Return ObjectTypeKeys.シャットオフバルブ
+        If TypeOf obj Is FixedLeakDetectorIF Then Return ObjectTypeKeys.LeakDetectorIF
+        If TypeOf obj Is AccessoriesEnum Then
+            Select Case CType(obj, AccessoriesEnum)
+                Case AccessoriesEnum.BallValve
+                    Return ObjectTypeKeys.ボールバルブ
+                Case AccessoriesEnum.EndCap
+                    Return ObjectTypeKeys.エンドキャップ
+                Case AccessoriesEnum.PageBreak
+                    Return ObjectTypeKeys.PageBreak
+                Case AccessoriesEnum.PMVKit
+                    Return ObjectTypeKeys.PMVキット
+                Case AccessoriesEnum.shutoffValve
+                    Return ObjectTypeKeys.シャットオフバルブ
+                Case AccessoriesEnum.LeakDetectorIF
+                    Return ObjectTypeKeys.LeakDetectorIF
+                Case AccessoriesEnum.HeaderBranch_1branch_4tubes, AccessoriesEnum.HeaderBranch_1branch_8tubes
+                    Return ObjectTypeKeys.ヘッダー
+                Case AccessoriesEnum.Riser_Type_A, AccessoriesEnum.Riser_Type_B, AccessoriesEnum.Riser_Type_A_B,
+                     AccessoriesEnum.Riser_Up, AccessoriesEnum.Riser_Down, AccessoriesEnum.Riser_Through,
+                     AccessoriesEnum.ThroughRiser, AccessoriesEnum.UpwardRiser, AccessoriesEnum.DownwardRiser
+                    Return ObjectTypeKeys.立ち管
+                Case AccessoriesEnum.StoryPolicyUpperLower, AccessoriesEnum.StoryPolicyUpper, AccessoriesEnum.StoryPolicyLower,
+                     AccessoriesEnum.ChangeInternalDiameterWithoutConnection
+                    Return ObjectTypeKeys.None
+                Case Else
+                    Return ObjectTypeKeys.電磁弁
+            End Select
+        End If
         Return ObjectTypeKeys.None
     End Function
 
@@ -1916,10 +1971,14 @@ Public Module GlobalModule
         MoreThin
     End Enum
 
+    ''' <summary>
+    ''' TubingSystem.OperationMode. Quotation, DESIGN and DragDrop carry the values of the same
+    ''' PropertyMode members, because the system's mode is handed on to FileProperty as a PropertyMode.
+    ''' </summary>
     Public Enum OperationModeKeys
         None = 0
-        Quotation
-        Master
+        Quotation = PropertyMode.Quotation
+        Master = 2
         Custom
         Singles
         All
@@ -1927,12 +1986,12 @@ Public Module GlobalModule
         QuotationMode
         DragAndDropMode
         Tubing
-        DESIGN
-        Added
+        DESIGN = PropertyMode.Design
+        Added = 11
         AutoMode
         Cooling
-        DragDrop
-        Normal
+        DragDrop = PropertyMode.DragDrop
+        Normal = 15
         FromVisioExchange
         HEX
         DD
@@ -2025,6 +2084,21 @@ Public Module GlobalModule
         Series1
         DualMedium_PMV
         Large_PMV
+    End Enum
+
+    ''' <summary>SeriesKey of the flow selector master data.</summary>
+    Public Enum FsSeriesKey
+        Series1 = 1
+        Series2
+        Series3
+        Series4
+        Series5
+    End Enum
+
+    ''' <summary>SystemModelKey of the master data (same numbering as ProductEnum).</summary>
+    Public Enum SystemModels
+        RAC = 104
+        GHP
     End Enum
 
     Public Enum FlexAirTubePos

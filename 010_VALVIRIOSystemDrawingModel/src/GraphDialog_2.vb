@@ -1767,7 +1767,7 @@ Public Class GraphDialog_2
                 CalResult = _calSPC.CalAnnualEnergyCost()
             End If
             ' Only an OK result lets the table be built.
-            If CalResult <> CalSPC.ErrorType.OK Then
+            If CalResult <> CalSPC.ErrorType.None Then
                 Exit Sub
             End If
 

@@ -442,6 +442,10 @@ Partial Public Class IndoorUnit
         End If
         Return False
     End Function
+    ''' <summary>True when the document has a header (indoor unit, ventilator or ERV kit) for this unit's group.</summary>
+    Public Function HasGroupMaster() As Boolean
+        Return _ownerCollection.Document.IndoorUnitGroups.GetHeaderUnit(GroupName) IsNot Nothing
+    End Function
     Public Function IsFlexAirUseRemocon() As Boolean
         Dim rtn As Boolean = False
         If Me.FlexAirUnits.Count > 0 Then

@@ -558,14 +558,14 @@ Partial Public Class IndoorUnitProperty
                 If _isAutoSizing Then
                     If Not calcedUnit.ExclideAutoSize Then
 
-                        Dim factor As Decimal = ConvertValue.ShcFactor(_root.Properties.FirstRegion, calcedUnit.Temperature.WB.Cooling, calcedUnit.Temperature.DB.Cooling)
+                        Dim factor As Decimal = ConvertValue.ShcFactor(_root.ActiveDocument.Properties.FirstRegion, calcedUnit.Temperature.WB.Cooling, calcedUnit.Temperature.DB.Cooling)
                         Dim systemDiv As FixedSystemDivision = Nothing
                         If _calcTubingSystem IsNot Nothing AndAlso _calcTubingSystem.SystemDivision IsNot Nothing Then
                             systemDiv = _calcTubingSystem.SystemDivision
                         ElseIf _root.ActiveDocument IsNot Nothing AndAlso _root.ActiveDocument.ActiveSystem IsNot Nothing Then
                             systemDiv = _root.ActiveDocument.ActiveSystem.SystemDivision
                         End If
-                        resultCapacity = FixedIndoorUnits.GetNextMinimumCapacity(_root.Properties.SecondRegion, fiu.Division.Key, _root.Properties.Cycle,
+                        resultCapacity = FixedIndoorUnits.GetNextMinimumCapacity(_root.ActiveDocument.Properties.SecondRegion, fiu.Division.Key, _root.ActiveDocument.Properties.Cycle,
                                                                                calcedUnit.RequiredCooling, calcedUnit.RequiredSensible, calcedUnit.RequiredHeating, factor, systemDiv, False, calcedUnit.SensibleMargin, calcedUnit.CoolingCapasityMargin)
                         If resultCapacity.Count > 0 Then
                             calcedUnit.Master = resultCapacity(0)

@@ -199,7 +199,7 @@ Partial Public Class IndoorUnitProperty
         Dim equTube = New Tube(Nothing, 1)
         If Not _tempTube Is Nothing Then
             equTube.BasePipes = _tempTube.GetPipeSize
-            equTube.DummyDocument = _parentForm.ActiveDocument
+            equTube.DummyDocument = CurrentDocument
         End If
         ' When a field fails to parse, the matching tube property is set to 0.
         Decimal.TryParse(_pipeLengthNumUpDown.Text, equTube.Length)
@@ -218,7 +218,7 @@ Partial Public Class IndoorUnitProperty
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub RemoveGroup()
-        Call VALVIRIO.SystemDrawing.Model.AutoWiring.RemoveNousedGroupNames(_parentForm.ActiveDocument, _isDesign)
+        Call VALVIRIO.SystemDrawing.Model.AutoWiring.RemoveNousedGroupNames(CurrentDocument, _isDesign)
     End Sub
 
     Private Function RoundDigit(ByVal value As Decimal) As Double
@@ -455,7 +455,7 @@ Partial Public Class IndoorUnitProperty
             Case _coolErr AndAlso _sensErr AndAlso _heatErr
                 imgId = "csherror"
         End Select
-        _indoorUnitImagePictureBox.Image = _parentForm.ActiveDocument.ImageManager.GetImage(imgId)
+        _indoorUnitImagePictureBox.Image = CurrentDocument.ImageManager.GetImage(imgId)
         _pictPanel.ResumeLayout()
     End Sub
 
@@ -469,15 +469,15 @@ Partial Public Class IndoorUnitProperty
             ' Checked only when the unit becomes a header or a header changes its group name.
             ' Keeping the same name as header passes.
             If (_indoorUnit.GroupControl = GroupControlStats.Header And Not _indoorUnit.GroupName = _groupComboBox.Text) Or Not (_indoorUnit.GroupControl = GroupControlStats.Header) Then
-                If _parentForm.ActiveDocument.IndoorUnitGroups.ContaintsName(_groupComboBox.Text) Then
+                If CurrentDocument.IndoorUnitGroups.ContaintsName(_groupComboBox.Text) Then
                     ' -1 is used when there is no calculated system.
                     Dim _systemKey As Integer = -1
                     If _calcTubingSystem IsNot Nothing Then
                         _systemKey = _calcTubingSystem.Key
                     End If
-                    Dim iul As List(Of IndoorUnit) = _parentForm.ActiveDocument.IndoorUnitGroups.GetIndoorUnitList(_groupComboBox.Text, _systemKey)
-                    Dim vtl As List(Of Ventilator) = _parentForm.ActiveDocument.IndoorUnitGroups.GetVentilatorList(_groupComboBox.Text, _systemKey)
-                    Dim ervl As List(Of ERVKit) = _parentForm.ActiveDocument.IndoorUnitGroups.GetERVKitList(_groupComboBox.Text, _systemKey)
+                    Dim iul As List(Of IndoorUnit) = CurrentDocument.IndoorUnitGroups.GetIndoorUnitList(_groupComboBox.Text, _systemKey)
+                    Dim vtl As List(Of Ventilator) = CurrentDocument.IndoorUnitGroups.GetVentilatorList(_groupComboBox.Text, _systemKey)
+                    Dim ervl As List(Of ERVKit) = CurrentDocument.IndoorUnitGroups.GetERVKitList(_groupComboBox.Text, _systemKey)
                     Dim HeaderCount As Integer = 0
                     For Each iu As IndoorUnit In iul
                         If iu.GroupControl = GroupControlStats.Header Then
@@ -506,7 +506,7 @@ Partial Public Class IndoorUnitProperty
                         ' Outside the OK button a new name is accepted but not yet added to the
                         ' document.
                         If isOkButton = False Then Return True
-                        _parentForm.ActiveDocument.IndoorUnitGroups.AddNewName(_groupComboBox.Text)
+                        CurrentDocument.IndoorUnitGroups.AddNewName(_groupComboBox.Text)
                     Else
                         ' A header needs a group name.
                         MessageBox.Show(getString("D0020M0007"), Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)

@@ -429,7 +429,7 @@ Partial Public Class IndoorUnitProperty
 
                 Select Case rmcst
 
-                    Case RemoconState.FollowerChk, RemoconState.My2nd
+                    Case RemoconState.ReferGrpFollow2nd, RemoconState.My2nd
 
                     Case Else
 

@@ -115,7 +115,7 @@ Partial Public Class IndoorUnitProperty
                 ' Labels are matched by name prefix, so renaming a label in the designer
                 ' changes which unit text it receives.
                 If child.Name.StartsWith(_lengthLabelText) Then
-                    child.Text = UnitSetting.GetUnitText(PhysicalUnitType.Length, True)
+                    child.Text = CurrentDocument.UnitSetting.GetUnitText(PhysicalUnitType.Length, True)
                 ElseIf child.Name.StartsWith(_capaLabelText) Then
                     Select Case True
                         ' These three labels show not-available only for heat-only with no
@@ -125,7 +125,7 @@ Partial Public Class IndoorUnitProperty
                             If _isHeatOnly AndAlso _noRoom Then
                                 child.Text = _notAvailableStr
                             Else
-                                child.Text = UnitSetting.GetUnitText(PhysicalUnitType.Capacity, False)
+                                child.Text = CurrentDocument.UnitSetting.GetUnitText(PhysicalUnitType.Capacity, False)
                             End If
                         Case child Is _capacityLabel5 OrElse child Is _capacityLabel8 OrElse child Is _capacityLabel11
                             ' When not-available is written, Exit Select skips the default
@@ -137,18 +137,18 @@ Partial Public Class IndoorUnitProperty
                                     Exit Select
                                 End If
                             End If
-                            child.Text = UnitSetting.GetUnitText(PhysicalUnitType.Capacity, False)
+                            child.Text = CurrentDocument.UnitSetting.GetUnitText(PhysicalUnitType.Capacity, False)
                         Case child Is _capacityLabel6 OrElse child Is _capacityLabel9 OrElse child Is _capacityLabel12
                             If _isCoolingOnly AndAlso _noRoom Then
                                 child.Text = _notAvailableStr
                             Else
-                                child.Text = UnitSetting.GetUnitText(PhysicalUnitType.Capacity, False)
+                                child.Text = CurrentDocument.UnitSetting.GetUnitText(PhysicalUnitType.Capacity, False)
                             End If
                         Case Else
-                            child.Text = UnitSetting.GetUnitText(PhysicalUnitType.Capacity, False)
+                            child.Text = CurrentDocument.UnitSetting.GetUnitText(PhysicalUnitType.Capacity, False)
                     End Select
                 ElseIf child.Name.StartsWith(_tempLabelText) Then
-                    child.Text = UnitSetting.GetUnitText(PhysicalUnitType.Temperature, False)
+                    child.Text = CurrentDocument.UnitSetting.GetUnitText(PhysicalUnitType.Temperature, False)
                 End If
 
             End If
@@ -222,7 +222,7 @@ Partial Public Class IndoorUnitProperty
             End If
 
             ' 簡単入力の場合、能力を表示しません。
-            If IsSimpleMode Then
+            If RootConstants.IsSimpleMode Then
                 '能力ヘッダラベル
                 _capabilityCoolLabel.Visible = False
                 _capabillitySensLabel.Visible = False
@@ -482,8 +482,8 @@ Partial Public Class IndoorUnitProperty
                     ' and only if at least one usable VRF unit exists for them under the
                     ' current region, cycle, system division and DX interface type.
                     If _iuDivision.Key < 10000000 AndAlso Not _iuDivision.HideFlag AndAlso _
-                       FixedDatas.GetUsebleVRFIndoorUnits(_iuDivision.Key, Properties.SecondRegion, Properties.Cycle, _
-                       Me._activeSystem.SystemDivisionKey, Me._activeSystem.DxIfType, AgeNumber, False).Any Then
+                       FixedDatas.GetUsebleVRFIndoorUnits(_iuDivision.Key, CurrentDocument.Properties.SecondRegion, CurrentDocument.Properties.Cycle, _
+                       Me._activeSystem.SystemDivisionKey, Me._activeSystem.DxIfType, CurrentDocument.AgeNumber, False).Any Then
                         Dim key As String = _iuDivision.TypeName
                         If Me._typeList.ContainsKey(key) Then
                             '既に存在している場合、番号を付ける。
@@ -521,7 +521,7 @@ Partial Public Class IndoorUnitProperty
                             If _iu.SystemDivisions.ContainsKey(6002) Then
                                 Exit For
                             End If
-                            If Not _iu.HideFlag AndAlso _iu.DivisionKey = _iuDivision.Key AndAlso _iu.RegionKeys.Contains(Properties.SecondRegion) AndAlso _iu.Cycle.Contains(Properties.Cycle) Then
+                            If Not _iu.HideFlag AndAlso _iu.DivisionKey = _iuDivision.Key AndAlso _iu.RegionKeys.Contains(CurrentDocument.Properties.SecondRegion) AndAlso _iu.Cycle.Contains(CurrentDocument.Properties.Cycle) Then
                                 Dim key As String = _iuDivision.TypeName
                                 If Me._typeList.ContainsKey(key) Then
                                     '既に存在している場合、番号を付ける。

@@ -121,7 +121,7 @@ Partial Public Class IndoorUnitProperty
     ''' <remarks></remarks>
     Private Sub IndoorUnitProperty_FormClosed(sender As Object, e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         ' Releases the shared balloon tooltip when the dialog closes.
-        Common.Tools.TextTools.FinalizeToolTip()
+        TextTools.FinalizeToolTip()
     End Sub
 #End Region
 

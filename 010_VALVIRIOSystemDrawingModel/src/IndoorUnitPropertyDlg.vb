@@ -36,8 +36,8 @@ Partial Public Class IndoorUnitProperty
                             _modelComboBox.Items.Add(_activeSystem.LargePACDetail.Indoorunit.ModelName)
                         ElseIf _utype.VRF OrElse _utype.FlexAIR Then
                             'VRF、FlexAIR
-                            Dim imList = FixedDatas.GetUsebleVRFIndoorUnits(_idtype.Key, Document.Properties.SecondRegion, CInt(Document.Properties.Cycle),
-                                                                            _activeSystem.SystemDivisionKey, _activeSystem.DxIfType, Document.AgeNumber, False)
+                            Dim imList = FixedDatas.GetUsebleVRFIndoorUnits(_idtype.Key, CurrentDocument.Properties.SecondRegion, CInt(CurrentDocument.Properties.Cycle),
+                                                                            _activeSystem.SystemDivisionKey, _activeSystem.DxIfType, CurrentDocument.AgeNumber, False)
                             If imList.Any Then
                                 For Each fm In imList
                                     Dim mName As String = fm.ModelName & " (" & BtoDCapaText(fm.CoolCapacity) & ")"
@@ -112,13 +112,13 @@ Partial Public Class IndoorUnitProperty
             Else
                 Dim newIULimite As Boolean = False
                 With FixedDatas.Region_ModelEnums
-                    If .ContainsKey(CInt(Document.Properties.SecondRegion)) Then
-                        newIULimite = .Item(CInt(Document.Properties.SecondRegion)).PMVLess
+                    If .ContainsKey(CInt(CurrentDocument.Properties.SecondRegion)) Then
+                        newIULimite = .Item(CInt(CurrentDocument.Properties.SecondRegion)).PMVLess
                     End If
                 End With
 
-                If Document IsNot Nothing AndAlso Document.ActiveSystem IsNot Nothing Then
-                    Dim jpMiniOne As Boolean = Document.ActiveSystem.IsJPmini_1fan
+                If CurrentDocument IsNot Nothing AndAlso CurrentDocument.ActiveSystem IsNot Nothing Then
+                    Dim jpMiniOne As Boolean = CurrentDocument.ActiveSystem.IsJPmini_1fan
                 End If
 
 
@@ -131,7 +131,7 @@ Partial Public Class IndoorUnitProperty
 #End Region
 
                         ' A'もみる判定
-                        If FIU.DivisionKey = _idtype.Key AndAlso FIU.RegionKeys.Contains(Document.Properties.SecondRegion) Then
+                        If FIU.DivisionKey = _idtype.Key AndAlso FIU.RegionKeys.Contains(CurrentDocument.Properties.SecondRegion) Then
                             Dim mName As String = FIU.ModelName & " (" & BtoDCapaText(FIU.CoolCapacity) & ")"
                             ' Same suffix rule as the VRF branch: the count of keys starting
                             ' with the base text is appended, so repeated model and capacity
@@ -522,9 +522,9 @@ Partial Public Class IndoorUnitProperty
                 currentProduct = _tubingSystemCopy.Product
             End If
 
-            If Document IsNot Nothing Then
-                currentRegion = Document.Properties.SecondRegion
-                currentCycle = Document.Properties.Cycle
+            If CurrentDocument IsNot Nothing Then
+                currentRegion = CurrentDocument.Properties.SecondRegion
+                currentCycle = CurrentDocument.Properties.Cycle
             End If
 
             Dim chkedRms As New List(Of FixedRemoteController)
@@ -586,7 +586,7 @@ Partial Public Class IndoorUnitProperty
                         End If
 
                         '2021/02/08 リモコンが表示対象の場合、異年式対応できていないリモコン情報は非表示とする
-                        If isUsable AndAlso Document.AgeNumber = 0 AndAlso
+                        If isUsable AndAlso CurrentDocument.AgeNumber = 0 AndAlso
                         remoteController.AgeNumber <> AgeNumber.TypeNew Then
                             isUsable = False
                         End If

@@ -37,7 +37,7 @@ Partial Public Class IsometricDrawingPage
                             For Each objectId As ObjectId In btr
                                 ' In output mode, text turns to the viewer only under the
                                 ' fixed-orientation option. On screen it always turns.
-                                If Not _isOutput OrElse ActiveItem.TextOrientationOptions = IsometricDrawingPage.TextOrientationKeys.FixedOrientation Then
+                                If Not _isOutput OrElse ActiveItem.TextOrientationOptions = IsometricDrawingPage.TextOrientationOptionKeys.LabelsFaceCamera Then
                                     Using m As MText = TryCast(tr.GetObject(objectId, OpenMode.ForWrite), MText)
                                         If Not IsNothing(m) AndAlso m.LayerId = _pipeLengthTextLayerId Then
                                             ' Location is captured before Normal and Direction
@@ -57,7 +57,7 @@ Partial Public Class IsometricDrawingPage
                                 Using br As BlockReference = TryCast(tr.GetObject(objectId, OpenMode.ForWrite), BlockReference)
                                     If Not IsNothing(br) Then
                                         If br.LayerId = _ouIuModelTextLayerId Then
-                                            If Not _isOutput OrElse ActiveItem.TextOrientationOptions = IsometricDrawingPage.TextOrientationKeys.FixedOrientation Then
+                                            If Not _isOutput OrElse ActiveItem.TextOrientationOptions = IsometricDrawingPage.TextOrientationOptionKeys.LabelsFaceCamera Then
                                                 br.Normal = av.Position.GetAsVector() - av.Target.GetAsVector()
                                                 Dim f = Vector3d.XAxis.TransformBy(pe.EyeToWorld)
                                                 Dim plane = CType(br, Teigha.DatabaseServices.Entity).GetPlane()
@@ -159,7 +159,7 @@ Partial Public Class IsometricDrawingPage
                                         br.LayerId = _pipeLengthTextLayerId OrElse
                                         br.LayerId = _ouIuModelMarkLayerId Then
 
-                                            If Not _isOutput OrElse ActiveItem.TextOrientationOptions = IsometricDrawingPage.TextOrientationKeys.FixedOrientation Then
+                                            If Not _isOutput OrElse ActiveItem.TextOrientationOptions = IsometricDrawingPage.TextOrientationOptionKeys.LabelsFaceCamera Then
                                                 ' These marks keep their insertion point; only their
                                                 ' plane and rotation change.
                                                 Dim p = br.Position
@@ -253,7 +253,7 @@ Partial Public Class IsometricDrawingPage
                                                 nPClnt = (ouExtents.MaxPoint + ouExtents.MinPoint.GetAsVector()) / 2
                                                 ' The leader line is drawn only where ShapeOrbiting
                                                 ' would also turn the label to face the viewer.
-                                                If Not _isOutput OrElse ActiveItem.TextOrientationOptions = IsometricDrawingPage.TextOrientationKeys.FixedOrientation Then
+                                                If Not _isOutput OrElse ActiveItem.TextOrientationOptions = IsometricDrawingPage.TextOrientationOptionKeys.LabelsFaceCamera Then
                                                     Dim newPCent As Point3d = New Point3d(nPClnt.X, nPClnt.Y, nPClnt.Z + ActiveItem.TextLocationHeight)
                                                     AddLine(btrModel, nPClnt, newPCent, _textLineLayerId, System.Drawing.Color.LightGray)
                                                 End If

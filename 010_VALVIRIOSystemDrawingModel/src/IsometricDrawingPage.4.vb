@@ -611,7 +611,7 @@ Partial Public Class IsometricDrawingPage
                         ' On the unit plane the length text goes right of the size mark by
                         ' half its width plus 5. On the floor plane it goes 5 above. In both
                         ' cases the pin is forced to top middle.
-                        If ActiveItem.TextOrientationOptions = TextOrientationOptionKeys.LabelOnUnitPlane Then
+                        If ActiveItem.TextOrientationOptions = TextOrientationOptionKeys.LabelsFaceCamera Then
                             pipeLenghtTextLocation = New Point3d(sample.X + (legendMarkSizeTextWidth / 2) + 5, sample.Y, sample.Z)
                         ElseIf ActiveItem.TextOrientationOptions = TextOrientationOptionKeys.LabelsOnFloorPlane Then
                             pipeLenghtTextLocation = New Point3d(sample.X, sample.Y + 5, sample.Z)

@@ -477,7 +477,7 @@ Partial Public Class IsometricDrawingPage
 
         Const dpi As Integer = 300
         ' The scale is 300/96 = 3.125, so a shape 96 units wide gives 300 pixels.
-        Dim bmp As New Bitmap(shape.Width * (dpi / 96), shape.Height * (dpi / 96))
+        Dim bmp As New Bitmap(CInt(shape.Width * (dpi / 96)), CInt(shape.Height * (dpi / 96)))
 
         Using cgs As Graphics = Graphics.FromImage(bmp)
             cgs.Clear(Drawing.Color.White)
@@ -540,7 +540,7 @@ Partial Public Class IsometricDrawingPage
         Else
             style = FontStyle.Regular
         End If
-        Dim font As New Font(Me._textStyle, fontHeight * (dpi / 96), style)
+        Dim font As New Font(Me._textStyle, CSng(fontHeight * (dpi / 96)), style)
         Dim size As SizeF
         ' This bitmap is used only to measure the text.
         Using bmp As Bitmap = New Bitmap(CInt(width * (dpi / 96)), CInt(height * (dpi / 96)))

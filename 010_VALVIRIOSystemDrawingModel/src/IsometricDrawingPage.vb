@@ -475,7 +475,7 @@ Partial Public Class IsometricDrawingPage
 
             ' Any other orientation option keeps the _legendVector left by the previous
             ' refresh.
-            If ActiveItem.TextOrientationOptions = TextOrientationOptionKeys.LabelsOnIsometricPlane Then
+            If ActiveItem.TextOrientationOptions = TextOrientationOptionKeys.LabelsFaceCamera Then
                 _legendVector = Vector3d.ZAxis * 10
             ElseIf ActiveItem.TextOrientationOptions = TextOrientationOptionKeys.LabelsOnFloorPlane Then
                 _legendVector = Vector3d.ZAxis * 5

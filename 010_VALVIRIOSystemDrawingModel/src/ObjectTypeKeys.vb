@@ -199,5 +199,7 @@ Public Enum ObjectTypeKeys
     ''' Add new members after this one so that existing numbers stay unchanged.
     ''' </summary>
     LeakDetectorIF
+    コントロールボックス
+    ドレン
 
 End Enum

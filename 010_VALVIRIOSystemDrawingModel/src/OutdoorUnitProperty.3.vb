@@ -104,7 +104,7 @@ Partial Public Class OutdoorUnitProperty
             ' the combo box order.
             Dim orderedFlag As IEnumerable(Of FixedOutdoorUnit) = (From alias01 In FixedDatas.OutdoorUnits
                                                                    Where alias01.HideFlag = False AndAlso alias01.DivisionKey = Me._calcTubingSystem.SystemDivision.Key AndAlso
-                                                                       alias01.RegionKeys.Contains(Document.Properties.SecondRegion) AndAlso alias01.Cycle.Contains(Document.Properties.Cycle)).OrderBy(Function(ord1) ord1.TypeEnum).ThenBy(Function(ord4) ord4.Order).ThenBy(Function(ord5) ord5.Key)
+                                                                       alias01.RegionKeys.Contains(CurrentDocument.Properties.SecondRegion) AndAlso alias01.Cycle.Contains(CurrentDocument.Properties.Cycle)).OrderBy(Function(ord1) ord1.TypeEnum).ThenBy(Function(ord4) ord4.Order).ThenBy(Function(ord5) ord5.Key)
 
             If checkCold Then
                 orderedFlag = orderedFlag.Where(Function(alias02) alias02.TypeEnum <> UnitTypeKeys.ColdRegionSpec _
@@ -247,7 +247,7 @@ Partial Public Class OutdoorUnitProperty
         For Each ou As FixedOutdoorUnit In FixedDatas.OutdoorUnits
             ' HideFlag is not checked here, so hidden units also count toward the options that
             ' are offered.
-            If ou.DivisionKey = Me._calcTubingSystem.SystemDivision.Key AndAlso ou.RegionKeys.Contains(Document.Properties.SecondRegion) AndAlso ou.Cycle.Contains(Document.Properties.Cycle) Then
+            If ou.DivisionKey = Me._calcTubingSystem.SystemDivision.Key AndAlso ou.RegionKeys.Contains(CurrentDocument.Properties.SecondRegion) AndAlso ou.Cycle.Contains(CurrentDocument.Properties.Cycle) Then
 
 
                 ' The flag named isExsitVoltage460V is set by any HighHeating unit, whatever
@@ -548,7 +548,7 @@ Partial Public Class OutdoorUnitProperty
             End If
             '' ADD 2015/04/30 -E
 
-            _outdoorPicturebox2.Image = ImageManager.GetImage(fOu.ImageName)
+            _outdoorPicturebox2.Image = CurrentDocument.ImageManager.GetImage(fOu.ImageName)
             _outdoorPicturebox2.SizeMode = System.Windows.Forms.PictureBoxSizeMode.Zoom
             Me._sammary.Text = getDisplayValue(fOu.ErectricalCaptionOU)
         End If

@@ -19,5 +19,9 @@ Public Enum PropertyMode
     Quotation = 100
     Design
     DragDrop
+    Revision
+    Copy
+    FromLayerSelection
+    FromSystemSelection
 
 End Enum

@@ -4,12 +4,14 @@ Partial Public Class TreeViewEx
 
     ''' <summary>
     ''' Accept keeps the normal behaviour, LabelOnly allows double-click only over a label or image,
-    ''' and Cancel blocks it.
+    ''' Cancel blocks it, and openTextEditSelectedNode opens the label editor of the selected node
+    ''' instead.
     ''' </summary>
     Public Enum dblClickActions
         Accept
         LabelOnly
         Cancel
+        openTextEditSelectedNode
     End Enum
 
     Private _DoubleClickAction As dblClickActions = TreeViewEx.dblClickActions.Accept
@@ -39,6 +41,15 @@ Partial Public Class TreeViewEx
             End If
 
             If Me.DoubleClickAction = dblClickActions.LabelOnly AndAlso Not _doubleClickAcceptFlag Then
+                m.Result = IntPtr.Zero
+                Return
+            End If
+
+            If Me.DoubleClickAction = dblClickActions.openTextEditSelectedNode Then
+                ' BeginEdit needs LabelEdit; without it the double-click is only blocked.
+                If Me.SelectedNode IsNot Nothing AndAlso Me.LabelEdit Then
+                    Me.SelectedNode.BeginEdit()
+                End If
                 m.Result = IntPtr.Zero
                 Return
             End If

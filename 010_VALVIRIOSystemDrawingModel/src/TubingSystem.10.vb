@@ -152,7 +152,7 @@ Partial Public Class TubingSystem
                                         ' is at or above it, the difference stays 0. Example:
                                         ' elevations 5 and -75 give -75, and 75 > 70 sets the
                                         ' size-up.
-                                        For Each iu In _indoorUnits
+                                        For Each iu As IndoorUnit In _indoorUnits
                                             Altitude = Math.Min(Altitude, iu.Elevation)
                                         Next
                                         '標高差

@@ -825,6 +825,13 @@ Partial Public Class TubingSystem
         End Get
     End Property
 
+    ''' <summary>A Large PAC system of LC units; like isLargePAC, never true in this product.</summary>
+    Public ReadOnly Property isLargePACLC() As Boolean
+        Get
+            Return False
+        End Get
+    End Property
+
     Public Property LargePACDetail() As FixedLargePACDetail
         Get
             ' When the system is not a Large PAC, reading the detail also clears the stored

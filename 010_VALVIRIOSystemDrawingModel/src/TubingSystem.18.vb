@@ -247,7 +247,7 @@ Partial Public Class TubingSystem
 		If _systemDivision IsNot Nothing Then
 			' A system whose sub category is all fresh air is never reported as mixed.
 			If _systemDivision.SystemSubCategoryKey <> SystemSubCategoryKeys.AllFreshAir Then
-				returnValue = _indoorUnits.Where(Of IndoorUnit)(Function(iu As IndoorUnit) iu.IsAllFreshAir = True).Any(Of IndoorUnit)
+				returnValue = _indoorUnits.Where(Function(iu As IndoorUnit) iu.IsAllFreshAir = True).Any
 			End If
 		End If
 		Return returnValue
@@ -255,8 +255,8 @@ Partial Public Class TubingSystem
 
 	Public Function MixedFreshAirIndoorUnitCount() As Integer
 		Dim returnValue As Integer = 0
-		Dim itemlist As IEnumerable(Of IndoorUnit) = _indoorUnits.Where(Of IndoorUnit)(Function(iu As IndoorUnit) iu.IsAllFreshAir = True)
-		If itemlist.Any(Of IndoorUnit) Then
+		Dim itemlist As IEnumerable(Of IndoorUnit) = _indoorUnits.Where(Function(iu As IndoorUnit) iu.IsAllFreshAir = True)
+		If itemlist.Any Then
 			returnValue = itemlist.Count
 		End If
 		Return returnValue
@@ -264,8 +264,8 @@ Partial Public Class TubingSystem
 
 	Public Function MixedFreshAirIndoorUnitCount_Utype() As Integer
 		Dim returnValue As Integer = 0
-		Dim itemlist As IEnumerable(Of IndoorUnit) = _indoorUnits.Where(Of IndoorUnit)(Function(iu As IndoorUnit) iu.IsAllFreshAir_Utype = True)
-		If itemlist.Any(Of IndoorUnit) Then
+		Dim itemlist As IEnumerable(Of IndoorUnit) = _indoorUnits.Where(Function(iu As IndoorUnit) iu.IsAllFreshAir_Utype = True)
+		If itemlist.Any Then
 			returnValue = itemlist.Count
 		End If
 		Return returnValue
@@ -366,12 +366,12 @@ Partial Public Class TubingSystem
 	''' <remarks></remarks>
 	Public Function IsExistHWM() As Boolean
 		' True when at least one unit is a hot water module, however many there are.
-		Return _indoorUnits.Where(Of IndoorUnit)(Function(x As IndoorUnit) x.IsHotWaterModule = True).Count > 0
+		Return _indoorUnits.Where(Function(x As IndoorUnit) x.IsHotWaterModule = True).Count > 0
 	End Function
 
 	Public Function GetHWMCount() As Integer
 		Dim cnt As Integer = 0
-		Dim hmIndoorUnits As IEnumerable(Of IndoorUnit) = _indoorUnits.Where(Of IndoorUnit)(Function(x As IndoorUnit) x.IsHotWaterModule = True)
+		Dim hmIndoorUnits As IEnumerable(Of IndoorUnit) = _indoorUnits.Where(Function(x As IndoorUnit) x.IsHotWaterModule = True)
 		If hmIndoorUnits Is Nothing = True Then Return cnt
 		cnt = hmIndoorUnits.Count
 		Return cnt
@@ -379,8 +379,8 @@ Partial Public Class TubingSystem
 
 	Public Function GetHWMCount(ByVal hmDivisionKey As Integer) As Integer
 		Dim cnt As Integer = 0
-		' Every indoor unit is filtered by ItemV.DivisionKey, not only hot water modules.
-		Dim hmIndoorUnits As IEnumerable(Of IndoorUnit) = Me._indoorUnits.Where(Of IndoorUnit)(Function(hm As IndoorUnit) hm.ItemV.DivisionKey = hmDivisionKey)
+		' Every indoor unit is filtered by Master.DivisionKey, not only hot water modules.
+		Dim hmIndoorUnits As IEnumerable(Of IndoorUnit) = Me._indoorUnits.Where(Function(hm As IndoorUnit) hm.Master.DivisionKey = hmDivisionKey)
 		If hmIndoorUnits Is Nothing = True Then Return cnt
 		cnt = hmIndoorUnits.Count
 		Return cnt
@@ -388,7 +388,7 @@ Partial Public Class TubingSystem
 
 	Public Function GetHWMCount(ByVal hmIndoorUnits As List(Of IndoorUnit), ByVal hmDivisionKey As Integer) As Integer
 		Dim cnt As Integer = 0
-		Dim hmIUsByDivisionKey As IEnumerable(Of IndoorUnit) = hmIndoorUnits.Where(Of IndoorUnit)(Function(hm As IndoorUnit) hm.ItemV.DivisionKey = hmDivisionKey)
+		Dim hmIUsByDivisionKey As IEnumerable(Of IndoorUnit) = hmIndoorUnits.Where(Function(hm As IndoorUnit) hm.Master.DivisionKey = hmDivisionKey)
 		If hmIUsByDivisionKey Is Nothing = True Then Return cnt
 		cnt = hmIUsByDivisionKey.Count
 		Return cnt
@@ -465,7 +465,7 @@ Partial Public Class TubingSystem
 
 		' This check runs after the category rules, so on Mini SMMS any unit with
 		' SystemTypeDivisionKey 69 or 70 replaces the value with 70.
-		If _indoorUnits.Where(Of IndoorUnit)(Function(x As IndoorUnit) x.SystemTypeDivisionKey = 69 OrElse
+		If _indoorUnits.Where(Function(x As IndoorUnit) x.SystemTypeDivisionKey = 69 OrElse
 								   x.SystemTypeDivisionKey = 70).Any Then
 			Select Case fixedOu.Division.SystemCategoryKey
 				Case SystemTypeKeys.MiNi_SMMS, SystemTypeKeys.MiNi_SMMS_R32_2series
@@ -492,7 +492,7 @@ Partial Public Class TubingSystem
 			Return iRet
 		End If
 
-		Dim cnt As Integer = ts.IndoorUnits.Where(Of IndoorUnit)(Function(iu As IndoorUnit) values.Contains(iu.ItemV.SpecialActionKey)).Count
+		Dim cnt As Integer = ts.IndoorUnits.Where(Function(iu As IndoorUnit) values.Contains(iu.Master.SpecialActionKey)).Count
 
 		If cnt > 0 Then
 			iRet = True
@@ -639,8 +639,8 @@ Partial Public Class TubingSystem
 		value = GetHWMCapacityRatioMax_HeightDiff(fixedOu, combiState, value, is2M5HmDiff5, is5HmDiff5, is5HmDiff8)
 		value = GetHWMCapacityRatioMax_CapacityCode(fixedOu, combiState, value, is2M5HmDiff5, is5HmDiff5, is5HmDiff8)
 
-		If _indoorUnits.Where(Of IndoorUnit)(Function(x As IndoorUnit) x.IsHotWaterModule = True AndAlso
-								   x.ItemV.DivisionKey = 55).Any Then
+		If _indoorUnits.Where(Function(x As IndoorUnit) x.IsHotWaterModule = True AndAlso
+								   x.Master.DivisionKey = 55).Any Then
 			Select Case fixedOu.Division.SystemCategoryKey
 				Case SystemTypeKeys.MiNi_SMMS, SystemTypeKeys.MiNi_SMMS_R32_2series
 
@@ -700,7 +700,7 @@ Partial Public Class TubingSystem
 
 		' HWMs are collected with ToList before removal so the list is not changed while it is
 		' enumerated. Removal changes the caller's list, not a copy.
-		Dim selectedHWM As List(Of IndoorUnit) = indoorUnits.Where(Of IndoorUnit)(Function(iu As IndoorUnit) iu.IsHotWaterModule AndAlso Not baseList.Contains(iu.ItemV.DivisionKey)).ToList
+		Dim selectedHWM As List(Of IndoorUnit) = indoorUnits.Where(Function(iu As IndoorUnit) iu.IsHotWaterModule AndAlso Not baseList.Contains(iu.Master.DivisionKey)).ToList
 		For Each hwmpairs As IndoorUnit In selectedHWM
 			indoorUnits.Remove(hwmpairs)
 

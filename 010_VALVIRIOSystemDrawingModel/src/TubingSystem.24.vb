@@ -21,7 +21,7 @@ Partial Public Class TubingSystem
                 Dim branchItem = _branches.ItemAt(i)
                 If branchItem.FloorKey = ActiveFloorKey Then
                     If branchItem.Shape IsNot Nothing Then
-                        Me._sdoPage.Shapes.Remove(Of SdoShape)(branchItem.Shape, True)
+                        Me._sdoPage.Shapes.Remove(branchItem.Shape, True)
                     End If
                     _branches.Remove(branchItem)
                 End If
@@ -32,7 +32,7 @@ Partial Public Class TubingSystem
                 Dim tubeItem = _tubes.ItemAt(i)
                 If tubeItem.FloorKey = ActiveFloorKey Then
                     If tubeItem.Shape IsNot Nothing Then
-                        Me._sdoPage.Shapes.Remove(Of SdoShape)(tubeItem.Shape, True)
+                        Me._sdoPage.Shapes.Remove(tubeItem.Shape, True)
                     End If
                     _tubes.Remove(tubeItem)
                 End If
@@ -48,7 +48,7 @@ Partial Public Class TubingSystem
                     If selectorItem.Master IsNot Nothing AndAlso selectorItem.Master.IsMulti = False _
                             AndAlso selectorItem.FloorKey = ActiveFloorKey Then
                         If selectorItem.Shape IsNot Nothing Then
-                            Me._sdoPage.Shapes.Remove(Of SdoShape)(selectorItem.Shape, True)
+                            Me._sdoPage.Shapes.Remove(selectorItem.Shape, True)
                         End If
                         RemoveBatteryIcon(selectorItem)
                         _flowSelectors.Remove(selectorItem)
@@ -60,7 +60,7 @@ Partial Public Class TubingSystem
                     Dim selectorItem = _flowSelectors.ItemAt(i)
                     If selectorItem.FloorKey = ActiveFloorKey Then
                         If selectorItem.Shape IsNot Nothing Then
-                            Me._sdoPage.Shapes.Remove(Of SdoShape)(selectorItem.Shape, True)
+                            Me._sdoPage.Shapes.Remove(selectorItem.Shape, True)
                         End If
                         RemoveBatteryIcon(selectorItem)
                         _flowSelectors.Remove(selectorItem)
@@ -71,7 +71,7 @@ Partial Public Class TubingSystem
                     Dim jointItem = _headerJoints.ItemAt(i)
                     If jointItem.FloorKey = ActiveFloorKey Then
                         If jointItem.Shape IsNot Nothing Then
-                            Me._sdoPage.Shapes.Remove(Of SdoShape)(jointItem.Shape, True)
+                            Me._sdoPage.Shapes.Remove(jointItem.Shape, True)
                         End If
                         _headerJoints.Remove(jointItem)
                     End If
@@ -83,10 +83,10 @@ Partial Public Class TubingSystem
                 Dim kitItem = _pmvKits.ItemAt(i)
                 If kitItem.FloorKey = ActiveFloorKey Then
                     If kitItem.Shape IsNot Nothing Then
-                        Me._sdoPage.Shapes.Remove(Of SdoShape)(kitItem.Shape, True)
+                        Me._sdoPage.Shapes.Remove(kitItem.Shape, True)
                     End If
                     If kitItem.RoomNameShape IsNot Nothing Then
-                        Me._sdoPage.Shapes.Remove(Of SdoShape)(kitItem.RoomNameShape, True)
+                        Me._sdoPage.Shapes.Remove(kitItem.RoomNameShape, True)
                         ' The room name comment is stored in the shape's Tag. It is removed from
                         ' _comments as well, so the model keeps no comment whose shape is gone.
                         If kitItem.RoomNameShape.Tag IsNot Nothing Then
@@ -106,7 +106,7 @@ Partial Public Class TubingSystem
                 Dim valveItem = _ballValves.ItemAt(i)
                 If valveItem.FloorKey = ActiveFloorKey Then
                     If valveItem.Shape IsNot Nothing Then
-                        Me._sdoPage.Shapes.Remove(Of SdoShape)(valveItem.Shape, True)
+                        Me._sdoPage.Shapes.Remove(valveItem.Shape, True)
                     End If
                     _ballValves.Remove(valveItem)
                 End If
@@ -117,7 +117,7 @@ Partial Public Class TubingSystem
                 Dim capItem = _endCaps.ItemAt(i)
                 If capItem.FloorKey = ActiveFloorKey Then
                     If capItem.Shape IsNot Nothing Then
-                        Me._sdoPage.Shapes.Remove(Of SdoShape)(capItem.Shape, True)
+                        Me._sdoPage.Shapes.Remove(capItem.Shape, True)
                     End If
                     _endCaps.Remove(capItem)
                 End If
@@ -128,7 +128,7 @@ Partial Public Class TubingSystem
                 Dim shutoffItem = _shutoffValves.ItemAt(i)
                 If shutoffItem.FloorKey = ActiveFloorKey Then
                     If shutoffItem.Shape IsNot Nothing Then
-                        Me._sdoPage.Shapes.Remove(Of SdoShape)(shutoffItem.Shape, True)
+                        Me._sdoPage.Shapes.Remove(shutoffItem.Shape, True)
                     End If
                     RemoveBatteryIcon(shutoffItem)
                     _shutoffValves.Remove(shutoffItem)
@@ -140,7 +140,7 @@ Partial Public Class TubingSystem
                 Dim breakItem = _pageBreaks.ItemAt(i)
                 If breakItem.FloorKey = ActiveFloorKey Then
                     If breakItem.Shape IsNot Nothing Then
-                        Me._sdoPage.Shapes.Remove(Of SdoShape)(breakItem.Shape, True)
+                        Me._sdoPage.Shapes.Remove(breakItem.Shape, True)
                     End If
                     _pageBreaks.Remove(breakItem)
                 End If
@@ -166,9 +166,9 @@ Partial Public Class TubingSystem
                             ' longer on the page.
                             If Me._sdoPage.Shapes.Contains(commentItem.Shape.Key) Then
                                 If commentItem.LeadLine IsNot Nothing Then
-                                    Me._sdoPage.Shapes.Remove(Of SdoShape)(commentItem.LeadLine, True)
+                                    Me._sdoPage.Shapes.Remove(commentItem.LeadLine, True)
                                 End If
-                                Me._sdoPage.Shapes.Remove(Of SdoShape)(commentItem.Shape, True)
+                                Me._sdoPage.Shapes.Remove(commentItem.Shape, True)
                             End If
                             _comments.Remove(commentItem)
                             stopFlag = True
@@ -225,15 +225,15 @@ Partial Public Class TubingSystem
     Public Sub ClearIMSSystem()
         For Each commentItem In Comments
             If commentItem.ImageShape IsNot Nothing Then
-                SdoPage.Shapes.Remove(Of SdoShape)(commentItem.ImageShape, True)
+                SdoPage.Shapes.Remove(commentItem.ImageShape, True)
             End If
             If commentItem.Shape.ParentShape IsNot Nothing Then
-                SdoPage.Shapes.Remove(Of SdoShape)(commentItem.Shape.ParentShape, True)
+                SdoPage.Shapes.Remove(commentItem.Shape.ParentShape, True)
             End If
             If commentItem.LeadLine IsNot Nothing Then
-                SdoPage.Shapes.Remove(Of SdoShape)(commentItem.LeadLine, True)
+                SdoPage.Shapes.Remove(commentItem.LeadLine, True)
             End If
-            SdoPage.Shapes.Remove(Of SdoShape)(commentItem.Shape, True)
+            SdoPage.Shapes.Remove(commentItem.Shape, True)
         Next
 
         ClearTubingObjects(True)
@@ -270,15 +270,15 @@ Partial Public Class TubingSystem
 
         For Each commentItem In Comments
             If commentItem.ImageShape IsNot Nothing Then
-                SdoPage.Shapes.Remove(Of SdoShape)(commentItem.ImageShape, True)
+                SdoPage.Shapes.Remove(commentItem.ImageShape, True)
             End If
             If commentItem.Shape.ParentShape IsNot Nothing Then
-                SdoPage.Shapes.Remove(Of SdoShape)(commentItem.Shape.ParentShape, True)
+                SdoPage.Shapes.Remove(commentItem.Shape.ParentShape, True)
             End If
             If commentItem.LeadLine IsNot Nothing Then
-                SdoPage.Shapes.Remove(Of SdoShape)(commentItem.LeadLine, True)
+                SdoPage.Shapes.Remove(commentItem.LeadLine, True)
             End If
-            SdoPage.Shapes.Remove(Of SdoShape)(commentItem.Shape, True)
+            SdoPage.Shapes.Remove(commentItem.Shape, True)
         Next
 
         ClearTubingObjects(True)
@@ -410,7 +410,7 @@ Partial Public Class TubingSystem
         ' Removal happens in a second loop because _EndCaps is being enumerated above.
         For Each ec In ecs
             If ec.Shape IsNot Nothing Then
-                _sdoPage.Shapes.Remove(Of SdoShape)(ec.Shape, True)
+                _sdoPage.Shapes.Remove(ec.Shape, True)
             End If
             _EndCaps.Remove(ec)
         Next
@@ -434,7 +434,7 @@ Partial Public Class TubingSystem
                 ' Removal is skipped when the shape is no longer on the page. Shape is set to
                 ' Nothing so the item refers to no removed shape.
                 If _sdoPage.Shapes.Contains(cw.Shape) Then
-                    _sdoPage.Shapes.Remove(Of SdoShape)(cw.Shape, True)
+                    _sdoPage.Shapes.Remove(cw.Shape, True)
                 End If
                 cw.Shape = Nothing
             End If
@@ -452,7 +452,7 @@ Partial Public Class TubingSystem
         For Each u1u2 In u1u2TextDataList
             If u1u2.Shape IsNot Nothing Then
                 If _sdoPage.Shapes.Contains(u1u2.Shape) Then
-                    _sdoPage.Shapes.Remove(Of SdoShape)(u1u2.Shape, True)
+                    _sdoPage.Shapes.Remove(u1u2.Shape, True)
                 End If
                 u1u2.Shape = Nothing
             End If
@@ -470,7 +470,7 @@ Partial Public Class TubingSystem
         For Each line In decorationLineDataList
             If line.Shape IsNot Nothing Then
                 If _sdoPage.Shapes.Contains(line.Shape) Then
-                    _sdoPage.Shapes.Remove(Of SdoShape)(line.Shape, True)
+                    _sdoPage.Shapes.Remove(line.Shape, True)
                 End If
                 line.Shape = Nothing
             End If
@@ -488,7 +488,7 @@ Partial Public Class TubingSystem
         For Each cw In powerWires
             If cw.Shape IsNot Nothing Then
                 If _sdoPage.Shapes.Contains(cw.Shape) Then
-                    _sdoPage.Shapes.Remove(Of SdoShape)(cw.Shape, True)
+                    _sdoPage.Shapes.Remove(cw.Shape, True)
                 End If
                 cw.Shape = Nothing
             End If
@@ -506,7 +506,7 @@ Partial Public Class TubingSystem
         For Each circuit In circuitBreakerDataList
             If circuit.Shape IsNot Nothing Then
                 If _sdoPage.Shapes.Contains(circuit.Shape) Then
-                    _sdoPage.Shapes.Remove(Of SdoShape)(circuit.Shape, True)
+                    _sdoPage.Shapes.Remove(circuit.Shape, True)
                 End If
                 circuit.Shape = Nothing
             End If
@@ -524,7 +524,7 @@ Partial Public Class TubingSystem
         For Each textItem In powerSupplyTextDataList
             If textItem.Shape IsNot Nothing Then
                 If _sdoPage.Shapes.Contains(textItem.Shape) Then
-                    _sdoPage.Shapes.Remove(Of SdoShape)(textItem.Shape, True)
+                    _sdoPage.Shapes.Remove(textItem.Shape, True)
                 End If
                 textItem.Shape = Nothing
             End If
@@ -542,7 +542,7 @@ Partial Public Class TubingSystem
         For Each line In powerDecorationLineDataList
             If line.Shape IsNot Nothing Then
                 If _sdoPage.Shapes.Contains(line.Shape) Then
-                    _sdoPage.Shapes.Remove(Of SdoShape)(line.Shape, True)
+                    _sdoPage.Shapes.Remove(line.Shape, True)
                 End If
                 line.Shape = Nothing
             End If
@@ -560,7 +560,7 @@ Partial Public Class TubingSystem
         For Each pull In pullBoxDataList
             If pull.Shape IsNot Nothing Then
                 If _sdoPage.Shapes.Contains(pull.Shape) Then
-                    _sdoPage.Shapes.Remove(Of SdoShape)(pull.Shape, True)
+                    _sdoPage.Shapes.Remove(pull.Shape, True)
                 End If
                 pull.Shape = Nothing
             End If
@@ -578,13 +578,13 @@ Partial Public Class TubingSystem
             svs.AddRange(illegalValves)
             For Each sv In svs
                 If sv.Shape IsNot Nothing Then
-                    _sdoPage.Shapes.Remove(Of SdoShape)(sv.Shape, True)
+                    _sdoPage.Shapes.Remove(sv.Shape, True)
                 End If
                 ' The valve's name comment is removed from both the page and _comments along with
                 ' the valve.
                 If sv.NameText IsNot Nothing Then
                     If sv.NameText.Shape IsNot Nothing Then
-                        _sdoPage.Shapes.Remove(Of SdoShape)(sv.NameText.Shape, True)
+                        _sdoPage.Shapes.Remove(sv.NameText.Shape, True)
                     End If
                     _comments.Remove(sv.NameText)
                 End If

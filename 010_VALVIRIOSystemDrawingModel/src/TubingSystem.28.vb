@@ -67,7 +67,7 @@ Partial Public Class TubingSystem
         Next
 
         '電源内容テキスト
-        For Each data In Me._powerSupplyTextDataList
+        For Each data As PowerSupplyTextData In Me._powerSupplyTextDataList
 
             If data.Shape Is Nothing Then
                 If floorKey > 0 AndAlso data.FloorKey <> floorKey Then
@@ -79,7 +79,7 @@ Partial Public Class TubingSystem
         Next
 
         '電源内容の○、▽
-        For Each data In Me._powerDecorationLineDataList
+        For Each data As PowerDecorationLineData In Me._powerDecorationLineDataList
 
             If data.Shape Is Nothing Then
                 If floorKey > 0 AndAlso data.FloorKey <> floorKey Then
@@ -140,7 +140,7 @@ Partial Public Class TubingSystem
         removeList2.Clear()
 
         Dim removeList3 As New List(Of PowerSupplyTextData)
-        For Each data In Me._powerSupplyTextDataList
+        For Each data As PowerSupplyTextData In Me._powerSupplyTextDataList
             If data.Shape Is Nothing Then
                 removeList3.Add(data)
             Else
@@ -153,13 +153,13 @@ Partial Public Class TubingSystem
             End If
         Next
 
-        For Each data In removeList3
+        For Each data As PowerSupplyTextData In removeList3
             Me._powerSupplyTextDataList.Remove(data)
         Next
         removeList3.Clear()
 
         Dim removeList4 As New List(Of PowerDecorationLineData)
-        For Each data In Me._powerDecorationLineDataList
+        For Each data As PowerDecorationLineData In Me._powerDecorationLineDataList
             If data.Shape Is Nothing Then
                 removeList4.Add(data)
             Else
@@ -169,7 +169,7 @@ Partial Public Class TubingSystem
             End If
         Next
 
-        For Each data In removeList4
+        For Each data As PowerDecorationLineData In removeList4
             Me._powerDecorationLineDataList.Remove(data)
         Next
         removeList4.Clear()
@@ -177,7 +177,7 @@ Partial Public Class TubingSystem
         Dim removeList5 As New List(Of PullBoxData)
         ' RemakeShapePowerWiringObjects creates no pull box shapes, so these shapes come from
         ' elsewhere and are recoloured through SetDrawColor instead of a direct Refresh.
-        For Each data In Me._pullBoxDataList
+        For Each data As PullBoxData In Me._pullBoxDataList
             If data.Shape Is Nothing Then
                 removeList5.Add(data)
             Else
@@ -186,7 +186,7 @@ Partial Public Class TubingSystem
             End If
         Next
 
-        For Each data In removeList5
+        For Each data As PullBoxData In removeList5
             Me._pullBoxDataList.Remove(data)
         Next
         removeList4.Clear()
@@ -538,7 +538,7 @@ Partial Public Class TubingSystem
         Else
             '●それ以外
             Dim TotalRoom As Decimal = 0
-            For Each data In IndoorUnits
+            For Each data As IndoorUnit In IndoorUnits
                 If isHeating Then
                     TotalRoom += data.RequiredHeating
                 Else

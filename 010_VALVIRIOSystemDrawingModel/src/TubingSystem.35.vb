@@ -425,7 +425,7 @@ Partial Public Class TubingSystem
         '室内機の保持と削除
         Dim sousaList As New List(Of Comment)
         Dim shapeList As New List(Of SdoShape)
-        For Each iu In _indoorUnits
+        For Each iu As IndoorUnit In _indoorUnits
             If Not iu.Shape Is Nothing Then
                 If savePin Then
                     pinIU1 = iu.Shape.Pin

@@ -29,6 +29,32 @@ Partial Public Class TubingSystem
             Me.FloorKey = floorKey
         End Sub
 
+        ''' <summary>
+        ''' 装飾線マークから作成する: the segment mark(0) to mark(1) becomes a power-wire line on the
+        ''' active floor's layer; a mark with fewer than two points leaves every property at its default.
+        ''' </summary>
+        Public Sub New(ByVal page As SdoPage, ByVal ts As TubingSystem, ByVal mark As List(Of SdoPoint))
+            If 1 < mark.Count Then
+                Me.Shape = CreateShape(page, CType(ts.ConvertToActiveFloorLayerKey(4), GlobalModule.ReservedLayerKeys), mark(0), mark(1), GlobalModule.SpgDrawingConfig.PowerSupplyWire_Single)
+                Me.FloorKey = ts.ActiveFloorKey
+                Me.TakeInShapeParam()
+            End If
+        End Sub
+
+        ''' <summary>SDO図形オブジェクトの作成: a solid line from pin1 to pin2.</summary>
+        Public Function CreateShape(ByVal page As SdoPage, ByVal layer As GlobalModule.ReservedLayerKeys, ByVal pin1 As SdoPoint, ByVal pin2 As SdoPoint, ByVal drawColor As Color) As SdoPolylineShape
+            Dim result As SdoPolylineShape = page.Shapes.AddPolyline(layer)
+            result.Tag = Me
+            result.Vertexes.Add(pin1.X, pin1.Y)
+            result.Vertexes.Add(pin2.X, pin2.Y)
+            result.LineColor = drawColor
+            result.LineWidth = 1
+            result.LinePrintWidth.Items.Clear()
+            result.LineStyle = Drawing2D.DashStyle.Solid
+            result.Refresh()
+            Return result
+        End Function
+
         ''' <summary>Shapeの情報をもとにプロパティを設定</summary>
         Public Sub TakeInShapeParam()
             If Me.Shape IsNot Nothing Then

@@ -251,7 +251,7 @@ Partial Public Class TubingSystemConnection
 
             Case ObjectTypeKeys.ドレン
 
-            Case ObjectTypeKeys.文字
+            Case ObjectTypeKeys.テキスト
 
         End Select
 

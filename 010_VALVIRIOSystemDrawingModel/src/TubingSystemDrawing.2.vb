@@ -33,8 +33,8 @@ Partial Public Class TubingSystemDrawing
 
            'システム区分
            Dim tmpSystemDivision = _tubingSystem.SystemDivision
-           Dim tmpOUModelNameOffset As Integer = _tubingSystem.OwnerCollection.Document.AppConfig(AppConfig.TextOffsetKeys.OutdoorUnit_ModelName)
-           Dim tmpOUDrawingNumberOffset As Integer = _tubingSystem.OwnerCollection.Document.AppConfig(AppConfig.TextOffsetKeys.OutdoorUnit_DrawingNumber)
+           Dim tmpOUModelNameOffset As SdoPoint = _tubingSystem.OwnerCollection.Document.AppConfig(AppConfig.TextOffsetKeys.OutdoorUnit_ModelName)
+           Dim tmpOUDrawingNumberOffset As SdoPoint = _tubingSystem.OwnerCollection.Document.AppConfig(AppConfig.TextOffsetKeys.OutdoorUnit_DrawingNumber)
            ' The display flags are read once, so every unit in this pass is drawn with the same
            ' settings.
            Dim tmpIsEquivalentLength As Boolean = _tubingSystem.OwnerCollection.Document.Properties.ShowEquivalentLength

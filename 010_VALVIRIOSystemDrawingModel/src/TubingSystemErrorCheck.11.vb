@@ -145,9 +145,9 @@ Partial Public Class TubingSystemErrorCheck
 
         ' 既に、同じエラーがあるかをチェック（IU,型式が異なるだけの場合がある）
         Dim ExistErrorList As Integer = (From Erritem In _tubingSystem.ErrorLists
-                                         Where Erritem.Type = ErrorListTypeKeys.MATSHWM AndAlso
-                                                Erritem.Description = _descStr AndAlso
-                                                Erritem.ErrorLevelKey = errLevelKey).Count
+                                         Where Erritem.ErrorTypeKey = errTypeKey AndAlso
+                                                Erritem.ErrorMessage = _descStr AndAlso
+                                                Erritem.ErrorLevel = errLevelKey).Count
 
 
         If ExistErrorList = 0 Then

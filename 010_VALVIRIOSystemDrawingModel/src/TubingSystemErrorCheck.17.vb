@@ -19,7 +19,7 @@ Partial Public Class TubingSystemErrorCheck
         If ou Is Nothing Then
             Exit Sub
         End If
-        Dim key As LCSetTypeErrorKeys = target.LimitItem.SystemCheckTableKey
+        Dim key As SysCheckTableKeys = target.LimitItem.SystemCheckTableKey
 
         ' More than one flag may be true. Each Select Case True below takes the first matching
         ' case in the order single, twin, triple, double twin.
@@ -190,7 +190,7 @@ Partial Public Class TubingSystemErrorCheck
         If ou Is Nothing Then
             Exit Sub
         End If
-        Dim key As LCSetTypeErrorKeys = target.LimitItem.SystemCheckTableKey
+        Dim key As SysCheckTableKeys = target.LimitItem.SystemCheckTableKey
 
         Dim [single] As Boolean = IsConnect_LCSetType(ou, LCType.SplitSingle)
         Dim twin As Boolean = IsConnect_LCSetType(ou, LCType.SplitTwin)
@@ -341,7 +341,7 @@ Partial Public Class TubingSystemErrorCheck
         ' Returning here skips SetLcErrorJudgment.
         If ou Is Nothing Then Exit Sub
 
-        Dim key As LCSetTypeErrorKeys = target.LimitItem.SystemCheckTableKey
+        Dim key As SysCheckTableKeys = target.LimitItem.SystemCheckTableKey
 
         Dim [single] As Boolean = IsConnect_LCSetType(ou, LCType.SplitSingle)
         Dim twin As Boolean = IsConnect_LCSetType(ou, LCType.SplitTwin)
@@ -400,7 +400,7 @@ Partial Public Class TubingSystemErrorCheck
         Dim ou As FixedOutdoorUnit = GetLC_FixedOutdoorUnit()
         ' Returning here skips SetLcErrorJudgment, so target keeps its incoming Limit.
         If ou Is Nothing Then Exit Sub
-        Dim key As LCSetTypeErrorKeys = target.LimitItem.SystemCheckTableKey
+        Dim key As SysCheckTableKeys = target.LimitItem.SystemCheckTableKey
 
         Dim [single] As Boolean = IsConnect_LCSetType(ou, LCType.SplitSingle)
         Dim twin As Boolean = IsConnect_LCSetType(ou, LCType.SplitTwin)

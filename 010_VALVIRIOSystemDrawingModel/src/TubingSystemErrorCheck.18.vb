@@ -24,7 +24,7 @@ Partial Public Class TubingSystemErrorCheck
         End If
 
         'システムチェック項目全体
-        Dim chkCollecon As SystemCheckTableKeys = Nothing   'チェックテーブル
+        Dim chkCollecon As SysCheckTableKeys = Nothing   'チェックテーブル
         ' The check table key of the item is read here, and the limits below come from the
         ' same LimitItem.
         chkCollecon = target.LimitItem.SystemCheckTableKey
@@ -206,7 +206,7 @@ Partial Public Class TubingSystemErrorCheck
         End If
 
         'システムチェック項目全体
-        Dim chkCollecon As SystemCheckTableKeys = Nothing   'チェックテーブル
+        Dim chkCollecon As SysCheckTableKeys = Nothing   'チェックテーブル
         chkCollecon = target.LimitItem.SystemCheckTableKey
 
         'セットタイプ判定
@@ -295,7 +295,7 @@ Partial Public Class TubingSystemErrorCheck
         End If
 
         'システムチェック項目全体
-        Dim chkCollecon As SystemCheckTableKeys = Nothing   'チェックテーブル
+        Dim chkCollecon As SysCheckTableKeys = Nothing   'チェックテーブル
         chkCollecon = target.LimitItem.SystemCheckTableKey
 
         'セットタイプ判定

@@ -88,7 +88,7 @@ Partial Public Class TubingSystemErrorCheck
                 ElseIf oldOu Then
                     oldIu_HexCount += targetTS.ControlBoardCount _
                         (False)
-                ElseIf targetTS.IndoorUnits.Any(Function(iu) iu.GroupControl = GroupControlTypeEnum.GC_None) Then
+                ElseIf targetTS.IndoorUnits.Any(Function(iu) iu.GroupControl = GroupControlStats.None) Then
                     oldIu_HexCount += targetTS.ControlBoardCount _
                         (False)
                 Else
@@ -97,7 +97,7 @@ Partial Public Class TubingSystemErrorCheck
                     Dim nOld As Boolean = False
                     '確認週邊有沒有新設備
                     For Each idu As IndoorUnit In targetTS.IndoorUnits
-                        If idu.GroupControl <> GroupControlTypeEnum.GC_None Then
+                        If idu.GroupControl <> GroupControlStats.None Then
                             Dim vtKey As String = idu.GroupName
                             Dim vents As List(Of Ventilator) = _tubingSystem.Document.IndoorUnitGroups.GetVentilatorList(vtKey, targetTS.Key)
                             If vents.Any(Function(vent) (vent.Master IsNot Nothing AndAlso vent.Master.AgeNumber <> 0) OrElse

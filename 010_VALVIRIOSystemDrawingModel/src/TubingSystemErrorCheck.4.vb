@@ -249,7 +249,7 @@ Partial Public Class TubingSystemErrorCheck
               ' An existing warning with the same main message, sub message and level is reused.
               ' Several groups with the same manager model then collect their controllers on one
               ' item instead of repeating it.
-              searchErrDataListItem = _tubingSystem.ErrorLists.Where(Function(row) row.MainMessage = errOutMessage AndAlso row.SubMessage = errSubMessage AndAlso row.Level = ErrorLevelKeys.Warning).FirstOrDefault
+              searchErrDataListItem = _tubingSystem.ErrorLists.Where(Function(row) row.ErrorMessage = errOutMessage AndAlso row.SubMessage = errSubMessage AndAlso row.ErrorLevel = ErrorLevelKeys.Warning).FirstOrDefault
 
               If searchErrDataListItem Is Nothing Then
                 errDataListItem = _tubingSystem.ErrorLists.Add(ErrorListTypeKeys.Control, errOutMessage, ErrorLevelKeys.Warning, considerationCentralContollersImage)

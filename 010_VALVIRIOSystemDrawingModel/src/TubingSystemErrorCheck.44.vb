@@ -42,7 +42,7 @@ Partial Public Class TubingSystemErrorCheck
 
             'スタイルを設定
             Dim ellipsisStyle = .Styles.Add("Ellipsis")
-            ellipsisStyle.Trimming = Drawing.StringTrimming.EllipsisCharacter
+            ellipsisStyle.Trimming = System.Drawing.StringTrimming.EllipsisCharacter
 
             ' At this point only the fixed rows exist, so only they get the ellipsis style.
             For i As Integer = 0 To .Rows.Count - 1

@@ -100,7 +100,7 @@ Partial Public Class TubingSystemErrorCheck
 
                 '2019/10/07 Start
                 _tubingSystem.ErrorLists.
-                  Add(ErrorListTypeKeys.PipeLengthZero1, _descStr, ErrorLevelKeys.Alert, lengthZeros.First.Value).SubMessage = _advStr
+                  Add(ErrorListTypeKeys.PipeZero, _descStr, ErrorLevelKeys.Alert, lengthZeros.First.Value).SubMessage = _advStr
                 '2019/10/07 End
             End If
 
@@ -112,7 +112,7 @@ Partial Public Class TubingSystemErrorCheck
 
                 '2019/10/07 Start
                 _tubingSystem.ErrorLists.
-                    Add(ErrorListTypeKeys.PipeLengthZero2, _descStr, ErrorLevelKeys.Alert, ouConnectTubeLengthZeros.First.Value).SubMessage = _advStr
+                    Add(ErrorListTypeKeys.PipeZero, _descStr, ErrorLevelKeys.Alert, ouConnectTubeLengthZeros.First.Value).SubMessage = _advStr
                 '2019/10/07 End
             End If
             '2014/08/13 End
@@ -149,7 +149,7 @@ Partial Public Class TubingSystemErrorCheck
             _descStr = ReplaceErrorText(_descStr, singleConnectTubes.Count.ToString, "", "")
             _advStr = _langUty.GetString("D0063M0037")
             _tubingSystem.ErrorLists.
-              Add(ErrorListTypeKeys.DmgBdConnectError1, _descStr, ErrorLevelKeys.Critical, singleConnectTubes.First.Value).SubMessage = _advStr
+              Add(ErrorListTypeKeys.PipeConnect1, _descStr, ErrorLevelKeys.Critical, singleConnectTubes.First.Value).SubMessage = _advStr
         End If
 
         'コネクトエラー（CH対象外）
@@ -158,7 +158,7 @@ Partial Public Class TubingSystemErrorCheck
             _descStr = ReplaceErrorText(_descStr, noConnects.Count.ToString, "", "")
             _advStr = _langUty.GetString("D0063M0037")
             _tubingSystem.ErrorLists.
-              Add(ErrorListTypeKeys.DmgBdConnectError2, _descStr, ErrorLevelKeys.Critical, noConnects.First.Value).SubMessage = _advStr
+              Add(ErrorListTypeKeys.PipeConnect2, _descStr, ErrorLevelKeys.Critical, noConnects.First.Value).SubMessage = _advStr
         End If
 
         'コネクトエラー（ループ）
@@ -167,7 +167,7 @@ Partial Public Class TubingSystemErrorCheck
             _descStr = ReplaceErrorText(_descStr, loopConnects.Count.ToString, "", "")
             _advStr = _langUty.GetString("D0063M0039")
             _tubingSystem.ErrorLists.
-              Add(ErrorListTypeKeys.ConnectError2, _descStr, ErrorLevelKeys.Critical, loopConnects.First.Value).SubMessage = _advStr
+              Add(ErrorListTypeKeys.PipeLoop, _descStr, ErrorLevelKeys.Critical, loopConnects.First.Value).SubMessage = _advStr
         End If
 
     End Sub

@@ -464,7 +464,7 @@ Partial Public Class TubingSystemErrorCheck
         'OSコレクター内にある制限値を超えてる値をエラーリストに追加
         Dim tempLevel As ErrorLevelKeys = ErrorLevelKeys.Critical
         ' Only failed items that have a text entry in _sysInfoDic produce an error-list entry.
-        For Each chkItem In (From ci As CheckItem In _results.Values Where ci.IsError = True AndAlso _sysInfoDic.ContainsKey(CType(ci.ItemKey, SystemCheckKeys)))
+        For Each chkItem In (From ci As SystemCheckList.CheckItem In _results.Values Where ci.IsError = True AndAlso _sysInfoDic.ContainsKey(CType(ci.ItemKey, SystemCheckKeys)))
 
             If chkItem.ItemKey > 10000 Then
                 Continue For

@@ -215,7 +215,7 @@ Partial Public Class TubingSystemErrorCheck
         For Each tubingSystemKey As Integer In tubingSystemKeys
             If document.TubingSystems.Contains(tubingSystemKey) Then
                 Dim ts As TubingSystem = document.TubingSystems(tubingSystemKey)
-                Dim systemDivision As SystemDivision = ts.SystemDivision
+                Dim systemDivision As FixedSystemDivision = ts.SystemDivision
                 For Each iu As IndoorUnit In ts.IndoorUnits
                     ' Indoor units without IuMaster are not counted.
                     If iu.Master IsNot Nothing AndAlso iu.Master.AgeNumber <> 0 Then
@@ -261,7 +261,7 @@ Partial Public Class TubingSystemErrorCheck
         For Each tubingSystemKey As Integer In tubingSystemKeys
             If document.TubingSystems.Contains(tubingSystemKey) Then
                 Dim ts As TubingSystem = document.TubingSystems(tubingSystemKey)
-                Dim systemDivision As SystemDivision = ts.SystemDivision
+                Dim systemDivision As FixedSystemDivision = ts.SystemDivision
                 For Each iu As IndoorUnit In ts.IndoorUnits
                     ' Each remote controller counts separately, so two old controllers on one
                     ' indoor unit add 2.
@@ -326,7 +326,7 @@ Partial Public Class TubingSystemErrorCheck
     ''' <remarks></remarks>
     Public Shared Function GetOldTypeIndoorUnitCountInTubingSystem(ByVal ts As TubingSystem) As Integer
         Dim count As Integer = 0
-        Dim systemDivision As SystemDivision = ts.SystemDivision
+        Dim systemDivision As FixedSystemDivision = ts.SystemDivision
         For Each iu As IndoorUnit In ts.IndoorUnits
             If iu.Master IsNot Nothing AndAlso iu.Master.AgeNumber <> 0 Then
                 count += 1

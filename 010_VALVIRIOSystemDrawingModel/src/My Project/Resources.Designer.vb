@@ -14,14 +14,14 @@ Namespace My.Resources
      Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
      Global.System.Runtime.CompilerServices.CompilerGeneratedAttribute(), _
      Global.Microsoft.VisualBasic.HideModuleNameAttribute()> _
-    Friend Module Resources
+    Public Module Resources
 
         Private resourceMan As Global.System.Resources.ResourceManager
 
         Private resourceCulture As Global.System.Globalization.CultureInfo
 
         <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)> _
-        Friend ReadOnly Property ResourceManager() As Global.System.Resources.ResourceManager
+        Public ReadOnly Property ResourceManager() As Global.System.Resources.ResourceManager
             Get
                 If Object.ReferenceEquals(resourceMan, Nothing) Then
                     Dim temp As Global.System.Resources.ResourceManager = New Global.System.Resources.ResourceManager("VALVIRIO.SystemDrawing.Model.Resources", GetType(Resources).Assembly)
@@ -32,7 +32,7 @@ Namespace My.Resources
         End Property
 
         <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)> _
-        Friend Property Culture() As Global.System.Globalization.CultureInfo
+        Public Property Culture() As Global.System.Globalization.CultureInfo
             Get
                 Return resourceCulture
             End Get
@@ -41,158 +41,200 @@ Namespace My.Resources
             End Set
         End Property
 
-        Friend ReadOnly Property autocheck_btn() As Global.System.Drawing.Bitmap
+        Public ReadOnly Property autocheck_btn() As Global.System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("autocheck_btn", resourceCulture)
                 Return CType(obj, Global.System.Drawing.Bitmap)
             End Get
         End Property
 
-        Friend ReadOnly Property d_battery() As Global.System.Drawing.Bitmap
+        Public ReadOnly Property d_battery() As Global.System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("d_battery", resourceCulture)
                 Return CType(obj, Global.System.Drawing.Bitmap)
             End Get
         End Property
 
-        Friend ReadOnly Property d_capacity() As Global.System.Drawing.Bitmap
+        Public ReadOnly Property d_capacity() As Global.System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("d_capacity", resourceCulture)
                 Return CType(obj, Global.System.Drawing.Bitmap)
             End Get
         End Property
 
-        Friend ReadOnly Property d_corrected() As Global.System.Drawing.Bitmap
+        Public ReadOnly Property d_corrected() As Global.System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("d_corrected", resourceCulture)
                 Return CType(obj, Global.System.Drawing.Bitmap)
             End Get
         End Property
 
-        Friend ReadOnly Property d_leak() As Global.System.Drawing.Bitmap
+        Public ReadOnly Property d_leak() As Global.System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("d_leak", resourceCulture)
                 Return CType(obj, Global.System.Drawing.Bitmap)
             End Get
         End Property
 
-        Friend ReadOnly Property d_leakIF() As Global.System.Drawing.Bitmap
+        Public ReadOnly Property d_leakIF() As Global.System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("d_leakIF", resourceCulture)
                 Return CType(obj, Global.System.Drawing.Bitmap)
             End Get
         End Property
 
-        Friend ReadOnly Property d_rated() As Global.System.Drawing.Bitmap
+        Public ReadOnly Property d_rated() As Global.System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("d_rated", resourceCulture)
                 Return CType(obj, Global.System.Drawing.Bitmap)
             End Get
         End Property
 
-        Friend ReadOnly Property d_remote() As Global.System.Drawing.Bitmap
+        Public ReadOnly Property d_remote() As Global.System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("d_remote", resourceCulture)
                 Return CType(obj, Global.System.Drawing.Bitmap)
             End Get
         End Property
 
-        Friend ReadOnly Property d_required() As Global.System.Drawing.Bitmap
+        Public ReadOnly Property d_required() As Global.System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("d_required", resourceCulture)
                 Return CType(obj, Global.System.Drawing.Bitmap)
             End Get
         End Property
 
-        Friend ReadOnly Property d_required_noroom() As Global.System.Drawing.Bitmap
+        Public ReadOnly Property d_required_noroom() As Global.System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("d_required_noroom", resourceCulture)
                 Return CType(obj, Global.System.Drawing.Bitmap)
             End Get
         End Property
 
-        Friend ReadOnly Property d_ventilation() As Global.System.Drawing.Bitmap
+        Public ReadOnly Property d_ventilation() As Global.System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("d_ventilation", resourceCulture)
                 Return CType(obj, Global.System.Drawing.Bitmap)
             End Get
         End Property
 
-        Friend ReadOnly Property exclamation() As Global.System.Drawing.Bitmap
+        Public ReadOnly Property exclamation() As Global.System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("exclamation", resourceCulture)
                 Return CType(obj, Global.System.Drawing.Bitmap)
             End Get
         End Property
 
-        Friend ReadOnly Property FolderVentilators() As Global.System.Drawing.Bitmap
+        Public ReadOnly Property FolderVentilators() As Global.System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("FolderVentilators", resourceCulture)
                 Return CType(obj, Global.System.Drawing.Bitmap)
             End Get
         End Property
 
-        Friend ReadOnly Property NoImage() As Global.System.Drawing.Bitmap
+        Public ReadOnly Property NoImage() As Global.System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("NoImage", resourceCulture)
                 Return CType(obj, Global.System.Drawing.Bitmap)
             End Get
         End Property
 
-        Friend ReadOnly Property outdoorunit_for_propertydialog() As Global.System.Drawing.Bitmap
+        Public ReadOnly Property outdoorunit_for_propertydialog() As Global.System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("outdoorunit_for_propertydialog", resourceCulture)
                 Return CType(obj, Global.System.Drawing.Bitmap)
             End Get
         End Property
 
-        Friend ReadOnly Property Outdoorunit_LC_for_propertydialog() As Global.System.Drawing.Bitmap
+        Public ReadOnly Property Outdoorunit_LC_for_propertydialog() As Global.System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Outdoorunit_LC_for_propertydialog", resourceCulture)
                 Return CType(obj, Global.System.Drawing.Bitmap)
             End Get
         End Property
 
-        Friend ReadOnly Property Reducer() As Global.System.Drawing.Bitmap
+        Public ReadOnly Property Reducer() As Global.System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Reducer", resourceCulture)
                 Return CType(obj, Global.System.Drawing.Bitmap)
             End Get
         End Property
 
-        Friend ReadOnly Property smmsu() As Global.System.Drawing.Bitmap
+        Public ReadOnly Property smmsu() As Global.System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("smmsu", resourceCulture)
                 Return CType(obj, Global.System.Drawing.Bitmap)
             End Get
         End Property
 
-        Friend ReadOnly Property toolbox_drawline() As Global.System.Drawing.Bitmap
+        Public ReadOnly Property toolbox_drawline() As Global.System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("toolbox_drawline", resourceCulture)
                 Return CType(obj, Global.System.Drawing.Bitmap)
             End Get
         End Property
 
-        Friend ReadOnly Property IMSCombiKey() As String
+        Public ReadOnly Property Line_Control() As Global.System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("Line_Control", resourceCulture)
+                Return CType(obj, Global.System.Drawing.Bitmap)
+            End Get
+        End Property
+
+        Public ReadOnly Property Line_Piping() As Global.System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("Line_Piping", resourceCulture)
+                Return CType(obj, Global.System.Drawing.Bitmap)
+            End Get
+        End Property
+
+        Public ReadOnly Property Line_Power() As Global.System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("Line_Power", resourceCulture)
+                Return CType(obj, Global.System.Drawing.Bitmap)
+            End Get
+        End Property
+
+        Public ReadOnly Property Line_RemoteControl() As Global.System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("Line_RemoteControl", resourceCulture)
+                Return CType(obj, Global.System.Drawing.Bitmap)
+            End Get
+        End Property
+
+        Public ReadOnly Property Line_Signal() As Global.System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("Line_Signal", resourceCulture)
+                Return CType(obj, Global.System.Drawing.Bitmap)
+            End Get
+        End Property
+
+        Public ReadOnly Property ModeBallvalve() As Byte()
+            Get
+                Dim obj As Object = ResourceManager.GetObject("ModeBallvalve", resourceCulture)
+                Return CType(obj, Byte())
+            End Get
+        End Property
+
+        Public ReadOnly Property IMSCombiKey() As String
             Get
                 Return ResourceManager.GetString("IMSCombiKey", resourceCulture)
             End Get
         End Property
 
-        Friend ReadOnly Property JPMini_RenewalType() As String
+        Public ReadOnly Property JPMini_RenewalType() As String
             Get
                 Return ResourceManager.GetString("JPMini_RenewalType", resourceCulture)
             End Get
         End Property
 
-        Friend ReadOnly Property PICAT() As String
+        Public ReadOnly Property PICAT() As String
             Get
                 Return ResourceManager.GetString("PICAT", resourceCulture)
             End Get
         End Property
 
-        Friend ReadOnly Property TITLE_CENTRALCONTROL() As String
+        Public ReadOnly Property TITLE_CENTRALCONTROL() As String
             Get
                 Return ResourceManager.GetString("TITLE_CENTRALCONTROL", resourceCulture)
             End Get
