@@ -106,10 +106,10 @@ Partial Public Class InstDiagSdoTool
             Return
         End If
 
-        ' These are instrument images on the Block layer.
+        ' These are instrument images on the System layer.
         Dim Texts = From row As SdoShape In selections Where
                 row.ShapeType = SdoShapeTypes.イメージ AndAlso
-                    row.LayerKey = InstDiagramConst.LayerKeys.Block AndAlso
+                    row.LayerKey = InstDiagramConst.LayerKeys.System AndAlso
                     row.Tag IsNot Nothing AndAlso
                     GlobalModule.GetObjectType(row.Tag) = ObjectTypeKeys.Instrument
         If Texts IsNot Nothing Then
@@ -117,7 +117,7 @@ Partial Public Class InstDiagSdoTool
             For Each text As SdoShape In Texts
                 Dim ret = From row As SdoShape In selections Where
                 row.ShapeType = SdoShapeTypes.テキスト AndAlso
-                    row.LayerKey = InstDiagramConst.LayerKeys.Block AndAlso
+                    row.LayerKey = InstDiagramConst.LayerKeys.System AndAlso
                     row.Tag Is text
 
                 ' If any selected text is already linked to one of these instruments, nothing is
@@ -130,7 +130,7 @@ Partial Public Class InstDiagSdoTool
             If isFind = False Then
                 Dim imgShapes = From row As SdoShape In selections Where
                 row.ShapeType = SdoShapeTypes.テキスト AndAlso
-                    row.LayerKey = InstDiagramConst.LayerKeys.Block AndAlso
+                    row.LayerKey = InstDiagramConst.LayerKeys.System AndAlso
                     row.Tag Is Nothing
                 If imgShapes IsNot Nothing Then
                     For Each text As SdoShape In Texts

@@ -106,7 +106,7 @@ Partial Public Class InstDiagSdoTool
                         Next
 
                         ' A copy is taken so Controllers can be changed inside the loop.
-                        Dim delControllers As New List(Of CtrlItem)(instDiagram.Controllers.Where(Function(ctrl) ctrl.OwnerShape Is shpDel))
+                        Dim delControllers As New List(Of CtrlItem)(instDiagram.Controllers.Where(Function(ctrl) ctrl.Shape Is shpDel))
                         For Each delCtrl As CtrlItem In delControllers
                             If instDiagram.Controllers.Contains(delCtrl) = True Then
                                 instDiagram.Controllers.Remove(delCtrl)
@@ -387,7 +387,7 @@ Partial Public Class InstDiagSdoTool
 
 
     Private Sub Shapes_ShapeAdded(ByVal Shape As Belnedex.DrawingObjects.SdoShape)
-        Shape.Page.Draw()
+        Shape.OwnerCollection.Page.Draw()
     End Sub
 
 

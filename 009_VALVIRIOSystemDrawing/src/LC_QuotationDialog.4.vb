@@ -44,7 +44,7 @@ Partial Public Class LC_QuotationDialog
 
                 Dim groupedUCAttributeRows =
                     _dataManeger.AllAttributes _
-                                                .Where(Function(attr) attr.Indoorunit.indoorunitDivision = currentUnit.indoorunitDivision) _
+                                                .Where(Function(attr) attr.CustomSysDiv.Key = currentUnit.Key) _
                                                 .GroupBy(Function(attr) attr.SplitType, Function(SplitType, a) New With {.SplitType = SplitType, .Group = a}) _
                                                 .Select(Function(grp) New With {.Key = grp.Group.First().SplitType, .values = grp.Group})
 

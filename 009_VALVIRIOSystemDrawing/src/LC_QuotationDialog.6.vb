@@ -757,7 +757,7 @@ Partial Public Class LC_QuotationDialog
 
         Dim initialList As List(Of IndoorUnit) = initialTS.IndoorUnits.GetIndoorUnits
         initialMap = (From iu In initialList
-                      Group By Master = iu.Indoorunit Into Group
+                      Group By Master = iu.Master Into Group
                       Select Indoorunit = Master,
                              Count = Group.Count).ToDictionary(Function(row) row.Indoorunit, Function(row) row.Count)
 

@@ -292,7 +292,7 @@ Partial Public Class MainWindow
         Me._sdoWrapper.InputMode = Me._sdoWrapper.InputMode
 
         'SDO情報を退避
-        Dim tempOperationMode As PropertyMode = Me._activeSystem.OperationMode
+        Dim tempOperationMode As PropertyMode = CType(Me._activeSystem.OperationMode, PropertyMode)
 
         '系統のプロパティダイアログを起動する
         Dim prop As New FileProperty(Me._root, tempOperationMode, Me._activeDocument, Nothing, Nothing)

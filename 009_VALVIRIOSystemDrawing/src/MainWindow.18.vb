@@ -135,7 +135,7 @@ Partial Public Class MainWindow
                         End If
                         'Monitoring High Efficiency連携　IndoorUnit選択時
                         If _sdoWrapper.ActivePage.Selection.Count = 1 Then
-                            Dim jp As JPRemoteController = iu.ViewTCCAdapter
+                            Dim jp As Boolean = iu.ViewTCCAdapter
                         End If
                         '3040-15全く新しい内容を追加 20191209 Upd End--------------
 
@@ -1656,5 +1656,21 @@ Partial Public Class MainWindow
     End Sub
 
 #End Region
+
+    ''' <summary>
+    ''' Base layer keys (key Mod 1000) of the shapes counted above, as the drawing code places them:
+    ''' tube texts on 102, unit texts on 108, flow selector and shutoff valve texts and icons on 120.
+    ''' </summary>
+    Private Enum LayerKeys
+        PipeComment = 102
+        UnitComment = 108
+        ShutoffValveComment = 120
+        KenbanLayerShutoffvalve = 120
+    End Enum
+
+    ''' <summary>The layer of the PMV kit room-name texts (TubingSystem puts them on Accessories).</summary>
+    Private Enum ExcludedLayerKeys
+        UnitComment = ReservedLayerKeys.Accessories
+    End Enum
 
 End Class

@@ -222,7 +222,7 @@ Partial Public Class MainWindow
         ' Property types not listed here leave the menu command without effect.
         Select Case _propertyType
             Case propertyWindow.OutdoorUnit
-                Dim errorCls As ErrorCheck = Me._activeSystem.ErrorCheckClass
+                Dim errorCls As TubingSystemErrorCheck = Me._activeSystem.ErrorCheckClass
                 ' An outdoor unit's properties are shown only when CheckLargePACOu(Nothing)
                 ' returns True.
                 If errorCls.CheckLargePACOu(Nothing) Then

@@ -310,8 +310,8 @@ Partial Public Class MainWindow
                             '対象のインドアが存在する場合、または分岐している制御線は追跡を終了
                             If startCW.GetConnectionPoint(nextStartCW, pos) AndAlso
                                 (_activeSystem.IndoorUnits.Where(
-                                    Function(p) p.Shape.Position.X = pos.X AndAlso
-                                        p.Shape.Position.Y = pos.Y).Any OrElse
+                                    Function(p) p.Shape.Pin.X = pos.X AndAlso
+                                        p.Shape.Pin.Y = pos.Y).Any OrElse
                                  nextStartCW.OutItems.Count >= 2) Then
                                 Exit Do
                             End If

@@ -347,7 +347,7 @@ LABEL_UPDATEINPUTTYPEBUTTON_ACTUALLY:
                 Dim filename As String = ""
                 verinfo.SetVersionInfoFile(filename)
 
-                If _root.AppConfig.DefaultFrequency.Equals(GlobalModule.FrequencyKeys.None) AndAlso (From item As KeyValuePair(Of Integer, FixedRegion_ModelEnum) In FixedDatas.Region_ModelEnums Where item.Value.Cycle.Count > 0 AndAlso item.Value.Cycle.Contains(GlobalModule.Cycle.Hz60)).Any = False Then
+                If _root.AppConfig.DefaultFrequency.Equals(GlobalModule.FrequencyKeys.None) AndAlso (From item As KeyValuePair(Of Integer, FixedRegion_ModelEnum) In FixedDatas.Region_ModelEnums Where item.Value.Cycle.Count > 0 AndAlso item.Value.Cycle.Contains(CycleKeys.Hz60)).Any = False Then
                     _root.AppConfig.DefaultFrequency = GlobalModule.FrequencyKeys.Hz60
                 End If
 

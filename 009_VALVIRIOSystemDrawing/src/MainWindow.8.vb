@@ -176,7 +176,7 @@ Partial Public Class MainWindow
                     defOutdoorUnit = FixedDatas.OutdoorUnits.GetFirstFixedOutdootUnit(_activeDocument.Properties.SecondRegion, _activeDocument.Properties.Cycle, _root.AppConfig.DefaultSystem, String.Empty, _activeDocument.AgeNumber)
                 End If
                 If defOutdoorUnit Is Nothing Then
-                    defOutdoorUnit = FixedDatas.OutdoorUnits.GetFirstFixedOutdootUnit(_activeDocument.Properties.SecondRegion, _activeDocument.Properties.Cycle, String.Empty, String.Empty, _activeDocument.AgeNumber, ProductEnum.VRF)
+                    defOutdoorUnit = FixedDatas.OutdoorUnits.GetFirstFixedOutdootUnit(CStr(_activeDocument.Properties.SecondRegion), CStr(_activeDocument.Properties.Cycle), String.Empty, String.Empty, _activeDocument.AgeNumber, ProductEnum.VRF)
                 End If
             End If
 

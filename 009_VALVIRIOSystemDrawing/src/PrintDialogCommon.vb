@@ -408,7 +408,7 @@ Partial Public Class PrintDialog
                 Dim tabIndex As Integer = idg._sdoTab.TabPages.IndexOf(tab)
                 Dim page As SdoPage = CType(tab.Tag, InstrumentDiagram).SdoPage
 
-                page.Layers(Layers.shift_section).Visible = False
+                page.Layers(InstDiagramConst.LayerKeys.Grid).Visible = False
                 Dim removeList As New List(Of Integer)
 
                 ' Keys are collected first and removed after the loop, so Shapes is not changed

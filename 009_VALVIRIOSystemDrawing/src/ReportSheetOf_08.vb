@@ -384,7 +384,7 @@ Public Class ReportSheetOf_08
 #Region " Constructor "
     ''' <summary>
     ''' The sheet name joins the trimmed system name and a resource suffix with "_". The index name
-    ''' uses a space instead. The sheet is placed after the _01Output sheet.
+    ''' uses a space instead. The sheet is placed after sheet 1.
     ''' </summary>
     Public Sub New(ByVal document As Document,
                    ByVal ts As TubingSystem,
@@ -393,8 +393,8 @@ Public Class ReportSheetOf_08
         MyBase.New(document, pageNumber)
 
         _tsList.Add(ts)
-        BaseSheetName = GetSheetName(SheetKeys._08Output)
-        InsertAfterSheetName = GetSheetName(SheetKeys._01Output)
+        BaseSheetName = GetSheetName(8)
+        InsertAfterSheetName = GetSheetName(1)
         IndexName = TubingSystem.SystemName.Trim
         SubIndexName = TubingSystem.SystemName.Trim & " " & GetString("D0059F0001").Trim
         _sheetName = TubingSystem.SystemName.Trim & "_" & GetString("D0059F0001").Trim
@@ -1086,7 +1086,7 @@ Public Class ReportSheetOf_08
     Private Function isOutputSafetyEquipment() As Boolean
         Return Me.ShowSafetyEquipment AndAlso Me.TubingSystem IsNot Nothing AndAlso
                Me.TubingSystem.SystemDivision IsNot Nothing AndAlso
-               (Me.TubingSystem.IsVRF AndAlso Me.TubingSystem.SystemDivision.RefrigerantType = [GlobalModule].RefrigerantTypes.R32)
+               (Me.TubingSystem.IsVRF AndAlso Me.TubingSystem.SystemDivision.RefrigerantType = RefrigerantTypeKeys.R32)
     End Function
 
     Private Sub updateSafetyEquipment(ByVal exSheet As Belnedex.ExBook.EC.ExSheet)
@@ -1729,7 +1729,7 @@ Public Class ReportSheetOf_08
 
             Dim limitDencity As New [SystemCheckList].CheckItem
             TubingSystem.ErrorCheckClass.Results.GetItemByItemKey(
-                  CheckListItemKeys.LimitDensity, limitDencity)
+                  TubingSystemErrorCheck.SystemCheckKeys.限界濃度, limitDencity)
 
             ' Every room of the system gets an entry keyed by its Room.Key, whether or not it has
             ' indoor units. Room Information and the SE tables therefore list all rooms.

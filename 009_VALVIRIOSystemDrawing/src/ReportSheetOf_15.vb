@@ -62,7 +62,7 @@ Public Class ReportSheetOf_15
         Me.setSheetTitle(exSheet)
 
         '-- シート名を設定する
-        Me.InitializeSheet(exSheet, SheetOrientation.Landscape, PaperType.A3, False)
+        Me.InitializeSheet(exSheet, 42, 5, False)
 
         '-- Case1000-- 建物名を設定する
         exSheet.SetValue(Ckey.ProjectName, Me._document.Properties.SubjectName.Trim)

@@ -80,10 +80,10 @@ Public Class ReportSheetOf_24
 
         'Set Parameter(Normal)
         _tsList.Add(ts)
-        ' The layout comes from the inter-seasons base sheet, and the new sheet goes right after
-        ' the title outline sheet.
-        Me.BaseSheetName = Me.GetSheetName(Constants.SheetNo.InterSeasons)
-        Me.InsertAfterSheetName = Me.GetSheetName(Constants.SheetNo.TitleOutline)
+        ' The layout comes from base sheet 24, and the new sheet goes right after sheet 14, as
+        ' ReportSheetOf_23's does.
+        Me.BaseSheetName = Me.GetSheetName(24)
+        Me.InsertAfterSheetName = Me.GetSheetName(14)
 
         Me.IndexName = Me.TubingSystem.SystemName.Trim
         Me.SubIndexName = Me.TubingSystem.SystemName.Trim & " " & Me.GetString("D0066F0001").Trim

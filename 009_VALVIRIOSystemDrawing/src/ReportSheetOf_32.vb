@@ -83,7 +83,7 @@ Public Class ReportSheetOf_32
         _tsList.Add(ts)
         Me._isDraw = True
         Me.Orientation = OrientationMode.Landscape
-        Me.BaseSheetName = Me.GetSheetName(Constants.SheetNo.ReferenceDrawingsA)
+        Me.BaseSheetName = Me.GetSheetName(32)
         Dim continueString As String = GetString("D0053F0053") 'CONTINUED
 
         ' Ventilator and ERV systems get a prefixed "continued" title. Any other Text keeps the
@@ -94,10 +94,10 @@ Public Class ReportSheetOf_32
             Case "ERV"
                 continueString = GetString("D0001F0494") & " " & continueString 'ERV
         End Select
-        Me.GetTitleName(Constants.SheetNo.ReferenceDrawingsA, continueString)
+        Me.GetTitleName(32, continueString)
         ' The sheet is inserted after the sheet of its own base name, so it follows the reference
         ' drawing sheet.
-        Me.InsertAfterSheetName = Me.GetSheetName(Constants.SheetNo.ReferenceDrawingsA)
+        Me.InsertAfterSheetName = Me.GetSheetName(32)
 
         Me.IndexName = Me.TubingSystem.SystemName.Trim
         Me.SubIndexName = Me.TubingSystem.SystemName.Trim & " " & Me.GetString("D0053F0053").Trim

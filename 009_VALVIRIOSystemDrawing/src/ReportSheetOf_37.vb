@@ -69,10 +69,10 @@ Public Class ReportSheetOf_37
         '印刷の向き
         Orientation = OrientationMode.Landscape
         'シート名取得
-        BaseSheetName = GetSheetName(eReportSheetName.Report_AI)
+        BaseSheetName = GetSheetName(41)
         GetTitleName(37, "")
         '挿入シートの位置を設定
-        InsertAfterSheetName = GetSheetName(eReportSheetName.Report_Z)
+        InsertAfterSheetName = GetSheetName(14)
         '目次データ
         IndexName = TubingSystem.DisplayText.Trim
         SubIndexName = TubingSystem.DisplayText.Trim & " " & TitleName.Trim
@@ -194,7 +194,7 @@ Public Class ReportSheetOf_37
         'Outputのみ
         If Me.Mode = Modes.Output AndAlso Me.TubingSystem.ErrorCheckClass.IsReportError Then
             ' Row 5 and column 4 are counted from the start of the current page.
-            SetOutOfSpecImage(exSheet, 5 + OffsetRow, 4, eShapeLayer.Force, -1)
+            SetOutOfSpecImage(exSheet, 5 + OffsetRow, 4, 610, -1)
         End If
     End Sub
 
@@ -245,13 +245,13 @@ Public Class ReportSheetOf_37
 
 
             ts.Drawing.RefreshInformationLayer(True, False)
-            SetLayerVisible(reportPage, sdoInfoLayerKey.FlowRouteUnit, True, floor)
-            SetLayerVisible(reportPage, sdoInfoLayerKey.FlowRouteLine, True, floor)
+            SetLayerVisible(reportPage, 520, True, floor)
+            SetLayerVisible(reportPage, 521, True, floor)
 
             If floor Is Nothing Then
                 'シンボルレイヤー
-                reportPage.Layers(sdoLayerKey.Symbol).Visible = True
-                reportPage.Layers(sdoLayerKey.SymbolInformation).Visible = True
+                reportPage.Layers(10).Visible = True
+                reportPage.Layers(108).Visible = True
                 AutoWiring.DrawReportWiring(ts, False, True, -1, Me.IsShowElectricalIsolators, Me.IsShowMcaMocp)
             Else
                 '各階初期表示レイヤー
@@ -261,9 +261,9 @@ Public Class ReportSheetOf_37
                     ' are skipped.
                     If layer.Key > 1000 AndAlso layer.Key \ 1000 = floor.Key Then
                         Select Case layer.Key Mod 1000
-                            Case sdoLayerSubKey.Symbol
+                            Case 10
                                 layer.Visible = True
-                            Case sdoLayerSubKey.SymbolInformation
+                            Case 108
                                 layer.Visible = True
                         End Select
                     End If
@@ -279,8 +279,8 @@ Public Class ReportSheetOf_37
             ' This runs even if drawing fails, so the wiring offsets and hidden capacity settings
             ' never remain on the live document.
             AutoWiring.ResetPowerSupplyShapeOffset(ts)
-            SetLayerVisible(reportPage, sdoInfoLayerKey.FlowRouteUnit, False, floor)
-            SetLayerVisible(reportPage, sdoInfoLayerKey.FlowRouteLine, False, floor)
+            SetLayerVisible(reportPage, 520, False, floor)
+            SetLayerVisible(reportPage, 521, False, floor)
 
             '元に戻す
             ts.OwnerCollection.Document.Properties.ShowRatedCapacity = originalShowRatedCapacity

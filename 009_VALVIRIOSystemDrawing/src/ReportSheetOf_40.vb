@@ -18,9 +18,9 @@ Public Class ReportSheetOf_40
         Me._capaUnit = Me._document.UnitSetting.GetUnitText(GlobalModule.PhysicalUnitType.Capacity, False)
         Me._tsList.Add(ts)
 
-        Me.BaseSheetName = Me.GetSheetName(WorksheetKeys.PartLoadPerformanceTest) ' 部分負荷特性試験
-        Me.GetTitleName(WorksheetKeys.PartLoadPerformanceTest, "")
-        Me.InsertAfterSheetName = Me.GetSheetName(WorksheetKeys.DeviceHistory) ' 運転記録データ
+        Me.BaseSheetName = Me.GetSheetName(45) ' 部分負荷特性試験
+        Me.GetTitleName(45, "")
+        Me.InsertAfterSheetName = Me.GetSheetName(14) ' 運転記録データ
         Me.IndexName = Me.TubingSystem.DisplayText.Trim()
         Me.SubIndexName = Me.TubingSystem.DisplayText.Trim() & " " & Me.GetString("D0122F0000").Trim()
         ' The display text is trimmed before joining, so the name and indexes carry no stray

@@ -215,4 +215,9 @@ Partial Public Class SPGDSSdoWrapper : Inherits SdoWrapperBase
 
     End Sub
 
+    ''' <summary>The control wiring decoration layer, on which AutoWiring draws the flow selector icons (layer 3).</summary>
+    Private Enum LayerName
+        Control = 3
+    End Enum
+
 End Class

@@ -436,7 +436,7 @@ Partial Public Class SPGDSSdoWrapper
                     Dim layer = ts.ConvertToFloorLayerKey(FloorLayerKeys.Ceiling, sov.FloorKey)
 
                     Dim delShapes = Me._sdoActivePage.Shapes.Where(Function(p) ts.FindOwner(p) Is sov AndAlso p.FunctionType = FunctionTypeKeys.ContactLine AndAlso _
-                        (p.Layer = layer OrElse p.Layer = ts.ConvertToFloorLayerKey(FloorLayerKeys.FloorServant, sov.FloorKey)))
+                        (p.LayerKey = layer OrElse p.LayerKey = ts.ConvertToFloorLayerKey(FloorLayerKeys.FloorServant, sov.FloorKey)))
 
                     If delShapes.Any Then
                         For k As Integer = delShapes.Count - 1 To 0 Step -1

@@ -519,7 +519,7 @@ Public Class SdoWrapperBase
                 Dim sdoImg As SdoImageShape = CType(tubeItem.InItems(0), VALVIRIO.SystemDrawing.Model.HeaderJoint).Shape
                 ' When the first vertex is on the joint, the far end segment is used, so the label
                 ' sits away from the joint.
-                If sdoImg.SearchFunctionPoint(shape.Vertexes.Item(0)) Then
+                If sdoImg.SearchFunctionPoint(shape.Vertexes.Item(0), SdoFunctionPointTypes.ConnectPoint, False, False, Nothing, Nothing) Then
                     idxBasePnt = shape.Vertexes.Item(shape.Vertexes.Count - 1)
                     idxCalPnt = shape.Vertexes.Item(shape.Vertexes.Count - 2)
                 Else

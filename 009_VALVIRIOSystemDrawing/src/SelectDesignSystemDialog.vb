@@ -357,7 +357,7 @@ Public Class SelectDesignSystemDialog
 
         If sys IsNot Nothing Then
             _fsPnl.Visible = sys.Is3way
-            _isR32VRF = (sys.RefrigerantType = GlobalModule.RefrigerantTypeKeys.R32)
+            _isR32VRF = (sys.RefrigerantType = RefrigerantTypeKeys.R32)
         Else
             _fsPnl.Hide()
         End If
@@ -687,9 +687,9 @@ Public Class SelectDesignSystemDialog
                 If odu.DivisionKey = sysDiv.Key AndAlso odu.Cycle.Contains(_document.Properties.Cycle) Then
 
                     If odu.Voltage = 2 Then '2=C200V
-                        If odu.Phase = CommonConst.FixedPhase.Phase3 Then
+                        If odu.Phase = PhaseKeys.TriplePhase Then
                             ext3w = True
-                        ElseIf odu.Phase = CommonConst.FixedPhase.Phase1 Then
+                        ElseIf odu.Phase = PhaseKeys.SinglePhase Then
                             ext1w = True
                         End If
                     ElseIf odu.Voltage = 1 Then

@@ -56,7 +56,7 @@ Imports VALVIRIO.SystemDrawing.Model
                         _mouseMoveMovingFlag = True
                     End If
                     sdoCC = _activeSystem.SearchSdoShapeEx(_sdoActivePage, _mouseMovePin, ReservedLayerKeys.CentralControls, _
-                                                              ShapeTypeFlags.Shape, Nothing, 1.0)
+                                                              SdoShapeTypes.イメージ, Nothing, 1.0)
                     If (Not (sdoCC Is Nothing)) Then
                         ' A locked control, or a selection of more than one shape, only shows the
                         ' No cursor and is never dragged.

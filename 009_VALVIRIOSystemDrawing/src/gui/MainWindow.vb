@@ -342,12 +342,12 @@ Partial Public Class MainWindow
                 End If
 
                 If _sdoActivePage IsNot Nothing Then
-                    _sdoActivePage.Layers(_activeSystem.ConvertToActiveFloorLayerKey(SdoLayerKeys.PowerWiring)).Visible = visible
-                    _sdoActivePage.Layers(_activeSystem.ConvertToActiveFloorLayerKey(SdoLayerKeys.LocalSupplyWiring)).Visible = visible
+                    _sdoActivePage.Layers(_activeSystem.ConvertToActiveFloorLayerKey(SdoLayerKey.PowerWiring)).Visible = visible
+                    _sdoActivePage.Layers(_activeSystem.ConvertToActiveFloorLayerKey(SdoLayerKey.CircuitMCBWiring)).Visible = visible
 
                     ' The wiring layers stay non-interactive whether shown or hidden.
-                    _sdoActivePage.Layers(_activeSystem.ConvertToActiveFloorLayerKey(SdoLayerKeys.PowerWiring)).Enabled = False
-                    _sdoActivePage.Layers(_activeSystem.ConvertToActiveFloorLayerKey(SdoLayerKeys.LocalSupplyWiring)).Enabled = False
+                    _sdoActivePage.Layers(_activeSystem.ConvertToActiveFloorLayerKey(SdoLayerKey.PowerWiring)).Enabled = False
+                    _sdoActivePage.Layers(_activeSystem.ConvertToActiveFloorLayerKey(SdoLayerKey.CircuitMCBWiring)).Enabled = False
                     _sdoActivePage.Draw()
                 End If
 

@@ -817,7 +817,7 @@ Partial Public Class MainWindow
                 ' Even when the count is over the limit, only the RACDDC key, a DDC division or an
                 ' RAC system return True. Every other division returns False.
                 Select Case divisionKey
-                    Case SystemDivisions.SystemDivisionKeys.RACDDC
+                    Case SystemDivisionKeys.RACDDC
                         result = True
                     Case Else
                         If (division.IsDDC) Then

@@ -35,9 +35,9 @@ Imports VALVIRIO.SystemDrawing.Model.GlobalModule
             Me._editAdd = MultiLanguageUtility.ResourceUtility.GetInstance.GetString("D0121F0023")
             
             Me._drawLayers = New List(Of Integer)
-            ' The For loop steps through every integer from System to DesinType3 inclusive, not
+            ' The For loop steps through every integer from System to Image inclusive, not
             ' just the named members, and stores each as an Integer.
-            For layer  As InstDiagramConst.LayerKeys = InstDiagramConst.LayerKeys.System To InstDiagramConst.LayerKeys.DesinType3
+            For layer  As InstDiagramConst.LayerKeys = InstDiagramConst.LayerKeys.System To InstDiagramConst.LayerKeys.Image
                 '編集可能レイヤーの追加
                 Me._drawLayers.Add(layer)
             Next
