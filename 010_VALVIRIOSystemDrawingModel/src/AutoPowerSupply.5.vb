@@ -417,13 +417,13 @@ Partial Public Class AutoPowerSupply
           Case TubingSystemName.Ventilators.ToString
             Dim division As Ventilator = TryCast(iuObject, Ventilator)
             If division Is Nothing = False AndAlso division.MasterDivision Is Nothing = False Then
-              divisionMaster = division.MasterDivision.Item(cycleType)
+              divisionMaster = division.MasterDivision.ErectricalText(cycleType)
             End If
           Case TubingSystemName.ERV.ToString
             Dim ervKitObject As ERVKit = TryCast(iuObject, ERVKit)
             If ervKitObject IsNot Nothing Then
               If ervKitObject.MasterDivision IsNot Nothing Then
-                divisionMaster = ervKitObject.MasterDivision.Item(cycleType)
+                divisionMaster = ervKitObject.MasterDivision.ErectricalText(cycleType)
               End If
             End If
         End Select

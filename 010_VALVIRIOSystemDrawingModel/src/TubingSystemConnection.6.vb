@@ -27,7 +27,7 @@ Partial Public Class TubingSystemConnection
                 Dim BP As Decimal = (GMLenght - (MT + IU))
 
                 If _tubingSystem.SystemDivision.Is3way Then
-                    If _tubingSystem.UseFsUnit = FsUnitKeys.FsNothing Then '分岐選択なし
+                    If _tubingSystem.UseFsUnit = UseFsUnits.None Then '分岐選択なし
                         ' Here every non-main tube that does not feed an indoor unit gets the
                         ' whole of BP, not a share of it.
                         BP = (GMLenght - (MT + EK))
@@ -92,7 +92,7 @@ Partial Public Class TubingSystemConnection
                 End If
             Else
                 If _tubingSystem.SystemDivision.Is3way Then
-                    If _tubingSystem.UseFsUnit = FsUnitKeys.FsNothing Then '分岐選択なし
+                    If _tubingSystem.UseFsUnit = UseFsUnits.None Then '分岐選択なし
                         For Each t As Tube In _tubingSystem.Tubes
                             If t.IsMainTube Then
                                 t.Length = MainPipeLength
@@ -241,5 +241,12 @@ Partial Public Class TubingSystemConnection
         End If
 
     End Sub
+
+    ''' <summary>
+    ''' Returns True when value equals one of the candidates.
+    ''' </summary>
+    Private Function IsInclude(ByVal value As LCType, ByVal ParamArray candidates() As LCType) As Boolean
+        Return candidates.Contains(value)
+    End Function
 
 End Class

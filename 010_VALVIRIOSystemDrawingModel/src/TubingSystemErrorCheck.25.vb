@@ -39,11 +39,11 @@ Partial Public Class TubingSystemErrorCheck
         End If
 
         Dim firstOuMaster = _tubingSystem.OutdoorUnits.First.Master
-        Dim ouCapacityCode As Integer = firstOuMaster.CapacityCode
+        Dim ouCapacityCode As Integer = CInt(firstOuMaster.CapacityCode)
         ' A set outdoor unit overrides the first outdoor unit's master. The same precedence
         ' applies to the length and refrigerant limits below.
         If _tubingSystem.SetOutdoorUnit IsNot Nothing Then
-            ouCapacityCode = _tubingSystem.SetOutdoorUnit.CapacityCode
+            ouCapacityCode = CInt(_tubingSystem.SetOutdoorUnit.CapacityCode)
         End If
         Dim IsPMV As Boolean = False
         ' One indoor unit with PMVConnect is enough to switch the PMV-dependent checks to their
@@ -195,9 +195,9 @@ Partial Public Class TubingSystemErrorCheck
         End If
 
         Dim firstOuMaster = _tubingSystem.OutdoorUnits.First.Master
-        Dim ouCapacityCode As Integer = firstOuMaster.CapacityCode
+        Dim ouCapacityCode As Integer = CInt(firstOuMaster.CapacityCode)
         If _tubingSystem.SetOutdoorUnit IsNot Nothing Then
-            ouCapacityCode = _tubingSystem.SetOutdoorUnit.CapacityCode
+            ouCapacityCode = CInt(_tubingSystem.SetOutdoorUnit.CapacityCode)
         End If
 
 
@@ -358,9 +358,9 @@ Partial Public Class TubingSystemErrorCheck
         End If
 
         Dim firstOuMaster = _tubingSystem.OutdoorUnits.First.Master
-        Dim ouCapacityCode As Integer = firstOuMaster.CapacityCode
+        Dim ouCapacityCode As Integer = CInt(firstOuMaster.CapacityCode)
         If _tubingSystem.SetOutdoorUnit IsNot Nothing Then
-            ouCapacityCode = _tubingSystem.SetOutdoorUnit.CapacityCode
+            ouCapacityCode = CInt(_tubingSystem.SetOutdoorUnit.CapacityCode)
         End If
         ' Any PMV-connected indoor unit switches the system to the PMV limits.
         Dim IsPMV As Boolean = False
@@ -514,9 +514,9 @@ Partial Public Class TubingSystemErrorCheck
         End If
 
         Dim firstOuMaster = _tubingSystem.OutdoorUnits.First.Master
-        Dim ouCapacityCode As Integer = firstOuMaster.CapacityCode
+        Dim ouCapacityCode As Integer = CInt(firstOuMaster.CapacityCode)
         If _tubingSystem.SetOutdoorUnit IsNot Nothing Then
-            ouCapacityCode = _tubingSystem.SetOutdoorUnit.CapacityCode
+            ouCapacityCode = CInt(_tubingSystem.SetOutdoorUnit.CapacityCode)
         End If
         ' Any PMV-connected indoor unit moves the length checks to Limit2.
         Dim IsPMV As Boolean = False
