@@ -71,7 +71,7 @@ Partial Public Class AddressSettingDialog
         Dim maxLeakDetectorUnitNo As Integer = -1
 
         For Each adrs In Me._controllerAddressItems
-            If adrs.LinkedObjectType = VALVIRIO.SystemDrawing.Model.ObjectTypeKeys.IndoorUnit Then
+            If adrs.LinkedObjectType = VALVIRIO.SystemDrawing.Model.ObjectTypeKeys.室内機 Then
                 Dim iu As VALVIRIO.SystemDrawing.Model.IndoorUnit = CType(adrs.LinkedObject, VALVIRIO.SystemDrawing.Model.IndoorUnit)
 
                 ' AndAlso binds tighter than OrElse. A unit is skipped when it has no system, or
@@ -156,7 +156,7 @@ Partial Public Class AddressSettingDialog
                 End If
 
 
-            ElseIf adrs.LinkedObjectType = VALVIRIO.SystemDrawing.Model.ObjectTypeKeys.LeakDetectorIOInterface Then
+            ElseIf adrs.LinkedObjectType = VALVIRIO.SystemDrawing.Model.ObjectTypeKeys.LeakDetectorIF Then
                 Dim ld As VALVIRIO.SystemDrawing.Model.LeakDetectorIF = CType(adrs.LinkedObject, VALVIRIO.SystemDrawing.Model.LeakDetectorIF)
                 ld.RefreshAddresses()
                 Select Case Me._controllerType
@@ -177,7 +177,7 @@ Partial Public Class AddressSettingDialog
                         ' With no line numbers at all the result is Nothing and counts as 0, so
                         ' the first detector gets 1.
                         If maxLeakDetectorUnitNo < 0 Then
-                            maxLeakDetectorUnitNo = (From item In Me._controllerAddressItems Where item.LinkedObjectType = VALVIRIO.SystemDrawing.Model.ObjectTypeKeys.IndoorUnit).Max(AddressOf VALVIRIO.SystemDrawing.Model.ControllerAddressItem.GetLineNumber).GetValueOrDefault()
+                            maxLeakDetectorUnitNo = (From item In Me._controllerAddressItems Where item.LinkedObjectType = VALVIRIO.SystemDrawing.Model.ObjectTypeKeys.室内機).Max(AddressOf VALVIRIO.SystemDrawing.Model.ControllerAddressItem.GetLineNumber).GetValueOrDefault()
                         End If
 
                         ' Detectors continue after the highest indoor unit line number. If indoor
@@ -189,7 +189,7 @@ Partial Public Class AddressSettingDialog
                         leakDetectorRowData.アドレスアイテム = adrs
                         Me._dataList.Add(leakDetectorRowData)
                 End Select
-            ElseIf adrs.LinkedObjectType = VALVIRIO.SystemDrawing.Model.ObjectTypeKeys.Ventilator Then
+            ElseIf adrs.LinkedObjectType = VALVIRIO.SystemDrawing.Model.ObjectTypeKeys.全熱交換ユニット Then
                 Dim vent As VALVIRIO.SystemDrawing.Model.Ventilator = CType(adrs.LinkedObject, VALVIRIO.SystemDrawing.Model.Ventilator)
                 vent.RefreshAddresses()
                 ' The item's group values are updated for every controller type, even those that
@@ -473,7 +473,7 @@ Partial Public Class AddressSettingDialog
 
         For Each systemLeakDictionary In sortedLeakDetector.Values
             For Each leakDetector In systemLeakDictionary.Values
-                Me.AddRow(leakDetector, leakDetector.LinkedObjectType = Model.ObjectTypeKeys.IndoorUnit)
+                Me.AddRow(leakDetector, leakDetector.LinkedObjectType = Model.ObjectTypeKeys.室内機)
             Next
         Next
 

@@ -113,10 +113,10 @@ Partial Public Class AddressSettingDialog
                        Dim enableStyle As Boolean = True
                        Dim adrs As String = "-"
                        Select Case addressItem.LinkedObjectType
-                           Case ObjectTypeKeys.OutdoorUnit
+                           Case ObjectTypeKeys.室外機
                                adrs = addressItem.SystemAddress
                                enableStyle = False
-                           Case ObjectTypeKeys.IndoorUnit
+                           Case ObjectTypeKeys.室内機
                                Dim ou As OutdoorUnit = DirectCast(addressItem.LinkedObject, IndoorUnit).TubingSystem.OutdoorUnits.Typical
                                If Not ou Is Nothing Then
                                    adrs = ou.Address.SystemAddress
@@ -126,7 +126,7 @@ Partial Public Class AddressSettingDialog
                                If Not paired Is Nothing Then
                                    adrs = paired.Address.SystemAddress
                                End If
-                           Case ObjectTypeKeys.Ventilator, ObjectTypeKeys.ERVKit
+                           Case ObjectTypeKeys.全熱交換ユニット, ObjectTypeKeys.ERVKit
                                ' Ventilators and ERV kits all share the fixed TCC-LINK adapter
                                ' system address instead of one taken from a tubing system.
                                adrs = ControllerAddressItem.TCC_LINK_Adapter_SystemAddress.ToString
@@ -146,7 +146,7 @@ Partial Public Class AddressSettingDialog
                        ' indoorAddress only receives the parse result. The cell is left unset
                        ' unless the address is a positive integer.
                        Dim indoorAddress As Integer = -1
-                       If addressItem.LinkedObjectType = ObjectTypeKeys.IndoorUnit Then
+                       If addressItem.LinkedObjectType = ObjectTypeKeys.室内機 Then
                            ic = DirectCast(addressItem.LinkedObject, IndoorUnit)
                            ' An indoor unit without a Master shows no indoor address.
                            If Not ic.Master Is Nothing Then
@@ -159,7 +159,7 @@ Partial Public Class AddressSettingDialog
                            If Integer.TryParse(lk.Address.IndoorUnitAddress, indoorAddress) AndAlso 0 < indoorAddress Then
                                Me._mainGrid(row, col) = lk.Address.IndoorUnitAddress
                            End If
-                       ElseIf addressItem.LinkedObjectType = ObjectTypeKeys.Ventilator Then
+                       ElseIf addressItem.LinkedObjectType = ObjectTypeKeys.全熱交換ユニット Then
                            Dim vq As Ventilator = DirectCast(addressItem.LinkedObject, Ventilator)
                            If Integer.TryParse(vq.Address.IndoorUnitAddress, indoorAddress) AndAlso 0 < indoorAddress Then
                                Me._mainGrid(row, col) = vq.Address.IndoorUnitAddress
@@ -176,10 +176,10 @@ Partial Public Class AddressSettingDialog
                        Dim isCnvrtTargt As Boolean = False
                        Dim addressItemTarget As ControllerAddressItem = Nothing
                        Select Case addressItem.LinkedObjectType
-                           Case ObjectTypeKeys.IndoorUnit
+                           Case ObjectTypeKeys.室内機
                                addressItemTarget = addressItem
                                isCnvrtTargt = True
-                           Case ObjectTypeKeys.Ventilator
+                           Case ObjectTypeKeys.全熱交換ユニット
                                addressItemTarget = addressItem
                                isCnvrtTargt = True
                            Case ObjectTypeKeys.ERVKit
@@ -201,8 +201,8 @@ Partial Public Class AddressSettingDialog
                            Me._mainGrid(row, col) = "-"
                        End If
                    Case ColumnKeys.親室内ユニット番号
-                       If addressItem.LinkedObjectType = ObjectTypeKeys.IndoorUnit _
-                           OrElse addressItem.LinkedObjectType = ObjectTypeKeys.Ventilator _
+                       If addressItem.LinkedObjectType = ObjectTypeKeys.室内機 _
+                           OrElse addressItem.LinkedObjectType = ObjectTypeKeys.全熱交換ユニット _
                            OrElse addressItem.LinkedObjectType = ObjectTypeKeys.ERVKit Then
                            Me._mainGrid(row, col) = addressItem.ParentIndoorUnitNumber
                        Else
@@ -213,11 +213,11 @@ Partial Public Class AddressSettingDialog
                    Case ColumnKeys.室外機器名称
                        If Me._dialogMode = DialogModeKeys.室外機 Then
                            Select Case addressItem.LinkedObjectType
-                               Case ObjectTypeKeys.OutdoorUnit
+                               Case ObjectTypeKeys.室外機
                                    Me._mainGrid(row, col) = DirectCast(addressItem.LinkedObject, OutdoorUnit).DrawingNumber
-                               Case ObjectTypeKeys.IndoorUnit
+                               Case ObjectTypeKeys.室内機
                                    Me._mainGrid(row, col) = DirectCast(addressItem.LinkedObject, IndoorUnit).DrawingNumber
-                               Case ObjectTypeKeys.Ventilator
+                               Case ObjectTypeKeys.全熱交換ユニット
                                    Me._mainGrid(row, col) = DirectCast(addressItem.LinkedObject, Ventilator).DrawingNumber
                                Case ObjectTypeKeys.ERVKit
                                    Me._mainGrid(row, col) = DirectCast(addressItem.LinkedObject, ERVKit).DrawingNumber
@@ -240,7 +240,7 @@ Partial Public Class AddressSettingDialog
                                     ControllerTypeKeys.MELANS
                                    Select Case addressItem.LinkedObjectType
 
-                                       Case ObjectTypeKeys.IndoorUnit
+                                       Case ObjectTypeKeys.室内機
                                            Dim ic As IndoorUnit = DirectCast(addressItem.LinkedObject, IndoorUnit)
                                            Dim ou As OutdoorUnit = ic.TubingSystem.OutdoorUnits.Typical
                                            ' In a large PAC system, the name comes from the
@@ -263,7 +263,7 @@ Partial Public Class AddressSettingDialog
                            End Select
                        End If
                    Case ColumnKeys.室外機形名
-                       If addressItem.LinkedObjectType = ObjectTypeKeys.OutdoorUnit Then
+                       If addressItem.LinkedObjectType = ObjectTypeKeys.室外機 Then
                            Dim ts As TubingSystem = DirectCast(addressItem.LinkedObject, OutdoorUnit).TubingSystem
                            ' The set outdoor unit's model name, in its anti-corrosion variant,
                            ' takes precedence over the single unit's own model name.
@@ -273,7 +273,7 @@ Partial Public Class AddressSettingDialog
                                Me._mainGrid(row, col) = DirectCast(addressItem.LinkedObject, OutdoorUnit).GetModelName()
                            End If
 
-                       ElseIf addressItem.LinkedObjectType = ObjectTypeKeys.Ventilator Then
+                       ElseIf addressItem.LinkedObjectType = ObjectTypeKeys.全熱交換ユニット Then
                            Me._mainGrid(row, col) = String.Empty
                        ElseIf addressItem.LinkedObjectType = ObjectTypeKeys.ERVKit Then
                            Me._mainGrid(row, col) = String.Empty
@@ -288,7 +288,7 @@ Partial Public Class AddressSettingDialog
                                        ControllerTypeKeys.MELANS
 
                                    Dim ts As TubingSystem = Nothing
-                                   If addressItem.LinkedObjectType = ObjectTypeKeys.IndoorUnit Then
+                                   If addressItem.LinkedObjectType = ObjectTypeKeys.室内機 Then
                                        ts = DirectCast(addressItem.LinkedObject, IndoorUnit).TubingSystem
                                    ElseIf addressItem.LinkedObjectType = ObjectTypeKeys.LeakDetectorIF Then
                                        ts = DirectCast(addressItem.LinkedObject, LeakDetectorIF).TubingSystem
@@ -306,7 +306,7 @@ Partial Public Class AddressSettingDialog
                        End If
                    Case ColumnKeys.室内ユニット番号
                        Dim ic As IndoorUnit = Nothing
-                       If addressItem.LinkedObjectType = ObjectTypeKeys.IndoorUnit Then
+                       If addressItem.LinkedObjectType = ObjectTypeKeys.室内機 Then
                            ic = DirectCast(addressItem.LinkedObject, IndoorUnit)
                        End If
 
@@ -314,7 +314,7 @@ Partial Public Class AddressSettingDialog
                            ' Built from the tubing system text and the unit's order. For example,
                            ' text "A" with order 3 gives "A-3".
                            Me._mainGrid(row, col) = ic.TubingSystem.Text & "-" & ic.Order.ToString
-                       ElseIf addressItem.LinkedObjectType = ObjectTypeKeys.Ventilator Then
+                       ElseIf addressItem.LinkedObjectType = ObjectTypeKeys.全熱交換ユニット Then
                            Me._mainGrid(row, col) = addressItem.IndoorUnitNumber
                        ElseIf addressItem.LinkedObjectType = ObjectTypeKeys.ERVKit Then
                            Me._mainGrid(row, col) = addressItem.IndoorUnitNumber
@@ -327,12 +327,12 @@ Partial Public Class AddressSettingDialog
                        Me._mainGrid(row, col) = addressItem.TenantName
                        ' Only the exact string "2" marks a child row, so the tenant cell is drawn
                        ' with the child style. A value such as "02" would not match.
-                       If addressItem.LinkedObjectType = ObjectTypeKeys.IndoorUnit _
+                       If addressItem.LinkedObjectType = ObjectTypeKeys.室内機 _
                            AndAlso addressItem.GroupAddress = "2" Then
                            Me._mainGrid.SetCellStyle(row, col, Me._mainGrid.Styles(CellStyleNames.ChildCellAlignLeft))
                        End If
                    Case ColumnKeys.部屋名
-                       If addressItem.LinkedObjectType = ObjectTypeKeys.OutdoorUnit Then
+                       If addressItem.LinkedObjectType = ObjectTypeKeys.室外機 Then
                            Me._mainGrid(row, col) = "-"
                        Else
                            Me._mainGrid(row, col) = addressItem.RoomName
@@ -345,7 +345,7 @@ Partial Public Class AddressSettingDialog
                        End If
                    Case ColumnKeys.室内ユニット形名
                        If Me._dialogMode = DialogModeKeys.室外機 OrElse Me._dialogMode = DialogModeKeys.全熱交換 Then
-                           If addressItem.LinkedObjectType = ObjectTypeKeys.OutdoorUnit Then
+                           If addressItem.LinkedObjectType = ObjectTypeKeys.室外機 Then
                                Me._mainGrid(row, col) = addressItem.OutdoorUnitName
                            Else
                                Me._mainGrid(row, col) = addressItem.IndoorUnitName
@@ -355,8 +355,8 @@ Partial Public Class AddressSettingDialog
                            Select Case Me._controllerType
 
                                ' These controller types show "-" instead of an indoor model name.
-                               Case ControllerTypeKeys.TCC_LINK, ControllerTypeKeys.BM_ADMS502B51, _
-                                   ControllerTypeKeys.DIDO
+                               Case ControllerTypeKeys.TCC_LINKアダプター, ControllerTypeKeys.BM_ADMS502B51, _
+                                   ControllerTypeKeys.デジタル入出力インターフェース
 
                                    Me._mainGrid(row, col) = "-"
 
@@ -378,7 +378,7 @@ Partial Public Class AddressSettingDialog
 
                        ' Same child-row rule as the tenant column, right-aligned for the numeric
                        ' cell.
-                       If addressItem.LinkedObjectType = ObjectTypeKeys.IndoorUnit _
+                       If addressItem.LinkedObjectType = ObjectTypeKeys.室内機 _
                            AndAlso addressItem.GroupAddress = "2" Then
                            Me._mainGrid.SetCellStyle(row, col, Me._mainGrid.Styles(CellStyleNames.ChildCellAlignRight))
                        End If
@@ -404,12 +404,12 @@ Partial Public Class AddressSettingDialog
                        ' Outdoor unit rows get no central address range, and they also skip the
                        ' greying at the end of the loop.
                        Select Case addressItem.LinkedObjectType
-                           Case ObjectTypeKeys.OutdoorUnit
+                           Case ObjectTypeKeys.室外機
                                Me._mainGrid.AutoSizeCol(col)
                                col = col + 1
                                Continue For
 
-                           Case ObjectTypeKeys.IndoorUnit
+                           Case ObjectTypeKeys.室内機
 
                                If existUpperSet1 OrElse existUpperSet2 Then
                                    oldCommunication = True
@@ -450,7 +450,7 @@ Partial Public Class AddressSettingDialog
                                End If
 
                            ' Ventilator and ERV kit rows always use the old 64-address range.
-                           Case ObjectTypeKeys.Ventilator, ObjectTypeKeys.ERVKit
+                           Case ObjectTypeKeys.全熱交換ユニット, ObjectTypeKeys.ERVKit
                                oldCommunication = True
                        End Select
 

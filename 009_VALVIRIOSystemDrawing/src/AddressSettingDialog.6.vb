@@ -113,11 +113,11 @@ Partial Public Class AddressSettingDialog
 
             '系統アドレス
             Select Case obj.LinkedObjectType
-                Case ObjectTypeKeys.OutdoorUnit
+                Case ObjectTypeKeys.室外機
                     ' Example: line "1", relay "2" and system "3" give "TCC-Line1 / Relay
                     ' Address2 / System Address:3".
                     addcheck.Address = [String].Format("TCC-Line{0} / Relay Address{1} / System Address:{2}", line, RelayIFAdrs, systemAdrs)
-                Case ObjectTypeKeys.IndoorUnit, ObjectTypeKeys.Ventilator, ObjectTypeKeys.ERVKit, ObjectTypeKeys.LeakDetectorIF
+                Case ObjectTypeKeys.室内機, ObjectTypeKeys.全熱交換ユニット, ObjectTypeKeys.ERVKit, ObjectTypeKeys.LeakDetectorIF
                     ''集中コントローラー？
                     If obj.GroupAddress <> "2" Then
                         Dim addcheck2 As New AddressCheck
@@ -295,13 +295,13 @@ Partial Public Class AddressSettingDialog
 
             ' o stays Nothing for any other object type.
             Select Case obj.LinkedObjectType
-                Case ObjectTypeKeys.OutdoorUnit
+                Case ObjectTypeKeys.室外機
                     o = CType(obj.LinkedObject, OutdoorUnit).Address
-                Case ObjectTypeKeys.IndoorUnit
+                Case ObjectTypeKeys.室内機
                     o = CType(obj.LinkedObject, IndoorUnit).Address
                 Case ObjectTypeKeys.LeakDetectorIF
                     o = CType(obj.LinkedObject, LeakDetectorIF).Address
-                Case ObjectTypeKeys.Ventilator
+                Case ObjectTypeKeys.全熱交換ユニット
                     o = CType(obj.LinkedObject, Ventilator).Address
                 Case ObjectTypeKeys.ERVKit
                     o = CType(obj.LinkedObject, ERVKit).Address
@@ -322,7 +322,7 @@ Partial Public Class AddressSettingDialog
                             ' The system address is written only for outdoor units in
                             ' DialogModeKeys.室外機 mode.
                             If _dialogMode = DialogModeKeys.室外機 Then
-                                If obj.LinkedObjectType = ObjectTypeKeys.OutdoorUnit Then
+                                If obj.LinkedObjectType = ObjectTypeKeys.室外機 Then
                                     CType(obj.LinkedObject, OutdoorUnit).Address.SystemAddress = Convert.ToString(_mainGrid(rw, cellCount))
                                 End If
                             End If
@@ -339,7 +339,7 @@ Partial Public Class AddressSettingDialog
                             ' not an integer, so those rows are written like GroupAddress 0;
                             ' any other value, such as 2, skips the write.
                             Dim i As Integer = Nothing
-                            If obj.LinkedObjectType = ObjectTypeKeys.IndoorUnit Then
+                            If obj.LinkedObjectType = ObjectTypeKeys.室内機 Then
                                 Int32.TryParse(obj.GroupAddress, i)
                             End If
 
@@ -353,7 +353,7 @@ Partial Public Class AddressSettingDialog
 
                                     If i = 1 Then
                                         Dim indoor As IndoorUnit = Nothing
-                                        If obj.LinkedObjectType = ObjectTypeKeys.IndoorUnit Then
+                                        If obj.LinkedObjectType = ObjectTypeKeys.室内機 Then
                                             indoor = CType(obj.LinkedObject, IndoorUnit)
                                         End If
                                         ' Only a control-wiring parent with a group key above
@@ -380,7 +380,7 @@ Partial Public Class AddressSettingDialog
                             ' A Nothing cell leaves the stored central address unchanged.
                             If _mainGrid(rw, cellCount) IsNot Nothing Then
                                 Dim i As Integer = Nothing
-                                If obj.LinkedObjectType = ObjectTypeKeys.IndoorUnit Then
+                                If obj.LinkedObjectType = ObjectTypeKeys.室内機 Then
                                     Int32.TryParse(obj.GroupAddress, i)
                                 End If
                                 If i = 0 OrElse i = 1 Then
@@ -393,7 +393,7 @@ Partial Public Class AddressSettingDialog
                                     ' the tenant name.
                                     If i = 1 Then
                                         Dim indoor As IndoorUnit = Nothing
-                                        If obj.LinkedObjectType = ObjectTypeKeys.IndoorUnit Then
+                                        If obj.LinkedObjectType = ObjectTypeKeys.室内機 Then
                                             indoor = CType(obj.LinkedObject, IndoorUnit)
                                         End If
                                         If indoor IsNot Nothing AndAlso indoor.IsControlWiringParent AndAlso indoor.ControlWiringGroupKey > 0 Then

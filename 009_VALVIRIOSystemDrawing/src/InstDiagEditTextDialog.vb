@@ -436,11 +436,11 @@ Partial Public Class InstDiagEditTextDialog
 								RefrigeratingPipingList = True
 							Case ObjectTypeKeys.ElementDiagram
 								ElementDiagList = True
-							Case ObjectTypeKeys.IndoorUnit
+							Case ObjectTypeKeys.室内機
 								indoorList = True
-							Case ObjectTypeKeys.OutdoorUnit
+							Case ObjectTypeKeys.室外機
 								outdoorList = True
-							Case ObjectTypeKeys.Tube
+							Case ObjectTypeKeys.配管
 								TubeList = True
 							Case ObjectTypeKeys.CheckComment
 								CheckList = True

@@ -316,12 +316,12 @@ Partial Public Class InstDiagSdoTool
                     If GetObjectType(shp.Tag) = ObjectTypeKeys.InstDiagSdoIdfKey20 Then
                         Dim foundComments As New List(Of InstDiagComment)
                         foundComments.AddRange(_instDiaglam.ActiveInstrumentDiagram.CtrlComments.Where(Function(
-                                                                                                           cmt) cmt.OwnerSdoIdf _
+                                                                                                           cmt) cmt.OwnerShape _
                                                                                                                Is shp))
                         TreatInstDiagComments(foundComments)
 
                         For Each cmt As InstDiagComment In _instDiaglam.ActiveInstrumentDiagram.CtrlComments.Where _
-                            (Function(c) c.OwnerSdoIdf Is shp)
+                            (Function(c) c.OwnerShape Is shp)
                             For Each txt As SdoTextShape In cmt.CommentShapes
                                 ' If any text of a moved comment fails the position check, the
                                 ' move is cancelled.
@@ -346,7 +346,7 @@ Partial Public Class InstDiagSdoTool
             End If
         Next
         For Each cmt As InstDiagComment In comments
-            Dim shpSdi = e.ShapeList.Where(Function(shp) shp Is cmt.OwnerSdoIdf).FirstOrDefault
+            Dim shpSdi = e.ShapeList.Where(Function(shp) shp Is cmt.OwnerShape).FirstOrDefault
             If shpSdi IsNot Nothing Then
                 Dim pin = getCommentPin(shpSdi)
                 For Each textShp As SdoTextShape In cmt.CommentShapes

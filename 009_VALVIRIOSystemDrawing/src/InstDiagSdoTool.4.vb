@@ -94,7 +94,7 @@ Partial Public Class InstDiagSdoTool
         '室外機接続系統コメント検索'
         '室外機の取得
         Dim outDoorThree = From msp As SdoShape In _sdoActivePage.Shapes.Selection
-                           Where msp.ParentShape Is Nothing AndAlso GetObjectType(msp.Tag) = ObjectTypeKeys.OutdoorUnit
+                           Where msp.ParentShape Is Nothing AndAlso GetObjectType(msp.Tag) = ObjectTypeKeys.室外機
         ' Comment text shapes attached to selected top-level outdoor units are checked here,
         ' so a comment that would end up out of bounds blocks the move of its unit.
         Dim outDoorList = New List(Of SdoShape)
@@ -367,7 +367,7 @@ Partial Public Class InstDiagSdoTool
         Dim isTextTemp As Boolean = False
 
         ' Name
-        If GetObjectType(dragObj) = ObjectTypeKeys.OutdoorUnit Then
+        If GetObjectType(dragObj) = ObjectTypeKeys.室外機 Then
             isName = True
         ElseIf TypeOf dragObj Is InputModeTypes Then
             Dim kind = CType(dragObj, InputModeTypes)

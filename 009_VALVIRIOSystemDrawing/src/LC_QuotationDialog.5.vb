@@ -362,7 +362,7 @@ Partial Public Class LC_QuotationDialog
 
                     'remove old shape
                     RemoveIduShape(activeTS, idu)
-                    Dim newIduShape = activeTS.SpgAddSdoImageShape(activeTS.SdoPage.Shapes, updatingPin, idu.Master(False).ImageName, ObjectTypeKeys.IndoorUnit, ReservedLayerKeys.IndoorUnits, False)
+                    Dim newIduShape = activeTS.SpgAddSdoImageShape(activeTS.SdoPage.Shapes, updatingPin, idu.Master(False).ImageName, ObjectTypeKeys.室内機, ReservedLayerKeys.IndoorUnits, False)
                     newIduShape.Tag() = idu
                     idu.Shape() = newIduShape
                     newIduShape.Refresh()

@@ -514,7 +514,7 @@ Public Class LC_QuotationGeneral
                 ' the cool-only suffix and colour for that unit type and cannot be edited.
                 Me._grid.Rows.Count += 1
                 Dim mergeRange = Me._grid.GetCellRange(rowFirst, Colkey.DivName, rowFirst, Me._grid.Cols.Count - 1)
-                If sType = UnitTypeKeys.Cool_Only Then
+                If sType = UnitTypeKeys.CoolOnly Then
                     mergeRange.Style = Me._racDivNameCool
                     mergeRange.Data = rowSys.DivisionName + Me._coolOnlyStr
                 Else
@@ -639,7 +639,7 @@ Public Class LC_QuotationGeneral
                     Me._selectDetail = TryCast(range.UserData, FixedLC_Detail)
                     If Me._selectDetail IsNot Nothing Then
                         Me._ouModelLabel.Text = Me._selectDetail.OutdoorUnit.ModelName(Me._ts.AntiCorrosion)
-                        If Me._selectDetail.OutdoorUnit.TypeEnum = UnitTypeKeys.Cool_Only Then
+                        If Me._selectDetail.OutdoorUnit.TypeEnum = UnitTypeKeys.CoolOnly Then
                             Me._ouModelLabel.Text &= Me._coolOnlyStr
                         End If
                         Me._iuModelLabel.Text = Me._selectDetail.IndoorUnit.ModelName
@@ -832,7 +832,7 @@ Public Class LC_QuotationGeneral
                 sType = kv.Key \ racOffset
                 Me._grid.Rows.Count += 1
                 Dim mergeRange = Me._grid.GetCellRange(rowFirst, Colkey.DivName, rowFirst, Me._grid.Cols.Count - 1)
-                If sType = UnitTypeKeys.Cool_Only Then
+                If sType = UnitTypeKeys.CoolOnly Then
                     mergeRange.Style = Me._racDivNameCool
                     mergeRange.Data = rowSys.DivisionName + Me._coolOnlyStr
                 Else
@@ -878,7 +878,7 @@ Public Class LC_QuotationGeneral
                             If Me._selectDetail IsNot Nothing AndAlso detail.Equals(Me._selectDetail) Then
                                 Me._grid.SetCellCheck(rowFirst, c, CheckEnum.Checked)
                                 Me._ouModelLabel.Text = Me._selectDetail.OutdoorUnit.ModelName(Me._ts.AntiCorrosion)
-                                If Me._selectDetail.OutdoorUnit.TypeEnum = UnitTypeKeys.Cool_Only Then
+                                If Me._selectDetail.OutdoorUnit.TypeEnum = UnitTypeKeys.CoolOnly Then
                                     Me._ouModelLabel.Text &= Me._coolOnlyStr
                                 End If
                                 Me._iuModelLabel.Text = Me._selectDetail.IndoorUnit.ModelName

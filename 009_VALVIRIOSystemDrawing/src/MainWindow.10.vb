@@ -20,7 +20,7 @@ Partial Public Class MainWindow
 
         Dim state As QuotationModeStateKeys = QuotationModeStateKeys.FileProperty
         Dim hasSelected As Boolean = False
-        Dim propMode As PropertyMode = PropertyMode.QuotationSet
+        Dim propMode As PropertyMode = PropertyMode.Quotation
         Dim checkeKeyValues As System.Collections.Generic.List(Of KeyValuePair(Of String, Object)) = Nothing
         '#4174 20220506
         Dim fPropertyCustom As Boolean = False
@@ -335,7 +335,7 @@ Partial Public Class MainWindow
             Select Case currState
 
                 Case DesignModeStateKeys.FileProperty '<物件情報入力ダイアログの表示>
-                    Dim propertyDialog As Form = New FileProperty(_root, PropertyMode.NonQuotationSet, doc, Nothing, Nothing)
+                    Dim propertyDialog As Form = New FileProperty(_root, PropertyMode.Design, doc, Nothing, Nothing)
                     propertyDialog.StartPosition = FormStartPosition.CenterScreen
                     Select Case propertyDialog.ShowDialog(Me)
                         Case DialogResult.OK
@@ -495,7 +495,7 @@ Partial Public Class MainWindow
     ''' </summary>
     Private Function DragAndDropModeProc(ByVal doc As Document) As Boolean
         Dim ret As Boolean = False
-        Dim propMode = PropertyMode.DragAndDrop
+        Dim propMode = PropertyMode.DragDrop
         Dim propertyDialog As New FileProperty(_root, propMode, doc, Nothing, Nothing)
         propertyDialog.StartPosition = FormStartPosition.CenterScreen
         Select Case propertyDialog.ShowDialog(Me)

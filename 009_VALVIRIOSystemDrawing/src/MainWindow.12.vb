@@ -34,7 +34,7 @@ Partial Public Class MainWindow
             Case "Ventilators", "ERV"
                 ' Ventilator and ERV systems use their own dialog and return early. The ribbon
                 ' updates at the end of this handler do not run for them.
-                Dim dlg As New FileProperty(_root, PropertyMode.Ventilators, _activeDocument, Nothing, Nothing)
+                Dim dlg As New FileProperty(_root, PropertyMode.System, _activeDocument, Nothing, Nothing)
                 If dlg.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
                     Clipboard.Clear()
                     _activeSystem.ErrorCheck(False)

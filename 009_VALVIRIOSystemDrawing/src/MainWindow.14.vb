@@ -83,23 +83,23 @@ Partial Public Class MainWindow
 
                                         _errorListC1FlexGrid(index, 1) = MyBase.getString("D0001F0510")
 
-                                    Case ErrorLevelKeys.Warning1
+                                    Case ErrorLevelKeys.Alert
 
                                         _errorListC1FlexGrid(index, 1) = MyBase.getString("D0001F0511")
 
-                                    Case ErrorLevelKeys.Error1
+                                    Case ErrorLevelKeys.Critical
 
                                         _errorListC1FlexGrid(index, 1) = MyBase.getString("D0001F0512")
 
-                                    Case ErrorLevelKeys.Warning2
+                                    Case ErrorLevelKeys.Check
 
                                         _errorListC1FlexGrid(index, 1) = MyBase.getString("D0001F0513")
 
-                                    Case ErrorLevelKeys.Warning3
+                                    Case ErrorLevelKeys.Warning
 
                                         _errorListC1FlexGrid(index, 1) = MyBase.getString("D0001F0545")
 
-                                    Case ErrorLevelKeys.Message
+                                    Case ErrorLevelKeys.Note
 
                                         _errorListC1FlexGrid(index, 1) = MyBase.getString("D0001F1133")
 
@@ -136,7 +136,7 @@ Partial Public Class MainWindow
                                     Case ErrorListTypeKeys.ErrorType_ERV
                                         ' ERV
                                         _errorListC1FlexGrid.Rows(_errorListC1FlexGrid.Rows.Count - 1).StyleNew.BackColor = Color.DarkViolet
-                                    Case ErrorListTypeKeys.ErrorType_Header, _
+                                    Case ErrorListTypeKeys.Header, _
                                          ErrorListTypeKeys.ErrorType_Leak
                                         ' ヘッダー、リークデレクター
                                         _errorListC1FlexGrid.Rows(_errorListC1FlexGrid.Rows.Count - 1).StyleNew.BackColor = Color.MediumOrchid
@@ -144,11 +144,11 @@ Partial Public Class MainWindow
                                          ErrorListTypeKeys.ErrorType_Region
                                         ' 総合発停、集合発停
                                         _errorListC1FlexGrid.Rows(_errorListC1FlexGrid.Rows.Count - 1).StyleNew.BackColor = Color.BurlyWood
-                                    Case ErrorListTypeKeys.ErrorType_CC, _
+                                    Case ErrorListTypeKeys.Control, _
                                          ErrorListTypeKeys.ErrorType_Offline
                                         ' CC, Offline　
                                         _errorListC1FlexGrid.Rows(_errorListC1FlexGrid.Rows.Count - 1).StyleNew.BackColor = Color.LightCoral
-                                    Case ErrorListTypeKeys.ErrorType_All
+                                    Case ErrorListTypeKeys.SystemError
                                         ' システム全体
                                         _errorListC1FlexGrid.Rows(_errorListC1FlexGrid.Rows.Count - 1).StyleNew.BackColor = Color.LightGray
                                 End Select
@@ -168,7 +168,7 @@ Partial Public Class MainWindow
                         ' Items at Message level do not earn an icon. For example, 3 items that
                         ' are all Message give no image, while 3 items with one Warning1 among
                         ' them give the exclamation icon.
-                        Dim ckCriticalCount = ckItems.Where(Function(item) item.ErrorLevel = ErrorLevelKeys.Message).Count
+                        Dim ckCriticalCount = ckItems.Where(Function(item) item.ErrorLevel = ErrorLevelKeys.Note).Count
                         If tubingSystem.ErrorLists.Count = ckCriticalCount Then
                             tubingSystem.TabPage.Image = Nothing
                         Else
@@ -248,70 +248,70 @@ Partial Public Class MainWindow
                     ' only cleared, with no shape selected and no redraw.
                     Select Case GetObjectType(errorListItem.RelatedObject)
 
-                        Case ObjectTypeKeys.Outdoor
+                        Case ObjectTypeKeys.室外機
 
                             ' 室外機
 
                             ' 選択対象のオブジェクトはSdoShapeオブジェクト
                             sdoShape = DirectCast(errorListItem.RelatedObject, OutdoorUnit).Shape
 
-                        Case ObjectTypeKeys.Indoor
+                        Case ObjectTypeKeys.室内機
 
                             ' 室内機
 
                             ' 選択対象のオブジェクトはSdoShapeオブジェクト
                             sdoShape = DirectCast(errorListItem.RelatedObject, IndoorUnit).Shape
 
-                        Case ObjectTypeKeys.Ventilator
+                        Case ObjectTypeKeys.全熱交換ユニット
 
                             ' 換気扇
 
                             ' 選択対象のオブジェクトはSdoShapeオブジェクト
                             sdoShape = DirectCast(errorListItem.RelatedObject, Ventilator).Shape
 
-                        Case ObjectTypeKeys.ERV_Kit
+                        Case ObjectTypeKeys.ERVKit
 
                             ' ERV
 
                             ' 選択対象のオブジェクトはSdoShapeオブジェクト
                             sdoShape = DirectCast(errorListItem.RelatedObject, ERVKit).Shape
 
-                        Case ObjectTypeKeys.Tube
+                        Case ObjectTypeKeys.配管
 
                             ' 配管
 
                             ' 選択対象のオブジェクトはSdoShapeオブジェクト
                             sdoShape = DirectCast(errorListItem.RelatedObject, Tube).Shape
 
-                        Case ObjectTypeKeys.PmvKit
+                        Case ObjectTypeKeys.PMVキット
 
                             ' PJコン
 
                             ' 選択対象のオブジェクトはSdoShapeオブジェクト
                             sdoShape = DirectCast(errorListItem.RelatedObject, PmvKit).Shape
 
-                        Case ObjectTypeKeys.FlowSelector
+                        Case ObjectTypeKeys.電磁弁
 
                             ' FS
 
                             ' 選択対象のオブジェクトはSdoShapeオブジェクト
                             sdoShape = DirectCast(errorListItem.RelatedObject, FlowSelector).Shape
 
-                        Case ObjectTypeKeys.ShutOffValve
+                        Case ObjectTypeKeys.シャットオフバルブ
 
                             ' 止め弁
 
                             ' 選択対象のオブジェクトはSdoShapeオブジェクト
                             sdoShape = DirectCast(errorListItem.RelatedObject, ShutoffValve).Shape
 
-                        Case ObjectTypeKeys.HeaderJoint
+                        Case ObjectTypeKeys.ヘッダー
 
                             ' ヘッダー分岐
                             ' 選択対象のオブジェクトはSdoShapeオブジェクト
                             sdoShape = DirectCast(errorListItem.RelatedObject, HeaderJoint).Shape
 
 
-                        Case ObjectTypeKeys.LeakDetector
+                        Case ObjectTypeKeys.LeakDetectorIF
 
                             ' リークデデクター
 
@@ -319,21 +319,21 @@ Partial Public Class MainWindow
                             sdoShape = DirectCast(errorListItem.RelatedObject, LeakDetectorIF).Shape
 
                         ' For this type, the shape selected is ImageShape rather than Shape.
-                        Case ObjectTypeKeys.CentralControllerImage
+                        Case ObjectTypeKeys.マルチコントローラ
 
                             ' 集中コンイメージ
 
                             ' 選択対象のオブジェクトはSdoShapeオブジェクト
                             sdoShape = DirectCast(errorListItem.RelatedObject, CentralControllerImage).ImageShape
 
-                        Case ObjectTypeKeys.Riser
+                        Case ObjectTypeKeys.立ち管
 
                             ' 立ち上がり
 
                             ' 選択対象のオブジェクトはSdoShapeオブジェクト
                             sdoShape = DirectCast(errorListItem.RelatedObject, Riser).Shape
 
-                        Case ObjectTypeKeys.ControlWire
+                        Case ObjectTypeKeys.操作配線
 
                             ' 通信線
 
@@ -350,7 +350,7 @@ Partial Public Class MainWindow
 
                             ' 選択対象のオブジェクトはSdoShapeオブジェクト
                             sdoShape = DirectCast(errorListItem.RelatedObject, ControlWire).Shape
-                        Case ObjectTypeKeys.PowerWire
+                        Case ObjectTypeKeys.電源配線
 
                             ' 電源線
 

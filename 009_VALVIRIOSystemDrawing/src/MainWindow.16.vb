@@ -86,7 +86,7 @@ Partial Public Class MainWindow
                     Dim noHeader As Boolean = Not _activeSystem.IndoorUnits.Where(
                         Function(item) item.GroupControl = GlobalModule.GroupControlStats.Header).Any()
                     Dim hasGroupError As Boolean = _activeSystem.ErrorLists.Where(
-                        Function(item) item.ErrorTypeKey = ErrorListTypeKeys.GroupControlUnset).Any()
+                        Function(item) item.ErrorTypeKey = ErrorListTypeKeys.GroupSetting).Any()
 
                     ' In a custom system, only the header and the units in the header's group keep
                     ' their remote controllers. With no header at all, every copied unit loses

@@ -73,9 +73,9 @@ Partial Public Class MainWindow
             ' pull boxes.
             For Each item As SdoShape In _sdoWrapper.ActivePage.Selection
                 Select Case GlobalModule.GetObjectType(item.Tag)
-                    Case ObjectTypeKeys.OutdoorUnit
+                    Case ObjectTypeKeys.室外機
                         outdoorUnitCnt += 1
-                    Case ObjectTypeKeys.IndoorUnit
+                    Case ObjectTypeKeys.室内機
                         Dim iu As IndoorUnit = CType(item.Tag, IndoorUnit)
 
                         '3004-6 マルチを使う場合、ダミーを手動追加できるように修正(割り込みは行わない)
@@ -139,16 +139,16 @@ Partial Public Class MainWindow
                         End If
                         '3040-15全く新しい内容を追加 20191209 Upd End--------------
 
-                    Case ObjectTypeKeys.Tube
+                    Case ObjectTypeKeys.配管
                         tubeCount += 1
-                    Case ObjectTypeKeys.Branch
+                    Case ObjectTypeKeys.分岐菅
                         branchCnt += 1
                     ' Series shapes are counted together with branches.
                     Case ObjectTypeKeys.Series
                         branchCnt += 1
-                    Case ObjectTypeKeys.HeaderBranch
+                    Case ObjectTypeKeys.ヘッダー
                         headerCnt += 1
-                    Case ObjectTypeKeys.FlowSelector
+                    Case ObjectTypeKeys.電磁弁
                         ' A flow selector on the active floor's kenban shutoff-valve layer is
                         ' counted as a valve in shoutoffValveCnt. It is not counted as a flow
                         ' selector.
@@ -164,16 +164,16 @@ Partial Public Class MainWindow
                         End If
                     ' A shutoff valve on the kenban layer joins the same shoutoffValveCnt. Shutoff
                     ' valves elsewhere count as units.
-                    Case ObjectTypeKeys.ShutoffValve
+                    Case ObjectTypeKeys.シャットオフバルブ
                         Dim kenbanLayer As Integer = _activeSystem.ConvertToActiveFloorLayerKey(LayerKeys.KenbanLayerShutoffvalve)
                         If item.LayerKey = kenbanLayer Then
                             shoutoffValveCnt += 1
                         Else
                             shutoffValveUnitCnt += 1
                         End If
-                    Case ObjectTypeKeys.PMV
+                    Case ObjectTypeKeys.PMVキット
                         pmvCnt += 1
-                    Case ObjectTypeKeys.Comment
+                    Case ObjectTypeKeys.テキスト
                         Dim c As Comment = CType(item.Tag, Comment)
                         ' Mod 1000 keeps only the last three digits of the layer key. Keys 1005
                         ' and 2005 both give 5, so they fall into the same case.
@@ -214,19 +214,19 @@ Partial Public Class MainWindow
                         End Select
 
                         commentCnt += 1
-                    Case ObjectTypeKeys.Ventilator
+                    Case ObjectTypeKeys.全熱交換ユニット
                         ventilatorCnt += 1
                         Dim v As Ventilator = CType(item.Tag, Ventilator)
                         If v.GroupControl <> GroupControlStats.Undefined AndAlso v.GroupName <> String.Empty Then
                             isVentilatorGroupControl = True
                         End If
-                    Case ObjectTypeKeys.Riser
+                    Case ObjectTypeKeys.立ち管
                         riserCnt += 1
                     Case ObjectTypeKeys.LeakDetectorIF
                         LeakDetectorIfCnt += 1
-                    Case ObjectTypeKeys.Wire
+                    Case ObjectTypeKeys.操作配線
                         wireCount += 1
-                    Case ObjectTypeKeys.PowerWire
+                    Case ObjectTypeKeys.電源配線
                         '色変更を行うことができない電源配線。
                         Dim pwire As PowerWire = TryCast(item.Tag, PowerWire)
                         ' A power wire that cannot be recoloured, or a PowerWire tag that fails
@@ -669,7 +669,7 @@ Partial Public Class MainWindow
                         Dim current = -1
 
                         '選択中の室内機から、部屋情報取得（現在部屋に設置されてる室内機は全て同じ部屋のため先頭で確認）
-                        Dim iuRoom = _sdoActivePage.Selection.Where(Function(item) GlobalModule.GetObjectType(item.Tag) = ObjectTypeKeys.IndoorUnit) _
+                        Dim iuRoom = _sdoActivePage.Selection.Where(Function(item) GlobalModule.GetObjectType(item.Tag) = ObjectTypeKeys.室内機) _
                             .Select(Function(item) DirectCast(item.Tag, IndoorUnit).Room)
                         If iuRoom.Any Then
                             Dim firstRoom = iuRoom.First()
@@ -1243,49 +1243,49 @@ Partial Public Class MainWindow
                         Case CentralControl.ContextType.None
                             e.Cancel = True
                             Return
-                        Case CentralControl.ContextType.ControlSelected
+                        Case CentralControl.ContextType.Attachment
                             e.Cancel = True
                             Return
-                        Case CentralControl.ContextType.LocalController
+                        Case CentralControl.ContextType.Contoller
                             _deleteMenuItem.Visible = True
                             _addressSettingMenuItem.Visible = isAddressSettable
 
-                        Case CentralControl.ContextType.TCCLinkXV1Single
+                        Case CentralControl.ContextType.TCCLinkedContoller
                             _deleteMenuItem.Visible = True
                             _addressSettingMenuItem.Visible = isAddressSettable
                             _removeFromTCCLink1LeftMenuItem.Visible = True
 
-                        Case CentralControl.ContextType.TCCLinkXV2Single
+                        Case CentralControl.ContextType.Manager
                             _deleteMenuItem.Visible = True
                             _addressSettingMenuItem.Visible = isAddressSettable
                             _removeFromTCCLink1LeftMenuItem.Visible = True
                             _removeFromTCCLink2RightMenuItem.Visible = True
 
-                        Case CentralControl.ContextType.TCCLinkRS485Single
+                        Case CentralControl.ContextType.JoinWithRS485
                             _deleteMenuItem.Visible = True
                             _addressSettingMenuItem.Visible = isAddressSettable
                             _joinWithRS485MenuItem.Visible = True
 
-                        Case CentralControl.ContextType.TCCLinkXV1Standalone
+                        Case CentralControl.ContextType.Thumbnail
                             _addressSettingMenuItem.Visible = isAddressSettable
                             _makeTCCLinkMenuItem.Visible = True
 
-                        Case CentralControl.ContextType.TCCLinkXV1Linked
+                        Case CentralControl.ContextType.ThumbnailGroups
                             _addressSettingMenuItem.Visible = isAddressSettable
                             _makeTCCLinkMenuItem.Visible = True
                             _removeSystemFromTCCLinkMenuItem.Visible = True
 
-                        Case CentralControl.ContextType.TCCLinkXV2Standalone
+                        Case CentralControl.ContextType.ContainSmartCompliantManagers
                             _addressSettingMenuItem.Visible = isAddressSettable
                             _makeTCCLinkMenuItem.Visible = True
                             _removeThisTCCLinkFromSmartCompliantManagersMenuItem.Visible = True
 
-                        Case CentralControl.ContextType.TCCLinkXV2Linked
+                        Case CentralControl.ContextType.ThumbnailGroupsAndContainSmartCompliantManagers
                             _addressSettingMenuItem.Visible = isAddressSettable
                             _makeTCCLinkMenuItem.Visible = True
                             _removeThisTCCLinkFromSmartCompliantManagersMenuItem.Visible = True
                             _removeSystemFromTCCLinkMenuItem.Visible = True
-                        Case CentralControl.ContextType.RelayIF
+                        Case CentralControl.ContextType.InterfaceOnly
                             _deleteMenuItem.Visible = True
                             _settingOfRelayIFAddressToolStripMenuItem.Visible = True
 
@@ -1309,7 +1309,7 @@ Partial Public Class MainWindow
                     Dim current = -1
 
                     '選択中の室内機から、部屋情報取得（現在部屋に設置されてる室内機は全て同じ部屋のため先頭で確認）
-                    Dim vRoom = _sdoActivePage.Selection.Where(Function(item) GlobalModule.GetObjectType(item.Tag) = ObjectTypeKeys.Ventilator) _
+                    Dim vRoom = _sdoActivePage.Selection.Where(Function(item) GlobalModule.GetObjectType(item.Tag) = ObjectTypeKeys.全熱交換ユニット) _
                         .Select(Function(item) DirectCast(item.Tag, Ventilator).Room)
                     If vRoom.Any Then
                         Dim firstRoom = vRoom.First()
@@ -1390,7 +1390,7 @@ Partial Public Class MainWindow
 
                         Dim tag As Riser = CType(selShape.Tag, Riser)
                         Dim objType = GlobalModule.GetObjectType(selShape.Tag)
-                        If objType = ObjectTypeKeys.Riser Then
+                        If objType = ObjectTypeKeys.立ち管 Then
                             rcd = _activeSystem.Risers.getDeleteRisersCondition(tag.Key)
                             Exit For
                         End If
@@ -1438,16 +1438,16 @@ Partial Public Class MainWindow
                     ' RiserMeasureTop or RiserMeasureMain do. In both cases "$1" in the text
                     ' becomes the outer floor name, shortened by SetEllipsis.
                     If selectedRiser.Floor.Elevation < outerRiser.Floor.Elevation Then
-                        If selectedRiser.Type = RISER_TYPE_ENUM.RiserMeasureTop OrElse
-                           selectedRiser.Type = RISER_TYPE_ENUM.RiserMeasureNone Then
+                        If selectedRiser.Type = RISER_TYPE_ENUM.Middle OrElse
+                           selectedRiser.Type = RISER_TYPE_ENUM.Rise Then
                             _editPipeDiameter.Visible = True
                             contextMenuItemsText(_editPipeDiameter.Name) = startText.Replace("$1", TextTools.SetEllipsis(outerRiser.Floor.FloorName, _histryFileShowCount, False))
                         Else
                             Exit Select
                         End If
                     Else
-                        If selectedRiser.Type = RISER_TYPE_ENUM.RiserMeasureTop OrElse
-                           selectedRiser.Type = RISER_TYPE_ENUM.RiserMeasureMain Then
+                        If selectedRiser.Type = RISER_TYPE_ENUM.Middle OrElse
+                           selectedRiser.Type = RISER_TYPE_ENUM.Descent Then
 
                             _editPipeDiameter.Visible = True
                             contextMenuItemsText(_editPipeDiameter.Name) = startText.Replace("$1", TextTools.SetEllipsis(outerRiser.Floor.FloorName, _histryFileShowCount, False))
@@ -1549,13 +1549,13 @@ Partial Public Class MainWindow
                     ' selectedTube set to that tube. Diameter editing then needs a unit or
                     ' accessory at either end. In main-pipe-only renewal, the tube must also be
                     ' one of the main tubes.
-                    Dim GetUpperObjectUnitAccType As ObjectTypeKeys = ObjectTypeKeys.Empty
-                    Dim GetDownerObjectUnitAccType As ObjectTypeKeys = ObjectTypeKeys.Empty
+                    Dim GetUpperObjectUnitAccType As ObjectTypeKeys = ObjectTypeKeys.None
+                    Dim GetDownerObjectUnitAccType As ObjectTypeKeys = ObjectTypeKeys.None
                     Dim UpperObj As Object = Nothing
                     Dim selectedTube As Tube = Nothing
                     For Each item In _sdoWrapper.ActivePage.Selection
                         Select Case GlobalModule.GetObjectType(item.Tag)
-                            Case ObjectTypeKeys.Tube
+                            Case ObjectTypeKeys.配管
                                 selectedTube = DirectCast(item.Tag, Tube)
                         End Select
                     Next
@@ -1568,7 +1568,7 @@ Partial Public Class MainWindow
                     Dim checkOinr As New List(Of Tube)
                     _activeSystem.Connection.GetMainTubeLength(_activeSystem.MainTube, False, Nothing, checkOinr)
 
-                    If (GetUpperObjectUnitAccType = ObjectTypeKeys.Empty AndAlso GetDownerObjectUnitAccType = ObjectTypeKeys.Empty) OrElse
+                    If (GetUpperObjectUnitAccType = ObjectTypeKeys.None AndAlso GetDownerObjectUnitAccType = ObjectTypeKeys.None) OrElse
                        (_activeSystem.SystemDivision.isRenewalMainPipeOnly(_activeSystem.JPMini_RenewalType) AndAlso checkOinr.Contains(selectedTube) = False) Then
                         Exit Select
                     End If

@@ -30,7 +30,7 @@ Partial Public Class MainWindow
             room = CType(menu.Tag, Room)
         End If
 
-        Dim needsRefreshObjectTypes As New List(Of ObjectTypeKeys) From {ObjectTypeKeys.IndoorUnit, ObjectTypeKeys.Ventilator, ObjectTypeKeys.ERVKit}
+        Dim needsRefreshObjectTypes As New List(Of ObjectTypeKeys) From {ObjectTypeKeys.室内機, ObjectTypeKeys.全熱交換ユニット, ObjectTypeKeys.ERVKit}
 
         Dim sdos = From sdo In _sdoWrapper.ActivePage.Selection Where needsRefreshObjectTypes.Contains(GetObjectType(sdo.Tag)) Select ObjectType = GetObjectType(sdo.Tag), ObjectUnit = sdo.Tag Order By ObjectType
 
@@ -48,7 +48,7 @@ Partial Public Class MainWindow
 
         For Each result In sdos
             Select Case result.ObjectType
-                Case ObjectTypeKeys.IndoorUnit
+                Case ObjectTypeKeys.室内機
                     Dim iu As IndoorUnit = CType(result.ObjectUnit, IndoorUnit)
                     Dim sys As TubingSystem = iu.TubingSystem
 
@@ -111,7 +111,7 @@ Partial Public Class MainWindow
 
                     End If
 
-                Case ObjectTypeKeys.Ventilator
+                Case ObjectTypeKeys.全熱交換ユニット
                     Dim venUnit As Ventilator = CType(result.ObjectUnit, Ventilator)
                     ' Set even when room is Nothing, so ventilators and ERV kits are unassigned
                     ' the same way.
@@ -174,18 +174,18 @@ Partial Public Class MainWindow
         For Each sd As Belnedex.DrawingObjects.SdoShape In Me._sdoActivePage.Selection
             Dim ot As ObjectTypeKeys = GetObjectType(sd.Tag)
             Select Case ot
-                Case ObjectTypeKeys.FlowSelector, ObjectTypeKeys.PmvKit, ObjectTypeKeys.SV
+                Case ObjectTypeKeys.電磁弁, ObjectTypeKeys.PMVキット, ObjectTypeKeys.シャットオフバルブ
                     targetUnit = sd.Tag
                     Exit For
                 Case ObjectTypeKeys.LeakDetectorIF
                     targetUnit = sd.Tag
                     Exit For
-                Case ObjectTypeKeys.RoundAccessories
+                Case ObjectTypeKeys.テキスト
                     Dim comment As Comment = TryCast(sd.Tag, Comment)
                     If comment IsNot Nothing Then
                         Dim commentOt As ObjectTypeKeys = GetObjectType(comment.OwnerObject)
                         Select Case commentOt
-                            Case ObjectTypeKeys.FlowSelector, ObjectTypeKeys.PmvKit, ObjectTypeKeys.SV
+                            Case ObjectTypeKeys.電磁弁, ObjectTypeKeys.PMVキット, ObjectTypeKeys.シャットオフバルブ
                                 targetUnit = comment.OwnerObject
                                 Exit For
                             Case ObjectTypeKeys.LeakDetectorIF
@@ -201,7 +201,7 @@ Partial Public Class MainWindow
             Dim sv As ShutoffValve = Nothing
 
             Select Case GetObjectType(targetUnit)
-                Case ObjectTypeKeys.FlowSelector
+                Case ObjectTypeKeys.電磁弁
                     fs = DirectCast(targetUnit, FlowSelector)
                     If room IsNot Nothing Then
                         fs.Room = room
@@ -238,7 +238,7 @@ Partial Public Class MainWindow
                     ' Assigning or clearing a room also clears the unoccupied mark. A cleared room
                     ' and an unoccupied room are kept as separate states.
                     fs.RoomUnoccupied = False
-                Case ObjectTypeKeys.SV
+                Case ObjectTypeKeys.シャットオフバルブ
                     sv = DirectCast(targetUnit, ShutoffValve)
                     If room IsNot Nothing Then
                         sv.Room = room
@@ -269,7 +269,7 @@ Partial Public Class MainWindow
                     End If
 
                     sv.RoomUnoccupied = False
-                Case ObjectTypeKeys.PmvKit
+                Case ObjectTypeKeys.PMVキット
                     ' The PMV kit's room is stored on its owner indoor unit, not on the kit.
                     Dim iu As IndoorUnit = CType(targetUnit, PmvKit).OwnerIndoorUnit
                     If room IsNot Nothing Then
@@ -309,18 +309,18 @@ Partial Public Class MainWindow
         For Each sd As Belnedex.DrawingObjects.SdoShape In _sdoActivePage.Selection
             Dim ot As ObjectTypeKeys = GetObjectType(sd.Tag)
             Select Case ot
-                Case ObjectTypeKeys.FlowSelector, ObjectTypeKeys.PmvKit, ObjectTypeKeys.SV
+                Case ObjectTypeKeys.電磁弁, ObjectTypeKeys.PMVキット, ObjectTypeKeys.シャットオフバルブ
                     targetUnit = sd.Tag
                     Exit For
                 Case ObjectTypeKeys.LeakDetectorIF
                     targetUnit = sd.Tag
                     Exit For
-                Case ObjectTypeKeys.RoundAccessories
+                Case ObjectTypeKeys.テキスト
                     Dim comment As Comment = TryCast(sd.Tag, Comment)
                     If comment IsNot Nothing Then
                         Dim commentOt As ObjectTypeKeys = GetObjectType(comment.OwnerObject)
                         Select Case commentOt
-                            Case ObjectTypeKeys.FlowSelector, ObjectTypeKeys.PmvKit, ObjectTypeKeys.SV
+                            Case ObjectTypeKeys.電磁弁, ObjectTypeKeys.PMVキット, ObjectTypeKeys.シャットオフバルブ
                                 targetUnit = comment.OwnerObject
                                 Exit For
                             Case ObjectTypeKeys.LeakDetectorIF
@@ -337,7 +337,7 @@ Partial Public Class MainWindow
             Dim sv As ShutoffValve = Nothing
 
             Select Case GetObjectType(targetUnit)
-                Case ObjectTypeKeys.FlowSelector
+                Case ObjectTypeKeys.電磁弁
                     fs = DirectCast(targetUnit, FlowSelector)
 
                     fs.Room = Nothing
@@ -364,7 +364,7 @@ Partial Public Class MainWindow
                     ' Set last, after the pruning, which ran against the cleared room.
                     fs.RoomUnoccupied = True
 
-                Case ObjectTypeKeys.SV
+                Case ObjectTypeKeys.シャットオフバルブ
                     sv = DirectCast(targetUnit, ShutoffValve)
 
                     sv.Room = Nothing
@@ -392,7 +392,7 @@ Partial Public Class MainWindow
 
                     sv.RoomUnoccupied = True
 
-                Case ObjectTypeKeys.PmvKit
+                Case ObjectTypeKeys.PMVキット
                     Dim iu As IndoorUnit = CType(targetUnit, PmvKit).OwnerIndoorUnit
 
                     iu.PMVRoom = Nothing
@@ -424,7 +424,7 @@ Partial Public Class MainWindow
         Dim sdo As Belnedex.DrawingObjects.SdoShape = Nothing
         ' The last matching shape in the selection is the one used.
         For Each sd As Belnedex.DrawingObjects.SdoShape In _sdoActivePage.Selection
-            If sd.ShapeType = Belnedex.DrawingObjects.SdoShapeTypes.イメージ AndAlso GetObjectType(sd.Tag) = ObjectTypeKeys.IndoorUnit Then
+            If sd.ShapeType = Belnedex.DrawingObjects.SdoShapeTypes.イメージ AndAlso GetObjectType(sd.Tag) = ObjectTypeKeys.室内機 Then
                 sdo = sd
             End If
         Next

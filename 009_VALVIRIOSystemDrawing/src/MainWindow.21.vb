@@ -37,7 +37,7 @@ Partial Public Class MainWindow
                 End If
             End If
 
-            If GetObjectType(Obj) = ObjectTypeKeys.FLOWSELECTOR Then
+            If GetObjectType(Obj) = ObjectTypeKeys.電磁弁 Then
 
                 selectedShape = shape
                 flowSelector = CType(Obj, FlowSelector)
@@ -52,7 +52,7 @@ Partial Public Class MainWindow
                 ' selected shapes are ignored.
                 Exit For
 
-            ElseIf GetObjectType(Obj) = ObjectTypeKeys.SHUTOFFVALVE Then
+            ElseIf GetObjectType(Obj) = ObjectTypeKeys.シャットオフバルブ Then
 
                 selectedShape = shape
                 Dim shutoffVavle As ShutoffValve = CType(Obj, ShutoffValve)
@@ -104,12 +104,12 @@ Partial Public Class MainWindow
             Dim objectType As ObjectTypeKeys = GlobalModule.GetObjectType(shape.Tag)
 
             Select Case objectType
-                Case ObjectTypeKeys.HEADERJOINT
+                Case ObjectTypeKeys.ヘッダー
                     autoTubing.DeleteHeaderDownstreamPipes(CType(shape.Tag, HeaderJoint))
                     ' Only the first header joint or flow selector in the selection has its
                     ' downstream pipes deleted.
                     Exit For
-                Case ObjectTypeKeys.FLOWSELECTOR
+                Case ObjectTypeKeys.電磁弁
                     autoTubing.DeleteFlowSelectorDownstreamPipes(CType(shape.Tag, FlowSelector))
                     Exit For
             End Select
@@ -277,7 +277,7 @@ Partial Public Class MainWindow
                     leakDetectorIF = CType(shape.Tag, LeakDetectorIF)
                     Exit For
 
-                Case ObjectTypeKeys.COMMENT
+                Case ObjectTypeKeys.テキスト
                     Dim heat As Comment = TryCast(shape.Tag, Comment)
 
                     If heat IsNot Nothing AndAlso GlobalModule.GetObjectType(heat.OwnerObject) = ObjectTypeKeys.LEAKDETECTORIF Then
@@ -539,7 +539,7 @@ Partial Public Class MainWindow
             Dim riser As Riser = CType(shape.Tag, Riser)
             Dim objectType As ObjectTypeKeys = GlobalModule.GetObjectType(shape.Tag)
 
-            If objectType = ObjectTypeKeys.RISER Then
+            If objectType = ObjectTypeKeys.立ち管 Then
                 ' One undo buffer collects the removal of the riser and any neighbouring risers,
                 ' so a single undo restores them together. It is added to the page only after all
                 ' removals.
@@ -557,8 +557,8 @@ Partial Public Class MainWindow
                     ' An up-low connection riser on the floor above survives as a plain _Up riser
                     ' with its lower link cleared. A riser of any other type on that floor is
                     ' removed.
-                    If upperFloorRiser.Type = RISER_TYPE_ENUM.UpLowConnection Then
-                        upperFloorRiser.Type = RISER_TYPE_ENUM._Up
+                    If upperFloorRiser.Type = RISER_TYPE_ENUM.Middle Then
+                        upperFloorRiser.Type = RISER_TYPE_ENUM.Rise
                         upperFloorRiser.LowerFloorRiserKey = 0
                     Else
                         upperFloorRiser.LowerFloorRiserKey = 0
@@ -573,8 +573,8 @@ Partial Public Class MainWindow
 
                     ' In the same way, an up-low connection riser below survives as _Low with its
                     ' upper link cleared. A riser of any other type there is removed.
-                    If lowerFloorRiser.Type = RISER_TYPE_ENUM.UpLowConnection Then
-                        lowerFloorRiser.Type = RISER_TYPE_ENUM._Low
+                    If lowerFloorRiser.Type = RISER_TYPE_ENUM.Middle Then
+                        lowerFloorRiser.Type = RISER_TYPE_ENUM.Descent
                         lowerFloorRiser.UpperFloorRiserKey = 0
                     Else
                         lowerFloorRiser.UpperFloorRiserKey = 0
@@ -615,7 +615,7 @@ Partial Public Class MainWindow
             Dim riser As Riser = CType(shape.Tag, Riser)
             Dim objectType As ObjectTypeKeys = GlobalModule.GetObjectType(shape.Tag)
 
-            If objectType = ObjectTypeKeys.RISER Then
+            If objectType = ObjectTypeKeys.立ち管 Then
                 Dim undo As SdoUndoBuffer = Me._sdoActivePage.UndoBuffers.Create()
                 Dim currentCursor As Cursor
 
@@ -625,8 +625,8 @@ Partial Public Class MainWindow
                 If riser.UpperFloorRiserKey > 0 Then
                     Dim upperFloorRiser As Riser = Me._activeSystem.Risers(riser.UpperFloorRiserKey)
 
-                    If upperFloorRiser.Type = RISER_TYPE_ENUM.UpLowConnection Then
-                        upperFloorRiser.Type = RISER_TYPE_ENUM._Up
+                    If upperFloorRiser.Type = RISER_TYPE_ENUM.Middle Then
+                        upperFloorRiser.Type = RISER_TYPE_ENUM.Rise
                         upperFloorRiser.LowerFloorRiserKey = 0
 
                         ' The type change does not go through RemoveRiser, so it is recorded in
@@ -641,8 +641,8 @@ Partial Public Class MainWindow
                 End If
 
                 'Delete riser
-                If riser.Type = RISER_TYPE_ENUM.UpLowConnection Then
-                    riser.Type = RISER_TYPE_ENUM._Low
+                If riser.Type = RISER_TYPE_ENUM.Middle Then
+                    riser.Type = RISER_TYPE_ENUM.Descent
 
                     undo.AddShape(SdoUndoActionTypes.Edit, riser.Shape.Key, False, False)
                 Else

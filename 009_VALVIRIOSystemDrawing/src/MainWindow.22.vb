@@ -38,7 +38,7 @@ Partial Public Class MainWindow
         For Each shape As SdoShape In _sdoWrapper.ActivePage.Selection
             Dim targetRiser As Riser = shape.Tag
             Dim objType As ObjectTypeKeys = GetObjectType(shape.Tag)
-            If ObjectTypeKeys.Riser = objType Then
+            If ObjectTypeKeys.立ち管 = objType Then
                 '元に戻すためのデータ作成
                 Dim buffer As SdoUndoBuffer = _sdoActivePage.UndoBuffers.Create()
 
@@ -53,9 +53,9 @@ Partial Public Class MainWindow
                     ' unlinked and removed.
                     Dim uppRiser As Riser = _activeSystem.Risers.Item(targetRiser.LowerFloorRiserKey) '関連する階の配管を取得
 
-                    If uppRiser.Type = RISER_TYPE_ENUM.THROUGH_RISER Then
+                    If uppRiser.Type = RISER_TYPE_ENUM.Middle Then
 
-                        uppRiser.Type = RISER_TYPE_ENUM.LOWER_RISER
+                        uppRiser.Type = RISER_TYPE_ENUM.Descent
                         uppRiser.UpperFloorRiserKey = 0
                         buffer.AddShape(SdoUndoActionTypes.Edit, uppRiser.Shape.Key, False, False)
 
@@ -71,11 +71,11 @@ Partial Public Class MainWindow
                 End If
 
                 '自身の情報を設定
-                If targetRiser.Type = RISER_TYPE_ENUM.THROUGH_RISER Then
+                If targetRiser.Type = RISER_TYPE_ENUM.Middle Then
 
                     ' A through riser falls back to NORMAL instead of being removed. Any other
                     ' type is removed, and the removal goes into the same undo buffer.
-                    targetRiser.Type = RISER_TYPE_ENUM.NORMAL
+                    targetRiser.Type = RISER_TYPE_ENUM.Rise
                     buffer.AddShape(SdoUndoActionTypes.Edit, targetRiser.Shape.Key, False, False)
 
                 Else
@@ -127,7 +127,7 @@ Partial Public Class MainWindow
             For Each orgRiser As Riser In _activeSystem.Risers.GetFloorRiser(query(i).Key)
 
                 '立ち下げの場合，次の階に配管があるか確認
-                If orgRiser.Type = RISER_TYPE_ENUM.LOWER_RISER Then
+                If orgRiser.Type = RISER_TYPE_ENUM.Descent Then
                     ' 0 means nothing at this pin on the next floor, and 2 means an existing riser
                     ' there is reused. Any other value makes a new riser at the same pin.
                     Dim flg As Integer = _activeSystem.Risers.checkExistsShapeInFloorDetail(orgRiser.Shape.Pin, query(i + 1).Key)
@@ -173,7 +173,7 @@ Partial Public Class MainWindow
             ' through riser whose LowerFloorRiserKey names the riser on the next floor, and that
             ' riser points back through UpperFloorRiserKey. The delete command reads the same
             ' pair.
-            orgRiserLow.Type = RISER_TYPE_ENUM.THROUGH_RISER
+            orgRiserLow.Type = RISER_TYPE_ENUM.Middle
             orgRiserLow.LowerFloorRiserKey = orgRiserUp.Key
             orgRiserUp.UpperFloorRiserKey = orgRiserLow.Key
 

@@ -556,7 +556,7 @@ Partial Public Class MainWindow
         Dim lTargetVentilator As Ventilator = Nothing
 
         ' The menu is built only when exactly one shape is selected and it is a ventilator.
-        If Me._sdoWrapper.ActivePage.Selection.Count = 1 AndAlso GlobalModule.GetObjectType(Me._sdoWrapper.ActivePage.Selection(0).Tag) = ObjectTypeKeys.Ventilator Then
+        If Me._sdoWrapper.ActivePage.Selection.Count = 1 AndAlso GlobalModule.GetObjectType(Me._sdoWrapper.ActivePage.Selection(0).Tag) = ObjectTypeKeys.全熱交換ユニット Then
             lTargetVentilator = DirectCast(Me._sdoWrapper.ActivePage.Selection(0).Tag, Ventilator)
         Else
             Return

@@ -13,7 +13,7 @@ Partial Public Class MainWindow
         _contextModelDict.Clear()
 
         ' Built only when exactly one shape is selected and it is an ERV kit.
-        If _sdoWrapper.ActivePage.Selection.Count = 1 AndAlso GlobalModule.GetObjectType(_sdoWrapper.ActivePage.Selection(0).Tag) = ObjectTypeKeys.ERV Then
+        If _sdoWrapper.ActivePage.Selection.Count = 1 AndAlso GlobalModule.GetObjectType(_sdoWrapper.ActivePage.Selection(0).Tag) = ObjectTypeKeys.ERVKit Then
             Dim item_erv As ERVKit = CType(_sdoWrapper.ActivePage.Selection(0).Tag, ERVKit)
 
             If Not _activeSystem Is Nothing AndAlso Not _activeDocument Is Nothing AndAlso Not _activeDocument.Properties Is Nothing Then

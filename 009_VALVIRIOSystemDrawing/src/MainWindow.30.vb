@@ -20,18 +20,18 @@ Partial Class MainWindow
         ' dialog opens.
         For Each shape As SdoShape In _sdoActivePage.Selection
             Select Case GetObjectType(shape.Tag)
-                Case ObjectTypeKeys.OutdoorUnit
+                Case ObjectTypeKeys.室外機
                     checkTag = shape.Tag
-                Case ObjectTypeKeys.Comment
+                Case ObjectTypeKeys.テキスト
                     Dim tmpComment As Comment = TryCast(shape.Tag, Comment)
                     If tmpComment Is Nothing Then Continue For
                     ' A selected comment stands for its owner, so the dialog receives the unit and
                     ' not the comment. Comments owned by anything else are ignored.
                     Dim checkTagForComment As ObjectTypeKeys = GetObjectType(tmpComment.OwnerObject)
-                    If checkTagForComment = ObjectTypeKeys.OutdoorUnit OrElse checkTagForComment = ObjectTypeKeys.IndoorUnit Then
+                    If checkTagForComment = ObjectTypeKeys.室外機 OrElse checkTagForComment = ObjectTypeKeys.室内機 Then
                         checkTag = tmpComment.OwnerObject
                     End If
-                Case ObjectTypeKeys.IndoorUnit
+                Case ObjectTypeKeys.室内機
                     checkTag = shape.Tag
             End Select
 

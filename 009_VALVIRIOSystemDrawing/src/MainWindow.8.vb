@@ -147,7 +147,7 @@ Partial Public Class MainWindow
                     ' A TypeEnum outside 0 to 5 leaves UnitType unchanged.
                     Select Case defOutdoorUnit.TypeEnum
                         Case 0
-                            newSys.UnitType = UnitTypeKeys.Normal
+                            newSys.UnitType = UnitTypeKeys.None
                         Case 1
                             newSys.UnitType = UnitTypeKeys.Heat_Pump
                         Case 2
@@ -210,7 +210,7 @@ Partial Public Class MainWindow
                     newSys.UnitType = UnitTypeKeys.Heat_Pump
                 End If
             Else
-                newSys.UnitType = UnitTypeKeys.Normal
+                newSys.UnitType = UnitTypeKeys.None
             End If
 
             newSys.SdoPage.SetZoom(100, New Point(0, 0))

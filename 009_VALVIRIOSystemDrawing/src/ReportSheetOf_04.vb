@@ -465,7 +465,7 @@ Public Class ReportSheetOf_04
         ' both loops.
         For Each ts As TubingSystem In Me._document.TubingSystems
             For Each el As ErrorListItem In ts.ErrorLists
-                If el.ErrorTypeKey = ErrorListTypeKeys.SystemCustomModify AndAlso el.ErrorLevel = ErrorLevelKeys.Error Then
+                If el.ErrorTypeKey = ErrorListTypeKeys.SystemCustomModify AndAlso el.ErrorLevel = ErrorLevelKeys.Critical Then
                     allMessage = Me.getTextAddPeriod(el.ErrorMessage) & " " & Me.getTextAddPeriod(el.SubMessage)
                     isBreak = True
                     Exit For
@@ -504,7 +504,7 @@ Public Class ReportSheetOf_04
 
                 End If
             End If
-            For Each el As ErrorListItem In ts.ErrorLists.Where(Function(item) item.ErrorTypeKey = ErrorListTypeKeys.SystemOverflow AndAlso item.ErrorLevel = ErrorLevelKeys.Error)
+            For Each el As ErrorListItem In ts.ErrorLists.Where(Function(item) item.ErrorTypeKey = ErrorListTypeKeys.SystemOverflow AndAlso item.ErrorLevel = ErrorLevelKeys.Critical)
                 ' Identical sub-messages are listed once. Each one is followed by a line break,
                 ' including the last.
                 If Not OverflowDescriptionList.Contains(el.SubMessage) Then

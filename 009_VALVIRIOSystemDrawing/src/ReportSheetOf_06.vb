@@ -541,7 +541,7 @@ Public Class ReportSheetOf_06
                 For Each er As ErrorListItem In ts.ErrorLists
                     ' Only WRN and LMT entries count. Each flag adds at most one row, however many
                     ' entries match.
-                    If er.ErrorLevel = ErrorLevelKeys.WRN Or er.ErrorLevel = ErrorLevelKeys.LMT Then
+                    If er.ErrorLevel = ErrorLevelKeys.Warning Or er.ErrorLevel = ErrorLevelKeys.LMT Then
 
                         Select Case er.ErrorTypeKey
                             Case ErrorListTypeKeys.SuctionGas, ErrorListTypeKeys.DischargeGas,

@@ -572,8 +572,8 @@ Public Class ReportSheetOf_08
     Private Sub setSheetTitle(ByVal exSheet As Belnedex.ExBook.EC.ExSheet)
         If Mode = Modes.Output Then
 
-            Dim heatUnitText As String = _document.UnitSetting.GetUnitText([GlobalModule].PhysicalUnitType.HeatWatt, False)
-            Dim flowUnitText As String = _document.UnitSetting.GetUnitText([GlobalModule].PhysicalUnitType.Flow, False)
+            Dim heatUnitText As String = _document.UnitSetting.GetUnitText([GlobalModule].PhysicalUnitType.Capacity, False)
+            Dim flowUnitText As String = _document.UnitSetting.GetUnitText([GlobalModule].PhysicalUnitType.AirFlow, False)
             Dim lcAmd As FixedDatas.LCDetailData = Nothing
             ' When the system has no LC detail data and no IndoorUnitProperties2 are loaded, the
             ' airflow title uses this unit text instead of the setting's flow unit.
@@ -735,7 +735,7 @@ Public Class ReportSheetOf_08
             For Each ouListValue As OuListValue In _values.OuList.Values
                 exSheet.SetValue(Ckey.OutdoorUnitModelName, offsets(ctr), 0, ouListValue.ModelName)
                 exSheet.SetValue(Ckey.OutdoorUnitCoolingRated, offsets(ctr), 0, ouListValue.CoolingRated)
-                If TubingSystem.UnitType <> UnitTypeKeys.HeatPump AndAlso
+                If TubingSystem.UnitType <> UnitTypeKeys.None AndAlso
                    TubingSystem.UnitType <> UnitTypeKeys.HeatPump_HeatOnly Then
                     exSheet.SetValue(Ckey.OutdoorUnitHeatingRated, offsets(ctr), 0, ouListValue.HeatingRated)
                 Else
@@ -746,7 +746,7 @@ Public Class ReportSheetOf_08
 
                 If _document.IsOutputCorrectionValue Then
                     exSheet.SetValue(Ckey.OutdoorUnitCoolingCorrected, offsets(ctr), 0, ouListValue.CoolingCorrected)
-                    If TubingSystem.UnitType <> UnitTypeKeys.HeatPump AndAlso
+                    If TubingSystem.UnitType <> UnitTypeKeys.None AndAlso
                        TubingSystem.UnitType <> UnitTypeKeys.HeatPump_HeatOnly Then
                         exSheet.SetValue(Ckey.OutdoorUnitHeatingCorrected, offsets(ctr), 0, ouListValue.HeatingCorrected)
                     Else
@@ -809,7 +809,7 @@ Public Class ReportSheetOf_08
                                                            _values.IuList.Count, 1, 3, Ckey.IndoorUnitsModelName, 2)
         If Mode = Modes.Output Then
             Dim isCoolingOnlyDisplay As Boolean = False
-            If TubingSystem.UnitType = UnitTypeKeys.HeatPump OrElse
+            If TubingSystem.UnitType = UnitTypeKeys.None OrElse
                TubingSystem.UnitType = UnitTypeKeys.HeatPump_HeatOnly Then
                 isCoolingOnlyDisplay = True
             End If
@@ -1031,12 +1031,12 @@ Public Class ReportSheetOf_08
                 ' rpRiValue is a copy from the For Each, so this total is built only for the row
                 ' being written and is not stored in _values. Cooling is shown as total/sensible,
                 ' for example "7.2/5.4".
-                rpRiValue.CoolingTotal = _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.HeatWatt, rpRiValue.CorrectedCooling, False, False) + "/" + _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.HeatWatt, rpRiValue.CorrectedSensible, False, False)
+                rpRiValue.CoolingTotal = _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.Capacity, rpRiValue.CorrectedCooling, False, False) + "/" + _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.Capacity, rpRiValue.CorrectedSensible, False, False)
                 exSheet.SetValue(Ckey.RoomInformationCoolingTotal, offsets(ctr), 0, rpRiValue.CoolingTotal)
                 exSheet.SetValue(Ckey.RoomInformationCoolingRequired, offsets(ctr), 0, rpRiValue.CoolingRequired)
 
                 exSheet.SetValue(Ckey.RoomInformationHeatingRuleOfThumb, offsets(ctr), 0, rpRiValue.HeatingRuleOfThumb)
-                rpRiValue.HeatingTotal = _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.HeatWatt, rpRiValue.CorrectedHeating, False, False)
+                rpRiValue.HeatingTotal = _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.Capacity, rpRiValue.CorrectedHeating, False, False)
                 exSheet.SetValue(Ckey.RoomInformationHeatingTotal, offsets(ctr), 0, rpRiValue.HeatingTotal)
                 exSheet.SetValue(Ckey.RoomInformationHeatingRequired, offsets(ctr), 0, rpRiValue.HeatingRequired)
 
@@ -1644,26 +1644,26 @@ Public Class ReportSheetOf_08
             ' LC detail data takes precedence for rated capacities, then the large PAC detail,
             ' then the outdoor unit itself.
             If re Then
-                ouListValue.CoolingRated = _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.HeatWatt, lcAmd.CoolRated, False, False)
-                ouListValue.HeatingRated = _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.HeatWatt, lcAmd.HeatRated, False, False)
+                ouListValue.CoolingRated = _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.Capacity, lcAmd.CoolRated, False, False)
+                ouListValue.HeatingRated = _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.Capacity, lcAmd.HeatRated, False, False)
 
             Else
 
                 If TubingSystem.isLargePAC Then
                     With TubingSystem.LargePACDetail
-                        ouListValue.CoolingRated = _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.HeatWatt, .CoolRated, False, False)
-                        ouListValue.HeatingRated = _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.HeatWatt, .HeatRated, False, False)
+                        ouListValue.CoolingRated = _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.Capacity, .CoolRated, False, False)
+                        ouListValue.HeatingRated = _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.Capacity, .HeatRated, False, False)
                     End With
 
                 Else
-                    ouListValue.CoolingRated = _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.HeatWatt, outdoorUnit.CoolCapacity, False, False)
-                    ouListValue.HeatingRated = _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.HeatWatt, outdoorUnit.HeatCapacity(TubingSystem.UseHeatMax), False, False)
+                    ouListValue.CoolingRated = _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.Capacity, outdoorUnit.CoolCapacity, False, False)
+                    ouListValue.HeatingRated = _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.Capacity, outdoorUnit.HeatCapacity(TubingSystem.UseHeatMax), False, False)
                 End If
 
 
             End If
-            ouListValue.CoolingCorrected = _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.HeatWatt, TubingSystem.CorrectedOUCapacityCool, False, False)
-            ouListValue.HeatingCorrected = _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.HeatWatt, TubingSystem.CorrectedOUCapacityHeat, False, False)
+            ouListValue.CoolingCorrected = _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.Capacity, TubingSystem.CorrectedOUCapacityCool, False, False)
+            ouListValue.HeatingCorrected = _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.Capacity, TubingSystem.CorrectedOUCapacityHeat, False, False)
 
             ' Ratio as a percentage to one decimal, for example 1.0563 * 100 = 105.63, shown as
             ' "105.6%".
@@ -1696,11 +1696,11 @@ Public Class ReportSheetOf_08
                 End If
                 If IsSEER Then
                     Select Case TubingSystem.SEERMode
-                        Case [GlobalModule].SEERModes.A
+                        Case [GlobalModule].SEERModes.Average
                             _values.SEER = sd.SEER_A
-                        Case [GlobalModule].SEERModes.C
+                        Case [GlobalModule].SEERModes.Cold
                             _values.SEER = sd.SEER_C
-                        Case [GlobalModule].SEERModes.H
+                        Case [GlobalModule].SEERModes.Warm
                             _values.SEER = sd.SEER_H
                     End Select
                     _values.SEERMode = indicateSpd
@@ -1709,11 +1709,11 @@ Public Class ReportSheetOf_08
                 End If
                 If IsSCOP Then
                     Select Case TubingSystem.SEERMode
-                        Case [GlobalModule].SEERModes.A
+                        Case [GlobalModule].SEERModes.Average
                             _values.SCOP = sd.SCOP_A
-                        Case [GlobalModule].SEERModes.C
+                        Case [GlobalModule].SEERModes.Cold
                             _values.SCOP = sd.SCOP_C
-                        Case [GlobalModule].SEERModes.H
+                        Case [GlobalModule].SEERModes.Warm
                             _values.SCOP = sd.SCOP_W
                     End Select
                     _values.SCOPMode = indicateSpd
@@ -1748,13 +1748,13 @@ Public Class ReportSheetOf_08
                 rpRiValue.LimitDencityCheck = check
                 rpRiValue.RuleOfThumbApplied = IIf(tsRoom.ROTCheck, "Yes", "No").ToString
                 rpRiValue.CoolingRuleOfThumb = _document.UnitSetting.BaseUnitToUnitText(
-                                                    [GlobalModule].PhysicalUnitType.CoolingLoad, tsRoom.ROTValue.Cooling, False, False)
+                                                    [GlobalModule].PhysicalUnitType.RuleOfThumb, tsRoom.ROTValue.Cooling, False, False)
                 rpRiValue.CoolingRequired = _document.UnitSetting.BaseUnitToUnitText(
-                                                    [GlobalModule].PhysicalUnitType.HeatWatt, tsRoom.LoadCooling, False, False) + "/" + _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.HeatWatt, tsRoom.LoadSensible, False, False)
+                                                    [GlobalModule].PhysicalUnitType.Capacity, tsRoom.LoadCooling, False, False) + "/" + _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.Capacity, tsRoom.LoadSensible, False, False)
                 rpRiValue.HeatingRuleOfThumb = _document.UnitSetting.BaseUnitToUnitText(
-                                                    [GlobalModule].PhysicalUnitType.CoolingLoad, tsRoom.ROTValue.Heating, False, False)
+                                                    [GlobalModule].PhysicalUnitType.RuleOfThumb, tsRoom.ROTValue.Heating, False, False)
                 rpRiValue.HeatingRequired = _document.UnitSetting.BaseUnitToUnitText(
-                                                    [GlobalModule].PhysicalUnitType.HeatWatt, tsRoom.LoadHeating, False, False)
+                                                    [GlobalModule].PhysicalUnitType.Capacity, tsRoom.LoadHeating, False, False)
 
                 rpRiValue.IuList = New Dictionary(Of Integer, FiIuListValue)
 
@@ -1839,16 +1839,16 @@ Public Class ReportSheetOf_08
                                                             Function(prop) prop.LcDetailKey = lcAmd.Key).FirstOrDefault()
                     If iup IsNot Nothing Then
                         Select Case tsIndoorUnit.FanSpeed
-                            Case [GlobalModule].FanSpeeds.HH
-                                rpIuValue.Airflow = _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.Flow, iup.Iu_AirHigh, False, False)
-                            Case [GlobalModule].FanSpeeds.MH
-                                rpIuValue.Airflow = _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.Flow, iup.Iu_AirMidPlus, False, False)
-                            Case [GlobalModule].FanSpeeds.ME
-                                rpIuValue.Airflow = _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.Flow, iup.Iu_AirMid, False, False)
-                            Case [GlobalModule].FanSpeeds.LE
-                                rpIuValue.Airflow = _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.Flow, iup.Iu_AirLowPlus, False, False)
-                            Case [GlobalModule].FanSpeeds.LL
-                                rpIuValue.Airflow = _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.Flow, iup.Iu_AirLow, False, False)
+                            Case [GlobalModule].FanSpeeds.High
+                                rpIuValue.Airflow = _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.AirFlow, iup.Iu_AirHigh, False, False)
+                            Case [GlobalModule].FanSpeeds.MediumPlus
+                                rpIuValue.Airflow = _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.AirFlow, iup.Iu_AirMidPlus, False, False)
+                            Case [GlobalModule].FanSpeeds.Medium
+                                rpIuValue.Airflow = _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.AirFlow, iup.Iu_AirMid, False, False)
+                            Case [GlobalModule].FanSpeeds.LowPlus
+                                rpIuValue.Airflow = _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.AirFlow, iup.Iu_AirLowPlus, False, False)
+                            Case [GlobalModule].FanSpeeds.Low
+                                rpIuValue.Airflow = _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.AirFlow, iup.Iu_AirLow, False, False)
                         End Select
                     End If
                 Else
@@ -1861,16 +1861,16 @@ Public Class ReportSheetOf_08
 
                         If iup2 IsNot Nothing Then
                             Select Case tsIndoorUnit.FanSpeed
-                                Case [GlobalModule].FanSpeeds.HH
-                                    rpIuValue.Airflow = getNumericValueText(Math.Round(_document.UnitSetting.BaseUnitToUnit([GlobalModule].PhysicalUnitType.Flow, iup2.AirflowHigh), 0))
-                                Case [GlobalModule].FanSpeeds.MH
-                                    rpIuValue.Airflow = getNumericValueText(Math.Round(_document.UnitSetting.BaseUnitToUnit([GlobalModule].PhysicalUnitType.Flow, iup2.AirflowMediumPlus), 0))
-                                Case [GlobalModule].FanSpeeds.ME
-                                    rpIuValue.Airflow = getNumericValueText(Math.Round(_document.UnitSetting.BaseUnitToUnit([GlobalModule].PhysicalUnitType.Flow, iup2.AirflowMedium), 0))
-                                Case [GlobalModule].FanSpeeds.LE
-                                    rpIuValue.Airflow = getNumericValueText(Math.Round(_document.UnitSetting.BaseUnitToUnit([GlobalModule].PhysicalUnitType.Flow, iup2.AirflowLowPlus), 0))
-                                Case [GlobalModule].FanSpeeds.LL
-                                    rpIuValue.Airflow = getNumericValueText(Math.Round(_document.UnitSetting.BaseUnitToUnit([GlobalModule].PhysicalUnitType.Flow, iup2.AirflowLow), 0))
+                                Case [GlobalModule].FanSpeeds.High
+                                    rpIuValue.Airflow = getNumericValueText(Math.Round(_document.UnitSetting.BaseUnitToUnit([GlobalModule].PhysicalUnitType.AirFlow, iup2.AirflowHigh), 0))
+                                Case [GlobalModule].FanSpeeds.MediumPlus
+                                    rpIuValue.Airflow = getNumericValueText(Math.Round(_document.UnitSetting.BaseUnitToUnit([GlobalModule].PhysicalUnitType.AirFlow, iup2.AirflowMediumPlus), 0))
+                                Case [GlobalModule].FanSpeeds.Medium
+                                    rpIuValue.Airflow = getNumericValueText(Math.Round(_document.UnitSetting.BaseUnitToUnit([GlobalModule].PhysicalUnitType.AirFlow, iup2.AirflowMedium), 0))
+                                Case [GlobalModule].FanSpeeds.LowPlus
+                                    rpIuValue.Airflow = getNumericValueText(Math.Round(_document.UnitSetting.BaseUnitToUnit([GlobalModule].PhysicalUnitType.AirFlow, iup2.AirflowLowPlus), 0))
+                                Case [GlobalModule].FanSpeeds.Low
+                                    rpIuValue.Airflow = getNumericValueText(Math.Round(_document.UnitSetting.BaseUnitToUnit([GlobalModule].PhysicalUnitType.AirFlow, iup2.AirflowLow), 0))
                             End Select
                         End If
 
@@ -1879,7 +1879,7 @@ Public Class ReportSheetOf_08
                 End If
 
                 If re Then
-                    rpIuValue.CoolingRated = _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.HeatWatt, lcAmd.CoolRated, False, False) + "/" + _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.HeatWatt, lcAmd.SensibleRated, False, False)
+                    rpIuValue.CoolingRated = _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.Capacity, lcAmd.CoolRated, False, False) + "/" + _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.Capacity, lcAmd.SensibleRated, False, False)
 
                 Else
                     ' For IMS combinations the per-unit rated value is shown without the
@@ -1887,47 +1887,47 @@ Public Class ReportSheetOf_08
                     If Me.TubingSystem.IMSCombination IsNot Nothing Then
                         Dim cool As Decimal = Me.TubingSystem.IMSCombination.IuRatedCools(tsIndoorUnit.Key)
 
-                        Dim coolTxt As String = _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.HeatWatt, cool, False, False)
+                        Dim coolTxt As String = _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.Capacity, cool, False, False)
                         rpIuValue.CoolingRated = coolTxt
 
                     Else
                         rpIuValue.CoolingRated = _document.UnitSetting.BaseUnitToUnitText(
-                            [GlobalModule].PhysicalUnitType.HeatWatt, tsIndoorUnit.Master(False).CoolCapacity, False, False) + "/" + _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.HeatWatt, tsIndoorUnit.Master(False).SenesibleCapacity, False, False)
+                            [GlobalModule].PhysicalUnitType.Capacity, tsIndoorUnit.Master(False).CoolCapacity, False, False) + "/" + _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.Capacity, tsIndoorUnit.Master(False).SenesibleCapacity, False, False)
 
                     End If
                 End If
 
 
                 rpIuValue.CoolingCorrected = _document.UnitSetting.BaseUnitToUnitText(
-                                                 [GlobalModule].PhysicalUnitType.HeatWatt, tsIndoorUnit.CorrectedCooling, False, False) + "/" + _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.HeatWatt, tsIndoorUnit.CorrectedSensible, False, False)
+                                                 [GlobalModule].PhysicalUnitType.Capacity, tsIndoorUnit.CorrectedCooling, False, False) + "/" + _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.Capacity, tsIndoorUnit.CorrectedSensible, False, False)
                 rpIuValue.CoolingRequired = _document.UnitSetting.BaseUnitToUnitText(
-                                                [GlobalModule].PhysicalUnitType.HeatWatt, tsIndoorUnit.RequiredCooling, False, False) + "/" + _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.HeatWatt, tsIndoorUnit.RequiredSensible, False, False)
+                                                [GlobalModule].PhysicalUnitType.Capacity, tsIndoorUnit.RequiredCooling, False, False) + "/" + _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.Capacity, tsIndoorUnit.RequiredSensible, False, False)
                 rpIuValue.CoolingCapability = _document.UnitSetting.BaseUnitToUnitText(
-                                                [GlobalModule].PhysicalUnitType.HeatWatt, tsIndoorUnit.CapabilityCooling, False, False) + "/" + _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.HeatWatt, tsIndoorUnit.CapabilitySensible, False, False)
+                                                [GlobalModule].PhysicalUnitType.Capacity, tsIndoorUnit.CapabilityCooling, False, False) + "/" + _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.Capacity, tsIndoorUnit.CapabilitySensible, False, False)
 
                 If re Then
-                    rpIuValue.HeatingRated = _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.HeatWatt, lcAmd.HeatRated, False, False)
+                    rpIuValue.HeatingRated = _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.Capacity, lcAmd.HeatRated, False, False)
 
                 Else
                     If Me.TubingSystem.IMSCombination IsNot Nothing Then
                         Dim hot As Decimal = Me.TubingSystem.IMSCombination.IuRatedHeats(tsIndoorUnit.Key)
 
-                        Dim hotTxt As String = _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.HeatWatt, hot, False, False)
+                        Dim hotTxt As String = _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.Capacity, hot, False, False)
                         rpIuValue.HeatingRated = hotTxt
 
                     Else
                         rpIuValue.HeatingRated = _document.UnitSetting.BaseUnitToUnitText(
-                            [GlobalModule].PhysicalUnitType.HeatWatt, tsIndoorUnit.Master(False).HeatCapacity(
+                            [GlobalModule].PhysicalUnitType.Capacity, tsIndoorUnit.Master(False).HeatCapacity(
                                                                       TubingSystem.UseHeatMax), False, False)
                     End If
                 End If
 
                 rpIuValue.HeatingCorrected = _document.UnitSetting _
-                                             .BaseUnitToUnitText([GlobalModule].PhysicalUnitType.HeatWatt,
+                                             .BaseUnitToUnitText([GlobalModule].PhysicalUnitType.Capacity,
                                                                  tsIndoorUnit.CorrectedHeating, False, False)
                 rpIuValue.HeatingRequired = _document.UnitSetting.BaseUnitToUnitText(
-                                                [GlobalModule].PhysicalUnitType.HeatWatt, tsIndoorUnit.RequiredHeating, False, False)
-                rpIuValue.HeatingCapability = _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.HeatWatt, tsIndoorUnit.CapabilityHeating, False, False)
+                                                [GlobalModule].PhysicalUnitType.Capacity, tsIndoorUnit.RequiredHeating, False, False)
+                rpIuValue.HeatingCapability = _document.UnitSetting.BaseUnitToUnitText([GlobalModule].PhysicalUnitType.Capacity, tsIndoorUnit.CapabilityHeating, False, False)
 
                 ' Keys are the running count 0, 1, 2 and so on, so enumeration follows the order
                 ' of GetIndoorUnits.
@@ -2091,7 +2091,7 @@ Public Class ReportSheetOf_08
         Dim seValue As SeListValue
         If iu.Room IsNot Nothing Then
             If iu.Room.R32Safety = [GlobalModule].R32SafetyMeasurements.Ventilation OrElse
-                 iu.Room.R32Safety = [GlobalModule].R32SafetyMeasurements.NotSelected Then
+                 iu.Room.R32Safety = [GlobalModule].R32SafetyMeasurements.None Then
                 ' The upstream search looks for a flow selector first and falls back to a shutoff
                 ' valve only when there is none. The id prefix, FS or SV, keeps the two kinds of
                 ' key from colliding in SeList.

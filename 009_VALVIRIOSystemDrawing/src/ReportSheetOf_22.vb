@@ -270,7 +270,7 @@ Public Class ReportSheetOf_22
                 ' Together with the unit's own IsCoolingOnly flag, this makes every heating column
                 ' show _CoolOnlyHeatStr for the unit.
                 Dim cool_only As Boolean = False  'Cool Only
-                If ts.UnitType = UnitTypeKeys.CoolingOnly _
+                If ts.UnitType = UnitTypeKeys.CoolOnly _
                     OrElse ts.UnitType = UnitTypeKeys.CoolingandRecovery Then
                     cool_only = True 'Cool Only
                 End If

@@ -184,7 +184,7 @@ Public Class ReportSheetOf_32
             Me.TubingSystem.FlexAirMultiDetails = False
 
             CadDataExportPgae.HideOuterFrameFlag = True
-            CadDataExportPgae.SetupDiagramParam(VALVIRIO.SystemDrawing.Model.CadDataExportPage.DiagramTypes.ReportB)
+            CadDataExportPgae.SetupDiagramParam(VALVIRIO.SystemDrawing.Model.CadDataExportPage.DiagramTypes.Report)
 
             'Get page count.
             CadDataExportPgae.PageCountOnly = True
@@ -334,7 +334,7 @@ Public Class ReportSheetOf_32
             ts.ShowMcaMocp = False
             ts.FlexAirMultiDetails = Me.IsFlexAirMultiDetails
             caddataExport.HideOuterFrameFlag = True
-            caddataExport.SetupDiagramParam(VALVIRIO.SystemDrawing.Model.CadDataExportPage.DiagramTypes.ReportB)
+            caddataExport.SetupDiagramParam(VALVIRIO.SystemDrawing.Model.CadDataExportPage.DiagramTypes.Report)
 
             ' An index at or past the page count leaves the new page without imported content.
             If Me._drawSdoPageIndex < Me._sdoPageCount Then

@@ -107,7 +107,7 @@ Public Class ReportSheetOf_33
             TubingSystem.ShowMcaMocp = IsShowMcaMocp
             TubingSystem.FlexAirMultiDetails = False
             export.HideOuterFrameFlag = True
-            export.SetupDiagramParam(CadDataExportPage.DiagramTypes.TubingSystemBy)
+            export.SetupDiagramParam(CadDataExportPage.DiagramTypes.Report)
             export.PageCountOnly = True
             Dim pages As List(Of SdoPage) = export.Pages
             ' At least one page, so the sheet exists even when the export yields none.
@@ -200,7 +200,7 @@ Public Class ReportSheetOf_33
             ts.FlexAirMultiDetails = IsFlexAirMultiDetails
 
             export.HideOuterFrameFlag = True
-            export.SetupDiagramParam(CadDataExportPage.DiagramTypes.TubingSystemBy)
+            export.SetupDiagramParam(CadDataExportPage.DiagramTypes.Report)
 
             ' An out-of-range index leaves the page empty instead of failing.
             If (_drawSdoPageIndex < _sdoPageCount) Then
@@ -317,7 +317,7 @@ Public Class ReportSheetOf_34
             TubingSystem.FlexAirMultiDetails = False
 
             export.HideOuterFrameFlag = True
-            export.SetupDiagramParam(CadDataExportPage.DiagramTypes.TubingSystemBy)
+            export.SetupDiagramParam(CadDataExportPage.DiagramTypes.Report)
             export.PageCountOnly = True
             Dim pages As List(Of SdoPage) = export.Pages
             ' At least one page, so the sheet exists even when the export yields none.
@@ -402,7 +402,7 @@ Public Class ReportSheetOf_34
             ts.FlexAirMultiDetails = IsFlexAirMultiDetails
 
             export.HideOuterFrameFlag = True
-            export.SetupDiagramParam(CadDataExportPage.DiagramTypes.TubingSystemBy)
+            export.SetupDiagramParam(CadDataExportPage.DiagramTypes.Report)
 
             ' An out-of-range index leaves the page empty.
             If (_drawSdoPageIndex < _sdoPageCount) Then

@@ -120,7 +120,7 @@ Partial Public Class SPGDSSdoWrapper
 
                 ' add start 2017/08/28 Largeモードでの移動をキャンセルにするための処理追加 SPG-510
                 Select Case tagTypes
-                    Case ObjectTypeKeys.FlowSelector
+                    Case ObjectTypeKeys.電磁弁
 
                         Dim pinPoint As SdoPoint = targetShape.Pin
                         Dim coShape As SdoShape = _activeSystem.SearchSdoShapeEx(_sdoActivePage, pinPoint, GlobalModule.ReservedLayerKeys.TubeLine, SdoShapeTypes.None, Nothing, 1)
@@ -161,7 +161,7 @@ Partial Public Class SPGDSSdoWrapper
                         Else
                             If coShape IsNot Nothing Then
                                 If coShape.Tag IsNot Nothing Then
-                                    If GetObjectType(coShape.Tag) = ObjectTypeKeys.Tube Then
+                                    If GetObjectType(coShape.Tag) = ObjectTypeKeys.配管 Then
                                         ' The pin must lie inside the tube, not on its first or
                                         ' last vertex. Identical needs an exact match, so a pin
                                         ' just off an end passes.
@@ -250,21 +250,21 @@ Partial Public Class SPGDSSdoWrapper
                             Exit Sub
                         End If
 
-                    Case ObjectTypeKeys.Tube
+                    Case ObjectTypeKeys.配管
                         ' In 配管長入力 mode tubes cannot be dragged.
                         If _sdoWrapperActionMode = SdoWrapperActionModeKeys.配管長入力 Then
                             e.Cancel = True
                             Exit Sub
                         End If
 
-                    Case ObjectTypeKeys.IndoorUnit
+                    Case ObjectTypeKeys.室内機
                         ' 2018/09/21 高低差や室内アドレスが乗っている場合に入口経路分岐で移動できるよう対応 63142_63110_63118_不具合対応
                         If _sdoWrapperActionMode = SdoWrapperActionModeKeys.高低差入力 OrElse _sdoWrapperActionMode = SdoWrapperActionModeKeys.室内アドレス入力 Then
                             e.Cancel = True
                             Exit Sub
                         End If
 
-                    Case ObjectTypeKeys.HeaderJoint
+                    Case ObjectTypeKeys.ヘッダー
                         'ペア対象がほかの画像と同時に移動したとき、エラーとするようにする、問答無用で、
                         ' PhantomLineの動きをキャンセルする
                         Dim existOthers As Boolean = False
@@ -285,7 +285,7 @@ Partial Public Class SPGDSSdoWrapper
                             e.Cancel = True
                             Exit Sub
                         End If
-                    Case ObjectTypeKeys.ShutoffValve
+                    Case ObjectTypeKeys.シャットオフバルブ
                         Dim pinPoint As SdoPoint = targetShape.Pin
                         Dim coShape As SdoShape = _activeSystem.SearchSdoShapeEx(_sdoActivePage, pinPoint, GlobalModule.ReservedLayerKeys.TubeLine, SdoShapeTypes.None, Nothing, 1)
                         Dim coShape2 As SdoShape = _activeSystem.SearchSdoShapeEx(_sdoActivePage, pinPoint, GlobalModule.ReservedLayerKeys.ControlWireU3U4, SdoShapeTypes.イメージ, Nothing, 1)
@@ -311,7 +311,7 @@ Partial Public Class SPGDSSdoWrapper
 
                             If selectError = False Then
                                 'add start  2016/12/15　Sdo修正
-                                If Not coShape Is Nothing AndAlso GetObjectType(coShape.Tag) = ObjectTypeKeys.Tube Then
+                                If Not coShape Is Nothing AndAlso GetObjectType(coShape.Tag) = ObjectTypeKeys.配管 Then
                                     'アドレス設定線の端点に乗せた場合
                                     If coShape.Vertexes.Item(0).Identical(pinPoint) OrElse coShape.Vertexes.Item(coShape.Vertexes.Count - 1).Identical(pinPoint) Then
                                         ' As with flow selectors, the valve may not sit on either
@@ -516,8 +516,8 @@ Partial Public Class SPGDSSdoWrapper
             For Each targetShape As SdoShape In e.ShapeList
                 Dim tagTypes As ObjectTypeKeys = GetObjectType(targetShape.Tag)
                 Select Case tagTypes
-                    Case ObjectTypeKeys.OutdoorUnit, ObjectTypeKeys.IndoorUnit, ObjectTypeKeys.Ventilator, ObjectTypeKeys.Branch, ObjectTypeKeys.HeaderJoint _
-                      , ObjectTypeKeys.FlowSelector, ObjectTypeKeys.ERVKit, ObjectTypeKeys.ShutoffValve, ObjectTypeKeys.Damper
+                    Case ObjectTypeKeys.室外機, ObjectTypeKeys.室内機, ObjectTypeKeys.全熱交換ユニット, ObjectTypeKeys.分岐菅, ObjectTypeKeys.ヘッダー _
+                      , ObjectTypeKeys.電磁弁, ObjectTypeKeys.ERVKit, ObjectTypeKeys.シャットオフバルブ, ObjectTypeKeys.Damper
                         For Each cmt As Comment In _activeSystem.Comments
                             If cmt.OwnerObject Is targetShape.Tag Then
                                 If e.ShapeList.Contains(cmt.Shape) = False Then
@@ -530,7 +530,7 @@ Partial Public Class SPGDSSdoWrapper
             Next
 
             'add start  2016/12/02　Sdo修正
-            Dim commentShape = From item In e.ShapeList Where item.Tag IsNot Nothing AndAlso TypeOf item.Tag Is Comment AndAlso (GetObjectType(CType(item.Tag, Comment).OwnerObject) = ObjectTypeKeys.Branch OrElse GetObjectType(CType(item.Tag, Comment).OwnerObject) = ObjectTypeKeys.FlowSelector OrElse GetObjectType(CType(item.Tag, Comment).OwnerObject) = ObjectTypeKeys.ShutoffValve) Select item
+            Dim commentShape = From item In e.ShapeList Where item.Tag IsNot Nothing AndAlso TypeOf item.Tag Is Comment AndAlso (GetObjectType(CType(item.Tag, Comment).OwnerObject) = ObjectTypeKeys.分岐菅 OrElse GetObjectType(CType(item.Tag, Comment).OwnerObject) = ObjectTypeKeys.電磁弁 OrElse GetObjectType(CType(item.Tag, Comment).OwnerObject) = ObjectTypeKeys.シャットオフバルブ) Select item
             ' The second pass covers comments that are themselves moving and belong to a branch,
             ' flow selector or shutoff valve.
             If commentShape.Any Then
@@ -540,7 +540,7 @@ Partial Public Class SPGDSSdoWrapper
                     If cmt Is Nothing Then Continue For
 
                     Select Case GetObjectType(cmt.OwnerObject)
-                        Case ObjectTypeKeys.Branch
+                        Case ObjectTypeKeys.分岐菅
 
                             Dim ownerBranch As Branch = cmt.OwnerObject
 
@@ -571,7 +571,7 @@ Partial Public Class SPGDSSdoWrapper
                                 Next
                             End If
 
-                        Case ObjectTypeKeys.FlowSelector
+                        Case ObjectTypeKeys.電磁弁
 
                             Dim selector As FlowSelector = cmt.OwnerObject
 
@@ -599,7 +599,7 @@ Partial Public Class SPGDSSdoWrapper
 
                             End If
 
-                        Case ObjectTypeKeys.ShutoffValve
+                        Case ObjectTypeKeys.シャットオフバルブ
                             Dim ownerValve As ShutoffValve = cmt.OwnerObject
 
                             If Not ownerValve Is Nothing AndAlso Not ownerValve.Master Is Nothing Then
@@ -648,9 +648,9 @@ Partial Public Class SPGDSSdoWrapper
                 ' on shapes already removed.
                 Dim typeKey As ObjectTypeKeys = GetObjectType(actDeleteComment.OwnerObject)
                 Select Case typeKey
-                    Case ObjectTypeKeys.OutdoorUnit,
-                         ObjectTypeKeys.IndoorUnit,
-                         ObjectTypeKeys.Ventilator,
+                    Case ObjectTypeKeys.室外機,
+                         ObjectTypeKeys.室内機,
+                         ObjectTypeKeys.全熱交換ユニット,
                          ObjectTypeKeys.ERVKit
 
                         ' Unit, ventilator, ERV kit and damper comments remove their parent shape
@@ -666,15 +666,15 @@ Partial Public Class SPGDSSdoWrapper
                         If Not actDeleteComment.LeadLine Is Nothing Then
                             _activeSystem.SdoPage.Shapes.Remove(CType(actDeleteComment.LeadLine, SdoShape).Key, True)
                         End If
-                    Case ObjectTypeKeys.Branch
+                    Case ObjectTypeKeys.分岐菅
                         Dim ownerBranch As Branch = actDeleteComment.OwnerObject
                         ' Branch and header joint comments remove no extra shapes. Only the
                         ' owner's name text is cleared.
                         ownerBranch.NameText = Nothing
-                    Case ObjectTypeKeys.HeaderJoint
+                    Case ObjectTypeKeys.ヘッダー
                         Dim ownerJoint As HeaderJoint = actDeleteComment.OwnerObject
                         ownerJoint.NameText = Nothing
-                    Case ObjectTypeKeys.FlowSelector
+                    Case ObjectTypeKeys.電磁弁
                         Dim ownerSelector As FlowSelector = actDeleteComment.OwnerObject
                         ' A comment whose key equals RoomNameShapeKey is the room name label. Any
                         ' other comment on the owner is the name label.
@@ -683,7 +683,7 @@ Partial Public Class SPGDSSdoWrapper
                         Else
                             ownerSelector.NameText = Nothing
                         End If
-                    Case ObjectTypeKeys.ShutoffValve
+                    Case ObjectTypeKeys.シャットオフバルブ
                         Dim ownerValve As ShutoffValve = actDeleteComment.OwnerObject
                         If ownerValve.RoomNameShapeKey = actDeleteComment.Key Then
                             ownerValve.RoomNameText = Nothing
@@ -738,9 +738,9 @@ Partial Public Class SPGDSSdoWrapper
                         If Not TypeOf targetShape.Tag Is GlobalModule.ShapeTagItem Then
                             Dim sdoType As ObjectTypeKeys = GetObjectType(targetShape.Tag)
                             Select Case sdoType
-                                Case ObjectTypeKeys.Branch, ObjectTypeKeys.BranchFitting
+                                Case ObjectTypeKeys.分岐菅, ObjectTypeKeys.BranchFitting
                                     ''根元管隠し機能
-                                Case ObjectTypeKeys.Ventilator, ObjectTypeKeys.ERVKit
+                                Case ObjectTypeKeys.全熱交換ユニット, ObjectTypeKeys.ERVKit
                                     ' Ventilator and ERV kit: the correction snaps this unit's pin
                                     ' to the centre of its 200-unit cell. Example: Pin.X = 437
                                     ' gives (437 \ 200) * 200 + 100 = 500, so dragPin.X = -63.
@@ -749,7 +749,7 @@ Partial Public Class SPGDSSdoWrapper
                                     dragPin = New SdoPoint(targetShape.Pin.X - ((CLng(targetShape.Pin.X) \ 200) * 200 + 100), targetShape.Pin.Y - ((CLng(targetShape.Pin.Y) \ 200) * 200 + 100))
                                     linkModeFlag = True
                                     Exit For
-                                Case ObjectTypeKeys.OutdoorUnit, ObjectTypeKeys.IndoorUnit, ObjectTypeKeys.Header
+                                Case ObjectTypeKeys.室外機, ObjectTypeKeys.室内機, ObjectTypeKeys.Header
                                     ' ヘッダーの移動は一つだけ移動するように対象
                                     If (Control.ModifierKeys And Keys.Control) <> Keys.Control Then
                                         ' With Ctrl held, outdoor units, indoor units and headers
@@ -759,7 +759,7 @@ Partial Public Class SPGDSSdoWrapper
                                         linkModeFlag = True
                                         Exit For
                                     End If
-                                Case ObjectTypeKeys.HeaderJoint
+                                Case ObjectTypeKeys.ヘッダー
                                     If (Control.ModifierKeys And Keys.Control) <> Keys.Control Then
                                         ' HeaderJoint sets the offset without Exit For, so a later
                                         ' qualifying shape in the list overwrites dragPin. The
@@ -819,19 +819,19 @@ Partial Public Class SPGDSSdoWrapper
                             If TypeOf targetShape.Tag Is GlobalModule.ShapeTagItem Then
                                 Dim eraseCondition As ObjectTypeKeys = CType(targetShape.Tag, GlobalModule.ShapeTagItem).ItemType
                                 Select Case eraseCondition
-                                    Case ObjectTypeKeys.OutdoorUnit, ObjectTypeKeys.IndoorUnit
+                                    Case ObjectTypeKeys.室外機, ObjectTypeKeys.室内機
                                         ' A ShapeTagItem unit is snapped on its own to its
                                         ' 200-cell centre, not through dragPin. Example: 437
                                         ' becomes 500.
                                         targetShape.Pin = New SdoPoint((CLng(targetShape.Pin.X) \ 200) * 200 + 100, (CLng(targetShape.Pin.Y) \ 200) * 200 + 100)
-                                    Case ObjectTypeKeys.HeaderJoint, ObjectTypeKeys.BranchFitting, ObjectTypeKeys.FlowSelector, ObjectTypeKeys.PmvKit, ObjectTypeKeys.BallValve, ObjectTypeKeys.PageBreak, ObjectTypeKeys.MessagePanel
+                                    Case ObjectTypeKeys.ヘッダー, ObjectTypeKeys.BranchFitting, ObjectTypeKeys.電磁弁, ObjectTypeKeys.PMVキット, ObjectTypeKeys.ボールバルブ, ObjectTypeKeys.PageBreak, ObjectTypeKeys.MessagePanel
                                         targetShape.Pin = GetCorrectedPoint(targetShape.Pin, Nothing)
                                 End Select
                             Else
                                 Select Case GetObjectType(targetShape.Tag)
-                                    Case ObjectTypeKeys.Branch, ObjectTypeKeys.HeaderJoint, ObjectTypeKeys.FlowSelector
+                                    Case ObjectTypeKeys.分岐菅, ObjectTypeKeys.ヘッダー, ObjectTypeKeys.電磁弁
                                         targetShape.Pin = GetCorrectedPoint(targetShape.Pin, targetShape.Tag)
-                                    Case ObjectTypeKeys.BranchFitting, ObjectTypeKeys.PmvKit, ObjectTypeKeys.BallValve, ObjectTypeKeys.PageBreak, ObjectTypeKeys.MessagePanel, ObjectTypeKeys.ShutoffValve
+                                    Case ObjectTypeKeys.BranchFitting, ObjectTypeKeys.PMVキット, ObjectTypeKeys.ボールバルブ, ObjectTypeKeys.PageBreak, ObjectTypeKeys.MessagePanel, ObjectTypeKeys.シャットオフバルブ
                                         targetShape.Pin = GetCorrectedPoint(targetShape.Pin, Nothing)
                                     Case Else
                                         ' Any other symbol has its pin rounded to the nearest 10,
@@ -859,11 +859,11 @@ Partial Public Class SPGDSSdoWrapper
                         If ownerComment IsNot Nothing Then
                             Dim imageshapeFromComnt As SdoShape = Nothing
                             Select Case GetObjectType(ownerComment.OwnerObject)
-                                Case ObjectTypeKeys.OutdoorUnit
+                                Case ObjectTypeKeys.室外機
                                     imageshapeFromComnt = CType(ownerComment.OwnerObject, OutdoorUnit).Shape
-                                Case ObjectTypeKeys.IndoorUnit
+                                Case ObjectTypeKeys.室内機
                                     imageshapeFromComnt = CType(ownerComment.OwnerObject, IndoorUnit).Shape
-                                Case ObjectTypeKeys.Ventilator
+                                Case ObjectTypeKeys.全熱交換ユニット
                                     imageshapeFromComnt = CType(ownerComment.OwnerObject, Ventilator).Shape
                                 Case ObjectTypeKeys.ERVKit
                                     imageshapeFromComnt = CType(ownerComment.OwnerObject, ERVKit).Shape
@@ -880,7 +880,7 @@ Partial Public Class SPGDSSdoWrapper
                         If retComment IsNot Nothing Then
                             Dim imageshapeFromComnt As SdoShape = Nothing
                             Select Case GetObjectType(retComment.OwnerObject)
-                                Case ObjectTypeKeys.Tube
+                                Case ObjectTypeKeys.配管
                                     'チューブの場合は必要に応じてリンク矢印も選択し直す
                                     imageshapeFromComnt = CType(retComment.OwnerObject, Tube).Shape
                             End Select

@@ -99,7 +99,7 @@ Partial Public Class SPGDSSdoWrapper : Inherits SdoWrapperBase
                     If _sdoActivePage.Selection.Count = 1 Then
                         Dim shape As SdoShape = _sdoActivePage.Selection.First
                         Select Case GetObjectType(shape.Tag)
-                            Case ObjectTypeKeys.FlowSelector
+                            Case ObjectTypeKeys.電磁弁
                                 Dim selector = DirectCast(shape.Tag, FlowSelector)
                                 ' A selector whose master is not multi cannot be copied. It is
                                 ' deselected only when it lies on the active floor's control
@@ -124,8 +124,8 @@ Partial Public Class SPGDSSdoWrapper : Inherits SdoWrapperBase
                                 End If
                                 isEnable = False
                                 Exit Select
-                            Case ObjectTypeKeys.Branch _
-                                , ObjectTypeKeys.Text _
+                            Case ObjectTypeKeys.分岐菅 _
+                                , ObjectTypeKeys.テキスト _
                                 , ObjectTypeKeys.RiserName _
                                 , ObjectTypeKeys.BranchText _
                                 , ObjectTypeKeys.RiserSymbol
@@ -160,7 +160,7 @@ Partial Public Class SPGDSSdoWrapper : Inherits SdoWrapperBase
                         For i As Integer = Me.ActivePage.Selection.Count - 1 To 0 Step -1
                             Dim objecttype = GetObjectType(ActivePage.Selection.ItemAt(i).Tag)
                             Select Case objecttype
-                                Case ObjectTypeKeys.Branch, ObjectTypeKeys.BranchText
+                                Case ObjectTypeKeys.分岐菅, ObjectTypeKeys.BranchText
                                     If Not iscontainerBackUpBranch Then
                                         iscontainerBackUpBranch = True
                                     Else
@@ -174,7 +174,7 @@ Partial Public Class SPGDSSdoWrapper : Inherits SdoWrapperBase
                                         ActivePage.Selection.Remove(shape)
                                     End If
                                     clearFlowsensor = True
-                                Case ObjectTypeKeys.FlowSelector
+                                Case ObjectTypeKeys.電磁弁
                                     Dim layerKey As Integer = _activeSystem.ConvertToActiveFloorLayerKey(CInt(LayerName.Control))
                                     Dim shape = ActivePage.Selection.ItemAt(i)
                                     If shape.LayerKey = layerKey Then

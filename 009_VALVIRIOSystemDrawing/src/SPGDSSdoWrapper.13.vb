@@ -960,7 +960,7 @@ Partial Public Class SPGDSSdoWrapper
     ''' 付属品（ライザー）を指定階に追加する
     ''' </summary>
     Public Function AddShapeAccessory(ByVal page As SdoPage, ByVal accessory As GlobalModule.AccessoriesEnum, ByVal pin As SdoPoint, ByVal floorKey As Integer, ByVal undoBuffer As SdoUndoBuffer) As Riser
-        Dim imageShape As SdoImageShape = _activeSystem.SpgAddSdoImageShape(page.Shapes, pin, accessory.ToString, ObjectTypeKeys.RiserData)
+        Dim imageShape As SdoImageShape = _activeSystem.SpgAddSdoImageShape(page.Shapes, pin, accessory.ToString, ObjectTypeKeys.立ち管)
         Dim newRiser As Riser = _activeSystem.Risers.Add()
         imageShape.Tag = newRiser
         imageShape.LayerKey = _activeSystem.ConvertToFloorLayerKey(imageShape.LayerKey, floorKey)
@@ -968,11 +968,11 @@ Partial Public Class SPGDSSdoWrapper
         newRiser.Shape = imageShape
         newRiser.FloorKey = floorKey
         If accessory = GlobalModule.AccessoriesEnum.Riser_Type_A Then
-            newRiser.Type = RISER_TYPE_ENUM.TypeA
+            newRiser.Type = RISER_TYPE_ENUM.Descent
         ElseIf accessory = GlobalModule.AccessoriesEnum.Riser_Type_B Then
-            newRiser.Type = RISER_TYPE_ENUM.TypeB
+            newRiser.Type = RISER_TYPE_ENUM.Rise
         ElseIf accessory = GlobalModule.AccessoriesEnum.Riser_Type_A_B Then
-            newRiser.Type = RISER_TYPE_ENUM.TypeA_TypeB
+            newRiser.Type = RISER_TYPE_ENUM.Middle
         End If
         If undoBuffer IsNot Nothing Then
             undoBuffer.AddShape(SdoUndoActionTypes.Add, imageShape.Key, False, False)

@@ -55,16 +55,16 @@ Partial Public Class SPGDSSdoWrapper
                     For Each shape In _sdoActivePage.Selection
                         If shape.ShapeType = SdoShapeTypes.イメージ Then
                             Select Case GlobalModule.GetObjectType(shape.Tag)
-                                Case ObjectTypeKeys.OUTDOOR_UNIT
-                                Case ObjectTypeKeys.INDOOR_UNIT
-                                Case ObjectTypeKeys.VENTILATOR
-                                Case ObjectTypeKeys.INDOOR_UNIT_DUMMY
-                                Case ObjectTypeKeys.BRANCH
-                                Case ObjectTypeKeys.HEADER_JOINT
-                                Case ObjectTypeKeys.FLOW_SELECTOR
-                                Case ObjectTypeKeys.TUBE
+                                Case ObjectTypeKeys.室外機
+                                Case ObjectTypeKeys.室内機
+                                Case ObjectTypeKeys.全熱交換ユニット
+                                Case ObjectTypeKeys.FLEXAIR内部室内機
+                                Case ObjectTypeKeys.分岐菅
+                                Case ObjectTypeKeys.ヘッダー
+                                Case ObjectTypeKeys.電磁弁
+                                Case ObjectTypeKeys.配管
                                 Case ObjectTypeKeys.ELBOW
-                                Case ObjectTypeKeys.RISER
+                                Case ObjectTypeKeys.立ち管
                                 Case Else
                                     '配管・ダクトを削除
                                     _sdoActivePage.Selection.Remove(shape)
@@ -87,7 +87,7 @@ Partial Public Class SPGDSSdoWrapper
                         ' treated like a mixed selection, so no dialog is shown for it.
                         If _activeSystem.GetShapeGroupUnitList(shape).Count > 1 Then
                             'ユニットグループの場合
-                            objtypeSame = ObjectTypeKeys.UNKNOWN
+                            objtypeSame = ObjectTypeKeys.Merge
                             Exit For
                         End If
                         objtype = GlobalModule.GetObjectType(shape.Tag)
@@ -98,7 +98,7 @@ Partial Public Class SPGDSSdoWrapper
                         ElseIf objtype = objtypeSame Then
                         Else
                             '同一じゃない=複数選択している
-                            objtypeSame = ObjectTypeKeys.UNKNOWN
+                            objtypeSame = ObjectTypeKeys.Merge
                             Exit For
                         End If
                     Else
@@ -111,7 +111,7 @@ Partial Public Class SPGDSSdoWrapper
             End If
 
             ' Mixed selections and unit groups return False without opening any dialog.
-            If objtypeSame = ObjectTypeKeys.UNKNOWN Then
+            If objtypeSame = ObjectTypeKeys.Merge Then
                 '複数選択している、プロパティは表示しない。
                 Return False
             ElseIf objtypeSame = ObjectTypeKeys.NONE And editShape Is Nothing Then
@@ -120,9 +120,9 @@ Partial Public Class SPGDSSdoWrapper
             Else
             End If
         ElseIf TypeOf item Is OutdoorUnit Then
-            objtypeSame = ObjectTypeKeys.OUTDOOR_UNIT
+            objtypeSame = ObjectTypeKeys.室外機
         ElseIf TypeOf item Is IndoorUnit Then
-            objtypeSame = ObjectTypeKeys.INDOOR_UNIT
+            objtypeSame = ObjectTypeKeys.室内機
         End If
 
         ' Every icon refresh below picks the top-view or normal image from this one value,
@@ -131,7 +131,7 @@ Partial Public Class SPGDSSdoWrapper
         Dim pipeDlgStatus As DialogResult = Windows.Forms.DialogResult.Cancel
 
         Select Case objtypeSame
-            Case ObjectTypeKeys.OUTDOOR_UNIT
+            Case ObjectTypeKeys.室外機
                 '室外機
                 Dim imageShape As SdoImageShape =
                     CType(editShape, SdoImageShape)
@@ -288,7 +288,7 @@ Partial Public Class SPGDSSdoWrapper
                 If _aOutdoorUnitDialog IsNot Nothing Then _aOutdoorUnitDialog.Dispose() : _aOutdoorUnitDialog = Nothing
                 Document.NowShowProperty = False
 
-            Case ObjectTypeKeys.INDOOR_UNIT
+            Case ObjectTypeKeys.室内機
                 '室内機
                 Dim imageShape As SdoImageShape =
                     CType(editShape, SdoImageShape)
@@ -631,9 +631,9 @@ Partial Public Class SPGDSSdoWrapper
 
             ' These types get no dialog. With dlgStatus still Cancel, they take the final Else
             ' branch.
-            Case ObjectTypeKeys.INDOOR_UNIT_DUMMY, ObjectTypeKeys.ENUM_PAC
+            Case ObjectTypeKeys.FLEXAIR内部室内機, ObjectTypeKeys.ENUM_PAC
 
-            Case ObjectTypeKeys.VENTILATOR
+            Case ObjectTypeKeys.全熱交換ユニット
                 Dim imageShape As SdoImageShape =
                     CType(editShape, SdoImageShape)
 
@@ -707,7 +707,7 @@ Partial Public Class SPGDSSdoWrapper
                 If dlg IsNot Nothing Then dlg.Dispose()
                 Document.NowShowProperty = False
 
-            Case ObjectTypeKeys.BRANCH
+            Case ObjectTypeKeys.分岐菅
                 ' The pipe item comes from the first selected shape, even when editShape is
                 ' given.
                 Dim branchItem As Branch = CType(_sdoActivePage.Selection.ItemAt(0).Tag, Branch)
@@ -722,7 +722,7 @@ Partial Public Class SPGDSSdoWrapper
                 dlg.Dispose()
                 Document.NowShowProperty = False
 
-            Case ObjectTypeKeys.HEADER_JOINT
+            Case ObjectTypeKeys.ヘッダー
                 Dim joint As HeaderJoint = CType(_sdoActivePage.Selection.ItemAt(0).Tag, HeaderJoint)
 
                 Document.NowShowProperty = True
@@ -734,7 +734,7 @@ Partial Public Class SPGDSSdoWrapper
 
                 Document.NowShowProperty = False
 
-            Case ObjectTypeKeys.FLOW_SELECTOR
+            Case ObjectTypeKeys.電磁弁
                 Dim selector As FlowSelector = _
                     CType(_sdoActivePage.Selection.ItemAt(0).Tag, FlowSelector)
 
@@ -746,7 +746,7 @@ Partial Public Class SPGDSSdoWrapper
                 dlg.Dispose()
                 Document.NowShowProperty = False
 
-            Case ObjectTypeKeys.RISER
+            Case ObjectTypeKeys.立ち管
                 Dim riserItem As Riser = CType(_sdoActivePage.Selection.ItemAt(0).Tag, Riser)
                 'Vv管の場合
                 If riserItem.GetInTube() IsNot Nothing Then
@@ -760,7 +760,7 @@ Partial Public Class SPGDSSdoWrapper
                     Document.NowShowProperty = False
                 End If
 
-            Case ObjectTypeKeys.TUBE
+            Case ObjectTypeKeys.配管
                 Dim tubeItem As Tube = CType(_sdoActivePage.Selection.ItemAt(0).Tag, Tube)
 
                 Document.NowShowProperty = True
@@ -797,7 +797,7 @@ Partial Public Class SPGDSSdoWrapper
             CentralControlImage.RefreshImage(_activeSystem.Document, Nothing)
 
             _sdoActivePage.Draw()
-        ElseIf objtypeSame = ObjectTypeKeys.INDOOR_UNIT OrElse objtypeSame = ObjectTypeKeys.VENTILATOR Then
+        ElseIf objtypeSame = ObjectTypeKeys.室内機 OrElse objtypeSame = ObjectTypeKeys.全熱交換ユニット Then
             _activeSystem.Drawing.RefreshInformationLayer(False, False)
             _activeSystem.Drawing.RefreshControlWiringDecoration()
             AfterEditProcedure(False)

@@ -181,7 +181,7 @@ Partial Public Class SPGDSSdoWrapper
                             ' A new tube on another outlet is rejected when an outgoing tube
                             ' already connects at that point, so each outlet takes one tube.
                             For Each linkingObject As Object In joint.OutItems
-                                If GetObjectType(linkingObject) = ObjectTypeKeys.Tube Then
+                                If GetObjectType(linkingObject) = ObjectTypeKeys.配管 Then
                                     Dim _tube As Tube = CType(linkingObject, Tube)
                                     If Not _tube.Shape Is Nothing Then
                                         If _tube.CheckConnection(sdpConnectedFP) Then
@@ -242,7 +242,7 @@ Partial Public Class SPGDSSdoWrapper
                                 ' 在第二個點畫上新增Tube, 第三點以後可以重疊畫圖 '20190314
                                 If isNew Then
                                     For Each linkingObject As Object In selector.OutItems
-                                        If GetObjectType(linkingObject) = ObjectTypeKeys.Tube Then
+                                        If GetObjectType(linkingObject) = ObjectTypeKeys.配管 Then
                                             Dim _tube As Tube = CType(linkingObject, Tube)
                                             If Not _tube.Shape Is Nothing Then
                                                 If _tube.CheckConnection(sdpConnectedFP) Then

@@ -138,7 +138,7 @@ Partial Public Class SPGDSSdoWrapper
                                 ' block relies on this when it strips the first two
                                 ' characters.
                                 Select Case objectType
-                                    Case ObjectTypeKeys.OutdoorUnit
+                                    Case ObjectTypeKeys.室外機
                                         Dim no As OutdoorUnit = CType(shape.Tag, OutdoorUnit)
                                         If no IsNot Nothing AndAlso no.Master IsNot Nothing Then
                                             ' Without a set outdoor unit, only the hovered
@@ -172,7 +172,7 @@ Partial Public Class SPGDSSdoWrapper
 
                                         End If
 
-                                    Case ObjectTypeKeys.IndoorUnit
+                                    Case ObjectTypeKeys.室内機
                                         Dim io As IndoorUnit = CType(shape.Tag, IndoorUnit)
                                         If io IsNot Nothing AndAlso io.Master IsNot Nothing Then
                                             Dim info = vbCrLf & ResourceUtility.GetInstance().GetString("D0001F0219") & ": " & io.Master.ModelName
@@ -203,7 +203,7 @@ Partial Public Class SPGDSSdoWrapper
                                             info += vbCrLf & ResourceUtility.GetInstance().GetString("D0081F0022") & ": " & value.ToString("0.##")
                                             info1 += info
                                         End If
-                                    Case ObjectTypeKeys.tube
+                                    Case ObjectTypeKeys.配管
                                         ' Tubes are anchored at the pointer plus 15 pixels,
                                         ' not at the centre of their bounding box.
                                         location = New Point(e.Location.X + 15, e.Location.Y + 15)
@@ -220,7 +220,7 @@ Partial Public Class SPGDSSdoWrapper
                                             info1 += info
                                         End If
 
-                                    Case ObjectTypeKeys.Branch
+                                    Case ObjectTypeKeys.分岐菅
                                         Dim branch As Branch = CType(shape.Tag, Branch)
                                         If branch IsNot Nothing AndAlso branch.Master IsNot Nothing Then
                                             Dim info = vbCrLf & ResourceUtility.GetInstance().GetString("D0001F0219") & ": " & branch.Master.ModelName
@@ -266,7 +266,7 @@ Partial Public Class SPGDSSdoWrapper
                                                 End If
                                             End If
                                         End If
-                                    Case ObjectTypeKeys.FlowSelecter
+                                    Case ObjectTypeKeys.電磁弁
                                         Dim flows As FlowSelector = CType(shape.Tag, FlowSelector)
                                         If flows IsNot Nothing AndAlso flows.Master IsNot Nothing Then
                                             ' A multi flow selector shows its model with the
@@ -309,7 +309,7 @@ Partial Public Class SPGDSSdoWrapper
                                             End If
                                         End If
 
-                                    Case ObjectTypeKeys.HeaderJoint
+                                    Case ObjectTypeKeys.ヘッダー
                                         Dim header As HeaderJoint = CType(shape.Tag, HeaderJoint)
                                         If header IsNot Nothing AndAlso header.Master IsNot Nothing Then
                                             Dim info = vbCrLf & ResourceUtility.GetInstance().GetString("D0001F0219") & ": " & header.Master.ModelName
@@ -348,17 +348,17 @@ Partial Public Class SPGDSSdoWrapper
                                         End If
                                     Case ObjectTypeKeys.BpMpi
                                         info1 &= vbCrLf & ResourceUtility.GetInstance().GetString("D0077M0014")
-                                    Case ObjectTypeKeys.PmvKit
+                                    Case ObjectTypeKeys.PMVキット
                                         Dim Pmv As PmvKit = CType(shape.Tag, PmvKit)
                                         If Pmv IsNot Nothing AndAlso Pmv.Master IsNot Nothing Then
                                             info1 &= vbCrLf & ResourceUtility.GetInstance().GetString("D0033F0045") & Pmv.Master.ModelName
                                         End If
-                                    Case ObjectTypeKeys.DrainPump
+                                    Case ObjectTypeKeys.ドレン
                                         info1 &= vbCrLf & ResourceUtility.GetInstance().GetString("D0001F0230")
                                     Case ObjectTypeKeys.Room
                                         info1 &= vbCrLf & ResourceUtility.GetInstance().GetString("DO001O0008")
 
-                                    Case ObjectTypeKeys.BOX
+                                    Case ObjectTypeKeys.シャットオフバルブ
                                         ' TryCast leaves Box as Nothing when the Tag is not a
                                         ' ShutoffValve, and then no text is added.
                                         Dim Box As ShutoffValve = TryCast(shape.Tag, ShutoffValve)
@@ -395,7 +395,7 @@ Partial Public Class SPGDSSdoWrapper
 
                                             info1 += info
                                         End If
-                                    Case ObjectTypeKeys.Comment
+                                    Case ObjectTypeKeys.テキスト
                                         ' A comment's data sits on its parent group shape, not
                                         ' on the hovered shape itself.
                                         If shape.ParentShape IsNot Nothing AndAlso TypeOf (shape.ParentShape) Is SdoGroupShape Then
@@ -428,18 +428,18 @@ Partial Public Class SPGDSSdoWrapper
                                                 End If
                                             End If
                                         End If
-                                    Case ObjectTypeKeys.Riser
+                                    Case ObjectTypeKeys.立ち管
                                         Dim Riser As Model.Riser = CType(shape.Tag, Model.Riser)
                                         If Riser IsNot Nothing Then
                                             info1 = info1 & vbCrLf & ResourceUtility.GetInstance().GetString("D0077M0015")
                                             ' A riser type not listed here keeps only the base
                                             ' riser label.
                                             Select Case Riser.Type
-                                                Case Model.RISER_TYPE_ENUM.E_TYPE
+                                                Case Model.RISER_TYPE_ENUM.Rise
                                                     info1 = info1 & " " & ResourceUtility.GetInstance().GetString("D0077M0016")
-                                                Case Model.RISER_TYPE_ENUM.Mix
+                                                Case Model.RISER_TYPE_ENUM.Middle
                                                     info1 = info1 & " " & ResourceUtility.GetInstance().GetString("D0077M0017")
-                                                Case Model.RISER_TYPE_ENUM.P_TYPE
+                                                Case Model.RISER_TYPE_ENUM.Descent
                                                     info1 = info1 & " " & ResourceUtility.GetInstance().GetString("D0077M0018")
                                             End Select
                                         End If

@@ -33,9 +33,9 @@ Partial Public Class SPGDSSdoWrapper
         End If
         Dim dragObjType As ObjectTypeKeys = GlobalModule.GetObjectType(dragObj)
         Select Case dragObjType
-            Case ObjectTypeKeys.OutdoorUnit, ObjectTypeKeys.IndoorUnit, ObjectTypeKeys.PMV, ObjectTypeKeys.Damper
+            Case ObjectTypeKeys.室外機, ObjectTypeKeys.室内機, ObjectTypeKeys.PMV, ObjectTypeKeys.Damper
 
-                If dragObjType = VALVIRIO.SystemDrawing.Model.ObjectTypeKeys.IndoorUnit AndAlso
+                If dragObjType = VALVIRIO.SystemDrawing.Model.ObjectTypeKeys.室内機 AndAlso
                   isToolDrag = True AndAlso
                   _activeSystem.isFlexAir Then
 
@@ -71,7 +71,7 @@ Partial Public Class SPGDSSdoWrapper
 
                 'LC,RACはCanvas上のブロック座標に対してのみ配置指示が可能
                 If _activeSystem.IsLC OrElse _activeSystem.IsRAC Then
-                    If dragObjType = ObjectTypeKeys.IndoorUnit Then
+                    If dragObjType = ObjectTypeKeys.室内機 Then
                         If isToolDrag Then
                             Dim newPt As New SdoPoint
                             Dim FancoilInUnitShape As SdoShape = Nothing
@@ -95,7 +95,7 @@ Partial Public Class SPGDSSdoWrapper
                             ' is not drawn.
                             FancoilInUnitShape = _activeSystem.SearchSdoShapeEx(_sdoActivePage, newPt, ReservedLayerKeys.LocalUnit, ArcType, Nothing, 1)
                             If FancoilInUnitShape IsNot Nothing AndAlso
-                                GetObjectType(FancoilInUnitShape.Tag) = ObjectTypeKeys.IndoorUnit Then
+                                GetObjectType(FancoilInUnitShape.Tag) = ObjectTypeKeys.室内機 Then
 
                                 bRet = True
                                 guideImg = _root.ImageManager.GetImage("addok2")
@@ -115,7 +115,7 @@ Partial Public Class SPGDSSdoWrapper
 
                 ' --> Changed for Ticket#1426
                 Dim avoid As Boolean = ((Control.ModifierKeys And Keys.Control) = Keys.Control AndAlso
-                    (dragObjType = ObjectTypeKeys.IndoorUnit OrElse dragObjType = ObjectTypeKeys.OutdoorUnit))
+                    (dragObjType = ObjectTypeKeys.室内機 OrElse dragObjType = ObjectTypeKeys.室外機))
                 Dim newWorldPt As New SdoPoint
                 Dim hitShape As SdoShape = Nothing
 
@@ -177,7 +177,7 @@ Partial Public Class SPGDSSdoWrapper
                     ' dropped at a tube end.
                     hitShape = _activeSystem.SearchSdoShapeEx(_sdoActivePage, newWorldPt, ReservedLayerKeys.Tube, LineType, Nothing, 1)
                     If hitShape IsNot Nothing Then
-                        If GetObjectType(hitShape.Tag) = ObjectTypeKeys.Tube Then
+                        If GetObjectType(hitShape.Tag) = ObjectTypeKeys.配管 Then
                             Dim tubeObj As Tube = CType(hitShape.Tag, Tube)
                             If newWorldPt.Identical(tubeObj.Shape.Vertexes.Item(0)) OrElse newWorldPt.Identical(tubeObj.Shape.Vertexes.Item(tubeObj.Shape.Vertexes.Count - 1)) Then hitShape = Nothing
                         End If
@@ -219,7 +219,7 @@ Partial Public Class SPGDSSdoWrapper
                     End If
                 End If
                 '2013.04.11 KSJH057-181
-            Case ObjectTypeKeys.PMVConnect
+            Case ObjectTypeKeys.PMVキット
                 ' Unlike most cases, this one searches at the raw worldPt, not the corrected
                 ' point.
                 Dim hitShape As SdoShape = _activeSystem.SearchSdoShapeEx(_sdoActivePage, worldPt, ReservedLayerKeys.LocalUnit, ArcType, Nothing, 1)
@@ -261,7 +261,7 @@ Partial Public Class SPGDSSdoWrapper
                 Dim lineShape As SdoShape = _activeSystem.SearchSdoShapeEx(_sdoActivePage, worldPt, ReservedLayerKeys.Tube, LineType, Nothing, 1)
                 Dim fanShape As SdoShape = _activeSystem.SearchSdoShapeEx(_sdoActivePage, worldPt, ReservedLayerKeys.OtherLocalUnit, ArcType, Nothing, 1)
                 While fanShape IsNot Nothing
-                    If GetObjectType(fanShape.Tag) = ObjectTypeKeys.HeaderJoint Then
+                    If GetObjectType(fanShape.Tag) = ObjectTypeKeys.ヘッダー Then
                         Exit While
                     End If
                     fanShape = _activeSystem.SearchSdoShapeEx(_sdoActivePage, worldPt, ReservedLayerKeys.OtherLocalUnit, ArcType, fanShape, 1)
@@ -309,7 +309,7 @@ Partial Public Class SPGDSSdoWrapper
                     Next
                 End If
 
-            Case ObjectTypeKeys.FlowSelector
+            Case ObjectTypeKeys.電磁弁
                 Dim joinShape As SdoShape = _activeSystem.SearchSdoShapeEx(_sdoActivePage, GetCorrectedPoint(worldPt, Nothing), ReservedLayerKeys.Tube, LineType, Nothing, 1)
                 Dim localShape As SdoShape = _activeSystem.SearchSdoShapeEx(_sdoActivePage, GetCorrectedPoint(worldPt, Nothing), ReservedLayerKeys.LocalUnit, ArcType, Nothing, 1)
                 Dim fanShape As SdoShape = _activeSystem.SearchSdoShapeEx(_sdoActivePage, GetCorrectedPoint(worldPt, Nothing), ReservedLayerKeys.OtherLocalUnit, ArcType, Nothing, 1)
@@ -350,11 +350,11 @@ Partial Public Class SPGDSSdoWrapper
                       AndAlso tubeObj.InItems.Count > 0 AndAlso tubeObj.OutItems.Count > 0 Then
                         '接続判断
                         Select Case GetObjectType(tubeObj.InItems.Item(0))
-                            Case ObjectTypeKeys.OutdoorUnit, ObjectTypeKeys.Joint, ObjectTypeKeys.HeaderJoint, ObjectTypeKeys.FlowSelector, ObjectTypeKeys.PageBreak
+                            Case ObjectTypeKeys.室外機, ObjectTypeKeys.分岐菅, ObjectTypeKeys.ヘッダー, ObjectTypeKeys.電磁弁, ObjectTypeKeys.PageBreak
                                 Select Case GetObjectType(tubeObj.OutItems.Item(0))
-                                    Case ObjectTypeKeys.Joint, ObjectTypeKeys.HeaderJoint, ObjectTypeKeys.PageBreak
+                                    Case ObjectTypeKeys.分岐菅, ObjectTypeKeys.ヘッダー, ObjectTypeKeys.PageBreak
                                         bRet = True
-                                    Case ObjectTypeKeys.FlowSelector
+                                    Case ObjectTypeKeys.電磁弁
                                         Dim nextFlowSelector As FlowSelector = CType(tubeObj.OutItems.Item(0), FlowSelector)
                                         If nextFlowSelector.Master IsNot Nothing AndAlso nextFlowSelector.Master.IsMulti Then
                                             bRet = True

@@ -33,11 +33,11 @@ Partial Public Class SPGDSSdoWrapper
                 Dim tagType = GlobalModule.GetObjectType(shape.Tag)
 
                 Select Case tagType
-                    Case ObjectTypeKeys.FlowSelector
+                    Case ObjectTypeKeys.電磁弁
                         flowSwCnt += 1
-                    Case ObjectTypeKeys.CircuitBreaker
+                    Case ObjectTypeKeys.電源開閉器
                         pipingObjCnt += 1
-                    Case ObjectTypeKeys.Wire
+                    Case ObjectTypeKeys.操作配線
                         ' Colours are compared as ARGB integers because Color.Equals also tells
                         ' named and unnamed colours apart when they have the same value.
                         Dim lineColor As Integer = shape.LineColor.ToArgb
@@ -45,7 +45,7 @@ Partial Public Class SPGDSSdoWrapper
                             ctrlWireCnt += 1
                         End If
 
-                    Case ObjectTypeKeys.Text
+                    Case ObjectTypeKeys.テキスト
                         If TypeOf shape.Tag Is TubingSystem.U1U2TextData Then
                             ' The DirectCast assumes a U1U2TextData tag sits on an SdoTextShape.
                             ' Any other shape class throws InvalidCastException.
@@ -88,7 +88,7 @@ Partial Public Class SPGDSSdoWrapper
                     For Each shape As Belnedex.DrawingObjects.SdoShape In e.ShapeList
                         Dim tagType = GlobalModule.GetObjectType(shape.Tag)
                         Select Case tagType
-                            Case ObjectTypeKeys.TubeShape, _
+                            Case ObjectTypeKeys.配管, _
                             ObjectTypeKeys.U1U2TextShape, _
                             ObjectTypeKeys.DecorationLine, _
                             ObjectTypeKeys.LeakDetectorIF
@@ -103,9 +103,9 @@ Partial Public Class SPGDSSdoWrapper
                                 End If
                             ' Outdoor units, indoor units and shutoff valves are listed so that it
                             ' is clear they do not trigger the delete-everything prompt.
-                            Case ObjectTypeKeys.OutdoorUnit
-                            Case ObjectTypeKeys.IndoorUnit
-                            Case ObjectTypeKeys.ShutoffValve
+                            Case ObjectTypeKeys.室外機
+                            Case ObjectTypeKeys.室内機
+                            Case ObjectTypeKeys.シャットオフバルブ
                         End Select
                     Next
                 End If
@@ -124,11 +124,11 @@ Partial Public Class SPGDSSdoWrapper
                             For Each shape As SdoShape In _activeSystem.SdoPage.Shapes
                                 Dim tagType = GlobalModule.GetObjectType(shape.Tag)
                                 Select Case tagType
-                                    Case ObjectTypeKeys.TubeShape, _
+                                    Case ObjectTypeKeys.配管, _
                                     ObjectTypeKeys.U1U2TextShape, _
                                     ObjectTypeKeys.DecorationLine, _
                                     ObjectTypeKeys.LeakDetectorIF, _
-                                    ObjectTypeKeys.FlowSelector
+                                    ObjectTypeKeys.電磁弁
                                         If Not e.ShapeList.Contains(shape) Then
                                             e.ShapeList.Add(shape)
                                         End If
@@ -412,9 +412,9 @@ Partial Public Class SPGDSSdoWrapper
                     Dim tagType = GlobalModule.GetObjectType(shape.Tag)
 
                     Select Case tagType
-                        Case ObjectTypeKeys.TubeShape, ObjectTypeKeys.LeakDetectorIF, ObjectTypeKeys.ControlWire
+                        Case ObjectTypeKeys.配管, ObjectTypeKeys.LeakDetectorIF, ObjectTypeKeys.操作配線
                             tmpShapeRemove.Add(shape)
-                        Case ObjectTypeKeys.CircuitBreaker
+                        Case ObjectTypeKeys.電源開閉器
                             If TypeOf shape.Tag Is TubingSystem.U1U2TextData Then
                             Else
                                 tmpShapeRemove.Add(shape)
@@ -436,9 +436,9 @@ Partial Public Class SPGDSSdoWrapper
                     Dim tagType = GlobalModule.GetObjectType(shape.Tag)
 
                     Select Case tagType
-                        Case ObjectTypeKeys.TubeShape, ObjectTypeKeys.LeakDetectorIF, ObjectTypeKeys.ControlWire
+                        Case ObjectTypeKeys.配管, ObjectTypeKeys.LeakDetectorIF, ObjectTypeKeys.操作配線
                             tmpShapeRemove.Add(shape)
-                        Case ObjectTypeKeys.CircuitBreaker
+                        Case ObjectTypeKeys.電源開閉器
                             If TypeOf shape.Tag Is TubingSystem.PowerSupplyTextData Then
                             Else
                                 tmpShapeRemove.Add(shape)
@@ -792,35 +792,35 @@ Partial Public Class SPGDSSdoWrapper
                                     'Neu hinh da draw bi split -> merge lai thanh 1
                                     If RiserObj.SplitFlag Then
                                         For Each riserRowAfter As Riser In tmpList
-                                            riserRowAfter.Type = RISER_TYPE_ENUM.TopToBaseRiser
+                                            riserRowAfter.Type = RISER_TYPE_ENUM.Middle
                                             riserRowAfter.SplitFlag = False
                                             riserRowAfter.RefreshShapeImage()
                                         Next
                                         'TH A
-                                    ElseIf RiserObj.Type = RISER_TYPE_ENUM.BaseRiser Then
+                                    ElseIf RiserObj.Type = RISER_TYPE_ENUM.Rise Then
                                         ' Removing a base riser affects only the floor above. That
                                         ' riser loses its lower link and becomes a BaseRiser, or
                                         ' it is removed if it was a TopRiser.
                                         If RiserObj.UpperFloorRiserKey <> 0 AndAlso _activeSystem.Risers.Contains(RiserObj.UpperFloorRiserKey) Then
                                             Dim riserUpperFloor As Riser = _activeSystem.Risers(RiserObj.UpperFloorRiserKey)
-                                            If riserUpperFloor.Type = RISER_TYPE_ENUM.TopToBaseRiser Then
-                                                riserUpperFloor.Type = RISER_TYPE_ENUM.BaseRiser
+                                            If riserUpperFloor.Type = RISER_TYPE_ENUM.Middle Then
+                                                riserUpperFloor.Type = RISER_TYPE_ENUM.Rise
                                                 riserUpperFloor.LowerFloorRiserKey = 0
-                                            ElseIf riserUpperFloor.Type = RISER_TYPE_ENUM.TopRiser Then
+                                            ElseIf riserUpperFloor.Type = RISER_TYPE_ENUM.Descent Then
                                                 _activeSystem.Risers.RemoveRiser(riserUpperFloor)
                                             End If
                                         End If
                                         'TH B
-                                    ElseIf RiserObj.Type = RISER_TYPE_ENUM.TopRiser Then
+                                    ElseIf RiserObj.Type = RISER_TYPE_ENUM.Descent Then
                                         ' Removing a top riser affects only the floor below. That
                                         ' riser loses its upper link and becomes a TopRiser, or it
                                         ' is removed if it was a BaseRiser.
                                         If RiserObj.LowerFloorRiserKey <> 0 AndAlso _activeSystem.Risers.Contains(RiserObj.LowerFloorRiserKey) Then
                                             Dim riserLowerFloor As Riser = _activeSystem.Risers(RiserObj.LowerFloorRiserKey)
-                                            If riserLowerFloor.Type = RISER_TYPE_ENUM.TopToBaseRiser Then
-                                                riserLowerFloor.Type = RISER_TYPE_ENUM.TopRiser
+                                            If riserLowerFloor.Type = RISER_TYPE_ENUM.Middle Then
+                                                riserLowerFloor.Type = RISER_TYPE_ENUM.Descent
                                                 riserLowerFloor.UpperFloorRiserKey = 0
-                                            ElseIf riserLowerFloor.Type = RISER_TYPE_ENUM.BaseRiser Then
+                                            ElseIf riserLowerFloor.Type = RISER_TYPE_ENUM.Rise Then
                                                 _activeSystem.Risers.RemoveRiser(riserLowerFloor)
                                             End If
                                         End If
@@ -828,20 +828,20 @@ Partial Public Class SPGDSSdoWrapper
                                         'TH C
                                         If RiserObj.UpperFloorRiserKey <> 0 AndAlso _activeSystem.Risers.Contains(RiserObj.UpperFloorRiserKey) Then
                                             Dim riserUpperFloor As Riser = _activeSystem.Risers(RiserObj.UpperFloorRiserKey)
-                                            If riserUpperFloor.Type = RISER_TYPE_ENUM.TopToBaseRiser Then
-                                                riserUpperFloor.Type = RISER_TYPE_ENUM.BaseRiser
+                                            If riserUpperFloor.Type = RISER_TYPE_ENUM.Middle Then
+                                                riserUpperFloor.Type = RISER_TYPE_ENUM.Rise
                                                 riserUpperFloor.LowerFloorRiserKey = 0
-                                            ElseIf riserUpperFloor.Type = RISER_TYPE_ENUM.TopRiser Then
+                                            ElseIf riserUpperFloor.Type = RISER_TYPE_ENUM.Descent Then
                                                 _activeSystem.Risers.RemoveRiser(riserUpperFloor)
                                             End If
                                         End If
 
                                         If RiserObj.LowerFloorRiserKey <> 0 AndAlso _activeSystem.Risers.Contains(RiserObj.LowerFloorRiserKey) Then
                                             Dim riserLowerFloor As Riser = _activeSystem.Risers(RiserObj.LowerFloorRiserKey)
-                                            If riserLowerFloor.Type = RISER_TYPE_ENUM.TopToBaseRiser Then
-                                                riserLowerFloor.Type = RISER_TYPE_ENUM.TopRiser
+                                            If riserLowerFloor.Type = RISER_TYPE_ENUM.Middle Then
+                                                riserLowerFloor.Type = RISER_TYPE_ENUM.Descent
                                                 riserLowerFloor.UpperFloorRiserKey = 0
-                                            ElseIf riserLowerFloor.Type = RISER_TYPE_ENUM.BaseRiser Then
+                                            ElseIf riserLowerFloor.Type = RISER_TYPE_ENUM.Rise Then
                                                 _activeSystem.Risers.RemoveRiser(riserLowerFloor)
                                             End If
                                         End If
@@ -856,15 +856,15 @@ Partial Public Class SPGDSSdoWrapper
                                     Dim RiserDeleteCode As Integer = _activeSystem.Risers.getDeleteRisersCondition(RiserObj.Key)
                                     'Riser Object is anchor Point
                                     Dim bColumn As Boolean = False
-                                    If RiserObj.Type = RISER_TYPE_ENUM.TopToBaseRiser Then
+                                    If RiserObj.Type = RISER_TYPE_ENUM.Middle Then
                                         If (RiserDeleteCode And 3) = 3 Then
                                             bColumn = True
                                         End If
-                                    ElseIf RiserObj.Type = RISER_TYPE_ENUM.BaseRiser Then
+                                    ElseIf RiserObj.Type = RISER_TYPE_ENUM.Rise Then
                                         If (RiserDeleteCode And 1) = 1 Then
                                             bColumn = True
                                         End If
-                                    ElseIf RiserObj.Type = RISER_TYPE_ENUM.TopRiser Then
+                                    ElseIf RiserObj.Type = RISER_TYPE_ENUM.Descent Then
                                         If (RiserDeleteCode And 2) = 2 Then
                                             bColumn = True
                                         End If
@@ -901,8 +901,8 @@ Partial Public Class SPGDSSdoWrapper
                                     ' into e.UndoBuffer as Modify entries.
                                     If RiserObj.UpperFloorRiserKey > 0 Then
                                         Dim upperFloorRiser As Riser = _activeSystem.Risers(RiserObj.UpperFloorRiserKey)
-                                        If upperFloorRiser.Type = RISER_TYPE_ENUM.TopToBaseRiser Then
-                                            upperFloorRiser.Type = RISER_TYPE_ENUM.BaseRiser
+                                        If upperFloorRiser.Type = RISER_TYPE_ENUM.Middle Then
+                                            upperFloorRiser.Type = RISER_TYPE_ENUM.Rise
                                             upperFloorRiser.LowerFloorRiserKey = 0
                                             e.UndoBuffer.AddShape(SdoUndoActionTypes.Edit, CType(upperFloorRiser.Shape, SdoShape).Key, False, False)
                                         Else
@@ -917,8 +917,8 @@ Partial Public Class SPGDSSdoWrapper
 
                                     If RiserObj.LowerFloorRiserKey > 0 Then
                                         Dim lowerFloorRiser As Riser = _activeSystem.Risers(RiserObj.LowerFloorRiserKey)
-                                        If lowerFloorRiser.Type = RISER_TYPE_ENUM.TopToBaseRiser Then
-                                            lowerFloorRiser.Type = RISER_TYPE_ENUM.TopRiser
+                                        If lowerFloorRiser.Type = RISER_TYPE_ENUM.Middle Then
+                                            lowerFloorRiser.Type = RISER_TYPE_ENUM.Descent
                                             lowerFloorRiser.UpperFloorRiserKey = 0
                                             e.UndoBuffer.AddShape(SdoUndoActionTypes.Edit, CType(lowerFloorRiser.Shape, SdoShape).Key, False, False)
                                         Else
@@ -954,9 +954,9 @@ Partial Public Class SPGDSSdoWrapper
                             Dim bReturnOK As Boolean = False
                             Dim commentItem As Comment = CType(deletingShape.Tag, Comment)
                             Select Case commentItem.Status
-                                Case CommentStatusKeys.SystemName
+                                Case CommentStatusKeys.TS_Name
                                     _activeSystem.NameComment = Nothing
-                                Case CommentStatusKeys.Freestyle
+                                Case CommentStatusKeys.Normal
                                     ' A free-style text on the active floor's text layer that
                                     ' belongs to a tube that stays makes the tube reset its size
                                     ' text.
@@ -972,7 +972,7 @@ Partial Public Class SPGDSSdoWrapper
                                         End If
                                     End If
 
-                                Case CommentStatusKeys.BranchName
+                                Case CommentStatusKeys.JointsNumber
                                     ' The owner's name reference is cleared only when the owner is
                                     ' not deleted too. If it is, the owner's own branch removes
                                     ' the text.
@@ -1046,9 +1046,9 @@ Partial Public Class SPGDSSdoWrapper
                                 Dim bReturnOK As Boolean = False
                                 Dim commentItem As Comment = CType(childShapeRow.Tag, Comment)
                                 Select Case commentItem.Status
-                                    Case CommentStatusKeys.SystemName
+                                    Case CommentStatusKeys.TS_Name
                                         _activeSystem.NameComment = Nothing
-                                    Case CommentStatusKeys.OutdoorUnitName
+                                    Case CommentStatusKeys.OU_DrawingNo
                                         ' If the owning outdoor unit is deleted in the same
                                         ' action, the pull box is dropped from the list and no
                                         ' further children are handled. The cast assumes this
@@ -1062,7 +1062,7 @@ Partial Public Class SPGDSSdoWrapper
                                                 _sdoActivePage.Shapes.Remove(CType(commentItem.LeadLine, SdoShape).Key, True)
                                             End If
                                         End If
-                                    Case CommentStatusKeys.IndoorUnitNumberName
+                                    Case CommentStatusKeys.IU_DrawingNo
                                         ' If the indoor unit itself is being deleted, the pull box
                                         ' stays on the page and the loop over its children stops.
                                         ' Otherwise only the comment's lead line is removed from
@@ -1076,7 +1076,7 @@ Partial Public Class SPGDSSdoWrapper
                                             End If
                                         End If
 
-                                    Case CommentStatusKeys.Freestyle
+                                    Case CommentStatusKeys.Normal
                                         If childShapeRow.LayerKey = _activeSystem.ConvertToActiveFloorLayerKey(GlobalModule.ReservedLayerKeys.Text) Then
                                             If commentItem.OwnerObject IsNot Nothing AndAlso TypeOf commentItem.OwnerObject Is Tube Then
                                                 Dim tubeItem As Tube = CType(commentItem.OwnerObject, Tube)
@@ -1097,7 +1097,7 @@ Partial Public Class SPGDSSdoWrapper
                                         End If
 
 
-                                    Case CommentStatusKeys.BranchName
+                                    Case CommentStatusKeys.JointsNumber
                                         If childShapeRow.LayerKey = _activeSystem.ConvertToActiveFloorLayerKey(GlobalModule.ReservedLayerKeys.Icon) Then
                                             If commentItem.OwnerObject IsNot Nothing Then
                                                 Select Case True
@@ -1134,7 +1134,7 @@ Partial Public Class SPGDSSdoWrapper
                                             End If
                                         End If
 
-                                    Case CommentStatusKeys.LeakDetectorIFNameCommentText
+                                    Case CommentStatusKeys.LDIF_ModelNumber
                                         Dim leakDetector As LeakDetectorIF = CType(commentItem.OwnerObject, LeakDetectorIF)
                                         'TH M Do 5.6 Khong cho phep xoa dinhvi vi tri cua LeakdetectorIF
                                         If e.ShapeList.Contains(CType(leakDetector.Shape, SdoShape)) Then

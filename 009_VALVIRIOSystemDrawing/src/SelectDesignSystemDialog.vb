@@ -472,9 +472,9 @@ Public Class SelectDesignSystemDialog
 
         'Get "Unit Type". 
         If _coolOnlyCheckBox.Checked Then
-            _prjRegionInfo.Ts.UnitType = UnitTypeKeys.CoolingOnly
+            _prjRegionInfo.Ts.UnitType = UnitTypeKeys.CoolOnly
         Else
-            _prjRegionInfo.Ts.UnitType = UnitTypeKeys.HeatPump
+            _prjRegionInfo.Ts.UnitType = UnitTypeKeys.None
         End If
 
         'Get AntiCorrosion,HeavyAntiCorrosiion
@@ -1305,9 +1305,9 @@ Public Class SelectDesignSystemDialog
                                 ' every other type counts as a heat-pump unit. LC, RAC and IMS
                                 ' units are ignored.
                                 Select Case row.TypeEnum
-                                    Case UnitTypeKeys.CoolingOnly, UnitTypeKeys.VRFBDisable
+                                    Case UnitTypeKeys.CoolOnly, UnitTypeKeys.VRFBDisable
                                         hasCools = True
-                                    Case UnitTypeKeys.HeatPump, UnitTypeKeys.HyperHeating, UnitTypeKeys.HeatRecovery
+                                    Case UnitTypeKeys.None, UnitTypeKeys.HighHeatingMode, UnitTypeKeys.HeatRecovery
                                         hasHpus = True
                                     Case Else
                                         hasHpus = True
@@ -1586,9 +1586,9 @@ Public Class SelectDesignSystemDialog
             If _coolOnlyCheckBox.Visible AndAlso _coolOnlyCheckBox.Checked Then
                 ' Cooling only covers CoolingOnly and VRFBDisable. The heat-pump case matches the
                 ' HeatPump type only, not the other heat types counted in SetCoolingOnlyEnabled.
-                unitKeyList.AddRange({UnitTypeKeys.CoolingOnly, UnitTypeKeys.VRFBDisable}) '冷房のみ
+                unitKeyList.AddRange({UnitTypeKeys.CoolOnly, UnitTypeKeys.VRFBDisable}) '冷房のみ
             Else
-                unitKeyList.Add(UnitTypeKeys.HeatPump) 'ヒートポンプ
+                unitKeyList.Add(UnitTypeKeys.None) 'ヒートポンプ
             End If
 
             Dim allODU As IEnumerable(Of FixedOutdoorUnit) = (From fxODU As FixedOutdoorUnit In FixedDatas.OutdoorUnits _
@@ -1682,7 +1682,7 @@ Public Class SelectDesignSystemDialog
 
                     Dim res As IEnumerable(Of FixedOutdoorUnit) = Nothing
 
-                    Dim unitKeys As New List(Of Integer) From {UnitTypeKeys.CoolingOnly, UnitTypeKeys.VRFBDisable}
+                    Dim unitKeys As New List(Of Integer) From {UnitTypeKeys.CoolOnly, UnitTypeKeys.VRFBDisable}
 
                     ' With cooling only checked, only cooling-only units are checked for an
                     ' anti-corrosion variant; otherwise only the other units are.
@@ -1753,14 +1753,14 @@ Public Class SelectDesignSystemDialog
     ''' <remarks></remarks>
     Private Function GetCoolColdUnitType() As UnitTypeKeys
 
-        Dim unitT As UnitTypeKeys = UnitTypeKeys.HeatPump
+        Dim unitT As UnitTypeKeys = UnitTypeKeys.None
 
         ' If both boxes are visible and checked, cooling only wins.
         Select Case True
             Case _coolOnlyCheckBox.Visible AndAlso _coolOnlyCheckBox.Checked
-                unitT = UnitTypeKeys.CoolingOnly
+                unitT = UnitTypeKeys.CoolOnly
             Case _coldRegionSpecCheckBox.Visible AndAlso _coldRegionSpecCheckBox.Checked
-                unitT = UnitTypeKeys.ColdSpec
+                unitT = UnitTypeKeys.ColdRegionSpec
             Case Else
                 'nop
         End Select

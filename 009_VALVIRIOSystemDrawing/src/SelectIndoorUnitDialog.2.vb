@@ -499,7 +499,7 @@ Partial Public Class SelectIndoorUnitDialog
             ' type, including Combination, selects Standard.
             If exist_HighEff_Outdoor OrElse exist_FreeCooling Then
                 Select Case _preEfficiency
-                    Case UnitTypeKeys.Efficiency_AA, UnitTypeKeys.HighEfficiency
+                    Case UnitTypeKeys.HighEfficiency, UnitTypeKeys.HighEfficiency
                         'コンビネーションもしくは高効率で、室外機がある
                         Me._highEffRadioButton.Checked = True
 
@@ -570,7 +570,7 @@ Partial Public Class SelectIndoorUnitDialog
             Select Case CType(e.ListItem, UnitTypeKeys)
                 Case UnitTypeKeys.None
                     e.Value = MyBase.getString("D0048F0007")
-                Case UnitTypeKeys.Efficiency_AA
+                Case UnitTypeKeys.HighEfficiency
                     e.Value = MyBase.getString("D0048F0008")
                 Case UnitTypeKeys.FreeCooling
                     e.Value = MyBase.getString("D0048F0009")

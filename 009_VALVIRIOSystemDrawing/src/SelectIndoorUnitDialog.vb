@@ -185,7 +185,7 @@ Partial Public Class SelectIndoorUnitDialog
                     End If
                     Dim startPoint As SdoPoint = DirectCast(DirectCast(targetSystem.MainTube.Shape, SdoShape).Vertexes.Item.First(), SdoPoint)
                     Dim imageName As String = ofoutdoor.ImageViewName(_document.Properties.ShowTopView)
-                    Dim sdoImageShape As SdoImageShape = targetSystem.SpgAddSdoImageShape(targetSystem.SdoPage.Shapes, originPoint, imageName, ObjectTypeKeys.OutdoorUnit, ReservedLayerKeys.FixedOutdoorunit, False)
+                    Dim sdoImageShape As SdoImageShape = targetSystem.SpgAddSdoImageShape(targetSystem.SdoPage.Shapes, originPoint, imageName, ObjectTypeKeys.室外機, ReservedLayerKeys.FixedOutdoorunit, False)
                     ' Tag and Shape link the shape and the unit both ways. The Shape checks above
                     ' rely on this so that running again does not add a second image.
                     sdoImageShape.Tag = master
@@ -217,7 +217,7 @@ Partial Public Class SelectIndoorUnitDialog
                     ' origin (100, 500), x = 1 and y = 1 give (300, 300). A 3-way system starts at
                     ' y = 2, which gives (300, 100).
                     Dim newLocation = New SdoPoint(originPoint.X + 200 * x, originPoint.Y - 200 * y)
-                    Dim sdoImageShape As SdoImageShape = targetSystem.SpgAddSdoImageShape(targetSystem.SdoPage.Shapes, newLocation, imageName, ObjectTypeKeys.IndoorUnit, ReservedLayerKeys.FixedIndoorunit, False)
+                    Dim sdoImageShape As SdoImageShape = targetSystem.SpgAddSdoImageShape(targetSystem.SdoPage.Shapes, newLocation, imageName, ObjectTypeKeys.室内機, ReservedLayerKeys.FixedIndoorunit, False)
                     sdoImageShape.Tag = iu
                     iu.Shape = sdoImageShape
                     sdoImageShape.Refresh()

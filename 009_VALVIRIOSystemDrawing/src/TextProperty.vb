@@ -115,7 +115,7 @@ Public Class TextProperty
         Dim _schematicDiagramTypeIndex As Integer = -1
         Dim _selectedLayer As ReservedLayerKeys = ReservedLayerKeys.None
         Dim _comentFlagBase As Boolean = True
-        Dim CommentFlagStatus As Model.CommentStatusKeys = Model.CommentStatusKeys.None
+        Dim CommentFlagStatus As Model.CommentStatusKeys = Model.CommentStatusKeys.Normal
         Dim _frontCommentFlag As Boolean = False
         For Each SdoShapeElection As Belnedex.DrawingObjects.SdoShape In SdoShapeCollectionelection
             If CBool(TypeOf SdoShapeElection.Tag Is Model.Comment) Then
@@ -477,17 +477,17 @@ Public Class TextProperty
                 If Me._heightVarious = False OrElse Me._fontVarious = False OrElse Me._colorVarious = False Then
                     If Not shape.Tag Is Nothing AndAlso TypeOf shape.Tag Is VALVIRIO.SystemDrawing.Model.Comment Then
                         Select Case Model.GlobalModule.GetObjectType((CType(shape.Tag, VALVIRIO.SystemDrawing.Model.Comment)).OwnerObject)
-                            Case Model.ObjectTypeKeys.OutdoorUnit
+                            Case Model.ObjectTypeKeys.室外機
                                 _runTimeErrorFlagA = True
                             Case Model.ObjectTypeKeys.Refrigerant
                                 _runTimeErrorFlagB = True
                             Case Model.ObjectTypeKeys.EnergyCharge
                                 _runTimeErrorFlagC = True
-                            Case Model.ObjectTypeKeys.IndoorUnit
+                            Case Model.ObjectTypeKeys.室内機
                                 _runTimeErrorFlagD = True
                             Case Model.ObjectTypeKeys.ExtendTube
                                 _runTimeErrorFlagE = True
-                            Case Model.ObjectTypeKeys.Tube
+                            Case Model.ObjectTypeKeys.配管
                                 _runTimeErrorFlag = True
                         End Select
 

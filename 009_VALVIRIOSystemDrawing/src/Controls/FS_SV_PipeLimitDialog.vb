@@ -27,10 +27,10 @@ Partial Public Class FS_SV_PipeLimitDialog
         '風量選択が絡む機器　'変能弁　以外のオブジェクトは来ないはず
         Dim objType As Model.ObjectTypeKeys = GlobalModule.GetObjectType(unit)
         Select Case objType
-            Case Model.ObjectTypeKeys.FlowSelector
+            Case Model.ObjectTypeKeys.電磁弁
                 Me._fs = CType(unit, Model.FlowSelector)
                 Me._ts = Me._fs.OwnerCollection.TubingSystem
-            Case Model.ObjectTypeKeys.ShutoffValve
+            Case Model.ObjectTypeKeys.シャットオフバルブ
                 Me._sv = CType(unit, Model.ShutoffValve)
                 Me._ts = Me._sv.OwnerCollection.TubingSystem
         End Select

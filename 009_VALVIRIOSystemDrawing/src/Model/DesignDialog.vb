@@ -133,7 +133,7 @@ Partial Public Class DesignDialog : Inherits DialogBase
                             ' not it belongs to this system.
                             If shape.LayerKey Mod 1000 = 10 AndAlso shape.Tag IsNot Nothing Then
                                 Select Case GetObjectType(shape.Tag)
-                                    Case ObjectTypeKeys.OutdoorUnit
+                                    Case ObjectTypeKeys.室外機
                                         If ts.OutdoorUnits.Contains(CType(shape.Tag, OutdoorUnit).Key) Then
                                             isCentral = True
                                         End If

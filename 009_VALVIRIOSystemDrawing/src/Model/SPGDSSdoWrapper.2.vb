@@ -167,7 +167,7 @@ Partial Public Class SPGDSSdoWrapper
                 Select Case item.ShapeType
                     Case SdoShapeTypes.イメージ
                         Select Case GlobalModule.GetObjectType(item.Tag)
-                            Case ObjectTypeKeys.OutdoorUnit, ObjectTypeKeys.IndoorUnit, ObjectTypeKeys.Ventilator
+                            Case ObjectTypeKeys.室外機, ObjectTypeKeys.室内機, ObjectTypeKeys.全熱交換ユニット
                                 ' With Ctrl held, outdoor, indoor and ventilator shapes do not
                                 ' pick the offset and the search goes on to the next shape. The
                                 ' base, ERV kit and IGBT types below pick it whether Ctrl is held
@@ -838,7 +838,7 @@ Partial Public Class SPGDSSdoWrapper
                         '新しく図面を作成するか否か
                         If shape.Tag IsNot Nothing AndAlso page.OperationModeCustomShapeUniqueName = ToolBoxDropMode Then
                             Select Case GlobalModule.GetObjectType(shape.Tag)
-                                Case ObjectTypeKeys.OutdoorUnit
+                                Case ObjectTypeKeys.室外機
 
                                     '水平、垂直モードUndo/Redoの場合
                                     If _activeSystem.FloorStructure = GlobalModule.FloorStructureKey.Elevation_along_Floor Then
@@ -915,7 +915,7 @@ Partial Public Class SPGDSSdoWrapper
                                         shape.Tag = addedOutdoorUnit
                                         addedOutdoorUnit.Shape = imageShape
                                     End If
-                                Case ObjectTypeKeys.IndoorUnit
+                                Case ObjectTypeKeys.室内機
 
                                     imageShape.Pin = GetCorrectedPoint(imageShape.Pin, Nothing)
 
@@ -1139,7 +1139,7 @@ Partial Public Class SPGDSSdoWrapper
                                         newIndoorUnit.Order = Me.ActiveSystem.IndoorUnits.Count
                                     End If
 
-                                Case ObjectTypeKeys.Ventilator
+                                Case ObjectTypeKeys.全熱交換ユニット
 
                                     ' Snaps the pin to the centre of a 200-unit cell: X 1234
                                     ' becomes 1234 \ 200 * 200 + 100 = 1300. \ truncates toward
@@ -1190,7 +1190,7 @@ Partial Public Class SPGDSSdoWrapper
                                 ' The joint is attached to the shape before GetCorrectedPoint,
                                 ' which takes the joint; _shapeAddChainStopFlg is raised after the
                                 ' pin is final.
-                                Case ObjectTypeKeys.HeaderJoint
+                                Case ObjectTypeKeys.ヘッダー
 
                                     Dim newHeaderJoint As HeaderJoint = Me.ActiveSystem.HeaderJoints.Add()
                                     Dim headerMaster As FixedHeaderBranch = CType(shape.Tag, FixedHeaderBranch)
@@ -1202,7 +1202,7 @@ Partial Public Class SPGDSSdoWrapper
                                     imageShape.Refresh()
                                     _shapeAddChainStopFlg = True
 
-                                Case ObjectTypeKeys.FlowSelector
+                                Case ObjectTypeKeys.電磁弁
 
                                     ' All checks use the corrected pin, and the same point becomes
                                     ' the selector's pin below.
@@ -1303,7 +1303,7 @@ Partial Public Class SPGDSSdoWrapper
 
                                     imageShape.Refresh()
 
-                                Case ObjectTypeKeys.PMVKit
+                                Case ObjectTypeKeys.PMVキット
 
                                     'DxKitの設置
                                     Dim imageShapePin As SdoPoint = Me.GetCorrectedPoint(imageShape.Pin, Nothing)
@@ -1383,7 +1383,7 @@ Partial Public Class SPGDSSdoWrapper
                                         Exit Sub
                                     End If
 
-                                Case ObjectTypeKeys.Ball_Valve
+                                Case ObjectTypeKeys.ボールバルブ
 
                                     Dim correctPin = Me.GetCorrectedPoint(imageShape.Pin, Nothing)
 
@@ -1430,7 +1430,7 @@ Partial Public Class SPGDSSdoWrapper
                                         Exit Sub
                                     End If
 
-                                Case ObjectTypeKeys.ShutoffValve
+                                Case ObjectTypeKeys.シャットオフバルブ
 
                                     Dim correctPin = Me.GetCorrectedPoint(imageShape.Pin, Nothing)
 
@@ -1482,7 +1482,7 @@ Partial Public Class SPGDSSdoWrapper
                                         Exit Sub
                                     End If
 
-                                Case ObjectTypeKeys.EndCap
+                                Case ObjectTypeKeys.エンドキャップ
                                     Dim imageShapePin As SdoPoint = imageShape.Pin
                                     'その場所にOpenEndTubeとVirtualTubeがある
                                     'EndCapを設置する
@@ -1495,7 +1495,7 @@ Partial Public Class SPGDSSdoWrapper
                                     ' remain.
                                     While zendChen IsNot Nothing
 
-                                        If GlobalModule.GetObjectType(zendChen.Tag) = ObjectTypeKeys.HeaderJoint Then
+                                        If GlobalModule.GetObjectType(zendChen.Tag) = ObjectTypeKeys.ヘッダー Then
                                             Exit While
                                         End If
                                         zendChen = Me.ActiveSystem.SearchSdoShapeEx(CType(_sdoActivePage, SdoPage), imageShapePin, GlobalModule.ReservedLayerKeys.HeaderJoint, SdoShapeTypes.イメージ, zendChen, 1)
@@ -1505,7 +1505,7 @@ Partial Public Class SPGDSSdoWrapper
                                     ' A tube under the pin wins over a header joint.
                                     If openEndTube IsNot Nothing Then
                                         'EndCap追加
-                                        If openEndTube.Tag Is Nothing OrElse GlobalModule.GetObjectType(openEndTube.Tag) <> ObjectTypeKeys.Tube Then
+                                        If openEndTube.Tag Is Nothing OrElse GlobalModule.GetObjectType(openEndTube.Tag) <> ObjectTypeKeys.配管 Then
                                             Exit Select
                                         End If
                                         Dim targetTube As Tube = CType(openEndTube.Tag, Tube)
@@ -1552,7 +1552,7 @@ Partial Public Class SPGDSSdoWrapper
 
                                     Else
                                         'HJにEndCapがあるかを確認する
-                                        If zendChen IsNot Nothing AndAlso zendChen.Tag IsNot Nothing AndAlso GlobalModule.GetObjectType(zendChen.Tag) = ObjectTypeKeys.HeaderJoint Then
+                                        If zendChen IsNot Nothing AndAlso zendChen.Tag IsNot Nothing AndAlso GlobalModule.GetObjectType(zendChen.Tag) = ObjectTypeKeys.ヘッダー Then
                                             Dim hj As HeaderJoint = CType(zendChen.Tag, HeaderJoint)
                                             Dim direction As GlobalModule.HeaderJointDirectionKeys = hj.Direction
 
@@ -1676,7 +1676,7 @@ Partial Public Class SPGDSSdoWrapper
                                         imageShape.Refresh()
                                     End If
 
-                                Case ObjectTypeKeys.PowerSwitch
+                                Case ObjectTypeKeys.ELB
 
                                     Dim newPowerSwitch As PowerSwitch = Me.ActiveSystem.PowerSwitches.Add()
                                     shape.Tag = newPowerSwitch
@@ -1684,7 +1684,7 @@ Partial Public Class SPGDSSdoWrapper
                                     imageShape.Pin = Me.GetCorrectedPoint(imageShape.Pin, Nothing) ' #3346
                                     imageShape.Refresh()
 
-                                Case ObjectTypeKeys.RiserData
+                                Case ObjectTypeKeys.立ち管
 
                                     ' A riser pairs the active floor with a neighbour, so a system
                                     ' with fewer than two floors refuses it.
@@ -1723,11 +1723,11 @@ Partial Public Class SPGDSSdoWrapper
                                     newRisetData.FloorKey = _activeSystem.ActiveFloor.Key
 
                                     If accessorie = GlobalModule.AccessoriesEnum.Riser_Type_A Then
-                                        newRisetData.Type = RISER_TYPE_ENUM.TypeA
+                                        newRisetData.Type = RISER_TYPE_ENUM.Descent
                                     ElseIf accessorie = GlobalModule.AccessoriesEnum.Riser_Type_B Then
-                                        newRisetData.Type = RISER_TYPE_ENUM.TypeB
+                                        newRisetData.Type = RISER_TYPE_ENUM.Rise
                                     Else ' Riser_Type_A_B
-                                        newRisetData.Type = RISER_TYPE_ENUM.TypeA_TypeB
+                                        newRisetData.Type = RISER_TYPE_ENUM.Middle
                                     End If
 
                                     imageShape.Refresh()
@@ -1765,7 +1765,7 @@ Partial Public Class SPGDSSdoWrapper
                                     Next
 
 
-                                Case ObjectTypeKeys.SPGDSLeakDetector 'PB Start
+                                Case ObjectTypeKeys.LeakDetectorIF 'PB Start
 
 
                                     ' As with header joints, the detector is attached before the
@@ -2430,11 +2430,11 @@ Partial Public Class SPGDSSdoWrapper
                                             refreshRemoteFlg = True
                                         Else
                                             Select Case GlobalModule.GetObjectType(headerUnit)
-                                                Case ObjectTypeKeys.IndoorUnit
+                                                Case ObjectTypeKeys.室内機
                                                     If CType(headerUnit, IndoorUnit).RemoteControllers.Count = 2 Then
                                                         refreshRemoteFlg = True
                                                     End If
-                                                Case ObjectTypeKeys.Ventilator
+                                                Case ObjectTypeKeys.全熱交換ユニット
                                                     If CType(headerUnit, Ventilator).RemoteControllers.Count = 2 Then
                                                         refreshRemoteFlg = True
                                                     End If
@@ -2526,7 +2526,7 @@ Partial Public Class SPGDSSdoWrapper
 
                                 While zendChen IsNot Nothing
 
-                                    If GlobalModule.GetObjectType(zendChen.Tag) = ObjectTypeKeys.HeaderJoint Then
+                                    If GlobalModule.GetObjectType(zendChen.Tag) = ObjectTypeKeys.ヘッダー Then
                                         Exit While
                                     End If
                                     zendChen = Me.ActiveSystem.SearchSdoShapeEx(CType(_sdoActivePage, SdoPage), imageShapePin, GlobalModule.ReservedLayerKeys.HeaderJoint, SdoShapeTypes.イメージ, zendChen, 1)
@@ -2535,7 +2535,7 @@ Partial Public Class SPGDSSdoWrapper
 
                                 If openEndTube IsNot Nothing Then
                                     'EndCap追加
-                                    If openEndTube.Tag IsNot Nothing AndAlso GlobalModule.GetObjectType(openEndTube.Tag) = ObjectTypeKeys.Tube Then
+                                    If openEndTube.Tag IsNot Nothing AndAlso GlobalModule.GetObjectType(openEndTube.Tag) = ObjectTypeKeys.配管 Then
                                         Dim targetTube As Tube = CType(openEndTube.Tag, Tube)
                                         targetTube.EndCapConnect = True
 
@@ -2575,7 +2575,7 @@ Partial Public Class SPGDSSdoWrapper
                                 Else
 
                                     'HJにEndCapがあるかを確認する
-                                    If zendChen IsNot Nothing AndAlso zendChen.Tag IsNot Nothing AndAlso GlobalModule.GetObjectType(zendChen.Tag) = ObjectTypeKeys.HeaderJoint Then
+                                    If zendChen IsNot Nothing AndAlso zendChen.Tag IsNot Nothing AndAlso GlobalModule.GetObjectType(zendChen.Tag) = ObjectTypeKeys.ヘッダー Then
                                         Dim hj As HeaderJoint = CType(zendChen.Tag, HeaderJoint)
                                         Dim direction As GlobalModule.HeaderJointDirectionKeys = hj.Direction
 

@@ -90,7 +90,7 @@ Imports VALVIRIO.SystemDrawing.Model
                                     Dim images As SdoShapeCollection = _sdoActivePage.Shapes
                                     Dim pin As SdoPoint = New SdoPoint(sdoCC.Pin.X, sdoCC.Pin.Y)
                                     Dim size As SdoSize = New SdoSize(520, 520)
-                                    Dim objectType As ObjectTypeKeys = ObjectTypeKeys.Invalid
+                                    Dim objectType As ObjectTypeKeys = ObjectTypeKeys.None
                                     Dim layerKey As ReservedLayerKeys = ReservedLayerKeys.Hatch
                                     Dim baseName As String = ""
                                     Dim img As Image = _root.ImageManager.GetImage("CentralControlsMoving")

@@ -180,7 +180,7 @@ Imports VALVIRIO.SystemDrawing.Model.GlobalModule
                                             ' if an existing outgoing tube already connects at
                                             ' that exact point.
                                             For Each obje In joint.OutItems
-                                                If GetObjectType(obje) = ObjectTypeKeys.Tube Then
+                                                If GetObjectType(obje) = ObjectTypeKeys.配管 Then
                                                     Dim tubeItem As Tube = obje
                                                     If tubeItem.Shape IsNot Nothing Then
                                                         If tubeItem.CheckConnection(functionp) Then
@@ -243,7 +243,7 @@ Imports VALVIRIO.SystemDrawing.Model.GlobalModule
                                         ElseIf isFunctionPointTube Then
                                             If isNew Then
                                                 For Each obje In FlowSelector.OutItems
-                                                    If GetObjectType(obje) = ObjectTypeKeys.Tube Then
+                                                    If GetObjectType(obje) = ObjectTypeKeys.配管 Then
                                                         Dim tubeItem As Tube = obje
                                                         If tubeItem.Shape IsNot Nothing Then
                                                             If tubeItem.CheckConnection(functionp) Then

@@ -94,21 +94,21 @@ Partial Public Class MainWindow
         For Each item In connectedObjects
             key = GetObjectType(item)
             Select Case key
-                Case ObjectTypeKeys.OutdoorUnit
+                Case ObjectTypeKeys.室外機
                     _sdoActivePage.Selection.Add(CType(item, SystemDrawing.Model.OutdoorUnit).Shape)
-                Case ObjectTypeKeys.IndoorUnit
+                Case ObjectTypeKeys.室内機
                     _sdoActivePage.Selection.Add(CType(item, SystemDrawing.Model.IndoorUnit).Shape)
-                Case ObjectTypeKeys.Branch
+                Case ObjectTypeKeys.分岐菅
                     _sdoActivePage.Selection.Add(CType(item, SystemDrawing.Model.Branch).Shape)
-                Case ObjectTypeKeys.HeaderJoint
+                Case ObjectTypeKeys.ヘッダー
                     _sdoActivePage.Selection.Add(CType(item, SystemDrawing.Model.HeaderJoint).Shape)
-                Case ObjectTypeKeys.FlowSelector
+                Case ObjectTypeKeys.電磁弁
                     _sdoActivePage.Selection.Add(CType(item, SystemDrawing.Model.FlowSelector).Shape)
-                Case ObjectTypeKeys.ShutoffValve
+                Case ObjectTypeKeys.シャットオフバルブ
                     _sdoActivePage.Selection.Add(CType(item, SystemDrawing.Model.ShutoffValve).Shape)
-                Case ObjectTypeKeys.EndCap
+                Case ObjectTypeKeys.エンドキャップ
                     _sdoActivePage.Selection.Add(CType(item, SystemDrawing.Model.EndCap).Shape)
-                Case ObjectTypeKeys.Tube
+                Case ObjectTypeKeys.配管
                     tubeItem = DirectCast(item, SystemDrawing.Model.Tube)
                     _sdoActivePage.Selection.Add(tubeItem.Shape)
                     ' Every ball valve owned by this tube is added, so the loop does not stop at

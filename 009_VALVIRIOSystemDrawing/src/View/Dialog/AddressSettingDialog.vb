@@ -286,7 +286,7 @@ Partial Public Class AddressSettingDialog
                             Dim controllerCellUserData As ControllerAddressItem = Nothing
                             controllerCellUserData = _mainGrid.GetUserData(e.Row, 0)
                             Select Case controllerCellUserData.LinkedObjectType
-                                Case ObjectTypeKeys.OutdoorUnit
+                                Case ObjectTypeKeys.室外機
                                     Dim targetOutdoorUnit = DirectCast(controllerCellUserData.LinkedObject, OutdoorUnit)
                                     If targetOutdoorUnit.TubingSystem.IsLC Then
                                         ' Only rows below the edited one are updated. Followers
@@ -294,7 +294,7 @@ Partial Public Class AddressSettingDialog
                                         For targetRowIndex As Integer = e.Row + 1 To _mainGrid.Rows.Count - 1
                                             controllerCellUserData = _mainGrid.GetUserData(targetRowIndex, 0)
                                             Select Case controllerCellUserData.LinkedObjectType
-                                                Case ObjectTypeKeys.IndoorUnit
+                                                Case ObjectTypeKeys.室内機
                                                     Dim targetIndoorUnit = DirectCast(controllerCellUserData.LinkedObject, IndoorUnit)
                                                     ' In an LC system only indoor units whose system
                                                     ' starts with this outdoor unit follow it. Leak
@@ -315,7 +315,7 @@ Partial Public Class AddressSettingDialog
                                         For targetRowIndex As Integer = e.Row + 1 To _mainGrid.Rows.Count - 1
                                             controllerCellUserData = _mainGrid.GetUserData(targetRowIndex, 0)
                                             Select Case controllerCellUserData.LinkedObjectType
-                                                Case ObjectTypeKeys.IndoorUnit
+                                                Case ObjectTypeKeys.室内機
                                                     Dim targetIndoorUnit = DirectCast(controllerCellUserData.LinkedObject, IndoorUnit)
                                                     ' For a large PAC system the leading unit is the
                                                     ' first unit of the TOP group, not the first outdoor
@@ -368,7 +368,7 @@ Partial Public Class AddressSettingDialog
                                 Dim addressDivision As ControllerAddressItem = DirectCast(rowData, ControllerAddressItem)
                                 ' Only a group-address-1 indoor unit leads a central control
                                 ' group. Any other row leaves the key at 0, and nothing is copied.
-                                If addressDivision.GroupAddress = "1" AndAlso addressDivision.LinkedObjectType = ObjectTypeKeys.IndoorUnit Then
+                                If addressDivision.GroupAddress = "1" AndAlso addressDivision.LinkedObjectType = ObjectTypeKeys.室内機 Then
                                     controlWiringGroupKey = DirectCast(addressDivision.LinkedObject, IndoorUnit).ControlWiringGroupKey
                                 End If
                             End If
@@ -391,7 +391,7 @@ Partial Public Class AddressSettingDialog
                                                 ' control wiring group receive the copy.
                                                 If addressDivision.GroupAddress = "2" Then
                                                     Dim isMatch As Boolean = False
-                                                    If addressDivision.LinkedObjectType = ObjectTypeKeys.IndoorUnit AndAlso
+                                                    If addressDivision.LinkedObjectType = ObjectTypeKeys.室内機 AndAlso
                                                    DirectCast(addressDivision.LinkedObject, IndoorUnit).ControlWiringGroupKey = controlWiringGroupKey Then
                                                         isMatch = True
                                                     End If

@@ -97,7 +97,7 @@ Partial Public Class SelectIndoorUnitDialog
                 If _preEfficiency = Model.UnitTypeKeys.HeatRecovery Then
                     _changeEfficiency = Model.UnitTypeKeys.HighEfficiency
                 Else
-                    _changeEfficiency = Model.UnitTypeKeys.HeatPump
+                    _changeEfficiency = Model.UnitTypeKeys.None
                 End If
             End If
 
@@ -172,7 +172,7 @@ CheckEfficiency:
                     targetEfficiency = True
                 Case fou.TypeEnum = _changeEfficiency
                     targetEfficiency = True
-                Case _changeEfficiency = Model.UnitTypeKeys.NormalEfficiency AndAlso fou.TypeEnum = Model.UnitTypeKeys.NormalHear
+                Case _changeEfficiency = Model.UnitTypeKeys.None AndAlso fou.TypeEnum = Model.UnitTypeKeys.NormalHear
                     targetEfficiency = True
             End Select
 

@@ -424,7 +424,7 @@ Partial Public Class MainWindow
             ' Every error type returns Nothing. Only NotSupportVersion and LockError set the
             ' cancel flag. Other errors leave it False, so a history link click then offers to
             ' drop the path from the list.
-            If openResult <> Document.OpenErrorType.None Then
+            If openResult <> Document.OpenErrorType.Success Then
                 result = Nothing
                 If openResult = Document.OpenErrorType.NotSupportVersion Then _isCancelOpenFileDesignMode = True
                 If openResult = Document.OpenErrorType.LockError Then _isCancelOpenFileDesignMode = True 'REUSE: エクスポート/インポート、同時実行、でファイルが壊れる / REUSE_一部編集中にコピー保護でエラー落ち  2016/06/16
@@ -764,9 +764,9 @@ Partial Public Class MainWindow
                 ' Parking hub items do nothing. Gas valve kits and EEE valves only set their own
                 ' wrapper mode and start no drag-drop.
                 If selShapeItem.ItemType <> ObjectTypeKeys.TypeOtherPorkingHub Then
-                    If selShapeItem.ItemType = ObjectTypeKeys.TypeGasValvKit Then
+                    If selShapeItem.ItemType = ObjectTypeKeys.ガス管弁キット Then
                         _sdoWrapper.SdoWrapperActionMode = SPGDSSdoWrapper.SdoWrapperActionModeKeys.ガス管弁キット入力
-                    ElseIf selShapeItem.ItemType = ObjectTypeKeys.TypeEEEValve Then   'ADD 2013/10/15
+                    ElseIf selShapeItem.ItemType = ObjectTypeKeys.EEEバルブ Then   'ADD 2013/10/15
                         _sdoWrapper.SdoWrapperActionMode = SPGDSSdoWrapper.SdoWrapperActionModeKeys.EEEバルブ入力
                     Else
                         _sdoWrapper.SdoWrapperActionMode = SPGDSSdoWrapper.SdoWrapperActionModeKeys.Normal
