@@ -19,6 +19,10 @@ Partial Class Application_Option
         End Get
     End Property
 
+    Public Enum ApplicationActivationProcess
+        RibbonButton
+    End Enum
+
     Public Sub New(tabIndex As Integer, appDeclare As ST.Common.AppDeclare, sourceAppConfig As AppConfig, document As Document, licenseManager As ST.Common.LicenseManager)
         _userRegionDataDirectory = ""
         _userDataDirectory = ""

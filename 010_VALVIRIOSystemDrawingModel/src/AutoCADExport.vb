@@ -73,12 +73,12 @@ Public Class AutoCADExport
         AddHandler Me._schematicControlWireCheckBox.CheckedChanged, AddressOf _systemRadioButton_CheckedChanged
         AddHandler Me._schematicPowerWireCheckBox.CheckedChanged, AddressOf _systemRadioButton_CheckedChanged
 
-        If Not (Module1.ActiveSystem Is Nothing) Then
+        If Not (Me._adoc.ActiveSystem Is Nothing) Then
             ' If the active system is not listed, the current row is left unchanged.
             For row As Integer = Me._step1FlexGrid.Rows.Fixed To Me._step1FlexGrid.Rows.Count - 1
                 Dim rowSystem As TubingSystem =
                     TryCast(Me._step1FlexGrid.GetUserData(row, CInt(Cols.Description)), TubingSystem)
-                If Not (rowSystem Is Nothing) AndAlso rowSystem.Key = Module1.ActiveSystem.Key Then
+                If Not (rowSystem Is Nothing) AndAlso rowSystem.Key = Me._adoc.ActiveSystem.Key Then
                     Me._step1FlexGrid.Row = row
                     Exit For
                 End If
@@ -105,7 +105,7 @@ Public Class AutoCADExport
 
         ' Manual wiring of every system is optimized on opening, not only for the systems that are
         ' exported.
-        For Each ts As TubingSystem In Module1.TubingSystems
+        For Each ts As TubingSystem In Me._adoc.TubingSystems
             ts.Drawing.OptimizeManualWiring()
         Next
 
@@ -180,7 +180,7 @@ Public Class AutoCADExport
             Dim sepratorOthers As Boolean = False
             Dim currentPage As Integer = 1
             ' Turns the CAD logo off in the project properties; it stays off after the export.
-            Module1.Properties.CadLogoVisible = False
+            Me._adoc.Properties.CadLogoVisible = False
 
             For sysRow As Integer = Me._filenamesFlexGrid.Rows.Fixed To Me._filenamesFlexGrid.Rows.Count - 1
                 ' Set at the start of every grid row, so the first existing file of a row starts a
@@ -425,7 +425,7 @@ Public Class AutoCADExport
     Private Sub LoadData()
         Me._step1FlexGrid.Rows.Count = Me._step1FlexGrid.Rows.Fixed
         Dim row As Integer = Me._step1FlexGrid.Rows.Fixed
-        For Each ts As TubingSystem In Module1.TubingSystems
+        For Each ts As TubingSystem In Me._adoc.TubingSystems
             If IsSetTubingSystem(ts, True) Then
                 ts.Drawing.RefreshInformationLayer(False, False)
                 Me._step1FlexGrid.Rows.Add()
@@ -439,17 +439,17 @@ Public Class AutoCADExport
             End If
         Next
 
-        Me._saveFolderTextBox.Text = Module1.Properties.CadOutputFolderPath
+        Me._saveFolderTextBox.Text = Me._adoc.Properties.CadOutputFolderPath
 
         ' An empty saved prefix falls back to the project's subject name.
-        If Module1.Properties.CadFileNamePrefix.Length > 0 Then
-            Me._filenameTextBox.Text = Module1.Properties.CadFileNamePrefix
+        If Me._adoc.Properties.CadFileNamePrefix.Length > 0 Then
+            Me._filenameTextBox.Text = Me._adoc.Properties.CadFileNamePrefix
         Else
-            Me._filenameTextBox.Text = Module1.Properties.SubjectName
+            Me._filenameTextBox.Text = Me._adoc.Properties.SubjectName
         End If
 
         ' Raises the format handler attached in the constructor.
-        Me._cadExportFileTypeComboBox.SelectedIndex = CInt(Module1.AppConfig.CadDataExportFileFormat)
+        Me._cadExportFileTypeComboBox.SelectedIndex = CInt(Me._adoc.AppConfig.CadDataExportFileFormat)
 
     End Sub
 
@@ -500,9 +500,9 @@ Public Class AutoCADExport
 
     Private Sub SaveData()
 
-        Module1.Properties.CadOutputFolderPath = Me._saveFolderTextBox.Text
-        Module1.Properties.CadFileNamePrefix = Me._filenameTextBox.Text
-        Module1.AppConfig.CadDataExportFileFormat = CType(Me._cadExportFileTypeComboBox.SelectedIndex, Belnedex.CadDrawing.CadPageData.FileFormats)
+        Me._adoc.Properties.CadOutputFolderPath = Me._saveFolderTextBox.Text
+        Me._adoc.Properties.CadFileNamePrefix = Me._filenameTextBox.Text
+        Me._adoc.AppConfig.CadDataExportFileFormat = CType(Me._cadExportFileTypeComboBox.SelectedIndex, Belnedex.CadDrawing.CadPageData.FileFormats)
 
     End Sub
     ''' <summary>
@@ -724,7 +724,7 @@ Public Class AutoCADExport
             End If
             ' this branch is activated with _entireProjectRadioButton checked
         ElseIf Me._entireProjectRadioButton.Checked Then
-            For Each ts As TubingSystem In Module1.TubingSystems
+            For Each ts As TubingSystem In Me._adoc.TubingSystems
                 If Me.IsSetTubingSystem(ts, Me._schematicCheckBox.Checked) Then
                     SetFileNamesRow(row, ts)
                 End If
@@ -784,7 +784,7 @@ Public Class AutoCADExport
     ''' way as the export, and settings are saved even after an error.
     ''' </summary>
     Private Sub debugButton_Click(sender As System.Object, e As System.EventArgs) Handles debugButton.Click
-        Module1.Properties.CadLogoVisible = False
+        Me._adoc.Properties.CadLogoVisible = False
         Try
             Dim tslist As New List(Of TubingSystem)
             For sysRow As Integer = Me._filenamesFlexGrid.Rows.Fixed To Me._filenamesFlexGrid.Rows.Count - 1
@@ -831,7 +831,7 @@ Public Class AutoCADExport
     ''' each system as the export.
     ''' </summary>
     Private Sub debugButton2_Click(sender As System.Object, e As System.EventArgs) Handles debugButton2.Click
-        Module1.Properties.CadLogoVisible = False
+        Me._adoc.Properties.CadLogoVisible = False
         Try
             Dim tslist As New List(Of TubingSystem)
             For sysRow As Integer = Me._filenamesFlexGrid.Rows.Fixed To Me._filenamesFlexGrid.Rows.Count - 1

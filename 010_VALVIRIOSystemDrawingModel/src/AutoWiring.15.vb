@@ -39,7 +39,7 @@ Partial Public Class AutoWiring
         Dim riserList = Me._ts.Risers _
                 .Where(Function(item) item.Type <> RISER_TYPE_ENUM.Ventilator _
                         AndAlso PathUtil.IsEqual(item.Shape.Layer, autoWiringRiserLayer) _
-                        AndAlso item.MasterFloor IsNot Nothing AndAlso item.MasterFloor.Key = floorkey) _
+                        AndAlso item.Floor IsNot Nothing AndAlso item.Floor.Key = floorkey) _
                 .OrderByDescending(Function(item) item.Type)
 
         ' フロア内の系統判定の制約を緩くする処理を入れる
@@ -113,12 +113,12 @@ Partial Public Class AutoWiring
                         ' are kept. Otherwise units in outdoor divisions are dropped. Without
                         ' alwayStartLeft every indoor unit is kept.
                         If drawMode = 1 Then
-                            If inUnit.MasterDivision Is Nothing OrElse inUnit.MasterDivision.TypeEnum = SPACE_TYPE.Outdoor Then
+                            If inUnit.MasterDivision Is Nothing OrElse inUnit.MasterDivision.TypeEnum = FixedIndoorUnitDivision.TypeEnums.Fresh Then
                             Else
                                 Continue For
                             End If
                         Else
-                            If inUnit.MasterDivision IsNot Nothing AndAlso inUnit.MasterDivision.TypeEnum = SPACE_TYPE.Outdoor Then Continue For
+                            If inUnit.MasterDivision IsNot Nothing AndAlso inUnit.MasterDivision.TypeEnum = FixedIndoorUnitDivision.TypeEnums.Fresh Then Continue For
                         End If
                     End If
                     currentFloorList.Add(CType(sdoCeilingShape, SdoShape))

@@ -310,3 +310,12 @@ Partial Public Class CadDataExportPage
     End Sub
 
 End Class
+
+''' <summary>
+''' Drawing measures that AddRemote places the remote controller boxes by; the unit symbols are drawn
+''' at _inDoorUnitSize (90 wide) and scale 1.
+''' </summary>
+Friend NotInheritable Class DrawingUnit
+    Public Const UnitWidth As Double = 90
+    Public Const DrawingScale As Double = 1.0
+End Class

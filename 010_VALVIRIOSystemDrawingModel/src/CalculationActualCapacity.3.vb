@@ -20,8 +20,8 @@ Partial Public Class CalculationActualCapacity
         Dim cycle = Me._ts.Document.Properties.Cycle
 
         Dim ous = FixedDatas.OutdoorUnits.Where(Function(fou) fou.Division.Key = skey AndAlso
-                                                                fou.Region = region AndAlso
-                                                                fou.Cycle = cycle).OrderBy(Function(fou) fou.Order)
+                                                                fou.RegionKeys.Contains(region) AndAlso
+                                                                fou.Cycle.Contains(cycle)).OrderBy(Function(fou) fou.Order)
         If ous.Any Then
             '能力コードの重複を防ぐため登録済み能力コードのコレクションを別途作成
             '一時変数

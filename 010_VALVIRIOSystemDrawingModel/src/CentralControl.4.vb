@@ -121,6 +121,29 @@ Partial Public Class CentralControl
         _thumbnailGroups.TubingSystem.SdoPage.Draw()
     End Sub
     ''' <summary>
+    ''' 選択されたサムネイルのグループについて、Smart Compliant Managerとの接続を削除する
+    ''' </summary>
+    Public Sub RemoveThisTCCLinkFromSmartCompliantManagers(ByVal activeActionShapes As SdoShapeCollection)
+        For Each sho As SdoShape In activeActionShapes
+            If Not TypeOf sho Is SdoImageShape Then Continue For
+            Dim thumb As ThumbnailImage = _thumbnailGroups.FindThumbnailImage(DirectCast(sho, SdoImageShape))
+            If thumb Is Nothing OrElse thumb.group Is Nothing Then Continue For
+            _controllerImages.RemoveThisTCCLinkFromSmartCompliantManagers(thumb.group.Key, _thumbnailGroups, Nothing)
+        Next
+        _thumbnailGroups.TubingSystem.SdoPage.Selection.Clear()
+        RefreshDraw()
+        _thumbnailGroups.TubingSystem.SdoPage.Draw()
+    End Sub
+    ''' <summary>
+    ''' 系統が属するサムネイルグループについて、Smart Compliant Managerとの接続を削除する
+    ''' </summary>
+    Public Shared Sub RemoveThisTCCLinkFromSmartCompliantManagers(ByVal ts As TubingSystem)
+        If _instance Is Nothing OrElse _instance._thumbnailGroups Is Nothing OrElse _instance._controllerImages Is Nothing Then Exit Sub
+        Dim groupKey As Integer = _instance.GetThumbnailGroupKey(ts.Key)
+        If groupKey < 0 Then Exit Sub
+        _instance._controllerImages.RemoveThisTCCLinkFromSmartCompliantManagers(groupKey, _instance._thumbnailGroups, Nothing)
+    End Sub
+    ''' <summary>
     ''' Remove controller connecting line-1's System and Unit managed address.
     ''' </summary>
     ''' <param name="targetCCImg"></param>

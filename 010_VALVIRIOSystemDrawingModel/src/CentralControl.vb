@@ -219,9 +219,9 @@ Partial Public Class CentralControl
 
 			Dim rds As List(Of ReportAddressData) = _instance.getReportData(targetCCtrl, totalNum)
 			For Each rd In rds
-				' A row is dropped when an earlier row has the same port, central address,
-				' system address and indoor count, even if it came from another controller.
-				If Not res.Where(Function(r) r.TCCPort = rd.TCCPort AndAlso r.CentralAddress = rd.CentralAddress AndAlso r.SystemAddress = rd.SystemAddress AndAlso r.IndoorCount = rd.IndoorCount).Any Then
+				' A row is dropped when an earlier row has the same line, central address,
+				' system address and indoor address, even if it came from another controller.
+				If Not res.Where(Function(r) r.LineNo = rd.LineNo AndAlso r.CentralAddress = rd.CentralAddress AndAlso r.SystemAddress = rd.SystemAddress AndAlso r.IndoorUnitAddress = rd.IndoorUnitAddress).Any Then
 					res.Add(rd)
 				End If
 			Next
@@ -475,6 +475,16 @@ Partial Public Class CentralControl
 		Next
 
 		Return res
+	End Function
+
+	Public Function GetThumbnailGroupKey(ByVal tsKey As Integer) As Integer
+		Dim group As ThumbnailImageGroup = GetThumbnailImageGroup(tsKey.ToString())
+		If group Is Nothing Then Return -1
+		Return group.Key
+	End Function
+
+	Private Shared Function GetSystemKeys(ByVal group As ThumbnailImageGroup) As List(Of String)
+		Return group.Items.Select(Function(item) item.SystemKey).Distinct().ToList()
 	End Function
 
 	Public Shared Function SearchTubingSystemList(groupKey As Integer) As List(Of String)

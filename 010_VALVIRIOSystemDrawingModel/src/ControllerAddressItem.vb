@@ -68,6 +68,13 @@ Public Class ControllerAddressItem
             Return objectType
         End Get
     End Property
+
+    ''' <summary>リンクしている室内機の番号(Order)。室内機でなければNothing</summary>
+    Public Shared Function GetLineNumber(ByVal item As ControllerAddressItem) As Integer?
+        Dim iu As IndoorUnit = TryCast(item.LinkedObject, IndoorUnit)
+        If iu Is Nothing Then Return Nothing
+        Return iu.Order
+    End Function
 #End Region
 
 #Region "1列目"

@@ -597,6 +597,7 @@ Public Class Document
         IsProModeError
         IsSimpleModeError
         IsSModeError
+        NotSupportVersion
     End Enum
 
     Protected Structure FileTypeInfo

@@ -33,4 +33,5 @@ Public Enum ErrorLevelKeys As Integer
     ''' ExBook出力時、エラーとしてみなさない
     ''' </summary>
     Note
+    LMT
 End Enum

@@ -61,9 +61,9 @@ Partial Public Class FileProperty
             If fxSystemDivision IsNot Nothing Then
                 '選択リージョンで候補の屋外機を取得
                 fxOutdoorTarget = FixedDatas.OutdoorUnits.Where(Function(row) _
-                                                       row.SystemDivisionKeys.Contains(fxSystemDivision.Key) AndAlso
+                                                       row.DivisionKey = fxSystemDivision.Key AndAlso
                                                        row.RegionKeys.Contains(regionInfo.Region2nd) AndAlso
-                                                       ((row.Cycle.IsUnkkown = True) OrElse row.Cycle.Contains(regionInfo.Frequency)))
+                                                       ((row.Cycle.Count = 0) OrElse row.Cycle.Contains(regionInfo.Frequency)))
 
                 ' Candidates match the division key, the project region and the frequency. A unit
                 ' with an unknown cycle matches any frequency.
@@ -110,7 +110,7 @@ Partial Public Class FileProperty
                         fxIndoorTarget = FixedDatas.IndoorUnits.Where(Function(row) _
                                                                       row.RefrigerantType = fxSystemDivision.RefrigerantType AndAlso
                                                                       row.RegionKeys.Contains(regionInfo.Region2nd) AndAlso
-                                                                      ((row.Cycle.IsUnkkown = True) OrElse row.Cycle.Contains(regionInfo.Frequency)))
+                                                                      ((row.Cycle.Count = 0) OrElse row.Cycle.Contains(regionInfo.Frequency)))
                         For Each fxIndoor In fxIndoorTarget
                             If fxIndoor.ConnectablePMV(fxSystemDivision) = True Then
                                 isPmvSystem = True
@@ -677,7 +677,7 @@ Partial Public Class FileProperty
                                                      outd.Phase = sys.Phase AndAlso
                                                      outd.RegionKeys.Contains(prjRI.Region2nd) AndAlso
                                                      outd.SystemModelKeys.Contains(sys.SystemModelKey) AndAlso
-                                                     outd.SystemDivisionKeys.Contains(sys.Key))
+                                                     outd.DivisionKey = sys.Key)
 
                 ' A TypeEnum 1 unit makes the check box visible. Without any TypeEnum 0 unit, the
                 ' box is locked checked, even when it is hidden.

@@ -107,16 +107,16 @@ Partial Public Module FixedDatas
                 ' Single split needs exact equality, so a region or cycle key of 0 is not a
                 ' wildcard here. It matches only units whose own key is 0.
                 outdoorUnitDatas = OutdoorUnits.Where(Function(odu) odu.DivisionKey = sysDivKey _
-                AndAlso odu.OuKey = rgn2ndkey _
-                AndAlso odu.Cycle = cycleKey)
+                AndAlso odu.RegionKeys.Contains(rgn2ndkey) _
+                AndAlso odu.Cycle.Contains(cycleKey))
             Case Else
                 ' AndAlso binds tighter than OrElse, so each test reads "(unit key > 0 and equal
                 ' to the argument) or argument <= 0". For example, rgn2ndkey = 0 keeps units of
                 ' every region, while rgn2ndkey = 2 keeps only units whose OuKey is 2. Cycle works
                 ' the same way.
                 outdoorUnitDatas = OutdoorUnits.Where(Function(odu) odu.DivisionKey = sysDivKey _
-                AndAlso ((0 < odu.OuKey) AndAlso (odu.OuKey = rgn2ndkey) OrElse (rgn2ndkey = 0) OrElse (rgn2ndkey < 0)) _
-                AndAlso ((0 < odu.Cycle) AndAlso (odu.Cycle = cycleKey) OrElse (cycleKey = 0) OrElse (cycleKey < 0)))
+                AndAlso ((0 < odu.RegionKeys.Count) AndAlso (odu.RegionKeys.Contains(rgn2ndkey)) OrElse (rgn2ndkey = 0) OrElse (rgn2ndkey < 0)) _
+                AndAlso ((0 < odu.Cycle.Count) AndAlso (odu.Cycle.Contains(cycleKey)) OrElse (cycleKey = 0) OrElse (cycleKey < 0)))
         End Select
 
         '②室外機データ.非表示フラグ＝0 and 機種区分.非表示フラグ＝0

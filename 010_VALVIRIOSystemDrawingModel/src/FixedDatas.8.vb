@@ -30,6 +30,10 @@ Partial Public Module FixedDatas
         P280 = 280
     End Enum
 
+    Public Enum TempCategoryKeys
+        Midtemp
+    End Enum
+
     ''' <summary>
     ''' Unnumbered members take the previous value plus one, and each series starts at a fixed base.
     ''' Example: the block from 151 ends at 174, and the cooling-only block from 175 ends at 189.

@@ -157,6 +157,9 @@ Public Class FixedHeaderBranch
         End Get
     End Property
 
+    ''' <summary>使用地域(SecondRegion)Key一覧。空ならすべての地域</summary>
+    Public ReadOnly Property SecondRegionKeys As New List(Of Integer)
+
 #End Region
 
     '----- kW追加項目(2012/10/25) -----'

@@ -6,6 +6,17 @@
 <Serializable()> Public Class FixedIndoorUnit_Option
     Inherits DataFixedKeyObjectItemBase(Of FixedIndoorUnit_Options, Integer, FixedIndoorUnit_Option)
 
+    ''' <summary>CategoryKey (CategoriesEnum: 1 Panel)</summary>
+    Public Enum IduOptionCategoryKeys
+        CeilingPanel = 1
+        FilterBox
+        KuchikomiBox
+    End Enum
+
+    Public Enum Categories
+        R410_AdditionalCharge
+    End Enum
+
     Protected _categoryKey As Integer = 0
     Protected _order As Integer = 0
     Protected _textID As Integer = 0

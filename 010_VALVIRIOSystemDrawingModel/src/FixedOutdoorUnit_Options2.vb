@@ -443,8 +443,8 @@ Public Class PartLoadTemperatureData
         ' step, which GetText and AddValue rely on.
         For i As Integer = CInt(Model.FixedPartLoadTable.CapKwTypes.kW_100) To CInt(Model.FixedPartLoadTable.CapKwTypes.kW_030) Step -10
             Dim tc As Decimal = If(unitSetting Is Nothing,
-                                   fplt.TC(i),
-                                   unitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Capacity, fplt.TC(i)))
+                                   fplt(i),
+                                   unitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Capacity, fplt(i)))
             _tc.Add(ConvertValueText(tc))
             _tcValue.Add(tc)
             Dim pi As Decimal = If(unitSetting Is Nothing,
@@ -505,8 +505,8 @@ Public Class PartLoadTemperatureData
         Dim index As Integer = 0
         For i As Integer = CInt(Model.FixedPartLoadTable.CapKwTypes.kW_100) To CInt(Model.FixedPartLoadTable.CapKwTypes.kW_030) Step -10
             Dim tc As Decimal = If(unitSetting Is Nothing,
-                                   fplt.TC(i),
-                                   unitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Capacity, fplt.TC(i)))
+                                   fplt(i),
+                                   unitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Capacity, fplt(i)))
             ' The sum is kept as a Decimal and re-formatted from the total, so rounding does
             ' not build up. 12.34 + 12.34 shows "24.7" rather than 12.3 + 12.3. This relies on
             ' Import having already filled all eight positions.

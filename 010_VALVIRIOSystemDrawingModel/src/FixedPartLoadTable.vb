@@ -112,6 +112,11 @@ Public Class FixedPartLoadTable
     End Get
   End Property
 
+  Public Enum CapKwTypes
+    kW_100 = 100
+    kW_030 = 30
+  End Enum
+
   ''' <summary>
   ''' Capacity is not stored per step; it is scaled from TC_100. Any rate outside 30–100 or not a
   ''' multiple of 10 gives zero. Example: TC_100 = 22.4 at rate 70 gives 22.4 × 70 / 100 = 15.68.

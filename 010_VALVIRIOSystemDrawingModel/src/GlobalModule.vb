@@ -2179,6 +2179,25 @@ Public Module GlobalModule
         Active_filter
     End Enum
 
+    ''' <summary>ExceptKey of FixedRemoteController: 3 is the wireless master (receiver) that is listed with its sender.</summary>
+    Public Enum ExceptKeyTypes
+        Master = 3
+    End Enum
+
+    ''' <summary>CategoryKey of FixedIndoorUnit_Option (CategoriesEnum: 3 local operation, 4 option; 6-11 connectors).</summary>
+    Public Enum OptionCategory
+        LocalOp = 3
+        IuOp = 4
+        Kit = 5
+        CN61 = 6
+        CN32 = 7
+        CN60 = 8
+        CN70 = 9
+        CN73 = 10
+        CN80 = 11
+        BatteryKit = 12
+    End Enum
+
     Public Enum ManualBranchDirectionKeys
         None = 0
         Tees_Top
@@ -2232,6 +2251,7 @@ Public Module GlobalModule
         UseInnerBranch
         Hachi
         Yon
+        Text
     End Enum
 
     Public Enum R32SafetyMeasurements
@@ -2269,6 +2289,12 @@ Public Module GlobalModule
         AppliedCOP_C = 26
         AppliedCOP_D = 27
         LimitDensity = 28
+        CoolIuDBMin = 29
+        CoolIuDBMax = 30
+        CoolIuWBMin = 31
+        CoolIuWBMax = 32
+        CoolOuDBMin = 41
+        CoolOuDBMax = 42
         通風_全熱交換機_冷房_DB = 65
         通風_全熱交換機_冷房_WB = 66
         通風_全熱交換機_暖房_DB = 67
@@ -2305,9 +2331,10 @@ Public Module GlobalModule
     End Enum
 
     Public Enum SystemDivisionKeys
-        FLEXAIR_GHP
-        FLEXAIR_XHP
-        FLEXAIR_XHP_R410Hq
+        FLEXAIR_GHP = 6000
+        FLEXAIR_XHP = 6001
+        FLEXAIR_XHP_R410Hq = 6002
+        RACDDC
     End Enum
 
     Public Enum ReportBGDrawType
@@ -2536,6 +2563,35 @@ Public Module GlobalModule
 
     Public Enum SpActionKeys
         DxCoil
+    End Enum
+
+    ''' <summary>SpecialActionKey of FixedIndoorUnit (CS-Free piping four-way cassettes).</summary>
+    Public Enum SpecialActionKeys
+        SA_CS_Free_Piping_4Way_Cassette = 34
+        SA_CS_Free_Piping_4Way_Cassette_Plus = 36
+        SA_CS_Free_Piping_4Way_Cassette_AC2 = 37
+        SA_CS_Free_Piping_4Way_Cassette_Plus_AC2 = 38
+        SA_CS_Free_Piping_4Way_Cassette_AC3 = 39
+        SA_CS_Free_Piping_4Way_Cassette_Plus_AC3 = 40
+        SA_CS_Free_Piping_4Way_Cassette_8H_16H = 45
+    End Enum
+
+    ''' <summary>Key of FixedRemoteController.</summary>
+    Public Enum RemoteKeys
+        P8_WireRemote = 117
+        P10_MainRemote = 118
+        P11_SubRemote = 119
+        P4_4WayCassette = 124
+        SPHA_CS_450 = 128
+        SPHA_CS_600 = 129
+        PV7_MasterOdu_Wire = 128
+        PV7_SlaveOdu_Wire = 129
+    End Enum
+
+    ''' <summary>TypeEnum of FixedIndoorUnitDivision: 3 and 4 are the V-dx kits.</summary>
+    Public Enum ProductType
+        DxNa = 3
+        ConstantVolumeUnit = 4
     End Enum
 
     Public Enum SdoLayerKey

@@ -841,6 +841,14 @@ Partial Public Class IndoorUnit
 
 #Region "PMV室内（R.10）"
 
+    ''' <summary>この室内機に接続されたPMVキット（なければNothing）</summary>
+    Public ReadOnly Property PmvKit() As PmvKit
+        Get
+            If Me.TubingSystem Is Nothing Then Return Nothing
+            Return Me.TubingSystem.PMVKits.Where(Function(item) item.OwnerIndoorUnit Is Me).FirstOrDefault
+        End Get
+    End Property
+
     Public Property PMVConnect() As Boolean
         Get
             Return _pmvConnect

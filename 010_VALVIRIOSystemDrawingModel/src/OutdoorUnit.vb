@@ -514,7 +514,7 @@ Imports Belnedex.DrawingObjects
                 key = ConvertValue.ToInt(XmlTools.GetValue(item, "Key"))
                 Dim dic As New Dictionary(Of Integer, Integer)
                 If FixedDatas.OutdoorUnit_Options2.Contains(key) Then
-                    Dim op2 As FixedOutdoorUnit_Option2 = FixedDatas.OutdoorUnit_Options2(key)
+                    Dim op2 As FixedOutdoorUnit_Option2 = FixedDatas.OutdoorUnit_Options2.Item(key)
                     For Each v As System.Xml.XmlElement In item.ChildNodes
                         Dim itemKey = ConvertValue.ToInt(XmlTools.GetValue(v, "ItemKey"))
                         Dim Num = ConvertValue.ToInt(XmlTools.GetValue(v, "Num"))
@@ -536,7 +536,7 @@ Imports Belnedex.DrawingObjects
                     Next
                     ' An option set with no items is not added at all.
                     If dic.Count > 0 Then
-                        _options.Add(FixedDatas.OutdoorUnit_Options2(key), dic)
+                        _options.Add(FixedDatas.OutdoorUnit_Options2.Item(key), dic)
                     End If
                 End If
             Next

@@ -133,13 +133,13 @@ Public Class PartLoadDispData
       ' The inlet temperature captions always use the Celsius text, whatever unit the
       ' unitSetting selects.
       Dim unitText As String = UnitSetting.PhysicalUnitText(GlobalModule.PhysicalUnit.Celsius)
-      Dim idb As Double = Convert.ToDouble(FixedDatas.DefaultValues(FixedDatas.DefaultKeys.PlCoolInDB).Value)
+      Dim idb As Double = Convert.ToDouble(FixedDatas.DefaultValues(GlobalModule.DefaultValueKeys.室内設計温度_冷房O_DB).Value)
       idb = 27.0
       _coolIDBText = idb.ToString("0.0") & unitText
-      Dim iwb As Double = Convert.ToDouble(FixedDatas.DefaultValues(FixedDatas.DefaultKeys.PlCoolInWB).Value)
+      Dim iwb As Double = Convert.ToDouble(FixedDatas.DefaultValues(GlobalModule.DefaultValueKeys.室内設計温度_冷房O_WB).Value)
       iwb = 19.0
       _coolIWBText = iwb.ToString("0.0") & unitText
-      Dim idbHeat As Double = Convert.ToDouble(FixedDatas.DefaultValues(FixedDatas.DefaultKeys.PlHeatInDB).Value)
+      Dim idbHeat As Double = Convert.ToDouble(FixedDatas.DefaultValues(GlobalModule.DefaultValueKeys.室内設計温度_暖房O_DB).Value)
       idbHeat = 20.0
       _heatIDBText = idbHeat.ToString("0.0") & unitText
     End If
@@ -174,13 +174,13 @@ Public Class PartLoadDispData
       _modelCapacityText = fouData.ModelName & "  (" & fouData.CapacityinHP & "HP, " & capacity & _capacityUnitText & " system)"
 
       Dim unitText As String = UnitSetting.PhysicalUnitText(GlobalModule.PhysicalUnit.Celsius)
-      Dim idb As Double = Convert.ToDouble(FixedDatas.DefaultValues(FixedDatas.DefaultKeys.PlCoolInDB).Value)
+      Dim idb As Double = Convert.ToDouble(FixedDatas.DefaultValues(GlobalModule.DefaultValueKeys.室内設計温度_冷房O_DB).Value)
       idb = 27.0
       _coolIDBText = idb.ToString("0.0") & unitText
-      Dim iwb As Double = Convert.ToDouble(FixedDatas.DefaultValues(FixedDatas.DefaultKeys.PlCoolInWB).Value)
+      Dim iwb As Double = Convert.ToDouble(FixedDatas.DefaultValues(GlobalModule.DefaultValueKeys.室内設計温度_冷房O_WB).Value)
       iwb = 19.0
       _coolIWBText = iwb.ToString("0.0") & unitText
-      Dim idbHeat As Double = Convert.ToDouble(FixedDatas.DefaultValues(FixedDatas.DefaultKeys.PlHeatInDB).Value)
+      Dim idbHeat As Double = Convert.ToDouble(FixedDatas.DefaultValues(GlobalModule.DefaultValueKeys.室内設計温度_暖房O_DB).Value)
       idbHeat = 20.0
       _heatIDBText = idbHeat.ToString("0.0") & unitText
     End If
@@ -264,13 +264,13 @@ Public Class PartLoadDispData
 
 SkipSingle:
     Dim unitText As String = UnitSetting.PhysicalUnitText(GlobalModule.PhysicalUnit.Celsius)
-    Dim idb As Double = Convert.ToDouble(FixedDatas.DefaultValues(FixedDatas.DefaultKeys.PlCoolInDB).Value)
+    Dim idb As Double = Convert.ToDouble(FixedDatas.DefaultValues(GlobalModule.DefaultValueKeys.室内設計温度_冷房O_DB).Value)
     idb = 27.0
     _coolIDBText = idb.ToString("0.0") & unitText
-    Dim iwb As Double = Convert.ToDouble(FixedDatas.DefaultValues(FixedDatas.DefaultKeys.PlCoolInWB).Value)
+    Dim iwb As Double = Convert.ToDouble(FixedDatas.DefaultValues(GlobalModule.DefaultValueKeys.室内設計温度_冷房O_WB).Value)
     iwb = 19.0
     _coolIWBText = iwb.ToString("0.0") & unitText
-    Dim idbHeat As Double = Convert.ToDouble(FixedDatas.DefaultValues(FixedDatas.DefaultKeys.PlHeatInDB).Value)
+    Dim idbHeat As Double = Convert.ToDouble(FixedDatas.DefaultValues(GlobalModule.DefaultValueKeys.室内設計温度_暖房O_DB).Value)
     idbHeat = 20.0
     _heatIDBText = idbHeat.ToString("0.0") & unitText
   End Sub

@@ -202,6 +202,14 @@ Imports System.Drawing
         instance.group = Nothing
     End Sub
 
+    Public Function IsContains(ByVal controllerKey As Integer) As Boolean
+        For Each controllerRef In Me.Controllers
+            Dim controller As CentralControllerImage = Nothing
+            If controllerRef.TryGetTarget(controller) AndAlso controller.Key = controllerKey Then Return True
+        Next
+        Return False
+    End Function
+
 
     Public Sub setMinX(ByVal x As Integer)
         Dim movedx As Integer = x

@@ -1730,6 +1730,13 @@ Public Class Tube
         Return False
     End Function
     ''' <summary>
+    ''' 指定図形が配管として成立し、その始点または終点が指定点にある図形か否か
+    ''' </summary>
+    Public Shared Function IsTubeShape(ByVal shape As SdoShape, ByVal point As SdoPoint) As Boolean
+        If Not IsTubeShape(shape) Then Return False
+        Return point.Identical(shape.Vertexes.Item(0)) OrElse point.Identical(shape.Vertexes.Item(shape.Vertexes.Count - 1))
+    End Function
+    ''' <summary>
     ''' 接続関係を図形にセットします
     ''' </summary>
     ''' <remarks></remarks>

@@ -61,7 +61,7 @@ Partial Public Class TubingSystem
         node = AppendElement(parent, "IndoorUnits")
         _indoorUnits.AppendXml(node)
         ' アイテムを追加する
-        If _text = My.Resources.FolderVentilators Then
+        If _text = "Ventilators" Then
             node = AppendElement(parent, "Ventilators")
             _ventilators.AppendXml(node)
         End If

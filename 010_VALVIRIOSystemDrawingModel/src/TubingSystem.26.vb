@@ -360,7 +360,7 @@ Partial Public Class TubingSystem
         Dim masterou As FixedOutdoorUnit = Me.GetSystemOuMaster()
         If masterou IsNot Nothing Then
             ' This query is lazy, so each Any or Count re-enumerates the indoor units.
-            Dim fc As IEnumerable(Of IndoorUnit) = Me._indoorUnits.Where(Function(iu) iu.GroupControl = GroupControlStats.Header AndAlso iu.GroupMaster IsNot Nothing)
+            Dim fc As IEnumerable(Of IndoorUnit) = Me._indoorUnits.Where(Function(iu) iu.GroupControl = GroupControlStats.Header AndAlso iu.HasGroupMaster())
             If masterou.AgeNumber = AgeNumber.TypeNew Then
                 If fc.Any Then
                     ' With a new outdoor unit, any group header that has a group master makes

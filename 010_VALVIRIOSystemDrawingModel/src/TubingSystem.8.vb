@@ -313,7 +313,7 @@ Partial Public Class TubingSystem
                     cand = From mitem In FixedDatas.HeaderBranches
                            Where mitem.is3way = is3way _
                            AndAlso mitem.BranchCount = selCount _
-                           AndAlso mitem.DivisionKeys.Contains(Me._systemDivision.Key)
+                           AndAlso mitem.IsUsable(Me.SystemDivisionKey)
                     If cand.Any = True Then
                         ' Here the first matching header is returned whatever the load. A load
                         ' above its rating only sets a DownStream error.
@@ -485,8 +485,8 @@ Partial Public Class TubingSystem
             Dim divisionKey = SystemDivisionKey
             Dim cand = From item In FixedDatas.FlowSelectors
                        Where item.is3way = 1 _
-                       AndAlso item.Region = regionKey _
-                       AndAlso item.Cycle = cycleKey _
+                       AndAlso item.SecondRegions.Contains(regionKey) _
+                       AndAlso item.Cycle.Contains(cycleKey) _
                        AndAlso item.DivisionKeys.Contains(divisionKey)
             ' For single selectors, the first candidate rated strictly above the downstream load
             ' wins. Multi selectors, and loads that no candidate exceeds, take the last matching

@@ -150,23 +150,23 @@ Partial Public Class TubingSystemConnection
         Dim pointTube As Dictionary(Of SdoPoint, Tube) = New Dictionary(Of SdoPoint, Tube)
         ' Each layer's visibility is saved before it is forced on, and the Finally block puts
         ' it back.
-        Dim lyrMix = _tubingSystem.SdoPage.Layers(_tubingSystem.ConvertToActiveFloorLayerKey(LayerIndexes.MIX)).Visible
-        _tubingSystem.SdoPage.Layers(_tubingSystem.ConvertToActiveFloorLayerKey(LayerIndexes.MIX)).Visible = True
-        Dim lyrMainMidMix = _tubingSystem.SdoPage.Layers(LayerIndexes.MainMidMix).Visible
-        _tubingSystem.SdoPage.Layers(LayerIndexes.MainMidMix).Visible = True
-        Dim lyrOUFP = _tubingSystem.SdoPage.Layers(_tubingSystem.ConvertToActiveFloorLayerKey(LayerIndexes.ODUFP)).Visible
-        _tubingSystem.SdoPage.Layers(_tubingSystem.ConvertToActiveFloorLayerKey(LayerIndexes.ODUFP)).Visible = True
-        Dim lyrOUMix = _tubingSystem.SdoPage.Layers(LayerIndexes.OduMix).Visible
-        _tubingSystem.SdoPage.Layers(LayerIndexes.OduMix).Visible = True
+        Dim lyrMix = _tubingSystem.SdoPage.Layers(_tubingSystem.ConvertToActiveFloorLayerKey(ReservedLayerKeys.RefrigerantTubing)).Visible
+        _tubingSystem.SdoPage.Layers(_tubingSystem.ConvertToActiveFloorLayerKey(ReservedLayerKeys.RefrigerantTubing)).Visible = True
+        Dim lyrMainMidMix = _tubingSystem.SdoPage.Layers(ReservedLayerKeys.Tube).Visible
+        _tubingSystem.SdoPage.Layers(ReservedLayerKeys.Tube).Visible = True
+        Dim lyrOUFP = _tubingSystem.SdoPage.Layers(_tubingSystem.ConvertToActiveFloorLayerKey(ReservedLayerKeys.Accessories)).Visible
+        _tubingSystem.SdoPage.Layers(_tubingSystem.ConvertToActiveFloorLayerKey(ReservedLayerKeys.Accessories)).Visible = True
+        Dim lyrOUMix = _tubingSystem.SdoPage.Layers(ReservedLayerKeys.OutdoorUnit).Visible
+        _tubingSystem.SdoPage.Layers(ReservedLayerKeys.OutdoorUnit).Visible = True
         Try
 
             For Each indoor As IndoorUnit In _tubingSystem.IndoorUnits.GetIndoorUnits()
                 ' Only indoor units on the active floor's normal IDU layer are relinked. The
                 ' first MIX-layer tube touching the pin becomes the unit's only in-item, and
                 ' that unit becomes the tube's only out-item.
-                If indoor.Shape IsNot Nothing AndAlso indoor.Shape.LayerKey = _tubingSystem.ConvertToActiveFloorLayerKey(LayerIndexes.IDUNormal) Then
+                If indoor.Shape IsNot Nothing AndAlso indoor.Shape.LayerKey = _tubingSystem.ConvertToActiveFloorLayerKey(ReservedLayerKeys.Unit) Then
                     For Each tb In _tubingSystem.Tubes
-                        If tb.CheckConnection(indoor.Shape.Pin) AndAlso tb.Shape.LayerKey = _tubingSystem.ConvertToActiveFloorLayerKey(LayerIndexes.MIX) Then
+                        If tb.CheckConnection(indoor.Shape.Pin) AndAlso tb.Shape.LayerKey = _tubingSystem.ConvertToActiveFloorLayerKey(ReservedLayerKeys.RefrigerantTubing) Then
                             indoor.InItems.Clear()
                             indoor.InItems.Add(tb)
                             If _tubingSystem.IsIMS Then
@@ -221,7 +221,7 @@ Partial Public Class TubingSystemConnection
                     ' The main outdoor unit is the typical unit when SetOutdoorUnit is set,
                     ' otherwise the first outdoor unit. Only shapes on the active floor's IDU
                     ' layer are searched.
-                    If shape.LayerKey = _tubingSystem.ConvertToActiveFloorLayerKey(LayerIndexes.IDUNormal) AndAlso Not shape.Tag Is Nothing AndAlso TypeOf shape.Tag Is OutdoorUnit Then
+                    If shape.LayerKey = _tubingSystem.ConvertToActiveFloorLayerKey(ReservedLayerKeys.Unit) AndAlso Not shape.Tag Is Nothing AndAlso TypeOf shape.Tag Is OutdoorUnit Then
                         If Not _tubingSystem.SetOutdoorUnit Is Nothing Then
                             If CType(shape.Tag, OutdoorUnit).Key = _tubingSystem.OutdoorUnits.Typical.Key Then
                                 MainOutdoorUnitShape = shape
@@ -255,7 +255,7 @@ Partial Public Class TubingSystemConnection
                             Dim unitKey As GlobalModule.UnitIndex = GlobalModule.UnitIndex.IU1
                             For Each fp In MainOutdoorUnitShape.FunctionPoints
                                 If tb.GetReversePoint(fp.Location, reversePoint) Then
-                                    If tb.Shape.LayerKey = _tubingSystem.ConvertToActiveFloorLayerKey(LayerIndexes.MIX) Then
+                                    If tb.Shape.LayerKey = _tubingSystem.ConvertToActiveFloorLayerKey(ReservedLayerKeys.RefrigerantTubing) Then
                                         MainOutdoorUnitShape.Tag.OutItems.Add(tb)
                                         tb.InItems.Clear()
                                         tb.InItems.Add(MainOutdoorUnitShape.Tag)
@@ -283,7 +283,7 @@ Partial Public Class TubingSystemConnection
                             ' The main tube is the first MIX-layer tube that touches the
                             ' outdoor unit pin.
                             If tb.GetReversePoint(MainOutdoorUnitShape.Pin, reversePoint) Then
-                                If tb.Shape.LayerKey = _tubingSystem.ConvertToActiveFloorLayerKey(LayerIndexes.MIX) Then
+                                If tb.Shape.LayerKey = _tubingSystem.ConvertToActiveFloorLayerKey(ReservedLayerKeys.RefrigerantTubing) Then
                                     mainTube = tb
                                     Exit For
                                 End If
@@ -351,10 +351,10 @@ Partial Public Class TubingSystemConnection
         Finally
             ' Runs after an early return or any caught exception, so the layer visibility seen
             ' by the user never stays forced on.
-            _tubingSystem.SdoPage.Layers(_tubingSystem.ConvertToActiveFloorLayerKey(LayerIndexes.MIX)).Visible = lyrMix
-            _tubingSystem.SdoPage.Layers(LayerIndexes.MainMidMix).Visible = lyrMainMidMix
-            _tubingSystem.SdoPage.Layers(_tubingSystem.ConvertToActiveFloorLayerKey(LayerIndexes.ODUFP)).Visible = lyrOUFP
-            _tubingSystem.SdoPage.Layers(LayerIndexes.OduMix).Visible = lyrOUMix
+            _tubingSystem.SdoPage.Layers(_tubingSystem.ConvertToActiveFloorLayerKey(ReservedLayerKeys.RefrigerantTubing)).Visible = lyrMix
+            _tubingSystem.SdoPage.Layers(ReservedLayerKeys.Tube).Visible = lyrMainMidMix
+            _tubingSystem.SdoPage.Layers(_tubingSystem.ConvertToActiveFloorLayerKey(ReservedLayerKeys.Accessories)).Visible = lyrOUFP
+            _tubingSystem.SdoPage.Layers(ReservedLayerKeys.OutdoorUnit).Visible = lyrOUMix
         End Try
         Return mainTubeChanged
     End Function

@@ -113,10 +113,10 @@ Partial Public Class TubingSystemErrorCheck
                 For Each tubeItem As Tube In _tubingSystem.VerticalTubes
                     target.Value += tubeItem.Length
                 Next
-                ' In these special Ex divisions, the flex-air piping inside each indoor unit
+                ' In the FlexAir divisions, the flex-air piping inside each indoor unit
                 ' is added to the total.
                 Select Case _tubingSystem.SystemDivisionKey
-                    Case SystemDivisionKeys.Keys.全熱交Ex特殊, SystemDivisionKeys.Keys.外調機Ex特殊, SystemDivisionKeys.Keys.ALL外気処理Ex特殊
+                    Case SystemDivisionKeys.FLEXAIR_GHP, SystemDivisionKeys.FLEXAIR_XHP, SystemDivisionKeys.FLEXAIR_XHP_R410Hq
                         For Each iu As IndoorUnit In _tubingSystem.IndoorUnits
                             target.Value += iu.GetFlexAirTubeTotalLength()
                         Next

@@ -284,13 +284,13 @@ Partial Public Class TubingSystemErrorCheck
                 Case SystemCheckKeys.PMV_Iu最大実長
                     'PMVKit
                     If pmvConnect Then
-                        target.Limit = GlobalFunction.GetValueWithRule(target.LimitItem.Limit1)
+                        target.Limit = GetValueWithRule(target.LimitItem.Limit1)
                     End If
 
                 Case SystemCheckKeys.PMV_Iu最小実長
                     'PMVKit
                     If pmvConnect Then
-                        target.Limit = GlobalFunction.GetValueWithRule(target.LimitItem.Limit1)
+                        target.Limit = GetValueWithRule(target.LimitItem.Limit1)
                         ' This is a minimum length, so a shorter run is the error.
                         target.IsGreater = True
                     End If
@@ -492,13 +492,13 @@ Partial Public Class TubingSystemErrorCheck
                 Case SystemCheckKeys.PMV_Iu最大実長
                     'PMVKit
                     If pmvConnect Then
-                        target.Limit = GlobalFunction.GetValueWithRule(target.LimitItem.Limit1)
+                        target.Limit = GetValueWithRule(target.LimitItem.Limit1)
                     End If
 
                 Case SystemCheckKeys.PMV_Iu最小実長
                     'PMVKit
                     If pmvConnect Then
-                        target.Limit = GlobalFunction.GetValueWithRule(target.LimitItem.Limit1)
+                        target.Limit = GetValueWithRule(target.LimitItem.Limit1)
                         ' The PMV minimum length is checked as a floor.
                         target.IsGreater = True
                     End If
@@ -679,13 +679,13 @@ Partial Public Class TubingSystemErrorCheck
                 Case SystemCheckKeys.PMV_Iu最大実長
                     'PMVKit
                     If pmvConnect Then
-                        target.Limit = GlobalFunction.GetValueWithRule(target.LimitItem.Limit1)
+                        target.Limit = GetValueWithRule(target.LimitItem.Limit1)
                     End If
 
                 Case SystemCheckKeys.PMV_Iu最小実長
                     'PMVKit
                     If pmvConnect Then
-                        target.Limit = GlobalFunction.GetValueWithRule(target.LimitItem.Limit1)
+                        target.Limit = GetValueWithRule(target.LimitItem.Limit1)
                         target.IsGreater = True
                     End If
             End Select

@@ -110,18 +110,18 @@ Partial Public Class TubingSystemErrorCheck
           If sys.SystemDivision.IsDDC() = True AndAlso controllers.Any Then
             '制御部品紐付きエラー
             '旧年設備と組み合わせてセントラル制御できません。
-            outputCentralControlErrorListMessage(CentralControlErrorListMessage.HITTubingUnit_OldCentralControl_2, thumbnailImage.tagetObject, sys.Key.ToString)
+            outputCentralControlErrorListMessage(CentralControlErrorListMessage.DDC, thumbnailImage.tagetObject, sys.Key.ToString)
 
             '対象がスキャン中に書き換わることがある為、対象の方を残していく
             For Each centralControl As CentralControllerImage In controllers
               ' Every controller of the group, and below it every line controller, is reported
               ' and marked in error once for each DDC system found.
-              outputCentralControlErrorListMessage(CentralControlErrorListMessage.HITTubingUnit_OldCentralControl_2, centralControl, sys.Key.ToString)
+              outputCentralControlErrorListMessage(CentralControlErrorListMessage.DDC, centralControl, sys.Key.ToString)
               centralControl.IsError = True
             Next
 
             For Each centralControl As CentralControllerImage In lineControllers
-              outputCentralControlErrorListMessage(CentralControlErrorListMessage.HITTubingUnit_OldCentralControl_2, centralControl, sys.Key.ToString)
+              outputCentralControlErrorListMessage(CentralControlErrorListMessage.DDC, centralControl, sys.Key.ToString)
               centralControl.IsError = True
             Next
 
@@ -148,16 +148,16 @@ Partial Public Class TubingSystemErrorCheck
               If controllers.Any OrElse lineControllers.Any Then
                 '制御部品紐付きエラー
                 '旧年設備と組み合わせてセントラル制御できません。
-                outputCentralControlErrorListMessage(CentralControlErrorListMessage.HITTubingUnit_OldCentralControl_2, groupThumbnail.tagetObject, sys.Key.ToString)
+                outputCentralControlErrorListMessage(CentralControlErrorListMessage.DDC, groupThumbnail.tagetObject, sys.Key.ToString)
 
                 '対象がスキャン中に書き換わることがある為、対象の方を残していく
                 For Each centralControl As CentralControllerImage In controllers
-                  outputCentralControlErrorListMessage(CentralControlErrorListMessage.HITTubingUnit_OldCentralControl_2, centralControl, sys.Key.ToString)
+                  outputCentralControlErrorListMessage(CentralControlErrorListMessage.DDC, centralControl, sys.Key.ToString)
                   centralControl.IsError = True
                 Next
 
                 For Each centralControl As CentralControllerImage In lineControllers
-                  outputCentralControlErrorListMessage(CentralControlErrorListMessage.HITTubingUnit_OldCentralControl_2, centralControl, sys.Key.ToString)
+                  outputCentralControlErrorListMessage(CentralControlErrorListMessage.DDC, centralControl, sys.Key.ToString)
                   centralControl.IsError = True
                 Next
 

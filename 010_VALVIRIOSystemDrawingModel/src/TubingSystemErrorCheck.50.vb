@@ -50,7 +50,7 @@ Partial Public Class TubingSystemErrorCheck
             For Each tmpIU As IndoorUnit In _tubingSystem.IndoorUnits
                 ' The capacity is read with the false argument for every unit. This keeps the
                 ' above-96 test the same for all unit types.
-                Dim curIUChkCap As Decimal = tmpIU.GetCapacity(False).CapacityCode
+                Dim curIUChkCap As Decimal = tmpIU.Master(False).CapacityCode
                 ' DxNa and constant volume units are classed together. The first large one
                 ' becomes dxNa_Master, and the first small one becomes dxTa_Master.
                 If tmpIU.MasterDivision.TypeEnum = ProductType.DxNa _
@@ -181,7 +181,7 @@ Partial Public Class TubingSystemErrorCheck
 
             Dim chkSpecialActionKey As Integer = -1
 
-            chkSpecialActionKey = SpecialActionKeys.SA_Mix_Dx_A2A
+            chkSpecialActionKey = SpActionKeys.DxCoil
 
             If isA2AUnit Then
                 Dim a2a_Total_Cap_PerKind As Decimal = 0.0
@@ -191,11 +191,11 @@ Partial Public Class TubingSystemErrorCheck
                 ' Units without a capacity add nothing to either total. The first unit that
                 ' carries the mix key becomes the unit the error is attached to.
                 For Each tempIDU As IndoorUnit In _tubingSystem.IndoorUnits
-                    If tempIDU.GetCapacity(False) IsNot Nothing Then
-                        idu_Total_Cap_PerKind += tempIDU.GetCapacity(False).CapacityCode
-                        If tempIDU.GetCapacity(False).SpecialActionKey = chkSpecialActionKey Then
+                    If tempIDU.Master(False) IsNot Nothing Then
+                        idu_Total_Cap_PerKind += tempIDU.Master(False).CapacityCode
+                        If tempIDU.Master(False).SpecialActionKey = chkSpecialActionKey Then
                             If idu_MasterA2A Is Nothing Then idu_MasterA2A = tempIDU
-                            a2a_Total_Cap_PerKind += tempIDU.GetCapacity(False).CapacityCode
+                            a2a_Total_Cap_PerKind += tempIDU.Master(False).CapacityCode
                         End If
                     End If
                 Next
@@ -212,7 +212,7 @@ Partial Public Class TubingSystemErrorCheck
                 Dim chkItem As SystemCheckList.CheckItem = Nothing
                 ' The check item may be absent from _results. In that case only the error list
                 ' records the result.
-                Dim hasItem As Boolean = _results.GetItemByItemKey(ErrorItemStore.K10021_IU_MixDx_A2A_GroupRateMax, chkItem)
+                Dim hasItem As Boolean = _results.GetItemByItemKey(SystemCheckKeys.AFADxUnit_Ratio, chkItem)
 
                 ' Stored as a percentage, with the same scale as the limit.
                 If hasItem Then chkItem.Value = iu_Qty_power * 100.0
@@ -221,7 +221,7 @@ Partial Public Class TubingSystemErrorCheck
                 ' limit; its lower limit is not read.
                 Dim idu_power_limit As Decimal = 30.0
 
-                Dim overLimit As LimitOverride = _tubingSystem.LimitOverrides.Find(ErrorItemStore.K10021_IU_MixDx_A2A_GroupRateMax)
+                Dim overLimit As LimitOverride = _tubingSystem.LimitOverrides.Find(SystemCheckKeys.AFADxUnit_Ratio)
                 If overLimit IsNot Nothing Then
                     If overLimit.UpperLimit.HasValue Then idu_power_limit = overLimit.UpperLimit.Value
                 End If
@@ -257,7 +257,7 @@ Partial Public Class TubingSystemErrorCheck
 
                 If hasItem Then
                     ' Writes the item back under the same key once it has been updated.
-                    _results.Item(ErrorItemStore.K10021_IU_MixDx_A2A_GroupRateMax) = chkItem
+                    _results.Item(SystemCheckKeys.AFADxUnit_Ratio) = chkItem
                 End If
 
             End If
@@ -273,12 +273,12 @@ Partial Public Class TubingSystemErrorCheck
                     Dim idu_A2AMaster As IndoorUnit = Nothing
 
                     For Each tempIDU As IndoorUnit In _tubingSystem.IndoorUnits
-                        If tempIDU.GetCapacity(False) IsNot Nothing Then
-                            If tempIDU.GetCapacity(False).SpecialActionKey = chkSpecialActionKey Then
-                                dx_Total_Cap_PerKind += tempIDU.GetCapacity(False).CapacityCode
+                        If tempIDU.Master(False) IsNot Nothing Then
+                            If tempIDU.Master(False).SpecialActionKey = chkSpecialActionKey Then
+                                dx_Total_Cap_PerKind += tempIDU.Master(False).CapacityCode
                                 If idu_DxMaster Is Nothing Then idu_DxMaster = tempIDU
                             Else
-                                a2a_Total_Cap_PerKind += tempIDU.GetCapacity(False).CapacityCode
+                                a2a_Total_Cap_PerKind += tempIDU.Master(False).CapacityCode
                                 If idu_A2AMaster Is Nothing Then idu_A2AMaster = tempIDU
                             End If
                         End If
@@ -397,7 +397,7 @@ Partial Public Class TubingSystemErrorCheck
                 Dim chk_HasSA_124 As Boolean = False
                 Dim chk_Bool_Has_The_Options As Boolean = False
                 '1. Check is Master IDU 
-                If tempIDU.GetCapacity(False) IsNot Nothing AndAlso chk_SpActionKeys.Contains(tempIDU.GetCapacity(False).SpecialActionKey) Then
+                If tempIDU.Master(False) IsNot Nothing AndAlso chk_SpActionKeys.Contains(tempIDU.Master(False).SpecialActionKey) Then
                     '1.1 Check is with SP 124 - 4 Way cassette
                     For Each tempRemote As FixedRemoteController In tempIDU.RemoteControllers
                         If tempRemote.Key = needSPRemoteKey Then

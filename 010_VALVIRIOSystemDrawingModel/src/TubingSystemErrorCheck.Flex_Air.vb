@@ -32,27 +32,27 @@ Partial Public Class TubingSystemErrorCheck
             Return minAirFlow
         End If
 
-        If _tubingSystem.SystemDivisionKey = GlobalModule.FixedSystemDivision.Capability_Concentrate.Fixed_ID Then
+        If _tubingSystem.SystemDivisionKey = FixedSystemDivision.Capability_Concentrate.Fixed_ID Then
             minAirFlow = 50
-        ElseIf _tubingSystem.SystemDivisionKey = GlobalModule.FixedSystemDivision.ConnectIU_Concentrate.Fixed_ID Then
+        ElseIf _tubingSystem.SystemDivisionKey = FixedSystemDivision.ConnectIU_Concentrate.Fixed_ID Then
             ' Only VRF_AIR raises the minimum to 80. Every other outdoor unit, with capacity
             ' Fixed_25 or any other, gets 50.
-            If master.TypeEnum = GlobalModule.FixedOutdoorUnit.Types.VRF_AIR Then
+            If master.TypeEnum = FixedOutdoorUnit.Types.VRF_AIR Then
                 minAirFlow = 80
-            ElseIf master.CapacityCode = GlobalModule.FixedOutdoorUnit.FixedCapacities.Fixed_25.Code Then
+            ElseIf master.CapacityCode = FixedOutdoorUnit.FixedCapacities.Fixed_25.Code Then
                 minAirFlow = 50
             Else
                 minAirFlow = 50
             End If
-        ElseIf _tubingSystem.SystemDivisionKey = GlobalModule.FixedSystemDivision.FlexAir_Concentrate.Fixed_ID Then
+        ElseIf _tubingSystem.SystemDivisionKey = FixedSystemDivision.FlexAir_Concentrate.Fixed_ID Then
             ' The result depends only on whether any unit has a TempCheck range. The value comes
             ' from the outdoor unit, so which unit matches first does not matter.
             For Each iu As IndoorUnit In _tubingSystem.IndoorUnits
                 Dim condRange As FixedFlexAirConditionRange = FixedDatas.FlexAirConditionRanges.GetItem(iu)
                 If condRange IsNot Nothing AndAlso condRange.DataType = FixedFlexAirConditionRange.ConditionDataType.TempCheck Then
-                    If master.TypeEnum = GlobalModule.FixedOutdoorUnit.Types.VRF_AIR Then
+                    If master.TypeEnum = FixedOutdoorUnit.Types.VRF_AIR Then
                         minAirFlow = 80
-                    ElseIf master.CapacityCode = GlobalModule.FixedOutdoorUnit.FixedCapacities.Fixed_25.Code Then
+                    ElseIf master.CapacityCode = FixedOutdoorUnit.FixedCapacities.Fixed_25.Code Then
                         minAirFlow = 50
                     Else
                         minAirFlow = 50
@@ -60,7 +60,7 @@ Partial Public Class TubingSystemErrorCheck
                     Exit For
                 End If
             Next
-        ElseIf _tubingSystem.SystemDivisionKey = GlobalModule.FixedSystemDivision.LS_Concentrate.Fixed_ID Then
+        ElseIf _tubingSystem.SystemDivisionKey = FixedSystemDivision.LS_Concentrate.Fixed_ID Then
             minAirFlow = 50
         End If
         Return minAirFlow
@@ -84,13 +84,13 @@ Partial Public Class TubingSystemErrorCheck
             Return maxAirFlow
         End If
 
-        If _tubingSystem.SystemDivisionKey = GlobalModule.FixedSystemDivision.Capability_Concentrate.Fixed_ID Then
-            Dim roomODBMin As Decimal = FixedDatas.DefaultValues(GlobalModule.FixedDataKeys.DefaultValue.CoolOuDBMin).Value
-            Dim roomODBMax As Decimal = FixedDatas.DefaultValues(GlobalModule.FixedDataKeys.DefaultValue.CoolOuDBMax).Value
-            Dim roomIDBMin As Decimal = FixedDatas.DefaultValues(GlobalModule.FixedDataKeys.DefaultValue.CoolIuDBMin).Value
-            Dim roomIDBMax As Decimal = FixedDatas.DefaultValues(GlobalModule.FixedDataKeys.DefaultValue.CoolIuDBMax).Value
-            Dim roomIWBMin As Decimal = FixedDatas.DefaultValues(GlobalModule.FixedDataKeys.DefaultValue.CoolIuWBMin).Value
-            Dim roomIWBMax As Decimal = FixedDatas.DefaultValues(GlobalModule.FixedDataKeys.DefaultValue.CoolIuWBMax).Value
+        If _tubingSystem.SystemDivisionKey = FixedSystemDivision.Capability_Concentrate.Fixed_ID Then
+            Dim roomODBMin As Decimal = FixedDatas.DefaultValues(GlobalModule.DefaultValueKeys.CoolOuDBMin).Value
+            Dim roomODBMax As Decimal = FixedDatas.DefaultValues(GlobalModule.DefaultValueKeys.CoolOuDBMax).Value
+            Dim roomIDBMin As Decimal = FixedDatas.DefaultValues(GlobalModule.DefaultValueKeys.CoolIuDBMin).Value
+            Dim roomIDBMax As Decimal = FixedDatas.DefaultValues(GlobalModule.DefaultValueKeys.CoolIuDBMax).Value
+            Dim roomIWBMin As Decimal = FixedDatas.DefaultValues(GlobalModule.DefaultValueKeys.CoolIuWBMin).Value
+            Dim roomIWBMax As Decimal = FixedDatas.DefaultValues(GlobalModule.DefaultValueKeys.CoolIuWBMax).Value
             ' Limits resolve in order: built-in defaults, then the system division, then the
             ' outdoor unit. A later source wins unless its value is UNFIXED_DECIMAL_VALUE.
             If sysDiv IsNot Nothing Then
@@ -160,22 +160,22 @@ Partial Public Class TubingSystemErrorCheck
             If cpcMaxAirFlow > 0 Then
                 maxAirFlow = cpcMaxAirFlow
             End If
-        ElseIf _tubingSystem.SystemDivisionKey = GlobalModule.FixedSystemDivision.ConnectIU_Concentrate.Fixed_ID Then
+        ElseIf _tubingSystem.SystemDivisionKey = FixedSystemDivision.ConnectIU_Concentrate.Fixed_ID Then
             ' VRF_AIR and capacity Fixed_25 allow 125. Other outdoor units allow 100.
-            If master.TypeEnum = GlobalModule.FixedOutdoorUnit.Types.VRF_AIR Then
+            If master.TypeEnum = FixedOutdoorUnit.Types.VRF_AIR Then
                 maxAirFlow = 125
-            ElseIf master.CapacityCode = GlobalModule.FixedOutdoorUnit.FixedCapacities.Fixed_25.Code Then
+            ElseIf master.CapacityCode = FixedOutdoorUnit.FixedCapacities.Fixed_25.Code Then
                 maxAirFlow = 125
             Else
                 maxAirFlow = 100
             End If
-        ElseIf _tubingSystem.SystemDivisionKey = GlobalModule.FixedSystemDivision.FlexAir_Concentrate.Fixed_ID Then
+        ElseIf _tubingSystem.SystemDivisionKey = FixedSystemDivision.FlexAir_Concentrate.Fixed_ID Then
             For Each iu As IndoorUnit In _tubingSystem.IndoorUnits
                 Dim condRange As FixedFlexAirConditionRange = FixedDatas.FlexAirConditionRanges.GetItem(iu)
                 If condRange IsNot Nothing AndAlso condRange.DataType = FixedFlexAirConditionRange.ConditionDataType.TempCheck Then
-                    If master.TypeEnum = GlobalModule.FixedOutdoorUnit.Types.VRF_AIR Then
+                    If master.TypeEnum = FixedOutdoorUnit.Types.VRF_AIR Then
                         maxAirFlow = 125
-                    ElseIf master.CapacityCode = GlobalModule.FixedOutdoorUnit.FixedCapacities.Fixed_25.Code Then
+                    ElseIf master.CapacityCode = FixedOutdoorUnit.FixedCapacities.Fixed_25.Code Then
                         maxAirFlow = 125
                     Else
                         maxAirFlow = 100
@@ -183,13 +183,13 @@ Partial Public Class TubingSystemErrorCheck
                     Exit For
                 End If
             Next
-        ElseIf _tubingSystem.SystemDivisionKey = GlobalModule.FixedSystemDivision.LS_Concentrate.Fixed_ID Then
-            Dim roomODBMin As Decimal = FixedDatas.DefaultValues(GlobalModule.FixedDataKeys.DefaultValue.CoolOuDBMin).Value
-            Dim roomODBMax As Decimal = FixedDatas.DefaultValues(GlobalModule.FixedDataKeys.DefaultValue.CoolOuDBMax).Value
-            Dim roomIDBMin As Decimal = FixedDatas.DefaultValues(GlobalModule.FixedDataKeys.DefaultValue.CoolIuDBMin).Value
-            Dim roomIDBMax As Decimal = FixedDatas.DefaultValues(GlobalModule.FixedDataKeys.DefaultValue.CoolIuDBMax).Value
-            Dim roomIWBMin As Decimal = FixedDatas.DefaultValues(GlobalModule.FixedDataKeys.DefaultValue.CoolIuWBMin).Value
-            Dim roomIWBMax As Decimal = FixedDatas.DefaultValues(GlobalModule.FixedDataKeys.DefaultValue.CoolIuWBMax).Value
+        ElseIf _tubingSystem.SystemDivisionKey = FixedSystemDivision.LS_Concentrate.Fixed_ID Then
+            Dim roomODBMin As Decimal = FixedDatas.DefaultValues(GlobalModule.DefaultValueKeys.CoolOuDBMin).Value
+            Dim roomODBMax As Decimal = FixedDatas.DefaultValues(GlobalModule.DefaultValueKeys.CoolOuDBMax).Value
+            Dim roomIDBMin As Decimal = FixedDatas.DefaultValues(GlobalModule.DefaultValueKeys.CoolIuDBMin).Value
+            Dim roomIDBMax As Decimal = FixedDatas.DefaultValues(GlobalModule.DefaultValueKeys.CoolIuDBMax).Value
+            Dim roomIWBMin As Decimal = FixedDatas.DefaultValues(GlobalModule.DefaultValueKeys.CoolIuWBMin).Value
+            Dim roomIWBMax As Decimal = FixedDatas.DefaultValues(GlobalModule.DefaultValueKeys.CoolIuWBMax).Value
             If sysDiv IsNot Nothing Then
                 roomODBMin =
                 If(sysDiv.CoolOuDBMin <> GlobalModule.UNFIXED_DECIMAL_VALUE, sysDiv.CoolOuDBMin, roomODBMin)
@@ -224,7 +224,7 @@ Partial Public Class TubingSystemErrorCheck
             For Each iu As IndoorUnit In _tubingSystem.IndoorUnits
                 ' Only units fitted with the Type F low static pressure duct special action count
                 ' here. Other units do not limit the maximum.
-                If iu.Master IsNot Nothing AndAlso iu.Master.SpecialActionKey = GlobalModule.SpecialAction.Fixed_Low_Static_Pressure_Duct_Connect_Type_F.Code Then
+                If iu.Master IsNot Nothing AndAlso iu.Master.SpecialActionKey = GlobalModule.SpecialAction.Fixed_Low_Static_Pressure_Duct_Connect_Type_F Then
                     ' These temperatures are compared in base units against the band limits below,
                     ' without _unitSet conversion.
                     Dim oduValue As Decimal = _tubingSystem.OuterDesignCondition.DB.Cooling
@@ -309,17 +309,17 @@ Partial Public Class TubingSystemErrorCheck
         End If
 
         ' The other system divisions take the outdoor unit's MaxIndoorunits unchanged.
-        If _tubingSystem.SystemDivisionKey = GlobalModule.FixedSystemDivision.Capability_Concentrate.Fixed_ID Then
+        If _tubingSystem.SystemDivisionKey = FixedSystemDivision.Capability_Concentrate.Fixed_ID Then
             connectIUMax = master.MaxIndoorunits
-        ElseIf _tubingSystem.SystemDivisionKey = GlobalModule.FixedSystemDivision.ConnectIU_Concentrate.Fixed_ID Then
+        ElseIf _tubingSystem.SystemDivisionKey = FixedSystemDivision.ConnectIU_Concentrate.Fixed_ID Then
             connectIUMax = master.MaxIndoorunits
-        ElseIf _tubingSystem.SystemDivisionKey = GlobalModule.FixedSystemDivision.FlexAir_Concentrate.Fixed_ID Then
-            Dim roomODBMin As Decimal = FixedDatas.DefaultValues(GlobalModule.FixedDataKeys.DefaultValue.CoolOuDBMin).Value
-            Dim roomODBMax As Decimal = FixedDatas.DefaultValues(GlobalModule.FixedDataKeys.DefaultValue.CoolOuDBMax).Value
-            Dim roomIDBMin As Decimal = FixedDatas.DefaultValues(GlobalModule.FixedDataKeys.DefaultValue.CoolIuDBMin).Value
-            Dim roomIDBMax As Decimal = FixedDatas.DefaultValues(GlobalModule.FixedDataKeys.DefaultValue.CoolIuDBMax).Value
-            Dim roomIWBMin As Decimal = FixedDatas.DefaultValues(GlobalModule.FixedDataKeys.DefaultValue.CoolIuWBMin).Value
-            Dim roomIWBMax As Decimal = FixedDatas.DefaultValues(GlobalModule.FixedDataKeys.DefaultValue.CoolIuWBMax).Value
+        ElseIf _tubingSystem.SystemDivisionKey = FixedSystemDivision.FlexAir_Concentrate.Fixed_ID Then
+            Dim roomODBMin As Decimal = FixedDatas.DefaultValues(GlobalModule.DefaultValueKeys.CoolOuDBMin).Value
+            Dim roomODBMax As Decimal = FixedDatas.DefaultValues(GlobalModule.DefaultValueKeys.CoolOuDBMax).Value
+            Dim roomIDBMin As Decimal = FixedDatas.DefaultValues(GlobalModule.DefaultValueKeys.CoolIuDBMin).Value
+            Dim roomIDBMax As Decimal = FixedDatas.DefaultValues(GlobalModule.DefaultValueKeys.CoolIuDBMax).Value
+            Dim roomIWBMin As Decimal = FixedDatas.DefaultValues(GlobalModule.DefaultValueKeys.CoolIuWBMin).Value
+            Dim roomIWBMax As Decimal = FixedDatas.DefaultValues(GlobalModule.DefaultValueKeys.CoolIuWBMax).Value
             If sysDiv IsNot Nothing Then
                 roomODBMin =
                 If(sysDiv.CoolOuDBMin <> GlobalModule.UNFIXED_DECIMAL_VALUE, sysDiv.CoolOuDBMin, roomODBMin)
@@ -392,7 +392,7 @@ Partial Public Class TubingSystemErrorCheck
             If cpcMaxConnectIU > 0 Then
                 connectIUMax = Convert.ToInt32(cpcMaxConnectIU)
             End If
-        ElseIf _tubingSystem.SystemDivisionKey = GlobalModule.FixedSystemDivision.LS_Concentrate.Fixed_ID Then
+        ElseIf _tubingSystem.SystemDivisionKey = FixedSystemDivision.LS_Concentrate.Fixed_ID Then
             connectIUMax = master.MaxIndoorunits
         End If
 

@@ -252,22 +252,22 @@ Public Class UnitAccessorieDialog
             Dim regionSelected As SecondRegionKeys = SecondRegionKeys.None
             Dim ageNumberSelected As Integer = 0
             Dim CheckMaxVol As Boolean = False
-            If ACETSystemControl IsNot Nothing Then
+            If Me._adoc IsNot Nothing Then
                 '先行したモデル種別に合わせて他の機種を切り替える
-                regionSelected = ACETSystemControl.Properties.SecondRegion
-                If ACETSystemControl.ActiveSystem IsNot Nothing Then
-                    productSelected = ACETSystemControl.ActiveSystem.Product
-                    ageNumberSelected = ACETSystemControl.ActiveSystem.SystemDivisionKey
+                regionSelected = Me._adoc.Properties.SecondRegion
+                If Me._adoc.ActiveSystem IsNot Nothing Then
+                    productSelected = Me._adoc.ActiveSystem.Product
+                    ageNumberSelected = Me._adoc.ActiveSystem.SystemDivisionKey
                 End If
             End If
 
             If local.CheckCombined(productSelected, regionSelected, ageNumberSelected, CheckMaxVol) Then
                 ' An option with a nonzero AgeNumber is listed only while
-                ' ACETSystemControl.AgeNumber is 0.
-                If ACETSystemControl.AgeNumber = 0 OrElse local.AgeNumber = 0 Then
+                ' Me._adoc.AgeNumber is 0.
+                If Me._adoc.AgeNumber = 0 OrElse local.AgeNumber = 0 Then
                     ' Options with no CombiedGas always pass. Others need the active system
                     ' division to use the same refrigerant.
-                    If local.CombiedGas = RefrigerantTypeKeys.None OrElse (ACETSystemControl IsNot Nothing AndAlso ACETSystemControl.ActiveSystem IsNot Nothing AndAlso ACETSystemControl.ActiveSystem.SystemDivision IsNot Nothing AndAlso ACETSystemControl.ActiveSystem.SystemDivision.RefrigerantType = local.CombiedGas) Then
+                    If local.CombiedGas = RefrigerantTypeKeys.None OrElse (Me._adoc IsNot Nothing AndAlso Me._adoc.ActiveSystem IsNot Nothing AndAlso Me._adoc.ActiveSystem.SystemDivision IsNot Nothing AndAlso Me._adoc.ActiveSystem.SystemDivision.RefrigerantType = local.CombiedGas) Then
                         Select Case local.CategoryKey
                             Case OptionCategory.CN61
                                 If _fixedIu.Connects.ContainsKey(local.Key) Then
@@ -558,12 +558,12 @@ Public Class UnitAccessorieDialog
             Dim regionSelected As SecondRegionKeys = SecondRegionKeys.None
             Dim ageNumberSelected As Integer = 0
             Dim CheckMaxVol As Boolean = False
-            If ACETSystemControl IsNot Nothing Then
+            If Me._adoc IsNot Nothing Then
                 '先行したモデル種別に合わせて他の機種を切り替える
-                regionSelected = ACETSystemControl.Properties.SecondRegion
-                If ACETSystemControl.ActiveSystem IsNot Nothing Then
-                    productSelected = ACETSystemControl.ActiveSystem.Product
-                    ageNumberSelected = ACETSystemControl.ActiveSystem.SystemDivisionKey
+                regionSelected = Me._adoc.Properties.SecondRegion
+                If Me._adoc.ActiveSystem IsNot Nothing Then
+                    productSelected = Me._adoc.ActiveSystem.Product
+                    ageNumberSelected = Me._adoc.ActiveSystem.SystemDivisionKey
                 End If
             End If
 
@@ -755,12 +755,12 @@ Public Class UnitAccessorieDialog
             Dim regionSelected As SecondRegionKeys = SecondRegionKeys.None
             Dim ageNumberSelected As Integer = 0
             Dim CheckMaxVol As Boolean = False
-            If ACETSystemControl IsNot Nothing Then
+            If Me._adoc IsNot Nothing Then
                 '先行したモデル種別に合わせて他の機種を切り替える
-                regionSelected = ACETSystemControl.Properties.SecondRegion
-                If ACETSystemControl.ActiveSystem IsNot Nothing Then
-                    productSelected = ACETSystemControl.ActiveSystem.Product
-                    ageNumberSelected = ACETSystemControl.ActiveSystem.SystemDivisionKey
+                regionSelected = Me._adoc.Properties.SecondRegion
+                If Me._adoc.ActiveSystem IsNot Nothing Then
+                    productSelected = Me._adoc.ActiveSystem.Product
+                    ageNumberSelected = Me._adoc.ActiveSystem.SystemDivisionKey
                 End If
             End If
 
@@ -851,13 +851,13 @@ Public Class UnitAccessorieDialog
             Dim ageNumberSelected As Integer = 0
             Dim SystemCategoryKeySelected As SystemTypeKeys = SystemTypeKeys.None
             Dim CheckMaxVol As Boolean = False
-            If ACETSystemControl IsNot Nothing Then
+            If Me._adoc IsNot Nothing Then
                 '先行したモデル種別に合わせて他の機種を切り替える
-                regionSelected = ACETSystemControl.Properties.SecondRegion
-                If ACETSystemControl.ActiveSystem IsNot Nothing Then
-                    productSelected = ACETSystemControl.ActiveSystem.Product
-                    ageNumberSelected = ACETSystemControl.ActiveSystem.SystemDivisionKey
-                    SystemCategoryKeySelected = ACETSystemControl.ActiveSystem.SystemDivision.SystemCategoryKey
+                regionSelected = Me._adoc.Properties.SecondRegion
+                If Me._adoc.ActiveSystem IsNot Nothing Then
+                    productSelected = Me._adoc.ActiveSystem.Product
+                    ageNumberSelected = Me._adoc.ActiveSystem.SystemDivisionKey
+                    SystemCategoryKeySelected = Me._adoc.ActiveSystem.SystemDivision.SystemCategoryKey
                 End If
             End If
 
