@@ -75,7 +75,7 @@ Public Class AboutCarrierDialog
         licenseLabel.Text = "Expiration Date(JST) " & endDate
 
         'HelpTopicID設定
-        root.SetHelpTopic(Me, VALVIRIO.SystemDrawing.Model.HelpTopicIDs.TcbAbout)
+        root.SetHelpTopic(Me, VALVIRIO.SystemDrawing.Model.HelpTopicIDs.バージョン情報)
 
         ' プロモードラベルを表示する
         proModeLabel.Visible = True

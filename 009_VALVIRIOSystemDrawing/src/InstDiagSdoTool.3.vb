@@ -275,11 +275,11 @@ Partial Public Class InstDiagSdoTool
                         End If
                     Case SdoShapeTypes.グループ
                         If TypeOf shp.Tag Is SysItem Then
-                            If CType(shp.Tag, SysItem).FunctionPoints.Any Then
+                            If shp.FunctionPoints.Any Then
                                 adjust = True
                                 ' A SysItem group snaps on its first function point, not on
                                 ' its pin.
-                                shpPos = CType(shp.Tag, SysItem).FunctionPoints.First.Location
+                                shpPos = shp.FunctionPoints.First.Location
                             End If
                         End If
                 End Select

@@ -169,7 +169,7 @@ Partial Public Class MainWindow
         ' that enum changes which comments are kept.
         For Each cmt As Comment In DuplicateSystem.Comments.Where(Function(alias01) alias01.Shape.Tag IsNot Nothing)
             Select Case cmt.Status
-                Case CommentStatusKeys.Free,
+                Case CommentStatusKeys.Normal,
                     CommentStatusKeys.AutoPipeSize To CommentStatusKeys.ManualHeaderJointName,
                     CommentStatusKeys.ManualBranchName,
                     CommentStatusKeys.ManualSelectorName To CommentStatusKeys.UnRefOfTagRemoved,

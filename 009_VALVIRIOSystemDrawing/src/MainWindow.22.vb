@@ -247,29 +247,29 @@ Partial Public Class MainWindow
             '角度計算
             Dim lineMarkAngle As Double = Math.Atan2(proxy.Vertexes.Item(1).Y - proxy.Vertexes.Item(0).Y, proxy.Vertexes.Item(1).X - proxy.Vertexes.Item(0).X) * 180 / Math.PI
             '始点終点で見るところ
-            Dim markType As LineMarkType = LineMarkType.Angle901
-            ' Atan2 returns (-180, 180]. Below -160, -45 to 10, and from 135 up give Angle0011.
-            ' -160 to -100 and 10 to 90 give Angle901. -100 to -45 and 90 to 135 give AngleX01.
-            ' Lower bounds are inclusive, so exactly 10 gives Angle901. For example, (0,0) to
-            ' (100,100) is 45, so Angle901.
+            Dim markType As LineMarkType = LineMarkType.Slash
+            ' Atan2 returns (-180, 180]. Below -160, -45 to 10, and from 135 up give Horizontal.
+            ' -160 to -100 and 10 to 90 give Slash. -100 to -45 and 90 to 135 give Vertical.
+            ' Lower bounds are inclusive, so exactly 10 gives Slash. For example, (0,0) to
+            ' (100,100) is 45, so Slash.
             If lineMarkAngle < -160 Then
-                markType = LineMarkType.Angle0011
+                markType = LineMarkType.Horizontal
             ElseIf lineMarkAngle < -100 Then
                 '上側の左45度ライン
-                markType = LineMarkType.Angle901
+                markType = LineMarkType.Slash
             ElseIf lineMarkAngle < -45 Then
                 '上側の右45度ライン
-                markType = LineMarkType.AngleX01
+                markType = LineMarkType.Vertical
             ElseIf lineMarkAngle < 10 Then
-                markType = LineMarkType.Angle0011
+                markType = LineMarkType.Horizontal
             ElseIf lineMarkAngle < 90 Then
                 '下側の左45度ライン
-                markType = LineMarkType.Angle901
+                markType = LineMarkType.Slash
             ElseIf lineMarkAngle < 135 Then
                 '下側の右45度ライン
-                markType = LineMarkType.AngleX01
+                markType = LineMarkType.Vertical
             Else
-                markType = LineMarkType.Angle0011
+                markType = LineMarkType.Horizontal
             End If
 
             Dim isRemoteController As Boolean = False '追加済みか

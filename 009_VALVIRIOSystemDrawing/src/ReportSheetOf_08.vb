@@ -2090,7 +2090,7 @@ Public Class ReportSheetOf_08
 
         Dim seValue As SeListValue
         If iu.Room IsNot Nothing Then
-            If iu.Room.R32Safety = [GlobalModule].R32SafetyMeasurements.Ventilation OrElse
+            If iu.Room.R32Safety = [GlobalModule].R32SafetyMeasurements.Individual OrElse
                  iu.Room.R32Safety = [GlobalModule].R32SafetyMeasurements.None Then
                 ' The upstream search looks for a flow selector first and falls back to a shutoff
                 ' valve only when there is none. The id prefix, FS or SV, keeps the two kinds of
@@ -2109,7 +2109,7 @@ Public Class ReportSheetOf_08
                         End If
                     End If
                 End If
-            ElseIf iu.Room.R32Safety = [GlobalModule].R32SafetyMeasurements.LowestFloor Then
+            ElseIf iu.Room.R32Safety = [GlobalModule].R32SafetyMeasurements.PumpDown Then
                 c_measure = GetString("D0005F0209")
             End If
         End If

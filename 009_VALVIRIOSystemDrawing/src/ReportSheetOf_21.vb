@@ -329,8 +329,8 @@ Public Class ReportSheetOf_21
             End If
 
             Dim isCoolingOnly As Boolean = False
-            ' ControlOnly systems are treated as cooling-only, so their heating cells show "n/a".
-            If ts.UnitType = UnitTypeKeys.CoolOnly OrElse ts.UnitType = UnitTypeKeys.ControlOnly Then
+            ' CoolOnly_with_HighEfficiency systems are treated as cooling-only, so their heating cells show "n/a".
+            If ts.UnitType = UnitTypeKeys.CoolOnly OrElse ts.UnitType = UnitTypeKeys.CoolOnly_with_HighEfficiency Then
                 isCoolingOnly = True
             End If
 
@@ -477,7 +477,7 @@ Public Class ReportSheetOf_21
             '冷房単独の場合は暖房定格を出力しない
             Dim isCoolingOnly As Boolean = False
             ' This check is the same as in UpdateTubingSystemData and must stay in step with it.
-            If ts.UnitType = UnitTypeKeys.CoolOnly OrElse ts.UnitType = UnitTypeKeys.ControlOnly Then
+            If ts.UnitType = UnitTypeKeys.CoolOnly OrElse ts.UnitType = UnitTypeKeys.CoolOnly_with_HighEfficiency Then
                 isCoolingOnly = True
             End If
 

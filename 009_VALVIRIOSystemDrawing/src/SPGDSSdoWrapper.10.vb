@@ -749,7 +749,7 @@ Partial Public Class SPGDSSdoWrapper
                                     dragPin = New SdoPoint(targetShape.Pin.X - ((CLng(targetShape.Pin.X) \ 200) * 200 + 100), targetShape.Pin.Y - ((CLng(targetShape.Pin.Y) \ 200) * 200 + 100))
                                     linkModeFlag = True
                                     Exit For
-                                Case ObjectTypeKeys.室外機, ObjectTypeKeys.室内機, ObjectTypeKeys.Header
+                                Case ObjectTypeKeys.室外機, ObjectTypeKeys.室内機, ObjectTypeKeys.ヘッダー
                                     ' ヘッダーの移動は一つだけ移動するように対象
                                     If (Control.ModifierKeys And Keys.Control) <> Keys.Control Then
                                         ' With Ctrl held, outdoor units, indoor units and headers

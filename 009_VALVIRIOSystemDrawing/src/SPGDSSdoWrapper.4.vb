@@ -301,9 +301,9 @@ Partial Public Class SPGDSSdoWrapper
                         ' A branch with no second-region keys matches any region. Otherwise only
                         ' its first region key is compared with the document's region.
                         needRemove = HeaderBranches.Any(Function(p) _
-                                                        p.DivisionKeys.Contains(systemDivision.Key) AndAlso _
+                                                        p.IsUsable(systemDivision.Key) AndAlso _
                                                         newSecondRegionKey = If(p.SecondRegionKeys.Count = 0, newSecondRegionKey, p.SecondRegionKeys(0)) AndAlso _
-                                                        lineCount = p.LineCount)
+                                                        lineCount = p.BranchCount)
 
                         u2_dm.Add(lineCount, needRemove)
                     End If

@@ -1301,11 +1301,11 @@ Public Class SelectDesignSystemDialog
                                       Where Not fos.IsLC AndAlso Not fos.IsRAC And Not fos.IsIMS
                         If acOuFos IsNot Nothing AndAlso acOuFos.Count > 0 Then
                             For Each row As FixedOutdoorUnit In acOuFos
-                                ' CoolingOnly and VRFBDisable count as cooling-only units, and
+                                ' CoolOnly and CoolOnly_with_HighEfficiency count as cooling-only units, and
                                 ' every other type counts as a heat-pump unit. LC, RAC and IMS
                                 ' units are ignored.
                                 Select Case row.TypeEnum
-                                    Case UnitTypeKeys.CoolOnly, UnitTypeKeys.VRFBDisable
+                                    Case UnitTypeKeys.CoolOnly, UnitTypeKeys.CoolOnly_with_HighEfficiency
                                         hasCools = True
                                     Case UnitTypeKeys.None, UnitTypeKeys.HighHeatingMode, UnitTypeKeys.HeatRecovery
                                         hasHpus = True
@@ -1584,9 +1584,9 @@ Public Class SelectDesignSystemDialog
             ' Visible reads False until the form is shown, so when this runs from the constructor
             ' the heat-pump unit types are used.
             If _coolOnlyCheckBox.Visible AndAlso _coolOnlyCheckBox.Checked Then
-                ' Cooling only covers CoolingOnly and VRFBDisable. The heat-pump case matches the
+                ' Cooling only covers CoolOnly and CoolOnly_with_HighEfficiency. The heat-pump case matches the
                 ' HeatPump type only, not the other heat types counted in SetCoolingOnlyEnabled.
-                unitKeyList.AddRange({UnitTypeKeys.CoolOnly, UnitTypeKeys.VRFBDisable}) '冷房のみ
+                unitKeyList.AddRange({UnitTypeKeys.CoolOnly, UnitTypeKeys.CoolOnly_with_HighEfficiency}) '冷房のみ
             Else
                 unitKeyList.Add(UnitTypeKeys.None) 'ヒートポンプ
             End If
@@ -1682,7 +1682,7 @@ Public Class SelectDesignSystemDialog
 
                     Dim res As IEnumerable(Of FixedOutdoorUnit) = Nothing
 
-                    Dim unitKeys As New List(Of Integer) From {UnitTypeKeys.CoolOnly, UnitTypeKeys.VRFBDisable}
+                    Dim unitKeys As New List(Of Integer) From {UnitTypeKeys.CoolOnly, UnitTypeKeys.CoolOnly_with_HighEfficiency}
 
                     ' With cooling only checked, only cooling-only units are checked for an
                     ' anti-corrosion variant; otherwise only the other units are.

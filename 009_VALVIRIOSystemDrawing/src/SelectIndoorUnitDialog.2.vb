@@ -572,9 +572,9 @@ Partial Public Class SelectIndoorUnitDialog
                     e.Value = MyBase.getString("D0048F0007")
                 Case UnitTypeKeys.HighEfficiency
                     e.Value = MyBase.getString("D0048F0008")
-                Case UnitTypeKeys.FreeCooling
+                Case UnitTypeKeys.SpaceSaving
                     e.Value = MyBase.getString("D0048F0009")
-                Case UnitTypeKeys.Efficiency_BB
+                Case UnitTypeKeys.HighCapacity
                     e.Value = MyBase.getString("D0048F0010")
             End Select
         End If

@@ -83,7 +83,7 @@ Public Class TextProperty
             Me.schematicDiagramTypeComboBox.SelectedIndex = -1
         End If
 
-        root.SetHelpTopic(Me, Model.HelpTopicIDs.properDen)
+        root.SetHelpTopic(Me, Model.HelpTopicIDs.コメント_プロパティ)
 
         Me.initializeWindow(Me)
 
@@ -300,7 +300,7 @@ Public Class TextProperty
             Me._colorGroupBox.Enabled = True
         End If
 
-        root.SetHelpTopic(Me, Model.HelpTopicIDs.properDen)
+        root.SetHelpTopic(Me, Model.HelpTopicIDs.コメント_プロパティ)
 
         Me.initializeWindow(Me)
 

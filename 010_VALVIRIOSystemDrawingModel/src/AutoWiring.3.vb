@@ -134,7 +134,7 @@ Partial Public Class AutoWiring
                 ' building with floors.
                 If drawControlWiring OrElse ts.FloorStructure <> GlobalModule.FloorStructureKey.Building OrElse ts.Floors.Any = False Then Exit Sub
                 '非整棟選択印刷時、依樓層印出立管 #18198
-                Dim risers = ts.Risers.Where(Function(rise) rise.SpecifyFloorkey = floorkey)
+                Dim risers = ts.Risers.Where(Function(rise) rise.FloorKey = floorkey)
                 If risers.Any = False Then Exit Sub
                 For Each rise In risers
                     ' The copies go on the report main layer and are move-locked so the printed

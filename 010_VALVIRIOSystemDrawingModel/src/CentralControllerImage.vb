@@ -593,6 +593,16 @@ Public Class CentralControllerImage
         Return result
     End Function
 
+    ''' <summary> 図形のY座標が指定値より大きいか </summary>
+    Public Function IsYBigger(ByVal y As Double) As Boolean
+        Return ImageShape IsNot Nothing AndAlso ImageShape.Pin.Y > y
+    End Function
+
+    ''' <summary> 指定点が図形の範囲内にあるか </summary>
+    Public Function IsSdoPointOccupied(ByVal point As SdoPoint) As Boolean
+        Return ImageShape IsNot Nothing AndAlso SdoTools.PointInRect(ImageShape.RectRegion, point)
+    End Function
+
     ''変換前  GlobalModule.GetAddressType
     ''' <summary> アドレス, DDC番号表示フラグ(True:表示すべき Fasle:表示すべきではない) </summary>
     ''' <param name="checkChildren">子以下を確認するかどうか（子以下を確認すると遅くなる）</param>

@@ -1,6 +1,6 @@
 ''' <summary>
 ''' The numbers are grouped in bands: 100 to 113 for OU_, 150 for SU_, 200 to 225 for IU_ and
-''' LDIF_, and 300 to 307 for the rest. Every member has an explicit number, so a new member
+''' LDIF_, and 300 to 332 for the rest. Every member has an explicit number, so a new member
 ''' needs an unused number in its band.
 ''' </summary>
 Public Enum CommentStatusKeys
@@ -58,4 +58,29 @@ Public Enum CommentStatusKeys
     ERVKitUnitNumber = 305
     EK_RoomName = 306
     IU_RoomNameWiring = 307
+    AutoPipeSize = 308
+    ManualHeaderJointName = 309
+    ManualBranchName = 310
+    ManualSelectorName = 311
+    UnRefOfTagRemoved = 312
+    ATWModeFreeNumberOfAttach = 313
+    Draft = 314
+    Corrected = 315
+    RearrangedUnitOnPipe = 316
+    CheckComment = 317
+    RefrigeratingPiping = 318
+    ElementDiagram = 319
+    RevisionHistoryComment = 320
+    SerialNoComment = 321
+    OutdoorUnit = 322
+    IndoorUnit = 323
+    NoteTextComment = 324
+    Locked = 325
+    Input = 326
+    DefaultDefined = 327
+    DrawingNumber = 328
+    Notice = 329
+    UserDefined = 330
+    FromVisioExchange = 331
+    EditingMemoDefined = 332
 End Enum

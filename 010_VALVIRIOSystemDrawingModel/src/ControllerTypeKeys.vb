@@ -1,5 +1,5 @@
 ''' <summary>
-''' The numbers have gaps: 1 to 3, 10 to 18, 50 to 52 and 101 to 103. None is -1.
+''' The numbers have gaps: 1 to 3, 10 to 18, 50 to 52 and 101 to 131. None is -1.
 ''' </summary>
 Public Enum ControllerTypeKeys
 
@@ -22,5 +22,33 @@ Public Enum ControllerTypeKeys
     ワイヤードリモコン = 101
     ワイヤレスリモコン = 102
     リモートセンサー = 103
+    ExControllerA
+    MasterCC
+    MultiPurposeController
+    MultiPurposeControllerLite
+    ExControllerB
+    CentralRemoteController
+    Router
+    TouchScreenController
+    TCC_LINK_C
+    PACKAGE_AIR_CONDITIONER
+    SHP_V
+    AHP_V
+    HHP_V
+    SHP_H
+    HHP_H
+    AHP_H
+    CentralController
+    DMS501B51
+    DMS502B51
+    K_Manager
+    MELANS
+    BM_ADMS502B51
+    ATC_000A
+    ATC_001A
+    DTC_002
+    DTC_002A
+    UTC_001
+    UTC_002
 
 End Enum

@@ -24,4 +24,26 @@ Public Enum ErrorListTypeKeys As Integer
     ManualWire
     ManualPowerWire
     Fs_SvRoom
+    ErrorType_ETC
+    ErrorType_OU
+    ErrorType_IU
+    ErrorType_PJCon
+    ErrorType_ERV
+    ErrorType_Leak
+    ErrorType_Ventilator
+    ErrorType_Region
+    ErrorType_Offline
+    SystemCustomModify
+    SystemOverflow
+    DischargeGas
+    SuctionGas
+    IsolationGas
+    LiquidGas
+    CollectiveHeaderPortToUnit
+    CollectiveHeaderPortToHeader
+    CapacityRatio
+    BranchCapacityRatio
+    SystemCapacityRatio
+    IndoorUnitCapacityRatio
+    RefrigerantTypeViolation
 End Enum

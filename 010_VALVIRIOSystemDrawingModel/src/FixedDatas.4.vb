@@ -92,13 +92,13 @@ Partial Public Module FixedDatas
                                      ' are dropped. With True, the division is not checked at all.
                                      Return (noIuDivChk OrElse (fxIdu.Division IsNot Nothing AndAlso fxIdu.Division.Key = iuDivKey)) AndAlso '室内機区分が対象室内機区分と同じか
                                          fxIdu.HideFlag = False AndAlso
-                                         fxIdu.HideFromIduSelect = False AndAlso
-                                         fxIdu.FixedSystemDivision IsNot Nothing AndAlso
-                                         fxIdu.FixedSystemDivision.Key = sysDivKey AndAlso
+                                         fxIdu.HideFlg = False AndAlso
+                                         fxIdu.SystemDivisions IsNot Nothing AndAlso
+                                         fxIdu.SystemDivisions.ContainsKey(sysDivKey) AndAlso
                                          (ageNum = GlobalModule.AgeNumber.Mixed0and1 OrElse
-                                            GetFixedStandardConnectionCapacity(fxIdu.FixedAgeNumbers, ageNum) IsNot Nothing) AndAlso
+                                            fxIdu.AgeNumber = ageNum) AndAlso
                                          (regionKey = GlobalModule.SecondRegionKeys.Global OrElse fxIdu.RegionKeys.Contains(regionKey)) AndAlso
-                                         (fxIdu.GetIFCycleKeys.Contains(cycle)) AndAlso
+                                         (fxIdu.Cycle.Contains(cycle)) AndAlso
                                          (fxIdu.IndoorType <> GlobalModule.IduType.Cassette OrElse
                                             fxCassetteType OrElse
                                             dxType = GlobalModule.DxIFType.Rtu)
@@ -124,9 +124,9 @@ Partial Public Module FixedDatas
                                                         fxIdu.Division IsNot Nothing AndAlso
                                                         fxIdu.Division.Key = sysDivisionKey AndAlso
                                                          fxIdu.StandardConnectionCapacity IsNot Nothing AndAlso
-                                                        (ageNum = GlobalModule.AgeNumber.Mixed0and1 OrElse fxIdu.StandardConnectionCapacity.AgeNum = ageNum) AndAlso
-                                                         (secRegionKeys = GlobalModule.SecondRegionKeys.Global OrElse fxIdu.FixedFixedRegion.SelectableRegionKey = secRegionKeys) AndAlso
-                                                         (fxIdu.IFCycleKey = cycleKey)
+                                                        (ageNum = GlobalModule.AgeNumber.Mixed0and1 OrElse fxIdu.AgeNumber = ageNum) AndAlso
+                                                         (secRegionKeys = GlobalModule.SecondRegionKeys.Global OrElse fxIdu.RegionKeys.Contains(secRegionKeys)) AndAlso
+                                                         (fxIdu.Cycle.Contains(cycleKey))
                                              End Function).
                                             OrderBy(Function(odu)
                                                         Return odu.DivisionKey
@@ -168,10 +168,10 @@ Partial Public Module FixedDatas
                 ' outdoor unit also needs a matching indoor unit of that age.
                 Dim usableIdus = GetUsebleVRFIndoorUnits(fxIduDiv.Key, secRegionKeys, cycleKey, sysDivisionKey, dxKitIFType, ageNum, False).
                         Where(Function(fxIdu)
-                                  Return fxIdu.FixedStandardConnectionCapacities IsNot Nothing AndAlso
-                                             fxIdu.FixedStandardConnectionCapacities.Any(
+                                  Return fxIdu.OutdoorunitKeys IsNot Nothing AndAlso
+                                             fxIdu.OutdoorunitKeys.Any(
                                         Function(sc)
-                                            Return sc.ODUKey = fxOdu.Key
+                                            Return sc = fxOdu.Key
                                         End Function)
                               End Function)
 
@@ -203,8 +203,8 @@ Partial Public Module FixedDatas
                                                         fxIdu.Division IsNot Nothing AndAlso
                                                         fxIdu.Division.Key = sysDivisionKey AndAlso
                                                          fxIdu.StandardConnectionCapacity IsNot Nothing AndAlso
-                                                         (secRegionKeys = GlobalModule.SecondRegionKeys.Global OrElse fxIdu.FixedFixedRegion.SelectableRegionKey = secRegionKeys) AndAlso
-                                                         (fxIdu.IFCycleKey = cycleKey)
+                                                         (secRegionKeys = GlobalModule.SecondRegionKeys.Global OrElse fxIdu.RegionKeys.Contains(secRegionKeys)) AndAlso
+                                                         (fxIdu.Cycle.Contains(cycleKey))
                                              End Function).
                                                OrderBy(Function(odu)
                                                            Return odu.DivisionKey
@@ -242,10 +242,10 @@ Partial Public Module FixedDatas
                 ' an outdoor unit outside the cassette build regions.
                 Dim usableIdus = GetUsebleVRFIndoorUnits(fxIduDiv.Key, secRegionKeys, cycleKey, sysDivisionKey, dxKitIFType, GlobalModule.AgeNumber.Mixed0and1, False).
                         Where(Function(fxIdu)
-                                  Return fxIdu.FixedStandardConnectionCapacities IsNot Nothing AndAlso
-                                             fxIdu.FixedStandardConnectionCapacities.Any(
+                                  Return fxIdu.OutdoorunitKeys IsNot Nothing AndAlso
+                                             fxIdu.OutdoorunitKeys.Any(
                                         Function(sc)
-                                            Return sc.ODUKey = fxOdu.Key
+                                            Return sc = fxOdu.Key
                                         End Function)
                               End Function)
 
@@ -277,8 +277,8 @@ Partial Public Module FixedDatas
                                                         fxIdu.Division IsNot Nothing AndAlso
                                                         fxIdu.Division.Key = sysDivisionKey AndAlso
                                                          fxIdu.StandardConnectionCapacity IsNot Nothing AndAlso
-                                                         (secRegionKeys = GlobalModule.SecondRegionKeys.Global OrElse fxIdu.FixedFixedRegion.SelectableRegionKey = secRegionKeys) AndAlso
-                                                         (fxIdu.IFCycleKey = cycleKey)
+                                                         (secRegionKeys = GlobalModule.SecondRegionKeys.Global OrElse fxIdu.RegionKeys.Contains(secRegionKeys)) AndAlso
+                                                         (fxIdu.Cycle.Contains(cycleKey))
                                              End Function).
                                                OrderBy(Function(odu)
                                                            Return odu.DivisionKey
@@ -316,10 +316,10 @@ Partial Public Module FixedDatas
                 ' unit only when the build region allows cassettes, because none is never Rtu.
                 Dim usableIdus = GetUsebleVRFIndoorUnits(fxIduDiv.Key, secRegionKeys, cycleKey, sysDivisionKey, GlobalModule.DxIFType.none, GlobalModule.AgeNumber.Mixed0and1, False).
                         Where(Function(fxIdu)
-                                  Return fxIdu.FixedStandardConnectionCapacities IsNot Nothing AndAlso
-                                             fxIdu.FixedStandardConnectionCapacities.Any(
+                                  Return fxIdu.OutdoorunitKeys IsNot Nothing AndAlso
+                                             fxIdu.OutdoorunitKeys.Any(
                                         Function(sc)
-                                            Return sc.ODUKey = fxOdu.Key
+                                            Return sc = fxOdu.Key
                                         End Function)
                               End Function)
 

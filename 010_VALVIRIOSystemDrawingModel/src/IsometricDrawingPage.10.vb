@@ -165,7 +165,7 @@ Partial Public Class IsometricDrawingPage
                 Dim ouwidth As Decimal = 0
                 Dim oudepth As Decimal = 0
                 Dim ouheight As Decimal = 0
-                Dim po = (From f1 In FixedDatas.OutdoorUnitProperties2 Where f1.ModelName = [of].Master.ModelName).FirstOrDefault
+                Dim po = (From f1 In FixedDatas.OutdoorUnitProperties2 Where f1.OutdoorUnitKey = [of].Master.Key).FirstOrDefault
                 If po Is Nothing Then
                     ouwidth = 30
                     oudepth = 30
@@ -228,7 +228,7 @@ Partial Public Class IsometricDrawingPage
                     Dim iuwidth As Decimal = 0
                     Dim iudepth As Decimal = 0
                     Dim iuheight As Decimal = 0
-                    Dim iu1 = (From iu2 In FixedDatas.IndoorUnitProperties2 Where iu2.Name = iu.Master.ModelName).FirstOrDefault
+                    Dim iu1 = (From iu2 In FixedDatas.IndoorUnitProperties2 Where iu2.IndoorUnitKey = iu.Master.Key).FirstOrDefault
                     If iu1 Is Nothing Then
                         iuwidth = 30
                         iudepth = 30

@@ -40,9 +40,9 @@ Partial Public Class UnitPropertiesCreator
 
 			'室内機名用データ
 			Dim master = iu.Master(False)
-			' Matches on ModelName and takes the first hit, so a duplicated model name shows the
+			' Matches on the indoor unit key and takes the first hit, so a duplicated key shows the
 			' first record's data.
-			Dim fid As FixedIndoorUnitProperty2 = (From item In FixedDatas.IndoorUnitProperties2 Where item.ModelName = master.ModelName).FirstOrDefault
+			Dim fid As FixedIndoorUnitProperty2 = (From item In FixedDatas.IndoorUnitProperties2 Where item.IndoorUnitKey = master.Key).FirstOrDefault
 			' With no match, an empty property record is used, so the rows below can still read
 			' fid without a Nothing check on fid itself.
 			If fid Is Nothing Then fid = New FixedIndoorUnitProperty2(New FixedIndoorUnitProperties2(New List(Of DataSet)), 1)

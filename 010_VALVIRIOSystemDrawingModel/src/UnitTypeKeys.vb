@@ -47,4 +47,29 @@ Public Enum UnitTypeKeys
     ''' <remarks></remarks>
     HighCapacity
 
+    PUMH
+    SHRM
+    DD
+    FreeCombination
+    IMS
+    Siesta
+    SiestaHex
+    Heat_Pump
+    Simultaneous
+    Cooling
+    Heating
+    Special
+    HeatPump_HeatOnly
+    CoolingandRecovery
+    FreshAir
+    AllAir
+    Twin
+    AllAirDetailed
+    Individual
+    TwinDetailed
+    HeatRecovery
+    Combination
+    DirectExpansionCoil
+    NormalHear
+
 End Enum

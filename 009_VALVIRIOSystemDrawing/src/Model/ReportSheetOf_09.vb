@@ -1841,7 +1841,7 @@ Public Class ReportSheetOf_09 : Inherits ReportSheet
         ' Heating shows "n/a" only when the system type is a cooling-only type and every indoor
         ' unit is cooling only.
         Dim isCoolingOnly As Boolean = True
-        If TubingSystem.UnitType <> UnitTypeKeys.HP_AND_COOLING_ONLY AndAlso TubingSystem.UnitType <> UnitTypeKeys.CoolOnly Then
+        If TubingSystem.UnitType <> UnitTypeKeys.CoolOnly_with_HighEfficiency AndAlso TubingSystem.UnitType <> UnitTypeKeys.CoolOnly Then
             isCoolingOnly = False
         End If
         ' For LC and RAC systems only the first indoor unit's corrected capacities are added,

@@ -421,13 +421,13 @@ Partial Public Class MainWindow
             result = CreateDocument()
             result.IsImporting = isImporting
             Dim openResult As Document.OpenErrorType = result.Open(filePath, isFileHistryAdd, _isLinkClickFlag)
-            ' Every error type returns Nothing. Only NotSupportVersion and LockError set the
+            ' Every error type returns Nothing. Only NotSupportVersion and TemporaryCopyError set the
             ' cancel flag. Other errors leave it False, so a history link click then offers to
             ' drop the path from the list.
             If openResult <> Document.OpenErrorType.Success Then
                 result = Nothing
                 If openResult = Document.OpenErrorType.NotSupportVersion Then _isCancelOpenFileDesignMode = True
-                If openResult = Document.OpenErrorType.LockError Then _isCancelOpenFileDesignMode = True 'REUSE: エクスポート/インポート、同時実行、でファイルが壊れる / REUSE_一部編集中にコピー保護でエラー落ち  2016/06/16
+                If openResult = Document.OpenErrorType.TemporaryCopyError Then _isCancelOpenFileDesignMode = True 'REUSE: エクスポート/インポート、同時実行、でファイルが壊れる / REUSE_一部編集中にコピー保護でエラー落ち  2016/06/16
             End If
 
             If Not result Is Nothing Then
