@@ -58,7 +58,7 @@ Partial Public Class AutoWiring
                         controlwires.Add(con)
                     End If
                 Next
-                For Each data As DecorationLineData In _ts.DecorationLineDataList
+                For Each data As TubingSystem.DecorationLineData In _ts.DecorationLineDataList
                     If floorKey = 0 OrElse data.FloorKey = floorKey Then
                         Dim linepin As New List(Of Point)
                         linepin.Add(New Point(data.Pin1.X + 200, data.Pin1.Y))
@@ -66,7 +66,7 @@ Partial Public Class AutoWiring
                         lines2.Add(linepin)
                     End If
                 Next
-                For Each text As U1U2TextData In _ts.U1U2TextDataList
+                For Each text As TubingSystem.U1U2TextData In _ts.U1U2TextDataList
                     If floorKey = 0 OrElse text.FloorKey = floorKey Then
                         Dim colot = If(text.IsBrownColor, Color.Brown, Color.DarkGreen)
                         drawWiringText(text.Pin.X + 200, text.Pin.Y, U1U2Str, mainLayer, colot, SdoShapePinTypes.CenterMiddle, False)

@@ -101,7 +101,7 @@ Partial Public Class CadDataExportDrawingPage
         ' suction is shown. cl puts the sizes on a second line under the length.
         If fs Then
             ' Item throws if targetTube has no entry in DxDetailTubes.
-            Dim DxBranchInfo As DxInnerTube = dx.DxDetailTubes.Item(targetTube)
+            Dim DxBranchInfo As IndoorUnit.DxInnerTube = dx.DxDetailTubes.Item(targetTube)
             Dim targetLength As String = ts.Document.UnitSetting.BaseUnitToUnitText(GlobalModule.PhysicalUnitType.Length, dx.DxDetailTubes.Item(targetTube).Length, False, False)
             Dim targetLengthUnit As String = ts.Document.UnitSetting.GetUnitText(GlobalModule.PhysicalUnitType.Length, False)
             Dim targetS As String = FixedDatas.GetPipeDiameterText(ts.Document, dx.DxDetailTubes.Item(targetTube).SuctionSize, True)
@@ -119,7 +119,7 @@ Partial Public Class CadDataExportDrawingPage
                 newLine = targetL & " / " & targetD & " / " & targetS
             End If
         Else
-            Dim DxBranchInfo As DxInnerTube = dx.DxDetailTubes.Item(targetTube)
+            Dim DxBranchInfo As IndoorUnit.DxInnerTube = dx.DxDetailTubes.Item(targetTube)
             Dim targetLength As String = ts.Document.UnitSetting.BaseUnitToUnitText(GlobalModule.PhysicalUnitType.Length, dx.DxDetailTubes.Item(targetTube).Length, False, False)
             Dim targetLengthUnit As String = ts.Document.UnitSetting.GetUnitText(GlobalModule.PhysicalUnitType.Length, False)
             Dim targetS As String = FixedDatas.GetPipeDiameterText(ts.Document, dx.DxDetailTubes.Item(targetTube).SuctionSize, True)

@@ -38,12 +38,10 @@ Partial Public Class CentralControl
                                          Where tbl.Key = thumb.SystemKey).FirstOrDefault
                                     If tblSystem IsNot Nothing Then
                                         For Each idu In tblSystem.IndoorUnits
-                                            ' Rows are matched by AddressKey against the unit's
-                                            ' ElementKey. RemoveCtrlAdrsItms then removes by
-                                            ' LinkedObject reference, so a key match removes a row
-                                            ' only when that row also links to the same instance.
+                                            ' Rows are matched by LinkedObject reference, as
+                                            ' RemoveCtrlAdrsItms removes them.
                                             If (From cai As ControllerAddressItem In controllerAddresses
-                                                Where cai.AddressKey = idu.ElementKey).FirstOrDefault IsNot Nothing Then
+                                                Where cai.LinkedObject Is idu).FirstOrDefault IsNot Nothing Then
                                                 ' The duplicate check keeps each unit listed once
                                                 ' when several connection entries reach the same
                                                 ' group.
@@ -58,7 +56,7 @@ Partial Public Class CentralControl
                                     If vntlrSysTpl IsNot Nothing Then
                                         Dim vntlr As Ventilator = vntlrSysTpl.Item2
                                         If (From cai As ControllerAddressItem In controllerAddresses
-                                            Where cai.AddressKey = vntlr.ElementKey).FirstOrDefault IsNot Nothing Then
+                                            Where cai.LinkedObject Is vntlr).FirstOrDefault IsNot Nothing Then
                                             If removeUnitList.Contains(vntlr) = False Then
                                                 removeUnitList.Add(vntlr)
                                             End If
@@ -69,7 +67,7 @@ Partial Public Class CentralControl
                                     If ervkitTpl IsNot Nothing Then
                                         Dim ervkit As ERVKit = ervkitTpl.Item2
                                         If (From cai As ControllerAddressItem In controllerAddresses
-                                            Where cai.AddressKey = ervkit.ElementKey).FirstOrDefault IsNot Nothing Then
+                                            Where cai.LinkedObject Is ervkit).FirstOrDefault IsNot Nothing Then
                                             If removeUnitList.Contains(ervkit) = False Then
                                                 removeUnitList.Add(ervkit)
                                             End If

@@ -54,7 +54,7 @@ Partial Public Class CentralControl
                                 For Each idu As IndoorUnit In tsTemp.IndoorUnits
                                     ' An existing entry is only refreshed, so calling this
                                     ' repeatedly does not duplicate units.
-                                    Dim addrCtrl As ControllerAddressItem = ctrlAddr.Where(Function(alias02) alias02.ReportAddData.AddressObject.Equals(idu)).FirstOrDefault
+                                    Dim addrCtrl As ControllerAddressItem = ctrlAddr.Where(Function(alias02) alias02.LinkedObject.Equals(idu)).FirstOrDefault
                                     If addrCtrl Is Nothing Then
                                         addControllerAddressItem(ctrlAddr, idu, tsTemp, lineNo, relayAddress)
                                     Else
@@ -68,7 +68,7 @@ Partial Public Class CentralControl
                                 Next
                                 'Add leak detector interface
                                 For Each leakDetector As LeakDetectorIF In tsTemp.LeakDetectorIFs
-                                    Dim addrCtrl As ControllerAddressItem = ctrlAddr.Where(Function(alias02) alias02.ReportAddData.AddressObject.Equals(leakDetector)).FirstOrDefault
+                                    Dim addrCtrl As ControllerAddressItem = ctrlAddr.Where(Function(alias02) alias02.LinkedObject.Equals(leakDetector)).FirstOrDefault
                                     If addrCtrl Is Nothing Then
                                         addControllerAddressItemLeakDetectorIF(ctrlAddr, leakDetector, tsTemp, lineNo, relayAddress)
                                     Else
@@ -82,7 +82,7 @@ Partial Public Class CentralControl
                         ElseIf itemIden.SystemKey.StartsWith(_thumbnailHeatExchangerTagKey) Then
                             Dim ventilator = getVentilatorInstance(itemIden.SystemKey)
                             If Not ventilator Is Nothing Then
-                                Dim addrCtrl = ctrlAddr.Where(Function(item) item.ReportAddData.AddressObject Is ventilator.Item2).FirstOrDefault
+                                Dim addrCtrl = ctrlAddr.Where(Function(item) item.LinkedObject Is ventilator.Item2).FirstOrDefault
                                 If addrCtrl Is Nothing Then
                                     addControllerAddressItemVentilator(ctrlAddr, ventilator.Item2, ventilator.Item1, lineNo, relayAddress)
                                 Else
@@ -96,7 +96,7 @@ Partial Public Class CentralControl
                             'Get Ervkit
                             Dim ervkit As Tuple(Of TubingSystem, ERVKit) = getERVKitInstance(itemIden.SystemKey)
                             If Not ervkit Is Nothing Then
-                                Dim addrCtrl = ctrlAddr.Where(Function(item) item.ReportAddData.AddressObject Is ervkit.Item2).FirstOrDefault
+                                Dim addrCtrl = ctrlAddr.Where(Function(item) item.LinkedObject Is ervkit.Item2).FirstOrDefault
                                 If addrCtrl Is Nothing Then
                                     addControllerAddressItemERVKit(ctrlAddr, ervkit.Item2, ervkit.Item1, lineNo, relayAddress)
                                 Else

@@ -167,7 +167,7 @@ Partial Public Class CentralControl
                                 '集中ユーザーアドレスを取得
                                 If controller.AddressKey >= 0 Then
                                     Dim coll = (From item1 As ControllerAddressItem In _controllerAddress(controller.AddressKey)
-                                                Where item1.IsInstance(erv.Item2.Address.IndoorUnitAddress))
+                                                Where item1.IndoorUnitAddress = erv.Item2.Address.IndoorUnitAddress)
                                     If coll.Any Then
                                         Dim item2 = coll.First
                                         line.CentralAddress = item2.CentralizationAddress
@@ -210,7 +210,7 @@ Partial Public Class CentralControl
                                 '集中ユーザーアドレスを取得
                                 If controller.AddressKey >= 0 Then
                                     Dim coll = (From item1 As ControllerAddressItem In _controllerAddress(controller.AddressKey)
-                                                Where item1.IsInstance(ventiIns.Item2.Address.IndoorUnitAddress))
+                                                Where item1.IndoorUnitAddress = ventiIns.Item2.Address.IndoorUnitAddress)
                                     If coll.Any Then
                                         Dim item2 = coll.First
                                         line.CentralAddress = item2.CentralizationAddress
@@ -391,7 +391,7 @@ Partial Public Class CentralControl
                 '集中ユーザーアドレスを取得
                 If addressKey >= 0 Then
                     Dim tenantNameColls = (From item1 As ControllerAddressItem In _controllerAddress(addressKey)
-                                           Where item1.IsInstance(item.Address.IndoorUnitAddress))
+                                           Where item1.IndoorUnitAddress = item.Address.IndoorUnitAddress)
                     If tenantNameColls.Any Then
                         Dim item2 = tenantNameColls.First
                         line.CentralAddress = item2.CentralizationAddress
@@ -430,7 +430,7 @@ Partial Public Class CentralControl
                 '集中ユーザーアドレスを取得
                 If addressKey >= 0 Then
                     Dim tenantNameColls = (From item1 As ControllerAddressItem In _controllerAddress(addressKey)
-                                           Where item1.IsInstance(item.Address.IndoorUnitAddress))
+                                           Where item1.IndoorUnitAddress = item.Address.IndoorUnitAddress)
                     If tenantNameColls.Any Then
                         Dim item2 = tenantNameColls.First
                         line.CentralAddress = item2.CentralizationAddress

@@ -331,6 +331,10 @@ Partial Public Class TubingSystem
 		Return updown
 	End Function
 
+	Private Function IsInclude(ByVal value As ProductEnum, ByVal ParamArray candidates() As ProductEnum) As Boolean
+		Return candidates.Contains(value)
+	End Function
+
 	''' <summary>
 	''' トータル馬力の取得、または冷房・暖房能力の取得
 	''' </summary>
@@ -407,9 +411,9 @@ Partial Public Class TubingSystem
                Dim unitCount As Integer = Me._indoorUnits.Count
                Dim query As IEnumerable(Of FixedIndoorUnitsAddRef)
                Dim querySort As IOrderedEnumerable(Of FixedIndoorUnitsAddRef)
-               ' Only rows for exactly this indoor unit count are used, walked in their Order.
+               ' Only rows whose unit range holds this indoor unit count are used, walked in their Order.
                query = FixedDatas.IndoorUnitsAddRefs.Values.Where(Function(item As FixedIndoorUnitsAddRef)
-                                                                      Return item.Count = unitCount
+                                                                      Return item.MinUnits <= unitCount AndAlso unitCount <= item.MaxUnits
                                                                   End Function)
                querySort = query.OrderBy(Function(item As FixedIndoorUnitsAddRef)
                                              Return item.Order

@@ -591,7 +591,7 @@ Partial Public Class TubingSystem
             ' Rows are picked by whether their prevUP matches the presence of any PMV kit.
             Dim pmv As IEnumerable(Of FixedPipingBase) =
                     MainTubePipeingDictionary.Values.Where(
-                        Function(h) h.prevUP = lvm)
+                        Function(h) h.PMV = lvm)
             If pmv.Any Then
                 Dim ltube As New List(Of Tube)
                 Dim tubelth As Decimal = _connection.GetMainTubeLength(_mainTube, True, Nothing, ltube)

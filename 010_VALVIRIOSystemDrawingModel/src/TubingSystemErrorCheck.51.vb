@@ -111,7 +111,7 @@ Partial Public Class TubingSystemErrorCheck
         ' The port count check runs only when the outdoor master limits header ports.
         If systemOu IsNot Nothing AndAlso systemOu.LimitHeaderPort <> GlobalModule.LimitHeaderPorts.限定なし Then
             'ヘッダーポート数超過は、
-            Dim targetOuHeaders = Me._tubingSystem.HeaderJoints.Where(Function(h) h.HeaderPort > systemOu.LimitHeaderPort.ToInt32)
+            Dim targetOuHeaders = Me._tubingSystem.HeaderJoints.Where(Function(h) h.Count > systemOu.LimitHeaderPort)
             Dim hasTargetOuHeader As Boolean = targetOuHeaders.Any
             ' With no header over the port count, unmastered headers whose shape is 90.0 wide or
             ' high are treated as offenders instead.
