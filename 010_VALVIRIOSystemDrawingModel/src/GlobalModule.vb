@@ -412,113 +412,113 @@ Public Module GlobalModule
 
     Public Enum ReservedLayerKeys
         None = 0
-        Accessories
-        Unit
-        RefrigerantTubing
-        Tube
-        TubeLine
-        ControlWiringDecoration
-        LocalUnit
-        OtherLocalUnit
-        FieldUnit
-        Grid
-        ControlWiring
-        FreeEffect
-        PowerSupplyWiringDecoration
-        GroupControlWire
-        CircuitBreaker
-        OutdoorUnit
-        PowerSupplyWiring
-        Branch
-        RefrigerantInformation
-        TubingLength
-        SystemBorder
-        JointsInforMation
-        LeadLine
-        Icon
-        PipingAccessories
-        Information
-        FreeText_ControlWiring
-        TubeAccessories
-        UnitComment
-        圧力損失計算基準
-        電源配線ID16
-        Piping
-        PipingText
-        IndoorUnit
-        IndoorUnitText
-        OutdoorUnitText
-        BranchText
-        ControlWire
-        ControlConnector
-        CentralControl
-        PowerSupplyWire
-        WiringText
-        ControlWireU3U4
-        ControlWireCoreU3U4
-        HeaderJoint
-        TubingSize
-        Elevation
-        Debug
-        Controllers
-        BackGroundImage
-        IndoorUnitSymbol
-        Background
-        DrawingNormal
-        ReservedLayer04
-        WidthDimension
-        Caption
-        FreeText_RefrigerantTubing
-        FreeText_PowerSupplyWiring
-        ThumbnailBack
-        Original_Image
-        AutoConnectionsRefrigerant
-        FrameData
-        Layer0
-        Legend
-        ZK_LEGEND
-        D_DEVICE_LEGEND
-        ZKD_LEGEND
-        ControlWireU1U2
-        ReservedLayer108
-        ReservedLayer02
-        ReservedLayer03
-        OptionBox
-        配管露出
-        FreeText
-        BlackBox
-        IndoorUnitCommentDetails
-        Tubing
-        Wiring
-        PowerSupply
-        MeasurementLayer
-        IndoorUnits
-        OthersSymbol
-        FixedOutdoorunit
-        FixedIndoorunit
-        ReservedLayer10
-        ReservedLayer01
-        ReservedLayer102
-        ReservedLayer270
-        ReservedLayer05
-        Polygon
-        CentralControls
-        Hatch
-        indoorUnitComment
-        IndoorUnitAddress
-        FreeLine
-        TubingSystemName
-        UserInterface
-        Equipment
-        Indoor_LeakDetectorIF
-        WiredLine
-        PullBox
-        操作配線
-        電源配線
-        備考
-        情報シンボル内蔵記号
-        文消しの四角
-        Riser
+        Accessories = 11
+        Unit = 10
+        RefrigerantTubing = 1
+        Tube = 1
+        TubeLine = 1
+        ControlWiringDecoration = 3
+        LocalUnit = 10
+        OtherLocalUnit = 11
+        FieldUnit = 1
+        Grid = 255
+        ControlWiring = 2
+        FreeEffect = 160
+        PowerSupplyWiringDecoration = 5
+        GroupControlWire = 104
+        CircuitBreaker = 4
+        OutdoorUnit = 100
+        PowerSupplyWiring = 4
+        Branch = 13
+        RefrigerantInformation = 14
+        TubingLength = 102
+        SystemBorder = 105
+        JointsInforMation = 120
+        LeadLine = 270
+        Icon = 120
+        PipingAccessories = 901
+        Information = 260
+        FreeText_ControlWiring = 111
+        TubeAccessories = 15
+        UnitComment = 108
+        圧力損失計算基準 = 5
+        電源配線ID16 = 4
+        Piping = 1
+        PipingText = 102
+        IndoorUnit = 10
+        IndoorUnitText = 108
+        OutdoorUnitText = 108
+        BranchText = 120
+        ControlWire = 2
+        ControlConnector = 902
+        CentralControl = 12
+        PowerSupplyWire = 4
+        WiringText = 903
+        ControlWireU3U4 = 904
+        ControlWireCoreU3U4 = 905
+        HeaderJoint = 11
+        TubingSize = 103
+        Elevation = 906
+        Debug = 907
+        Controllers = 12
+        BackGroundImage = 500
+        IndoorUnitSymbol = 908
+        Background = 255
+        DrawingNormal = 1
+        ReservedLayer04 = 4
+        WidthDimension = 13
+        Caption = 100
+        FreeText_RefrigerantTubing = 110
+        FreeText_PowerSupplyWiring = 112
+        ThumbnailBack = 271
+        Original_Image = 909
+        AutoConnectionsRefrigerant = 13
+        FrameData = 255
+        Layer0 = 0
+        Legend = 910
+        ZK_LEGEND = 911
+        D_DEVICE_LEGEND = 912
+        ZKD_LEGEND = 913
+        ControlWireU1U2 = 914
+        ReservedLayer108 = 108
+        ReservedLayer02 = 2
+        ReservedLayer03 = 3
+        OptionBox = 10
+        配管露出 = 4
+        FreeText = 106
+        BlackBox = 10
+        IndoorUnitCommentDetails = 108
+        Tubing = 1
+        Wiring = 2
+        PowerSupply = 4
+        MeasurementLayer = 915
+        IndoorUnits = 10
+        OthersSymbol = 10
+        FixedOutdoorunit = 10
+        FixedIndoorunit = 10
+        ReservedLayer10 = 10
+        ReservedLayer01 = 1
+        ReservedLayer102 = 102
+        ReservedLayer270 = 270
+        ReservedLayer05 = 5
+        Polygon = 1
+        CentralControls = 12
+        Hatch = 916
+        indoorUnitComment = 108
+        IndoorUnitAddress = 917
+        FreeLine = 918
+        TubingSystemName = 919
+        UserInterface = 100
+        Equipment = 10
+        Indoor_LeakDetectorIF = 10
+        WiredLine = 2
+        PullBox = 4
+        操作配線 = 2
+        電源配線 = 4
+        備考 = 108
+        情報シンボル内蔵記号 = 120
+        文消しの四角 = 102
+        Riser = 10
     End Enum
 
     Public Enum FirstRegionKeys
@@ -2557,15 +2557,15 @@ Public Module GlobalModule
     End Enum
 
     Public Enum SpecialAction
-        ExceptCapa
-        Fixed_Low_Static_Pressure_Duct_Connect_Type_F
+        ExceptCapa = 2
+        Fixed_Low_Static_Pressure_Duct_Connect_Type_F = 901
     End Enum
 
     Public Enum SpActionKeys
-        DxCoil
+        DxCoil = 902
     End Enum
 
-    ''' <summary>SpecialActionKey of FixedIndoorUnit (CS-Free piping four-way cassettes).</summary>
+    ''' <summary>SpecialActionKey of FixedIndoorUnit (CS-Free piping four-way cassettes, DX valve connection).</summary>
     Public Enum SpecialActionKeys
         SA_CS_Free_Piping_4Way_Cassette = 34
         SA_CS_Free_Piping_4Way_Cassette_Plus = 36
@@ -2574,6 +2574,10 @@ Public Module GlobalModule
         SA_CS_Free_Piping_4Way_Cassette_AC3 = 39
         SA_CS_Free_Piping_4Way_Cassette_Plus_AC3 = 40
         SA_CS_Free_Piping_4Way_Cassette_8H_16H = 45
+        DX追加可能な接続 = 16
+        DX_MTM = 16
+        蒸発器 = 16
+        ModelChangeCS = 903
     End Enum
 
     ''' <summary>Key of FixedRemoteController.</summary>

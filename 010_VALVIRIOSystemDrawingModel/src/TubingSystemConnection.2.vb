@@ -152,8 +152,8 @@ Partial Public Class TubingSystemConnection
         ' it back.
         Dim lyrMix = _tubingSystem.SdoPage.Layers(_tubingSystem.ConvertToActiveFloorLayerKey(ReservedLayerKeys.RefrigerantTubing)).Visible
         _tubingSystem.SdoPage.Layers(_tubingSystem.ConvertToActiveFloorLayerKey(ReservedLayerKeys.RefrigerantTubing)).Visible = True
-        Dim lyrMainMidMix = _tubingSystem.SdoPage.Layers(ReservedLayerKeys.Tube).Visible
-        _tubingSystem.SdoPage.Layers(ReservedLayerKeys.Tube).Visible = True
+        Dim lyrMainMidMix = _tubingSystem.SdoPage.Layers(ReservedLayerKeys.AutoConnectionsRefrigerant).Visible
+        _tubingSystem.SdoPage.Layers(ReservedLayerKeys.AutoConnectionsRefrigerant).Visible = True
         Dim lyrOUFP = _tubingSystem.SdoPage.Layers(_tubingSystem.ConvertToActiveFloorLayerKey(ReservedLayerKeys.Accessories)).Visible
         _tubingSystem.SdoPage.Layers(_tubingSystem.ConvertToActiveFloorLayerKey(ReservedLayerKeys.Accessories)).Visible = True
         Dim lyrOUMix = _tubingSystem.SdoPage.Layers(ReservedLayerKeys.OutdoorUnit).Visible
@@ -352,7 +352,7 @@ Partial Public Class TubingSystemConnection
             ' Runs after an early return or any caught exception, so the layer visibility seen
             ' by the user never stays forced on.
             _tubingSystem.SdoPage.Layers(_tubingSystem.ConvertToActiveFloorLayerKey(ReservedLayerKeys.RefrigerantTubing)).Visible = lyrMix
-            _tubingSystem.SdoPage.Layers(ReservedLayerKeys.Tube).Visible = lyrMainMidMix
+            _tubingSystem.SdoPage.Layers(ReservedLayerKeys.AutoConnectionsRefrigerant).Visible = lyrMainMidMix
             _tubingSystem.SdoPage.Layers(_tubingSystem.ConvertToActiveFloorLayerKey(ReservedLayerKeys.Accessories)).Visible = lyrOUFP
             _tubingSystem.SdoPage.Layers(ReservedLayerKeys.OutdoorUnit).Visible = lyrOUMix
         End Try
