@@ -470,3 +470,13 @@ Partial Public Class AutoWiring
 #End Region
 
 End Class
+
+''' <summary>
+''' 図形のレイヤー判定
+''' </summary>
+Friend Module PathUtil
+    ''' <summary> レイヤーが指定キーのレイヤーか </summary>
+    Public Function IsEqual(ByVal layer As SdoLayer, ByVal layerKey As GlobalModule.ReservedLayerKeys) As Boolean
+        Return layer IsNot Nothing AndAlso layer.Key = CInt(layerKey)
+    End Function
+End Module

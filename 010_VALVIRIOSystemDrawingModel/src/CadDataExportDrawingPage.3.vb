@@ -869,4 +869,14 @@ NEXT_SYS_POS:
 
     End Sub
 
+    ''' <summary>tb の入口側に fs が接続されているか</summary>
+    Private Function IsLinkTubeFlowSelector(fs As FlowSelector, tb As Tube) As Boolean
+        Return tb.InItems.Contains(fs)
+    End Function
+
+    ''' <summary>tb の入口側に sv が接続されているか</summary>
+    Private Function IsLinkTubeShutoffValve(sv As ShutoffValve, tb As Tube) As Boolean
+        Return tb.InItems.Contains(sv)
+    End Function
+
 End Class

@@ -417,7 +417,7 @@ Partial Public Class CadDataExportDrawingPage
 			End If
 
 			If atg IsNot Nothing Then
-				If atg.GroupControl <> GroupControlTypes.No Then
+				If atg.GroupControl <> GroupControlStats.None Then
 					' GroupName is the key. Units with GroupControl No are left out, and a Nothing
 					' group name would make the Dictionary throw ArgumentNullException.
 					If Not groupDictionary.ContainsKey(atg.GroupName) Then
@@ -445,7 +445,7 @@ Partial Public Class CadDataExportDrawingPage
 			If s.Tag IsNot Nothing Then
 				If TypeOf s.Tag Is IndoorUnit Then
 					Dim iu As IndoorUnit = DirectCast(s.Tag, IndoorUnit)
-					If iu.GroupControl <> GroupControlTypes.No Then
+					If iu.GroupControl <> GroupControlStats.None Then
 						' Same grouping rule as for ventilators: GroupControl No is excluded, and
 						' the group name must not be Nothing.
 						If Not groupDictionary.ContainsKey(iu.GroupName) Then

@@ -483,7 +483,7 @@ Partial Class CadDataExportDrawingPage
             Function(ts As TubingSystem) As Boolean
                 ' A system that is itself the FlexAir group header for this name is placed first
                 ' in the list.
-                Return ts.HasFlexAirGroupHeader AndAlso ts.FlexAirGroup.GroupName = groupName
+                Return ts.SystemGroupName = groupName
             End Function)
         If searchedSystems.Any() Then
             ' Only the first matching header system is used.
@@ -510,8 +510,8 @@ Partial Class CadDataExportDrawingPage
             Next
         End If
         ' システムNoの順序で、配線があるシステムを取得
-        For Each system As TubingSystem In _systemItem.OwnerCollection.Where(Function(ts As TubingSystem) ts.IndoorUnits.Where(Function(iu As IndoorUnit) iu.GroupID = Me._systemItem.GroupID).Any()).OrderBy(Function(ts As TubingSystem) ts.IndexOf)
-            Dim targetIndoorUnits = system.IndoorUnits.Where(Function(iu As IndoorUnit) iu.GroupID = Me._systemItem.GroupID)
+        For Each system As TubingSystem In _systemItem.OwnerCollection.Where(Function(ts As TubingSystem) ts.IndoorUnits.Where(Function(iu As IndoorUnit) iu.GroupName = groupName).Any()).OrderBy(Function(ts As TubingSystem) ts.IndexOf)
+            Dim targetIndoorUnits = system.IndoorUnits.Where(Function(iu As IndoorUnit) iu.GroupName = groupName)
             If Not targetIndoorUnits.Any() Then Continue For
 
             ' Stops at the first system, in IndexOf order, that has any unit of the group not set
@@ -524,7 +524,7 @@ Partial Class CadDataExportDrawingPage
 
         ' The fixed name Ventilators is appended last, after all systems. It can be a previous
         ' name for nothing and has no next name.
-        If _systemItem.OwnerCollection.ItemOfText("Ventilators").Ventilators.Where(Function(item As Ventilator) item.GroupID = Me._systemItem.GroupID AndAlso item.GroupControl <> GlobalModule.GroupControlStats.Follwer).Any() Then
+        If _systemItem.OwnerCollection.ItemOfText("Ventilators").Ventilators.Where(Function(item As Ventilator) item.GroupName = groupName AndAlso item.GroupControl <> GlobalModule.GroupControlStats.Follwer).Any() Then
             result.Add("Ventilators")
         End If
 

@@ -539,8 +539,7 @@ Partial Public Class CadDataExportPage
         Dim FixedIUProperty As FixedIndoorUnitProperty2 = Nothing
         If iu IsNot Nothing Then
             FixedIUProperty = (From indoor In FixedDatas.IndoorUnitProperties2
-                           Where indoor.ModelSeriesName = iu.ModelType.ModelSeries.ModelSeriesName AndAlso
-                           indoor.ModelName = iu.Master.ModelName).FirstOrDefault
+                           Where indoor.IndoorUnitKey = iu.Master.Key).FirstOrDefault
         End If
         ' A non-empty PowerSupply from the matching series and model wins. Otherwise the caption
         ' comes from the first outdoor unit that has a shape.

@@ -229,7 +229,7 @@ Partial Public Class CadDataExportPage
 
         ' Entries 0 to 2 of _lineState select the spec text for the U1/U2, U3/U4 and U5/U6 rows,
         ' so the array needs at least three elements.
-        If _lineState(0) = ResearvedLine Then
+        If _lineState(0) = AgeNumber.TypeOld_1 Then
             CreateListText(page, New SdoPoint(pt.X + xPoints(3), pt.Y + yPoints(2)),
                            String.Format(ResourceUtility.GetInstance().GetString("D0113F0009"), GetDecStr(1, 1), GetDecStr(1.5, 1),
                              GetDecStr(1000, 0)), SdoShapePinTypes.LeftTop)
@@ -239,7 +239,7 @@ Partial Public Class CadDataExportPage
                              GetDecStr(2, 1),
                              GetDecStr(2000, 0)), SdoShapePinTypes.LeftTop)
         End If
-        If _lineState(1) = ResearvedLine Then
+        If _lineState(1) = AgeNumber.TypeOld_1 Then
             ' The range is passed as literal text where the other rows pass values through
             ' GetDecStr.
             CreateListText(page, New SdoPoint(pt.X + xPoints(3), pt.Y + yPoints(3)),
@@ -253,7 +253,7 @@ Partial Public Class CadDataExportPage
                              GetDecStr(2000, 0)), SdoShapePinTypes.LeftTop)
         End If
 
-        If _lineState(2) = ResearvedLine Then
+        If _lineState(2) = AgeNumber.TypeOld_1 Then
             CreateListText(page, New SdoPoint(pt.X + xPoints(3), pt.Y + yPoints(4)),
                            String.Format(ResourceUtility.GetInstance().GetString("D0113F0009"), GetDecStr(1, 1), GetDecStr(1.5, 1),
                              GetDecStr(1000, 0)), SdoShapePinTypes.LeftTop)

@@ -35,6 +35,8 @@ Partial Public Class CadDataExportPage
     Public Enum DiagramTypes
         CAD
         Report
+        Installation
+        ConstructionList
     End Enum
 
     Public Enum GroupLineType

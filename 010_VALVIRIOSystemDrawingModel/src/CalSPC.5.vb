@@ -21,10 +21,10 @@ Partial Public Class CalSPC
 
         Try
 
-            ' SMM and SMMSe share the same formulas; only the coefficient values loaded into
+            ' HS8E and HSE share the same formulas; only the coefficient values loaded into
             ' _miniCoefficient can differ.
             Select Case _miniType
-                Case MiNiOutdoorType.SMM, MiNiOutdoorType.SMMSe
+                Case MiNiOutdoorType.HS8E, MiNiOutdoorType.HSE
                     If isHeating = True Then
                         Select Case _miniHP
                             Case MiNiHP.SixHP
@@ -314,10 +314,10 @@ Partial Public Class CalSPC
 
         Try
 
-            ' Division types other than SMM, HTE and MiNiSMMSe leave beta at 0 without recording
+            ' Division types other than SMMSe, SHRMe and MiNiSMMSe leave beta at 0 without recording
             ' an error.
             Select Case _outdoorDivisionType
-                Case OutdoorDivisionType.SMM, OutdoorDivisionType.HTE
+                Case OutdoorDivisionType.SMMSe, OutdoorDivisionType.SHRMe
                     ' Beta is f(indoor wet bulb) × g(outdoor temperature), both quadratics,
                     ' evaluated in Double because of "^". Example: an indoor factor of 1.05 and an
                     ' outdoor factor of 0.95 give beta = 0.9975.
@@ -359,7 +359,7 @@ Partial Public Class CalSPC
         Try
 
             Select Case _outdoorDivisionType
-                Case OutdoorDivisionType.SMM, OutdoorDivisionType.HTE
+                Case OutdoorDivisionType.SMMSe, OutdoorDivisionType.SHRMe
 
                     Dim heatingH, heatingJ As Decimal
                     heatingH = Nothing

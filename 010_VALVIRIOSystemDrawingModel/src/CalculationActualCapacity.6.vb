@@ -274,11 +274,11 @@ Partial Public Class CalculationActualCapacity
             If Me._calcSoftening = True Then
 
                 Select Case tubingSystem.OwnerCollection.Document.Softing2Level
-                    Case IndoorUnits.SofteningLevel.Large
+                    Case 2
                         ' SafetyPipe2 and SafetyPipe3 are percentages. Example: factor 0.9 with
                         ' SafetyPipe2 10 gives 0.99.
                         rCool.配管Factor = factorD2I * (100 + tubingSystem.GetTypicalFixedOutdoorUnit().SafetyPipe2) / 100
-                    Case IndoorUnits.SofteningLevel.LargeMax
+                    Case 3
                         rCool.配管Factor = factorD2I * (100 + tubingSystem.GetTypicalFixedOutdoorUnit().SafetyPipe3) / 100
                 End Select
 

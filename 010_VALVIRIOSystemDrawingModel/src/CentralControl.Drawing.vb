@@ -430,4 +430,98 @@ Partial Public Class CentralControl
         End If
         Return ccImg
     End Function
+
+    ''' <summary>
+    ''' サムネイル領域: X は全サムネイルの左端、Right は右端(GetGetMinMaxX)
+    ''' </summary>
+    Public ReadOnly Property AreaRect() As RectangleF
+        Get
+            Dim minMaxX As Double() = _thumbnailGroups.GetGetMinMaxX()
+            Return RectangleF.FromLTRB(CSng(minMaxX(0)), 0, CSng(minMaxX(1)), 0)
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' 選択図形に応じた右クリックメニューの種類を返します
+    ''' </summary>
+    ''' <param name="selection">選択図形</param>
+    ''' <param name="isAddressSettable">アドレス設定画面を開けるか(MouseDoubleClickと同じ判定)</param>
+    Public Function GetContextMenu(ByVal selection As IEnumerable(Of SdoShape), ByRef isAddressSettable As Boolean) As ContextType
+        isAddressSettable = False
+        If _thumbnailGroups Is Nothing OrElse _controllerImages Is Nothing Then Return ContextType.None
+        Dim imageShapes As List(Of SdoImageShape) = selection.OfType(Of SdoImageShape)().ToList
+        If Not imageShapes.Any Then Return ContextType.None
+
+        ' 集中制御機器: 複数選択は RS485 連結(JoinWithRS485)のみ
+        Dim controllers As List(Of CentralControllerImage) = imageShapes.Select(Function(shape) _controllerImages.SearchControllerImageKey(shape.Key)).Where(Function(image) image IsNot Nothing).ToList
+        If controllers.Any Then
+            If controllers.Count > 1 Then
+                If controllers.Count = imageShapes.Count AndAlso controllers.All(Function(image) image.IsNetRelayInterface) Then Return ContextType.JoinWithRS485
+                Return ContextType.None
+            End If
+            Dim controller As CentralControllerImage = controllers.First
+            isAddressSettable = controller.GetAddressType(True) <> ControllerTypeKeys.None
+            ' 中継インターフェースは中継IFアドレス設定(RelayInterfaceDialog)
+            If controller.IsNetRelayInterface Then Return ContextType.InterfaceOnly
+            ' マネージャーは TCC-Link1(左)・2(右)の両方から外せる
+            If controller.IsManager Then Return ContextType.Manager
+            ' サムネイル領域の左にあるものが TCC-Link1 の機器
+            If controller.ImageShape.Pin.X < AreaRect.X Then Return ContextType.TCCLinkedContoller
+            Return ContextType.Contoller
+        End If
+
+        ' サムネイル(系統)
+        Dim thumbs As List(Of ThumbnailImage) = imageShapes.Select(Function(shape) _thumbnailGroups.FindThumbnailImage(shape)).Where(Function(thumb) thumb IsNot Nothing AndAlso thumb.group IsNot Nothing).ToList
+        If Not thumbs.Any Then Return ContextType.Attachment
+        isAddressSettable = (thumbs.Count = 1)
+        ' 他の系統と同じグループにある(ThumbnailImageGroupReset で外せる)
+        Dim inGroups As Boolean = thumbs.Any(Function(thumb) thumb.group.Items.Count > 1)
+        ' グループに管理コントローラー(RemoveThisTCCLinkFromSmartCompliantManagers の対象)がある
+        Dim withManagers As Boolean = thumbs.Any(Function(thumb) _controllerImages.Any(Function(image) image.IsManager AndAlso image.GroupKey = thumb.group.Key))
+        If inGroups AndAlso withManagers Then Return ContextType.ThumbnailGroupsAndContainSmartCompliantManagers
+        If withManagers Then Return ContextType.ContainSmartCompliantManagers
+        If inGroups Then Return ContextType.ThumbnailGroups
+        Return ContextType.Thumbnail
+    End Function
+
+    ''' <summary>
+    ''' 選択図形(集中制御機器またはサムネイル)のアドレス設定画面を初期化します
+    ''' </summary>
+    ''' <returns>初期化した場合 True</returns>
+    Public Function MouseDoubleClick(ByVal selection As IEnumerable(Of SdoShape), ByVal dialog As IAddressSettingDialog) As Boolean
+        If _thumbnailGroups Is Nothing OrElse _controllerImages Is Nothing Then Return False
+        Dim shape As SdoImageShape = selection.OfType(Of SdoImageShape)().FirstOrDefault
+        If shape Is Nothing Then Return False
+
+        Dim controller As CentralControllerImage = _controllerImages.SearchControllerImageKey(shape.Key)
+        If controller IsNot Nothing Then
+            Dim controllerType As ControllerTypeKeys = controller.GetAddressType(True)
+            If controllerType = ControllerTypeKeys.None Then Return False
+            ' 管理アドレス表を作成・更新する(AddressKey が未設定なら採番される)
+            GetTCCLineObjectList(controller)
+            dialog.Initialize(_controllerAddress(controller.AddressKey), controllerType, controller)
+            Return True
+        End If
+
+        Dim thumb As ThumbnailImage = _thumbnailGroups.FindThumbnailImage(shape)
+        If thumb Is Nothing Then Return False
+        Dim systemKey As Integer
+        If Integer.TryParse(thumb.SystemKey, systemKey) Then
+            Dim ts As TubingSystem = _thumbnailGroups.TubingSystem.OwnerCollection.Where(Function(item) item.Key = systemKey).FirstOrDefault
+            If ts Is Nothing OrElse Not ts.OutdoorUnits.Any Then Return False
+            dialog.Initialize(ts.OutdoorUnits.First)
+            Return True
+        ElseIf thumb.SystemKey.StartsWith(_thumbnailHeatExchangerTagKey) Then
+            Dim ventilator As Tuple(Of TubingSystem, Ventilator) = getVentilatorInstance(thumb.SystemKey)
+            If ventilator Is Nothing Then Return False
+            dialog.Initialize(ventilator.Item2)
+            Return True
+        ElseIf thumb.SystemKey.StartsWith(_thumbnailERVKitTagKey) Then
+            Dim ervkit As Tuple(Of TubingSystem, ERVKit) = getERVKitInstance(thumb.SystemKey)
+            If ervkit Is Nothing Then Return False
+            dialog.Initialize(ervkit.Item2)
+            Return True
+        End If
+        Return False
+    End Function
 End Class

@@ -34,6 +34,15 @@ Partial Public Class CentralControl
         ContainSmartCompliantManagers
         ThumbnailGroupsAndContainSmartCompliantManagers
         InterfaceOnly
+        ' Controller kinds that GetCntrAdrsSetting accepts from GetContextMenu.
+        CNTTCC
+        CNTLLC
+        CNTDIC
+        CNTBMS
+        CntMngSK40
+        CntMngSK50
+        CntMngSK60
+        CntMngSK70
     End Enum
 
 

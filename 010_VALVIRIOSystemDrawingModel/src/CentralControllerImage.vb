@@ -293,6 +293,12 @@ Public Class CentralControllerImage
         Etc = 0
     End Enum
 
+    ''' <summary> Master.Category kinds; their numbers appear nowhere in the code or master data. </summary>
+    Public Enum MasterCategory
+        SignalReceiver
+        Wire
+    End Enum
+
     ''' <summary> 系図順ソートの世代順位 </summary>
     Public ReadOnly Property Rank() As Integer
         Get
@@ -603,6 +609,32 @@ Public Class CentralControllerImage
         Return ImageShape IsNot Nothing AndAlso SdoTools.PointInRect(ImageShape.RectRegion, point)
     End Function
 
+    ''' <summary> 指定機器を自身の下に接続できるか(CanDropToolBoxItem と同じ接続可否) </summary>
+    Public Function CanBeMe(ByVal fixedItem As FixedCentralController) As Boolean
+        If Master Is Nothing OrElse fixedItem Is Nothing Then Return False
+        Return Master.IsAllConnectControllerKeys OrElse Master.ConnectControllers.ContainsKey(fixedItem.Key)
+    End Function
+
+    ''' <summary> 指定区分(Category)の機器の親になれるか </summary>
+    Public Function CanBeParent(ByVal category As Integer) As Boolean
+        If Master Is Nothing Then Return False
+        Return Master.IsAllConnectControllerKeys OrElse Master.ConnectControllers.Values.Any(Function(item) item IsNot Nothing AndAlso item.Category = category)
+    End Function
+
+    ''' <summary> 指定キーが自身または自身の子か </summary>
+    Public Function KeyBelongsToMe(ByVal key As Integer) As Boolean
+        Return key = Me.Key OrElse ChildKeys.Contains(key)
+    End Function
+
+    ''' <summary> RS485で自身と連結された他の図形のキー(連結が無ければNothing) </summary>
+    Public ReadOnly Property JoinRs485Keys() As List(Of Integer)
+        Get
+            Dim joinRs485 As Dictionary(Of Integer, Integer) = OwnerCollection.JoinRs485Setting
+            If Not joinRs485.ContainsKey(Me.Key) Then Return Nothing
+            Return (From keyValue In joinRs485 Where keyValue.Value = joinRs485(Me.Key) AndAlso keyValue.Key <> Me.Key Select keyValue.Key).ToList
+        End Get
+    End Property
+
     ''変換前  GlobalModule.GetAddressType
     ''' <summary> アドレス, DDC番号表示フラグ(True:表示すべき Fasle:表示すべきではない) </summary>
     ''' <param name="checkChildren">子以下を確認するかどうか（子以下を確認すると遅くなる）</param>
@@ -729,3 +761,24 @@ Public Class CentralControllerImage
         End If
     End Sub
 End Class
+
+''' <summary> FixedCentralController.Category kinds; their numbers appear nowhere in the code or master data. </summary>
+Public Enum FixedCentralControllerCategory
+    PC
+    [Interface]
+    Manager
+    CommandCommonSelectId
+End Enum
+
+''' <summary> FixedCentralController.Category kinds; their numbers appear nowhere in the code or master data. </summary>
+Public Enum enumACET_MASTER_CATEGORY
+    CATEGORY_SMART_COMPLIANT_SERVER
+    CATEGORY_CC_SERVER
+    CATEGORY_SMART_TOUCH_INTERFACE
+    CATEGORY_UNKNOWN_CONTROLLER
+End Enum
+
+''' <summary> FixedCentralController.Category kinds; their numbers appear nowhere in the code or master data. </summary>
+Public Enum ControllerCategory
+    NetRelay
+End Enum

@@ -207,7 +207,7 @@ Partial Public Class CentralControllerImages
                     Case SdoShapeTypes.イメージ
                         tp = GetObjectType(s.Tag)
                         Select Case tp
-                            Case ObjectTypeKeys.ブリッジコントローラ, ObjectTypeKeys.コントローラ, ObjectTypeKeys.スケジュールタイマー, ObjectTypeKeys.マルチコントローラ
+                            Case ObjectTypeKeys.ブリッジコントローラ, ObjectTypeKeys.コントローラ_使用禁止, ObjectTypeKeys.スケジュールタイマー_使用禁止, ObjectTypeKeys.マルチコントローラ
                                 ' The offset moves the pin onto the centre of its 200-unit
                                 ' grid cell. For example, a pin X of 530 gives 530 \ 200 = 2,
                                 ' so the centre is 2 * 200 + 100 = 500 and the offset is 30.

@@ -176,7 +176,7 @@ Partial Public Class CentralControllerImages
         ' enumerated. Every central-control polyline is removed here and redrawn below.
         Dim remove_ShapeKeyList As New List(Of Integer)
         For Each shape In _tubingSystem.SdoPage.Shapes
-            If TypeOf (shape) Is SdoPolylineShape AndAlso shape.LayerKey = DefaultLayer.CentralControl Then
+            If TypeOf (shape) Is SdoPolylineShape AndAlso shape.LayerKey = ReservedLayerKeys.CentralControl Then
                 remove_ShapeKeyList.Add(shape.Key)
             End If
         Next
@@ -293,7 +293,7 @@ Partial Public Class CentralControllerImages
         For Each shp In _tubingSystem.SdoPage.Shapes
             ' Set after all wires exist, so only polylines drawn above get the custom draw
             ' routine.
-            If shp.ShapeType = SdoShapeTypes.ポリライン AndAlso shp.LayerKey = DefaultLayer.CentralControl Then
+            If shp.ShapeType = SdoShapeTypes.ポリライン AndAlso shp.LayerKey = ReservedLayerKeys.CentralControl Then
                 shp.DrawShape = AddressOf CentralControlLineShape
             End If
         Next

@@ -60,6 +60,12 @@ Partial Public Class CentralControllerImages
             Return _joinRs485Setting
         End Get
     End Property
+
+    ''' <summary> childKeyがcontrollerKeyとRS485で連結されたマネージャーか </summary>
+    Public Function IsJoinRs485Manager(ByVal controllerKey As Integer, ByVal childKey As Integer) As Boolean
+        Return _joinRs485Setting.ContainsKey(controllerKey) AndAlso _joinRs485Setting.ContainsKey(childKey) AndAlso
+            _joinRs485Setting(controllerKey) = _joinRs485Setting(childKey) AndAlso Me(childKey).IsManager
+    End Function
 #End Region
 
     Protected Overrides Function CreateItem(ByVal key As Integer) As Object

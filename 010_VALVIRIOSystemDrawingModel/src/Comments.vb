@@ -150,6 +150,13 @@ Public Class Comment
     End Property
 
     ''' <summary>
+    ''' 代表室外機に付いたコメントでなければ有効 (室外機を変えたときは代表室外機のコメントを開放する)
+    ''' </summary>
+    Public Function IsEnableCommnet(ByVal typicalOutdoor As OutdoorUnit) As Boolean
+        Return OwnerObject IsNot typicalOutdoor
+    End Function
+
+    ''' <summary>
     ''' Owners are found by key in this tubing system's collections, so units, tubes, valves and
     ''' the rest must be loaded before comments. An unknown key leaves OwnerObject as Nothing
     ''' without an error. A non-numeric type or key string makes CType throw.

@@ -48,7 +48,7 @@ Partial Public Class DxKitProperty3
         ' coordinate below is its gas coordinate plus brHei.
         Dim brWid As Integer = CInt(80 / dx)
         Dim brHei As Integer = CInt(25 / dx)
-        Dim imageBranchR As Image = Me._document.ImageManager.GetImage(GlobalMethod.GetResourceDxName(GlobalModule.Branch.TPFC, CapacityType.None, Nothing, ""))
+        Dim imageBranchR As Image = Me._document.ImageManager.GetImage("branch_Right_Dx")
         Dim imageReductingR As Image = My.Resources.Reducer
         Dim imageReductingL As Image = My.Resources.Reducer
         ' Flipped horizontally for use at the bottom (liquid) ends of the risers.

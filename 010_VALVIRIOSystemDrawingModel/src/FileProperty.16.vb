@@ -108,7 +108,7 @@ Partial Public Class FileProperty
                     If _regionModel_PMVLess = False Then
                         '海外リージョンモデル用
                         fxIndoorTarget = FixedDatas.IndoorUnits.Where(Function(row) _
-                                                                      row.RefrigerantType = fxSystemDivision.RefrigerantType AndAlso
+                                                                      row.SystemDivisions.ContainsKey(fxSystemDivision.Key) AndAlso
                                                                       row.RegionKeys.Contains(regionInfo.Region2nd) AndAlso
                                                                       ((row.Cycle.Count = 0) OrElse row.Cycle.Contains(regionInfo.Frequency)))
                         For Each fxIndoor In fxIndoorTarget
@@ -676,7 +676,7 @@ Partial Public Class FileProperty
                 Dim IMSOutdoor = FixedDatas.OutdoorUnits.IMSUnits.Where(Function(outd) outd.HideFlag = False AndAlso
                                                      outd.Phase = sys.Phase AndAlso
                                                      outd.RegionKeys.Contains(prjRI.Region2nd) AndAlso
-                                                     outd.SystemModelKeys.Contains(sys.SystemModelKey) AndAlso
+                                                     outd.Division.SystemModelKey = sys.SystemModelKey AndAlso
                                                      outd.DivisionKey = sys.Key)
 
                 ' A TypeEnum 1 unit makes the check box visible. Without any TypeEnum 0 unit, the

@@ -776,6 +776,16 @@ Partial Public Class FileProperty
         Return False
     End Function
 
+    ''' <summary>
+    ''' 表示中の室外機区分・地域・周波数・室外機タイプに合う室外機か
+    ''' </summary>
+    Private Function IsValidOutdoorDivision(outdoor As FixedOutdoorUnit, sysDiv As FixedSystemDivision, region1st As FirstRegionKeys,
+                                            region2nd As SecondRegionKeys, frequency As Integer, unitTypes As List(Of UnitTypeKeys)) As Boolean
+        Return Not outdoor.HideFlag AndAlso outdoor.DivisionKey = sysDiv.Key AndAlso
+            outdoor.RegionKeys.Contains(region2nd) AndAlso outdoor.Cycle.Contains(frequency) AndAlso
+            unitTypes.Contains(CType(outdoor.TypeEnum, UnitTypeKeys))
+    End Function
+
     '2014.9.22 追加
     Private Function GetHighAmbientFixedOUList() As IEnumerable(Of FixedOutdoorUnit)
 

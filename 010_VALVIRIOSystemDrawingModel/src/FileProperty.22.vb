@@ -215,7 +215,7 @@ Partial Public Class FileProperty
         Has8kWSystemDivision = FixedDatas.SystemDivisions.Where(
       Function(x)
           Return (Pro AndAlso x.PropertyKey = SystemDivisionPropertyKey.PP) OrElse
-     (x.EnableAgeNumber AndAlso x.MinCapacity <= 8000 AndAlso x.MaxCapacity >= 8000)
+     (x.EnableAgeNumber AndAlso x.MinCoolCapacity <= 8000 AndAlso x.MaxCoolCapacity >= 8000)
       End Function).Any()
 
         If Not Has8kWSystemDivision Then

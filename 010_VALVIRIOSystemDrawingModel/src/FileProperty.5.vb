@@ -6,6 +6,9 @@ Partial Public Class FileProperty
     Inherits DialogBaseBase
 
     Private WithEvents _floorsGrid As C1FlexGrid
+    ''' <summary>立ち管画像の大きさ (Risers と同じ 26 x 38)</summary>
+    Private Const RiserImageWidthBase As Integer = 26
+    Private Const RiserImageHeightBase As Integer = 38
 
 
     Private Sub _selectTempButton_Click(sender As Object, e As EventArgs) Handles _selectTempButton.Click
@@ -234,7 +237,7 @@ Partial Public Class FileProperty
                                 Dim zousdo As SdoSize = New SdoSize(CDbl(RiserImageWidthBase), CDbl(RiserImageHeightBase))
                                 Dim returnValue As SdoImageShape = _
                                     _activeSystem.SpgAddSdoImageShape(_activeSystem.SdoPage.Shapes, issdo, zousdo, _
-                                      _activeSystem.Document.ImageManager.GetImage(ShapeImages.RiserMiddle), ObjectTypeKeys.立ち管, CType(_activeSystem.ConvertToFloorLayerKey(ReservedLayerKeys.Riser, flr.Key), ReservedLayerKeys))
+                                      _activeSystem.Document.ImageManager.GetImage("riser_middle"), ObjectTypeKeys.立ち管, CType(_activeSystem.ConvertToFloorLayerKey(ReservedLayerKeys.Riser, flr.Key), ReservedLayerKeys))
                                 newriser.Shape = returnValue
                                 returnValue.Tag = newriser
                                 returnValue.Refresh()

@@ -419,7 +419,7 @@ Partial Public Class FileProperty
                 Dim iuKeyList As New List(Of FixedIndoorUnit)
                 For Each ouDivKey In ExistOuDivKeyList
                     Dim usableUnitDivisionAry = From iu As FixedIndoorUnit In FixedDatas.IndoorUnits
-                                                    Where iu.IsAbleDxCoilAllRegion(dxkitIfCount) AndAlso _
+                                                    Where dxkitIfList.Any(Function(dxIf) iu.IsAbleDxCoil(dxIf)) AndAlso _
                                                           iu.SystemDivisions.ContainsKey(ouDivKey) = True _
                                                     Order By iu.Key
                     For Each collect In usableUnitDivisionAry

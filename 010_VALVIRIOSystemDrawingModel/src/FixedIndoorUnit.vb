@@ -700,9 +700,9 @@ Public Class FixedIndoorUnit
             ' count as a DX kit.
             If _division IsNot Nothing Then
                 Select Case _division.TypeEnum
-                    Case TypeEnums.IndoorUnit.チャンバー付DXコイル
+                    Case FixedIndoorUnitDivision.TypeEnums.チャンバー付DXコイル
                         b = True
-                    Case TypeEnums.IndoorUnit.チャンバーなしDXコイル
+                    Case FixedIndoorUnitDivision.TypeEnums.チャンバーなしDXコイル
                         b = True
                     Case 8
                         b = True
@@ -1209,7 +1209,7 @@ Public Class FixedIndoorUnit
                 ' One RAC system division is enough to mark the unit as RAC and clear the LC flag
                 ' passed to ReadFieldXML. Nothing here sets the flags back, so ReadFieldXML must
                 ' run before ReLinkRelation or this result is overwritten.
-                If FixedDatas.SystemDivisions(key).SystemModelKey = SystemClassified.RAC Then
+                If FixedDatas.SystemDivisions(key).SystemModelKey = SystemModels.RAC Then
                     _isLC = False
                     _isRAC = True
                 End If
@@ -1419,7 +1419,7 @@ Public Class FixedIndoorUnit
         ' chamberless type, TCC is never allowed, ACETC needs なし and TCTC needs 全熱. Other
         ' interface types go on to the kit check.
         Select Case Me.Division.TypeEnum
-            Case TypeEnums.IndoorUnit.チャンバー付DXコイル
+            Case FixedIndoorUnitDivision.TypeEnums.チャンバー付DXコイル
                 If dxType = DxIFType.TCC Then
                     Return False
                 ElseIf dxType = DxIFType.ACETC Then
@@ -1427,7 +1427,7 @@ Public Class FixedIndoorUnit
                 ElseIf dxType = DxIFType.TCTC Then
                     If SpecialActionKey <> DehumidificationType.全熱 Then Return False
                 End If
-            Case TypeEnums.IndoorUnit.チャンバーなしDXコイル
+            Case FixedIndoorUnitDivision.TypeEnums.チャンバーなしDXコイル
                 If dxType = DxIFType.TCC Then
                     Return False
                 ElseIf dxType = DxIFType.ACETC Then

@@ -155,15 +155,24 @@ Public Class FixedIndoorUnitDivision
     角型カセット形 = 5
   End Enum
 
-  ''' <summary>TypeEnum の値 (1:外気 2:全熱交)</summary>
+  ''' <summary>温水ユニット (HWM) の室内機区分キー</summary>
+  Public Enum [Type]
+    HWM_FLOOR
+    HWM_HIGH_WALL
+  End Enum
+
+  ''' <summary>TypeEnum の値 (1:外気 2:全熱交 3,4:DX コイル)</summary>
   Public Enum TypeEnums
     Fresh = 1
     Ventilation = 2
+    チャンバー付DXコイル = 3
+    チャンバーなしDXコイル = 4
     VentilationWithHeater = 8
     Carryins = 9
     ExceptPools = 10
     HeatpumpEliminationOfMainSpaceHeatingLoad = 12
     HeatpumpHeatingPurpose = 13
+    Concealed_Floor_Standig
   End Enum
 
   ''' <summary>TCC/XCC改では使用停止フラグ</summary>

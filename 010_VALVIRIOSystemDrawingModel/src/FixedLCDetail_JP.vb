@@ -893,5 +893,13 @@ Public Class FixedLCDetail_JP
 
     End Sub
 
+    ''' <summary>
+    ''' 非表示でなく、室外機がその周波数 (Cycle) で使えるときに使用可能
+    ''' </summary>
+    Public Function IsUsable(ByVal cycleKey As Integer) As Boolean
+        Return Not HideFlag AndAlso FixedDatas.OutdoorUnits.Contains(OutdoorKey) AndAlso
+            FixedDatas.OutdoorUnits(OutdoorKey).Cycle.Contains(cycleKey)
+    End Function
+
 
 End Class

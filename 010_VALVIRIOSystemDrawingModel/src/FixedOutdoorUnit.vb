@@ -1453,6 +1453,13 @@ Public Class FixedOutdoorUnit
         End Get
     End Property
 
+    ''' <summary>対塩害仕様を選んだときの品名(対塩害仕様)。選ばないときは空</summary>
+    Public ReadOnly Property AntiCorrosion(ByVal isAntiCorrosion As Boolean) As String
+        Get
+            Return If(isAntiCorrosion, Me._antiCorrosionName, String.Empty)
+        End Get
+    End Property
+
     ''' <summary>品名(重対塩害仕様)</summary>
     Public ReadOnly Property HeavyAntiCorrosionName() As String
         Get
@@ -3142,7 +3149,7 @@ Public Class FixedOutdoorUnit
                 ' requested.
                 If od Is Nothing Then
                     ' 設置えり
-                    Dim buf As IEnumerable(Of FixedOutdoorUnit) = From tg As FixedOutdoorUnit In FixedDatas.OutdoorUnits Where Not tg.HideFlag AndAlso tg.DivisionKey = Me._setUnit1.DivisionKey AndAlso tg.RegionKeys.SequenceEqual(Me._setUnit1.RegionKeys) AndAlso tg.Cycle.SequenceEqual(Me._setUnit1.Cycle) AndAlso tg.CapacityCode = prpFcp.HpMax AndAlso ((Me._setUnit1.TypeEnum = UnitTypeKeys.CoolOnly OrElse Me._setUnit1.TypeEnum = UnitTypeKeys.HighEfficiency OrElse Me._setUnit1.TypeEnum = UnitTypeKeys.CoolHeatPump) AndAlso (tg.TypeEnum = UnitTypeKeys.CoolOnly OrElse tg.TypeEnum = UnitTypeKeys.HighEfficiency OrElse tg.TypeEnum = UnitTypeKeys.CoolHeatPump) OrElse Me._setUnit1.TypeEnum = UnitTypeKeys.ColdRegionSpec AndAlso tg.TypeEnum = UnitTypeKeys.ColdRegionSpec) AndAlso (Not antiCor OrElse tg.AntiCorrosionName.Length <> 0) AndAlso (Not hvAnticor OrElse tg.HeavyAntiCorrosionName.Length <> 0 _
+                    Dim buf As IEnumerable(Of FixedOutdoorUnit) = From tg As FixedOutdoorUnit In FixedDatas.OutdoorUnits Where Not tg.HideFlag AndAlso tg.DivisionKey = Me._setUnit1.DivisionKey AndAlso tg.RegionKeys.SequenceEqual(Me._setUnit1.RegionKeys) AndAlso tg.Cycle.SequenceEqual(Me._setUnit1.Cycle) AndAlso tg.CapacityCode = prpFcp.HpMax AndAlso ((Me._setUnit1.TypeEnum = UnitTypeKeys.CoolOnly OrElse Me._setUnit1.TypeEnum = UnitTypeKeys.HighEfficiency OrElse Me._setUnit1.TypeEnum = UnitTypeKeys.Heat_Pump) AndAlso (tg.TypeEnum = UnitTypeKeys.CoolOnly OrElse tg.TypeEnum = UnitTypeKeys.HighEfficiency OrElse tg.TypeEnum = UnitTypeKeys.Heat_Pump) OrElse Me._setUnit1.TypeEnum = UnitTypeKeys.ColdRegionSpec AndAlso tg.TypeEnum = UnitTypeKeys.ColdRegionSpec) AndAlso (Not antiCor OrElse tg.AntiCorrosionName.Length <> 0) AndAlso (Not hvAnticor OrElse tg.HeavyAntiCorrosionName.Length <> 0 _
                                                                                                                                                                                                               ) Order By tg.TypeEnum
                     ' 2016/03/29 とりあえずフィルタされた群の中に とりあえずわたしの名前になってたら。
                     If buf.Any Then

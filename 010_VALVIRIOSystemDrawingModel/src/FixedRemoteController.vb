@@ -157,6 +157,16 @@ Public Class FixedRemoteController
         End Get
     End Property
 
+    ''' <summary>
+    ''' 内包するリモコンのキー (IncludeRemoteKeys 列、カンマ区切り)
+    ''' </summary>
+    Protected _includeRemoteKeys As New List(Of Integer)
+    Public ReadOnly Property IncludeRemoteKeys() As List(Of Integer)
+        Get
+            Return _includeRemoteKeys
+        End Get
+    End Property
+
     '製品世代
     Protected _ageNumber As AgeNumber
     Public ReadOnly Property AgeNumber() As AgeNumber
@@ -219,6 +229,9 @@ Public Class FixedRemoteController
         End If
         _headerOnly = FixedDatas.ReadFixedDataBoolean(dt, dr, "HeaderOnly", False)
         _maxcount = FixedDatas.ReadFixedDataInteger(dt, dr, "MaxCount", 0)
+        For Each data As String In FixedDatas.ReadFixedDataString(dt, dr, "IncludeRemoteKeys", "").Split(","c)
+            If IsNumeric(data) Then _includeRemoteKeys.Add(Integer.Parse(data))
+        Next
 
         Dim datas() As String = Nothing
         Dim text As String = FixedDatas.ReadFixedDataString(dt, dr, "NotCombiRemocons", "")

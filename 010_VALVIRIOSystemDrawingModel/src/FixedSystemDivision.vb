@@ -144,6 +144,11 @@ Public Class FixedSystemDivision
 
     Protected _promodeOnly As Boolean = False
     Protected _ageNumber As GlobalModule.AgeNumber = GlobalModule.AgeNumber.TypeOld_1 'CHG 2020/11/24
+    Protected _phase As GlobalModule.PhaseKeys
+    Protected _minCoolCapacity As Decimal
+    Protected _maxCoolCapacity As Decimal
+    Protected _propertyKey As SystemDivisionPropertyKey
+    Protected _enableAgeNumber As Boolean
     Protected _unusedFSSeries As List(Of Integer) 'ADD 2019/03/01
 
     Protected _pipingTableKey_Renewal As Integer = 0
@@ -513,6 +518,39 @@ Public Class FixedSystemDivision
         End Get
     End Property
 
+    ''' <summary>相 (PhaseKeys)</summary>
+    Public ReadOnly Property Phase() As GlobalModule.PhaseKeys
+        Get
+            Return _phase
+        End Get
+    End Property
+
+    ''' <summary>区分の室外機冷房能力範囲 (MinCoolCapacity 以上 MaxCoolCapacity 未満)</summary>
+    Public ReadOnly Property MinCoolCapacity() As Decimal
+        Get
+            Return _minCoolCapacity
+        End Get
+    End Property
+
+    Public ReadOnly Property MaxCoolCapacity() As Decimal
+        Get
+            Return _maxCoolCapacity
+        End Get
+    End Property
+
+    Public ReadOnly Property PropertyKey() As SystemDivisionPropertyKey
+        Get
+            Return _propertyKey
+        End Get
+    End Property
+
+    ''' <summary>経年 (AgeNumber) を選べる区分か</summary>
+    Public ReadOnly Property EnableAgeNumber() As Boolean
+        Get
+            Return _enableAgeNumber
+        End Get
+    End Property
+
     Public ReadOnly Property SystemCheck_AllFreshAir() As Integer 'ADD 2017/11/30'
         Get
             Return _systemCheck_AllFreshAir
@@ -615,6 +653,11 @@ Public Class FixedSystemDivision
             _ageNumber = CType(FixedDatas.ReadFixedDataInteger(dt, dr, "AgeNumber", 0), GlobalModule.AgeNumber)
         End If
         Me._refrigerantType = CType(FixedDatas.ReadFixedDataInteger(dt, dr, "RefrigerantType", 0), RefrigerantTypeKeys) '*H4
+        _phase = CType(FixedDatas.ReadFixedDataInteger(dt, dr, "Phase", 0), GlobalModule.PhaseKeys)
+        _minCoolCapacity = FixedDatas.ReadFixedDataDecimal(dt, dr, "MinCoolCapacity", 0D)
+        _maxCoolCapacity = FixedDatas.ReadFixedDataDecimal(dt, dr, "MaxCoolCapacity", 0D)
+        _propertyKey = CType(FixedDatas.ReadFixedDataInteger(dt, dr, "PropertyKey", 0), SystemDivisionPropertyKey)
+        _enableAgeNumber = FixedDatas.ReadFixedDataBoolean(dt, dr, "EnableAgeNumber", False)
         Me._addChargeCalcCoef = FixedDatas.ReadFixedDataDecimal(dt, dr, "AddChargeCalcCoef", 0D)           '*H4
         _is3way = FixedDatas.ReadFixedDataBoolean(dt, dr, "is3way", False)
         _isRenewal = FixedDatas.ReadFixedDataBoolean(dt, dr, "isRenewal", False) 'get pipingtable_renewal

@@ -69,7 +69,7 @@ Public Class FlowSelectors
 			' removed only when fs has options.
 			If Aggregate f In fs.Options Into Any Then	' 室内機のみにオプションがある
 				If fs.Shape IsNot Nothing Then
-					Dim floorKey As Integer = ts.ConvertToFloorLayerKey(Layer.IndoorUnit_Aggregate, fs.FloorKey)
+					Dim floorKey As Integer = ts.ConvertToFloorLayerKey(ReservedLayerKeys.IndoorUnit, fs.FloorKey)
 					Dim list As IEnumerable(Of Belnedex.DrawingObjects.SdoShape) = _
 						From s As Belnedex.DrawingObjects.SdoShape In page.Shapes _
 						Where (s.LayerKey = floorKey) AndAlso (s.Tag IsNot Nothing) AndAlso (s.Tag Is fs) AndAlso If(fs.Shape IsNot Nothing, s IsNot fs.Shape, True)

@@ -309,6 +309,11 @@ Public Module GlobalModule
         Return oldName
     End Function
 
+    ''' <summary>システム小区分の表示名 (区分キーの名前)</summary>
+    Public Function GetSysSubCateName(subCategoryKey As SystemSubCategoryKeys, categoryKey As Integer) As String
+        Return subCategoryKey.ToString()
+    End Function
+
     Public Function GetInstanceCC(ts As TubingSystem) As CentralControl
         Return CentralControl.GetInstance(ts)
     End Function

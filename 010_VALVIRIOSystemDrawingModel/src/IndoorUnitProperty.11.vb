@@ -416,9 +416,9 @@ Partial Public Class IndoorUnitProperty
         Dim divisionType As HWMTypes = GlobalModule.HWMTypes.None
         If isCheckDivision Then
             Select Case dataCapacity.DivisionKey
-                Case FixedIndoorUnit_Division.[Type].HWM_FLOOR
+                Case FixedIndoorUnitDivision.[Type].HWM_FLOOR
                     divisionType = GlobalModule.HWMTypes.Middle
-                Case FixedIndoorUnit_Division.[Type].HWM_HIGH_WALL
+                Case FixedIndoorUnitDivision.[Type].HWM_HIGH_WALL
                     divisionType = GlobalModule.HWMTypes.High
             End Select
         End If
@@ -448,8 +448,8 @@ Partial Public Class IndoorUnitProperty
             Else
                 If hwmCount > 0 Then
                     Dim hwm As IEnumerable(Of IndoorUnit) = liststack.Where(Function(unit) unit.MasterDivision.TypeEnum = HWMTypes.HWM)
-                    Dim hwmLower As Integer = hwm.Where(Function(unit) unit.MasterDivision.Key = FixedIndoorUnit_Division.[Type].HWM_FLOOR).Count()
-                    Dim hwmHigh As Integer = hwm.Where(Function(unit) unit.MasterDivision.Key = FixedIndoorUnit_Division.[Type].HWM_HIGH_WALL).Count()
+                    Dim hwmLower As Integer = hwm.Where(Function(unit) unit.MasterDivision.Key = FixedIndoorUnitDivision.[Type].HWM_FLOOR).Count()
+                    Dim hwmHigh As Integer = hwm.Where(Function(unit) unit.MasterDivision.Key = FixedIndoorUnitDivision.[Type].HWM_HIGH_WALL).Count()
                     Select Case divisionType
                         Case HWMTypes.Middle
                             If hwmHigh > 0 Then

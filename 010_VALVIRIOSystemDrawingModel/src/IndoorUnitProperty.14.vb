@@ -259,6 +259,7 @@ Partial Public Class IndoorUnitProperty
         ScheduleTimer = 2
         CeilingPanel = 3
         WirelessSender = 4
+        LocationList
     End Enum
 
     ''' <summary>

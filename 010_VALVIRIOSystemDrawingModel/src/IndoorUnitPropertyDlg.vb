@@ -284,26 +284,19 @@ Partial Public Class IndoorUnitProperty
                         ' is both IMS and LC uses the IMS table.
                         Select Case True
                             Case fm.isIMS
-                                Dim imsProp = FixedDatas.IMS_IuProperties.Where(Function(x) x.Range = fm.IMS_IuAirFlowKey AndAlso x.Capa = fm.CoolCapacity _
-                                AndAlso x.Division = fm.DivisionKey AndAlso x.Type = fm.FanECOTypeKeys).FirstOrDefault
+                                Dim imsProp = FixedDatas.IMS_IuProperties.Where(Function(x) x.UnitKey = fm.Key).FirstOrDefault
                                 If imsProp IsNot Nothing Then flowVal = imsProp.AirflowH
                             Case fm.isRAC, fm.isLC
-                                Dim prop As FixedLCunit_Property = Nothing
+                                Dim prop As FixedDatas.LCDetailData = Nothing
                                 ' prop is read only after this returns True.
                                 If _activeSystem.GetLCDetailData(prop, -1, fm.Key) Then
-                                    Dim lcunitProp = FixedDatas.LCunit_Properties.Where(Function(x) x.Range = prop.Unit_RangeType AndAlso x.Capa = prop.Unit_CoolingCapacity _
-                                         AndAlso x.Division = prop.DivisionKey).FirstOrDefault
+                                    Dim lcunitProp = FixedDatas.LCunit_Properties.Where(Function(x) x.LcDetailKey = prop.Key).FirstOrDefault
 
                                     If Not lcunitProp Is Nothing Then flowVal = lcunitProp.Iu_AirHigh
                                 End If
 
                             Case Else
-                                Dim fqIU2 = FixedDatas.IndoorUnitProperties2.Where(Function(x) x.Division = fm.DivisionKey _
-                                                                                    AndAlso x.FormTypeKey = fm.FormTypeKey _
-                                                                                    AndAlso x.FanSpeedsType = fm.FanSpeeds _
-                                                                                    AndAlso x.PAU = fm.Only_Pau _
-                                                                                    AndAlso x.Capa = fm.CoolCapacity _
-                                                                                    AndAlso x.MaxHospPowerText = fm.MaxHospPowerRWND)
+                                Dim fqIU2 = FixedDatas.IndoorUnitProperties2.Where(Function(x) x.IndoorUnitKey = fm.Key)
                                 If fqIU2.Any Then flowVal = fqIU2.First.AirflowHigh
                         End Select
 

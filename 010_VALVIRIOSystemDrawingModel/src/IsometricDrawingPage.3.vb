@@ -277,8 +277,8 @@ Partial Public Class IsometricDrawingPage
             Dim _idBtr As ObjectId = _bt(BlockTableRecord.ModelSpace)
             Using _btr As BlockTableRecord = CType(_idBtr.GetObject(OpenMode.ForWrite), BlockTableRecord)
                 ' On screen the legend is always inserted when its block exists. In output it
-                ' is inserted only when ModelNumberLegendOptions is None.
-                If Not _isOutput OrElse ActiveItem.ModelNumberLegendOptions = ModelNumberLegendOptionsType.None Then
+                ' is inserted only when ModelNumberLegendOptions is LegendTable.
+                If Not _isOutput OrElse ActiveItem.ModelNumberLegendOptions = LegendOptionKeys.LegendTable Then
                     '凡例
                     If _bt.Has(LegendName) Then
                         Using _legendSymbol As BlockTableRecord = CType(_bt(LegendName).GetObject(OpenMode.ForRead), BlockTableRecord)

@@ -213,9 +213,9 @@ Partial Public Class IsometricDrawingPage
             isLCBK = True
         End If
 
-        ' On screen marks are always used. Model names replace marks only in output when the
-        ' legend option is not set to show.
-        If (_isOutput = False OrElse ActiveItem.ModelNumberLegendOptions = SimpleModelNoLegendKjnItemSelect.表示する) Then
+        ' On screen marks are always used. Model names replace marks in output when the
+        ' legend option is FullModelNumbers.
+        If (_isOutput = False OrElse ActiveItem.ModelNumberLegendOptions = LegendOptionKeys.FullModelNumbers) Then
             '名称を表示する場合
             Select Case type
                 Case ObjectTypeKeys.分岐菅, ObjectTypeKeys.ヘッダー

@@ -226,4 +226,11 @@ Public Class FixedPowerSupplyTableItem
         Next
     End Sub
 
+    ''' <summary>
+    ''' PowerSupplyTable のキー: 室内機タイプ・形名・台数を並べた文字列
+    ''' </summary>
+    Public Shared Function MakePowerSupplyTableKey(ByVal indoorUnitTypeID As Integer, ByVal modelName As String, ByVal indoorUnitCount As Integer) As String
+        Return String.Format("{0}_{1}_{2}", indoorUnitTypeID, modelName, indoorUnitCount)
+    End Function
+
 End Class

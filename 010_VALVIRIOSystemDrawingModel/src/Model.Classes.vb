@@ -106,6 +106,14 @@ Imports Belnedex.DrawingObjects
         End Get
     End Property
 
+    ''' <summary>所属階(FloorKey の階、無ければ Nothing)</summary>
+    Public ReadOnly Property MasterFloor() As Floor
+        Get
+            If Me.TubingSystem Is Nothing OrElse Me.TubingSystem.Floors Is Nothing OrElse Not Me.TubingSystem.Floors.Contains(Me.FloorKey) Then Return Nothing
+            Return Me.TubingSystem.Floors.Item(Me.FloorKey)
+        End Get
+    End Property
+
     ''' <summary>
     ''' With a building floor structure, the floor comes from the shape's layer. Otherwise it
     ''' comes from the room's floor. The result is empty when neither is available.

@@ -272,4 +272,7 @@ Public Enum ObjectTypeKeys
     WaterHoodArea
     ZoneController
     othersSymbol
+    ' Names that the central-control paste code and TubingSystem's shape collection compare with.
+    ブリッジコントローラ
+    接点
 End Enum

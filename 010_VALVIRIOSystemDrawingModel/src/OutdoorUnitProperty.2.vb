@@ -350,7 +350,7 @@ Partial Public Class OutdoorUnitProperty
             ElseIf Me._viewsalesdataComboBox.SelectedIndex = SalesDataTypeKeys.SDActural Then
                 '実能力を表示
 
-                Dim actualCapacityFrm As New PartLoadTableDialog(Me._paramRoot, Me._calcTubingSystem)
+                Dim actualCapacityFrm As New actualCapacity_Dialog(Me._paramRoot, Me._calcTubingSystem.Document, Me._calcTubingSystem)
 
                 actualCapacityFrm.ShowDialog()
                 actualCapacityFrm.Dispose()

@@ -130,7 +130,7 @@ Partial Public Class OutdoorUnitProperty
 
                 If checkCold = True OrElse _
                     ou.TypeEnum = checkType OrElse _
-                    (ou.TypeEnum = UnitTypeKeys.HighHeating AndAlso checkType = 0) Then
+                    (ou.TypeEnum = UnitTypeKeys.HighHeatingMode AndAlso checkType = 0) Then
 
 
                     ' Units are matched by key, so a unit already in the list is not added
@@ -252,18 +252,18 @@ Partial Public Class OutdoorUnitProperty
 
                 ' The flag named isExsitVoltage460V is set by any HighHeating unit, whatever
                 ' its voltage, and it only controls the high heating check box.
-                If ou.TypeEnum = UnitTypeKeys.HighHeating Then
+                If ou.TypeEnum = UnitTypeKeys.HighHeatingMode Then
                     isExsitVoltage460V = True
 
                 End If
                 'EDIT 2021/7/30
-                If (ou.Voltage = SystemVoltage.V230) Then
-                    If (ou.Phase = PowerSource.Three_phasesPower) Then
+                If (ou.Voltage = VoltageKeys.V230) Then
+                    If (ou.Phase = PhaseKeys.TriplePhase) Then
                         isExsitVoltage230V = True
-                    ElseIf (ou.Phase = PowerSource.Single_phasePower) Then
+                    ElseIf (ou.Phase = PhaseKeys.SinglePhase) Then
                         isExsitVoltage230SP = True
                     End If
-                ElseIf (ou.Voltage = SystemVoltage.V460) Then
+                ElseIf (ou.Voltage = VoltageKeys.V460) Then
                     ' Any V460 unit sets this flag, whatever its phase.
                     isExsitVoltage460SP = True
                 End If
@@ -369,11 +369,11 @@ Partial Public Class OutdoorUnitProperty
                 ' InitializeFormLayoutDivision runs, because that method reads them to decide
                 ' which unit types fill the list.
                 Select Case fOu.TypeEnum
-                    Case OuTypes.StandardType, OuTypes.StandardTypeFreeCombination
+                    Case UnitTypeKeys.None, UnitTypeKeys.FreeCombination
                         _stdRadioButton.Checked = True
-                    Case OuTypes.HighEfficiency, OuTypes.HighEfficiencyFreeCombination
+                    Case UnitTypeKeys.HighEfficiency, UnitTypeKeys.HighEfficiency_with_FreeCombi
                         _highEffRadioButton.Checked = True
-                    Case OuTypes.HighHeating
+                    Case UnitTypeKeys.HighHeatingMode
                         _highHeating.Checked = _activeSystem.HighHeating
                 End Select
             End If
@@ -613,7 +613,7 @@ Partial Public Class OutdoorUnitProperty
             Dim targetNumerictext As NumericUpDown = Me._outDoorUnitNumericUpDowns(key)
             ' The elevation is converted from display units to base units and rounded to two
             ' places away from zero, for example 1.125 becomes 1.13.
-            ou.ItemAt(key).Elevation = Math.Round(UnitSetting.UnitToBaseUnit(PhysicalUnitType.Length, ControlTools.TextTools.GetNumValue(targetNumerictext, False)), 2, MidpointRounding.AwayFromZero)      ' Modify 2010/03/23
+            ou.ItemAt(key).Elevation = Math.Round(Me._calcTubingSystem.Document.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Length, TextTools.GetNumValue(targetNumerictext, False)), 2, MidpointRounding.AwayFromZero)      ' Modify 2010/03/23
         Next
         SaveSlotOption(tubing)
 

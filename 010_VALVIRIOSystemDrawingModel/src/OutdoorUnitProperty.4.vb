@@ -283,6 +283,16 @@ Partial Public Class OutdoorUnitProperty
         Me._slotLoading = False
     End Sub
 
+    ''' <summary>ヘッダユニットのスロットに出すオプション: 非表示でなく、排他選択されていないもの</summary>
+    Private Function filterHeadTab(odOp As FixedOutdoorUnit_Option, lockOptList As List(Of Integer)) As Boolean
+        Return Not odOp.HideFlag AndAlso Not lockOptList.Contains(odOp.Key)
+    End Function
+
+    ''' <summary>ユニットのスロットに出すオプション: ヘッダ専用のものを除く</summary>
+    Private Function filterUnitTab(odOp As FixedOutdoorUnit_Option, lockOptList As List(Of Integer)) As Boolean
+        Return filterHeadTab(odOp, lockOptList) AndAlso Not odOp.HeaderOnly
+    End Function
+
     Private Sub Combo_Format(sender As Object, e As System.Windows.Forms.ListControlConvertEventArgs)
         Dim item As FixedOutdoorUnit_Option
         item = TryCast(e.ListItem, FixedOutdoorUnit_Option)

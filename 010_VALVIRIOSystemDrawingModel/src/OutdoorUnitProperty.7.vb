@@ -513,8 +513,8 @@ Partial Public Class OutdoorUnitProperty
                 ' With pipe length hidden the text ends with a bare space or line break after the
                 ' size.
                 lengthStr = ""
-                If ACETdataManager.Properties.ShowPipeLength = True Then
-                    lengthStr = ACETdataManager.UnitSetting.BaseUnitToUnitWithUnitText(GlobalModule.PhysicalUnitType.Length, targetTube.Length, False, False)
+                If CurrentDocument.Properties.ShowPipeLength = True Then
+                    lengthStr = CurrentDocument.UnitSetting.BaseUnitToUnitWithUnitText(GlobalModule.PhysicalUnitType.Length, targetTube.Length, False, False)
                 End If
 
                 If isNeedLineFead = True Then
@@ -569,8 +569,8 @@ Partial Public Class OutdoorUnitProperty
             End If
 
             Dim lengthStr As String = ""
-            If ACETdataManager.Properties.ShowPipeLength = True Then
-                lengthStr = ACETdataManager.UnitSetting.BaseUnitToUnitWithUnitText(GlobalModule.PhysicalUnitType.Length, targetTube.Length, False, False)
+            If CurrentDocument.Properties.ShowPipeLength = True Then
+                lengthStr = CurrentDocument.UnitSetting.BaseUnitToUnitWithUnitText(GlobalModule.PhysicalUnitType.Length, targetTube.Length, False, False)
             End If
 
             If isNeedLineFead = True Then

@@ -80,6 +80,15 @@ Partial Public Class RelayInterfaceDialog
 
 	End Function
 
+	''' <summary>
+	''' 入力中の文字列が数値で、num の Minimum から Maximum の範囲にあるか
+	''' </summary>
+	Private Function CheckNumericUpDown(ByVal num As NumericUpDown) As Boolean
+		Dim value As Decimal
+		If Not Decimal.TryParse(num.Text, value) Then Return False
+		Return value >= num.Minimum AndAlso value <= num.Maximum
+	End Function
+
 	Private Sub _netRelayAddress_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _netRelayAddress.TextChanged
 
 		Dim dialogOK As Boolean = Me.checkInputData()

@@ -356,6 +356,15 @@ Public Class ShutoffValve
         End Get
     End Property
 
+    ''' <summary>所属階(FloorKey の階、無ければ Nothing)</summary>
+    Public ReadOnly Property MasterFloor() As Floor
+        Get
+            If _ownerCollection Is Nothing OrElse _ownerCollection.TubingSystem Is Nothing OrElse _ownerCollection.TubingSystem.Floors Is Nothing OrElse
+                Not _ownerCollection.TubingSystem.Floors.Contains(Me.FloorKey) Then Return Nothing
+            Return _ownerCollection.TubingSystem.Floors.Item(Me.FloorKey)
+        End Get
+    End Property
+
     ''' <summary>
     ''' オプション品群を取得する
     ''' </summary>

@@ -1218,7 +1218,7 @@ Partial Public Class TubingSystem
 
     Public Property HighHeating() As Boolean
         Get
-            ' Reading the flag has a side effect: when the governing master is not CHP, the
+            ' Reading the flag has a side effect: when the governing master is not HighHeatingMode, the
             ' stored flag is reset to False. The assigned set outdoor unit takes precedence
             ' over the first outdoor unit's master. With no outdoor units the stored value is
             ' returned unchanged.
@@ -1226,7 +1226,7 @@ Partial Public Class TubingSystem
                 Dim master As FixedOutdoorUnit = OutdoorUnits.First().Master
 
                 If Me.SetOutdoorUnit IsNot Nothing Then master = Me.SetOutdoorUnit
-                If master.TypeEnum <> UnitTypeKeys.CHP Then Me._highHeating = False
+                If master.TypeEnum <> UnitTypeKeys.HighHeatingMode Then Me._highHeating = False
 
             End If
             Return _highHeating

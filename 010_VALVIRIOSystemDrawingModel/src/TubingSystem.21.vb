@@ -308,6 +308,13 @@ Partial Public Class TubingSystem
         Return 0
     End Function
 
+    ''' <summary>
+    ''' GetSingleConnectSystemCheckKey の戻り値: 0 はチェック対象外(呼び出し側は 0 以外を True として扱う)
+    ''' </summary>
+    Public Enum SystemCheckLeastKeys
+        None = 0
+    End Enum
+
 
     ''' <summary>
     ''' DX空調機を1対1で接続している場合

@@ -412,14 +412,9 @@ Partial Public Class TubingSystem
     ''' AllowSnaps must not be Nothing.
     ''' </summary>
     Public Shared Function CreateSdoRoot(sourseRoot As SdoRoot) As SdoRoot
-        ' AllowSnaps is built as a new instance rather than assigned, so changing snap flags
-        ' on the new root leaves the source's flags as they were.
-        Return New SdoRoot() With {.AutoScroll = sourseRoot.AutoScroll, .MouseWheelZoomRate = sourseRoot.MouseWheelZoomRate,
-                                   .AllowSnaps = New AllowSnapTypes With {.IntersectionPoint = sourseRoot.AllowSnaps.IntersectionPoint, .CornerPoint = sourseRoot.AllowSnaps.CornerPoint,
-                                                                          .MiddlePoint = sourseRoot.AllowSnaps.MiddlePoint, .CenterPoint = sourseRoot.AllowSnaps.CenterPoint,
-                                                                          .OnLinePoint = sourseRoot.AllowSnaps.OnLinePoint, .ConnectionPoint = sourseRoot.AllowSnaps.ConnectionPoint,
-                                                                          .GridIntersectionPoint = sourseRoot.AllowSnaps.GridIntersectionPoint, .GridOnLinePoint = sourseRoot.AllowSnaps.GridOnLinePoint,
-                                                                          .PolePoint = sourseRoot.AllowSnaps.PolePoint, .RightAngleAwayConnectionPoint = sourseRoot.AllowSnaps.RightAngleAwayConnectionPoint},
+        ' AllowSnaps is read-only: the new root's own instance takes the source's flags, so
+        ' changing snap flags on the new root leaves the source's flags as they were.
+        Dim newRoot As SdoRoot = New SdoRoot() With {.AutoScroll = sourseRoot.AutoScroll, .MouseWheelZoomRate = sourseRoot.MouseWheelZoomRate,
                                    .EnvironmentColors = sourseRoot.EnvironmentColors, .DefaultTextFontHeight = sourseRoot.DefaultTextFontHeight,
                                    .CircleDivMaxLineLength = sourseRoot.CircleDivMaxLineLength, .CircleDivMinCount = sourseRoot.CircleDivMinCount,
                                    .IsAutoImageAction = sourseRoot.IsAutoImageAction, .IsAutoLineTipConnection = sourseRoot.IsAutoLineTipConnection,
@@ -427,6 +422,14 @@ Partial Public Class TubingSystem
                                    .IsOtherAppShapePaste = sourseRoot.IsOtherAppShapePaste, .IsSharedDeviceSurface = sourseRoot.IsSharedDeviceSurface,
                                    .IsSyncViewLocation = sourseRoot.IsSyncViewLocation, .PaperHeaderFont = sourseRoot.PaperHeaderFont,
                                    .PrinterHardMargins = sourseRoot.PrinterHardMargins, .RightAngleActionMode = sourseRoot.RightAngleActionMode}
+        With newRoot.AllowSnaps
+            .IntersectionPoint = sourseRoot.AllowSnaps.IntersectionPoint : .CornerPoint = sourseRoot.AllowSnaps.CornerPoint
+            .MiddlePoint = sourseRoot.AllowSnaps.MiddlePoint : .CenterPoint = sourseRoot.AllowSnaps.CenterPoint
+            .OnLinePoint = sourseRoot.AllowSnaps.OnLinePoint : .ConnectionPoint = sourseRoot.AllowSnaps.ConnectionPoint
+            .GridIntersectionPoint = sourseRoot.AllowSnaps.GridIntersectionPoint : .GridOnLinePoint = sourseRoot.AllowSnaps.GridOnLinePoint
+            .PolePoint = sourseRoot.AllowSnaps.PolePoint : .RightAngleAwayConnectionPoint = sourseRoot.AllowSnaps.RightAngleAwayConnectionPoint
+        End With
+        Return newRoot
     End Function
 
 End Class

@@ -6,6 +6,15 @@ Imports VALVIRIO.TubingSystemUtility
 
 Partial Public Class TubingSystemConnection
 
+    ' Layer keys of RefreshConnectionsByFloor, the same layers that RefreshConnections (.2) and
+    ' the tube refresh (.4) open: tubes 1 and header joints 11 per floor, 13 and 100 shared.
+    Private NotInheritable Class STSy
+        Public Const CST_INT_PAGE_SHEET1 As Integer = ReservedLayerKeys.RefrigerantTubing
+        Public Const CST_INT_PAGE_COIL_SHEET As Integer = ReservedLayerKeys.AutoConnectionsRefrigerant
+    End Class
+    Private Const CST_INT_PAGE_HEADERJOINT_SHEET As Integer = ReservedLayerKeys.HeaderJoint
+    Private Const CST_INT_PAGE_CLOSED_SHEET As Integer = ReservedLayerKeys.OutdoorUnit
+
     ''' <summary>
     ''' Rebuilds links on the active floor: indoor units, then end caps, then the main tube traced
     ''' from startShape. Returns True only when an outdoor-unit start leaves no usable main tube, or

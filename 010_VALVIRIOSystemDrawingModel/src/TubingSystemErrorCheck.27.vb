@@ -405,7 +405,7 @@ Partial Public Class TubingSystemErrorCheck
                         target.Limit = target.LimitItem.Limit1
                     End If
                 End If
-            Case Ou_接続配管_最大実長
+            Case Ou_接続配管_実長
             Case Ou_接続配管_最大相当長
                 '【222-4)】
                 target.Limit = target.LimitItem.Limit1
@@ -625,7 +625,7 @@ Partial Public Class TubingSystemErrorCheck
                 '【5-9】
                 target.Limit = target.LimitItem.Limit1
 
-            Case Ou_接続配管_最大実長
+            Case Ou_接続配管_実長
             Case Ou_接続配管_最大相当長
                 target.Limit = target.LimitItem.Limit1
 

@@ -551,8 +551,8 @@ Partial Public Class TubingSystemErrorCheck
             Dim tempValueText As String = chkItem.Value.ToString
             Dim tempLimitText As String = chkItem.Limit.ToString
             ' Values are stored in base units and get converted with unit text. Items whose unit
-            ' is 無し show the raw number.
-            If _sysInfoDic(CType(chkItem.ItemKey, SystemCheckKeys)).Unit <> UnitValPrefixKeys.無し Then
+            ' is none show the raw number.
+            If _sysInfoDic(CType(chkItem.ItemKey, SystemCheckKeys)).Unit <> PhysicalUnitType.none Then
                 tempValueText = _unitSet.BaseUnitToUnitWithUnitText(_sysInfoDic(CType(chkItem.ItemKey, SystemCheckKeys)).Unit, chkItem.Value, False, False)
                 tempLimitText = _unitSet.BaseUnitToUnitWithUnitText(_sysInfoDic(CType(chkItem.ItemKey, SystemCheckKeys)).Unit, chkItem.Limit, False, False)
             End If

@@ -34,28 +34,22 @@ Partial Public Class UnitPropertiesCreator
             _fixedUnitkW = _resourceUtilInstance.GetString("D0019F0040")
 
             Dim str As String = String.Empty
-            Dim ouMaster As OutdoorUnitMaster = activeSystem.GetSystemOuMaster()
+            Dim ouMaster As FixedOutdoorUnit = activeSystem.GetSystemOuMaster()
             ' An empty list, not Nothing, is returned when the system has no outdoor-unit master.
             If ouMaster Is Nothing Then Return propertyList
 
-            Dim outdoorBase As New OutdoorBase(ou.Document)
-
-            Dim freeCombiSetUnit As Boolean = ouMaster.isFreeCombiSetUnit
-
-            ' The first match wins. ProductType, the overlapping division and RegionCode must
-            ' always match, but UnitType is compared only for free-combination set units. CType
-            ' requires ou.Division to convert to OutdoorUnitMaster, or the query throws.
+            ' The first row whose OutdoorUnitKey is the system master's key wins.
             Dim FixedOutdoorUnitProperty As FixedOutdoorUnitProperty2 =
-                    FixedDatas.OutdoorUnitProperties2.Where(Function(outdoorUnitProperty As FixedOutdoorUnitProperty2) outdoorUnitProperty.ProductType = outdoorBase.ProductType AndAlso outdoorUnitProperty.Division = CType(ou.Division, OutdoorUnitMaster).GetOverlapingOutdoorProperty(outdoorBase.ProductType) AndAlso outdoorUnitProperty.RegionCode = outdoorBase.RegionCode AndAlso (Not freeCombiSetUnit OrElse outdoorUnitProperty.UnitType = outdoorBase.UnitType)).FirstOrDefault
+                    FixedDatas.OutdoorUnitProperties2.Where(Function(outdoorUnitProperty As FixedOutdoorUnitProperty2) outdoorUnitProperty.OutdoorUnitKey = ouMaster.Key).FirstOrDefault
             ' With no matching row, an instance built over an empty DataSet list with the Split
             ' product type is used instead. Every row below is still added and reads its values
             ' from that instance.
             If (FixedOutdoorUnitProperty Is Nothing) Then
-                FixedOutdoorUnitProperty = New FixedOutdoorUnitProperty2(New FixedOutdoorUnitProperties2(New List(Of System.Data.DataSet)), ProductTypeKeys.Split)
+                FixedOutdoorUnitProperty = New FixedOutdoorUnitProperty2(New FixedOutdoorUnitProperties2(New List(Of System.Data.DataSet)), ProductEnum.SingleSplit)
             End If
 
             Dim DeodorFilterSet As String = String.Empty
-            DeodorFilterSet = ouMaster.GetAntiCorrosion(ou.AntiCorrosion, ou.Document.Properties.UseDeefrostIHmode)
+            DeodorFilterSet = ouMaster.AntiCorrosion(ou.AntiCorrosion)
 
             If ou.Document.UnitSetting.GetUnitDigit(PhysicalUnitType.Weight) = GlobalModule.UnitDigit.NoDigit Then DeodorFilterSet = Convert.ToInt32(DeodorFilterSet)
             str = _resourceUtilInstance.GetString("D0001F0332")
@@ -119,7 +113,7 @@ Partial Public Class UnitPropertiesCreator
 
             ' A unit with no set units still counts as one, so the row never shows 0. The word
             ' Units is fixed text, not a localized resource.
-            Dim count As Integer = ou.SetOutdoorUnits.Count
+            Dim count As Integer = ou.Master.SetOutdoorUnits.Count
             count = If(count > 0, count, 1)
             str = _resourceUtilInstance.GetString("D0045F0021")
             propertyList.Add(New UnitProperties(0, str, String.Format("{0} Units", count), 1))

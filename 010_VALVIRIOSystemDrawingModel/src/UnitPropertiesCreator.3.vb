@@ -137,11 +137,10 @@ Partial Public Class UnitPropertiesCreator
 				result.Add(New UnitProperties(1, id, fid.StartingCurrent, 2, True))
 				'棚板
 				Dim shelfBoard As String = String.Empty
-				' Every option whose IndoorUnitModelNumber equals the unit's ModelNumber is
-				' listed, joined with " / ". The text is empty when there is none.
+				' Every option of the unit's master is listed, joined with " / ". The text is
+				' empty when there is none.
 				Dim f2 = FixedDatas.IndoorUnit_Options.Where(
-									Function(item) item.IndoorUnitModelNumber = master.ModelName _
-									AndAlso item.FixedOptionModelNumber.package_category_id = item.FixedOptionModelNumber.package_category_id _
+									Function(item) master.Options.ContainsKey(item.Key) _
 									)
 				If f2.Any Then
 					shelfBoard = String.Join(" / ", f2.Select(Function(item) item.ModelNumber))

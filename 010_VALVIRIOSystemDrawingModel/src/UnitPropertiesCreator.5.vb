@@ -64,9 +64,9 @@ Partial Public Class UnitPropertiesCreator
                 outdoorProperty = activeSystem.SetOutdoorUnit
             End If
 
-            ' Looks up the extra outdoor data by model name. A missing model falls back to a
-            ' property built over an empty table, so the variable is never Nothing.
-            Dim FixedOutdoorProperty2 = FixedDatas.OutdoorUnitProperties2.Where(Function(props) props.Model_name = outdoorProperty.DataRow.Item("model_name").ToString).FirstOrDefault
+            ' Looks up the extra outdoor data by the outdoor unit key. A missing unit falls back to
+            ' a property built over an empty table, so the variable is never Nothing.
+            Dim FixedOutdoorProperty2 = FixedDatas.OutdoorUnitProperties2.Where(Function(props) props.OutdoorUnitKey = outdoorProperty.Key).FirstOrDefault
             If FixedOutdoorProperty2 Is Nothing Then
                 '' if the prop is not in table.
                 Dim _fixedOutDoorProperties2 = New FixedOutdoorUnitProperties2(New List(Of DataSet))
@@ -78,9 +78,9 @@ Partial Public Class UnitPropertiesCreator
             Dim indoorUnit As IndoorUnit = activeSystem.IndoorUnits.First
             Dim indoorProperty = indoorUnit.Master(False)
 
-            ' CInt throws if FixedId is DBNull or not numeric. A missing match falls back to a
-            ' property over an empty table, as for the outdoor unit.
-            Dim FixedIndoorProperty2 = FixedDatas.IndoorUnitProperties2.Where(Function(props) props.FixedId = CInt(indoorProperty.DataRow.Item("FixedId"))).FirstOrDefault
+            ' Matches on the indoor unit key. A missing match falls back to a property over an
+            ' empty table, as for the outdoor unit.
+            Dim FixedIndoorProperty2 = FixedDatas.IndoorUnitProperties2.Where(Function(props) props.IndoorUnitKey = indoorProperty.Key).FirstOrDefault
             If FixedIndoorProperty2 Is Nothing Then
                 '' if the prop is not in table.
                 Dim _fixedIndoorProerties2 = New FixedIndoorUnitProperties2(New List(Of DataSet))

@@ -43,7 +43,7 @@ Partial Public Class UnitPropertiesCreator
         Public Function GetDataSourceIMS(ou As OutdoorUnit, activeSystem As TubingSystem) As List(Of UnitProperties)
             ' Builds the outdoor-unit grid from the active system's IMS combination. It returns an
             ' empty list when the system has no combination, when no IMS property row matches the
-            ' combination's outdoor unit name, or in simple mode.
+            ' combination's outdoor unit key, or in simple mode.
             Dim _OutdoorUnit = ou
             Dim propList As New List(Of UnitProperties)
             Dim ImsCombi = activeSystem.IMSCombination
@@ -51,7 +51,7 @@ Partial Public Class UnitPropertiesCreator
 
             Dim idm_ou = FixedDatas.IMS_OuProperties.Where(
                 Function(_flp)
-                    Return _flp.ComponentName = ImsCombi.OuName
+                    Return _flp.UnitKey = ImsCombi.OutdoorKey
                 End Function).FirstOrDefault
             If idm_ou Is Nothing Then Return propList
 
@@ -68,7 +68,7 @@ Partial Public Class UnitPropertiesCreator
             End If
 
             'default for other types of OU
-            Dim fup As FixedOutdoorUnitProperty2 = FixedDatas.OutdoorUnitProperties2.Where(Function(fop) fop.ComponentName = _MergedOuUnit.ModelOU AndAlso fop.Inch = _MergedOuUnit.Inch).FirstOrDefault
+            Dim fup As FixedOutdoorUnitProperty2 = FixedDatas.OutdoorUnitProperties2.Where(Function(fop) fop.OutdoorUnitKey = _MergedOuUnit.Key).FirstOrDefault
             ' A placeholder built from an empty data set stands in for the unselected model, so
             ' fup is never Nothing after this block.
             If fup Is Nothing Then

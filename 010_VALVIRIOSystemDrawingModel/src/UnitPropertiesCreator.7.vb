@@ -47,7 +47,7 @@ Partial Public Class UnitPropertiesCreator
             ' A missing record is replaced with one built on an empty DataSet list, so indoorUnit2
             ' is never Nothing after this block.
             Dim indoorUnit2 As FixedIndoorUnitProperty2 = (From prop In FixedDatas.IndoorUnitProperties2
-                                                               Where prop.ModelNameMain = indoorUnitItem.Product.ItemName).FirstOrDefault()
+                                                               Where prop.IndoorUnitKey = indoorUnitItem.Key).FirstOrDefault()
             If indoorUnit2 Is Nothing Then
                 indoorUnit2 = New FixedIndoorUnitProperty2(New FixedIndoorUnitProperties2(New List(Of DataSet)()), 1)
             End If

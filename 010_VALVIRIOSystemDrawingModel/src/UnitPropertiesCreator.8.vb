@@ -37,7 +37,7 @@ Partial Public Class UnitPropertiesCreator
             _ampereUnit = _resourceUtilInstance.GetString("D0037F0009")
             _fixedUnitkW = _resourceUtilInstance.GetString("D0019F0040")
             If actTS Is Nothing Then Return list
-            Dim _SystemOuMaster As OutdoorUnitProperties = actTS.GetSystemOuMaster()
+            Dim _SystemOuMaster As FixedOutdoorUnit = actTS.GetSystemOuMaster()
             If _SystemOuMaster Is Nothing Then Return list
             Dim _FirstOuMasterRowUp As FixedOutdoorUnit = Nothing
             Dim _FirstOutdoorUnitProperties As FixedOutdoorUnitProperty2 = Nothing
@@ -54,8 +54,8 @@ Partial Public Class UnitPropertiesCreator
                 If _ActOdu.Master Is Nothing Then Continue For
                 Dim _MasterRowUp = _ActOdu.Master
                 Dim _ActOutdoorUnitProperties As FixedOutdoorUnitProperty2 = FixedDatas.OutdoorUnitProperties2.Where(
-                    Function(p) p.ModelCodeEnum = _MasterRowUp.ModelCodeEnum).FirstOrDefault
-                ' A unit whose model code has no fixed property row still gets an empty
+                    Function(p) p.OutdoorUnitKey = _MasterRowUp.Key).FirstOrDefault
+                ' A unit whose key has no fixed property row still gets an empty
                 ' placeholder row. That way it is still counted, and its model and electrical
                 ' fields read as blank or zero instead of throwing.
                 If _ActOutdoorUnitProperties Is Nothing Then _ActOutdoorUnitProperties = New FixedOutdoorUnitProperty2(New FixedOutdoorUnitProperties2(New List(Of DataSet)), 1)
@@ -73,7 +73,7 @@ Partial Public Class UnitPropertiesCreator
             If _OutdoorUnitPropertiesList.Count = 0 Then Return list
 
             Dim SystemOUM = FixedDatas.OutdoorUnitProperties2.Where(
-                   Function(p) p.ModelCodeEnum = _SystemOuMaster.ModelCodeEnum).FirstOrDefault
+                   Function(p) p.OutdoorUnitKey = _SystemOuMaster.Key).FirstOrDefault
             ' Same placeholder fallback as for single units, so the connection fields read
             ' further down never hit a null row.
             If SystemOUM Is Nothing Then SystemOUM = New FixedOutdoorUnitProperty2(New FixedOutdoorUnitProperties2(New List(Of DataSet)), 1)
@@ -177,7 +177,7 @@ Partial Public Class UnitPropertiesCreator
             Dim _OiHeat As Decimal = 0
             For Each Op In _OutdoorUnitPropertiesList
                 Dim _OiUnit As FixedOutdoorUnit = FixedDatas.OutdoorUnits.Where(
-               Function(p) p.ModelCodeEnum = Op.ModelCodeEnum).FirstOrDefault
+               Function(p) p.Key = Op.OutdoorUnitKey).FirstOrDefault
                 If _OiUnit IsNot Nothing Then
                     _OiCap = _OiCap + _OiUnit.CoolCapacity
                     _OiHeat = _OiHeat + _OiUnit.HeatCapacity(False)

@@ -369,13 +369,12 @@ EXIT_:
     End Function
 
     ''' <summary>
-    ''' This returns the Limit of the first violating result that matches the key, or the
-    ''' generic existence check, and that has a limit-type target. When several match, the order
-    ''' of Results decides which one. When none match, it returns Nothing.
+    ''' This returns the Limit of the first violating result that matches the key. When several
+    ''' match, the order of Results decides which one. When none match, it returns Nothing.
     ''' </summary>
     Private Shared Function getUnitPropetiesLimitValue(activeSystem As TubingSystem, targetCheckKey As TubingSystemErrorCheck.SystemCheckKeys) As Nullable(Of Decimal)
         Dim result As Decimal?
-        Dim query = activeSystem.ErrorCheckClass.Results.Where(Function(x) x.Value.HasViloration AndAlso (x.Value.CheckStatus = targetCheckKey OrElse x.Value.CheckStatus = SystemCheckList.SystemCheckKeys.CHECK_EXISTSからのバー) AndAlso x.Value.TargetOfCheckResults.Exists(Function(y) UnitPropertiesConstants.IsTargetLimit(y.CheckResultKey))) '並行システムも含む
+        Dim query = activeSystem.ErrorCheckClass.Results.Where(Function(x) x.Value.IsError AndAlso x.Value.ItemKey = targetCheckKey) '並行システムも含む
         If query.Any Then
             result = query.First.Value.Limit
         End If

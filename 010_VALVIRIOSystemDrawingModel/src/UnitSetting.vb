@@ -403,6 +403,27 @@ Public Class UnitSetting
         End Select
     End Function
 
+    ''' <summary>
+    ''' 表示の小数桁数 (BaseUnitToUnitText を useAppDigit で呼んだときと同じ桁数)
+    ''' </summary>
+    Public Function GetUnitDigit(ByVal unitType As GlobalModule.PhysicalUnitType) As Integer
+        Select Case unitType
+            Case GlobalModule.PhysicalUnitType.Dencity
+                Return If(Me.IsDensityMetric, 3, 4)
+            Case GlobalModule.PhysicalUnitType.RuleOfThumb
+                Return 2
+            Case GlobalModule.PhysicalUnitType.Capacity, GlobalModule.PhysicalUnitType.Length
+                Return If(_unitDecimalDict.ContainsKey(unitType), _unitDecimalDict(unitType), 2)
+            Case GlobalModule.PhysicalUnitType.Diameter, GlobalModule.PhysicalUnitType.Temperature
+                Return 1
+            Case GlobalModule.PhysicalUnitType.Weight
+                Return 3
+            Case GlobalModule.PhysicalUnitType.Pressure
+                Return If(_unitDecimalDict.ContainsKey(unitType), _unitDecimalDict(unitType), 0)
+        End Select
+        Return 0
+    End Function
+
     ''' <summary>現在の設定から基底単位->単位へ変換＋文字列に変換</summary>
     Public Function BaseUnitToUnitText(ByVal unitType As GlobalModule.PhysicalUnitType, ByVal value As Decimal, Optional ByVal useAppDigit As Boolean = False, Optional notConvert As Boolean = False) As String
         ' notConvert means the value is already in display units and is only rounded.

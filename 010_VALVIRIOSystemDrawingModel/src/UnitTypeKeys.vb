@@ -71,5 +71,7 @@ Public Enum UnitTypeKeys
     Combination
     DirectExpansionCoil
     NormalHear
+    HighEfficiency_with_FreeCombi
+    HighEfficiencyPump
 
 End Enum

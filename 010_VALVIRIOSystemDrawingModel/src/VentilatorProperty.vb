@@ -1507,7 +1507,7 @@ Public Class VentilatorProperty
                                     Dim indoor As IndoorUnit = DirectCast(unit, IndoorUnit)
                                     ' Groups headed by a concealed floor-standing indoor unit are
                                     ' excluded.
-                                    If indoor.MasterDivision.TypeEnum = TypeEnum.Concealed_Floor_Standig Then '2017/11/28
+                                    If indoor.MasterDivision.TypeEnum = FixedIndoorUnitDivision.TypeEnums.Concealed_Floor_Standig Then '2017/11/28
                                         'Concealed_Floor_Standig 配管と連結の電線の金額考慮が必要
                                         Continue For
                                     End If
