@@ -713,6 +713,16 @@ Public Class FixedIndoorUnit
         End Get
     End Property
 
+    ''' <summary>室内機の形 (区分の TypeEnum がカセット形 (CassetTypes) ならば Cassette)</summary>
+    Public ReadOnly Property IndoorType As GlobalModule.IduType
+        Get
+            If _division IsNot Nothing AndAlso [Enum].IsDefined(GetType(FixedIndoorUnitDivision.CassetTypes), _division.TypeEnum) Then
+                Return GlobalModule.IduType.Cassette
+            End If
+            Return GlobalModule.IduType.Other
+        End Get
+    End Property
+
     Public ReadOnly Property NonuseNewtralPoint As Boolean
         Get
             Return _nonuseNewtralPoint

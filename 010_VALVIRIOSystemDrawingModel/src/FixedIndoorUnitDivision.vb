@@ -161,12 +161,12 @@ Public Class FixedIndoorUnitDivision
     HWM_HIGH_WALL
   End Enum
 
-  ''' <summary>TypeEnum の値 (1:外気 2:全熱交 3,4:DX コイル)</summary>
+  ''' <summary>TypeEnum の値 (1:外気 2:全熱交)</summary>
   Public Enum TypeEnums
     Fresh = 1
     Ventilation = 2
-    チャンバー付DXコイル = 3
-    チャンバーなしDXコイル = 4
+    チャンバー付DXコイル
+    チャンバーなしDXコイル
     VentilationWithHeater = 8
     Carryins = 9
     ExceptPools = 10

@@ -2643,6 +2643,7 @@ Public Module GlobalModule
 
     Public Enum IduType
         Cassette
+        Other
     End Enum
 
     Public Enum IceThermalStorageUnitPatternKeys

@@ -236,7 +236,7 @@ Partial Public Class TubingSystemErrorCheck
                                     ' it, and only the first matching row, in dictionary
                                     ' enumeration order, is compared against the main tube's
                                     ' liquid size.
-                                    Dim search = From n In FixedDatas.Piping_Mainpipe.Values Where n.Ecc = ecc AndAlso n.PipingTableKey = DT_key
+                                    Dim search = From n In FixedDatas.Piping_Mainpipe.Values Where n.CapacityHP = ecc AndAlso n.PipingTableKey = DT_key
 
                                     If search.Any AndAlso _tubingSystem.MainTube.GetPipeSize.Liquid = search.FirstOrDefault.Liquidsize Then
                                         dt = True

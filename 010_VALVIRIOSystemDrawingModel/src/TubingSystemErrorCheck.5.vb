@@ -10,7 +10,7 @@ Partial Public Class TubingSystemErrorCheck
     Public Function IsHWMTargetRegion() As Boolean
         Dim result As Boolean = False
 
-        For Each row As FixedIndoorUnitDivision In FixedDatas.IndoorUnitDivisions.Where(Function(division) division.TypeEnum = IndoorUnitKind.TcHotWaterIndoorUnit AndAlso Not division.HideFlag)
+        For Each row As FixedIndoorUnitDivision In FixedDatas.IndoorUnitDivisions.Where(Function(division) division.TypeEnum = FixedIndoorUnitDivision.Types.温水 AndAlso Not division.HideFlag)
             ' A unit matches when its Type's first character equals TypeCode's text; an empty
             ' Type throws.
             If FixedDatas.IndoorUnits.Where(

@@ -3,12 +3,12 @@ Partial Public Class TubingSystemErrorCheck
 #Region "エラーチェックメソッド(check)"
     Private Function IsExistSpActKey(ts As TubingSystem, ParamArray values() As Integer) As Boolean
         ' A missing or empty key list returns False. Otherwise the result is True when at least
-        ' one indoor unit is in special actuation mode.
+        ' one indoor unit has one of the given special action keys.
         If values Is Nothing Then Return False
         If values.Length = 0 Then Return False
 
         Dim existFlg As Boolean = False
-        Dim spActKey = ts.IndoorUnits.Where(Function(n) n.SpecialActuationMode = True).Count()
+        Dim spActKey = ts.IndoorUnits.Where(Function(n) values.Contains(n.Master.SpecialActionKey)).Count()
         If spActKey > 0 Then
             existFlg = True
         End If
