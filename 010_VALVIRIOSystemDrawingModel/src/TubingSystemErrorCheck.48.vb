@@ -84,7 +84,7 @@ Partial Public Class TubingSystemErrorCheck
                     If origin.IsAllFreshAir Then
                         AllFreshMasterIU = origin
                     Else
-                        If TypeOf origin Is UtypeIndoorUnit AndAlso DirectCast(origin, UtypeIndoorUnit).IsAllFreshAir_Utype(True) Then
+                        If TypeOf origin Is IndoorUnit AndAlso DirectCast(origin, IndoorUnit).IsAllFreshAir_Utype(True) Then
                             AllFreshMasterIU = origin
 
 
