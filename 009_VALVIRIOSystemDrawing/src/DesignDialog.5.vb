@@ -406,8 +406,8 @@ Partial Public Class DesignDialog
             _ouModelLabel.Text = modelName
             _coolCapaLabel.Text = _document.UnitSetting.BaseUnitToUnitText(GlobalModule.PhysicalUnitType.KiloWatt, fou.CoolCapacity)
             _heatCapaLabel.Text = _document.UnitSetting.BaseUnitToUnitText(GlobalModule.PhysicalUnitType.KiloWatt, fou.HeatCapacity(ou.TubingSystem.UseHeatMax))
-            _totalCoolLabel.Text = _document.UnitSetting.BaseUnitToUnitText(GlobalModule.PhysicalUnitType.KiloWatt, ou.TubingSystem.GetTotalInDoorUnitCapacity(TubingSystem.GetCapacityKinds.cool))
-            _totalHeatLabel.Text = _document.UnitSetting.BaseUnitToUnitText(GlobalModule.PhysicalUnitType.KiloWatt, ou.TubingSystem.GetTotalInDoorUnitCapacity(TubingSystem.GetCapacityKinds.heat))
+            _totalCoolLabel.Text = _document.UnitSetting.BaseUnitToUnitText(GlobalModule.PhysicalUnitType.KiloWatt, ou.TubingSystem.GetTotalInDoorUnitCapacity(TubingSystem.GetCapacityKinds.冷房kW))
+            _totalHeatLabel.Text = _document.UnitSetting.BaseUnitToUnitText(GlobalModule.PhysicalUnitType.KiloWatt, ou.TubingSystem.GetTotalInDoorUnitCapacity(TubingSystem.GetCapacityKinds.暖房Kw))
             _iuCountLabel.Text = ou.TubingSystem.IndoorUnits.Count.ToString
             ' Cooling ratio shown as a percentage without rounding, e.g. 1.05 shows "105".
             _capaRatioLabel.Text = (ou.TubingSystem.CapacityRatio(GlobalModule.CoolHeatKeys.cool) * 100).ToString

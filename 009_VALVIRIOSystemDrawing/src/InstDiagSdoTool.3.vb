@@ -268,7 +268,7 @@ Partial Public Class InstDiagSdoTool
                 Select Case shp.ShapeType
                     Case SdoShapeTypes.イメージ
                         If TypeOf shp.Tag Is ShapeTagItem Then
-                            If CType(shp.Tag, ShapeTagItem).KeyGroup = ObjectTypeKeys.InstDiagSdoIdfKey20 Then
+                            If CType(shp.Tag, ShapeTagItem).ItemType = ObjectTypeKeys.InstDiagSdoIdfKey20 Then
                                 adjust = True
                                 shpPos = shp.Pin
                             End If

@@ -133,7 +133,7 @@ Partial Public Class InstDiaglam
                             itm.Shape = c
                             item.Controllers.Add(itm)
                             Dim commnets As IEnumerable(Of InstDiagComment) = _
-                                tItem.CtrlComments.Where(Function(row As InstDiagComment) ctrlItem.Comments.Contains(row.Key))
+                                tItem.CtrlComments.Where(Function(row As InstDiagComment) row.OwnerShape Is c)
                             For Each instDiagComment As InstDiagComment In commnets
                                 ' The same comment objects go into the saved list, so OwnerShape
                                 ' is also changed on the tab's own comment list.
@@ -529,9 +529,9 @@ Partial Public Class InstDiaglam
 
         Dim ventListCode As String = "Ventilators"
 
-        ' First throws when no tubing system has the list code "Ventilators", so the document must
+        ' First throws when no tubing system has the text "Ventilators", so the document must
         ' hold one before a symbol can be dragged.
-        Dim upSys As TubingSystem = (From row As TubingSystem In _doc.TubingSystems Where row.ListCode = ventListCode).First
+        Dim upSys As TubingSystem = (From row As TubingSystem In _doc.TubingSystems Where row.Text = ventListCode).First
 
         Dim vent As Ventilator = TryCast(node.Parent.Tag, Ventilator)
 

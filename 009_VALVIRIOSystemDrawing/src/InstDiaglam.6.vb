@@ -19,10 +19,10 @@ Partial Public Class InstDiaglam
             If sItem IsNot Nothing Then
                 sItem.TubingSystemKey = ts.Key
             End If
-            For Each shp As SdoShape In From s As SdoShape In ts.SdoPage.Shapes Where Not TypeOf s Is SdoFreePolygonShape AndAlso Not TypeOf s Is SdoFreeBezierCurveShape
+            For Each shp As SdoShape In From s As SdoShape In ts.SdoPage.Shapes Where Not TypeOf s Is SdoRegionShape AndAlso Not TypeOf s Is SdoSplineShape
 
                 '層を描画するか確認する
-                Dim co As Boolean = shp.LayerKey Mod 1000 = InstDiagramLayerKeys.ControlWiring
+                Dim co As Boolean = shp.LayerKey Mod 1000 = ReservedLayerKeys.ControlWiring
 
                 ' U3/U4 control wire lines and texts are identified only by their colour. They are
                 ' never copied from a control wiring layer.
@@ -42,7 +42,7 @@ Partial Public Class InstDiaglam
                 nsShp.Import(shp)
                 ' Every copy starts on the Wiring layer. The tag check further down may override
                 ' this, so it must stay after this assignment.
-                nsShp.LayerKey = InstDiagramLayerKeys.Wiring
+                nsShp.LayerKey = InstDiagramConst.LayerKeys.Wire
 
                 Select Case GlobalModule.GetObjectType(shp.Tag)
                     Case ObjectTypeKeys.ManualOperationSwitch, _
@@ -70,13 +70,13 @@ Partial Public Class InstDiaglam
                         If TypeOf shp.Tag Is InstDiagramViewOption Then
                             Select Case CType(shp.Tag, InstDiagramViewOption)
                                 Case InstDiagramViewOption.DrawingOut
-                                    nsShp.LayerKey = InstDiagramLayerKeys.ExcludeCustumShape
+                                    nsShp.LayerKey = InstDiagramConst.LayerKeys.TextTemp
                                 Case InstDiagramViewOption.ServiceReport
-                                    nsShp.LayerKey = InstDiagramLayerKeys.ServiceModeShape
+                                    nsShp.LayerKey = InstDiagramConst.LayerKeys.RemoteController
                             End Select
                         Else
                             If TypeOf shp.Tag Is RmcTagItem AndAlso CType(shp.Tag, RmcTagItem).InstdDiagramTag = InstDiagramViewOption.DrawingOut Then
-                                nsShp.LayerKey = InstDiagramLayerKeys.ExcludeCustumShape
+                                nsShp.LayerKey = InstDiagramConst.LayerKeys.TextTemp
                             End If
                         End If
                     End If
@@ -104,7 +104,7 @@ Partial Public Class InstDiaglam
             End If
 
 
-            Dim isPsd As Boolean = locallayers.Contains(InstDiagramLayerKeys.PSD)
+            Dim isPsd As Boolean = locallayers.Contains(ReservedLayerKeys.PowerSupplyWiring)
             If isPsd = True Then
                 Dim shpList As New List(Of SdoShape)
                 For Each vt In ventList
@@ -124,7 +124,7 @@ Partial Public Class InstDiaglam
             For Each ventItem In ventList
                 Dim nsShp = userShapes.Add(ventItem.Shape.ShapeType, -1, -1)
                 nsShp.Import(ventItem.Shape)
-                nsShp.LayerKey = InstDiagramLayerKeys.Wiring
+                nsShp.LayerKey = InstDiagramConst.LayerKeys.Wire
                 nsShp.Refresh()
                 shapeCollection.Add(nsShp)
 
@@ -139,21 +139,21 @@ Partial Public Class InstDiaglam
 
                 '同一グループ内のすべてのエアコンとインドアユニットの換気が描画されている
                 '機器内部配管と配線を抽出している
-                For Each shp As SdoShape In From s As SdoShape In ventTs.SdoPage.Shapes Where TypeOf s Is SdoHePipeShape OrElse TypeOf s Is SdoHeWireShape
+                For Each shp As SdoShape In From s As SdoShape In ventTs.SdoPage.Shapes Where TypeOf s Is SdoPolylineShape OrElse TypeOf s Is SdoLineShape
 
                     If isPsd = True Then
 
                         Select Case shp.LayerKey Mod 1000
-                            ' In PSD mode every HePipe or HeWiring shape on the page is copied,
+                            ' In PSD mode every tubing or power supply wiring shape on the page is copied,
                             ' wherever it lies, and then skips the position test below. psdShapes
                             ' is shared by all units in the list, so each shape is copied once
                             ' even when several units reach it.
-                            Case InstDiagramLayoutType.HePipe, InstDiagramLayoutType.HeWiring
+                            Case ReservedLayerKeys.RefrigerantTubing, ReservedLayerKeys.PowerSupplyWiring
                                 If psdShapes.Contains(shp.Key) = False Then
                                     psdShapes.Add(shp.Key)
                                     Dim nwp As SdoShape = userShapes.Add(shp.ShapeType, -1, -1)
                                     nwp.Import(shp)
-                                    nwp.LayerKey = InstDiagramLayerKeys.Wiring
+                                    nwp.LayerKey = InstDiagramConst.LayerKeys.Wire
                                     nwp.Refresh()
                                     shapeCollection.Add(nwp)
                                     Continue For
@@ -175,7 +175,7 @@ Partial Public Class InstDiaglam
                             End If
                         End If
                         If psdShapes.Contains(shp.Key) = False Then
-                            Dim co As Boolean = shp.LayerKey Mod 1000 = InstDiagramLayerKeys.ControlWiring
+                            Dim co As Boolean = shp.LayerKey Mod 1000 = ReservedLayerKeys.ControlWiring
 
                             If co = True Then
                                 If shp.ShapeType = SdoShapeTypes.テキスト Then
@@ -192,20 +192,20 @@ Partial Public Class InstDiaglam
                             psdShapes.Add(shp.Key)
                             Dim nwp As SdoShape = userShapes.Add(shp.ShapeType, -1, -1)
                             nwp.Import(shp)
-                            nwp.LayerKey = InstDiagramLayerKeys.Wiring
+                            nwp.LayerKey = InstDiagramConst.LayerKeys.Wire
 
                             If co = True Then
                                 If shp.Tag IsNot Nothing Then
                                     If TypeOf shp.Tag Is InstDiagramViewOption Then
                                         Select Case CType(shp.Tag, InstDiagramViewOption)
                                             Case InstDiagramViewOption.DrawingOut
-                                                nwp.LayerKey = InstDiagramLayerKeys.ExcludeCustumShape
+                                                nwp.LayerKey = InstDiagramConst.LayerKeys.TextTemp
                                             Case InstDiagramViewOption.ServiceReport
-                                                nwp.LayerKey = InstDiagramLayerKeys.ServiceModeShape
+                                                nwp.LayerKey = InstDiagramConst.LayerKeys.RemoteController
                                         End Select
                                     Else
                                         If TypeOf shp.Tag Is RmcTagItem AndAlso CType(shp.Tag, RmcTagItem).InstdDiagramTag = InstDiagramViewOption.DrawingOut Then
-                                            nwp.LayerKey = InstDiagramLayerKeys.ExcludeCustumShape
+                                            nwp.LayerKey = InstDiagramConst.LayerKeys.TextTemp
                                         End If
                                     End If
                                 End If
@@ -234,7 +234,7 @@ Partial Public Class InstDiaglam
             End If
 
 
-            Dim isPsd As Boolean = locallayers.Contains(InstDiagramLayerKeys.PSD)
+            Dim isPsd As Boolean = locallayers.Contains(ReservedLayerKeys.PowerSupplyWiring)
             If isPsd = True Then
                 Dim shpList As New List(Of SdoShape)
                 For Each vt In ervList
@@ -248,7 +248,7 @@ Partial Public Class InstDiaglam
             For Each ervItem In ervList
                 Dim nsShp = userShapes.Add(ervItem.Shape.ShapeType, -1, -1)
                 nsShp.Import(ervItem.Shape)
-                nsShp.LayerKey = InstDiagramLayerKeys.Wiring
+                nsShp.LayerKey = InstDiagramConst.LayerKeys.Wire
                 nsShp.Refresh()
                 shapeCollection.Add(nsShp)
 
@@ -261,17 +261,17 @@ Partial Public Class InstDiaglam
 
                 '同一グループ内のすべてのエアコンとインドアユニットの換気が描画されている
                 '機器内部配管と配線を抽出している
-                For Each shp As SdoShape In From s As SdoShape In ventTs.SdoPage.Shapes Where TypeOf s Is SdoHePipeShape OrElse TypeOf s Is SdoHeWireShape
+                For Each shp As SdoShape In From s As SdoShape In ventTs.SdoPage.Shapes Where TypeOf s Is SdoPolylineShape OrElse TypeOf s Is SdoLineShape
 
                     If isPsd = True Then
 
                         Select Case shp.LayerKey Mod 1000
-                            Case InstDiagramLayoutType.HePipe, InstDiagramLayoutType.HeWiring
+                            Case ReservedLayerKeys.RefrigerantTubing, ReservedLayerKeys.PowerSupplyWiring
                                 If psdShapes.Contains(shp.Key) = False Then
                                     psdShapes.Add(shp.Key)
                                     Dim nwp As SdoShape = userShapes.Add(shp.ShapeType, -1, -1)
                                     nwp.Import(shp)
-                                    nwp.LayerKey = InstDiagramLayerKeys.Wiring
+                                    nwp.LayerKey = InstDiagramConst.LayerKeys.Wire
                                     nwp.Refresh()
                                     shapeCollection.Add(nwp)
                                     Continue For
@@ -290,7 +290,7 @@ Partial Public Class InstDiaglam
                             End If
                         End If
                         If psdShapes.Contains(shp.Key) = False Then
-                            Dim co As Boolean = shp.LayerKey Mod 1000 = InstDiagramLayerKeys.ControlWiring
+                            Dim co As Boolean = shp.LayerKey Mod 1000 = ReservedLayerKeys.ControlWiring
 
                             If co = True Then
                                 If shp.ShapeType = SdoShapeTypes.テキスト Then
@@ -307,20 +307,20 @@ Partial Public Class InstDiaglam
                             psdShapes.Add(shp.Key)
                             Dim nwp As SdoShape = userShapes.Add(shp.ShapeType, -1, -1)
                             nwp.Import(shp)
-                            nwp.LayerKey = InstDiagramLayerKeys.Wiring
+                            nwp.LayerKey = InstDiagramConst.LayerKeys.Wire
 
                             If co = True Then
                                 If shp.Tag IsNot Nothing Then
                                     If TypeOf shp.Tag Is InstDiagramViewOption Then
                                         Select Case CType(shp.Tag, InstDiagramViewOption)
                                             Case InstDiagramViewOption.DrawingOut
-                                                nwp.LayerKey = InstDiagramLayerKeys.ExcludeCustumShape
+                                                nwp.LayerKey = InstDiagramConst.LayerKeys.TextTemp
                                             Case InstDiagramViewOption.ServiceReport
-                                                nwp.LayerKey = InstDiagramLayerKeys.ServiceModeShape
+                                                nwp.LayerKey = InstDiagramConst.LayerKeys.RemoteController
                                         End Select
                                     Else
                                         If TypeOf shp.Tag Is RmcTagItem AndAlso CType(shp.Tag, RmcTagItem).InstdDiagramTag = InstDiagramViewOption.DrawingOut Then
-                                            nwp.LayerKey = InstDiagramLayerKeys.ExcludeCustumShape
+                                            nwp.LayerKey = InstDiagramConst.LayerKeys.TextTemp
                                         End If
                                     End If
                                 End If
@@ -359,7 +359,7 @@ Partial Public Class InstDiaglam
             _eventCancel = False
 
             ' The layer is set before the mode, so the first line drawn lands on the Wire layer.
-            _sdoActivePage.ActiveLayerKey = InstDiagramLayoutComponentTypeKey.Wire
+            _sdoActivePage.ActiveLayerKey = InstDiagramConst.LayerKeys.Wire
             SetActionMode(SdoActionModes.直角ポリライン)
 
             setWireKind(CType(sender, CheckBox))
@@ -439,7 +439,7 @@ Partial Public Class InstDiaglam
             Next
             _eventCancel = False
 
-            _sdoActivePage.ActiveLayerKey = InstDiagramLayoutComponentTypeKey.Custom
+            _sdoActivePage.ActiveLayerKey = InstDiagramConst.LayerKeys.UserShape
             SetActionMode(mode)
 
         Else
@@ -466,7 +466,7 @@ Partial Public Class InstDiaglam
             Next
             _eventCancel = False
 
-            _sdoActivePage.ActiveLayerKey = InstDiagramLayoutComponentTypeKey.Wire
+            _sdoActivePage.ActiveLayerKey = InstDiagramConst.LayerKeys.Wire
             SetActionMode(SdoActionModes.直角ポリライン)
             WireKind = WireKinds.GasPipe
         Else

@@ -57,7 +57,7 @@ Partial Public Class LC_QuotationDialog
         If sdoPage Is Nothing Then : Exit Sub : End If
 
         Dim targetComments As New List(Of Comment)
-        targetComments.AddRange(From cmnt In activeTS.Comments Where cmnt.OutdoorUnit Is odu)
+        targetComments.AddRange(From cmnt In activeTS.Comments Where cmnt.OwnerObject Is odu)
         RemoveComments(activeTS, targetComments)
 
         SafelyRemoveShape(sdoPage.Shapes, odu.Shape)
@@ -73,7 +73,7 @@ Partial Public Class LC_QuotationDialog
 
         '指定されたIDUに関連するコメントを削除
         Dim targetComments As New List(Of Comment)
-        targetComments.AddRange(From cmnt In activeTS.Comments Where cmnt.IndoorUnit Is idu)
+        targetComments.AddRange(From cmnt In activeTS.Comments Where cmnt.OwnerObject Is idu)
         RemoveComments(activeTS, targetComments)
 
         '指定されたIDUの図形を削除
@@ -447,7 +447,7 @@ Partial Public Class LC_QuotationDialog
             Dim baseOdu As OutdoorUnit = _activeSystem.OutdoorUnits.Typical
             ' Comments on the typical outdoor unit are removed on every save that has a change.
             Dim targetComments As New List(Of Comment)
-            targetComments.AddRange(From cmnt In _activeSystem.Comments Where cmnt.OutdoorUnit Is baseOdu)
+            targetComments.AddRange(From cmnt In _activeSystem.Comments Where cmnt.OwnerObject Is baseOdu)
 
             RemoveComments(_activeSystem, targetComments)
 

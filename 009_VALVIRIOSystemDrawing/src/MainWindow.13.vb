@@ -87,10 +87,6 @@ Partial Public Class MainWindow
             _activeSystem.SdoPage.Shapes.Remove(idu.Shape, True)
         Next
         _activeSystem.IndoorUnits.Clear()
-        Select Case _activeSystem.SystemDivision
-            Case FixedSystemDivision.ZubadanPac,
-                 FixedSystemDivision.ZubadanVrf
-        End Select
         _activeSystem.Risers.RemoveRiserAll()
 
         _sdoWrapper.ChangedSystemType(_activeDocument.ActiveSystem, systemDivision, preUnitType, preCapacity, False, False)

@@ -87,10 +87,10 @@ Partial Public Class MainWindow
 
                         indoorUnitCnt += 1
 
-                        ' This flag becomes True if any selected unit is of the FSCU type or has a
+                        ' This flag becomes True if any selected unit is of the Fresh type or has a
                         ' remote controller with ExceptKey 1. A True value keeps group control
                         ' commands off.
-                        If iu.MasterDivision.TypeEnum = TypeDivisionTypeEnum.FSCU Then
+                        If iu.MasterDivision.TypeEnum = FixedIndoorUnitDivision.TypeEnums.Fresh Then
                             isIndoorUnitsFSCU = True
                         End If
                         For Each rc1 In iu.RemoteControllers
@@ -1068,8 +1068,8 @@ Partial Public Class MainWindow
 
                     If selectedPmvKit IsNot Nothing Then
                         ' Room assignment for a PMV kit applies only to VRF systems whose division
-                        ' uses the HFC410_VRV_pmvKit refrigerant type.
-                        If _activeSystem.IsVRF AndAlso _activeSystem.SystemDivision IsNot Nothing AndAlso _activeSystem.SystemDivision.RefrigerantType = RefrigerantTypeKeys.HFC410_VRV_pmvKit Then
+                        ' uses the R410A refrigerant type.
+                        If _activeSystem.IsVRF AndAlso _activeSystem.SystemDivision IsNot Nothing AndAlso _activeSystem.SystemDivision.RefrigerantType = RefrigerantTypeKeys.R410A Then
 
                             If RootConstants.IsSimpleMode = True Then
                                 _roomToolStripMenuItem.Visible = False
@@ -1592,7 +1592,7 @@ Partial Public Class MainWindow
                             addCircuitBreakerflg = True
                         End If
 
-                        If TubingSystem.PowerDecorationLineData.IsAbleDrawShape(shape) = True Then
+                        If TubingSystem.CircuitBreakerData.IsAbleDrawShape(shape) = True Then
                             addDecorationflg = True
                         End If
                     Next

@@ -31,7 +31,7 @@ Partial Public Class MainWindow
             End If
 
             Dim lPowerWire As PowerWire = TryCast(shape.Tag, PowerWire)
-            If lPowerWire.DrawColorType = TubingSystem.PowerBaseData.ColorType.Gray Then
+            If lPowerWire.DrawColorType = TubingSystem.PowerBaseData.ColorType.特殊 Then
                 Continue For
             End If
             '選択された線の真ん中座標をキーに使いたい
@@ -55,7 +55,7 @@ Partial Public Class MainWindow
                 lDrawPointX = CInt(Math.Truncate(lCenterX / 10) * 10)
                 lDrawPointY = CInt(Math.Truncate(lCenterY / 10) * 10)
             End If
-            Dim lBreakerData As New TubingSystem.CircuitBreakerData(Me._activeSystem.SdoPage, lDrawPointX, lDrawPointY, TubingSystem.PowerBaseData.ColorType.Gray, CInt(lRadianAngle), Me._activeSystem.ActiveFloorKey)
+            Dim lBreakerData As New TubingSystem.CircuitBreakerData(Me._activeSystem.SdoPage, lDrawPointX, lDrawPointY, TubingSystem.PowerBaseData.ColorType.特殊, CInt(lRadianAngle), Me._activeSystem.ActiveFloorKey)
             lBreakerData.TakeInShapeParam()
             ' The key must be set before the supply text below copies it into
             ' CircuitBreakerKey, because that key is the only link from the label to its
@@ -82,7 +82,7 @@ Partial Public Class MainWindow
 
             If lBreakerText <> "" Then
                 ' The label sits at the breaker point, shifted by 20 in Y.
-                Dim lSupplyTextData As New TubingSystem.PowerSupplyTextData(Me._activeSystem.SdoPage, lDrawPointX, lDrawPointY + 20, TubingSystem.PowerBaseData.ColorType.Gray, lBreakerText, Me._activeSystem.ActiveFloorKey)
+                Dim lSupplyTextData As New TubingSystem.PowerSupplyTextData(Me._activeSystem.SdoPage, lDrawPointX, lDrawPointY + 20, TubingSystem.PowerBaseData.ColorType.特殊, lBreakerText, Me._activeSystem.ActiveFloorKey)
                 lSupplyTextData.TakeInShapeParam()
                 lSupplyTextData.CircuitBreakerKey = lBreakerData.UniqueKey
                 Me._activeSystem.PowerSupplyTextDataList.Add(lSupplyTextData)

@@ -289,7 +289,7 @@ LABEL_UPDATEINPUTTYPEBUTTON_ACTUALLY:
             appverstr = ver(0) & "." & ver(1) & "." & ver(2)
         End If
         'マスタデータの現在のバージョンを確認する
-        Dim masterstr As String = FixedDatas.GetLatestVersion(Root.AppDeclare.MasterRegionDataRootPath, FixedDatas.DataType.Master)
+        Dim masterstr As String = FixedDatas.GetLatestVersion(Root.AppDeclare.MasterRegionDataRootPath, FixedDatas.DataType.Production)
         '現在のバージョンを書き込むファイルを作成する
         Dim verinfo As ST.Common.VersionInfoClass = New ST.Common.VersionInfoClass(Root.AppDeclare)
         verinfo.SetVersion(AppDeclare.downloadfilekinds.Application, 2, "Default", appverstr)
@@ -340,7 +340,7 @@ LABEL_UPDATEINPUTTYPEBUTTON_ACTUALLY:
                 FixedDatas.LoadFrst(Application.StartupPath)
                 FixedDatas.Load(Application.StartupPath, lang)
                 'マスタデータの現在のバージョンを確認する
-                Dim masterstr As String = FixedDatas.GetLatestVersion(Root.AppDeclare.MasterRegionDataRootPath, FixedDatas.DataType.Master)
+                Dim masterstr As String = FixedDatas.GetLatestVersion(Root.AppDeclare.MasterRegionDataRootPath, FixedDatas.DataType.Production)
                 Dim verinfo As ST.Common.VersionInfoClass = New ST.Common.VersionInfoClass(Root.AppDeclare)
                 ' Records the newly installed master version.
                 verinfo.SetVersion(AppDeclare.downloadfilekinds.MasterFiles, 2, "Default", masterstr)

@@ -1131,7 +1131,7 @@ Public Class MainWindowIsometricViewToolBox
                 Dim tmp As Integer = activeItem.TextLocationHeight
 
                 ' Change as Text is Horizontal 
-                If Not activeItem.TextOrientationOptions = IsometricDrawingPage.TextOrientationOptionKeys.TextVertical Then ' textDirectionVertical=0
+                If Not activeItem.TextOrientationOptions = IsometricDrawingPage.TextOrientationOptionKeys.LabelsFaceCamera Then ' textDirectionVertical=0
                     activeItem.TextLocationHeight = 5
                 End If
 
@@ -1218,7 +1218,7 @@ Public Class MainWindowIsometricViewToolBox
                 ' Refresh Isometric Page
                 If _isometricPage.ActiveItem.TubingSystem.OutdoorUnits.Count > 0 Then
                     ' Change as Text is Horizontal 
-                    If Not _isometricPage.ActiveItem.TextOrientationOptions = IsometricDrawingPage.TextOrientationOptionKeys.TextVertical Then ' textDirectionVertical=0
+                    If Not _isometricPage.ActiveItem.TextOrientationOptions = IsometricDrawingPage.TextOrientationOptionKeys.LabelsFaceCamera Then ' textDirectionVertical=0
                         _isometricPage.ActiveItem.TextLocationHeight = 5
                     End If
 

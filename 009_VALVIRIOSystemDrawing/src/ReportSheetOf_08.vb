@@ -580,7 +580,7 @@ Public Class ReportSheetOf_08
             If Me.TubingSystem.GetLCDetailData(lcAmd, -1, -1) = False Then
                 If FixedDatas.IndoorUnitProperties2 Is Nothing OrElse
                    FixedDatas.IndoorUnitProperties2.Count <= 0 Then
-                    flowUnitText = UnitSetting.PhysicalUnitLongText([GlobalModule].PhysicalUnit.Cap06kW_IMS20)
+                    flowUnitText = UnitSetting.PhysicalUnitLongText([GlobalModule].PhysicalUnit.m3_h)
                 End If
             End If
 

@@ -72,7 +72,7 @@ Public Class ReportSheetOf_29
 
         ' Page rows depend on orientation, which is why _PageRowCnt is a field rather than a
         ' constant: 42 rows in landscape, 62 in portrait.
-        If _item.PaperOrientationKey = IsometricDrawingPage.PaperOrientationKeys.Horizontal Then
+        If _item.PaperOrientationKey = IsometricDrawingPage.PaperOrientationKeys.LandScape Then
             'OF-29
             Me.Orientation = OrientationMode.Landscape
 
@@ -160,7 +160,7 @@ Public Class ReportSheetOf_29
         If Mode <> Modes.Output Then Return
         'レポート箇所不良作成   
         If TubingSystem.ErrorCheckClass.IsReportError Then
-            If _item.PaperOrientationKey = IsometricDrawingPage.PaperOrientationKeys.Horizontal Then
+            If _item.PaperOrientationKey = IsometricDrawingPage.PaperOrientationKeys.LandScape Then
                 SetOutOfSpecImage(exSheet, _HeadRowCnt, 4, 610, -1)
             Else
                 ' Portrait marks start six rows lower than landscape ones.
@@ -198,7 +198,7 @@ Public Class ReportSheetOf_29
 
         Dim pnl As New Panel
 
-        If item.PaperOrientationKey = IsometricDrawingPage.PaperOrientationKeys.Horizontal Then
+        If item.PaperOrientationKey = IsometricDrawingPage.PaperOrientationKeys.LandScape Then
             Dim vo As Double = 109 / 63
             pnl.Height = CInt(dpi / vo)
             pnl.Width = CInt(dpi)

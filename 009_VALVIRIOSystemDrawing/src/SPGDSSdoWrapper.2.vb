@@ -199,7 +199,7 @@ Partial Public Class SPGDSSdoWrapper
                                         If systemMaster IsNot oldOutdoorUnit Then
                                             Dim detail As LCDetailData = Nothing
                                             If _activeSystem.GetLCDetailData(detail, CType(ouList(0).Master, FixedOutdoorUnit).Key, -1) Then
-                                                Dim indoorUnitMaster As FixedIndoorUnit = FixedDatas.IndoorUnits.Where(Function(indoor) indoor.Key = detail.IndoorUnitSeriesKey).FirstOrDefault
+                                                Dim indoorUnitMaster As FixedIndoorUnit = FixedDatas.IndoorUnits.Where(Function(indoor) indoor.Key = detail.IndoorKey).FirstOrDefault
                                                 Dim rcType As GlobalModule.LCType = _activeSystem.LcType
                                                 For Each iu In _activeSystem.IndoorUnits
                                                     iu.Master(False) = indoorUnitMaster

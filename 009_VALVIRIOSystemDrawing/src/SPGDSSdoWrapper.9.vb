@@ -176,12 +176,12 @@ Partial Public Class SPGDSSdoWrapper
                         Else
                             Dim ctrlWire As ControlWire = TryCast(shape.Tag, ControlWire)
                             If ctrlWire IsNot Nothing Then
-                                ' Deleting one segment removes every control wire that shares its
-                                ' WireGroupNo.
+                                ' Deleting one segment removes the control wire with its
+                                ' Key.
                                 Dim delCtrlWireList As New List(Of ControlWire)
 
                                 'Delete all line relation
-                                delCtrlWireList.AddRange(From ctrlWireRow As ControlWire In _activeSystem.ControlWires Where ctrlWireRow.WireGroupNo = ctrlWire.WireGroupNo)
+                                delCtrlWireList.AddRange(From ctrlWireRow As ControlWire In _activeSystem.ControlWires Where ctrlWireRow.Key = ctrlWire.Key)
 
                                 'Main delete
                                 For Each ctrlWireRow As ControlWire In delCtrlWireList
@@ -248,7 +248,7 @@ Partial Public Class SPGDSSdoWrapper
                                     End If
                                     Dim delCtrlWireList As New List(Of PowerWire)
                                     'Delete all line relation
-                                    delCtrlWireList.AddRange(From ctrlWireRow As PowerWire In _activeSystem.PowerWires Where ctrlWireRow.WireGroupNo = ctrlWire.WireGroupNo)
+                                    delCtrlWireList.AddRange(From ctrlWireRow As PowerWire In _activeSystem.PowerWires Where ctrlWireRow.Key = ctrlWire.Key)
                                     'Main delete
                                     For Each ctrlWireRow As PowerWire In delCtrlWireList
                                         _activeSystem.PowerWires.Remove(ctrlWireRow)
@@ -584,7 +584,7 @@ Partial Public Class SPGDSSdoWrapper
                             ' runs it again against the live Shapes collection. Walking i downward
                             ' keeps i on the last remaining match after each removal. For example,
                             ' three matches are removed at index 2, then 1, then 0.
-                            Dim duplicatedShapes = From shapeRow In _sdoActivePage.Shapes Where shapeRow.Handle = flowSelectorItem.Handle AndAlso shapeRow.LayerKey = layerKey2
+                            Dim duplicatedShapes = From shapeRow In _sdoActivePage.Shapes Where shapeRow Is flowSelectorItem.Shape AndAlso shapeRow.LayerKey = layerKey2
                             If duplicatedShapes.Any Then
                                 For i As Integer = duplicatedShapes.Count - 1 To 0 Step -1
                                     _sdoActivePage.Shapes.Remove(duplicatedShapes.ElementAtOrDefault(i), True)
@@ -630,7 +630,7 @@ Partial Public Class SPGDSSdoWrapper
                             ' ElementAtOrDefault call. Counting i down from the end means each
                             ' removal takes the last remaining match, so the index never points
                             ' past the shrinking result.
-                            Dim duplicatedShapes = From shapeRow In _sdoActivePage.Shapes Where shapeRow.Handle = shutoffValveItem.Handle AndAlso shapeRow.LayerKey = layerKey2
+                            Dim duplicatedShapes = From shapeRow In _sdoActivePage.Shapes Where shapeRow Is shutoffValveItem.Shape AndAlso shapeRow.LayerKey = layerKey2
 
                             If duplicatedShapes.Any Then
                                 For i As Integer = duplicatedShapes.Count - 1 To 0 Step -1
@@ -781,9 +781,9 @@ Partial Public Class SPGDSSdoWrapper
                         ElseIf TypeOf deletingShape.Tag Is Riser Then
                             Dim RiserObj As Riser = CType(deletingShape.Tag, Riser)
                             If _activeSystem.Risers.Contains(RiserObj.Key) Then
-                                ' tmpList holds the risers that share this riser's Handle on the
+                                ' tmpList holds the risers that share this riser's Shape on the
                                 ' same layer. Changing their Type does not affect this filter.
-                                Dim tmpList As IEnumerable(Of Riser) = From row As Riser In _activeSystem.Risers Where row.Shape IsNot Nothing AndAlso row.Handle = RiserObj.Handle AndAlso CType(row.Shape, SdoShape).LayerKey = deletingShape.LayerKey
+                                Dim tmpList As IEnumerable(Of Riser) = From row As Riser In _activeSystem.Risers Where row.Shape IsNot Nothing AndAlso row.Shape Is RiserObj.Shape AndAlso CType(row.Shape, SdoShape).LayerKey = deletingShape.LayerKey
                                 ' During undo, neighbouring floors are relinked without recording
                                 ' anything in the undo buffer. A TopToBaseRiser neighbour becomes
                                 ' an end riser, and a neighbour that is already an end riser is
@@ -1260,8 +1260,7 @@ Partial Public Class SPGDSSdoWrapper
                                 End If
                             Next
 
-                            ' Unlike the CCM check above, this removes only this wire and not its
-                            ' whole WireGroupNo group.
+                            ' This removes only this wire.
                             If _activeSystem.ControlWires.Contains(ctrlWire) Then
                                 _activeSystem.ControlWires.Remove(ctrlWire)
                             End If

@@ -522,7 +522,7 @@ Partial Public Class SelectIndoorUnitDialog
                 ' 460 option is never chosen by default.
                 If Me._autoSizeOptionKey = GlobalModule.AutoSizeOptionKey.Nodefine Then
                     If add Then
-                        Me._autoSizeOptionKey = GlobalModule.AutoSizeOptionKey.Add
+                        Me._autoSizeOptionKey = GlobalModule.AutoSizeOptionKey.V208_230
                     Else
                         Me._autoSizeOptionKey = GlobalModule.AutoSizeOptionKey.Age
                     End If
@@ -536,7 +536,7 @@ Partial Public Class SelectIndoorUnitDialog
                 ' If the stored key is an option that this system does not offer, no radio button
                 ' is checked.
                 Select Case Me._autoSizeOptionKey
-                    Case GlobalModule.AutoSizeOptionKey.Add
+                    Case GlobalModule.AutoSizeOptionKey.V208_230
                         Me._autosize230VRadioButton.Checked = True
                     Case GlobalModule.AutoSizeOptionKey.Age
                         Me._autosizeSinglePhaseRadioButton.Checked = True

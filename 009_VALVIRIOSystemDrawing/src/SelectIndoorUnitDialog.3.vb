@@ -167,7 +167,7 @@ Partial Public Class SelectIndoorUnitDialog
         End If
 
         ' The mode is always set to total heat display, whatever was stored before.
-        tbs.OperationMode = DefineOperationMode.TotalHeatDisplayMode
+        tbs.OperationMode = OperationModeKeys.OperationModeTypeAllRefrigerationTotalHeatExchange
 
     End Sub
 

@@ -128,7 +128,7 @@ Partial Public Class AutoPowerSupply
 
         ' The extra 10 applies when any indoor unit in the system, not only this one, has a non-HC
         ' master division and a parallel-wired remote controller.
-        If drawMode = 1 AndAlso TypeOf shape.Tag Is IndoorUnit AndAlso _ts.IndoorUnits.Where(Function(item As IndoorUnit) Not item.MasterDivision Is Nothing AndAlso Not item.MasterDivision.TypeEnum = DivisionTypes.HC).Where(Function(item As IndoorUnit) item.RemoteControllers IsNot Nothing AndAlso item.RemoteControllers.Any(Function(i As RemoteController) i.WiringType = WiringTypes.Parallel)).Any Then
+        If drawMode = 1 AndAlso TypeOf shape.Tag Is IndoorUnit AndAlso _ts.IndoorUnits.Where(Function(item As IndoorUnit) Not item.MasterDivision Is Nothing AndAlso Not item.MasterDivision.TypeEnum = DivisionTypes.HC).Where(Function(item As IndoorUnit) item.RemoteControllers IsNot Nothing AndAlso item.RemoteControllers.Any(Function(i As FixedRemoteController) i.WiringType = WiringTypes.Parallel)).Any Then
             toPoint.Y += 10 * drawMode
         End If
 

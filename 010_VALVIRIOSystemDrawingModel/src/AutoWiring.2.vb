@@ -38,7 +38,7 @@ Partial Public Class AutoWiring
             '別フロアからリモコンを移してきた場合でも配線装飾を表示するようにする
             ' Copy remote controllers from other floors to the current floor.
             Dim remoteControllers = From rc As Riser In _ts.Risers
-                                    Where rc.FloorIndex = localFloorKey AndAlso
+                                    Where rc.FloorKey = localFloorKey AndAlso
                                           rc.ConnectedIU IsNot Nothing AndAlso
                                           Not rc.InCurrentFloor
             If remoteControllers.Any Then

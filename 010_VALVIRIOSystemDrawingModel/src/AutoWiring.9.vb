@@ -475,3 +475,10 @@ Partial Public Class AutoWiring
     End Sub
 
 End Class
+
+Friend Module Util
+    ''' <summary>階キーが2階と重複しているか (not set by this program's data)</summary>
+    Public Function IsDuplicated2FKey(ByVal floor As Floor) As Boolean
+        Return False
+    End Function
+End Module

@@ -63,6 +63,11 @@ Partial Public Class AutoWiring
             _downKey = key
         End Sub
 
+        ''' <summary>この階に指定されたリザーか (not set by this program's data)</summary>
+        Public Function IsDefinedFloor(riser As Riser) As Boolean
+            Return False
+        End Function
+
     End Class
 
 #End Region

@@ -257,6 +257,12 @@ Public Class CentralControllerImage
         End Set
     End Property
     Private _IsError As Boolean
+    ''' <summary> TCCラインのコントローラーか </summary>
+    Public Property IsTccLine As Boolean ' not set by this program's data
+    ''' <summary> グループの子か </summary>
+    Public Property IsGroupChild As Boolean ' not set by this program's data
+    ''' <summary> コマンド選択IDか </summary>
+    Public Property IsCommandSelectId As Boolean ' not set by this program's data
 
     ''' <summary> インターフェース本体の高さ(端子台は除く) </summary>
     Public Property InterfaceHeight() As Double
@@ -761,6 +767,11 @@ Public Class CentralControllerImage
         End If
     End Sub
 End Class
+
+''' <summary> Control wire route kinds; not set by this program's data. </summary>
+Public Enum ControlWireType
+    Horizon
+End Enum
 
 ''' <summary> FixedCentralController.Category kinds; their numbers appear nowhere in the code or master data. </summary>
 Public Enum FixedCentralControllerCategory

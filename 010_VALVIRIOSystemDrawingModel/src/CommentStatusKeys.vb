@@ -83,4 +83,5 @@ Public Enum CommentStatusKeys
     UserDefined = 330
     FromVisioExchange = 331
     EditingMemoDefined = 332
+    TubeDescription = 333 ' not set by this program's data
 End Enum

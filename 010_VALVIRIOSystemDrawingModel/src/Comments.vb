@@ -149,6 +149,12 @@ Public Class Comment
         End Set
     End Property
 
+    ''' <summary>部屋に属するコメントか</summary>
+    Public Property BelongToRoom As Boolean ' not set by this program's data
+
+    ''' <summary>起点ユニットのキー</summary>
+    Public Property StartPointUnitKey As Integer ' not set by this program's data
+
     ''' <summary>
     ''' 代表室外機に付いたコメントでなければ有効 (室外機を変えたときは代表室外機のコメントを開放する)
     ''' </summary>

@@ -245,6 +245,9 @@ Public Class ERVKit
         End Set
     End Property
 
+    ''' <summary>実能力</summary>
+    Public Property ActCapa As Decimal ' not set by this program's data
+
     ''' <summary>吹出風量</summary>
     Public Property AirVolume() As Decimal
         Get

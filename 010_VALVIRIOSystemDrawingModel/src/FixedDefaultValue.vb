@@ -215,6 +215,27 @@ Public Class FixedDefaultValue
         TevaCoolingMinValue = 94
         TevaCoolingMaxValue = 95
 
+        ' R454B calculation constants: not set by this program's data, so GetValue returns its
+        ' fallback for them.
+        Area_eh = 96
+        heat_loss_ms = 97
+        heating_capacity_qh = 98
+        coef = 99
+        居住域最小相当床面積係数 = 100
+        冷媒循環量に乗じる係数 = 101
+        カールリング長さ = 102
+        カール中径 = 103
+        カールの隙間間隔 = 104
+        冷媒流通断面 = 105
+        冷媒流通断面周長_R407C = 106
+        冷媒流通断面周長_R410A = 107
+        冷媒流通断面周長_R453a = 108
+        位置係数 = 109
+        熱交換器容量 = 110
+        室内機容量 = 111
+        液体冷媒円管換算長 = 112
+        ガス冷媒円管換算長 = 113
+
         'U series dx kit
         USeriesDxKitTACoolingDryBulbMinValue = 143
         USeriesDxKitTACoolingDryBulbMaxValue = 144

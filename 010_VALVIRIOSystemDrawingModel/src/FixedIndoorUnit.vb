@@ -189,7 +189,18 @@ Public Class FixedIndoorUnit
     Public StaticPressure60Hz As Integer = 0
     Public MotorSize50 As Decimal = 0
     Public MotorSize60 As Decimal = 0
+    ' Hot-water module, header-branch, sync and fresh-air values: not set by this program's data.
+    Public Category As Integer = 0
+    Public HotWaterCapacityHP As Decimal = 0
+    Public IsHeaderBranchCTSR600r As Boolean = False
+    Public IsHeaderBranchKit As Boolean = False
+    Public IsSync As Boolean = False
+    Public ApPriceCode As Integer = 0
+    Public IsSmallFreshAirInfluence As Boolean = False
 
+    Public Enum CapacityRatioTargetKey
+        NONE
+    End Enum
 
 #End Region
 

@@ -88,6 +88,13 @@ Imports VALVIRIO.Models
             Return _indoorUnitKey
         End Get
     End Property
+    ''' <summary>SMAP名 (not set by this program's data)</summary>
+    Private _smapName As String = String.Empty
+    Public ReadOnly Property SmapName() As String
+        Get
+            Return _smapName
+        End Get
+    End Property
     Public ReadOnly Property PowerSupply() As String
         Get
             Return _powerSupply
@@ -398,6 +405,7 @@ Imports VALVIRIO.Models
         ' the data must therefore be numeric.
         _indoorUnitKey = FixedDatas.ReadFixedDataString(dt, dr, "IndoorUnitKey", "")
         _powerSupply = FixedDatas.ReadFixedDataString(dt, dr, "PowerSupply", "")
+        _smapName = FixedDatas.ReadFixedDataString(dt, dr, "SmapName", "")
         _runningCurrent = FixedDatas.ReadFixedDataString(dt, dr, "RunningCurrent", "")
         _powerConsumption = FixedDatas.ReadFixedDataString(dt, dr, "PowerConsumption", "")
         _startingCurrent = FixedDatas.ReadFixedDataString(dt, dr, "StartingCurrent", "")

@@ -29,6 +29,15 @@ Public Class FixedOutdoorUnit
     Public TubingTableKey As Integer
 #End Region
 
+    ' FlexAir outdoor unit type and capacity: not set by this program's data.
+    Public Enum Types
+        VRF_AIR = -1
+    End Enum
+    Public Class FixedCapacities
+        Public Shared ReadOnly Fixed_25 As New FixedCapacities()
+        Public Code As Decimal = -1
+    End Class
+
     ' ----------------------------------------------------------------
     ' 一般情報
     ' ----------------------------------------------------------------

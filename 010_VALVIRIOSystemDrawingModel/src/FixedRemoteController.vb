@@ -157,6 +157,14 @@ Public Class FixedRemoteController
         End Get
     End Property
 
+    ''' <summary>配線方式 (not set by this program's data)</summary>
+    Protected _wiringType As Integer = 0
+    Public ReadOnly Property WiringType() As Integer
+        Get
+            Return _wiringType
+        End Get
+    End Property
+
     ''' <summary>
     ''' 内包するリモコンのキー (IncludeRemoteKeys 列、カンマ区切り)
     ''' </summary>
@@ -266,6 +274,7 @@ Public Class FixedRemoteController
         End If
         _scheduleTimerSupport = FixedDatas.ReadFixedDataBoolean(dt, dr, "ScheduleTimerSupport", False)
         _include_Alarm = FixedDatas.ReadFixedDataBoolean(dt, dr, "Include_Alarm", False)
+        _wiringType = FixedDatas.ReadFixedDataInteger(dt, dr, "WiringType", 0)
 
         ' Cleared first so a second read replaces the list rather than appending to it.
         _combinedProducts.Clear()

@@ -8,6 +8,19 @@ Public Class FixedSystemDivision
     Public Const AllFreshAirKey As Integer = 103
     Public Const AllFreshAir603Key As Integer = 603
     Private Shared AllFreshAirKeyList As New List(Of Integer) From {103, 603}
+    ' FlexAir concentrate divisions: not set by this program's data.
+    Public Enum Capability_Concentrate
+        Fixed_ID = -1
+    End Enum
+    Public Enum ConnectIU_Concentrate
+        Fixed_ID = -1
+    End Enum
+    Public Enum FlexAir_Concentrate
+        Fixed_ID = -1
+    End Enum
+    Public Enum LS_Concentrate
+        Fixed_ID = -1
+    End Enum
 
 #Region "Fields"
 

@@ -138,6 +138,10 @@ Public Module GlobalModule
         Public Property OuModelName As String = String.Empty
         Public Property OuInithiaiCharge As Decimal
         Public Property AddCharge As Decimal
+        Public Property CaptionOU As String = String.Empty
+        Public Property DescriptOU As String = String.Empty
+        Public Property CaptionAddRef As String = String.Empty
+        Public Property DescriptAddRef As String = String.Empty
     End Class
 
     ''' <summary>Tag of an error marker on the page.</summary>
@@ -2535,6 +2539,34 @@ Public Module GlobalModule
         MasterIU
     End Enum
 
+    ' The division kinds and remote controller wiring below are not set by this program's data.
+    Public Enum DivisionTypes
+        HC = -1
+        ESCO = -2
+        分岐管 = -3
+    End Enum
+
+    Public Enum General78Divisions
+        uvLDI = -1
+    End Enum
+
+    Public Enum DivisionsEnum
+        RaccParallel = -1
+    End Enum
+
+    Public Enum WiringTypes
+        Parallel = -1
+    End Enum
+
+    Public Enum UseFsUnitState
+        ユニットを使用する = -1
+    End Enum
+
+    Public Enum FlowSelectorSeriesKeys
+        I = -1
+        D = -2
+    End Enum
+
     Public Enum ExceptKeys
         IduOnly
         RegionORDataNothing
@@ -2695,6 +2727,17 @@ Public Module GlobalModule
         BatteryKit
         LeakDetector
     End Enum
+
+    Public Enum CapacityCodeKeys
+        Code
+    End Enum
+
+    Public Class AppConst
+        Public Enum IndoorUnitBlend
+            Normal
+            Mix
+        End Enum
+    End Class
 #End Region
 
 End Module

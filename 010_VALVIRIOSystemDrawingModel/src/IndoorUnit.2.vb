@@ -164,7 +164,7 @@ Partial Public Class IndoorUnit
         ' Rounds to two decimals with midpoints away from zero: 2.345 becomes 2.35, where banker's
         ' rounding would give 2.34. All capacity comparisons go through this, so they compare at
         ' 0.01 resolution.
-        Return System.Convert.ToDouble(Math.Round(value, 2, MidpointRounding.AwayFromZero))
+        Return Global.System.Convert.ToDouble(Math.Round(value, 2, MidpointRounding.AwayFromZero))
     End Function
     ''' <summary>
     ''' クールエラー表示（現状のクールエラー設定を利用）

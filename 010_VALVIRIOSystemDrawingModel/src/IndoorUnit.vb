@@ -89,6 +89,58 @@ Partial Public Class IndoorUnit
 
 #End Region
 
+    ' Blend mode, rear block, refnet joints, serial numbers, parallel outdoor units, flow-selector
+    ' start/end flags and the other values below: not set by this program's data.
+    Private _blendMode As AppConst.IndoorUnitBlend = AppConst.IndoorUnitBlend.Normal
+    Public Property IsRearBlock As Boolean
+    Public Property SerialNumber As String = ""
+    Public Property RefnetJoint As Object = Nothing
+    Public Property EquivalentLength As Decimal
+    Public Property RealMeasurement As Decimal
+    Public Property Limit1 As Decimal
+    Public Property System As Integer
+    Public Property HeatPump As Boolean
+    Public Property FSStartEnd As Boolean
+    Public Property FSCommon As Boolean
+    Public Property FSStartEndSameLevel As Boolean
+    Public Property ParallelOu As Object = Nothing
+    Public Property SystemTypeDivisionKey As Integer
+    Public Property GetSpacePathShort As String = ""
+    Public Property SMAPCode As String = ""
+    Public Property RefPort As Object = Nothing
+    Public Property LdiKey As Integer
+    Public Property IsZbypass As Boolean
+    Public Property IsLargeFreshAirInfluence As Boolean
+    Public Property IsSmallFreshAirInfluence As Boolean
+    Public Property GetCapacityRatioTargetKey As FixedIndoorUnit.CapacityRatioTargetKey = FixedIndoorUnit.CapacityRatioTargetKey.NONE
+
+    Public Property ActualSumCapacity_ForFittings As Decimal
+
+    Public Function IsBlendMode(ByVal mode As AppConst.IndoorUnitBlend) As Boolean
+        Return _blendMode = mode
+    End Function
+
+    Public Function IsHeaderBranchKit(ByVal LcDummyToReal As Boolean) As Boolean
+        Return Master(LcDummyToReal) IsNot Nothing AndAlso Master(LcDummyToReal).IsHeaderBranchKit
+    End Function
+
+    ''' <summary>Auto-size candidates: fixed models of the same division as this unit's model.</summary>
+    Public Function CheckModelName(ByVal fiu As FixedIndoorUnit) As Boolean
+        Return Master(False) IsNot Nothing AndAlso fiu.DivisionKey = Master(False).DivisionKey
+    End Function
+
+    Public Function GetShowCapacity(ByVal key As CapacityCodeKeys) As Decimal
+        If Master(False) Is Nothing Then Return 0
+        Return Master(False).CapacityCode
+    End Function
+
+    Public ReadOnly Property OwnerFloor() As Floor
+        Get
+            If Me.TubingSystem Is Nothing OrElse Me.TubingSystem.Floors Is Nothing OrElse Not Me.TubingSystem.Floors.Contains(Me.FloorKey) Then Return Nothing
+            Return Me.TubingSystem.Floors.Item(Me.FloorKey)
+        End Get
+    End Property
+
     ''' <summary>配管データ(DX)を格納するS（詳細ページ用）</summary>
     Private _dxDetailTubes As Dictionary(Of DxInnerMark, DxInnerTube)
 

@@ -28,7 +28,16 @@ Imports Belnedex.DrawingObjects
     Private _hasVentilation As Boolean = False
     Private _isAnnouncementMode As Boolean = True
     Public Property Address As ControllerAddressItem
+    ' Indoor-unit link and open state: not set by this program's data.
+    Public Property OwnerIndoorUnit As IndoorUnit
+    Public Property IsOpen As GlobalModule.IsLeakDetectorIFOpen
 #End Region
+
+    Public ReadOnly Property HasIndoorUnitInterface As Boolean
+        Get
+            Return OwnerIndoorUnit IsNot Nothing
+        End Get
+    End Property
 
     Public ReadOnly Property TubingSystem As TubingSystem
         Get

@@ -109,6 +109,8 @@ Public Class PmvKit
 		End Get
 	End Property
 
+	Public Property UnitNo As Boolean ' not set by this program's data
+
 	Public Overrides Sub LoadXml(ByVal parent As System.Xml.XmlElement)
 		MyBase.LoadXml(parent)
 

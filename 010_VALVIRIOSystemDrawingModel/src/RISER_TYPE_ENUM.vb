@@ -8,5 +8,6 @@ Public Enum RISER_TYPE_ENUM
     Rise
     Middle
     Descent
+    Ventilator  ' not set by this program's data
     Null = -1   'VRフロー、ペア用
 End Enum

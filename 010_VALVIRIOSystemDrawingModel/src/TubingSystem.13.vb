@@ -450,6 +450,12 @@ Partial Public Class TubingSystem
         End Set
     End Property
 
+    ' Set-cooling modes and hot-water / back-board system types: not set by this program's data.
+    Public Property IsSetCoolingMode As Boolean
+    Public Property IsSetCoolingNotSetIndoor As Boolean
+    Public Property IsHotWaterType As Boolean
+    Public Property IsBackBoardType As Boolean
+
     Public Property RenewalMode As Boolean
         Get
             Return _renewalMode

@@ -331,7 +331,7 @@ Partial Public Class TubingSystem
                                         pmvSeries = GlobalModule.PmvSeriesKey.Series1
                                 End Select
 
-                                Dim pmvKitList = From item In FixedDatas.PMVKits Where item.HideFlag = False Where item.UseSeries = pmvSeries
+                                Dim pmvKitList = From item In FixedDatas.PMVKits Where item.HideFlag = False Where item.SeriesKey = pmvSeries
                                 ' The smallest-capacity visible kit of the chosen series is
                                 ' used.
                                 Dim order = pmvKitList.OrderBy(Function(item) item.Capacity)

@@ -560,6 +560,8 @@ Partial Public Class TubingSystem
             Text = Value
         End Set
     End Property
+    ''' <summary>系統のグループ名</summary>
+    Public Property SystemGroupName As String ' not set by this program's data
     '2007.04.02(ChangeCount:580)
     'ファイルのロード時に順番の復元を行うための項目
     Public Overloads Property Order() As Integer

@@ -426,7 +426,7 @@ Partial Public Class TubingSystemConnection
 
                     Dim filteredOUs As IEnumerable(Of Object) = ositem.Where(Function(item As Object) (TypeOf item Is OutdoorUnit))     'pwに接続されているすべての室外機
                     Dim filteredNULLs As IEnumerable(Of Object) = ositem.Where(Function(item As Object) (item Is Nothing))            'pwに接続されているすべての実体と切り離されているもの
-                    Dim filteredRIUs As IEnumerable(Of IndoorUnit) = rrs.Where(Function(item As IndoorUnit) ((item.MasterDivision IsNot Nothing) AndAlso (item.MasterDivision.TypeEnum = MasterDivision.DivisionType.分岐管)))  'pwに接続されている実体のある分岐管
+                    Dim filteredRIUs As IEnumerable(Of IndoorUnit) = rrs.Where(Function(item As IndoorUnit) ((item.MasterDivision IsNot Nothing) AndAlso (item.MasterDivision.TypeEnum = DivisionTypes.分岐管)))  'pwに接続されている実体のある分岐管
 
                     Dim lstPreName As New List(Of String)
                     For Each riu1 As IndoorUnit In rrs              'rrs - PowerWireに繋がっている室内機一覧
@@ -532,8 +532,8 @@ Partial Public Class TubingSystemConnection
             If ((pst.Shape IsNot Nothing) AndAlso (pst.DrawColorType = TubingSystem.PowerBaseData.ColorType.未処理)) Then
 
                 ' A text is coloured only when exactly one breaker on this floor has a
-                ' ShapeUniqueKey equal to the text's UniqueKey.
-                Dim filteredCBs As IEnumerable(Of TubingSystem.CircuitBreakerData) = filteredPowerCircuitBreakers.Where(Function(cb As TubingSystem.CircuitBreakerData) ((cb.ShapeUniqueKey = pst.UniqueKey)))
+                ' UniqueKey equal to the text's CircuitBreakerKey.
+                Dim filteredCBs As IEnumerable(Of TubingSystem.CircuitBreakerData) = filteredPowerCircuitBreakers.Where(Function(cb As TubingSystem.CircuitBreakerData) ((cb.UniqueKey = pst.CircuitBreakerKey)))
                 If filteredCBs.Count = 1 Then
                     pst.DrawColorType = filteredCBs.First().DrawColorType
                     ' When enabled, the text is replaced by the supply text derived from the

@@ -101,16 +101,22 @@ Partial Public Class TubingSystemConnection
             keyList.Add(br.Key)
         Next
 
+        ' The removals are recorded in the newest undo buffer, as in FSDuplicateErrHandling.
+        Dim page As SdoPage = _tubingsystem.SdoPage
+        Dim undoBuf As SdoUndoBuffer = Nothing
+        If page.UndoBuffers.Any Then
+            undoBuf = page.UndoBuffers.Last()
+        Else
+            undoBuf = page.UndoBuffers.ActiveItem
+        End If
+
         For Each key In keyList
             Dim br = _tubingsystem.Branches.Item(key)
             Dim delShape = br.Shape
+            If undoBuf IsNot Nothing Then undoBuf.AddShape(SdoUndoActionTypes.Delete, delShape.Key, True)
             _tubingsystem.SdoPage.Shapes.Remove(delShape, True)
             _tubingsystem.Branches.Remove(key)
         Next
-        With _tubingsystem
-            ' One undo entry covers the whole removal and is added after the loop.
-            .Undo.AddAirConditioner(SdoUndoActionTypes.Delete)
-        End With
 
         Return True
     End Function

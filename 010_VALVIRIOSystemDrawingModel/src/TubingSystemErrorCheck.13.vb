@@ -610,9 +610,10 @@ Partial Public Class TubingSystemErrorCheck
     Private Sub ErrChk_HWM_ConnectionCapacity(errIu As IndoorUnit, hmCombinations As GlobalModule.HWMCombinationState, ByRef capaHWM As Decimal)
 
         '接続合計容量(FS接続時はIU台数で判定、HWM総台数＜FS容量＜＝FS容量の時は、FS容量以内であること 暫定2015.12.2)
-        Dim hwmIus As IEnumerable(Of IndoorUnit) = _tubingSystem.IndoorUnits.Where(AddressOf FilterHWM)
-        ' Capacity is the cooling capacity summed over every unit FilterHWM accepts.
-        Dim sumConnectedCapa As Decimal = hwmIus.Select(AddressOf GetCoolCapa).Sum
+        Dim hwmFilter As New oy()
+        Dim hwmIus As IEnumerable(Of IndoorUnit) = _tubingSystem.IndoorUnits.Where(AddressOf hwmFilter.IsHotWaterModuleWithPiping2)
+        ' Capacity is the capacity code summed over every hot-water module with a master.
+        Dim sumConnectedCapa As Decimal = hwmIus.Select(AddressOf hwmFilter.GetCapacityCode).Sum
 
         Dim outdooCapa As Decimal = GetOutdoorCapacityCode()
 

@@ -775,6 +775,12 @@ Public Class Riser
         End Get
     End Property
 
+    ''' <summary>接続室内機</summary>
+    Public Property ConnectedIU As IndoorUnit ' not set by this program's data
+
+    ''' <summary>現在の階に表示されているか</summary>
+    Public Property InCurrentFloor As Boolean ' not set by this program's data
+
 
 #End Region
 
@@ -790,6 +796,13 @@ Public Class Riser
     ''' </summary>
     Public Function GetLowerRiser() As Riser
         Return Me.getRiser((Me._lowerFloorRiserKey))
+    End Function
+
+    ''' <summary>
+    ''' 指定階に属し、別の階に表示されているユニットか
+    ''' </summary>
+    Public Function IsRisersUnitInFloor(floorKey As Integer) As Boolean
+        Return Me.FloorKey = floorKey AndAlso Me.ConnectedIU IsNot Nothing AndAlso Not Me.InCurrentFloor
     End Function
 
     ''' <summary>

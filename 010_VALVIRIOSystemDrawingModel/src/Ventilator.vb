@@ -226,6 +226,12 @@ Public Class Ventilator
         End Set
     End Property
 
+    ''' <summary>実能力</summary>
+    Public Property ActCapa As Decimal ' not set by this program's data
+
+    ''' <summary>フレックスエアの床置きか</summary>
+    Public ReadOnly Property IsFlexAirStand As Boolean ' not set by this program's data
+
     Public ReadOnly Property Accessories As List(Of FixedIndoorUnit_Option)
         Get
             Return _accessories

@@ -2410,7 +2410,7 @@ Partial Public Class SPGDSSdoWrapper
                                 Select Case newVentilator.GroupControl
                                     Case GlobalModule.GroupControlStats.Header
                                         If _activeSystem.Document.IndoorUnitGroups.GetHeaderUnit(newVentilator.GroupName, _activeSystem.Key) Is Nothing Then
-                                            If _activeSystem.Ventilators.Where(Function(V As Ventilator) V.Master.IsRC AndAlso V.GroupControl = GlobalModule.GroupControlStats.Group AndAlso V.GroupName = newVentilator.GroupName AndAlso V.Key <> newVentilator.Key).Any Then
+                                            If _activeSystem.Ventilators.Where(Function(V As Ventilator) V.Master.RemoteControllers.Count > 0 AndAlso V.GroupControl = GlobalModule.GroupControlStats.Group AndAlso V.GroupName = newVentilator.GroupName AndAlso V.Key <> newVentilator.Key).Any Then
                                                 newVentilator.GroupControl = GlobalModule.GroupControlStats.Group
                                                 refreshRemoteFlg = True
                                             End If

@@ -502,7 +502,7 @@ Imports MultiLanguageUtility
                     ' A type 91 shape found in a legend is resized as a whole legend and skips the
                     ' text rule below. One found in no legend falls through to that rule.
                     If sp.ShapeType = 91 Then
-                        Dim l As VALVIRIO.SystemDrawing.Model.LegendItem = doc.Legends.Find(Function(item) item.ContainsShape(sp))
+                        Dim l As VALVIRIO.SystemDrawing.Model.LegendItem = doc.Legends.Find(Function(item) item.GroupShape Is sp)
                         If l IsNot Nothing Then
                             zoomLegend(l, False)
                             Continue For
@@ -550,7 +550,7 @@ Imports MultiLanguageUtility
                 For Each sp As Belnedex.DrawingObjects.SdoShape In Me._sdoActivePage.Shapes.Selection
 
                     If sp.ShapeType = 91 Then
-                        Dim l As VALVIRIO.SystemDrawing.Model.LegendItem = doc.Legends.Find(Function(item) item.ContainsShape(sp))
+                        Dim l As VALVIRIO.SystemDrawing.Model.LegendItem = doc.Legends.Find(Function(item) item.GroupShape Is sp)
                         If l IsNot Nothing Then
                             zoomLegend(l, True)
                             Continue For

@@ -53,7 +53,7 @@ Partial Public Class SelectIndoorUnitDialog
                 autoSizeRatio = item.AutoSizeCapacityRatio(_document.ActiveSystem.SystemDivision)
                 maxCapacity = Math.Max(maxCapacity, item.CapacityCode)
 
-                If (item.Division IsNot Nothing AndAlso item.Division.TypeEnum = Model.FixedSystemDivision.Type.Library) OrElse _
+                If (item.Division IsNot Nothing AndAlso item.Division.TypeEnum = Model.GlobalModule.ProductType.DxNa) OrElse _
                 (specialLibrary AndAlso item.SpecialActionKey = Model.SpecialActionKeys.ModelChangeCS) Then
                     libraryCount += _iuDic(item)
                 End If
