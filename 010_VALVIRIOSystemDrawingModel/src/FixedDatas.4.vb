@@ -110,6 +110,10 @@ Partial Public Module FixedDatas
                                                      End Function)
     End Function
 
+    Public Function IsIncludeSystemTypeKey(keys As List(Of GlobalModule.SystemTypeKeys), key As GlobalModule.SystemTypeKeys) As Boolean
+        Return keys IsNot Nothing AndAlso keys.Contains(key)
+    End Function
+
     ''' <summary>
     ''' Get Usable VRFOutdoor Units
     ''' </summary>

@@ -118,6 +118,14 @@ Public Class FixedFlowSelector
         End Get
     End Property
 
+    ''' <summary>3管フラグ (not set by this program's data)</summary>
+    Protected _is3way As Integer = 0
+    Public ReadOnly Property is3way() As Integer
+        Get
+            Return _is3way
+        End Get
+    End Property
+
     ''' <summary>True when the selector belongs to the given series.</summary>
     Public Function Is1SeriesKey(ByVal series As FsSeriesKey) As Boolean
         Return _seriesKey = series
@@ -298,6 +306,7 @@ Public Class FixedFlowSelector
         _typeName = ReadFixedDataString(dt, dr, "TypeName", "")             ' "30CAMERA"など
         _model = ReadFixedDataString(dt, dr, "Model", "")                   ' "FS80AA"など
         _seriesKey = ReadFixedDataInteger(dt, dr, "SeriesKey", 0)           ' 型式シリーズキー Ver3.9
+        _is3way = ReadFixedDataInteger(dt, dr, "is3way", 0)
         '----- kW追加項目 -----'
         _coolCapacity = ReadFixedDataDecimal(dt, dr, "CoolCapacity", Decimal.Zero) ' 冷房時定格能力 [kW]
         _order = ReadFixedDataInteger(dt, dr, "Order", 0)                       ' 順序

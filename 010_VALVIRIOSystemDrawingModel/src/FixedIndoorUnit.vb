@@ -195,6 +195,7 @@ Public Class FixedIndoorUnit
     Public IsHeaderBranchCTSR600r As Boolean = False
     Public IsHeaderBranchKit As Boolean = False
     Public IsSync As Boolean = False
+    Public Fan3Volume As Object = Nothing
     Public ApPriceCode As Integer = 0
     Public IsSmallFreshAirInfluence As Boolean = False
 

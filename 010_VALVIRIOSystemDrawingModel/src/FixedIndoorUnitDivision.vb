@@ -19,6 +19,8 @@ Public Class FixedIndoorUnitDivision
   Protected _textID As Integer = 0
   'タイプ名称
   Protected _typeName As String = ""
+  ' Hot-water type code: not set by this program's data.
+  Public TypeCode As String = ""
   'タイプ区分enum 0:室内機 1:室内機 2:全熱交 3:V-dx キット　4:ユニットタイプ
   Protected _typeEnum As Integer = 0
   'TCC/XCC改では使用停止フラグ
@@ -315,6 +317,7 @@ Public Class FixedIndoorUnitDivision
     _textID = FixedDatas.ReadFixedDataInteger(dt, dr, "TextID", 0)
     'タイプ名称
     _typeName = FixedDatas.ReadFixedDataString(dt, dr, "TypeName", "")
+    TypeCode = FixedDatas.ReadFixedDataString(dt, dr, "TypeCode", "")
     'TextBase用
     _text = TypeName
     'タイプ区分enum

@@ -37,6 +37,8 @@ Public Class FixedOutdoorUnit
         Public Shared ReadOnly Fixed_25 As New FixedCapacities()
         Public Code As Decimal = -1
     End Class
+    ' Standard connection capacity column: not set by this program's data, so it reads as 0.
+    Public StandardConnectionCapacity As Decimal?
 
     ' ----------------------------------------------------------------
     ' 一般情報
@@ -1087,6 +1089,7 @@ Public Class FixedOutdoorUnit
         End If
         'ADD 2018/4/25  END
         _typeEnum = FixedDatas.ReadFixedDataInteger(dt, dr, "TypeEnum", 0)
+        StandardConnectionCapacity = FixedDatas.ReadFixedDataDecimal(dt, dr, "StandardConnectionCapacity", 0)
         _phase = FixedDatas.ReadFixedDataInteger(dt, dr, "Phase", 0)
         _voltage = FixedDatas.ReadFixedDataInteger(dt, dr, "Voltage", 0)
         _imageName = FixedDatas.ReadFixedDataString(dt, dr, "ImageName", "")
@@ -1385,6 +1388,15 @@ Public Class FixedOutdoorUnit
     Public ReadOnly Property Division() As FixedSystemDivision
         Get
             Return Me._division
+        End Get
+    End Property
+
+    ''' <summary>System categories of this unit: the category of its division.</summary>
+    Public ReadOnly Property SystemTypeKeys() As List(Of GlobalModule.SystemTypeKeys)
+        Get
+            Dim keys As New List(Of GlobalModule.SystemTypeKeys)
+            If Me._division IsNot Nothing Then keys.Add(Me._division.SystemCategoryKey)
+            Return keys
         End Get
     End Property
 

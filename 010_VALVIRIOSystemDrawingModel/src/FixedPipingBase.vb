@@ -250,6 +250,21 @@ Public Class FixedPipingBase
         End Get
     End Property
 
+    ' FromFS and IsSizeup columns: not set by this program's data.
+    Protected _baseFromFS As Boolean = False
+    Public ReadOnly Property FromFS() As Boolean
+        Get
+            Return _baseFromFS
+        End Get
+    End Property
+
+    Protected _isSizeup As Boolean = False
+    Public ReadOnly Property IsSizeup() As Boolean
+        Get
+            Return _isSizeup
+        End Get
+    End Property
+
 #End Region
 
 #Region "Method"
@@ -285,6 +300,8 @@ Public Class FixedPipingBase
         _realLimitType = FixedDatas.ReadFixedDataInteger(dt, dr, "RealLimitType", 0)
         _sizedownGasLength = FixedDatas.ReadFixedDataDecimal(dt, dr, "SizedownGasLength", Decimal.Zero)
         _sizedownGas = FixedDatas.ReadFixedDataDecimal(dt, dr, "SizedownGas", Decimal.Zero)
+        _baseFromFS = FixedDatas.ReadFixedDataBoolean(dt, dr, "FromFS", False)
+        _isSizeup = FixedDatas.ReadFixedDataBoolean(dt, dr, "IsSizeup", False)
     End Sub
 
     ''' <summary>

@@ -60,13 +60,21 @@ Public Class FixedPiping_IndoorunitConnect
             Return _usableLengthLimit
         End Get
     End Property
+
+    ''' <summary>容量範囲 (not set by this program's data)</summary>
+    Protected _capacityRange_0 As Decimal = Decimal.Zero
+    Public ReadOnly Property CapacityRange_0() As Decimal
+        Get
+            Return _capacityRange_0
+        End Get
+    End Property
 #End Region
 
 #Region "Method"
 
     ''' <summary>
-    ''' The base columns are read first. Only FromFS, CheckLength, CheckOver and CapacityRank
-    ''' are added here.
+    ''' The base columns are read first. Only FromFS, CheckLength, CheckOver, CapacityRank and
+    ''' CapacityRange_0 are added here.
     ''' </summary>
     Public Overrides Sub ReadFieldXML(ByRef dt As DataTable, ByVal dr As DataRow)
         MyBase.ReadFieldXML(dt, dr)
@@ -74,6 +82,7 @@ Public Class FixedPiping_IndoorunitConnect
         _checkLength = FixedDatas.ReadFixedDataDecimal(dt, dr, "CheckLength", Decimal.Zero)
         _checkOver = FixedDatas.ReadFixedDataBoolean(dt, dr, "CheckOver", False)
         _capacityRank = FixedDatas.ReadFixedDataDecimal(dt, dr, "CapacityRank", Decimal.Zero)
+        _capacityRange_0 = FixedDatas.ReadFixedDataDecimal(dt, dr, "CapacityRange_0", Decimal.Zero)
     End Sub
 
     ''' <summary>

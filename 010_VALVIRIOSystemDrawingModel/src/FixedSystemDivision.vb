@@ -21,6 +21,11 @@ Public Class FixedSystemDivision
     Public Enum LS_Concentrate
         Fixed_ID = -1
     End Enum
+    ' Indoor unit division kinds for high ambient: not set by this program's data.
+    Public Enum SystemDivisionType
+        DX_HiAmb = -1
+        DX = -2
+    End Enum
 
 #Region "Fields"
 

@@ -2567,6 +2567,18 @@ Public Module GlobalModule
         D = -2
     End Enum
 
+    Public Enum SpcialAction
+        TempratureFix = -1
+    End Enum
+
+    ''' <summary>Check item keys read from the check results; no check here records them.</summary>
+    Public Enum KeyItems
+        QITEM_SMMSU_MAINPIPESIZE_CHECK = -1
+        QITEM_SMMS_HIEGHT_CHECK = -2
+        QITEM_R32VRF_JP_LIQUID_CHECK = -3
+        QITEM_SHRM_U_Main_Pipe_Size_UpLim = -4
+    End Enum
+
     Public Enum ExceptKeys
         IduOnly
         RegionORDataNothing

@@ -645,6 +645,11 @@ Condition15:
 #End Region
 
 #Region "AutoSize"
+    ''' <summary>A visible model of the given system division.</summary>
+    Private Function IsSuitableClassification(ByVal units As FixedOutdoorUnits, ByVal item As FixedOutdoorUnit, ByVal sysDiv As FixedSystemDivision, ByVal doc As Document) As Boolean
+        Return item.HideFlag = False AndAlso sysDiv IsNot Nothing AndAlso item.DivisionKey = sysDiv.Key
+    End Function
+
     ''' <summary>
     ''' Returns models that fit, in ascending capacity code. If none fit, it returns the single
     ''' largest model.

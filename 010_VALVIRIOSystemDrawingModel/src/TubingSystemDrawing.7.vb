@@ -225,6 +225,11 @@ End Class
 Public Class SystemCheckList
     Inherits SortedList(Of Integer, CheckItem)
 
+    ''' <summary>Check item keys; no check here records them.</summary>
+    Public Enum SystemCheckKeys
+        SHRM_u_RefrigerantSaving = -1
+    End Enum
+
     Public Function GetItemByItemKey(ByVal ItemKey As Integer, ByRef refItem As CheckItem) As Boolean
         GetItemByItemKey = False
         ' This searches by CheckItem.ItemKey, not by the sorted-list key, scanning values in

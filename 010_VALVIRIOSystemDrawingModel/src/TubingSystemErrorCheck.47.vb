@@ -186,7 +186,7 @@ Partial Public Class TubingSystemErrorCheck
         item = New SystemCheckList.CheckItem
         ' A warning is raised only when the item is not already an error, has a nonzero
         ' warning limit and its value is above that limit. A zero limit disables the warning.
-        If _results.GetItemByItemKey(CheckItemKeys.FarthestLength, item) Then
+        If _results.GetItemByItemKey(SystemCheckKeys.最遠配管長_実長, item) Then
             If item.IsError = False AndAlso item.WarnigLimit <> 0 AndAlso
                     item.Value > item.WarnigLimit Then
                 '3 メッセージ置換
