@@ -168,7 +168,7 @@ Partial Public Class CalSPC
         ' not on the unit passed in.
         _nominalCapacity.Heating = outdoorUnit.HeatCapacity(_ts.UseHeatMax)
 
-        Dim propCool As FixedOutdoorUnitProperty2 = (FixedDatas.OutdoorUnitProperties2.Where(Function(p) p.UnitCodeDecimal = outdoorUnit.CoolModelCodeDecimal)).FirstOrDefault()
+        Dim propCool As FixedOutdoorUnitProperty2 = (FixedDatas.OutdoorUnitProperties2.Where(Function(p) p.OutdoorUnitKey = outdoorUnit.Key)).FirstOrDefault()
         ' The empty fallback keeps the Length checks below from failing. Nominal power then
         ' keeps whatever value it already had.
         If propCool Is Nothing Then propCool = New FixedOutdoorUnitProperty2(New FixedOutdoorUnitProperties2(New Generic.List(Of DataSet)), 1) '例外的に登録しておく
@@ -179,13 +179,11 @@ Partial Public Class CalSPC
             _nominalPower.Cooling = propCool.PowerConsumptionCoolingDecimal
         End If
         ' For free sets and combinations, the power of each member unit is added to the base
-        ' values. The first matching property is used, and names containing FREE_SET_RULE are
-        ' excluded.
+        ' values. The first property of each member unit is used.
         If outdoorUnit.isFreePresetData OrElse outdoorUnit.isFreeCombiSetUnit Then
             For Each propOu As FixedOutdoorUnit In outdoorUnit.SetOutdoorUnits.Values
                 Dim properties = FixedDatas.OutdoorUnitProperties2.
-                Where(Function(p) p.UnitCodeDecimal = propOu.CoolModelCodeDecimal AndAlso
-                            Not p.UnitName.Contains(FixedOutdoorUnitFreeSetEnvironment.Preset.FREE_SET_RULE))
+                Where(Function(p) p.OutdoorUnitKey = propOu.Key)
                 If properties.Any Then
                     Dim prop = properties.FirstOrDefault()
                     If prop IsNot Nothing Then

@@ -168,6 +168,9 @@ Public Module GlobalModule
         Return FirstRegionKeys.Europe
     End Function
 
+    ' Brand variant of the build: not set by this program's data.
+    Public Property IsSolvimexBrand As Boolean
+
     ''' <summary>DX kits can be chosen only in the Japanese build.</summary>
     Public Function SelectableDxRegion() As Boolean
         Return GetBuildRegionKey() = FirstRegionKeys.Japanese

@@ -129,6 +129,14 @@ Partial Public Class IndoorUnit
         Return Master(False) IsNot Nothing AndAlso fiu.DivisionKey = Master(False).DivisionKey
     End Function
 
+    ''' <summary>Capacity code of the unit's model; 0 without a model.</summary>
+    Public ReadOnly Property ActCapa As Decimal
+        Get
+            If Master(False) Is Nothing Then Return 0
+            Return Master(False).CapacityCode
+        End Get
+    End Property
+
     Public Function GetShowCapacity(ByVal key As CapacityCodeKeys) As Decimal
         If Master(False) Is Nothing Then Return 0
         Return Master(False).CapacityCode

@@ -455,6 +455,8 @@ Partial Public Class TubingSystem
     Public Property IsSetCoolingNotSetIndoor As Boolean
     Public Property IsHotWaterType As Boolean
     Public Property IsBackBoardType As Boolean
+    ' Layer of the ceiling line shapes: not set by this program's data.
+    Public Property CeilingLayer As GlobalModule.ReservedLayerKeys
 
     Public Property RenewalMode As Boolean
         Get

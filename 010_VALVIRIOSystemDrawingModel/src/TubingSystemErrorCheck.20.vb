@@ -63,7 +63,7 @@ Partial Public Class TubingSystemErrorCheck
             Else
                 ' Without a U-type kit, DX-mixed rules apply only under temperature-control
                 ' zoning.
-                If _tubingSystem.ZoningTemperatureControl = OutdoorUnit.Zero2StopControlKeys.TemperatureControl Then
+                If _tubingSystem.ZoningTemperatureControl = ZoningTempControls.TA Then
                     bDxMixedAnd100C1_3 = True
                 End If
             End If

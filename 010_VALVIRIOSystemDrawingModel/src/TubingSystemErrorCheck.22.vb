@@ -57,9 +57,9 @@ Partial Public Class TubingSystemErrorCheck
             '逐次切替：Full(「ゾーニング温度制御」毎に異なる制限値を適用)
             isSequentialAreaMode = True
          Else
-            Dim zonningTemp As ZoningTemperatureControlType = _tubingSystem.ZoningTemperatureControl
+            Dim zonningTemp As ZoningTempControls = _tubingSystem.ZoningTemperatureControl
             '逐次切替：Lite(ゾーニング温度制御「同一温度指定」の場合と同様の制限値を適用)
-            If zonningTemp = ZoningTemperatureControlType.First Then
+            If zonningTemp = ZoningTempControls.TA Then
                isSequentialAreaMode = True
             End If
          End If

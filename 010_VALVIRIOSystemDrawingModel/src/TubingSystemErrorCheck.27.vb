@@ -257,7 +257,7 @@ Partial Public Class TubingSystemErrorCheck
                 If _tubingSystem.isUtypeDxKit0to10() = True Then
                     isUTkit0to10 = True
                 Else
-                    If _tubingSystem.ZoningTemperatureControl = EnumZoningTemperatureControl.TCTC Then
+                    If _tubingSystem.ZoningTemperatureControl = ZoningTempControls.TA Then
                         isUTkit0to10 = True
                     End If
                 End If

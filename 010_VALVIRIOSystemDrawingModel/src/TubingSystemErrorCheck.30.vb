@@ -55,7 +55,7 @@ Partial Public Class TubingSystemErrorCheck
         If SelectableDxRegion() AndAlso _tubingSystem.IsMixedTCTCDxInterFace() Then
             If _tubingSystem.isUtypeDxKit0to10() Then
                 existMixedTCTCDx = True
-            ElseIf _tubingSystem.ZoningTemperatureControl = TcTcPair.ZoningTemperatureControlType.A Then
+            ElseIf _tubingSystem.ZoningTemperatureControl = ZoningTempControls.TA Then
                 existMixedTCTCDx = True
             End If
         End If

@@ -490,6 +490,21 @@ Partial Public Class TubingSystemErrorCheck
 
   End Class
 
+  Friend NotInheritable Class PipingMainSearchCompare
+    Public CapacityHP As Decimal
+    Public SystemDivisionKey As Integer
+
+    Public Sub New(ByVal capacityHP As Decimal, ByVal systemDivisionKey As Integer)
+      Me.CapacityHP = capacityHP
+      Me.SystemDivisionKey = systemDivisionKey
+    End Sub
+
+    ''' <summary>A main-pipe row of the table with exactly this capacity.</summary>
+    Friend Overloads Function Equals(ByVal row As FixedPipingBase) As Boolean
+      Return row.PipingTableKey = Me.SystemDivisionKey AndAlso row.CapacityHP = Me.CapacityHP
+    End Function
+  End Class
+
   Friend NotInheritable Class IndoorTypeFilter
     Public IndoorType As IndoorunitTypes
 
