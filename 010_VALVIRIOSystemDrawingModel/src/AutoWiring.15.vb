@@ -463,6 +463,50 @@ Partial Public Class AutoWiring
         Return resultList
     End Function
 
+    ''' <summary>
+    ''' item が root から見て指定方向にあるか。方向は符号（-1:左/下, 0:同じ線上, 1:右/上）、Nothing は問わない
+    ''' </summary>
+    Private Function isCanShapeRooting(item As SdoShape, root As SdoShape, dirX As Integer?, dirY As Integer?) As Boolean
+        Return (Not dirX.HasValue OrElse Math.Sign(item.Pin.X - root.Pin.X) = dirX.Value) _
+            AndAlso (Not dirY.HasValue OrElse Math.Sign(item.Pin.Y - root.Pin.Y) = dirY.Value)
+    End Function
+
+    Private Function isCanRightUpShapeRooting(item As SdoShape, root As SdoShape) As Boolean
+        Return isCanShapeRooting(item, root, 1, 1)
+    End Function
+
+    Private Function isCanDownShapeRootingOnlyVertical(item As SdoShape, root As SdoShape) As Boolean
+        Return isCanShapeRooting(item, root, 0, -1)
+    End Function
+
+    Private Function isCanRightShapeRootingOnlyHorizon(item As SdoShape, root As SdoShape) As Boolean
+        Return isCanShapeRooting(item, root, 1, 0)
+    End Function
+
+    Private Function isCanDownShapeRooting(item As SdoShape, root As SdoShape) As Boolean
+        Return isCanShapeRooting(item, root, Nothing, -1)
+    End Function
+
+    Private Function isCanDownShapeRootingToBottomRight(item As SdoShape, root As SdoShape) As Boolean
+        Return isCanShapeRooting(item, root, 1, -1)
+    End Function
+
+    Private Function isCanDownShapeRootingToTopLeft(item As SdoShape, root As SdoShape) As Boolean
+        Return isCanShapeRooting(item, root, -1, 1)
+    End Function
+
+    Private Function isCanDownShapeRootingOnlyHorizon(item As SdoShape, root As SdoShape) As Boolean
+        Return isCanShapeRooting(item, root, Nothing, 0)
+    End Function
+
+    Private Function isCanLeftUpShapeRooting(item As SdoShape, root As SdoShape) As Boolean
+        Return isCanShapeRooting(item, root, -1, 1)
+    End Function
+
+    Private Function isCanLeftDownShapeRooting(item As SdoShape, root As SdoShape) As Boolean
+        Return isCanShapeRooting(item, root, -1, -1)
+    End Function
+
 #End Region
 
 #End Region

@@ -1428,6 +1428,13 @@ Public Class FixedIndoorUnit
         Return 100
     End Function
 
+    ''' <summary>この機種の室内機が配管 tb に接続されているか</summary>
+    Public Function IsConnectable(ByVal tb As Tube) As Boolean
+        If tb Is Nothing Then Return False
+        Return tb.InItems.OfType(Of IndoorUnit).Any(Function(iu) iu.Master(False) Is Me) _
+            OrElse tb.OutItems.OfType(Of IndoorUnit).Any(Function(iu) iu.Master(False) Is Me)
+    End Function
+
     Public Function IsAbleDxCoil(dxType As DxIFType, Optional secondRegion As SecondRegionKeys = SecondRegionKeys.None, Optional isDxOnly As Boolean = False) As Boolean
 
         ' When SelectableDxRegion is False, every DX interface type is allowed and the division is

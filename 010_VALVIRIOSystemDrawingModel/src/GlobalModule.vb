@@ -2582,6 +2582,11 @@ Public Module GlobalModule
         QITEM_SHRM_U_Main_Pipe_Size_UpLim = -4
     End Enum
 
+    ''' <summary>Check item keys read from the check results; no check here records them.</summary>
+    Public Enum ErrorCheckItem
+        MainTubeDiameter = -5
+    End Enum
+
     Public Enum ExceptKeys
         IduOnly
         RegionORDataNothing

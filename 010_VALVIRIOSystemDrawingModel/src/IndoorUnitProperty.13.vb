@@ -159,6 +159,16 @@ Partial Public Class IndoorUnitProperty
         End If
     End Sub
 
+    ''' <summary>
+    ''' 元に戻す前に、アクティブ系統とコピーの室内機を表示順に並べ、インデックスを揃える
+    ''' </summary>
+    Private Sub PrepareRevertTubingSystem()
+        _activeSystem.IndoorUnits.SortByOrder()
+        If _tubingSystemCopy IsNot Nothing Then
+            _tubingSystemCopy.IndoorUnits.SortByOrder()
+        End If
+    End Sub
+
     Private Sub setNumericDisplay(ByRef targetControl As NumericUpDown, ByVal isGrayOut As Boolean, ByVal isHideText As Boolean, ByVal autoCheck As Boolean)
         ' The flag is saved and restored rather than reset, so a caller that already suppresses
         ' change handling keeps that state.

@@ -407,6 +407,13 @@ Partial Public Class TubingSystem
     End Sub
 
     ''' <summary>
+    ''' 2つの部屋が710mの範囲にあるか（部屋には位置を持たないため、同じ部屋の場合のみ）
+    ''' </summary>
+    Private Function isWithin710m(ByVal roomKey1 As Integer, ByVal roomKey2 As Integer) As Boolean
+        Return roomKey1 = roomKey2
+    End Function
+
+    ''' <summary>
     ''' Refreshes the result.
     ''' </summary>
     Public Sub RefreshResult()

@@ -285,9 +285,9 @@ Partial Public Class TubingSystemErrorCheck
 
         If _tubingSystem.IsIMS Then
             For Each tb As Tube In _tubingSystem.Tubes
-                ' Tubes on the left port are not compared. For the others, the first out item, if
+                ' Tubes at the OU position (on no port) are not compared. For the others, the first out item, if
                 ' it is an indoor unit, must have a Key equal to the tube's IMS_Positon.
-                If tb.IMS_Positon <> ImsValue.LeftPort Then
+                If tb.IMS_Positon <> UnitIndex.OU Then
                     Dim errflg As Boolean = False
                     Dim iu As IndoorUnit = Nothing
                     If tb.OutItems.Count > 0 Then

@@ -26,13 +26,13 @@ Partial Public Class TubingSystemErrorCheck
         ' Uses the Value of the CAP_MAX_SHRMu result when one exists. It stays 0 when there is
         ' none, which makes the Li check take its "3 or less" limits.
         Dim checkitem0 As New SystemCheckList.CheckItem
-        If _results.GetItemByItemKey(SystemCheckErrorKeys.CAP_MAX_SHRMu, checkitem0) Then
+        If _results.GetItemByItemKey(SystemCheckKeys.第一分岐前の室内機容量の最大値, checkitem0) Then
             branches_NS_L0 = checkitem0.Value
         End If
         ' A fresh item is used for each lookup so the CAP_MIN_SHRMu read does not depend on
         ' the previous one.
         checkitem0 = New SystemCheckList.CheckItem
-        If _results.GetItemByItemKey(SystemCheckErrorKeys.CAP_MIN_SHRMu, checkitem0) Then
+        If _results.GetItemByItemKey(SystemCheckKeys.第一分岐前の室内機容量の最小値, checkitem0) Then
             heights_OS_H0 = checkitem0.Value
         End If
 
@@ -361,7 +361,7 @@ Partial Public Class TubingSystemErrorCheck
                     Dim checkitem As New SystemCheckList.CheckItem
                     ' When the FS_Unit_IU_DISMAX result is 110 or more, Limit2 replaces
                     ' Limit1.
-                    If _results.GetItemByItemKey(SystemCheckErrorKeys.FS_Unit_IU_DISMAX, checkitem) Then
+                    If _results.GetItemByItemKey(SystemCheckKeys.FSユニット_室内機間最大実長, checkitem) Then
                         If checkitem.Value >= 110 Then
                             target.Limit = target.LimitItem.Limit2
                         End If
@@ -419,9 +419,9 @@ Partial Public Class TubingSystemErrorCheck
         Dim checkitem0 As New SystemCheckList.CheckItem
 
         'CAP_MAX_SHRMuを取得
-        _results.GetItemByItemKey(SystemCheckErrorKeys.CAP_MAX_SHRMu, checkitem0)
+        _results.GetItemByItemKey(SystemCheckKeys.第一分岐前の室内機容量の最大値, checkitem0)
         checkitem0 = New SystemCheckList.CheckItem
-        If _results.GetItemByItemKey(SystemCheckErrorKeys.CAP_MIN_SHRMu, checkitem0) Then
+        If _results.GetItemByItemKey(SystemCheckKeys.第一分岐前の室内機容量の最小値, checkitem0) Then
             heights_OS_L0 = checkitem0.Value
         End If
 
