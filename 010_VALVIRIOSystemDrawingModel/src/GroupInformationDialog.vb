@@ -23,7 +23,7 @@ Public Class GroupInformationDialog
             _memberListBox.Items.Add(u.UnitName)
         Next
         For Each v As Ventilator In doc.IndoorUnitGroups.GetVentilatorList(groupName, -1)
-            If v.Key = unitKey AndAlso v.TubingSystem IsNot Nothing AndAlso v.TubingSystem.Key = tsKey Then Continue For
+            If v.Key = unitKey AndAlso v.OwnerCollection IsNot Nothing AndAlso v.OwnerCollection.TubingSystem IsNot Nothing AndAlso v.OwnerCollection.TubingSystem.Key = tsKey Then Continue For
             _memberListBox.Items.Add(v.UnitName)
         Next
     End Sub

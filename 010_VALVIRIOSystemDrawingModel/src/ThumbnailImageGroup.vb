@@ -37,6 +37,12 @@ Imports System.Drawing
     End Property
 
 
+    ''' <summary>Controllers の中に controller があるか。</summary>
+    Public Function Contains(ByVal controller As CentralControllerImage) As Boolean
+        Dim target As CentralControllerImage = Nothing
+        Return _Controllers.Any(Function(wr) wr.TryGetTarget(target) AndAlso target Is controller)
+    End Function
+
     Public ReadOnly Property MinX As Integer
         Get
             Return CInt(Items.Min(Function(item) item.BeforeX))
