@@ -98,4 +98,25 @@ Public Class CadPageDataTests
         End Using
     End Sub
 
+    ' A failed load (missing file, or a file that is not a drawing) throws the reader's error and
+    ' keeps the drawing and file path loaded before.
+    <Fact>
+    Public Sub LoadFile_OfAMissingOrGarbledFileThrowsAndKeepsTheLoadedDrawing()
+        Dim file = TempFile(".dxf")
+        Using cadData As New CadPageData()
+            cadData.AddShapes(NewPage(), Path.GetTempPath())
+            cadData.SaveFile(file, CadPageData.FileFormats.Dxf, CadPageData.FileVersions.R2000, False)
+        End Using
+        Dim garbled = TempFile(".dwg")
+        IO.File.WriteAllLines(garbled, {"this is", "not a drawing"})
+        Using loaded As New CadPageData()
+            loaded.LoadFile(file)
+            Dim missing = Assert.Throws(Of Teigha.Runtime.Exception)(Sub() loaded.LoadFile(TempFile(".dwg")))
+            Assert.Equal(Teigha.Runtime.ErrorStatus.FileNotFound, missing.ErrorStatus)
+            Assert.Throws(Of Teigha.Runtime.Exception)(Sub() loaded.LoadFile(garbled))
+            Assert.Equal(file, loaded.FilePath)
+            Assert.Equal(5, CadPageConverter.GetAllEntityInfoDictionary(loaded).Values.Sum(Function(l) l.Count))
+        End Using
+    End Sub
+
 End Class

@@ -178,4 +178,114 @@ Public Class DrawingObjectsTests
         End Using
     End Sub
 
+    ' Rubber-band selection: an outline-only rectangle is hit on its edge, not inside; a filled one
+    ' anywhere inside; shapes on a locked or hidden layer are never taken.
+    <Fact>
+    Public Sub SelectAddRect_HitsOutlinesOnTheirEdgesAndSkipsLockedOrHiddenLayers()
+        Using form As New Form()
+            Dim page = NewPage(form)
+            Dim rect = page.Shapes.Cast(Of SdoShape).Last()
+            Dim inside As New SdoRectRegion(33, 23, 37, 27)
+            Dim onEdge As New SdoRectRegion(8, 28, 12, 32)
+            Assert.Equal(0, page.SelectAddRect(inside))
+            Assert.Equal(1, page.SelectAddRect(onEdge))
+            Assert.True(page.Selection.Contains(rect))
+            page.Selection.Clear()
+            rect.FillDraw = True
+            Assert.Equal(1, page.SelectAddRect(inside))
+            page.Selection.Clear()
+            rect.Layer.Enabled = False
+            Assert.Equal(0, page.SelectAddRect(onEdge))
+            rect.Layer.Enabled = True
+            rect.Layer.Visible = False
+            Assert.Equal(0, page.SelectAddRect(onEdge))
+            Assert.Null(page.Shapes.HitTest(New SdoPoint(35, 25)))
+        End Using
+    End Sub
+
+    ' The undo chain keeps at most MaxUndoCount steps (the oldest is dropped), and a new action
+    ' after an undo drops the redo chain.
+    <Fact>
+    Public Sub UndoBuffer_KeepsMaxUndoCountStepsAndANewActionDropsRedo()
+        Using form As New Form()
+            Dim page = NewPage(form)
+            page.Shapes.AddLine(0, 100, 100, 100)
+            page.UndoBuffers.MaxUndoCount = 2
+            For i = 1 To 3
+                page.Selection.Clear()
+                page.Shapes.Cast(Of SdoShape).First().Select()
+                page.Delete()
+            Next
+            Assert.Equal(0, page.Shapes.Count)
+            page.Undo()
+            page.Undo()
+            Assert.False(page.CanUndo())
+            Assert.Equal(2, page.Shapes.Count)
+            Assert.True(page.CanRedo())
+            page.Selection.Clear()
+            page.Shapes.Cast(Of SdoShape).First().Select()
+            page.Delete()
+            Assert.False(page.CanRedo())
+            Assert.True(page.CanUndo())
+        End Using
+    End Sub
+
+    ' A file cut off after a group code is not a DXF: the load fails with the reader's message
+    ' and keeps no file name.
+    <Fact>
+    Public Sub DxfLoadFile_ThrowsOnATruncatedFile()
+        Dim file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".dxf")
+        IO.File.WriteAllText(file, String.Join(vbCrLf, {"0", "SECTION", "2", "ENTITIES", "0", "LINE", "8"}))
+        Dim stream As New DirectDXFStream()
+        Dim ex = Assert.ThrowsAny(Of Exception)(Function() stream.LoadFile(file, Nothing))
+        Assert.Equal("DXFファイルとして読み込めません。", ex.Message)
+        Assert.Equal("", stream.LoadFileName)
+    End Sub
+
+    ' Importing onto an existing layer replaces its shapes; a new layer that gets only entities
+    ' the importer does not know is removed again.
+    <Fact>
+    Public Sub DxfImport_ReplacesAReusedLayerAndDropsLayersLeftEmpty()
+        Dim file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".dxf")
+        IO.File.WriteAllText(file, String.Join(vbCrLf, {
+            "0", "SECTION", "2", "TABLES", "0", "TABLE", "2", "LAYER",
+            "0", "LAYER", "2", "WALL", "70", "0", "62", "1", "6", "CONTINUOUS",
+            "0", "LAYER", "2", "SOLIDS", "70", "0", "62", "2", "6", "CONTINUOUS",
+            "0", "ENDTAB", "0", "ENDSEC",
+            "0", "SECTION", "2", "ENTITIES",
+            "0", "LINE", "8", "WALL", "10", "0", "20", "0", "11", "100", "21", "50",
+            "0", "3DSOLID", "8", "SOLIDS", "70", "1",
+            "0", "ENDSEC", "0", "EOF", ""}))
+        Dim stream As New DirectDXFStream()
+        Assert.True(stream.LoadFile(file, Nothing))
+        Dim page As New SdoPage(New SdoRoot())
+        Dim wall = page.Layers.Add(5, "WALL")
+        wall.Background = True
+        page.Shapes.AddLine(0, 0, 7, 7, 5)
+        page.Shapes.AddLine(0, 0, 8, 8, 5)
+        Assert.Equal(1, New DirectDXFforPage().Load(page, Nothing, "", -1, stream, False, 0.0, 0.0))
+        Dim line = page.Shapes.Cast(Of SdoShape).Single()
+        Assert.Same(wall, line.Layer)
+        Assert.Equal(100.0, line.Vertexes.Item(1).X)
+        Assert.Null(page.Layers.ItemOfText("SOLIDS", True))
+    End Sub
+
+    ' A page saved with another paper reads back with that paper, orientation and scale.
+    <Fact>
+    Public Sub LoadXml_TakesThePaperOfTheSavedPage()
+        Using form As New Form()
+            Dim page = NewPage(form)
+            page.PaperKey = SdoPaperKeys.A3
+            page.PaperOrientation = SdoPaperOrientations.Portrait
+            page.PaperScale = 20
+            Dim doc As New XmlDocument()
+            doc.LoadXml(Xml(page))
+            Dim page2 As New SdoPage(New SdoRoot())
+            page2.LoadXml(doc.DocumentElement, New SdoReadXmlIOArgs(Path.GetTempPath()))
+            Assert.Equal(SdoPaperKeys.A3, page2.PaperKey)
+            Assert.Equal(New Size(297, 420), page2.PaperSize)
+            Assert.Equal(New SdoSize(297 * 20, 420 * 20), page2.PaperWorldSize)
+        End Using
+    End Sub
+
 End Class
