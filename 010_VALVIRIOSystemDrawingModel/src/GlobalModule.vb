@@ -372,6 +372,35 @@ Public Module GlobalModule
     End Function
 #End Region
 
+#Region "R32"
+    ''' <summary>
+    ''' Tube length allowed below a flow selector or shut-off valve for a room of the given area.
+    ''' The room may take 2.5 x 0.307^1.25 x coef x sqrt(area) kg of R32 (the IEC 60335 term the
+    ''' room charts use). The indoor units below hold about 0.2 kg per horsepower, which a
+    ''' pump-down system (isPD) pulls back to the outdoor unit; each metre of tube holds about
+    ''' 0.054 kg. The length is floored to a metre and capped at the gray limit: 120 for a multi
+    ''' flow selector whose BranchCount is 4, 180 for other multi ones, 50 for a single one, 300 for a side-discharge
+    ''' valve and 500 for any other valve. calcLengthToGrayLmt is True once the cap is reached.
+    ''' </summary>
+    Public Function CalcR32DlLimitLength(fs As FlowSelector, sv As ShutoffValve, isPD As Boolean, totalHP As Decimal, coef As Decimal,
+                                         area As Decimal, isSideDischarge As Boolean, ByRef calcLengthToGrayLmt As Boolean, ByRef grayLmtLength As Decimal) As Decimal
+        If fs IsNot Nothing Then
+            If fs.Master IsNot Nothing AndAlso fs.Master.IsMulti Then
+                grayLmtLength = If(fs.Master.BranchCount = 4, 120D, 180D)
+            Else
+                grayLmtLength = 50D
+            End If
+        Else
+            grayLmtLength = If(isSideDischarge, 300D, 500D)
+        End If
+        Dim allowed As Double = 2.5 * 0.307 ^ 1.25 * CDbl(coef) * Math.Sqrt(Math.Max(0, CDbl(area)))
+        If Not isPD Then allowed -= CDbl(totalHP) * 0.2
+        Dim length As Decimal = Math.Max(0D, CDec(Math.Floor(allowed / 0.054)))
+        calcLengthToGrayLmt = length >= grayLmtLength
+        Return Math.Min(length, grayLmtLength)
+    End Function
+#End Region
+
 #Region "Enums"
     Public Enum PhysicalUnitType
         None = 0

@@ -43,6 +43,30 @@ Imports System.Drawing
         Return _Controllers.Any(Function(wr) wr.TryGetTarget(target) AndAlso target Is controller)
     End Function
 
+    ''' <summary>Connection type of the group's first live controller, or -1 without one.</summary>
+    Public ReadOnly Property DeviceKey As GlobalModule.ControlWireTypeKeys
+        Get
+            Dim first As CentralControllerImage = FirstController()
+            Return If(first Is Nothing, CType(-1, GlobalModule.ControlWireTypeKeys), first.ParentConnectWireType)
+        End Get
+    End Property
+
+    ''' <summary>Master category of the group's first live controller, or -1 without one.</summary>
+    Public ReadOnly Property Lineup As Integer
+        Get
+            Dim first As CentralControllerImage = FirstController()
+            Return If(first Is Nothing OrElse first.Master Is Nothing, -1, first.Master.Category)
+        End Get
+    End Property
+
+    Private Function FirstController() As CentralControllerImage
+        For Each controllerRef In Me.Controllers
+            Dim controller As CentralControllerImage = Nothing
+            If controllerRef.TryGetTarget(controller) Then Return controller
+        Next
+        Return Nothing
+    End Function
+
     Public ReadOnly Property MinX As Integer
         Get
             Return CInt(Items.Min(Function(item) item.BeforeX))

@@ -34,6 +34,18 @@ Partial Public Class TubingSystem
     End Function
 
     ''' <summary>
+    ''' The cooling capacity an outdoor model must reach for the indoor capacity code total at the
+    ''' auto-size ratio (percent), never below the model's own cooling capacity. A ratio of 0
+    ''' leaves the model's capacity.
+    ''' </summary>
+    Private Function CalculateAutoSizeNextMinimumCapacity(ByVal secondRegion As SecondRegionKeys, ByVal isHighEfficienty As Boolean,
+        ByVal coolCapacity As Decimal, ByVal heatCapacity As Decimal, ByVal iuCoolCodeSum As Decimal, ByVal autoSizeRatio As Decimal,
+        ByVal H2 As Decimal, Optional ByVal isAntiCorrosion As Boolean = False) As Decimal
+        If autoSizeRatio = 0 Then Return coolCapacity
+        Return Math.Max(coolCapacity, iuCoolCodeSum * 100D / autoSizeRatio)
+    End Function
+
+    ''' <summary>
     ''' このシステムの最大接続可能機数を返す
     ''' </summary>
     ''' <returns></returns>

@@ -162,7 +162,7 @@ Partial Public Class TubingSystemConnection
                 If .MasterDivision IsNot Nothing AndAlso .MasterDivision.TypeEnum = DivisionTypes.ESCO Then
 
                   'ESCOは能力設定無いままkW値設定してるから。。。
-                  GetBottomConnectedIndoorUnitsCapacity += Convert.ToDouble(.IndoorItem(False)(False))
+                  GetBottomConnectedIndoorUnitsCapacity += Convert.ToDouble(.CapabilityCooling)
                 Else
                   ' Maximum cooling capacity is used only when asked for and greater than 0.
                   ' Otherwise rated cooling capacity is used.

@@ -665,6 +665,21 @@ Partial Public Class TubingSystemErrorCheck
 
     End Sub
 
+    ''' <summary>Standard hot water modules: the middle-temperature division (key 20).</summary>
+    Private Function FilterNormalHWM(ByVal iu As IndoorUnit) As Boolean
+        Return iu.IsHotWaterModule AndAlso iu.Master IsNot Nothing AndAlso iu.Master.DivisionKey = 20
+    End Function
+
+    ''' <summary>Advanced hot water modules: the high-temperature division (key 26).</summary>
+    Private Function FilterAdvHWM(ByVal iu As IndoorUnit) As Boolean
+        Return iu.IsHotWaterModule AndAlso iu.Master IsNot Nothing AndAlso iu.Master.DivisionKey = 26
+    End Function
+
+    ''' <summary>Every other hot water module division.</summary>
+    Private Function FilterPrfHWM(ByVal iu As IndoorUnit) As Boolean
+        Return iu.IsHotWaterModule AndAlso Not FilterNormalHWM(iu) AndAlso Not FilterAdvHWM(iu)
+    End Function
+
 #End Region
 
 

@@ -526,7 +526,7 @@ Partial Public Class TubingSystemErrorCheck
       Dim checkControllers As IEnumerable(Of CentralControllerImage) = centralControllerImages.Where(Function(row As CentralControllerImage)
                                                                                                        '今ラインにないコントローラー　 Or 同じサムネイル　And 同じタイプ
                                                                                                        Return Not controllers.Contains(row) AndAlso (thumbnailImageGroup.Contains(row) OrElse
-                                                                                                                                                     (row.ConnectType = thumbnailImageGroup.DeviceKey AndAlso row.Master.Lineup = thumbnailImageGroup.Lineup))
+                                                                                                                                                     (row.ParentConnectWireType = thumbnailImageGroup.DeviceKey AndAlso row.Master.Category = thumbnailImageGroup.Lineup))
                                                                                                      End Function)
       ' checkControllers is a deferred query and is evaluated again for the Any call below. It
       ' picks controllers not already listed for this group that belong to the group, or that

@@ -282,6 +282,14 @@ Partial Public Class TubingSystemErrorCheck
         End If
     End Sub
 
+    ''' <summary>
+    ''' True for a room with no indoor unit that is not a pipeline room either (no flow selector,
+    ''' shut-off valve, PMV or leak detector interface in it).
+    ''' </summary>
+    Private Function RoomNoGround_OR_Pipeline(ByVal rm As Room) As Boolean
+        Return Not _tubingSystem.IndoorUnits.Any(Function(iu) iu.Room IsNot Nothing AndAlso iu.Room.Key = rm.Key) AndAlso Not rm(_tubingSystem)
+    End Function
+
     Private Sub R32VRF_IDUCheck()
         Dim iuList01 = _tubingSystem.IndoorUnits.Where(Function(iu As IndoorUnit) iu.Room Is Nothing)
         If iuList01.Any Then
