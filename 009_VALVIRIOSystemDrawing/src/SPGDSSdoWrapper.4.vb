@@ -431,12 +431,12 @@ Partial Public Class SPGDSSdoWrapper
                         ts.Comments.Remove(cm)
                     End If
 
-                    ' Contact lines owned by the valve on its floor's ceiling or floor-servant
-                    ' layer go with it.
-                    Dim layer = ts.ConvertToFloorLayerKey(FloorLayerKeys.Ceiling, sov.FloorKey)
+                    ' Contact lines hung on the valve's shape, on its floor's piping or control
+                    ' wiring layer, go with it.
+                    Dim layer = ts.ConvertToFloorLayerKey(ReservedLayerKeys.Piping, sov.FloorKey)
 
-                    Dim delShapes = Me._sdoActivePage.Shapes.Where(Function(p) ts.FindOwner(p) Is sov AndAlso p.FunctionType = FunctionTypeKeys.ContactLine AndAlso _
-                        (p.LayerKey = layer OrElse p.LayerKey = ts.ConvertToFloorLayerKey(FloorLayerKeys.FloorServant, sov.FloorKey)))
+                    Dim delShapes = Me._sdoActivePage.Shapes.Where(Function(p) p.ParentShape IsNot Nothing AndAlso p.ParentShape Is sov.Shape AndAlso TypeOf p Is SdoLineShape AndAlso _
+                        (p.LayerKey = layer OrElse p.LayerKey = ts.ConvertToFloorLayerKey(ReservedLayerKeys.ControlWire, sov.FloorKey))).ToList
 
                     If delShapes.Any Then
                         For k As Integer = delShapes.Count - 1 To 0 Step -1

@@ -11,6 +11,13 @@ Partial Public Class SPGDSSdoWrapper
     Inherits SdoWrapperBase
 
     ''' <summary>
+    ''' Outdoor unit TypeEnum of the unit that carries a Large PAC system's checks, for PAC and for
+    ''' LC. isLargePAC is never True in this product, so neither is looked up.
+    ''' </summary>
+    Private Const PAC_CODE As Integer = 1
+    Private Const LC_CODE As Integer = 2
+
+    ''' <summary>
     ''' Returns True when the polyline may be placed. No segment may cross a visible symbol's
     ''' rectangle unless the polyline ends on that symbol, and the connection rules below must hold.
     ''' The first rejection returns False at once.
@@ -48,7 +55,7 @@ Partial Public Class SPGDSSdoWrapper
                     ' For large PAC systems, the first unit whose master code is PAC_CODE (or
                     ' LC_CODE for LC) is used. If none matches, the typical outdoor unit stays the
                     ' target.
-                    Dim WhereOutdoor As IEnumerable(Of OutdoorUnit) = Outdoors.Where(Function(s) s.Master.Code = If(Not _activeSystem.isLargePACLC, PAC_CODE, LC_CODE))
+                    Dim WhereOutdoor As IEnumerable(Of OutdoorUnit) = Outdoors.Where(Function(s) s.Master.TypeEnum = If(Not _activeSystem.isLargePACLC, PAC_CODE, LC_CODE))
                     If WhereOutdoor.Any Then
                         targetOutdoorUnit = WhereOutdoor.First
                         Exit For

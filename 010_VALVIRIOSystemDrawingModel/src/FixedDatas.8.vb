@@ -28,6 +28,10 @@ Partial Public Module FixedDatas
         P160 = 160
         P224 = 224
         P280 = 280
+
+        ' Classes without a number in the name, used by the mid-temperature quotation layout.
+        Single_Mid = 1
+        _290Small = 290
     End Enum
 
     Public Enum TempCategoryKeys

@@ -149,6 +149,11 @@ Public Class FixedIndoorUnitDivision
     エアカーテン = 7
   End Enum
 
+  ''' <summary>TypeEnum of the outdoor unit row the indoor unit list shows; no division of this program's data has it.</summary>
+  Public Enum IndoorUnitDivisionType
+    OutdoorUnit = -1
+  End Enum
+
   ''' <summary>TypeEnum の値 (1:U形 3,4:V-dx キット)</summary>
   Public Enum CassetTypes
     天吊自動首振り形 = 1

@@ -232,6 +232,24 @@ Public Class Ventilator
     ''' <summary>フレックスエアの床置きか</summary>
     Public ReadOnly Property IsFlexAirStand As Boolean ' not set by this program's data
 
+    ''' <summary>
+    ''' True for a member of a remote controller group that is not the group's parent. With
+    ''' withRemote True the unit must also carry remote controllers of its own.
+    ''' </summary>
+    Public ReadOnly Property IsSubUnit(ByVal withRemote As Boolean) As Boolean
+        Get
+            Return Not IsGroupParent AndAlso Not String.IsNullOrEmpty(GroupName) AndAlso (Not withRemote OrElse RemoteControllers.Any)
+        End Get
+    End Property
+
+    ''' <summary>The master's air volume range as given, such as "150-250"; empty without a master.</summary>
+    Public ReadOnly Property AirVolumeList As String
+        Get
+            If Master Is Nothing Then Return ""
+            Return String.Format("{0}-{1}", Master.AirVolumeMin, Master.AirVolumeMax)
+        End Get
+    End Property
+
     Public ReadOnly Property Accessories As List(Of FixedIndoorUnit_Option)
         Get
             Return _accessories
