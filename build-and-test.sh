@@ -10,7 +10,9 @@ export MONO_IOMAP=all
 runner=$(ls "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
 passed=0; failed=0; status=0
 for dll in tests/*/bin/Debug/*.Tests.dll; do
-  out=$(mono "$runner" "$dll" -noshadow -parallel none 2>&1) || status=1
+  # The runner runs from beside the tests, so Application.StartupPath is the folder the data was copied to.
+  dir=$(dirname "$dll"); cp -u "$(dirname "$runner")"/* "$dir"/
+  out=$(cd "$dir" && mono ./xunit.console.exe "$(basename "$dll")" -noshadow -parallel none 2>&1) || status=1
   echo "$out"
   line=$(echo "$out" | grep -E 'Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+' | tail -1)
   t=$(echo "$line" | sed -E 's/.*Total: ([0-9]+).*/\1/'); f=$(echo "$line" | sed -E 's/.*Failed: ([0-9]+).*/\1/')
