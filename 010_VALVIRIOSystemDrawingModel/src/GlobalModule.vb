@@ -2316,11 +2316,11 @@ Public Module GlobalModule
 
     Public Enum DefaultValueKeys
         EquivalentLengthRatio = 1
-        室内設計温度_冷房O_DB = 2
-        室内設計温度_冷房O_WB = 3
-        室内設計温度_暖房O_DB = 4
-        外気設計温度_冷房O_DB = 5
-        外気設計温度_暖房O_WB = 6
+        室内設計温度_冷房O_DB = 53
+        室内設計温度_冷房O_WB = 54
+        室内設計温度_暖房O_DB = 56
+        外気設計温度_冷房O_DB = 57
+        外気設計温度_暖房O_WB = 58
         AppliedEER_A = 20
         AppliedEER_B = 21
         AppliedEER_C = 22

@@ -30,6 +30,8 @@ Public Class ProgramUnderTest
         _dialogs = New Dialogs(Me)
         _mainWindow = New MainWindow(Me, New String() {})
         _mainWindow.Show()
+        ' Xvfb has no window manager to activate the window, so the event is raised as one would.
+        GetType(Form).GetMethod("OnActivated", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(_mainWindow, {EventArgs.Empty})
         Application.DoEvents()
     End Sub
 
