@@ -43,6 +43,34 @@ Public Class ProgramUnderTest
         End Get
     End Property
 
+    ''' <summary>
+    ''' Runs action once on the first visible open form of type T, from the message loop of the
+    ''' dialog that shows it; drives modal dialogs as a user would.
+    ''' </summary>
+    Public Shared Sub WhenShown(Of T As Form)(action As Action(Of T))
+        Dim handler As EventHandler = Nothing
+        handler = Sub(sender, e)
+                      Dim form As T = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible)
+                      If form IsNot Nothing Then
+                          RemoveHandler Application.Idle, handler
+                          action(form)
+                      End If
+                  End Sub
+        AddHandler Application.Idle, handler
+    End Sub
+
+    ''' <summary>A control or component of the main window by its designer name.</summary>
+    Public Function Control(Of T)(name As String) As T
+        Const flags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public
+        Dim p = GetType(MainWindow).GetProperty(name, flags)
+        Return CType(If(p IsNot Nothing, p.GetValue(_mainWindow), GetType(MainWindow).GetField(name, flags).GetValue(_mainWindow)), T)
+    End Function
+
+    ''' <summary>Raises an event of a control as the user's action would, through its protected On... method.</summary>
+    Public Shared Sub Raise(target As Object, onMethod As String, e As EventArgs)
+        target.GetType().GetMethod(onMethod, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public).Invoke(target, {e})
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         _mainWindow.Dispose()
     End Sub
