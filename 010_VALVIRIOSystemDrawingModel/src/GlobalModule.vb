@@ -2319,8 +2319,8 @@ Public Module GlobalModule
         室内設計温度_冷房O_DB = 53
         室内設計温度_冷房O_WB = 54
         室内設計温度_暖房O_DB = 56
-        外気設計温度_冷房O_DB = 57
-        外気設計温度_暖房O_WB = 58
+        外気設計温度_冷房O_DB = 59
+        外気設計温度_暖房O_WB = 63
         AppliedEER_A = 20
         AppliedEER_B = 21
         AppliedEER_C = 22
