@@ -370,7 +370,11 @@ Partial Public Class InstDiaglam
                     'pixel形式自動取得して、解像度復元
 
                     bmp = New Bitmap(retImageInfo.Image.Width, retImageInfo.Image.Height)
-                    bmp.SetResolution(bmpTmp.HorizontalResolution, bmpTmp.VerticalResolution)
+                    ' A new bitmap's own resolution reads 0 under Mono, which SetResolution refuses; its
+                    ' Graphics gives the resolution it is drawn at (the screen's, as on Windows).
+                    Using resolution As Graphics = Graphics.FromImage(bmpTmp)
+                        bmp.SetResolution(resolution.DpiX, resolution.DpiY)
+                    End Using
 
                     Using g As Graphics = Graphics.FromImage(bmp)
                         g.DrawImage(retImageInfo.Image, 0, 0, bmp.Width, bmp.Height)
@@ -601,7 +605,11 @@ Partial Public Class InstDiaglam
 
                         '元Imageの仕様を違う場合
                         bmp = New Bitmap(sourceImageInfo.Image.Width, sourceImageInfo.Image.Height)
-                        bmp.SetResolution(bmpTmp.HorizontalResolution, bmpTmp.VerticalResolution)
+                        ' A new bitmap's own resolution reads 0 under Mono, which SetResolution refuses; its
+                        ' Graphics gives the resolution it is drawn at (the screen's, as on Windows).
+                        Using resolution As Graphics = Graphics.FromImage(bmpTmp)
+                            bmp.SetResolution(resolution.DpiX, resolution.DpiY)
+                        End Using
 
                         Using g As Graphics = Graphics.FromImage(bmp)
                             g.DrawImage(sourceImageInfo.Image, 0, 0, bmp.Width, bmp.Height)

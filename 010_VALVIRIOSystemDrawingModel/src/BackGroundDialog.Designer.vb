@@ -521,7 +521,6 @@ Partial Class BackGroundDialog
         '_okButton
         '
         Me._okButton.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me._okButton.DialogResult = System.Windows.Forms.DialogResult.OK
         Me._okButton.Location = New System.Drawing.Point(715, 8)
         Me._okButton.Name = "_okButton"
         Me._okButton.Size = New System.Drawing.Size(84, 26)

@@ -858,9 +858,10 @@ Public Class BackGroundDialog
         _okButton.Focus()
 
         ' SaveData leaves _sdoActivePage.Saved True, so the FormClosing prompt does not appear on
-        ' this close.
+        ' this close. The result is set here, after SaveData, and not on the button: Mono raises the
+        ' closing events as soon as a modal form's DialogResult is set, before the Click handler.
         SaveData()
-        MyBase.Close()
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     ''' <summary>
@@ -1323,7 +1324,11 @@ Public Class BackGroundDialog
                     newBmp.VerticalResolution <> resultSdoImageInfo.Image.VerticalResolution Then
 
                     resizeBmp = New Bitmap(resultSdoImageInfo.Image.Width, resultSdoImageInfo.Image.Height)
-                    resizeBmp.SetResolution(newBmp.HorizontalResolution, newBmp.VerticalResolution)
+                    ' A new bitmap's own resolution reads 0 under Mono, which SetResolution refuses; its
+                    ' Graphics gives the resolution it is drawn at (the screen's, as on Windows).
+                    Using resolution As Graphics = Graphics.FromImage(newBmp)
+                        resizeBmp.SetResolution(resolution.DpiX, resolution.DpiY)
+                    End Using
                     Using gp As Graphics = Graphics.FromImage(resizeBmp)
                         gp.DrawImage(resultSdoImageInfo.Image, 0, 0, resizeBmp.Width, resizeBmp.Height)
                     End Using
@@ -1539,7 +1544,11 @@ Public Class BackGroundDialog
 
                         isConverted = True
                         sourceBmp = New Bitmap(sourceImageInfo.Image.Width, sourceImageInfo.Image.Height)
-                        sourceBmp.SetResolution(newBmp.HorizontalResolution, newBmp.VerticalResolution)
+                        ' A new bitmap's own resolution reads 0 under Mono, which SetResolution refuses; its
+                        ' Graphics gives the resolution it is drawn at (the screen's, as on Windows).
+                        Using resolution As Graphics = Graphics.FromImage(newBmp)
+                            sourceBmp.SetResolution(resolution.DpiX, resolution.DpiY)
+                        End Using
                         Using gp As Graphics = Graphics.FromImage(sourceBmp)
                             gp.DrawImage(sourceImageInfo.Image, 0, 0, sourceBmp.Width, sourceBmp.Height)
                         End Using

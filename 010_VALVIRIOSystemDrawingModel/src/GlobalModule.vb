@@ -1843,13 +1843,13 @@ Public Module GlobalModule
     Public Enum ToolMode
         TubingSystem
         InstrumentationDiagram
-        InstrumentDiag
-        SystemDrawing
-        mode_DrawingArea
-        mode_InstrumentArea
-        InstrumentDiagramTool
-        Design
-        SelectionTool
+        InstrumentDiag = InstrumentationDiagram
+        SystemDrawing = InstrumentationDiagram
+        mode_DrawingArea = TubingSystem
+        mode_InstrumentArea = InstrumentationDiagram
+        InstrumentDiagramTool = InstrumentationDiagram
+        Design = TubingSystem
+        SelectionTool = TubingSystem
     End Enum
 
     Public Enum FlowSelectorFunctionPointKeys

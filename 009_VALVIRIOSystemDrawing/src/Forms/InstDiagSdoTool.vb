@@ -252,7 +252,11 @@ Imports VALVIRIO.SystemDrawing.Model
                         bmpOrg.VerticalResolution <> sdoImageInfo.Image.VerticalResolution Then
 
                     bmp = New Bitmap(sdoImageInfo.Image.Width, sdoImageInfo.Image.Height)
-                    bmp.SetResolution(bmpOrg.HorizontalResolution, bmpOrg.VerticalResolution)
+                    ' A new bitmap's own resolution reads 0 under Mono, which SetResolution refuses; its
+                    ' Graphics gives the resolution it is drawn at (the screen's, as on Windows).
+                    Using resolution As Graphics = Graphics.FromImage(bmpOrg)
+                        bmp.SetResolution(resolution.DpiX, resolution.DpiY)
+                    End Using
                     Using g As Graphics = Graphics.FromImage(bmp)
                         g.DrawImage(sdoImageInfo.Image, 0, 0, bmp.Width, bmp.Height)
                     End Using

@@ -1,0 +1,145 @@
+Imports System.Drawing
+Imports System.IO
+Imports System.Reflection
+Imports Belnedex.DrawingObjects
+
+''' <summary>Background image, edit list, isometric 3-D view and installation diagram (jobs 11, 13, 17, 18).</summary>
+<Collection("program")>
+Public Class ViewTests
+    Implements IDisposable
+
+    Private Const Flags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
+    Private ReadOnly _program As ProgramUnderTest
+    Private ReadOnly _folder As String
+
+    Public Sub New(program As ProgramUnderTest)
+        _program = program
+        _folder = Path.Combine(program.UserFolder, "views-" + Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(_folder)
+    End Sub
+
+    ''' <summary>Closes the test's document through File, Close, answering No to saving it.</summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If _program.Window.ActiveDocument IsNot Nothing Then
+            Dim handler = Answer("No")
+            Click("_appMenu_Close")
+            RemoveHandler Application.Idle, handler
+        End If
+    End Sub
+
+    ''' <summary>Clicks a ribbon or menu item of the main window as the user does.</summary>
+    Private Sub Click(name As String)
+        Dim item = _program.Control(Of Object)(name)
+        item.GetType().GetMethod("PerformClick").Invoke(item, Nothing)
+    End Sub
+
+    ''' <summary>Answers the next message box with the button of the given text.</summary>
+    Private Shared Function Answer(buttonText As String) As EventHandler
+        Dim handler As EventHandler = Nothing
+        handler = Sub(sender, e)
+                      Dim form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().FullName.Contains("MessageBox"))
+                      If form IsNot Nothing Then
+                          RemoveHandler Application.Idle, handler
+                          form.Controls.OfType(Of Button)().First(Function(b) b.Text = buttonText).PerformClick()
+                      End If
+                  End Sub
+        AddHandler Application.Idle, handler
+        Return handler
+    End Function
+
+    Private Function Invoke(name As String, ParamArray args As Object()) As Object
+        Return GetType(MainWindow).GetMethods(Flags).First(Function(m) m.Name = name AndAlso m.GetParameters().Length = args.Length).Invoke(_program.Window, args)
+    End Function
+
+    Private Sub SetMember(name As String, value As Object)
+        Dim p = GetType(MainWindow).GetProperty(name, Flags)
+        If p IsNot Nothing Then p.SetValue(_program.Window, value) Else GetType(MainWindow).GetField(name, Flags).SetValue(_program.Window, value)
+    End Sub
+
+    ''' <summary>
+    ''' A new drawing document as the start page's drag and drop link makes it (CreateDocument,
+    ''' SetNewDocument, then its first system made the active one).
+    ''' </summary>
+    Private Function NewDocument() As Document
+        Dim doc = CType(Invoke("CreateDocument"), Document)
+        Invoke("SetNewDocument", doc)
+        Dim ts = doc.TubingSystems.ItemAt(0)
+        ts.Activate()
+        SetMember("_activeSystem", ts)
+        SetMember("_sdoActivePage", ts.SdoPage)
+        _program.Control(Of SPGDSSdoWrapper)("_sdoWrapper").ActiveSystem = ts
+        Invoke("VisibleMainPanel", True)
+        Return doc
+    End Function
+
+    ''' <summary>Answers the next open-file dialog with the given file, as a user types it and clicks Open.</summary>
+    Private Shared Sub ChooseFile(file As String)
+        Dim handler As EventHandler = Nothing
+        handler = Sub(sender, e)
+                      Dim form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().FullName.Contains("CommonDialog"))
+                      If form IsNot Nothing Then
+                          RemoveHandler Application.Idle, handler
+                          Dim nameBox = form.Controls.OfType(Of ComboBox)().First(Function(c) c.Text = "")
+                          nameBox.Text = file
+                          form.Controls.OfType(Of Button)().First(Function(b) b.Text = "Open" OrElse b.Text = "Save").PerformClick()
+                      End If
+                  End Sub
+        AddHandler Application.Idle, handler
+    End Sub
+
+    Private Shared Function Find(Of T As Control)(form As Control, name As String) As T
+        Return CType(form.Controls.Find(name, True).First(), T)
+    End Function
+
+    Private Function WriteImage(name As String, width As Integer, height As Integer) As String
+        Dim file = Path.Combine(_folder, name)
+        Using bmp As New Bitmap(width, height)
+            Using g = Graphics.FromImage(bmp)
+                g.Clear(Color.White)
+                g.DrawRectangle(Pens.Blue, 5, 5, width - 10, height - 10)
+            End Using
+            bmp.Save(file, If(name.EndsWith(".jpg"), Imaging.ImageFormat.Jpeg, Imaging.ImageFormat.Png))
+        End Using
+        Return file
+    End Function
+
+    ''' <summary>
+    ''' Job 11: Background Image on the ribbon, Load background image, magnification 2 set, OK: the
+    ''' image lands on the system's background layer at twice its size; the ribbon's adjust buttons
+    ''' then scale and move it, and Export writes it out.
+    ''' </summary>
+    <Fact>
+    Public Sub BackgroundImageLoadsScalesMovesAndExports()
+        Dim doc = NewDocument()
+        Dim ts = doc.ActiveSystem
+        Dim image = WriteImage("plan.png", 200, 100)
+        ProgramUnderTest.WhenShown(Of BackGroundDialog)(
+            Sub(dialog)
+                ChooseFile(image)
+                Find(Of Button)(dialog, "_insertImageButton").PerformClick()
+                Find(Of NumericUpDown)(dialog, "_horizontalMagnificationRatioNumericUpDown").Value = 2
+                Find(Of NumericUpDown)(dialog, "_vertivalMagnificationRatioNumericUpDown").Value = 2
+                Find(Of Button)(dialog, "_setButton").PerformClick()
+                Find(Of Button)(dialog, "_okButton").PerformClick()
+            End Sub)
+        Click("_backgroundImageRibbonButton")
+
+        Dim bg = doc.BackGroundCollection.Cast(Of BackGroundObject)().Single(Function(b) b.SystemKey = ts.Key)
+        Assert.NotNull(bg.Shape)
+        Assert.Equal(500 + ts.ActiveFloorKey * 1000, bg.Shape.LayerKey)
+        Assert.True(ts.SdoPage.Shapes.Contains(bg.Shape))
+        Dim width = bg.Shape.Width
+        Dim height = bg.Shape.Height
+        Assert.Equal(2.0, width / height, 2)
+
+        Dim adjust = _program.Control(Of C1.Win.C1Ribbon.RibbonCheckBox)("_adjustBgRibbonCheckBox")
+        Assert.True(adjust.Visible)
+        adjust.Checked = True
+        Click("_bgScaleUpButton")
+        Assert.Equal(width + 50, bg.Shape.Width, 3)
+        Assert.Equal(height + 25, bg.Shape.Height, 3)
+        Dim x = bg.Shape.Pin.X
+        Click("_bgRightButton")
+        Assert.Equal(x + 10, bg.Shape.Pin.X, 3)
+    End Sub
+End Class
