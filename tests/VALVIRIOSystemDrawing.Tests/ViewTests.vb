@@ -72,16 +72,15 @@ Public Class ViewTests
         Return doc
     End Function
 
-    ''' <summary>Answers the next open-file dialog with the given file, as a user types it and clicks Open.</summary>
-    Private Shared Sub ChooseFile(file As String)
+    ''' <summary>Answers the next file or folder dialog: the file name typed (when given), then the button clicked.</summary>
+    Private Shared Sub ChooseFile(file As String, Optional button As String = "Open")
         Dim handler As EventHandler = Nothing
         handler = Sub(sender, e)
                       Dim form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().FullName.Contains("CommonDialog"))
                       If form IsNot Nothing Then
                           RemoveHandler Application.Idle, handler
-                          Dim nameBox = form.Controls.OfType(Of ComboBox)().First(Function(c) c.Text = "")
-                          nameBox.Text = file
-                          form.Controls.OfType(Of Button)().First(Function(b) b.Text = "Open" OrElse b.Text = "Save").PerformClick()
+                          If file IsNot Nothing Then form.Controls.OfType(Of ComboBox)().First(Function(c) c.Text = "").Text = file
+                          form.Controls.OfType(Of Button)().First(Function(b) b.Text = button).PerformClick()
                       End If
                   End Sub
         AddHandler Application.Idle, handler
@@ -141,5 +140,13 @@ Public Class ViewTests
         Dim x = bg.Shape.Pin.X
         Click("_bgRightButton")
         Assert.Equal(x + 10, bg.Shape.Pin.X, 3)
+
+        Dim exportFolder = Directory.CreateDirectory(Path.Combine(_folder, "export")).FullName
+        doc.AppConfig.DefaultSavePath = exportFolder
+        ChooseFile(Nothing, "OK")
+        Dim openFolder = Answer("No")
+        Click("_backGroundImageExportButton")
+        RemoveHandler Application.Idle, openFolder
+        Assert.Equal(File.ReadAllBytes(image), File.ReadAllBytes(Path.Combine(exportFolder, bg.GetExportFileName())))
     End Sub
 End Class
