@@ -149,4 +149,39 @@ Public Class ViewTests
         RemoveHandler Application.Idle, openFolder
         Assert.Equal(File.ReadAllBytes(image), File.ReadAllBytes(Path.Combine(exportFolder, bg.GetExportFileName())))
     End Sub
+
+    ''' <summary>
+    ''' Job 13: Edit List on the ribbon lists the indoor units of the drawing; a model picked from the
+    ''' row's list and a new name, confirmed with OK, go into the unit.
+    ''' </summary>
+    <Fact>
+    Public Sub EditListChangesModelAndNameOfAnIndoorUnit()
+        Dim doc = NewDocument()
+        Dim ts = doc.ActiveSystem
+        ts.OutdoorUnits.Add().Master = FixedDatas.OutdoorUnits.Cast(Of FixedOutdoorUnit)().First(Function(u) Not u.HideFlag AndAlso u.Division IsNot Nothing)
+        Dim models = FixedDatas.IndoorUnits.Cast(Of FixedIndoorUnit)().Where(Function(f) Not f.HideFlag AndAlso f.RegionKeys.Contains(doc.Properties.SecondRegion) AndAlso f.SystemDivisions.ContainsKey(ts.SystemDivisionKey)).
+            GroupBy(Function(f) f.DivisionKey).First(Function(g) g.Count() >= 2).ToList()
+        Dim iu = ts.IndoorUnits.Add()
+        iu.MasterDivision = models(0).Division
+        iu.Master(False) = models(0)
+        iu.UnitName = "Room A"
+
+        Dim rows = 0
+        Dim offered As IDictionary = Nothing
+        ProgramUnderTest.WhenShown(Of EditList)(
+            Sub(dialog)
+                Dim grid = Find(Of C1.Win.C1FlexGrid.C1FlexGrid)(dialog, "_editListC1FlexGrid")
+                rows = grid.Rows.Count - grid.Rows.Fixed
+                offered = grid.GetCellRange(1, 3).Style.DataMap
+                grid(1, 3) = models(1)
+                grid(1, 4) = "Room B"
+                Find(Of Button)(dialog, "_okButton").PerformClick()
+            End Sub)
+        Click("_editListRibbonButton")
+
+        Assert.Equal(1, rows)
+        Assert.True(offered.Contains(models(1)))
+        Assert.Same(models(1), iu.Master(False))
+        Assert.Equal("Room B", iu.UnitName)
+    End Sub
 End Class
