@@ -79,7 +79,7 @@ Public Class ViewTests
                       Dim form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().FullName.Contains("CommonDialog"))
                       If form IsNot Nothing Then
                           RemoveHandler Application.Idle, handler
-                          If file IsNot Nothing Then form.Controls.OfType(Of ComboBox)().First(Function(c) c.Text = "").Text = file
+                          If file IsNot Nothing Then form.Controls.OfType(Of ComboBox)().Where(Function(c) c.GetType() Is GetType(ComboBox)).OrderBy(Function(c) c.Top).First().Text = file
                           form.Controls.OfType(Of Button)().First(Function(b) b.Text = button).PerformClick()
                       End If
                   End Sub
@@ -88,6 +88,29 @@ Public Class ViewTests
 
     Private Shared Function Find(Of T As Control)(form As Control, name As String) As T
         Return CType(form.Controls.Find(name, True).First(), T)
+    End Function
+
+    ''' <summary>
+    ''' An outdoor unit and an indoor unit of the master data put into the system's model (placing them on
+    ''' the page is the tool box's job); models gets two indoor models of the unit's division.
+    ''' </summary>
+    Private Shared Function AddUnits(ts As TubingSystem, ByRef models As List(Of FixedIndoorUnit)) As IndoorUnit
+        Dim ou = ts.OutdoorUnits.Add()
+        ou.Master = FixedDatas.OutdoorUnits.Cast(Of FixedOutdoorUnit)().First(Function(u) Not u.HideFlag AndAlso u.Division IsNot Nothing)
+        ou.Shape = UnitShape(ts, ou, 200, 600)
+        models = FixedDatas.IndoorUnits.Cast(Of FixedIndoorUnit)().Where(Function(f) Not f.HideFlag AndAlso f.RegionKeys.Contains(ts.Document.Properties.SecondRegion) AndAlso f.SystemDivisions.ContainsKey(ts.SystemDivisionKey)).
+            GroupBy(Function(f) f.DivisionKey).First(Function(g) g.Count() >= 2).ToList()
+        Dim iu = ts.IndoorUnits.Add()
+        iu.MasterDivision = models(0).Division
+        iu.Master(False) = models(0)
+        iu.Shape = UnitShape(ts, iu, 600, 200)
+        Return iu
+    End Function
+
+    Private Shared Function UnitShape(ts As TubingSystem, unit As Object, x As Double, y As Double) As SdoImageShape
+        Dim shape = ts.SdoPage.Shapes.AddImage(New SdoPoint(x, y), New SdoSize(100, 60), New Bitmap(10, 6), ts.ConvertToActiveFloorLayerKey(ReservedLayerKeys.Unit))
+        shape.Tag = unit
+        Return shape
     End Function
 
     Private Function WriteImage(name As String, width As Integer, height As Integer) As String
@@ -157,13 +180,8 @@ Public Class ViewTests
     <Fact>
     Public Sub EditListChangesModelAndNameOfAnIndoorUnit()
         Dim doc = NewDocument()
-        Dim ts = doc.ActiveSystem
-        ts.OutdoorUnits.Add().Master = FixedDatas.OutdoorUnits.Cast(Of FixedOutdoorUnit)().First(Function(u) Not u.HideFlag AndAlso u.Division IsNot Nothing)
-        Dim models = FixedDatas.IndoorUnits.Cast(Of FixedIndoorUnit)().Where(Function(f) Not f.HideFlag AndAlso f.RegionKeys.Contains(doc.Properties.SecondRegion) AndAlso f.SystemDivisions.ContainsKey(ts.SystemDivisionKey)).
-            GroupBy(Function(f) f.DivisionKey).First(Function(g) g.Count() >= 2).ToList()
-        Dim iu = ts.IndoorUnits.Add()
-        iu.MasterDivision = models(0).Division
-        iu.Master(False) = models(0)
+        Dim models As List(Of FixedIndoorUnit) = Nothing
+        Dim iu = AddUnits(doc.ActiveSystem, models)
         iu.UnitName = "Room A"
 
         Dim rows = 0
@@ -183,5 +201,40 @@ Public Class ViewTests
         Assert.True(offered.Contains(models(1)))
         Assert.Same(models(1), iu.Master(False))
         Assert.Equal("Room B", iu.UnitName)
+    End Sub
+
+    ''' <summary>
+    ''' Job 17: the 3D View tab shows the isometric page and its tool box for the active system;
+    ''' the tool box's AutoCAD export, through the file and option dialogs, writes a DXF that reads
+    ''' back as a drawing.
+    ''' </summary>
+    <Fact>
+    Public Sub IsometricTabShowsTheSystemAndExportsA3DDrawing()
+        Dim doc = NewDocument()
+        AddUnits(doc.ActiveSystem, Nothing)
+        Dim tab = _program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemC1DockingTab")
+        tab.SelectedTab = _program.Control(Of C1.Win.C1Command.C1DockingTabPage)("_isometricViewC1DockingTabPage")
+
+        Dim toolBox = _program.Control(Of MainWindowIsometricViewToolBox)("_isometricToolBox")
+        Assert.True(toolBox.Visible)
+        Assert.Same(doc.ActiveSystem, Find(Of ComboBox)(toolBox, "_systemComboBox").SelectedItem)
+
+        Dim file = Path.Combine(_folder, "iso.dxf")
+        ChooseFile(file, "Save")
+        ProgramUnderTest.WhenShown(Of AutoCad3DExportDialog)(Sub(dialog) Find(Of Button)(dialog, "_okButton").PerformClick())
+        Dim done = Answer("OK")
+        Find(Of Button)(toolBox, "_AutoCadDXFExportButton").PerformClick()
+        RemoveHandler Application.Idle, done
+
+        Dim db As New Teigha.DatabaseServices.Database(False, True)
+        db.DxfIn(file, Nothing)
+        Dim entities = 0
+        Using tr = db.TransactionManager.StartTransaction()
+            Dim model = CType(tr.GetObject(db.CurrentSpaceId, Teigha.DatabaseServices.OpenMode.ForRead), Teigha.DatabaseServices.BlockTableRecord)
+            For Each id In model
+                entities += 1
+            Next
+        End Using
+        Assert.True(entities > 0)
     End Sub
 End Class
