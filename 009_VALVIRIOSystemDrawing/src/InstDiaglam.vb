@@ -208,7 +208,7 @@ Partial Public Class InstDiaglam
     ''' <remarks>
     ''' 上下左右移動時にセレクションの状態を判定してメニューテキストに反映させるため、項目名称のリストを作成する。
     ''' </remarks>
-    Private _editContextMenuItemsText As Dictionary(Of String, String)
+    Private _editContextMenuItemsText As New Dictionary(Of String, String)
 
     ''' <summary>
     ''' テキストテンプレート一覧
@@ -270,7 +270,7 @@ Partial Public Class InstDiaglam
     ''' <summary>
     ''' キャンセル復帰用の一時背景データリスト
     ''' </summary>
-    Private _tempSaveBGList As List(Of BackGroundObject)
+    Private _tempSaveBGList As New List(Of BackGroundObject)
 
     ''' <summary>
     ''' 背景データ編集中

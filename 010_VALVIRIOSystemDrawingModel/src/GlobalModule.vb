@@ -1616,13 +1616,16 @@ Public Module GlobalModule
     End Enum
 
     Public Enum TextTempIndex
-        TitleComment = 0
-        Note1
+        Note1 = 0
         Note2
         Note3
         Note4
+        Note5
+        Note6
+        Note7
         Note8
-        Free1
+        Free1 = Note4
+        TitleComment = Note8
     End Enum
 
     Public Enum AutoSizeOptionKey

@@ -237,4 +237,53 @@ Public Class ViewTests
         End Using
         Assert.True(entities > 0)
     End Sub
+
+    ''' <summary>
+    ''' Job 18: Installation Diagram on the ribbon opens the editor; a second diagram added, a
+    ''' background picture loaded onto it, a text template written, Save then Close: the document
+    ''' keeps both diagrams, the template and the diagram's background.
+    ''' </summary>
+    <Fact>
+    Public Sub InstallationDiagramEditorSavesDiagramsBackgroundAndTextTemplate()
+        Dim doc = NewDocument()
+        Dim image = WriteImage("room.png", 120, 80)
+        doc.InstDiaglams.TextTemps(0).Caption = "Note"
+        Dim tabs = 0
+        ProgramUnderTest.WhenShown(Of InstDiaglam)(
+            Sub(editor)
+                CType(GetType(InstDiaglam).GetProperty("_addButton", Flags).GetValue(editor), ToolStripButton).PerformClick()
+                Dim tabControl = Find(Of TabControl)(editor, "_sdoTab")
+                tabs = tabControl.TabCount
+                tabControl.SelectedIndex = 1
+
+                ProgramUnderTest.WhenShown(Of BackGroundDialog)(
+                    Sub(dialog)
+                        ChooseFile(image)
+                        Find(Of Button)(dialog, "_insertImageButton").PerformClick()
+                        Find(Of Button)(dialog, "_okButton").PerformClick()
+                    End Sub)
+                Find(Of Button)(editor, "Button_LoadBGImage").PerformClick()
+
+                ProgramUnderTest.WhenShown(Of TextTemplateDialog)(
+                    Sub(dialog)
+                        Find(Of TextBox)(dialog, "_editTextBox").Text = "Outdoor units on the roof"
+                        Find(Of Button)(dialog, "_saveBtn").PerformClick()
+                        Find(Of Button)(dialog, "_okButton").PerformClick()
+                    End Sub)
+                Dim templates = Find(Of ComboBox)(editor, "_textCombo")
+                templates.SelectedIndex = templates.Items.Count - 1
+
+                CType(GetType(InstDiaglam).GetProperty("_saveButton", Flags).GetValue(editor), ToolStripButton).PerformClick()
+                Find(Of Button)(editor, "_closeBtn").PerformClick()
+            End Sub)
+        Click("_instDiagRbnBtn")
+
+        Assert.Equal(2, tabs)
+        Assert.Equal(2, doc.InstDiaglams.Count)
+        Assert.Contains(doc.InstDiaglams.TextTemps, Function(t) t.Caption = "Outdoor units on the roof")
+        Dim second = doc.InstDiaglams(1)
+        Dim bg = doc.BackGroundCollection.Cast(Of BackGroundObject)().Single(Function(b) b.ToolMode = ToolMode.InstrumentationDiagram)
+        Assert.Equal(second.Key, bg.SystemKey)
+        Assert.NotEqual("", bg.OriginImageFileName)
+    End Sub
 End Class
