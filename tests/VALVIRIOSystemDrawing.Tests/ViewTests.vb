@@ -285,5 +285,14 @@ Public Class ViewTests
         Dim bg = doc.BackGroundCollection.Cast(Of BackGroundObject)().Single(Function(b) b.ToolMode = ToolMode.InstrumentationDiagram)
         Assert.Equal(second.Key, bg.SystemKey)
         Assert.NotEqual("", bg.OriginImageFileName)
+
+        ' The printed sheet takes its pages from the editor built again over the document, as the
+        ' print dialog does: both diagrams, the second with its background picture.
+        Using again As New InstDiaglam(_program)
+            Dim pages = Find(Of TabControl)(again, "_sdoTab").TabPages.Cast(Of TabPage)().Select(Function(t) CType(t.Tag, InstrumentDiagram).SdoPage).ToList()
+            Assert.Equal(2, pages.Count)
+            Assert.Contains(pages(1).Shapes.Cast(Of SdoShape)(), Function(shape) shape.ShapeType = SdoShapeTypes.イメージ)
+            Assert.DoesNotContain(pages(0).Shapes.Cast(Of SdoShape)(), Function(shape) shape.ShapeType = SdoShapeTypes.イメージ)
+        End Using
     End Sub
 End Class
