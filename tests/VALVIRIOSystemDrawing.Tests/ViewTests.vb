@@ -248,7 +248,9 @@ Public Class ViewTests
         Dim doc = NewDocument()
         Dim image = WriteImage("room.png", 120, 80)
         doc.InstDiaglams.TextTemps(0).Caption = "Note"
+        Dim picture = WriteImage("unit-" + Guid.NewGuid().ToString("N") + ".jpg", 40, 30)
         Dim tabs = 0
+        Dim viewerImages = 0
         ProgramUnderTest.WhenShown(Of InstDiaglam)(
             Sub(editor)
                 CType(GetType(InstDiaglam).GetProperty("_addButton", Flags).GetValue(editor), ToolStripButton).PerformClick()
@@ -273,12 +275,19 @@ Public Class ViewTests
                 Dim templates = Find(Of ComboBox)(editor, "_textCombo")
                 templates.SelectedIndex = templates.Items.Count - 1
 
+                Find(Of TabControl)(editor, "_toolTab").SelectedTab = Find(Of TabPage)(editor, "_templateTabPage")
+                ChooseFile(picture)
+                Find(Of Button)(editor, "_addImageTempBtn").PerformClick()
+                viewerImages = Find(Of ImageTempViewer)(editor, "_imageTempViewer").ImagesCount
+
                 CType(GetType(InstDiaglam).GetProperty("_saveButton", Flags).GetValue(editor), ToolStripButton).PerformClick()
                 Find(Of Button)(editor, "_closeBtn").PerformClick()
             End Sub)
         Click("_instDiagRbnBtn")
 
         Assert.Equal(2, tabs)
+        Assert.Equal(1, viewerImages)
+        Assert.True(File.Exists(Path.Combine(doc.ImageManager.ImageTempDirectory, Path.GetFileName(picture))))
         Assert.Equal(2, doc.InstDiaglams.Count)
         Assert.Contains(doc.InstDiaglams.TextTemps, Function(t) t.Caption = "Outdoor units on the roof")
         Dim second = doc.InstDiaglams(1)
