@@ -276,9 +276,11 @@ Public Class ViewTests
                 templates.SelectedIndex = templates.Items.Count - 1
 
                 Find(Of TabControl)(editor, "_toolTab").SelectedTab = Find(Of TabPage)(editor, "_templateTabPage")
+                Dim viewer = Find(Of ImageTempViewer)(editor, "_imageTempViewer")
+                Dim before = viewer.ImagesCount
                 ChooseFile(picture)
                 Find(Of Button)(editor, "_addImageTempBtn").PerformClick()
-                viewerImages = Find(Of ImageTempViewer)(editor, "_imageTempViewer").ImagesCount
+                viewerImages = viewer.ImagesCount - before
 
                 CType(GetType(InstDiaglam).GetProperty("_saveButton", Flags).GetValue(editor), ToolStripButton).PerformClick()
                 Find(Of Button)(editor, "_closeBtn").PerformClick()
