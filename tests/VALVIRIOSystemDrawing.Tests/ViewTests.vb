@@ -213,7 +213,14 @@ Public Class ViewTests
         Dim doc = NewDocument()
         AddUnits(doc.ActiveSystem, Nothing)
         Dim tab = _program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemC1DockingTab")
-        tab.SelectedTab = _program.Control(Of C1.Win.C1Command.C1DockingTabPage)("_isometricViewC1DockingTabPage")
+        Dim page = _program.Control(Of C1.Win.C1Command.C1DockingTabPage)("_isometricViewC1DockingTabPage")
+        ' The user clicks the 3D View tab: the mouse moves onto its header and goes down.
+        tab.Refresh()
+        Dim headers = CType(tab.GetType().GetField("_tabRects", Flags).GetValue(tab), Dictionary(Of Integer, Rectangle))
+        Dim header = headers(tab.TabPages.IndexOf(page))
+        ProgramUnderTest.Raise(tab, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, header.X + 5, header.Y + 5, 0))
+        ProgramUnderTest.Raise(tab, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, header.X + 5, header.Y + 5, 0))
+        Assert.Same(page, tab.SelectedTab)
 
         Dim toolBox = _program.Control(Of MainWindowIsometricViewToolBox)("_isometricToolBox")
         Assert.True(toolBox.Visible)
