@@ -2034,14 +2034,14 @@ Public Module GlobalModule
         DragDrop = PropertyMode.DragDrop
         Normal = 15
         FromVisioExchange
-        HEX
+        HEX = Quotation
         DD = DragDrop
         Editing = 19
         EXC_COOLING
         Vrf
         LC100
-        OperationModeTypeAllRefrigerationTotalHeatExchange
-        リニューアル
+        OperationModeTypeAllRefrigerationTotalHeatExchange = Quotation
+        リニューアル = 24
     End Enum
 
     Public Enum HWMCombinationState
