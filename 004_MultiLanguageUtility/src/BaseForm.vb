@@ -201,4 +201,49 @@ Public Class BaseForm
 
 #End Region
 
+#Region "Closing a modal form after the click"
+
+    ' Mono raises the close events of a modal form as soon as its DialogResult is set, so a
+    ' button with a DialogResult closes the form before its Click handlers run. Windows closes
+    ' the form when the message is done: such a close is held until then here, as there.
+    Private _heldResult As DialogResult = DialogResult.None
+    Private _holding As Boolean = False
+    Private _closingHeld As Boolean = False
+
+    Protected Overrides Sub OnClosing(ByVal e As System.ComponentModel.CancelEventArgs)
+        If Not _closingHeld AndAlso Modal AndAlso DialogResult <> DialogResult.None AndAlso
+            New Diagnostics.StackTrace().GetFrames().Any(Function(f) f.GetMethod().DeclaringType Is GetType(Form) AndAlso f.GetMethod().Name = "set_DialogResult") Then
+            If _heldResult = DialogResult.None Then BeginInvoke(New MethodInvoker(AddressOf CloseHeld))
+            _heldResult = DialogResult
+            _holding = True
+            e.Cancel = True
+            Return
+        End If
+        MyBase.OnClosing(e)
+    End Sub
+
+    Protected Overrides Sub OnFormClosing(ByVal e As FormClosingEventArgs)
+        If _holding Then
+            _holding = False
+            Return
+        End If
+        MyBase.OnFormClosing(e)
+    End Sub
+
+    Private Sub CloseHeld()
+        Dim result As DialogResult = _heldResult
+        _heldResult = DialogResult.None
+        If IsDisposed OrElse Not Modal Then
+            Return
+        End If
+        _closingHeld = True
+        Try
+            DialogResult = result
+        Finally
+            _closingHeld = False
+        End Try
+    End Sub
+
+#End Region
+
 End Class
