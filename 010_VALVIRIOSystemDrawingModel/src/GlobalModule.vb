@@ -2684,17 +2684,18 @@ Public Module GlobalModule
         ConstantVolumeUnit = 4
     End Enum
 
+    ' The view switches name the page's own layers by these keys.
     Public Enum SdoLayerKey
-        Insulation_Optional
-        ComputerLineWiring
-        RemoteSwitchWiring
-        PowerWiring
-        CircuitMCBWiring
-        Pipe
-        Wire_Accessory
-        Unit
-        ElectricTerminal
-        Insulation
+        Insulation_Optional = ReservedLayerKeys.TubeAccessories
+        ComputerLineWiring = ReservedLayerKeys.ControlWiring
+        RemoteSwitchWiring = ReservedLayerKeys.ControlWiringDecoration
+        PowerWiring = ReservedLayerKeys.PowerSupplyWiring
+        CircuitMCBWiring = ReservedLayerKeys.PowerSupplyWiringDecoration
+        Pipe = ReservedLayerKeys.RefrigerantTubing
+        Wire_Accessory = ReservedLayerKeys.Accessories
+        Unit = ReservedLayerKeys.Unit
+        ElectricTerminal = ReservedLayerKeys.Branch
+        Insulation = ReservedLayerKeys.PipingAccessories
     End Enum
 
     Public Enum OutdoorUnitTypes
