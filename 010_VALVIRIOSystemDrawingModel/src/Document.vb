@@ -667,13 +667,13 @@ Public Class Document
                     End If
 
                     'if exist instrument diag image folder, save file
-                    Dim instDiagImagefoldername As String = System.IO.Path.Combine(openTemporaryFolder.FullPath, InstDiagImageFolderName)
+                    Dim instDiagImageFolderPath As String = System.IO.Path.Combine(openTemporaryFolder.FullPath, InstDiagImageFolderName)
                     ' Instrument images are copied before LoadFile runs. Background and AHU
                     ' images are copied after it, so files from the archive overwrite any file
                     ' of the same name that the load wrote into those temp folders.
-                    If IO.Directory.Exists(instDiagImagefoldername) Then
+                    If IO.Directory.Exists(instDiagImageFolderPath) Then
                         _isExistImageFile = True
-                        CopyDirectory(instDiagImagefoldername, _instrumentDiagrams.ImageTemporary.FullPath)
+                        CopyDirectory(instDiagImageFolderPath, _instrumentDiagrams.ImageTemporary.FullPath)
                     End If
 
                     ' Must be set before LoadFile, which switches to reading Data.xml from

@@ -1615,14 +1615,19 @@ Public Module GlobalModule
         [Default] = UnitDirection_Default
     End Enum
 
+    ' The eight note templates sit in list order 0 to 7; Free1 is the first free note and the
+    ' loops over all templates run up to TitleComment.
     Public Enum TextTempIndex
-        TitleComment = 0
-        Note1
+        Note1 = 0
         Note2
         Note3
         Note4
+        Note5
+        Note6
+        Note7
         Note8
-        Free1
+        Free1 = Note4
+        TitleComment = Note8
     End Enum
 
     Public Enum AutoSizeOptionKey
