@@ -337,10 +337,12 @@ CheckValue:
             ErrorCheck_NoController()
         End If
 
-        ' "Central Controls" has an empty case and goes on to the full check sequence below.
-        ' Ventilators and ERV run only their remote check and return.
+        ' "Central Controls" holds no system division: its controllers are checked through
+        ' CentralControl.ErrorCheckCentralControls. Ventilators and ERV run only their remote
+        ' check and return.
         Select Case _tubingSystem.Text
             Case "Central Controls"
+                Return
             Case "Ventilators"
                 Errorcheck_VentilatorRemote()
                 Return
