@@ -211,10 +211,10 @@ Partial Class MainWindow
                     Area.Y2 = _activeSystem.Ventilators.Max(Function(item) item.Shape.Pin.Y) + 200
                     ' Bounds snap outward to a 200 grid. The maximum already includes 200 past the
                     ' last pin. For example, pins at X 150..430 give X1 = 0 and X2 = 800.
-                    Area.X1 = Area.X1 \ 200 * 200
-                    Area.Y2 = (Area.Y2 - 1) \ 200 * 200 + 200
-                    Area.X2 = (Area.X2 - 1) \ 200 * 200 + 200
-                    Area.Y1 = Area.Y1 \ 200 * 200
+                    Area.X1 = (Area.X1 \ 200) * 200
+                    Area.Y2 = ((Area.Y2 - 1) \ 200) * 200 + 200
+                    Area.X2 = ((Area.X2 - 1) \ 200) * 200 + 200
+                    Area.Y1 = (Area.Y1 \ 200) * 200
                 Else
                     ' With no units there is nothing to fit, and the zoom stays as it is.
                     Return
@@ -225,10 +225,10 @@ Partial Class MainWindow
                     Area.X2 = _activeSystem.ERVKits.Max(Function(item) item.Shape.Pin.X) + 200
                     Area.Y1 = _activeSystem.ERVKits.Min(Function(item) item.Shape.Pin.Y)
                     Area.Y2 = _activeSystem.ERVKits.Max(Function(item) item.Shape.Pin.Y) + 200
-                    Area.X1 = Area.X1 \ 200 * 200
-                    Area.Y2 = (Area.Y2 - 1) \ 200 * 200 + 200
-                    Area.X2 = (Area.X2 - 1) \ 200 * 200 + 200
-                    Area.Y1 = Area.Y1 \ 200 * 200
+                    Area.X1 = (Area.X1 \ 200) * 200
+                    Area.Y2 = ((Area.Y2 - 1) \ 200) * 200 + 200
+                    Area.X2 = ((Area.X2 - 1) \ 200) * 200 + 200
+                    Area.Y1 = (Area.Y1 \ 200) * 200
                 Else
                     Return
                 End If

@@ -190,7 +190,7 @@ Partial Public Class SPGDSSdoWrapper
                         ' Snap to the centre of a 200-unit grid cell. The \ operator turns the
                         ' coordinates into whole numbers before dividing, so X = 450 gives 450 \
                         ' 200 = 2, then 2 * 200 + 100 = 500.
-                        fl = New SdoPoint(CType(func.X \ 200 * 200 + 100, Double), CType(func.Y \ 200 * 200 + 100, Double))
+                        fl = New SdoPoint(CType((func.X \ 200) * 200 + 100, Double), CType((func.Y \ 200) * 200 + 100, Double))
                         ' The first and last function points are pushed apart vertically (±10 for
                         ' two points, ±20 for three). This keeps them from sharing a position when
                         ' they snap to the same cell centre.

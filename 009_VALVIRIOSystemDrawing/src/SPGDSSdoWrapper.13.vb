@@ -393,6 +393,8 @@ Partial Public Class SPGDSSdoWrapper
         Dim shapes As New SdoShapeCollection(Nothing)
         Dim shape As SdoImageShape = _activeSystem.SpgAddSdoImageShape(shapes, New SdoPoint(0, 0), imageName, objectType, ReservedLayerKeys.Unit, isFlexAirStand)
         shape.Tag = baseObject
+        ' The drop copies the shape onto the page's active layer, so that is the unit layer.
+        _sdoActivePage.ActiveLayerKey = _activeSystem.ConvertToActiveFloorLayerKey(shape.LayerKey)
 
         If _sdoActivePage.Selection.Count > 0 Then
             _sdoActivePage.Selection.Clear()

@@ -301,8 +301,8 @@ Partial Public Class AutoPowerSupply
                     ' Integer division puts each Y in the middle of its 200 row: 1130 \ 200 = 5,
                     ' so 1000 + 100 = 1100. Equal results mean the last box shares the first box's
                     ' row.
-                    Dim pullboxpoint1 As Integer = ((point1.Y \ 200 * 200) + 100)
-                    Dim pullboxpoint2 As Integer = ((pSecond.Y \ 200 * 200) + 100)
+                    Dim pullboxpoint1 As Integer = (((point1.Y \ 200) * 200) + 100)
+                    Dim pullboxpoint2 As Integer = (((pSecond.Y \ 200) * 200) + 100)
 
                     If pullboxpoint2 - pullboxpoint1 = 0 Then
                         If fsGroupList.Any Then

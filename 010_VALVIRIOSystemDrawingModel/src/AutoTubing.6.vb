@@ -297,7 +297,7 @@ Partial Public Class AutoTubing
         ' CLng rounds to nearest, then the backslash operator truncates toward zero. So 450
         ' gives 400, 399.6 gives 400 and -150 gives 0. roundUp always adds 200, even on a grid
         ' line: 400 gives 600.
-        Return CLng(coordinate) \ 200L * 200L + If(roundUp, 200, 0)
+        Return (CLng(coordinate) \ 200L) * 200L + If(roundUp, 200, 0)
     End Function
 
     Private Function GetDisableSetArea(shape As SdoShape) As GlobalModule.SdoRectangle

@@ -140,12 +140,12 @@ Partial Public Class AutoTubing
                 If shape.Tag IsNot Nothing Then
                     Select Case GetObjectType(shape.Tag)
                         Case ObjectTypeKeys.室外機
-                            If _ts.OutdoorUnits.Contains(shape.Tag) Then
+                            If _ts.OutdoorUnits.Contains(TryCast(shape.Tag, OutdoorUnit)) Then
                                 firstOuInistalatiion = False
                                 Exit For
                             End If
                         Case ObjectTypeKeys.室内機
-                            If _ts.IndoorUnits.Contains(shape.Tag) Then
+                            If _ts.IndoorUnits.Contains(TryCast(shape.Tag, IndoorUnit)) Then
                                 firstOuInistalatiion = False
                                 Exit For
                             End If

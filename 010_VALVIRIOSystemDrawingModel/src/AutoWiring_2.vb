@@ -78,7 +78,7 @@ Partial Public Class AutoWiring
 
             ' Moves the shared riser 20 right of the rightmost unit centre, then rounds down
             ' to a multiple of 10. Example: 137 + 20 = 157, and 157 \ 10 * 10 = 150.
-            turnPointX = (turnPointX + 20) \ 10 * 10
+            turnPointX = ((turnPointX + 20) \ 10) * 10
             If isUh2 Then
                 uhShapeListVert.Add(uh1Shape.Pin.Y, uh1Shape)
                 uhShapeListVert.Add(uh2Shape.Pin.Y, uh2Shape)
@@ -153,10 +153,10 @@ Partial Public Class AutoWiring
 
                     ' Stub end is the centre plus 20, snapped down to 10. Example: 133 gives
                     ' 150.
-                    otherPoint.X = (uhShapePoint + 20) \ 10 * 10
+                    otherPoint.X = ((uhShapePoint + 20) \ 10) * 10
                     pointPair.Add(otherPoint)
                     ' Example: pin Y 200 and Height 80 give (210 + 40) \ 10 * 10 = 250.
-                    Dim midPointY As Integer = (otherPoint.Y + uhShape.Height / 2) \ 10 * 10
+                    Dim midPointY As Integer = ((otherPoint.Y + uhShape.Height / 2) \ 10) * 10
                     otherPoint.Y = midPointY
                     pointPair.Add(otherPoint)
 
@@ -234,7 +234,7 @@ Partial Public Class AutoWiring
                     uhList.Add(uh1Point)
                     ' Both pair drops end at this Y, taken from the left unit, so the bus
                     ' joining them is a straight horizontal line.
-                    uh1MidY = (uh1Point.Y + uh1.Height / 2) \ 10 * 10
+                    uh1MidY = ((uh1Point.Y + uh1.Height / 2) \ 10) * 10
                     uh1Point.Y = uh1MidY
                     uhList.Add(uh1Point)
 

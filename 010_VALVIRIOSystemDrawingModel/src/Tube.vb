@@ -1723,8 +1723,8 @@ Public Class Tube
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Shared Function IsTubeShape(ByVal shape As SdoShape) As Boolean
-        ' Circles count as tube shapes as well as polylines.
-        If shape.ShapeType = SdoShapeTypes.ポリライン OrElse shape.ShapeType = SdoShapeTypes.円 Then
+        ' Circles count as tube shapes as well as polylines, right-angle ones included.
+        If shape.ShapeType = SdoShapeTypes.ポリライン OrElse shape.ShapeType = SdoShapeTypes.直角ポリライン OrElse shape.ShapeType = SdoShapeTypes.円 Then
             Return True
         End If
         Return False

@@ -25,7 +25,7 @@ Partial Public Class TubingSystemConnection
 				If s.ShapeType = SdoShapeTypes.イメージ Then
 					GetObjectType(s.Tag)
 				End If
-				If s.ShapeType = SdoShapeTypes.イメージ AndAlso s.LayerKey = _tubingSystem.ConvertToActiveFloorLayerKey(ObjectTypeKeys.配管) Then
+				If s.ShapeType = SdoShapeTypes.イメージ AndAlso s.LayerKey = _tubingSystem.ConvertToActiveFloorLayerKey(ReservedLayerKeys.Accessories) Then
 					For Each fp As SdoFunctionPoint In s.FunctionPoints
 						If fp.Location.Identical(pt) Then
 							ShapeUnderTube = s
