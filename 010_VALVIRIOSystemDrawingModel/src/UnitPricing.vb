@@ -362,6 +362,15 @@ Public Class UnitPricing
         '****************************************
         Me._isTransitionFromMain = isMainWindow
 
+        ' Only when opened from the main window does the dialog get a taskbar button and a
+        ' minimize box; the designer turns the minimize box off. Set before the window exists:
+        ' under Mono a taskbar change on the shown dialog recreates its window and leaves the old
+        ' one behind, which fails the next dialog opened.
+        If Me._isTransitionFromMain Then
+            Me.ShowInTaskbar = True         '//タスクバーに表示
+            Me.MinimizeBox = True           '//最小化ボタンの表示
+        End If
+
         Me._activeDocument = Me._root.ActiveDocument
 
         ' Price format; for example, CurrencyDecimal 2 gives "#,0.00", and 1234.5 shows as
@@ -412,17 +421,6 @@ Public Class UnitPricing
 #End Region
 
 #Region "イベント"
-
-    Private Sub me_load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
-
-        ' Only when opened from the main window does the dialog get a taskbar button and a
-        ' minimize box; the designer turns the minimize box off.
-        If Me._isTransitionFromMain Then
-            Me.ShowInTaskbar = True         '//タスクバーに表示
-            Me.MinimizeBox = True           '//最小化ボタンの表示
-        End If
-
-    End Sub
 
     Private Sub ClientComboBox_SelectedIndexChanged(sender As Object, e As EventArgs) Handles _clientComboBox.SelectedIndexChanged
 

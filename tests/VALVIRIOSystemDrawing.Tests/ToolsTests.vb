@@ -53,6 +53,21 @@ Public Class ToolsTests
                                              box.DialogResult = answer
                                          End Sub)
     End Sub
+    ''' <summary>Answers the next file or folder dialog with this path (Cancel when it is Nothing).</summary>
+    Private Shared Sub WhenPathAsked(path As String)
+        WhenShownNamed("DialogForm", Sub(form)
+                                         Dim dialog = Ctl(Of CommonDialog)(form, "owner")
+                                         If path Is Nothing Then
+                                             Ctl(Of Button)(dialog, "cancelButton").PerformClick()
+                                         ElseIf TypeOf dialog Is FolderBrowserDialog Then
+                                             CType(dialog, FolderBrowserDialog).SelectedPath = path
+                                             Ctl(Of Button)(dialog, "okButton").PerformClick()
+                                         Else
+                                             Ctl(Of ComboBox)(dialog, "fileNameComboBox").Text = path
+                                             Ctl(Of Button)(dialog, "openSaveButton").PerformClick()
+                                         End If
+                                     End Sub)
+    End Sub
 #End Region
 
 #Region "Weather data"
@@ -93,6 +108,86 @@ Public Class ToolsTests
             File.Delete(imported)
             FixedDatas.WeatherData = New FixedWeatherData()
         End Try
+    End Sub
+#End Region
+
+#Region "Application settings"
+    <Fact>
+    Public Sub ApplicationSettingsOkTurnsOnAutoSaveEveryGivenMinutes()
+        Dim config = _program.AppConfig
+        Dim wasOn = config.AutoSave
+        Dim wasMinutes = config.AutoSaveMinutes
+        Dim timer = _program.Control(Of Timer)("_autoSaveTimer")
+        Try
+            ProgramUnderTest.WhenShown(Of Application_Option)(Sub(dialog)
+                                                                  Ctl(Of CheckBox)(dialog, "_autoSaveingCheckBox").Checked = True
+                                                                  Ctl(Of NumericUpDown)(dialog, "_autoSavingNumericUpDown").Value = 7
+                                                                  Ctl(Of Button)(dialog, "_okButton").PerformClick()
+                                                              End Sub)
+            Ribbon("_appSettingButton").PerformClick()
+            Assert.True(config.AutoSave)
+            Assert.Equal(7, config.AutoSaveMinutes)
+            Assert.True(timer.Enabled)
+            Assert.Equal(7 * 60 * 1000, timer.Interval)
+        Finally
+            config.AutoSave = wasOn
+            config.AutoSaveMinutes = wasMinutes
+            timer.Enabled = False
+        End Try
+    End Sub
+#End Region
+
+#Region "Client data"
+    <Fact>
+    Public Sub ClientDataSavesANewClient()
+        Dim clients = _program.AppConfig.UserClientData.UserClientDict
+        Try
+            ProgramUnderTest.WhenShown(Of UserClientData)(Sub(dialog)
+                                                              Ctl(Of ToolStripButton)(dialog, "_newToolStripButton").PerformClick()
+                                                              Ctl(Of TextBox)(dialog, "_companyNameTextBox").Text = "Tools Test Ltd"
+                                                              Ctl(Of TextBox)(dialog, "_townCityTextBox").Text = "Leeds"
+                                                              Ctl(Of ToolStripButton)(dialog, "_saveToolStripButton").PerformClick()
+                                                              Ctl(Of Button)(dialog, "_closeButton").PerformClick()
+                                                          End Sub)
+            Ribbon("_clientButton").PerformClick()
+            Dim saved = clients.Keys.Single(Function(c) c.CompanyName = "Tools Test Ltd")
+            Assert.Equal("Leeds", saved.TownCity)
+            Assert.Equal("United Kingdom", saved.Country)
+        Finally
+            For Each c In clients.Keys.Where(Function(k) k.CompanyName = "Tools Test Ltd").ToList()
+                clients.Remove(c)
+            Next
+        End Try
+    End Sub
+#End Region
+
+#Region "Unit pricing"
+    ''' <summary>Opens unit pricing from the ribbon and runs action on it; Save or Cancel is up to the action.</summary>
+    Private Sub WithUnitPricing(action As Action(Of C1.Win.C1FlexGrid.C1FlexGrid, UnitPricing))
+        ProgramUnderTest.WhenShown(Of UnitPricing)(Sub(dialog) action(Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(dialog, "_priceFlexGrid"), dialog))
+        Ribbon("_pricingButton").PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub UnitPriceEditsPersistAcrossARestart()
+        Dim shown As Decimal = -1
+        Dim model As String = Nothing
+        WithUnitPricing(Sub(grid, dialog)
+                            model = CStr(grid(1, 0))
+                            grid(1, 3) = 1234.5D
+                            Ctl(Of Button)(dialog, "_saveButton").PerformClick()
+                        End Sub)
+        ' The settings are written when the program ends and read when it starts again.
+        Dim field = GetType(Root).GetField("_appConfig", Flags)
+        CType(field.GetValue(_program), AppConfig).Dispose()
+        field.SetValue(_program, New AppConfig(New ST.Common.AppDeclare(ST.Common.AppDeclare.Applications.Tubing)))
+        WithUnitPricing(Sub(grid, dialog)
+                            Assert.Equal(model, CStr(grid(1, 0)))
+                            shown = CDec(grid(1, 3))
+                            grid(1, 3) = 0D
+                            Ctl(Of Button)(dialog, "_saveButton").PerformClick()
+                        End Sub)
+        Assert.Equal(1234.5D, shown)
     End Sub
 #End Region
 
