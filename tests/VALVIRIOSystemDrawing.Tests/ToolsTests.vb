@@ -191,4 +191,113 @@ Public Class ToolsTests
     End Sub
 #End Region
 
+#Region "Proxy"
+    <Fact>
+    Public Sub ProxySetByHandIsKeptAndShownAgain()
+        Dim manager = Root.LicenseManager
+        Dim address As String = Nothing
+        Dim port As String = Nothing
+        Try
+            ProgramUnderTest.WhenShown(Of ProxyOptionDialog)(Sub(dialog)
+                                                                 Ctl(Of RadioButton)(dialog, "_hasProxy").Checked = True
+                                                                 Ctl(Of RadioButton)(dialog, "_setupMyself").Checked = True
+                                                                 Ctl(Of TextBox)(dialog, "_proxyAddress").Text = "127.0.0.1"
+                                                                 Ctl(Of TextBox)(dialog, "_proxyPort").Text = "3128"
+                                                                 Ctl(Of Button)(dialog, "_ok").PerformClick()
+                                                             End Sub)
+            Ribbon("_proxyButton").PerformClick()
+            Assert.True(manager.ProxyOptionArgs.ProxyUse)
+            Assert.Equal("http://127.0.0.1:3128", manager.ProxyOptionArgs.ProxyAddress)
+            Assert.Contains("http://127.0.0.1:3128", File.ReadAllText(Ctl(Of String)(manager, "_proxyOptionPath")))
+            ProgramUnderTest.WhenShown(Of ProxyOptionDialog)(Sub(dialog)
+                                                                 address = Ctl(Of TextBox)(dialog, "_proxyAddress").Text
+                                                                 port = Ctl(Of TextBox)(dialog, "_proxyPort").Text
+                                                                 Ctl(Of Button)(dialog, "_cancel").PerformClick()
+                                                             End Sub)
+            Ribbon("_proxyButton").PerformClick()
+            Assert.Equal("127.0.0.1", address)
+            Assert.Equal("3128", port)
+        Finally
+            manager.SetProxyOptArgsFile(New ST.Common.ProductManageArgs.ProxyOptionAgrs())
+        End Try
+    End Sub
+#End Region
+
+#Region "Help"
+    <Fact>
+    Public Sub ManualShipsWhereTheHelpButtonOpensIt()
+        Dim manual = Path.Combine(Application.StartupPath, "Documents", "Selection_Tool_Operation_Manual_3rd.pdf")
+        Assert.True(File.Exists(manual))
+        Assert.StartsWith("%PDF", File.ReadAllText(manual))
+    End Sub
+
+    <Fact>
+    Public Sub UpdateInformationShowsTheNewsTheServerLastGave()
+        Dim news = Path.Combine(Root.AppDeclare.UserDataDirectory, "UpdateInfo.json")
+        Dim texts As New List(Of String)
+        Try
+            File.WriteAllText(news, "[{""releasedt"":""2026-12-01 10:00"",""title"":""Version 2.5 released"",""contents"":"""",""helpcontents"":""New outdoor units""}]")
+            ProgramUnderTest.WhenShown(Of UpdateInformation)(Sub(dialog)
+                                                                 Dim all As New List(Of Control) From {dialog}
+                                                                 For i = 0 To Integer.MaxValue
+                                                                     If i >= all.Count Then Exit For
+                                                                     all.AddRange(all(i).Controls.Cast(Of Control))
+                                                                 Next
+                                                                 texts.AddRange(all.OfType(Of Label).Where(Function(l) l.Visible).Select(Function(l) l.Text))
+                                                                 dialog.Close()
+                                                             End Sub)
+            Ribbon("_informationRibbonButton").PerformClick()
+        Finally
+            File.Delete(news)
+        End Try
+        Assert.Contains("Version 2.5 released", texts)
+        Assert.Contains("New outdoor units", texts)
+        Assert.Contains("01/12/2026 10:00 (JST)", texts)
+    End Sub
+
+    <Fact>
+    Public Sub AboutShowsTheProgramAndDataVersionsAndTheTrialEnd()
+        Dim version As String = Nothing
+        Dim licence As String = Nothing
+        ProgramUnderTest.WhenShown(Of AboutCarrierDialog)(Sub(dialog)
+                                                              version = Ctl(Of Label)(dialog, "versionLabel").Text
+                                                              licence = Ctl(Of Label)(dialog, "licenseLabel").Text
+                                                              dialog.Close()
+                                                          End Sub)
+        Ribbon("_aboutRibbonButton").PerformClick()
+        Dim parts = Application.ProductVersion.Split("."c)
+        Assert.Contains(String.Join(".", parts.Take(3)), version)
+        Assert.Contains(FixedDatas.MasterDataVersion, version)
+        Assert.False(String.IsNullOrEmpty(FixedDatas.MasterDataVersion))
+        Dim trialEnd = Root.LicenseManager.GetFirstInstallDatetime().Date.AddDays(13)
+        Assert.Equal("Expiration Date(JST) " & trialEnd.ToShortDateString(), licence)
+    End Sub
+
+    <Fact>
+    Public Sub UserRegistrationIsRefusedAndLeavesTheUserUnregistered()
+        Dim messages As New List(Of String)
+        Using server = StartLicenseServer()
+            ProgramUnderTest.WhenShown(Of UserRegistrationScalable)(Sub(agreement) Ctl(Of Button)(agreement, "ok_Button").PerformClick())
+            ProgramUnderTest.WhenShown(Of UserRegistration)(Sub(dialog)
+                                                                Ctl(Of TextBox)(dialog, "_firstNameTextBox").Text = "Ann"
+                                                                Ctl(Of TextBox)(dialog, "_lastNameTextBox").Text = "Lee"
+                                                                Ctl(Of TextBox)(dialog, "_companyTextBox").Text = "Tools Test Ltd"
+                                                                Ctl(Of TextBox)(dialog, "_mailTextBox").Text = "ann@tools.example"
+                                                                WhenMessage(DialogResult.OK, messages)
+                                                                Ctl(Of Button)(dialog, "_registButton").PerformClick()
+                                                                Ctl(Of Button)(dialog, "_cancelButton").PerformClick()
+                                                            End Sub)
+            Ribbon("_userRegist1RibbonButton").PerformClick()
+        End Using
+        Assert.Equal({LicenseServer.RefusingLicenseServer.RefusalMessage}, messages)
+        Assert.False(Root.LicenseManager.IsRegist)
+        Assert.Equal("", Root.LicenseManager.UserConfig.RegId)
+    End Sub
+
+    ''' <summary>The licence server stand-in on its usual address, which refuses every request.</summary>
+    Private Shared Function StartLicenseServer() As LicenseServer.RefusingLicenseServer
+        Return New LicenseServer.RefusingLicenseServer()
+    End Function
+#End Region
+
 End Class
