@@ -300,4 +300,51 @@ Public Class ToolsTests
     End Function
 #End Region
 
+#Region "Submittals"
+    ''' <summary>Runs a submittal import (or export) with the folder given, returning the rows of its completed and failed grids.</summary>
+    Private Function RunSubmittal(import As Boolean, folder As String) As (Completed As List(Of String), Failed As List(Of String))
+        Dim completed As New List(Of String)
+        Dim failed As New List(Of String)
+        WhenPathAsked(folder)
+        WhenShownNamed("SubmittalDialog", Sub(dialog)
+                                              For Each pair In {(Name:="_completedFlexGrid", Rows:=completed), (Name:="_failedFlexGrid", Rows:=failed)}
+                                                  Dim grid = Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(dialog, pair.Name)
+                                                  For r = grid.Rows.Fixed To grid.Rows.Count - 1
+                                                      pair.Rows.Add(String.Join("|", Enumerable.Range(1, grid.Cols.Count - 1).Select(Function(c) CStr(grid(r, c)))).TrimEnd("|"c))
+                                                  Next
+                                              Next
+                                              dialog.Close()
+                                          End Sub)
+        Ribbon(If(import, "_submittalImportButton", "_submittalExportButton")).PerformClick()
+        Return (completed, failed)
+    End Function
+
+    <Fact>
+    Public Sub SubmittalsImportByModelNameAndExportAgain()
+        Dim model = FixedDatas.IndoorUnits.Cast(Of FixedIndoorUnit)().First().ModelName
+        Dim source = Path.Combine(_program.UserFolder, "submittals-in")
+        Dim target = Path.Combine(_program.UserFolder, "submittals-out")
+        Directory.CreateDirectory(source)
+        Directory.CreateDirectory(target)
+        For Each name In {model & "_01.pdf", "NOSUCHMODEL_01.pdf", "brochure.pdf"}
+            File.WriteAllText(Path.Combine(source, name), "%PDF-1.4")
+        Next
+        Dim store = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "SubmittalData")
+        Dim stored = Path.Combine(store, model & "_01.pdf")
+        Try
+            Dim imported = RunSubmittal(True, source)
+            Assert.Equal({model & "_01.pdf|" & model}, imported.Completed)
+            Dim text = Function(id As String) MultiLanguageUtility.ResourceUtility.GetInstance.GetString(id)
+            Assert.Equal({"NOSUCHMODEL_01.pdf||" & text("D0067F0010"), "brochure.pdf||" & text("D0067F0009")}, imported.Failed.OrderByDescending(Function(r) r))
+            Assert.True(File.Exists(stored))
+
+            Dim exported = RunSubmittal(False, target)
+            Assert.Contains(model & "_01.pdf|" & model, exported.Completed)
+            Assert.True(File.Exists(Path.Combine(target, model & "_01.pdf")))
+        Finally
+            File.Delete(stored)
+        End Try
+    End Sub
+#End Region
+
 End Class
