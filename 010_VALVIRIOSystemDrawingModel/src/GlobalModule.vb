@@ -417,8 +417,8 @@ Public Module GlobalModule
         KiloWatt
         c
         Dencity
-        Power
-        Temp
+        Power = Capacity
+        Temp = 15
         RuleOfThumb
         Currency
         m
@@ -446,8 +446,8 @@ Public Module GlobalModule
         StaticPressure
         LengthSmall
         LengthUnit
-        RefrigerantDensity
-        Celsius
+        RefrigerantDensity = Weight
+        Celsius = 44
         Temperature_Fahrenheit
     End Enum
 
@@ -1532,10 +1532,10 @@ Public Module GlobalModule
         SingleFloor
         StoryPolicy
         MultiFloor
-        SystemFloor
-        FloorSystem
-        Basement
-        StorageKey
+        SystemFloor = Building
+        FloorSystem = 25
+        Basement = Building
+        StorageKey = 27
         FloorStructureH
         FIT
         Diff_System
@@ -2484,26 +2484,26 @@ Public Module GlobalModule
 
     Public Enum SEERIndoorGroups
         None = 0
-        Group03
-        Group02
-        Group01
-        Group04
-        Group05
-        Group06
-        Group20
-        Group07
-        Group08
-        Group09
-        Group10
-        Group11
-        Group12
-        Group13
-        Group14
-        Group15
-        Group16
-        Group17
-        Group18
-        Group19
+        Group03 = 3
+        Group02 = 2
+        Group01 = 1
+        Group04 = 4
+        Group05 = 5
+        Group06 = 6
+        Group20 = 20
+        Group07 = 7
+        Group08 = 8
+        Group09 = 9
+        Group10 = 10
+        Group11 = 11
+        Group12 = 12
+        Group13 = 13
+        Group14 = 14
+        Group15 = 15
+        Group16 = 16
+        Group17 = 17
+        Group18 = 18
+        Group19 = 19
     End Enum
 
     Public Enum HWMTypes

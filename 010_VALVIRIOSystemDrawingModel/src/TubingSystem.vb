@@ -250,7 +250,7 @@ Partial Public Class TubingSystem
 
     ' 2010.10.25 No.28 em追加対応　ここまで ------------------------------
 
-    Private _Product As GlobalModule.ProductEnum
+    Private _Product As GlobalModule.ProductEnum = GlobalModule.ProductEnum.VRF
     Private _UnitType As UnitTypeKeys
     Private _LcType As LCType
     Private _PhazeType As PhaseKeys
