@@ -21,7 +21,7 @@ Partial Public Class IndoorUnit
     Private _FanSpeed As GlobalModule.FanSpeeds
     Private _FanSpeedDetail As FanSpeedcoefficient
     Private _GroupControl As GlobalModule.GroupControlStats
-    Private _GroupName As String
+    Private _GroupName As String = ""
     Private _ExclideAutoSize As Boolean
 
 #End Region

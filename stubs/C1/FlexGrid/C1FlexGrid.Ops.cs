@@ -95,7 +95,7 @@ namespace C1.Win.C1FlexGrid
                 return;
             }
             if (function == AggregateEnum.None || totalOn < 0 || totalOn >= Cols.Count) return;
-            int nodeLevel = level + 1;
+            int nodeLevel = level;
             int capCol = Tree.Column >= 0 ? Tree.Column : groupTo >= 0 ? groupTo : Cols.Fixed;
             var style = level < 0 ? Styles[CellStyleEnum.GrandTotal] : Styles["Subtotal" + Math.Min(level, 5)];
             // groups: [start, end] runs of data rows

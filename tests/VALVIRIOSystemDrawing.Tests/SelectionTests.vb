@@ -1,0 +1,206 @@
+Imports C1.Win.C1FlexGrid
+
+''' <summary>
+''' Design dialog, select indoor unit dialog, project quotation, electric current information,
+''' ESEER / SCOP and actual capacity, each from its main-window trigger on a new quotation project.
+''' </summary>
+<Collection("program")>
+Public Class SelectionTests
+    Implements IDisposable
+    Private ReadOnly _program As ProgramUnderTest
+
+    Public Sub New(program As ProgramUnderTest)
+        _program = program
+    End Sub
+
+    Private Const Flags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public
+
+    ''' <summary>A control or field of a form by its designer name.</summary>
+    Private Shared Function Field(Of T)(target As Object, name As String) As T
+        Dim type As Type = target.GetType()
+        While type IsNot Nothing
+            Dim f = type.GetField(name, Flags Or Reflection.BindingFlags.DeclaredOnly)
+            If f IsNot Nothing Then Return CType(f.GetValue(target), T)
+            Dim p = type.GetProperty(name, Flags Or Reflection.BindingFlags.DeclaredOnly)
+            If p IsNot Nothing Then Return CType(p.GetValue(target), T)
+            type = type.BaseType
+        End While
+        Throw New MissingMemberException(target.GetType().Name, name)
+    End Function
+
+    ''' <summary>Closes the project the test made, without saving.</summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If _program.Window.ActiveDocument Is Nothing Then Return
+        Dim handler As EventHandler = Nothing
+        handler = Sub(sender, e)
+                      For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible AndAlso f.GetType().Name = "MessageBoxForm").ToList()
+                          Dim no = AllControls(box).OfType(Of Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = "No")
+                          If no IsNot Nothing Then no.PerformClick()
+                      Next
+                  End Sub
+        AddHandler Application.Idle, handler
+        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_appMenu_Close").PerformClick()
+        RemoveHandler Application.Idle, handler
+    End Sub
+
+    Private Shared Iterator Function AllControls(parent As Control) As IEnumerable(Of Control)
+        For Each c As Control In parent.Controls
+            Yield c
+            For Each child In AllControls(c)
+                Yield child
+            Next
+        Next
+    End Function
+
+    ''' <summary>Types a count into the quantity cell of the first indoor unit of the first grid.</summary>
+    Private Shared Sub EnterCount(dialog As SelectIndoorUnitDialog, count As Integer)
+        Dim grid = Field(Of C1FlexGrid)(dialog, "_indoorunitsC1FlexGrid")
+        Dim col = Enumerable.Range(5, grid.Cols.Count - 5).First(Function(c) TypeOf grid.GetCellRange(grid.Rows.Fixed, c).UserData Is FixedIndoorUnit)
+        grid.SetData(grid.Rows.Fixed + 3, col, count)
+    End Sub
+
+    ''' <summary>The outdoor unit the select indoor unit dialog shows, or Nothing.</summary>
+    Private Shared Function ShownOutdoorUnit(dialog As SelectIndoorUnitDialog) As String
+        Dim ou = TryCast(Field(Of C1FlexGrid)(dialog, "_outdoorunitC1FlexGrid").Tag, FixedOutdoorUnit)
+        Return If(ou Is Nothing, Nothing, ou.ModelName(False))
+    End Function
+
+    ''' <summary>
+    ''' A new quotation project as a user makes it from the start page: the New Project dialog
+    ''' confirmed, the count of the first indoor unit entered in the select indoor unit dialog
+    ''' (inspect sees the dialog then), Next and the piping pattern confirmed.
+    ''' </summary>
+    Private Sub NewQuotationProject(count As Integer, Optional inspect As Action(Of SelectIndoorUnitDialog) = Nothing)
+        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog) Field(Of Button)(dialog, "_okButton").PerformClick())
+        ProgramUnderTest.WhenShown(Of SelectIndoorUnitDialog)(
+            Sub(dialog)
+                If inspect IsNot Nothing Then inspect(dialog)
+                EnterCount(dialog, count)
+                ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(piping) Field(Of Button)(piping, "OK_Button").PerformClick())
+                Field(Of Button)(dialog, "_nextButton").PerformClick()
+            End Sub)
+        Dim link = _program.Control(Of LinkLabel)("_startQuotationModeLinkLabel")
+        Assert.Null(_program.Window.ActiveDocument)
+        ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0)))
+        Assert.NotNull(_program.Window.ActiveDocument)
+    End Sub
+
+    ''' <summary>Clicks a ribbon button of the main window; action runs on the dialog of type T it opens.</summary>
+    Private Sub ClickRibbon(Of T As Form)(button As String, action As Action(Of T))
+        Dim shown As Boolean = False
+        ProgramUnderTest.WhenShown(Of T)(Sub(dialog)
+                                             shown = True
+                                             action(dialog)
+                                             If dialog.Visible Then dialog.Close()
+                                         End Sub)
+        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)(button).PerformClick()
+        Assert.True(shown, GetType(T).Name & " did not open")
+    End Sub
+
+    <Fact>
+    Public Sub SelectIndoorUnitDialogPicksTheSmallestOutdoorUnitThatCoversTheIndoorUnits()
+        Dim picked As New List(Of String)
+        Dim errorShown As Boolean = False
+        NewQuotationProject(9, Sub(dialog)
+                                   ' 1.0 HP indoor units against outdoor units of 8, 10, 12 and 20 HP.
+                                   For Each count In {8, 9, 13, 21}
+                                       EnterCount(dialog, count)
+                                       picked.Add(ShownOutdoorUnit(dialog))
+                                   Next
+                                   errorShown = Field(Of Label)(dialog, "_errorMessageLabel").Visible
+                               End Sub)
+        Assert.Equal({"OU-V080", "OU-V100", "OU-V200", Nothing}, picked)
+        Assert.True(errorShown)
+        Dim ts = _program.Window.ActiveDocument.ActiveSystem
+        Assert.Equal(9, ts.IndoorUnits.Count)
+        Assert.Equal("OU-V100", ts.OutdoorUnits.Typical.Master.ModelName(False))
+        Assert.NotNull(ts.OutdoorUnits.Typical.Shape)
+    End Sub
+
+    <Fact>
+    Public Sub DesignDialogShowsTheSystemsAndPipesThem()
+        NewQuotationProject(3)
+        Dim ts = _program.Window.ActiveDocument.ActiveSystem
+        Dim units As String() = Nothing
+        ClickRibbon(Of DesignDialog)("_designRibbonButton",
+                                     Sub(dialog)
+                                         Dim tree = Field(Of TreeView)(dialog, "_comboTree")
+                                         Dim systemNode = tree.Nodes(0).Nodes.Cast(Of TreeNode)().Single()
+                                         Assert.Equal(ts.Key, CType(systemNode.Tag, TubingSystem).Key)
+                                         units = systemNode.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text.Trim()).ToArray()
+                                         ProgramUnderTest.Raise(Field(Of Button)(dialog, "_pipingButton"), "OnClick", EventArgs.Empty)
+                                         Assert.False(dialog.Visible)
+                                     End Sub)
+        Assert.Equal({"IU-C028", "IU-C028", "IU-C028"}, units)
+        Assert.Equal(3, ts.IndoorUnits.Count)
+    End Sub
+
+    <Fact>
+    Public Sub ProjectQuotationTotalIsTheSumOfQuantityTimesUnitPrice()
+        NewQuotationProject(3)
+        Dim total As String = Nothing
+        Dim expected As Decimal = 0
+        ClickRibbon(Of ProjectQuotationDialog)("_projectQuotationRibbonButton",
+                                               Sub(dialog)
+                                                   Dim grid = Field(Of C1FlexGrid)(dialog, "_componentsGrid")
+                                                   ' The unit rows, found again after each edit because the subtotal rows move them.
+                                                   Dim unitRows As Func(Of Integer()) = Function() Enumerable.Range(grid.Rows.Fixed, grid.Rows.Count - grid.Rows.Fixed).Where(Function(i) Not grid.Rows(i).IsNode AndAlso grid.GetUserData(i, 2) IsNot Nothing).ToArray()
+                                                   For k = 0 To unitRows().Length - 1
+                                                       Dim row = unitRows()(k)
+                                                       Dim price As Decimal = 100 + 250 * k
+                                                       expected += CDec(grid(row, 3)) * price
+                                                       grid.StartEditing(row, 4)
+                                                       grid.Editor.Text = price.ToString()
+                                                       grid.FinishEditing()
+                                                   Next
+                                                   total = Field(Of TextBox)(dialog, "_totalTextBox").Text
+                                               End Sub)
+        Assert.True(expected > 0)
+        Assert.Equal(expected, Decimal.Parse(total, Globalization.NumberStyles.Any))
+    End Sub
+
+    <Fact>
+    Public Sub ElectricCurrentInformationIsKeptWithTheSystem()
+        NewQuotationProject(3)
+        ClickRibbon(Of ElectricalInformation)("_currentRibbonButton",
+                                              Sub(dialog)
+                                                  Field(Of TextBox)(dialog, "_protectionDeviceOutdoorTextBox").Text = "32 A"
+                                                  Field(Of TextBox)(dialog, "_wireCableIndoorTextBox").Text = "14 AWG"
+                                                  Field(Of Button)(dialog, "_okButton").PerformClick()
+                                              End Sub)
+        Dim ts = _program.Window.ActiveDocument.ActiveSystem
+        Assert.Equal("32 A", ts.OutdoorUnits_ProtectionDevicesSize)
+        Assert.Equal("14 AWG", ts.IndoorUnits_Wirecablesize_AWG)
+        Dim shownAgain As String = Nothing
+        ClickRibbon(Of ElectricalInformation)("_currentRibbonButton", Sub(dialog) shownAgain = Field(Of TextBox)(dialog, "_protectionDeviceOutdoorTextBox").Text)
+        Assert.Equal("32 A", shownAgain)
+    End Sub
+
+    <Fact>
+    Public Sub SeerScopShowsTheValuesOfTheSystemsOutdoorUnitAndIndoorGroup()
+        NewQuotationProject(3)
+        Assert.True(GlobalModule.IsSeerRegion(False))
+        Dim texts As String() = Nothing
+        ClickRibbon(Of SeerScopDialog)("_essrScopRibbonButton",
+                                       Sub(dialog)
+                                           Dim page = Field(Of C1.Win.C1Command.C1DockingTab)(dialog, "_systemDockingTab").TabPages(0)
+                                           texts = AllControls(page).Select(Function(c) c.Text).ToArray()
+                                       End Sub)
+        ' OU-V080 with 4-way cassettes (indoor group 1): SEER 6.6, SCOP 4.1 in the SEER/SCOP data.
+        Assert.Contains("6.60", texts)
+        Assert.Contains("4.10", texts)
+    End Sub
+
+    <Fact>
+    Public Sub ActualCapacityListsTheSystemsIndoorUnits()
+        NewQuotationProject(3)
+        Dim cells As String() = Nothing
+        ClickRibbon(Of actualCapacity_Dialog)("_actualCalcRibbonButton",
+                                              Sub(dialog)
+                                                  Dim grid = Field(Of C1FlexGrid)(dialog, "_resultGrid2")
+                                                  cells = (From r In Enumerable.Range(0, grid.Rows.Count), c In Enumerable.Range(0, grid.Cols.Count)
+                                                           Select CStr(If(grid(r, c), ""))).ToArray()
+                                              End Sub)
+        Assert.Equal(3, cells.Count(Function(t) t = "IU-C028"))
+    End Sub
+End Class
