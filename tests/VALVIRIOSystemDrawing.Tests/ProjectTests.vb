@@ -69,8 +69,7 @@ Public Class ProjectTests
     End Sub
 
     Private Sub ClickLink(name As String)
-        Dim link = _program.Control(Of LinkLabel)(name)
-        ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0), MouseButtons.Left))
+        ClickLink(_program.Control(Of LinkLabel)(name))
     End Sub
 
     Private Sub Click(name As String)
@@ -86,6 +85,28 @@ Public Class ProjectTests
     Private Function TempProjectPath() As String
         Return Path.Combine(_program.UserFolder, Guid.NewGuid().ToString("N") & Document.DefaultFileExtension)
     End Function
+    ''' <summary>A new drag and drop project saved under a new name and closed again.</summary>
+    Private Function SavedProject() As String
+        NewDragAndDropProject()
+        Dim target = TempProjectPath()
+        ChooseFile(target)
+        Click("_appMenu_SaveAs")
+        Click("_appMenu_Close")
+        Return target
+    End Function
+
+    ''' <summary>The start page's recent entry (or its remove mark) for a path.</summary>
+    Private Function RecentLink(filePath As String, Optional remove As Boolean = False) As LinkLabel
+        Return Find(Of LinkLabel)(_program.Control(Of Panel)("_startPanel"), Function(l) filePath.Equals(l.Tag) AndAlso (l.Text = "×") = remove)
+    End Function
+
+    Private Shared Sub ClickLink(link As LinkLabel)
+        ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0), MouseButtons.Left))
+    End Sub
+
+    Private Shared Sub EnterText(name As String, text As String)
+        OkOnFileProperty(Sub(dialog) Find(Of TextBox)(dialog, Function(t) t.Name = name).Text = text)
+    End Sub
 #End Region
 
     ''' <summary>Closes whatever the test left open, without saving.</summary>
@@ -127,5 +148,116 @@ Public Class ProjectTests
         Assert.Equal(target, Window.ActiveDocument.FilePath)
         Assert.Equal("Round trip", Window.ActiveDocument.Properties.SubjectName)
         Assert.Equal(systems, Window.ActiveDocument.TubingSystems.Count)
+    End Sub
+
+    <Fact>
+    Public Sub RecentProjectOpensFromTheStartPageAndItsEntryCanBeRemoved()
+        Dim target = SavedProject()
+        Dim other = SavedProject()
+        Assert.Equal({other, target}, Window.FileAccessHistries.Take(2))
+
+        ClickLink(RecentLink(target))
+        Assert.Equal(target, Window.ActiveDocument.FilePath)
+        Assert.Equal(target, Window.FileAccessHistries.First())
+        Assert.Equal(1, Window.FileAccessHistries.Count(Function(h) h = target))
+        Click("_appMenu_Close")
+
+        ClickLink(RecentLink(target, remove:=True))
+        Assert.DoesNotContain(target, Window.FileAccessHistries)
+        Assert.Null(RecentLink(target))
+        Assert.NotNull(RecentLink(other))
+    End Sub
+
+    <Fact>
+    Public Sub ProjectOpensFromADroppedFile()
+        Dim target = SavedProject()
+        Dim drop As New DataObject(DataFormats.FileDrop, New String() {target})
+
+        ProgramUnderTest.Raise(Window, "OnDragDrop", New DragEventArgs(drop, 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy))
+        Assert.Equal(target, Window.ActiveDocument.FilePath)
+    End Sub
+
+    <Fact>
+    Public Sub ProjectOpensFromTheCommandLine()
+        Dim target = SavedProject()
+        Using started As New MainWindow(_program, {target})
+            ProgramUnderTest.Raise(started, "OnActivated", EventArgs.Empty)
+            Assert.Equal(target, started.ActiveDocument.FilePath)
+            started.ActiveDocument.Close(False, started)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SaveWritesTheOpenedFileAndAutosaveABackupBesideIt()
+        Dim target = SavedProject()
+        ChooseFile(target)
+        Click("_appMenu_Open")
+        Dim doc = Window.ActiveDocument
+        doc.TubingSystems.ItemAt(0).Text = "Saved again"
+        Assert.False(doc.Saved)
+
+        Click("_appMenu_Save")
+        Assert.True(doc.Saved)
+        ProgramUnderTest.Raise(_program.Control(Of Timer)("_autoSaveTimer"), "OnTick", EventArgs.Empty)
+        Assert.True(File.Exists(Path.ChangeExtension(target, Nothing) & "_autobackup" & Document.DefaultFileExtension))
+        Click("_appMenu_Close")
+
+        ChooseFile(target)
+        Click("_appMenu_Open")
+        Assert.Equal("Saved again", Window.ActiveDocument.TubingSystems.ItemAt(0).Text)
+    End Sub
+
+    <Fact>
+    Public Sub ClosingAsksToSaveAChangedProjectAndCancelKeepsIt()
+        Dim doc = NewDragAndDropProject()
+        Assert.False(doc.Saved)
+
+        Answer("Cancel")
+        Click("_appMenu_Quit")
+        Assert.True(Window.Visible)
+        Assert.Same(doc, Window.ActiveDocument)
+
+        Answer("No")
+        Click("_appMenu_Close")
+        Assert.Null(Window.ActiveDocument)
+        Assert.False(_program.Control(Of Panel)("_mainPanel").Visible)
+    End Sub
+
+    <Fact>
+    Public Sub ProjectPropertiesChangeTheProject()
+        Dim doc = NewDragAndDropProject()
+        EnterText("_projectTitleTextBox", "Renamed")
+        Click("_ribbonButton_Project")
+        Assert.Equal("Renamed", doc.Properties.SubjectName)
+    End Sub
+
+    <Fact>
+    Public Sub SystemPropertiesRenameTheSystemTab()
+        Dim doc = NewDragAndDropProject()
+        EnterText("_systemNameTextBox", "Ground floor")
+        Click("_systemRibbonButton")
+        Assert.Equal("Ground floor", doc.ActiveSystem.Text)
+        Assert.Contains("Ground floor", SystemTabs())
+    End Sub
+
+    <Fact>
+    Public Sub NewDuplicateAndDeleteSystemChangeTheSystemTabs()
+        Dim doc = NewDragAndDropProject()
+        Dim first = doc.ActiveSystem.Text
+        Dim tabs = SystemTabs().Count
+
+        EnterText("_systemNameTextBox", "Added")
+        Click("_systemAddRibbonButton")
+        Assert.Equal(tabs + 1, SystemTabs().Count)
+        Assert.Equal("Added", doc.ActiveSystem.Text)
+
+        Click("_systemCopyRibbonButton")
+        Assert.Equal(tabs + 2, SystemTabs().Count)
+
+        Answer("Yes")
+        _program.Control(Of ToolStripMenuItem)("_deleteSystemMenuItem").PerformClick()
+        Assert.Equal(tabs + 1, SystemTabs().Count)
+        Assert.Contains(first, SystemTabs())
+        Assert.Contains("Added", SystemTabs())
     End Sub
 End Class
