@@ -71,8 +71,15 @@ Public Class ProgramUnderTest
         target.GetType().GetMethod(onMethod, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public).Invoke(target, {e})
     End Sub
 
+    ' Every window is disposed and finalized while the X connection is alive, so nothing is left
+    ' for the test domain's unload to finalize.
     Public Sub Dispose() Implements IDisposable.Dispose
+        For Each form As Form In Application.OpenForms.Cast(Of Form)().ToArray()
+            form.Dispose()
+        Next
         _mainWindow.Dispose()
+        GC.Collect()
+        GC.WaitForPendingFinalizers()
     End Sub
 End Class
 
