@@ -20,7 +20,9 @@ namespace C1.Win.C1FlexGrid
         public int Index => _index;
         public object UserData { get; set; }
         public object Tag { get; set; }
-        public string Name { get; set; }
+        string _name;
+        /// <summary>"" when no name was given, as the grid reports it.</summary>
+        public string Name { get => _name ?? ""; set => _name = value; }
         public bool AllowEditing { get; set; } = true;
         public bool AllowResizing { get; set; } = true;
         public bool AllowMerging { get; set; }
@@ -40,7 +42,7 @@ namespace C1.Win.C1FlexGrid
         object StyleValue(string key) => _style != null && _style.Own.TryGetValue(key, out var v) ? v : null;
         void SetStyleValue(string key, object v) { if (v == null && _style == null) return; StyleNew.Set(key, v); }
         public Type DataType { get => StyleValue("DataType") as Type; set => SetStyleValue("DataType", value); }
-        public string Format { get => StyleValue("Format") as string; set => SetStyleValue("Format", value); }
+        public string Format { get => StyleValue("Format") as string ?? ""; set => SetStyleValue("Format", value); }
         public string ComboList { get => StyleValue("ComboList") as string; set => SetStyleValue("ComboList", value); }
         public string EditMask { get => StyleValue("EditMask") as string; set => SetStyleValue("EditMask", value); }
         public IDictionary DataMap { get => StyleValue("DataMap") as IDictionary; set => SetStyleValue("DataMap", value); }
