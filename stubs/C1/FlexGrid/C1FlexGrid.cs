@@ -181,6 +181,8 @@ namespace C1.Win.C1FlexGrid
         {
             var cs = CellAt(row, col, false)?.Style;
             if (cs != null && cs.Own.TryGetValue("DataType", out var v)) return v as Type;
+            // Fixed cells hold captions: the row or column type applies to scrollable cells only.
+            if (row < Rows.Fixed || col < Cols.Fixed) return null;
             return Rows[row].DataType ?? Cols[col].DataType;
         }
 
