@@ -2029,9 +2029,9 @@ Public Module GlobalModule
         Singles
         All
         OperationModeTypeAllRefrigeration
-        QuotationMode
-        DragAndDropMode
-        Tubing
+        QuotationMode = PropertyMode.Quotation
+        DragAndDropMode = PropertyMode.DragDrop
+        Tubing = 9
         DESIGN = PropertyMode.Design
         Added = 11
         AutoMode
