@@ -390,7 +390,7 @@ Partial Public Class SPGDSSdoWrapper
             objectType = ObjectTypeKeys.ERVKit
         End If
 
-        Dim shapes As New SdoShapeCollection(Nothing)
+        Dim shapes As New SdoShapeCollection(_sdoActivePage)
         Dim shape As SdoImageShape = _activeSystem.SpgAddSdoImageShape(shapes, New SdoPoint(0, 0), imageName, objectType, ReservedLayerKeys.Unit, isFlexAirStand)
         shape.Tag = baseObject
 

@@ -549,7 +549,7 @@ Public Module GlobalModule
         IndoorUnitAddress = 917
         FreeLine = 918
         TubingSystemName = 919
-        UserInterface = 100
+        UserInterface = 109
         Equipment = 10
         Indoor_LeakDetectorIF = 10
         WiredLine = 2

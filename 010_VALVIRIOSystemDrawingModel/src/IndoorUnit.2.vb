@@ -17,7 +17,7 @@ Partial Public Class IndoorUnit
 
 #Region "精算表処理 室内機追加情報"
 
-    Private _UnitName As String
+    Private _UnitName As String = ""
     Private _FanSpeed As GlobalModule.FanSpeeds
     Private _FanSpeedDetail As FanSpeedcoefficient
     Private _GroupControl As GlobalModule.GroupControlStats

@@ -38,6 +38,7 @@ Partial Public Class TubingSystem
         layers.Add(ReservedLayerKeys.UnitComment, "UnitComment")
         layers.Add(ReservedLayerKeys.TubingSystemName, "TubingSystemName")
         layers.Add(ReservedLayerKeys.UserInterface, "UserInterface")
+        layers.Add(ReservedLayerKeys.OutdoorUnit, "OutdoorUnit")
         layers.Add(ReservedLayerKeys.JointsInforMation, "JointsInforMation")
         layers.Add(ReservedLayerKeys.FreeEffect, "FreeEffect")
         layers.Add(ReservedLayerKeys.PipingAccessories, "PipingAccessories")
