@@ -2685,16 +2685,16 @@ Public Module GlobalModule
     End Enum
 
     Public Enum SdoLayerKey
-        Insulation_Optional
-        ComputerLineWiring
-        RemoteSwitchWiring
-        PowerWiring
-        CircuitMCBWiring
-        Pipe
-        Wire_Accessory
-        Unit
-        ElectricTerminal
-        Insulation
+        Insulation_Optional = ReservedLayerKeys.UnitComment
+        ComputerLineWiring = ReservedLayerKeys.ControlWiring
+        RemoteSwitchWiring = ReservedLayerKeys.ControlWiringDecoration
+        PowerWiring = ReservedLayerKeys.PowerSupplyWiring
+        CircuitMCBWiring = ReservedLayerKeys.PowerSupplyWiringDecoration
+        Pipe = ReservedLayerKeys.Unit
+        Wire_Accessory = ReservedLayerKeys.LeadLine
+        Unit = ReservedLayerKeys.RefrigerantTubing
+        ElectricTerminal = ReservedLayerKeys.TubingLength
+        Insulation = ReservedLayerKeys.Accessories
     End Enum
 
     Public Enum OutdoorUnitTypes
