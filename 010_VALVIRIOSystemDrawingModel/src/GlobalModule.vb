@@ -549,7 +549,7 @@ Public Module GlobalModule
         IndoorUnitAddress = 917
         FreeLine = 918
         TubingSystemName = 919
-        UserInterface = 100
+        UserInterface = 109
         Equipment = 10
         Indoor_LeakDetectorIF = 10
         WiredLine = 2
@@ -2691,16 +2691,16 @@ Public Module GlobalModule
 
     ' The view switches name the page's own layers by these keys.
     Public Enum SdoLayerKey
-        Insulation_Optional = ReservedLayerKeys.TubeAccessories
+        Insulation_Optional = ReservedLayerKeys.UnitComment
         ComputerLineWiring = ReservedLayerKeys.ControlWiring
         RemoteSwitchWiring = ReservedLayerKeys.ControlWiringDecoration
         PowerWiring = ReservedLayerKeys.PowerSupplyWiring
         CircuitMCBWiring = ReservedLayerKeys.PowerSupplyWiringDecoration
-        Pipe = ReservedLayerKeys.RefrigerantTubing
-        Wire_Accessory = ReservedLayerKeys.Accessories
-        Unit = ReservedLayerKeys.Unit
-        ElectricTerminal = ReservedLayerKeys.Branch
-        Insulation = ReservedLayerKeys.PipingAccessories
+        Pipe = ReservedLayerKeys.Unit
+        Wire_Accessory = ReservedLayerKeys.LeadLine
+        Unit = ReservedLayerKeys.RefrigerantTubing
+        ElectricTerminal = ReservedLayerKeys.TubingLength
+        Insulation = ReservedLayerKeys.Accessories
     End Enum
 
     Public Enum OutdoorUnitTypes
