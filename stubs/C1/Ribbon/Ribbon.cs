@@ -174,7 +174,7 @@ namespace C1.Win.C1Ribbon
 
     public class RibbonTrackBar : RibbonItem
     {
-        public RibbonTrackBar() : base(new ToolStripControlHost(new TrackBar { AutoSize = false, Height = 22, TickStyle = TickStyle.None, Width = 120 }))
+        public RibbonTrackBar() : base(new ToolStripControlHost(new TrackBar { AutoSize = false, Height = 22, TickStyle = TickStyle.None, Width = 120, Maximum = 100 }))
         {
             Bar.ValueChanged += (s, e) => ValueChanged?.Invoke(this, e);
         }

@@ -1,0 +1,180 @@
+Imports Belnedex.DrawingObjects
+Imports C1.Win.C1Ribbon
+
+''' <summary>
+''' Piping, wiring and view jobs from the main window's ribbon: a drag-and-drop project with one
+''' outdoor and three indoor units dropped from the tool box, then the buttons a user clicks.
+''' </summary>
+<Collection("program")>
+Public Class PipingTests
+    Implements IDisposable
+
+    Private ReadOnly _program As ProgramUnderTest
+
+    Public Sub New(program As ProgramUnderTest)
+        _program = program
+        ' The new project dialog is accepted as it opens (the start link then builds the system).
+        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
+        Dim link = _program.Control(Of LinkLabel)("_startDragAndDropModeLinkLabel")
+        ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0)))
+    End Sub
+
+    Private ReadOnly Property System As TubingSystem
+        Get
+            Return _program.Control(Of TubingSystem)("_activeSystem")
+        End Get
+    End Property
+
+    ''' <summary>Drops tool-box item <paramref name="item"/> at client point (x, y) of the drawing.</summary>
+    Private Sub Drop(item As Integer, x As Integer, y As Integer)
+        Dim list = _program.Control(Of ListView)("_unitListView")
+        list.SelectedItems.Clear()
+        list.Items(item).Selected = True
+        GetType(MainWindow).GetMethod("_unitListView_Click", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(_program.Window, {list, EventArgs.Empty})
+        Dim client As Control = System.SdoPage.WindowClient
+        Dim screen = client.PointToScreen(New Point(x, y))
+        ProgramUnderTest.Raise(client, "OnDragDrop", New DragEventArgs(New DataObject(list.Items(item)), 0, screen.X, screen.Y, DragDropEffects.All, DragDropEffects.Move))
+        _program.Control(Of SPGDSSdoWrapper)("_sdoWrapper").EndDragDropMode()
+    End Sub
+
+    Private Sub Click(button As String)
+        Dim item = _program.Control(Of Object)(button)
+        item.PerformClick()
+    End Sub
+
+    ''' <summary>Answers the next message box with <paramref name="result"/>; returns the waiting handler.</summary>
+    Private Shared Function Answer(result As DialogResult) As EventHandler
+        Dim handler As EventHandler = Nothing
+        handler = Sub(sender, e)
+                      Dim box = Application.OpenForms.OfType(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name.Contains("MessageBox"))
+                      If box IsNot Nothing Then
+                          RemoveHandler Application.Idle, handler
+                          box.DialogResult = result
+                      End If
+                  End Sub
+        AddHandler Application.Idle, handler
+        Return handler
+    End Function
+
+    ''' <summary>Outdoor unit above, three indoor units in a row below, then Automatic Piping.</summary>
+    Private Sub PlaceUnitsAndPipe()
+        Drop(0, 300, 100)
+        Drop(1, 150, 350)
+        Drop(2, 450, 350)
+        Drop(1, 700, 350)
+        ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
+        Click("_autoTubeRibbonButton")
+    End Sub
+
+    <Fact>
+    Public Sub AutoPipingConnectsEveryIndoorUnit()
+        PlaceUnitsAndPipe()
+        Assert.Equal(3, System.IndoorUnits.Count)
+        Assert.Equal(3, System.IndoorUnits.Select(Function(iu) iu.Shape.Pin.X).Distinct().Count())
+        For Each iu As IndoorUnit In System.IndoorUnits
+            Assert.IsType(Of Tube)(Assert.Single(iu.InItems))
+        Next
+        Assert.Same(System.OutdoorUnits.First, Assert.Single(System.MainTube.InItems))
+        Assert.Equal(2, System.Branches.Count)
+    End Sub
+
+    <Fact>
+    Public Sub PipeSizeFollowsTheDownstreamCapacity()
+        PlaceUnitsAndPipe()
+        Dim main = System.MainTube
+        Dim between = System.Tubes.Single(Function(t) TypeOf t.InItems(0) Is Branch AndAlso TypeOf t.OutItems(0) Is Branch)
+        Dim toUnits = System.Tubes.Where(Function(t) TypeOf t.OutItems(0) Is IndoorUnit).ToList()
+        Assert.Equal(3, toUnits.Count)
+        ' Three units behind the main pipe, two behind the pipe between the branches, one on each unit pipe.
+        Assert.True(main.BasePipes.Gaz > between.BasePipes.Gaz)
+        Assert.All(toUnits, Sub(t) Assert.True(between.BasePipes.Gaz > t.BasePipes.Gaz))
+        Assert.All(toUnits, Sub(t) Assert.True(t.BasePipes.Liquid > 0))
+    End Sub
+
+    <Fact>
+    Public Sub OverLongPipePutsAnErrorInTheErrorList()
+        PlaceUnitsAndPipe()
+        Dim grid = _program.Control(Of C1.Win.C1FlexGrid.C1FlexGrid)("_errorListC1FlexGrid")
+        For Each t As Tube In System.Tubes
+            t.Length = 10D
+        Next
+        System.ErrorCheck()
+        Dim rowsWithinLimits = grid.Rows.Count
+        Assert.DoesNotContain(System.ErrorLists, Function(e) e.ErrorMessage = "D0063M0112")
+        System.MainTube.Length = 300D
+        System.ErrorCheck()
+        Assert.Contains(System.ErrorLists, Function(e) e.ErrorMessage = "D0063M0112")
+        Assert.True(grid.Rows.Count > rowsWithinLimits)
+    End Sub
+
+    <Fact>
+    Public Sub ClearPipingRemovesEveryTubeAndBranch()
+        PlaceUnitsAndPipe()
+        Answer(DialogResult.Yes)
+        Click("_clearPipeRibbonButton")
+        Assert.Empty(System.Tubes)
+        Assert.Empty(System.Branches)
+        Assert.Equal(3, System.IndoorUnits.Count)
+    End Sub
+
+    <Fact>
+    Public Sub ControlAndPowerWiringViewAutoAndClear()
+        PlaceUnitsAndPipe()
+        Dim page = System.SdoPage
+        Click("_wireViewRibbonToggleButton")
+        Assert.False(page.Layers(ReservedLayerKeys.RefrigerantTubing).Visible)
+        Assert.True(page.Layers(ReservedLayerKeys.ControlWiring).Visible)
+        Answer(DialogResult.Yes)
+        Click("_clearWireRibbonButton")
+        Assert.Empty(System.ControlWires)
+        Answer(DialogResult.Yes)
+        Click("_autoWiringRibbonToggleButton")
+        Assert.NotEmpty(System.ControlWires)
+
+        Click("_powerWiringViewRibbonToggleButton")
+        Assert.True(page.Layers(ReservedLayerKeys.PowerSupplyWiring).Visible)
+        Click("_autoPowerWiringRibbonToggleButton")
+        Dim wired = System.PowerWires.Count
+        Assert.True(wired > 0)
+        Answer(DialogResult.Yes)
+        Click("_clearPowerWireRibbonButton")
+        Assert.True(System.PowerWires.Count < wired)
+
+        Click("_pipeViewRibbonToggleButton")
+        Assert.True(page.Layers(ReservedLayerKeys.RefrigerantTubing).Visible)
+        Assert.False(page.Layers(ReservedLayerKeys.PowerSupplyWiring).Visible)
+    End Sub
+
+    <Fact>
+    Public Sub ZoomInThenOutReturnsToTheStartZoom()
+        Dim page = System.SdoPage
+        Dim start = page.Zoom
+        Click("_zoomInRibbonButton")
+        Assert.Equal(start + 10, page.Zoom)
+        Assert.Equal(page.Zoom.ToString("0") & "%", _program.Control(Of RibbonLabel)("_zoomLabel").Text)
+        Click("_zoomOutRibbonButton")
+        Assert.Equal(start, page.Zoom)
+        ' The slider runs from -100 (1%) through 0 (100%) to 100 (800%).
+        _program.Control(Of RibbonTrackBar)("_zoomTrackBar").Value = 50
+        Assert.Equal(450, page.Zoom)
+        Click("_fitPageRibbonButton")
+        Assert.True(page.Zoom < 450)
+    End Sub
+
+    <Fact>
+    Public Sub GridLinesCheckBoxShowsTheGridAndIsKeptInTheProject()
+        Dim check = _program.Control(Of RibbonCheckBox)("_showGridLinesRibbonCheckBox")
+        check.Checked = True
+        Assert.True(System.SdoPage.Layers(ReservedLayerKeys.Grid).Visible)
+        Assert.True(System.Document.Properties.ShowGrid)
+        check.Checked = False
+        Assert.False(System.SdoPage.Layers(ReservedLayerKeys.Grid).Visible)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        ' A save question, if any, is answered No; none left waiting for a later test.
+        Dim waiting = Answer(DialogResult.No)
+        Click("_appMenu_Close")
+        RemoveHandler Application.Idle, waiting
+    End Sub
+End Class
