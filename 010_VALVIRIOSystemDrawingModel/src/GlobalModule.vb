@@ -2343,8 +2343,8 @@ Public Module GlobalModule
     End Enum
 
     Public Enum BaseStringsID4
-        St_Ten_LowerLeftLine_Layer
-        St_Ten_UpperRightLine_Layer
+        St_Ten_LowerLeftLine_Layer = ReservedLayerKeys.PowerSupplyWiring
+        St_Ten_UpperRightLine_Layer = ReservedLayerKeys.PowerSupplyWiringDecoration
     End Enum
 
     Public Enum SpcRegionEnum

@@ -76,6 +76,8 @@ Public Class PipingTests
         Next
         Assert.Same(System.OutdoorUnits.First, Assert.Single(System.MainTube.InItems))
         Assert.Equal(2, System.Branches.Count)
+        ' The piping view shows the pipes it drew.
+        Assert.True(System.SdoPage.Layers(ReservedLayerKeys.RefrigerantTubing).Visible)
     End Sub
 
     <Fact>
