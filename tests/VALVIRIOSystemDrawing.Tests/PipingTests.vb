@@ -43,12 +43,13 @@ Public Class PipingTests
     End Sub
 
     ''' <summary>Answers the next message box with <paramref name="result"/>; returns the waiting handler.</summary>
-    Private Shared Function Answer(result As DialogResult) As EventHandler
+    Private Shared Function Answer(result As DialogResult, Optional seen As Action = Nothing) As EventHandler
         Dim handler As EventHandler = Nothing
         handler = Sub(sender, e)
                       Dim box = Application.OpenForms.OfType(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name.Contains("MessageBox"))
                       If box IsNot Nothing Then
                           RemoveHandler Application.Idle, handler
+                          If seen IsNot Nothing Then seen()
                           box.DialogResult = result
                       End If
                   End Sub
@@ -78,6 +79,19 @@ Public Class PipingTests
         Assert.Equal(2, System.Branches.Count)
         ' The piping view shows the pipes it drew.
         Assert.True(System.SdoPage.Layers(ReservedLayerKeys.RefrigerantTubing).Visible)
+    End Sub
+
+    <Fact>
+    Public Sub AutoPipingWarnsWithoutUnitsAndDrawsNothingOnCancel()
+        Dim warned = False
+        Answer(DialogResult.OK, Sub() warned = True)
+        Click("_autoTubeRibbonButton")
+        Assert.True(warned)
+        Drop(0, 300, 100)
+        Drop(1, 150, 350)
+        ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.Cancel)
+        Click("_autoTubeRibbonButton")
+        Assert.Empty(System.Tubes)
     End Sub
 
     <Fact>
