@@ -8,6 +8,9 @@ Public Class WindowPictureBox
     Inherits PictureBox
     Public Sub New()
         Me.SetStyle(ControlStyles.Selectable, True)
+        ' The page already paints from its own back surface; under Mono the control's own double
+        ' buffer never reaches the screen.
+        Me.SetStyle(ControlStyles.OptimizedDoubleBuffer, False)
         Me.TabStop = True
     End Sub
 End Class
