@@ -57,6 +57,9 @@ namespace C1.Win.C1Ribbon
             Host = host;
             Host.Tag = this;
             Host.Click += (s, e) => OnClick(e);
+            // The host goes with this item's Dispose; left to its finalizer it would dispose its
+            // control on the finalizer thread, after the display may be gone.
+            if (host is ToolStripControlHost) GC.SuppressFinalize(host);
         }
 
         public string Name { get => Host.Name; set => Host.Name = value; }
@@ -174,7 +177,7 @@ namespace C1.Win.C1Ribbon
 
     public class RibbonTrackBar : RibbonItem
     {
-        public RibbonTrackBar() : base(new ToolStripControlHost(new TrackBar { AutoSize = false, Height = 22, TickStyle = TickStyle.None, Width = 120 }))
+        public RibbonTrackBar() : base(new ToolStripControlHost(new TrackBar { AutoSize = false, Height = 22, TickStyle = TickStyle.None, Width = 120, Maximum = 100 }))
         {
             Bar.ValueChanged += (s, e) => ValueChanged?.Invoke(this, e);
         }
