@@ -626,170 +626,170 @@ Public Module GlobalModule
     End Enum
 
     Public Enum ReportNo
-        InstrumentationDiagram
-        No_25
-        Rpt26
-        Rpt27
-        Rpt29
-        Rpt38
-        LeedReport
-        InstrumentDiagram
-        No_38
-        Rpt04
-        Rpt05
-        Rpt06
-        Rpt07
-        Rpt08
-        RptSPC01
-        Rpt09
-        Rpt10
-        Rpt11
-        Rpt12
-        Rpt14
-        Rpt16
-        Rpt17
-        Rpt19
-        Rpt20
-        Rpt21
-        Rpt22
-        Rpt25
-        Rpt28
-        Rpt32
-        Rpt33
-        Rpt34
-        Rpt35
-        Rpt36
-        Rpt37
-        Rpt39
-        Rpt40
-        Submittal
-        SalesAssist
-        CertificateReport
-        FlexAirStand
-        PartLoadTable
-        SystemOverview
-        No_33
-        No_1
-        Rpt01
-        Rpt02
-        Rpt03
-        Rpt15
-        Rpt41
-        Lighting
-        InstDiagSDO
-        RefrigerantPipingSchematicDiagram
-        OutdoorIndoorProfile
-        No16
-        ParameterHiddenSheet
-        ProjectSummary
-        DecisionTree
-        CoolingReport
-        HeatingReport
-        CoefficientDerateReport
-        EnergyConsumptionReport
-        OtherSystemAirCOEDS
-        TCEDReportCoolingMaximum
-        TCEDReportHeatingRegionalMaximum
-        TCEDReport
-        RSTable
-        DXDrawing
-        SystemTCGDrawing
-        SystemDetailDrawing
-        OtherSystemAirAreaAndFlowRate
-        OtherSystemAirDuct
-        OtherSystemAirSummary
-        IndoorReport
-        OutdoorReport
-        OutdoorIndoorTable
-        OutdoorIndoorSiteRepresentative
-        CircuitSchematicChart
-        TypicalSchematicChart
-        RefrigerantPipeSizing
-        SelectionPipeSize
-        OtherSystemSchematicChart
-        ReportOutput_Prm31
-        ReportOutput_Prm32
-        ReportOutput_Prm33
-        InstallationDiagram
-        SOV_FSEnginring
-        SOV_THSSCharge
-        SOV_THSSOtherCharge
-        OLD_SXD
-        SXDV2_PSEL
-        SOV_SalesOther
-        SOV_SDLD
-        SOV_ES
-        SCG_ES
-        PLD
-        CHK_Outdoor
-        SMMS
-        RAC
-        PEL
-        SEL
-        SD
-        SCSW
-        SPC
-        SO
-        SWD
-        PAWD
-        PWD
-        PWRWD
-        OPX_IPX
-        CadPiping
-        CadWiring
-        CadSystem
-        OptionMultiSheet
-        IndoorOutdoorProfile
-        Cover
-        Notes
-        Index
-        EquipmentList
-        OutdoorUnitList
-        UnitSpecification
-        SystemDiagram
-        OtherSystemList
-        BranchPipeList
-        PipingDiagram
-        PipeSizeList
-        WiringDiagram
-        DXKit
-        EquipmentSchedule
-        RefrigerantAmount
-        NoiseCalculation
-        ESPCalculation
-        Accessories
-        ControlList
-        FloorPlan
-        PerspectiveView
-        IsometricView
-        CapacityCalculation
-        EnergyConsumption
-        SeasonalPowerConsumption
-        CalculationSheet
-        MaterialList
-        PipeMaterialList
-        WiringMaterialList
-        OtherSystemMaterialList
-        MultiSystem
-        RegionalCertificate
-        No_4
-        No_5
-        No_7
-        No_8
-        No_23
-        No_9
-        No_12
-        No_11
-        No_37
-        No_14
-        No_15
-        No_32
-        No_34
-        No_41
-        Rpt24
-        Rpt30
-        Rpt31
-        ParamDataSheet
+        InstrumentationDiagram = 38
+        No_25 = 25
+        Rpt26 = 26
+        Rpt27 = 27
+        Rpt29 = 29
+        Rpt38 = 38
+        LeedReport = 100
+        InstrumentDiagram = 38
+        No_38 = 38
+        Rpt04 = 4
+        Rpt05 = 5
+        Rpt06 = 6
+        Rpt07 = 7
+        Rpt08 = 8
+        RptSPC01 = 23
+        Rpt09 = 9
+        Rpt10 = 10
+        Rpt11 = 11
+        Rpt12 = 12
+        Rpt14 = 14
+        Rpt16 = 16
+        Rpt17 = 17
+        Rpt19 = 19
+        Rpt20 = 20
+        Rpt21 = 21
+        Rpt22 = 22
+        Rpt25 = 25
+        Rpt28 = 28
+        Rpt32 = 32
+        Rpt33 = 33
+        Rpt34 = 34
+        Rpt35 = 35
+        Rpt36 = 36
+        Rpt37 = 37
+        Rpt39 = 39
+        Rpt40 = 40
+        Submittal = 16
+        SalesAssist = 17
+        CertificateReport = 4
+        FlexAirStand = 35
+        PartLoadTable = 40
+        SystemOverview = 4
+        No_33 = 33
+        No_1 = 1
+        Rpt01 = 1
+        Rpt02 = 2
+        Rpt03 = 3
+        Rpt15 = 15
+        Rpt41 = 41
+        Lighting = 41
+        InstDiagSDO = 38
+        RefrigerantPipingSchematicDiagram = 9
+        OutdoorIndoorProfile = 101
+        No16 = 16
+        ParameterHiddenSheet = 102
+        ProjectSummary = 103
+        DecisionTree = 104
+        CoolingReport = 105
+        HeatingReport = 106
+        CoefficientDerateReport = 107
+        EnergyConsumptionReport = 108
+        OtherSystemAirCOEDS = 109
+        TCEDReportCoolingMaximum = 110
+        TCEDReportHeatingRegionalMaximum = 111
+        TCEDReport = 112
+        RSTable = 113
+        DXDrawing = 114
+        SystemTCGDrawing = 115
+        SystemDetailDrawing = 116
+        OtherSystemAirAreaAndFlowRate = 117
+        OtherSystemAirDuct = 118
+        OtherSystemAirSummary = 119
+        IndoorReport = 120
+        OutdoorReport = 121
+        OutdoorIndoorTable = 122
+        OutdoorIndoorSiteRepresentative = 123
+        CircuitSchematicChart = 124
+        TypicalSchematicChart = 125
+        RefrigerantPipeSizing = 126
+        SelectionPipeSize = 127
+        OtherSystemSchematicChart = 128
+        ReportOutput_Prm31 = 129
+        ReportOutput_Prm32 = 130
+        ReportOutput_Prm33 = 131
+        InstallationDiagram = 38
+        SOV_FSEnginring = 132
+        SOV_THSSCharge = 133
+        SOV_THSSOtherCharge = 134
+        OLD_SXD = 135
+        SXDV2_PSEL = 136
+        SOV_SalesOther = 137
+        SOV_SDLD = 138
+        SOV_ES = 139
+        SCG_ES = 140
+        PLD = 141
+        CHK_Outdoor = 142
+        SMMS = 143
+        RAC = 144
+        PEL = 5
+        SEL = 7
+        SD = 8
+        SCSW = 15
+        SPC = 23
+        SO = 9
+        SWD = 11
+        PAWD = 12
+        PWD = 14
+        PWRWD = 37
+        OPX_IPX = 25
+        CadPiping = 32
+        CadWiring = 33
+        CadSystem = 34
+        OptionMultiSheet = 4
+        IndoorOutdoorProfile = 41
+        Cover = 1
+        Notes = 145
+        Index = 3
+        EquipmentList = 5
+        OutdoorUnitList = 21
+        UnitSpecification = 146
+        SystemDiagram = 34
+        OtherSystemList = 26
+        BranchPipeList = 147
+        PipingDiagram = 32
+        PipeSizeList = 148
+        WiringDiagram = 33
+        DXKit = 28
+        EquipmentSchedule = 149
+        RefrigerantAmount = 150
+        NoiseCalculation = 151
+        ESPCalculation = 152
+        Accessories = 153
+        ControlList = 19
+        FloorPlan = 154
+        PerspectiveView = 155
+        IsometricView = 29
+        CapacityCalculation = 156
+        EnergyConsumption = 157
+        SeasonalPowerConsumption = 23
+        CalculationSheet = 158
+        MaterialList = 159
+        PipeMaterialList = 160
+        WiringMaterialList = 161
+        OtherSystemMaterialList = 27
+        MultiSystem = 25
+        RegionalCertificate = 162
+        No_4 = 4
+        No_5 = 5
+        No_7 = 7
+        No_8 = 8
+        No_23 = 23
+        No_9 = 9
+        No_12 = 12
+        No_11 = 11
+        No_37 = 37
+        No_14 = 14
+        No_15 = 15
+        No_32 = 32
+        No_34 = 34
+        No_41 = 41
+        Rpt24 = 24
+        Rpt30 = 30
+        Rpt31 = 31
+        ParamDataSheet = 163
     End Enum
 
     Public Enum UnitPriceObjectKeys
@@ -1711,13 +1711,13 @@ Public Module GlobalModule
     End Enum
 
     Public Enum OutputMode
-        Excel
-        PDF
-        Print
-        SaveAsSetting
-        Investigation
-        SaveAsPDF
-        DetailedSpecification
+        Excel = 1
+        PDF = 2
+        Print = 0
+        SaveAsSetting = Excel
+        Investigation = 3
+        SaveAsPDF = PDF
+        DetailedSpecification = 4
     End Enum
 
     Public Enum TubeTypes
@@ -2685,16 +2685,16 @@ Public Module GlobalModule
     End Enum
 
     Public Enum SdoLayerKey
-        Insulation_Optional
-        ComputerLineWiring
-        RemoteSwitchWiring
-        PowerWiring
-        CircuitMCBWiring
-        Pipe
-        Wire_Accessory
-        Unit
-        ElectricTerminal
-        Insulation
+        Insulation_Optional = ReservedLayerKeys.UnitComment
+        ComputerLineWiring = ReservedLayerKeys.ControlWiring
+        RemoteSwitchWiring = ReservedLayerKeys.ControlWiringDecoration
+        PowerWiring = ReservedLayerKeys.PowerSupplyWiring
+        CircuitMCBWiring = ReservedLayerKeys.PowerSupplyWiringDecoration
+        Pipe = ReservedLayerKeys.Unit
+        Wire_Accessory = ReservedLayerKeys.LeadLine
+        Unit = ReservedLayerKeys.RefrigerantTubing
+        ElectricTerminal = ReservedLayerKeys.TubingLength
+        Insulation = ReservedLayerKeys.Accessories
     End Enum
 
     Public Enum OutdoorUnitTypes

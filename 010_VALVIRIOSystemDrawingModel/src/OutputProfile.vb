@@ -52,12 +52,12 @@ Public Class OutputProfile
         ' looked up by any report number.
         For Each repno As ReportNo In [Enum].GetValues(GetType(ReportNo))
 
-            IsOutput.Add(repno, False)
+            IsOutput(repno) = False
             Dim li As New List(Of Boolean)
-            OptionState.Add(repno, li)
+            OptionState(repno) = li
             If repno = ReportNo.InstrumentationDiagram Then
                 Dim dic As New Dictionary(Of String, Boolean)
-                InstrumentationDiagramOptionState.Add(repno, dic)
+                InstrumentationDiagramOptionState(repno) = dic
             End If
         Next
     End Sub
@@ -101,9 +101,9 @@ Public Class OutputProfile
         Else
 
             For Each repno As ReportNo In [Enum].GetValues(GetType(ReportNo))
-                IsOutput.Add(repno, False)
+                IsOutput(repno) = False
                 Dim li As New List(Of Boolean)
-                OptionState.Add(repno, li)
+                OptionState(repno) = li
             Next
         End If
 
