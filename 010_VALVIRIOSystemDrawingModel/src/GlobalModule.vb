@@ -404,51 +404,51 @@ Public Module GlobalModule
 #Region "Enums"
     Public Enum PhysicalUnitType
         None = 0
-        Temperature
-        Capacity
-        Length
-        Diameter
-        Weight
-        AirFlow
-        Pressure
-        absolute_temperature
-        kW
-        Dimension
-        KiloWatt
-        c
-        Dencity
-        Power
-        Temp
-        RuleOfThumb
-        Currency
-        m
-        m3_min
-        RefrigerantAmount
-        MassOrWeight
-        SmallLength
-        AirVolumePerTime
-        m2kW
-        kPa
-        mm
-        Refrigerant_Capacity
-        Distance
-        CapacityIndoorSide
-        kg
-        PhysicalLength
-        Heat
-        AirVolume
-        Volume
-        TsrRateKw
-        CapKw
-        Density
-        UnitOfPipeDiameter
-        UnitOfPipeLength
-        StaticPressure
-        LengthSmall
-        LengthUnit
-        RefrigerantDensity
-        Celsius
-        Temperature_Fahrenheit
+        Temperature = 1
+        Capacity = 2
+        Length = 3
+        Diameter = 4
+        Weight = 5
+        AirFlow = 6
+        Pressure = 7
+        absolute_temperature = Temperature
+        kW = Capacity
+        Dimension = 10
+        KiloWatt = Capacity
+        c = Temperature
+        Dencity = 13
+        Power = Capacity
+        Temp = Temperature
+        RuleOfThumb = 16
+        Currency = 17
+        m = Length
+        m3_min = AirFlow
+        RefrigerantAmount = Weight
+        MassOrWeight = Weight
+        SmallLength = Length
+        AirVolumePerTime = AirFlow
+        m2kW = RuleOfThumb
+        kPa = Pressure
+        mm = Dimension
+        Refrigerant_Capacity = Capacity
+        Distance = Dimension
+        CapacityIndoorSide = Capacity
+        kg = Weight
+        PhysicalLength = Length
+        Heat = Capacity
+        AirVolume = AirFlow
+        Volume = 34
+        TsrRateKw = Capacity
+        CapKw = Capacity
+        Density = Dencity
+        UnitOfPipeDiameter = Diameter
+        UnitOfPipeLength = Length
+        StaticPressure = Pressure
+        LengthSmall = Length
+        LengthUnit = Length
+        RefrigerantDensity = Dencity
+        Celsius = 44
+        Temperature_Fahrenheit = 45
     End Enum
 
     Public Enum ReservedLayerKeys
