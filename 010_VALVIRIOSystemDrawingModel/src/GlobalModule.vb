@@ -2035,18 +2035,18 @@ Public Module GlobalModule
         DESIGN = PropertyMode.Design
         Added = 11
         AutoMode
-        Cooling
+        Cooling = Quotation
         DragDrop = PropertyMode.DragDrop
         Normal = 15
         FromVisioExchange
-        HEX
-        DD
-        Editing
+        HEX = Quotation
+        DD = DragDrop
+        Editing = 19
         EXC_COOLING
         Vrf
         LC100
-        OperationModeTypeAllRefrigerationTotalHeatExchange
-        リニューアル
+        OperationModeTypeAllRefrigerationTotalHeatExchange = Quotation
+        リニューアル = 24
     End Enum
 
     Public Enum HWMCombinationState
