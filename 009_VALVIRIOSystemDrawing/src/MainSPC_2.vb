@@ -24,8 +24,8 @@ Public Class MainSPC_2
             Return
         End If
 
-        ' As the report sheet of the charts does.
-        Dim temperature As Dictionary(Of Integer, Dictionary(Of Integer, Dictionary(Of Integer, Decimal))) = spc.WeatherData.Temperature
+        ' The weather of the system's city, as the calculation reads it.
+        Dim temperature As Dictionary(Of Integer, Dictionary(Of Integer, Dictionary(Of Integer, Decimal))) = spc.WeatherData.GetWeatherData(spc.DataSPC.CountryList(ts.Key), spc.DataSPC.CityList(ts.Key))
         Dim outdoorTempMinAndMax = spc.WeatherData.GetOutdoorTempMinAndMax(temperature)
         _graphDialog = New GraphDialog_2(spc.DataSPC, spc, temperature, ts, outdoorTempMinAndMax.MinTemperature.ToString(), outdoorTempMinAndMax.MaxTemperature.ToString())
         _graphDialog.FormBorderStyle = FormBorderStyle.None

@@ -203,4 +203,5 @@ Public Class SelectionTests
                                               End Sub)
         Assert.Equal(3, cells.Count(Function(t) t = "IU-C028"))
     End Sub
+
 End Class
