@@ -79,6 +79,7 @@ Partial Public Class MainWindow
                         dialogSelect = New LC_QuotationDialog("", _root, _sdoWrapper, doc, LC_QuotationDialog.CustomCalleds.System)
                         '#4319 2022/06/22 S
                     ElseIf fPropertyLargePAC Then
+                        dialogSelect = New LargePAC_QuotationDialog(_root, doc)
                     ElseIf fPropertyGeneralLC Then
                         '#4319 2022/06/22 E
                         dialogSelect = New LC_QuotationGeneral(_root, doc, Nothing)

@@ -101,6 +101,7 @@ Public Class SelectionTests
     Public Sub SelectIndoorUnitDialogPicksTheSmallestOutdoorUnitThatCoversTheIndoorUnits()
         Dim picked As New List(Of String)
         Dim errorShown As Boolean = False
+        Dim nextEnabled As Boolean = True
         NewQuotationProject(9, Sub(dialog)
                                    ' 1.0 HP indoor units against outdoor units of 8, 10, 12 and 20 HP.
                                    For Each count In {8, 9, 13, 21}
@@ -108,9 +109,11 @@ Public Class SelectionTests
                                        picked.Add(ShownOutdoorUnit(dialog))
                                    Next
                                    errorShown = Field(Of Label)(dialog, "_errorMessageLabel").Visible
+                                   nextEnabled = Field(Of Button)(dialog, "_nextButton").Enabled
                                End Sub)
         Assert.Equal({"OU-V080", "OU-V100", "OU-V200", Nothing}, picked)
         Assert.True(errorShown)
+        Assert.False(nextEnabled)
         Dim ts = _program.Window.ActiveDocument.ActiveSystem
         Assert.Equal(9, ts.IndoorUnits.Count)
         Assert.Equal("OU-V100", ts.OutdoorUnits.Typical.Master.ModelName(False))
@@ -139,6 +142,7 @@ Public Class SelectionTests
     Public Sub ProjectQuotationTotalIsTheSumOfQuantityTimesUnitPrice()
         NewQuotationProject(3)
         Dim total As String = Nothing
+        Dim markedUp As String = Nothing
         Dim expected As Decimal = 0
         ClickRibbon(Of ProjectQuotationDialog)("_projectQuotationRibbonButton",
                                                Sub(dialog)
@@ -154,9 +158,13 @@ Public Class SelectionTests
                                                        grid.FinishEditing()
                                                    Next
                                                    total = Field(Of TextBox)(dialog, "_totalTextBox").Text
+                                                   ' A markup of 15 % raises every line by the same factor.
+                                                   Field(Of NumericUpDown)(dialog, "_markupNumericUpDown").Value = 15
+                                                   markedUp = Field(Of TextBox)(dialog, "_totalTextBox").Text
                                                End Sub)
         Assert.True(expected > 0)
         Assert.Equal(expected, Decimal.Parse(total, Globalization.NumberStyles.Any))
+        Assert.Equal(expected * 1.15D, Decimal.Parse(markedUp, Globalization.NumberStyles.Any))
     End Sub
 
     <Fact>
