@@ -495,6 +495,10 @@ Public Class SdoImageShape
             imageZoomQuality As ImageZoomQuality, _
             imageAttr As ImageAttributes)
 
+        ' An image zoomed down to no width or height covers no pixel; libgdiplus aborts the process
+        ' on such a target where GDI+ draws nothing.
+        If destPs(0) = destPs(1) OrElse destPs(0) = destPs(2) Then Return
+
         ' The Graphics is shared with other drawing, so its modes are saved here and restored
         ' after the draw.
         Dim interpolationMode As InterpolationMode = g.InterpolationMode
