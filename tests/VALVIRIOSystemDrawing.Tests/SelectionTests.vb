@@ -121,6 +121,28 @@ Public Class SelectionTests
     End Sub
 
     <Fact>
+    Public Sub BackInTheSelectIndoorUnitDialogReturnsToTheNewProjectDialog()
+        Dim propertyDialogs As Integer = 0
+        ProgramUnderTest.WhenShown(Of FileProperty)(
+            Sub(dialog)
+                propertyDialogs += 1
+                ProgramUnderTest.WhenShown(Of SelectIndoorUnitDialog)(
+                    Sub(selectDialog)
+                        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(again)
+                                                                        propertyDialogs += 1
+                                                                        Field(Of Button)(again, "_cancelButton").PerformClick()
+                                                                    End Sub)
+                        Field(Of Button)(selectDialog, "_backButton").PerformClick()
+                    End Sub)
+                Field(Of Button)(dialog, "_okButton").PerformClick()
+            End Sub)
+        Dim link = _program.Control(Of LinkLabel)("_startQuotationModeLinkLabel")
+        ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0)))
+        Assert.Equal(2, propertyDialogs)
+        Assert.Null(_program.Window.ActiveDocument)
+    End Sub
+
+    <Fact>
     Public Sub DesignDialogShowsTheSystemsAndPipesThem()
         NewQuotationProject(3)
         Dim ts = _program.Window.ActiveDocument.ActiveSystem
@@ -212,4 +234,16 @@ Public Class SelectionTests
         Assert.Equal(3, cells.Count(Function(t) t = "IU-C028"))
     End Sub
 
+    <Fact>
+    Public Sub AddSystemInTheSelectIndoorUnitDialogKeepsEachSystemsUnits()
+        NewQuotationProject(3, Sub(dialog)
+                                   EnterCount(dialog, 2)
+                                   ProgramUnderTest.WhenShown(Of SelectDesignSystemDialog)(Sub(d) ProgramUnderTest.Raise(Field(Of Button)(d, "_okButton"), "OnClick", EventArgs.Empty))
+                                   Field(Of ToolStripItem)(dialog, "_addSystemButton").PerformClick()
+                                   Assert.Equal(2, Field(Of ToolStripComboBox)(dialog, "_systemComboBox").Items.Count)
+                               End Sub)
+        Dim systems = _program.Window.ActiveDocument.TubingSystems.Cast(Of TubingSystem)().Where(Function(t) t.IsEditable).ToList()
+        Assert.Equal({2, 3}, systems.Select(Function(t) t.IndoorUnits.Count))
+        Assert.All(systems, Sub(t) Assert.Equal(1, t.OutdoorUnits.Count))
+    End Sub
 End Class
