@@ -433,13 +433,6 @@ namespace C1.Win.C1Ribbon
         void ISupportInitialize.BeginInit() { }
         void ISupportInitialize.EndInit() { SyncHeader(); }
 
-        /// <summary>The ribbon's items go with it.</summary>
-        protected override void Dispose(bool disposing)
-        {
-            if (disposing) foreach (var item in AllItems().ToList()) item.Dispose();
-            base.Dispose(disposing);
-        }
-
         /// <summary>Rebuilds the header strip in order: application menu, quick access links, tabs, config items.</summary>
         internal void SyncHeader()
         {
