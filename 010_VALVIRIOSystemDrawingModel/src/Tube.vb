@@ -752,7 +752,7 @@ Public Class Tube
     ''' </summary>
     Public Property Renewal_ManualSized() As Boolean
         Get
-            Return False
+            Return _renewal_ManualSized
         End Get
         Set(ByVal value As Boolean)
             _renewal_ManualSized = value
