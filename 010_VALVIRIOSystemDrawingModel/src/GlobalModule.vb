@@ -2689,18 +2689,19 @@ Public Module GlobalModule
         ConstantVolumeUnit = 4
     End Enum
 
-    ' The view switches name the page's own layers by these keys.
+    ' The view switches name the page's own layers by these keys, as the power wiring view names
+    ' them by number (10, 01/102/270, 108, 02/03, 04/05); every one has a copy on each floor.
     Public Enum SdoLayerKey
-        Insulation_Optional = ReservedLayerKeys.TubeAccessories
+        Insulation_Optional = ReservedLayerKeys.UnitComment
         ComputerLineWiring = ReservedLayerKeys.ControlWiring
         RemoteSwitchWiring = ReservedLayerKeys.ControlWiringDecoration
         PowerWiring = ReservedLayerKeys.PowerSupplyWiring
         CircuitMCBWiring = ReservedLayerKeys.PowerSupplyWiringDecoration
-        Pipe = ReservedLayerKeys.RefrigerantTubing
-        Wire_Accessory = ReservedLayerKeys.Accessories
-        Unit = ReservedLayerKeys.Unit
-        ElectricTerminal = ReservedLayerKeys.Branch
-        Insulation = ReservedLayerKeys.PipingAccessories
+        Pipe = ReservedLayerKeys.Unit
+        Wire_Accessory = ReservedLayerKeys.LeadLine
+        Unit = ReservedLayerKeys.RefrigerantTubing
+        ElectricTerminal = ReservedLayerKeys.TubingLength
+        Insulation = ReservedLayerKeys.Accessories
     End Enum
 
     Public Enum OutdoorUnitTypes
