@@ -430,13 +430,6 @@ namespace C1.Win.C1Ribbon
         void ISupportInitialize.BeginInit() { }
         void ISupportInitialize.EndInit() { SyncHeader(); }
 
-        /// <summary>The ribbon's items go with it.</summary>
-        protected override void Dispose(bool disposing)
-        {
-            if (disposing) foreach (var item in AllItems().ToList()) item.Dispose();
-            base.Dispose(disposing);
-        }
-
         /// <summary>Rebuilds the header strip in order: application menu, quick access links, tabs, config items.</summary>
         internal void SyncHeader()
         {
@@ -507,6 +500,9 @@ namespace C1.Win.C1Ribbon
         }
 
         public event EventHandler MinimizedChanged, SelectedTabChanged;
+
+        /// <summary>The bodies of the tabs not shown are outside the control tree, so they are disposed here too.</summary>
+        protected override void Dispose(bool disposing) { if (disposing) foreach (var t in Tabs) t.Body.Dispose(); base.Dispose(disposing); }
     }
 
     /// <summary>Status bar with left and right panes of ribbon items.</summary>
