@@ -57,6 +57,9 @@ namespace C1.Win.C1Ribbon
             Host = host;
             Host.Tag = this;
             Host.Click += (s, e) => OnClick(e);
+            // The host goes with this item's Dispose; left to its finalizer it would dispose its
+            // control on the finalizer thread, after the display may be gone.
+            if (host is ToolStripControlHost) GC.SuppressFinalize(host);
         }
 
         public string Name { get => Host.Name; set => Host.Name = value; }
