@@ -2689,7 +2689,8 @@ Public Module GlobalModule
         ConstantVolumeUnit = 4
     End Enum
 
-    ' The view switches name the page's own layers by these keys.
+    ' The view switches name the page's own layers by these keys, as the power wiring view names
+    ' them by number (10, 01/102/270, 108, 02/03, 04/05); every one has a copy on each floor.
     Public Enum SdoLayerKey
         Insulation_Optional = ReservedLayerKeys.UnitComment
         ComputerLineWiring = ReservedLayerKeys.ControlWiring
