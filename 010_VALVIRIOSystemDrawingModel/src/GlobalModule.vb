@@ -2031,7 +2031,7 @@ Public Module GlobalModule
         OperationModeTypeAllRefrigeration
         QuotationMode = PropertyMode.Quotation
         DragAndDropMode = PropertyMode.DragDrop
-        Tubing = 9
+        Tubing = PropertyMode.DragDrop
         DESIGN = PropertyMode.Design
         Added = 11
         AutoMode

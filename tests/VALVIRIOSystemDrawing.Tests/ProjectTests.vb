@@ -251,6 +251,7 @@ Public Class ProjectTests
         Assert.Equal(tabs + 1, SystemTabs().Count)
         Assert.Equal("Added", doc.ActiveSystem.Text)
 
+        Answer("OK")
         Click("_systemCopyRibbonButton")
         Assert.Equal(tabs + 2, SystemTabs().Count)
 
