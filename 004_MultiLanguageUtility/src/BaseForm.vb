@@ -219,6 +219,11 @@ Public Class BaseForm
             e.Cancel = True
             Return
         End If
+        ' Closed another way meanwhile (Close in the same Click): the result set stays, as there.
+        If _heldResult <> DialogResult.None AndAlso DialogResult = DialogResult.None Then
+            DialogResult = _heldResult
+        End If
+        _heldResult = DialogResult.None
         MyBase.OnClosing(e)
     End Sub
 
@@ -233,7 +238,7 @@ Public Class BaseForm
     Private Sub CloseHeld()
         Dim result As DialogResult = _heldResult
         _heldResult = DialogResult.None
-        If IsDisposed OrElse Not Modal Then
+        If result = DialogResult.None OrElse IsDisposed OrElse Not Modal Then
             Return
         End If
         _closingHeld = True

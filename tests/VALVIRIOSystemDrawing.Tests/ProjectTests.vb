@@ -25,17 +25,31 @@ Public Class ProjectTests
     End Function
 
 #Region "driving"
-    ''' <summary>Runs action once on the first visible open form that matches, from the loop of the dialog that shows it.</summary>
-    Private Shared Sub WhenShown(match As Func(Of Form, Boolean), action As Action(Of Form))
-        Dim handler As EventHandler = Nothing
-        handler = Sub(sender, e)
-                      Dim form As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso match(f))
-                      If form IsNot Nothing Then
-                          RemoveHandler Application.Idle, handler
-                          action(form)
-                      End If
-                  End Sub
-        AddHandler Application.Idle, handler
+    ''' <summary>
+    ''' Runs action once on the first visible open form that matches, on the UI thread from the
+    ''' loop of the dialog that shows it. A timer polls for it, since some dialogs repaint without
+    ''' pause and their loop never idles.
+    ''' </summary>
+    Private Sub WhenShown(match As Func(Of Form, Boolean), action As Action(Of Form))
+        Dim done As Boolean = False
+        Dim poll As Threading.Timer = Nothing
+        poll = New Threading.Timer(
+            Sub(state)
+                If done Then Return
+                Window.BeginInvoke(New MethodInvoker(
+                    Sub()
+                        If done Then Return
+                        Dim form As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso match(f))
+                        If form Is Nothing Then Return
+                        done = True
+                        poll.Dispose()
+                        action(form)
+                    End Sub))
+            End Sub, Nothing, 50, 50)
+    End Sub
+
+    Private Sub WhenShown(Of T As Form)(action As Action(Of T))
+        WhenShown(Function(f) TypeOf f Is T, Sub(f) action(DirectCast(f, T)))
     End Sub
 
     Private Shared Function Find(Of T As Control)(parent As Control, match As Func(Of T, Boolean)) As T
@@ -46,14 +60,18 @@ Public Class ProjectTests
         Return Nothing
     End Function
 
+    Private Shared Sub Press(form As Form, name As String)
+        Find(Of Button)(form, Function(b) b.Name = name).PerformClick()
+    End Sub
+
     ''' <summary>Presses a button of the next message box (or any dialog) with that caption.</summary>
-    Private Shared Sub Answer(caption As String)
+    Private Sub Answer(caption As String)
         WhenShown(Function(f) Find(Of Button)(f, Function(b) b.Text.Replace("&", "") = caption) IsNot Nothing,
                   Sub(f) Find(Of Button)(f, Function(b) b.Text.Replace("&", "") = caption).PerformClick())
     End Sub
 
     ''' <summary>Enters a path into the next open or save file dialog and confirms it.</summary>
-    Private Shared Sub ChooseFile(filePath As String)
+    Private Sub ChooseFile(filePath As String)
         WhenShown(Function(f) f.Text = "Save As" OrElse f.Text = "Open",
                   Sub(f)
                       Find(Of ComboBox)(f, Function(c) c.DropDownStyle = ComboBoxStyle.DropDown AndAlso c.GetType() Is GetType(ComboBox)).Text = filePath
@@ -61,15 +79,23 @@ Public Class ProjectTests
                   End Sub)
     End Sub
 
-    Private Shared Sub OkOnFileProperty(Optional edit As Action(Of FileProperty) = Nothing)
-        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog)
-                                                        If edit IsNot Nothing Then edit(dialog)
-                                                        Find(Of Button)(dialog, Function(b) b.Name = "_okButton").PerformClick()
-                                                    End Sub)
+    Private Sub OkOnFileProperty(Optional edit As Action(Of FileProperty) = Nothing)
+        WhenShown(Of FileProperty)(Sub(dialog)
+                                       If edit IsNot Nothing Then edit(dialog)
+                                       Press(dialog, "_okButton")
+                                   End Sub)
+    End Sub
+
+    Private Sub EnterText(name As String, text As String)
+        OkOnFileProperty(Sub(dialog) Find(Of TextBox)(dialog, Function(t) t.Name = name).Text = text)
     End Sub
 
     Private Sub ClickLink(name As String)
         ClickLink(_program.Control(Of LinkLabel)(name))
+    End Sub
+
+    Private Shared Sub ClickLink(link As LinkLabel)
+        ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0), MouseButtons.Left))
     End Sub
 
     Private Sub Click(name As String)
@@ -85,6 +111,7 @@ Public Class ProjectTests
     Private Function TempProjectPath() As String
         Return Path.Combine(_program.UserFolder, Guid.NewGuid().ToString("N") & Document.DefaultFileExtension)
     End Function
+
     ''' <summary>A new drag and drop project saved under a new name and closed again.</summary>
     Private Function SavedProject() As String
         NewDragAndDropProject()
@@ -99,14 +126,6 @@ Public Class ProjectTests
     Private Function RecentLink(filePath As String, Optional remove As Boolean = False) As LinkLabel
         Return Find(Of LinkLabel)(_program.Control(Of Panel)("_startPanel"), Function(l) filePath.Equals(l.Tag) AndAlso (l.Text = "×") = remove)
     End Function
-
-    Private Shared Sub ClickLink(link As LinkLabel)
-        ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0), MouseButtons.Left))
-    End Sub
-
-    Private Shared Sub EnterText(name As String, text As String)
-        OkOnFileProperty(Sub(dialog) Find(Of TextBox)(dialog, Function(t) t.Name = name).Text = text)
-    End Sub
 #End Region
 
     ''' <summary>Closes whatever the test left open, without saving.</summary>
@@ -125,6 +144,27 @@ Public Class ProjectTests
         Assert.Equal(1, doc.TubingSystems.Cast(Of TubingSystem)().Count(Function(ts) ts.OperationMode = OperationModeKeys.DragAndDropMode))
         Assert.Contains(doc.ActiveSystem.Text, SystemTabs())
         Assert.True(_program.Control(Of Panel)("_mainPanel").Visible)
+    End Sub
+
+    <Fact>
+    Public Sub NewQuotationProjectGoesBackFromTheIndoorUnitsToTheProjectDialog()
+        Dim projectDialogs As Integer = 0
+        WhenShown(Of FileProperty)(Sub(dialog)
+                                       projectDialogs += 1
+                                       WhenShown(Of SelectIndoorUnitDialog)(
+                                           Sub(units)
+                                               WhenShown(Of FileProperty)(Sub(again)
+                                                                              projectDialogs += 1
+                                                                              Press(again, "_cancelButton")
+                                                                          End Sub)
+                                               Press(units, "_backButton")
+                                           End Sub)
+                                       Press(dialog, "_okButton")
+                                   End Sub)
+        Click("_newQuotation")
+
+        Assert.Equal(2, projectDialogs)
+        Assert.Null(Window.ActiveDocument)
     End Sub
 
     <Fact>
