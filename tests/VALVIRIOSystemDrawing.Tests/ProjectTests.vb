@@ -35,7 +35,7 @@ Public Class ProjectTests
         Dim poll As Threading.Timer = Nothing
         poll = New Threading.Timer(
             Sub(state)
-                If done Then Return
+                If done OrElse Not Window.IsHandleCreated Then Return
                 Window.BeginInvoke(New MethodInvoker(
                     Sub()
                         If done Then Return
@@ -46,7 +46,10 @@ Public Class ProjectTests
                         action(form)
                     End Sub))
             End Sub, Nothing, 50, 50)
+        _polls.Add(poll)
     End Sub
+
+    Private ReadOnly _polls As New List(Of Threading.Timer)
 
     Private Sub WhenShown(Of T As Form)(action As Action(Of T))
         WhenShown(Function(f) TypeOf f Is T, Sub(f) action(DirectCast(f, T)))
@@ -134,6 +137,9 @@ Public Class ProjectTests
             If Not Window.ActiveDocument.Saved Then Answer("No")
             Click("_appMenu_Close")
         End If
+        For Each poll In _polls
+            poll.Dispose()
+        Next
     End Sub
 
     <Fact>
@@ -144,6 +150,20 @@ Public Class ProjectTests
         Assert.Equal(1, doc.TubingSystems.Cast(Of TubingSystem)().Count(Function(ts) ts.OperationMode = OperationModeKeys.DragAndDropMode))
         Assert.Contains(doc.ActiveSystem.Text, SystemTabs())
         Assert.True(_program.Control(Of Panel)("_mainPanel").Visible)
+    End Sub
+
+    <Fact>
+    Public Sub NewDesignProjectOpensTheDesignDialogAndClosingItLeavesNoProject()
+        Dim designShown As Boolean = False
+        OkOnFileProperty()
+        WhenShown(Of DesignDialog)(Sub(design)
+                                       designShown = True
+                                       design.Close()
+                                   End Sub)
+        ClickLink("_startDesignModeLinkLabel")
+
+        Assert.True(designShown)
+        Assert.Null(Window.ActiveDocument)
     End Sub
 
     <Fact>
