@@ -1,3 +1,4 @@
+Imports System.IO
 <Collection("program")>
 Public Class StartTests
     Private ReadOnly _program As ProgramUnderTest
@@ -25,10 +26,14 @@ Public Class StartTests
         Assert.True(shown)
         Assert.Null(_program.Window.ActiveDocument)
     End Sub
+End Class
 
-    Private Class StartStopped
-        Inherits Exception
-    End Class
+''' <summary>
+''' The start as an unregistered user makes it, licence checks in force. The start ends the
+''' process, so the test runs it in a process of its own and reads what it showed.
+''' </summary>
+Public Class UnregisteredStartTests
+    Private Const ChildVariable As String = "VSD_UNREGISTERED_START"
 
     ''' <summary>Runs action once on the first visible open form that matches, from the Idle of the loop showing it.</summary>
     Private Shared Sub OnIdle(match As Func(Of Form, Boolean), action As Action(Of Form))
@@ -51,19 +56,48 @@ Public Class StartTests
         Return form.GetType().Name = "MessageBoxForm"
     End Function
 
-    Private Shared Function MessageOf(form As Form) As String
-        Return CStr(form.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(form))
-    End Function
+    ''' <summary>Writes the text of a message box to the report and presses its OK.</summary>
+    Private Shared Sub ReportAndConfirm(box As Form, report As String)
+        File.AppendAllText(report, CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(box)) & vbLf)
+        box.Controls.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
+    End Sub
 
     ''' <summary>
-    ''' An unregistered user starts the program: the agreement, then the registration, which the
-    ''' licence server refuses; back to the agreement, No, and the program says why it ends. The
-    ''' start is stopped at that last message, before it ends the process.
+    ''' The agreement, then the registration, which the licence server refuses; back to the
+    ''' agreement, No, and the program says why and ends before any main window.
     ''' </summary>
     <Fact>
     Public Sub UnregisteredUserIsRefusedAndTheStartEnds()
-        Dim refusal As String = Nothing
-        Dim last As String = Nothing
+        Dim report = Environment.GetEnvironmentVariable(ChildVariable)
+        If report IsNot Nothing Then
+            StartAndAnswer(report)
+            File.AppendAllText(report, "main window" & vbLf)
+            Return
+        End If
+
+        Dim home = Path.Combine(Path.GetTempPath(), "vsd-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(home)
+        report = Path.Combine(home, "shown.txt")
+        Dim here = AppDomain.CurrentDomain.BaseDirectory
+        Dim child As New ProcessStartInfo("mono", "--debug xunit.console.exe VALVIRIOSystemDrawing.Tests.dll -noshadow -parallel none -method " & GetType(UnregisteredStartTests).FullName & ".UnregisteredUserIsRefusedAndTheStartEnds") With {
+            .WorkingDirectory = here, .UseShellExecute = False, .RedirectStandardOutput = True}
+        child.EnvironmentVariables(ChildVariable) = report
+        child.EnvironmentVariables("HOME") = home
+        child.EnvironmentVariables("XDG_DATA_HOME") = Path.Combine(home, ".local", "share")
+        Using started = Process.Start(child)
+            started.StandardOutput.ReadToEnd()
+            Assert.True(started.WaitForExit(120000))
+            Assert.Equal(0, started.ExitCode)
+        End Using
+
+        Dim shown = File.ReadAllLines(report)
+        Assert.Equal(2, shown.Length)
+        Assert.NotEmpty(shown(0))
+        Assert.EndsWith("(Code:002)", shown(1))
+    End Sub
+
+    ''' <summary>In the child process: the program's start, each dialog answered as above.</summary>
+    Private Shared Sub StartAndAnswer(report As String)
         OnIdle(Function(f) TypeOf f Is UserRegistrationScalable,
                Sub(agreement)
                    OnIdle(Function(f) TypeOf f Is UserRegistration,
@@ -72,37 +106,19 @@ Public Class StartTests
                                   registration.Controls.Find(entry, True)(0).Text = "x@y.z"
                               Next
                               OnIdle(AddressOf IsMessageBox,
-                                     Sub(box)
-                                         refusal = MessageOf(box)
+                                     Sub(refusal)
                                          OnIdle(Function(f) TypeOf f Is UserRegistrationScalable,
                                                 Sub(again)
-                                                    OnIdle(AddressOf IsMessageBox,
-                                                           Sub(ending)
-                                                               last = MessageOf(ending)
-                                                               ending.Dispose()
-                                                               Throw New StartStopped()
-                                                           End Sub)
+                                                    OnIdle(AddressOf IsMessageBox, Sub(ending) ReportAndConfirm(ending, report))
                                                     Press(again, "cancel_Button")
                                                 End Sub)
-                                         box.Controls.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
+                                         ReportAndConfirm(refusal, report)
                                          Press(registration, "_previousButton")
                                      End Sub)
                               Press(registration, "_registButton")
                           End Sub)
                    Press(agreement, "ok_Button")
                End Sub)
-
-        Dim start As New Root(New String() {})
-        Dim stopped = Assert.Throws(Of Reflection.TargetInvocationException)(
-            Sub() GetType(Root).GetMethod("Run", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(start, Nothing))
-        ' Stopping in the message box's loop leaves the windows it disabled for its modality.
-        For Each form As Form In Application.OpenForms
-            form.Enabled = True
-        Next
-        Assert.IsType(Of StartStopped)(stopped.InnerException)
-        Assert.False(Root.LicenseManager.IsRegist)
-        Assert.NotEmpty(refusal)
-        Assert.EndsWith("(Code:002)", last)
-        Assert.Null(start.MainWindow)
+        GetType(Root).GetMethod("Run", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(New Root(New String() {}), Nothing)
     End Sub
 End Class
