@@ -226,11 +226,17 @@ Public Class ProjectTests
         Assert.DoesNotContain(target, Window.FileAccessHistries)
         Assert.Null(RecentLink(target))
         Assert.NotNull(RecentLink(other))
+
+        Answer("OK")
+        ClickLink("_removeRecentAllLinkLabel")
+        Assert.Empty(Window.FileAccessHistries)
+        Assert.Null(RecentLink(other))
     End Sub
 
     <Fact>
-    Public Sub ProjectOpensFromADroppedFile()
-        Dim target = SavedProject()
+    Public Sub QuotationOnlyProjectFileOpensWhenDropped()
+        Dim target = Path.ChangeExtension(SavedProject(), Document.DefaultFileExtensionForQuatationOnly)
+        File.Move(Path.ChangeExtension(target, Document.DefaultFileExtension), target)
         Dim drop As New DataObject(DataFormats.FileDrop, New String() {target})
 
         ProgramUnderTest.Raise(Window, "OnDragDrop", New DragEventArgs(drop, 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy))
