@@ -9,5 +9,7 @@ Public Class WindowPictureBox
     Public Sub New()
         Me.SetStyle(ControlStyles.Selectable, True)
         Me.TabStop = True
+        ' The page paints from its own back surface; under Mono the control's own double buffer never reaches the screen.
+        Me.SetStyle(ControlStyles.OptimizedDoubleBuffer, False)
     End Sub
 End Class
