@@ -178,12 +178,12 @@ Partial Public Class SPGDSSdoWrapper
                                     ' 1250. CLng rounds to even at .5 and \ truncates toward zero,
                                     ' so X -1234 gives -1150, the centre of the cell on the zero
                                     ' side.
-                                    yukaPos = New SdoPoint(item.Pin.X - (CLng(item.Pin.X) \ 100L * 100L + 50L), item.Pin.Y - (CLng(item.Pin.Y) \ 100L * 100L + 50L)) '#3346
+                                    yukaPos = New SdoPoint(item.Pin.X - ((CLng(item.Pin.X) \ 100L) * 100L + 50L), item.Pin.Y - ((CLng(item.Pin.Y) \ 100L) * 100L + 50L)) '#3346
                                     yuka = True
                                     Exit For
                                 End If
                             Case ObjectTypeKeys.FanVibrationProofBase, ObjectTypeKeys.ERVKit, ObjectTypeKeys.IGBT
-                                yukaPos = New SdoPoint(item.Pin.X - (CLng(item.Pin.X) \ 100L * 100L + 50L), item.Pin.Y - (CLng(item.Pin.Y) \ 100L * 100L + 50L)) '#3346
+                                yukaPos = New SdoPoint(item.Pin.X - ((CLng(item.Pin.X) \ 100L) * 100L + 50L), item.Pin.Y - ((CLng(item.Pin.Y) \ 100L) * 100L + 50L)) '#3346
                                 yuka = True
                                 Exit For
                         End Select
@@ -1144,7 +1144,7 @@ Partial Public Class SPGDSSdoWrapper
                                     ' Snaps the pin to the centre of a 200-unit cell: X 1234
                                     ' becomes 1234 \ 200 * 200 + 100 = 1300. \ truncates toward
                                     ' zero, so X -50 becomes 100.
-                                    imageShape.Pin = New SdoPoint(CLng(imageShape.Pin.X) \ 200L * 200L + 100L, CLng(imageShape.Pin.Y) \ 200L * 200L + 100L)
+                                    imageShape.Pin = New SdoPoint((CLng(imageShape.Pin.X) \ 200L) * 200L + 100L, (CLng(imageShape.Pin.Y) \ 200L) * 200L + 100L)
 
                                     If TypeOf (shape.Tag) Is FixedVentilator Then
 
@@ -1167,7 +1167,7 @@ Partial Public Class SPGDSSdoWrapper
                                 Case ObjectTypeKeys.ERVKit
 
                                     ' Same 200-unit snap as ventilators.
-                                    imageShape.Pin = New SdoPoint(CLng(imageShape.Pin.X) \ 200L * 200L + 100L, CLng(imageShape.Pin.Y) \ 200L * 200L + 100L)
+                                    imageShape.Pin = New SdoPoint((CLng(imageShape.Pin.X) \ 200L) * 200L + 100L, (CLng(imageShape.Pin.Y) \ 200L) * 200L + 100L)
 
                                     If TypeOf (shape.Tag) Is FixedERVKit Then
 
@@ -2383,7 +2383,7 @@ Partial Public Class SPGDSSdoWrapper
                                 Dim copiedVentilator As Ventilator = CType(imageShape.Tag, Ventilator)
                                 imageShape.Image = _root.ImageManager.GetImage(getVentilatorImageName(copiedVentilator.Master))
 
-                                imageShape.Pin = New SdoPoint(CLng(imageShape.Pin.X) \ 200L * 200L + 100L, CLng(imageShape.Pin.Y) \ 200L * 200L + 100L)
+                                imageShape.Pin = New SdoPoint((CLng(imageShape.Pin.X) \ 200L) * 200L + 100L, (CLng(imageShape.Pin.Y) \ 200L) * 200L + 100L)
                                 Dim newVentilator As Ventilator = Nothing
                                 '#2221
                                 If e.ActionType = ShapeEventActionTypes.UndoRedo OrElse e.ActionType = ShapeEventActionTypes.UndoRedo Then
