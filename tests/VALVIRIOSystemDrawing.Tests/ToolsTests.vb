@@ -1,0 +1,350 @@
+Imports System.IO
+Imports System.Reflection
+
+''' <summary>
+''' Tools and help (jobs 19 and 21): import systems, weather data, application settings, client
+''' data, unit pricing, proxy, submittals; manual, update information, about, user registration,
+''' limit override. Each starts from the main window's own ribbon button or handler.
+''' </summary>
+<Collection("program")>
+Public Class ToolsTests
+    Private Const Flags As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
+    Private ReadOnly _program As ProgramUnderTest
+
+    Public Sub New(program As ProgramUnderTest)
+        _program = program
+    End Sub
+
+#Region "Helpers"
+    ''' <summary>A control or field of a form or object by its designer name.</summary>
+    Private Shared Function Ctl(Of T)(owner As Object, name As String) As T
+        Dim type As Type = owner.GetType()
+        While type IsNot Nothing
+            Dim p = type.GetProperty(name, Flags Or BindingFlags.DeclaredOnly)
+            If p IsNot Nothing Then Return CType(p.GetValue(owner), T)
+            Dim f = type.GetField(name, Flags Or BindingFlags.DeclaredOnly)
+            If f IsNot Nothing Then Return CType(f.GetValue(owner), T)
+            type = type.BaseType
+        End While
+        Throw New MissingMemberException(owner.GetType().Name, name)
+    End Function
+
+    Private Function Ribbon(name As String) As C1.Win.C1Ribbon.RibbonButton
+        Return _program.Control(Of C1.Win.C1Ribbon.RibbonButton)(name)
+    End Function
+
+    ''' <summary>Runs action on the first visible open form whose type has this name.</summary>
+    Private Shared Sub WhenShownNamed(typeName As String, action As Action(Of Form))
+        Dim handler As EventHandler = Nothing
+        handler = Sub(sender, e)
+                      Dim form = Application.OpenForms.OfType(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = typeName)
+                      If form IsNot Nothing Then
+                          RemoveHandler Application.Idle, handler
+                          action(form)
+                      End If
+                  End Sub
+        AddHandler Application.Idle, handler
+    End Sub
+
+    ''' <summary>Answers the next message box, noting its text.</summary>
+    Private Shared Sub WhenMessage(answer As DialogResult, Optional texts As List(Of String) = Nothing)
+        WhenShownNamed("MessageBoxForm", Sub(box)
+                                             If texts IsNot Nothing Then texts.Add(Ctl(Of String)(box, "msgbox_text"))
+                                             box.DialogResult = answer
+                                         End Sub)
+    End Sub
+    ''' <summary>Answers the next file or folder dialog with this path (Cancel when it is Nothing).</summary>
+    Private Shared Sub WhenPathAsked(path As String)
+        WhenShownNamed("DialogForm", Sub(form)
+                                         Dim dialog = Ctl(Of CommonDialog)(form, "owner")
+                                         If path Is Nothing Then
+                                             Ctl(Of Button)(dialog, "cancelButton").PerformClick()
+                                         ElseIf TypeOf dialog Is FolderBrowserDialog Then
+                                             CType(dialog, FolderBrowserDialog).SelectedPath = path
+                                             Ctl(Of Button)(dialog, "okButton").PerformClick()
+                                         Else
+                                             Ctl(Of ComboBox)(dialog, "fileNameComboBox").Text = path
+                                             Ctl(Of Button)(dialog, "openSaveButton").PerformClick()
+                                         End If
+                                     End Sub)
+    End Sub
+#End Region
+
+#Region "Weather data"
+    <Fact>
+    Public Sub WeatherDataExportedForACityImportsBackUnderAnotherName()
+        Dim folder = Path.Combine(_program.UserFolder, "weather")
+        Directory.CreateDirectory(folder)
+        Dim messages As New List(Of String)
+        ProgramUnderTest.WhenShown(Of ExportWeatherDataDialog)(Sub(dialog)
+                                                                   Ctl(Of ComboBox)(dialog, "_outputSettingComboBox").SelectedIndex = 3
+                                                                   Ctl(Of TextBox)(dialog, "_folderNameTextBox").Text = folder
+                                                                   WhenMessage(DialogResult.OK, messages)
+                                                                   Ctl(Of Button)(dialog, "_exportButton").PerformClick()
+                                                                   dialog.Close()
+                                                               End Sub)
+        Ribbon("_weatherDataExportButton").PerformClick()
+        Dim exported = Path.Combine(folder, "ExportWeatherData", "Germany_Berlin.csv")
+        Assert.True(File.Exists(exported), String.Join("|", messages))
+
+        Dim imported = Path.Combine(FixedDatas.WeatherData.ImportDataSavingFloderPath, "999_ImportData_Testland_Testcity.csv")
+        Try
+            ProgramUnderTest.WhenShown(Of ImportWeatherDataDialog)(Sub(dialog)
+                                                                       Ctl(Of ComboBox)(dialog, "_countryComboBox").Text = "Testland"
+                                                                       Ctl(Of ComboBox)(dialog, "_cityComboBox").Text = "Testcity"
+                                                                       Ctl(Of TextBox)(dialog, "_fileNameTextBox").Text = exported
+                                                                       WhenMessage(DialogResult.OK, messages)
+                                                                       Ctl(Of Button)(dialog, "_importButton").PerformClick()
+                                                                       dialog.Close()
+                                                                   End Sub)
+            Ribbon("_weatherDataImportButton").PerformClick()
+            Assert.True(File.Exists(imported), String.Join("|", messages))
+            Assert.Contains("Testcity", FixedDatas.WeatherData.WeatherDataArea("Testland"))
+            Dim original = New FixedWeatherData().GetWeatherData("Germany", "Berlin")
+            Dim back = FixedDatas.WeatherData.GetWeatherData("Testland", "Testcity")
+            Assert.Equal(original(1)(1)(0), back(1)(1)(0))
+            Assert.Equal(original.Sum(Function(m) m.Value.Sum(Function(d) d.Value.Count)), back.Sum(Function(m) m.Value.Sum(Function(d) d.Value.Count)))
+        Finally
+            File.Delete(imported)
+            FixedDatas.WeatherData = New FixedWeatherData()
+        End Try
+    End Sub
+#End Region
+
+#Region "Application settings"
+    <Fact>
+    Public Sub ApplicationSettingsOkTurnsOnAutoSaveEveryGivenMinutes()
+        Dim config = _program.AppConfig
+        Dim wasOn = config.AutoSave
+        Dim wasMinutes = config.AutoSaveMinutes
+        Dim timer = _program.Control(Of Timer)("_autoSaveTimer")
+        Try
+            ProgramUnderTest.WhenShown(Of Application_Option)(Sub(dialog)
+                                                                  Ctl(Of CheckBox)(dialog, "_autoSaveingCheckBox").Checked = True
+                                                                  Ctl(Of NumericUpDown)(dialog, "_autoSavingNumericUpDown").Value = 7
+                                                                  Ctl(Of Button)(dialog, "_okButton").PerformClick()
+                                                              End Sub)
+            Ribbon("_appSettingButton").PerformClick()
+            Assert.True(config.AutoSave)
+            Assert.Equal(7, config.AutoSaveMinutes)
+            Assert.True(timer.Enabled)
+            Assert.Equal(7 * 60 * 1000, timer.Interval)
+        Finally
+            config.AutoSave = wasOn
+            config.AutoSaveMinutes = wasMinutes
+            timer.Enabled = False
+        End Try
+    End Sub
+#End Region
+
+#Region "Client data"
+    <Fact>
+    Public Sub ClientDataSavesANewClient()
+        Dim clients = _program.AppConfig.UserClientData.UserClientDict
+        Try
+            ProgramUnderTest.WhenShown(Of UserClientData)(Sub(dialog)
+                                                              Ctl(Of ToolStripButton)(dialog, "_newToolStripButton").PerformClick()
+                                                              Ctl(Of TextBox)(dialog, "_companyNameTextBox").Text = "Tools Test Ltd"
+                                                              Ctl(Of TextBox)(dialog, "_townCityTextBox").Text = "Leeds"
+                                                              Ctl(Of ToolStripButton)(dialog, "_saveToolStripButton").PerformClick()
+                                                              Ctl(Of Button)(dialog, "_closeButton").PerformClick()
+                                                          End Sub)
+            Ribbon("_clientButton").PerformClick()
+            Dim saved = clients.Keys.Single(Function(c) c.CompanyName = "Tools Test Ltd")
+            Assert.Equal("Leeds", saved.TownCity)
+            Assert.Equal("United Kingdom", saved.Country)
+        Finally
+            For Each c In clients.Keys.Where(Function(k) k.CompanyName = "Tools Test Ltd").ToList()
+                clients.Remove(c)
+            Next
+        End Try
+    End Sub
+#End Region
+
+#Region "Unit pricing"
+    ''' <summary>Opens unit pricing from the ribbon and runs action on it; Save or Cancel is up to the action.</summary>
+    Private Sub WithUnitPricing(action As Action(Of C1.Win.C1FlexGrid.C1FlexGrid, UnitPricing))
+        ProgramUnderTest.WhenShown(Of UnitPricing)(Sub(dialog) action(Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(dialog, "_priceFlexGrid"), dialog))
+        Ribbon("_pricingButton").PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub UnitPriceEditsPersistAcrossARestart()
+        Dim shown As Decimal = -1
+        Dim model As String = Nothing
+        WithUnitPricing(Sub(grid, dialog)
+                            model = CStr(grid(1, 0))
+                            grid(1, 3) = 1234.5D
+                            Ctl(Of Button)(dialog, "_saveButton").PerformClick()
+                        End Sub)
+        ' The settings are written when the program ends and read when it starts again.
+        Dim field = GetType(Root).GetField("_appConfig", Flags)
+        CType(field.GetValue(_program), AppConfig).Dispose()
+        field.SetValue(_program, New AppConfig(New ST.Common.AppDeclare(ST.Common.AppDeclare.Applications.Tubing)))
+        WithUnitPricing(Sub(grid, dialog)
+                            Assert.Equal(model, CStr(grid(1, 0)))
+                            shown = CDec(grid(1, 3))
+                            grid(1, 3) = 0D
+                            Ctl(Of Button)(dialog, "_saveButton").PerformClick()
+                        End Sub)
+        Assert.Equal(1234.5D, shown)
+    End Sub
+#End Region
+
+#Region "Proxy"
+    <Fact>
+    Public Sub ProxySetByHandIsKeptAndShownAgain()
+        Dim manager = Root.LicenseManager
+        Dim address As String = Nothing
+        Dim port As String = Nothing
+        Try
+            ProgramUnderTest.WhenShown(Of ProxyOptionDialog)(Sub(dialog)
+                                                                 Ctl(Of RadioButton)(dialog, "_hasProxy").Checked = True
+                                                                 Ctl(Of RadioButton)(dialog, "_setupMyself").Checked = True
+                                                                 Ctl(Of TextBox)(dialog, "_proxyAddress").Text = "127.0.0.1"
+                                                                 Ctl(Of TextBox)(dialog, "_proxyPort").Text = "3128"
+                                                                 Ctl(Of Button)(dialog, "_ok").PerformClick()
+                                                             End Sub)
+            Ribbon("_proxyButton").PerformClick()
+            Assert.True(manager.ProxyOptionArgs.ProxyUse)
+            Assert.Equal("http://127.0.0.1:3128", manager.ProxyOptionArgs.ProxyAddress)
+            Assert.Contains("http://127.0.0.1:3128", File.ReadAllText(Ctl(Of String)(manager, "_proxyOptionPath")))
+            ProgramUnderTest.WhenShown(Of ProxyOptionDialog)(Sub(dialog)
+                                                                 address = Ctl(Of TextBox)(dialog, "_proxyAddress").Text
+                                                                 port = Ctl(Of TextBox)(dialog, "_proxyPort").Text
+                                                                 Ctl(Of Button)(dialog, "_cancel").PerformClick()
+                                                             End Sub)
+            Ribbon("_proxyButton").PerformClick()
+            Assert.Equal("127.0.0.1", address)
+            Assert.Equal("3128", port)
+        Finally
+            manager.SetProxyOptArgsFile(New ST.Common.ProductManageArgs.ProxyOptionAgrs())
+        End Try
+    End Sub
+#End Region
+
+#Region "Help"
+    <Fact>
+    Public Sub ManualShipsWhereTheHelpButtonOpensIt()
+        Dim manual = Path.Combine(Application.StartupPath, "Documents", "Selection_Tool_Operation_Manual_3rd.pdf")
+        Assert.True(File.Exists(manual))
+        Assert.StartsWith("%PDF", File.ReadAllText(manual))
+    End Sub
+
+    <Fact>
+    Public Sub UpdateInformationShowsTheNewsTheServerLastGave()
+        Dim news = Path.Combine(Root.AppDeclare.UserDataDirectory, "UpdateInfo.json")
+        Dim texts As New List(Of String)
+        Try
+            File.WriteAllText(news, "[{""releasedt"":""2026-12-01 10:00"",""title"":""Version 2.5 released"",""contents"":"""",""helpcontents"":""New outdoor units""}]")
+            ProgramUnderTest.WhenShown(Of UpdateInformation)(Sub(dialog)
+                                                                 Dim all As New List(Of Control) From {dialog}
+                                                                 For i = 0 To Integer.MaxValue
+                                                                     If i >= all.Count Then Exit For
+                                                                     all.AddRange(all(i).Controls.Cast(Of Control))
+                                                                 Next
+                                                                 texts.AddRange(all.OfType(Of Label).Where(Function(l) l.Visible).Select(Function(l) l.Text))
+                                                                 dialog.Close()
+                                                             End Sub)
+            Ribbon("_informationRibbonButton").PerformClick()
+        Finally
+            File.Delete(news)
+        End Try
+        Assert.Contains("Version 2.5 released", texts)
+        Assert.Contains("New outdoor units", texts)
+        Assert.Contains("01/12/2026 10:00 (JST)", texts)
+    End Sub
+
+    <Fact>
+    Public Sub AboutShowsTheProgramAndDataVersionsAndTheTrialEnd()
+        Dim version As String = Nothing
+        Dim licence As String = Nothing
+        ProgramUnderTest.WhenShown(Of AboutCarrierDialog)(Sub(dialog)
+                                                              version = Ctl(Of Label)(dialog, "versionLabel").Text
+                                                              licence = Ctl(Of Label)(dialog, "licenseLabel").Text
+                                                              dialog.Close()
+                                                          End Sub)
+        Ribbon("_aboutRibbonButton").PerformClick()
+        Dim parts = Application.ProductVersion.Split("."c)
+        Assert.Contains(String.Join(".", parts.Take(3)), version)
+        Assert.Contains(FixedDatas.MasterDataVersion, version)
+        Assert.False(String.IsNullOrEmpty(FixedDatas.MasterDataVersion))
+        Dim trialEnd = Root.LicenseManager.GetFirstInstallDatetime().Date.AddDays(13)
+        Assert.Equal("Expiration Date(JST) " & trialEnd.ToShortDateString(), licence)
+    End Sub
+
+    <Fact>
+    Public Sub UserRegistrationIsRefusedAndLeavesTheUserUnregistered()
+        Dim messages As New List(Of String)
+        Using server = StartLicenseServer()
+            ProgramUnderTest.WhenShown(Of UserRegistrationScalable)(Sub(agreement) Ctl(Of Button)(agreement, "ok_Button").PerformClick())
+            ProgramUnderTest.WhenShown(Of UserRegistration)(Sub(dialog)
+                                                                Ctl(Of TextBox)(dialog, "_firstNameTextBox").Text = "Ann"
+                                                                Ctl(Of TextBox)(dialog, "_lastNameTextBox").Text = "Lee"
+                                                                Ctl(Of TextBox)(dialog, "_companyTextBox").Text = "Tools Test Ltd"
+                                                                Ctl(Of TextBox)(dialog, "_mailTextBox").Text = "ann@tools.example"
+                                                                WhenMessage(DialogResult.OK, messages)
+                                                                Ctl(Of Button)(dialog, "_registButton").PerformClick()
+                                                                Ctl(Of Button)(dialog, "_cancelButton").PerformClick()
+                                                            End Sub)
+            Ribbon("_userRegist1RibbonButton").PerformClick()
+        End Using
+        Assert.Equal({LicenseServer.RefusingLicenseServer.RefusalMessage}, messages)
+        Assert.False(Root.LicenseManager.IsRegist)
+        Assert.Equal("", Root.LicenseManager.UserConfig.RegId)
+    End Sub
+
+    ''' <summary>The licence server stand-in on its usual address, which refuses every request.</summary>
+    Private Shared Function StartLicenseServer() As LicenseServer.RefusingLicenseServer
+        Return New LicenseServer.RefusingLicenseServer()
+    End Function
+#End Region
+
+#Region "Submittals"
+    ''' <summary>Runs a submittal import (or export) with the folder given, returning the rows of its completed and failed grids.</summary>
+    Private Function RunSubmittal(import As Boolean, folder As String) As (Completed As List(Of String), Failed As List(Of String))
+        Dim completed As New List(Of String)
+        Dim failed As New List(Of String)
+        WhenPathAsked(folder)
+        WhenShownNamed("SubmittalDialog", Sub(dialog)
+                                              For Each pair In {(Name:="_completedFlexGrid", Rows:=completed), (Name:="_failedFlexGrid", Rows:=failed)}
+                                                  Dim grid = Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(dialog, pair.Name)
+                                                  For r = grid.Rows.Fixed To grid.Rows.Count - 1
+                                                      pair.Rows.Add(String.Join("|", Enumerable.Range(1, grid.Cols.Count - 1).Select(Function(c) CStr(grid(r, c)))).TrimEnd("|"c))
+                                                  Next
+                                              Next
+                                              dialog.Close()
+                                          End Sub)
+        Ribbon(If(import, "_submittalImportButton", "_submittalExportButton")).PerformClick()
+        Return (completed, failed)
+    End Function
+
+    <Fact>
+    Public Sub SubmittalsImportByModelNameAndExportAgain()
+        Dim model = FixedDatas.IndoorUnits.Cast(Of FixedIndoorUnit)().First().ModelName
+        Dim source = Path.Combine(_program.UserFolder, "submittals-in")
+        Dim target = Path.Combine(_program.UserFolder, "submittals-out")
+        Directory.CreateDirectory(source)
+        Directory.CreateDirectory(target)
+        For Each name In {model & "_01.pdf", "NOSUCHMODEL_01.pdf", "brochure.pdf"}
+            File.WriteAllText(Path.Combine(source, name), "%PDF-1.4")
+        Next
+        Dim store = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "SubmittalData")
+        Dim stored = Path.Combine(store, model & "_01.pdf")
+        Try
+            Dim imported = RunSubmittal(True, source)
+            Assert.Equal({model & "_01.pdf|" & model}, imported.Completed)
+            Dim text = Function(id As String) MultiLanguageUtility.ResourceUtility.GetInstance.GetString(id)
+            Assert.Equal({"NOSUCHMODEL_01.pdf||" & text("D0067F0010"), "brochure.pdf||" & text("D0067F0009")}, imported.Failed.OrderByDescending(Function(r) r))
+            Assert.True(File.Exists(stored))
+
+            Dim exported = RunSubmittal(False, target)
+            Assert.Contains(model & "_01.pdf|" & model, exported.Completed)
+            Assert.True(File.Exists(Path.Combine(target, model & "_01.pdf")))
+        Finally
+            File.Delete(stored)
+        End Try
+    End Sub
+#End Region
+
+End Class
