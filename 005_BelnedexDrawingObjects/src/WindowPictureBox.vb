@@ -12,7 +12,5 @@ Public Class WindowPictureBox
         ' buffer never reaches the screen.
         Me.SetStyle(ControlStyles.OptimizedDoubleBuffer, False)
         Me.TabStop = True
-        ' The page paints from its own back surface; under Mono the control's own double buffer never reaches the screen.
-        Me.SetStyle(ControlStyles.OptimizedDoubleBuffer, False)
     End Sub
 End Class
