@@ -510,9 +510,6 @@ namespace C1.Win.C1Ribbon
         }
 
         public event EventHandler MinimizedChanged, SelectedTabChanged;
-
-        /// <summary>The bodies of the tabs not shown are outside the control tree, so they are disposed here too.</summary>
-        protected override void Dispose(bool disposing) { if (disposing) foreach (var t in Tabs) t.Body.Dispose(); base.Dispose(disposing); }
     }
 
     /// <summary>Status bar with left and right panes of ribbon items.</summary>
