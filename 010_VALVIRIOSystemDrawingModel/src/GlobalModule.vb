@@ -1267,8 +1267,8 @@ Public Module GlobalModule
         ControlWiring
         PowerSupplyWiring
         FloorEdit
-        Piping
-        Wiring
+        Piping = 冷媒配管
+        Wiring = 11
         InputWiring
         Tube
         冷媒配管_斜め
@@ -1287,8 +1287,8 @@ Public Module GlobalModule
         Drawing
         CoolingPipe
         PowerSupplyLine
-        Normal
-        Move
+        Normal = 冷媒配管
+        Move = 31
         LargePacRiser
         CCM
         Airflow
