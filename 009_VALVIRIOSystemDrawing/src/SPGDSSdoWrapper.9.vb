@@ -490,7 +490,7 @@ Partial Public Class SPGDSSdoWrapper
                 Dim deletingShape As SdoShape = e.ShapeList.Item(idxShape)
 
                 Select Case deletingShape.ShapeType
-                    Case SdoShapeTypes.グループ 'Unit & Equipments
+                    Case SdoShapeTypes.イメージ 'Unit & Equipments
 
                         'U25
                         If TypeOf deletingShape.Tag Is OutdoorUnit Then
