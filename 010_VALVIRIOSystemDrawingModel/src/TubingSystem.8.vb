@@ -708,7 +708,7 @@ Partial Public Class TubingSystem
 
 #Region "プロパティ"
 
-    Public Property InterlockingDeleteLines As List(Of SdoShape)
+    Public Property InterlockingDeleteLines As New List(Of SdoShape)
 
 #End Region
 
