@@ -1647,19 +1647,19 @@ Public Module GlobalModule
     End Enum
 
     Public Enum AnglKeys
-        Angl_15
-        Angl_30
-        Angl_45
-        Angl_60
-        Angl_75
-        Angl_90
-        Angl_105
-        Angl_120
-        Angl_135
-        Angl_150
-        Angl_165
-        Angl_180
-        Angl_Default
+        Angl_15 = 15
+        Angl_30 = 30
+        Angl_45 = 45
+        Angl_60 = 60
+        Angl_75 = 75
+        Angl_90 = 90
+        Angl_105 = 105
+        Angl_120 = 120
+        Angl_135 = 135
+        Angl_150 = 150
+        Angl_165 = 165
+        Angl_180 = 180
+        Angl_Default = 0
         _15 = Angl_15
         _30 = Angl_30
         _45 = Angl_45
