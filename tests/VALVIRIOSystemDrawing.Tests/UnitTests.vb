@@ -1,0 +1,214 @@
+Imports Belnedex.DrawingObjects
+
+''' <summary>
+''' Units on the drawing of a drag-and-drop project: dropped from the tool box, then selected,
+''' moved, rotated, deleted, cut, copied, pasted, undone and redone as a user does it with the
+''' mouse, the unit context menu and the ribbon's Edit group; the context menu's dialogs.
+''' </summary>
+<Collection("program")>
+Public Class UnitTests
+    Implements IDisposable
+
+    Private ReadOnly _program As ProgramUnderTest
+
+    Public Sub New(program As ProgramUnderTest)
+        _program = program
+        ' The new project dialog is accepted as it opens; the start link then builds the system.
+        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
+        Dim link = _program.Control(Of LinkLabel)("_startDragAndDropModeLinkLabel")
+        ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0)))
+    End Sub
+
+    ''' <summary>File ▸ Close, answering No to the save question.</summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Answer(DialogResult.No)
+        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_appMenu_Close").PerformClick()
+    End Sub
+
+    Private ReadOnly Property System As TubingSystem
+        Get
+            Return _program.Control(Of TubingSystem)("_activeSystem")
+        End Get
+    End Property
+
+    Private ReadOnly Property Page As SdoPage
+        Get
+            Return System.SdoPage
+        End Get
+    End Property
+
+    Private Function IndoorUnit() As IndoorUnit
+        Return System.IndoorUnits.Cast(Of IndoorUnit)().First()
+    End Function
+
+    ''' <summary>Answers the next message box with <paramref name="result"/>.</summary>
+    Private Shared Sub Answer(result As DialogResult)
+        Dim handler As EventHandler = Nothing
+        handler = Sub(sender, e)
+                      Dim box = Application.OpenForms.OfType(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = "MessageBoxForm")
+                      If box IsNot Nothing Then
+                          RemoveHandler Application.Idle, handler
+                          box.DialogResult = result
+                      End If
+                  End Sub
+        AddHandler Application.Idle, handler
+    End Sub
+
+    ''' <summary>
+    ''' Drags the tool box item whose tag is a <typeparamref name="T"/> onto client point (x, y) of
+    ''' the drawing: the list's drag start (its click handler), then the drop on the page window,
+    ''' then what the list does when DoDragDrop returns.
+    ''' </summary>
+    Private Sub Drop(Of T)(x As Integer, y As Integer)
+        Dim list = _program.Control(Of ListView)("_unitListView")
+        Dim item = list.Items.Cast(Of ListViewItem)().First(Function(i) TypeOf i.Tag Is T)
+        list.SelectedItems.Clear()
+        item.Selected = True
+        GetType(MainWindow).GetMethod("_unitListView_Click", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(_program.Window, {list, EventArgs.Empty})
+        Dim client = Page.WindowClient
+        Dim screen = client.PointToScreen(New Point(x, y))
+        Dim e As New DragEventArgs(New DataObject(item), 0, screen.X, screen.Y, DragDropEffects.All, DragDropEffects.None)
+        ProgramUnderTest.Raise(client, "OnDragEnter", e)
+        ProgramUnderTest.Raise(client, "OnDragOver", e)
+        ProgramUnderTest.Raise(client, "OnDragDrop", e)
+        Dim wrapper = _program.Control(Of SPGDSSdoWrapper)("_sdoWrapper")
+        wrapper.EndDragDropMode()
+        wrapper.clearGuideShape()
+    End Sub
+
+    ''' <summary>The client point of the drawing at the middle of <paramref name="shape"/>.</summary>
+    Private Function Middle(shape As SdoShape) As Point
+        Dim r = shape.RectRegion
+        Return Page.ScreenDevice.GetDevicePoint((r.X1 + r.X2) / 2, (r.Y1 + r.Y2) / 2)
+    End Function
+
+    Private Sub Mouse(onMethod As String, button As MouseButtons, pt As Point)
+        ProgramUnderTest.Raise(Page.WindowClient, onMethod, New MouseEventArgs(button, 1, pt.X, pt.Y, 0))
+    End Sub
+
+    Private Sub Click(pt As Point, Optional button As MouseButtons = MouseButtons.Left)
+        Mouse("OnMouseMove", MouseButtons.None, pt)
+        Mouse("OnMouseDown", button, pt)
+        Mouse("OnMouseUp", button, pt)
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>Selects <paramref name="shape"/> and right-clicks it; returns the names of the context menu items shown.</summary>
+    Private Function RightClick(shape As SdoShape) As List(Of String)
+        Dim menu = _program.Control(Of ContextMenuStrip)("_editContextMenuStrip")
+        Click(Middle(shape))
+        Click(Middle(shape), MouseButtons.Right)
+        Dim shown = menu.Items.Cast(Of ToolStripItem)().Where(Function(i) i.Available).Select(Function(i) i.Name).ToList()
+        menu.Close()
+        Return shown
+    End Function
+
+    Private Sub MenuItem(name As String)
+        _program.Control(Of ToolStripMenuItem)(name).PerformClick()
+        Application.DoEvents()
+    End Sub
+
+    Private Sub Ribbon(name As String)
+        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)(name).PerformClick()
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>Ends the page's paste mode with Escape, as a user does after placing the copies.</summary>
+    Private Sub Escape()
+        ProgramUnderTest.Raise(Page.WindowClient, "OnPreviewKeyDown", New PreviewKeyDownEventArgs(Keys.Escape))
+    End Sub
+
+    <Fact>
+    Public Sub UnitsDroppedFromTheToolBoxJoinTheSystemWhereTheyAreDropped()
+        Drop(Of FixedOutdoorUnit)(200, 100)
+        Drop(Of FixedIndoorUnit)(450, 300)
+        Dim ou As OutdoorUnit = System.OutdoorUnits.Cast(Of OutdoorUnit)().Single()
+        Dim iu = IndoorUnit()
+        Assert.Single(System.IndoorUnits)
+        ' Each unit stands on the unit layer at the middle of the grid cell it was dropped on.
+        Dim dropped = Page.ScreenDevice.GetWorldPoint(450, 300)
+        Assert.Equal((CLng(dropped.X) \ 100) * 100 + 50, iu.Shape.Pin.X)
+        Assert.Equal((CLng(dropped.Y) \ 100) * 100 + 50, iu.Shape.Pin.Y)
+        Assert.NotEqual(ou.Shape.Pin.Y, iu.Shape.Pin.Y)
+        Assert.All({CType(ou.Shape, SdoShape), iu.Shape}, Sub(s) Assert.Equal(CInt(ReservedLayerKeys.Unit), s.LayerKey))
+        Assert.Same(iu, iu.Shape.Tag)
+        Assert.True(Page.CanUndo)
+    End Sub
+
+    <Fact>
+    Public Sub SelectedUnitMovesRotatesAndIsDeletedFromItsContextMenu()
+        Drop(Of FixedIndoorUnit)(200, 300)
+        Dim iu = IndoorUnit()
+        Dim shape As SdoShape = iu.Shape
+        Dim x = shape.Pin.X
+
+        Dim start = Middle(shape)
+        Click(start)
+        Assert.Same(shape, Page.Selection.Cast(Of SdoShape)().Single())
+        Mouse("OnMouseDown", MouseButtons.Left, start)
+        For i = 1 To 10
+            Mouse("OnMouseMove", MouseButtons.Left, New Point(start.X + i * 20, start.Y))
+        Next
+        Mouse("OnMouseUp", MouseButtons.Left, New Point(start.X + 200, start.Y))
+        Assert.True(shape.Pin.X > x)
+
+        Assert.Contains("_RotationToolStripMenuItem", RightClick(shape))
+        MenuItem("_RotationLeft90ToolStripMenuItem")
+        Assert.Equal(90, iu.RotateAngle)
+        Assert.Equal(90.0, shape.Angle)
+
+        Assert.Contains("_deleteMenuItem", RightClick(shape))
+        MenuItem("_deleteMenuItem")
+        Assert.Empty(System.IndoorUnits)
+        Assert.False(Page.Shapes.Contains(shape))
+    End Sub
+
+    <Fact>
+    Public Sub UndoAfterDeleteRestoresTheUnitAndRedoDeletesItAgain()
+        Drop(Of FixedIndoorUnit)(200, 300)
+        Dim key = IndoorUnit().Key
+        RightClick(IndoorUnit().Shape)
+        MenuItem("_deleteMenuItem")
+        Assert.Empty(System.IndoorUnits)
+        Ribbon("_undoRibbonButton")
+        Assert.Equal(key, IndoorUnit().Key)
+        Assert.True(Page.Shapes.Contains(IndoorUnit().Shape))
+        Ribbon("_redoRibbonButton")
+        Assert.Empty(System.IndoorUnits)
+    End Sub
+
+    <Fact>
+    Public Sub PastedCopyIsANewUnitWithANewKeyAndUndoTakesItAway()
+        Drop(Of FixedIndoorUnit)(200, 300)
+        Dim original = IndoorUnit()
+        Click(Middle(original.Shape))
+        Ribbon("_copyRibbonButton")
+        Ribbon("_pasteRibbonButton")
+        Click(New Point(450, 300))
+        Escape()
+        Assert.Equal(2, System.IndoorUnits.Count)
+        Dim copy = System.IndoorUnits.Cast(Of IndoorUnit)().Single(Function(u) u IsNot original)
+        Assert.NotEqual(original.Key, copy.Key)
+        Assert.Same(original.Master(False), copy.Master(False))
+        Assert.Same(copy, copy.Shape.Tag)
+        Assert.NotEqual(original.Shape.Pin.X, copy.Shape.Pin.X)
+        Ribbon("_undoRibbonButton")
+        Assert.Same(original, Assert.Single(System.IndoorUnits))
+        Ribbon("_redoRibbonButton")
+        Assert.Equal(2, System.IndoorUnits.Count)
+    End Sub
+
+    <Fact>
+    Public Sub CutUnitCanBePastedBack()
+        Drop(Of FixedIndoorUnit)(200, 300)
+        Dim master = IndoorUnit().Master(False)
+        Click(Middle(IndoorUnit().Shape))
+        Ribbon("_cutRibbonButton")
+        Assert.Empty(System.IndoorUnits)
+        Ribbon("_pasteRibbonButton")
+        Click(New Point(300, 300))
+        Escape()
+        Assert.Same(master, IndoorUnit().Master(False))
+        Assert.True(Page.Shapes.Contains(IndoorUnit().Shape))
+    End Sub
+End Class
