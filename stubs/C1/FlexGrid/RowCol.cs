@@ -94,7 +94,17 @@ namespace C1.Win.C1FlexGrid
 
         public override bool IsVisible => Visible && !_hiddenByNode;
         public bool IsNode { get => _isNode; set { _isNode = value; Grid?.LayoutChanged(); } }
-        public Node Node => _isNode ? new Node(this) : null;
+        /// <summary>This row's node, or for a data row the node row it belongs to (the nearest node row above).</summary>
+        public Node Node
+        {
+            get
+            {
+                if (_isNode) return new Node(this);
+                for (int r = _index - 1; Grid != null && r >= Grid.Rows.Fixed; r--)
+                    if (Grid.Rows[r]._isNode) return new Node(Grid.Rows[r]);
+                return null;
+            }
+        }
 
         public object this[int col] { get => Grid.GetData(_index, col); set => Grid.SetData(_index, col, value); }
         public object this[string colName] { get => Grid.GetData(_index, Grid.Cols.IndexOf(colName)); set => Grid.SetData(_index, Grid.Cols.IndexOf(colName), value); }
