@@ -118,6 +118,26 @@ Public Class UnitTests
         ProgramUnderTest.Raise(Page.WindowClient, "OnPreviewKeyDown", New PreviewKeyDownEventArgs(Keys.Escape))
     End Sub
 
+    ''' <summary>Runs <paramref name="action"/> on the next modal dialog shown, from its message loop.</summary>
+    Private Shared Sub OnDialog(action As Action(Of Form))
+        Dim handler As EventHandler = Nothing
+        handler = Sub(sender, e)
+                      Dim f = Application.OpenForms.OfType(Of Form)().FirstOrDefault(Function(x) x.Visible AndAlso x.Modal)
+                      If f IsNot Nothing Then
+                          RemoveHandler Application.Idle, handler
+                          action(f)
+                      End If
+                  End Sub
+        AddHandler Application.Idle, handler
+    End Sub
+
+    ''' <summary>A control of a dialog by its designer name.</summary>
+    Private Shared Function Field(Of T)(form As Object, name As String) As T
+        Const flags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public
+        Dim p = form.GetType().GetProperty(name, flags)
+        Return CType(If(p IsNot Nothing, p.GetValue(form), form.GetType().GetField(name, flags).GetValue(form)), T)
+    End Function
+
     <Fact>
     Public Sub UnitsDroppedFromTheToolBoxJoinTheSystemWhereTheyAreDropped()
         Drop(Of FixedOutdoorUnit)(200, 100)
@@ -210,5 +230,98 @@ Public Class UnitTests
         Escape()
         Assert.Same(master, IndoorUnit().Master(False))
         Assert.True(Page.Shapes.Contains(IndoorUnit().Shape))
+    End Sub
+    <Fact>
+    Public Sub UnitContextMenuOpensThePropertyAndAccessoryDialogsAndSetsTheRoom()
+        Drop(Of FixedOutdoorUnit)(200, 100)
+        Drop(Of FixedIndoorUnit)(200, 300)
+        Dim iu = IndoorUnit()
+        Dim room = System.Rooms.Add()
+        room.RoomName = "Office"
+
+        Assert.Equal({"_deleteMenuItem", "_toolStripSeparator2", "_roomToolStripMenuItem", "_RotationToolStripMenuItem", "_accessoriesToolStripMenuItem", "_propertyMenuItem"}, RightClick(iu.Shape))
+        OnDialog(Sub(dialog)
+                     Assert.IsType(Of IndoorUnitProperty)(dialog)
+                     Field(Of TextBox)(dialog, "_iuNameTextBox").Text = "IU Office"
+                     Field(Of Button)(dialog, "_okButton").PerformClick()
+                 End Sub)
+        MenuItem("_propertyMenuItem")
+        Assert.Equal("IU Office", iu.UnitName)
+
+        RightClick(iu.Shape)
+        OnDialog(Sub(dialog)
+                     Dim grid = Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(dialog, "_accGrid")
+                     Dim row = Enumerable.Range(1, grid.Rows.Count - 1).First(Function(r) TypeOf grid.GetUserData(r, 0) Is FixedIndoorUnit_Option)
+                     grid.SetCellCheck(row, 0, C1.Win.C1FlexGrid.CheckEnum.Checked)
+                     Field(Of Button)(dialog, "_okButton").PerformClick()
+                 End Sub)
+        MenuItem("_accessoriesToolStripMenuItem")
+        Assert.Equal("DP-1", Assert.Single(iu.Accessories).ModelNumber)
+
+        RightClick(iu.Shape)
+        Dim rooms = _program.Control(Of ToolStripMenuItem)("_roomToolStripMenuItem").DropDownItems
+        rooms.Cast(Of ToolStripItem)().Single(Function(i) i.Tag Is room).PerformClick()
+        Assert.Same(room, iu.Room)
+
+        Dim ou As OutdoorUnit = System.OutdoorUnits.Cast(Of OutdoorUnit)().Single()
+        Assert.Equal({"_deleteMenuItem", "_toolStripSeparator2", "_propertyMenuItem"}, RightClick(ou.Shape))
+        OnDialog(Sub(dialog)
+                     Assert.IsType(Of OutdoorUnitProperty)(dialog)
+                     Field(Of TextBox)(dialog, "_outdoornameTextbox").Text = "Roof"
+                     Field(Of Button)(dialog, "_okButton").PerformClick()
+                 End Sub)
+        MenuItem("_propertyMenuItem")
+        Assert.Equal("Roof", ou.DrawingNumber)
+    End Sub
+
+    <Fact>
+    Public Sub ModelChangeInThePropertyDialogKeepsTheUnitsConnections()
+        Drop(Of FixedOutdoorUnit)(200, 100)
+        Drop(Of FixedIndoorUnit)(150, 300)
+        Drop(Of FixedIndoorUnit)(400, 300)
+        ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
+        Ribbon("_autoTubeRibbonButton")
+        Dim ou As OutdoorUnit = System.OutdoorUnits.Cast(Of OutdoorUnit)().Single()
+        Dim before = ou.Master
+        Dim tubes = System.Tubes.Cast(Of Tube)().ToList()
+        RightClick(ou.Shape)
+        OnDialog(Sub(dialog)
+                     Dim types = Field(Of ComboBox)(dialog, "_typeCombobox")
+                     types.SelectedIndex = (types.SelectedIndex + 1) Mod types.Items.Count
+                     Field(Of Button)(dialog, "_okButton").PerformClick()
+                 End Sub)
+        MenuItem("_propertyMenuItem")
+        Assert.NotSame(before, ou.Master)
+        Assert.Same(ou, Assert.Single(System.OutdoorUnits))
+        Assert.Equal(tubes, System.Tubes.Cast(Of Tube)().ToList())
+        Assert.Same(ou, Assert.Single(System.MainTube.InItems))
+        Assert.All(System.IndoorUnits.Cast(Of IndoorUnit)(), Sub(u) Assert.IsType(Of Tube)(Assert.Single(u.InItems)))
+    End Sub
+
+    <Fact>
+    Public Sub GroupControlIsSetOnIndoorUnitsSelectedInTheWiringView()
+        Drop(Of FixedOutdoorUnit)(200, 100)
+        Drop(Of FixedIndoorUnit)(150, 300)
+        Drop(Of FixedIndoorUnit)(400, 300)
+        _program.Control(Of C1.Win.C1Ribbon.RibbonToggleButton)("_wireViewRibbonToggleButton").PerformClick()
+        ' A rubber band around both indoor units.
+        Dim a = Middle(System.IndoorUnits.Cast(Of IndoorUnit)().First().Shape)
+        Dim b = Middle(System.IndoorUnits.Cast(Of IndoorUnit)().Last().Shape)
+        Dim from As New Point(Math.Min(a.X, b.X) - 60, Math.Min(a.Y, b.Y) - 60)
+        Dim [to] As New Point(Math.Max(a.X, b.X) + 60, Math.Max(a.Y, b.Y) + 60)
+        Mouse("OnMouseDown", MouseButtons.Left, from)
+        Mouse("OnMouseMove", MouseButtons.Left, New Point((from.X + [to].X) \ 2, (from.Y + [to].Y) \ 2))
+        Mouse("OnMouseMove", MouseButtons.Left, [to])
+        Mouse("OnMouseUp", MouseButtons.Left, [to])
+        Assert.Equal(2, Page.Selection.Count)
+        Click(a, MouseButtons.Right)
+        Dim menu = _program.Control(Of ContextMenuStrip)("_editContextMenuStrip")
+        Assert.True(_program.Control(Of ToolStripMenuItem)("_setGroupControlMenuItem").Available)
+        menu.Close()
+        MenuItem("_setGroupControlMenuItem")
+        Dim units = System.IndoorUnits.Cast(Of IndoorUnit)().ToList()
+        Assert.Single(units, Function(u) u.GroupControl = GroupControlStats.Header)
+        Assert.Single(units, Function(u) u.GroupControl = GroupControlStats.Follwer)
+        Assert.Single(units.Select(Function(u) u.GroupName).Distinct())
     End Sub
 End Class
