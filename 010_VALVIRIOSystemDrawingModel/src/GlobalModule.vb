@@ -761,7 +761,7 @@ Public Module GlobalModule
         ControlList = 19
         FloorPlan = 154
         PerspectiveView = 155
-        IsometricView = 29
+        IsometricView = 164
         CapacityCalculation = 156
         EnergyConsumption = 157
         SeasonalPowerConsumption = 23
