@@ -349,7 +349,7 @@ Partial Public Class CadDataExportPage
                                     If brankNum = bc Then
                                         Exit For
                                     Else
-                                        For Each node In GetNonTubeInItemList(b.BranchItems(bc))
+                                        For Each node In CadUnitLinkTree.GetNonTubeInItemList(b.BranchItems(bc))
                                             Dim list(60) As CadUnitLinkTree.CadNode
 
                                             Array.Copy(b.BranchItems, bc, list, brankNum, b.BranchItems.Length - bc)
@@ -370,7 +370,7 @@ Partial Public Class CadDataExportPage
 
                             Dim len As Integer = b.BranchItems.Length - 1
                             If isNewLine Then
-                                For Each node In GetNonTubeInItemList(b.UnitItem)
+                                For Each node In CadUnitLinkTree.GetNonTubeInItemList(b.UnitItem)
                                     If _sysItemPointDic.ContainsKey(node) Then
                                         Dim p = _sysItemPointDic(node)
                                         ' Counts nodes whose recorded column belongs to a
@@ -388,7 +388,7 @@ Partial Public Class CadDataExportPage
 
                                 If b.BranchItems(i2) IsNot Nothing Then
                                     If isNewLine Then
-                                        For Each node In GetNonTubeInItemList(b.BranchItems(i2))
+                                        For Each node In CadUnitLinkTree.GetNonTubeInItemList(b.BranchItems(i2))
                                             If _sysItemPointDic.ContainsKey(node) Then
                                                 Dim p = _sysItemPointDic(node)
                                                 If ConvertValue.RoundDown(p.X / CadDataExportPage.ConstructionParam.LineIndoorUnitCount, 0) + 1 <> lineNum Then
