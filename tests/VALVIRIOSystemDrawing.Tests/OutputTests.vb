@@ -1,0 +1,351 @@
+Imports System.IO
+Imports System.IO.Compression
+Imports System.Text.RegularExpressions
+Imports Belnedex.DrawingObjects
+
+''' <summary>Runs the test only where a printer is installed: the program opens its print, Excel and PDF dialogs only then.</summary>
+Public Class PrinterFactAttribute
+    Inherits FactAttribute
+
+    Public Sub New()
+        If Drawing.Printing.PrinterSettings.InstalledPrinters.Count = 0 Then Skip = "needs an installed printer (CUPS with a PDF queue, as .ci/run sets up)"
+    End Sub
+End Class
+
+''' <summary>
+''' Output jobs from the main window's ribbon: print, Excel and PDF output through the print dialog
+''' (profiles, item edit, preview), AutoCAD export, and mailing the project. Each test starts a
+''' drag-and-drop project with one outdoor and two indoor units dropped from the tool box.
+''' </summary>
+<Collection("program")>
+Public Class OutputTests
+    Private ReadOnly _program As ProgramUnderTest
+    Private ReadOnly _messages As New List(Of String)
+
+    Public Sub New(program As ProgramUnderTest)
+        _program = program
+        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
+        Dim link = _program.Control(Of LinkLabel)("_startDragAndDropModeLinkLabel")
+        ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0)))
+        Drop(0, 300, 100)
+        Drop(1, 150, 350)
+        Drop(2, 450, 350)
+    End Sub
+
+    Private ReadOnly Property System As TubingSystem
+        Get
+            Return _program.Control(Of TubingSystem)("_activeSystem")
+        End Get
+    End Property
+
+    Private Sub Drop(item As Integer, x As Integer, y As Integer)
+        Dim list = _program.Control(Of ListView)("_unitListView")
+        list.SelectedItems.Clear()
+        list.Items(item).Selected = True
+        GetType(MainWindow).GetMethod("_unitListView_Click", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(_program.Window, {list, EventArgs.Empty})
+        Dim client As Control = System.SdoPage.WindowClient
+        Dim screen = client.PointToScreen(New Point(x, y))
+        ProgramUnderTest.Raise(client, "OnDragDrop", New DragEventArgs(New DataObject(list.Items(item)), 0, screen.X, screen.Y, DragDropEffects.All, DragDropEffects.Move))
+        _program.Control(Of SPGDSSdoWrapper)("_sdoWrapper").EndDragDropMode()
+    End Sub
+
+    Private Shared Function Find(Of T As Control)(parent As Control, pred As Func(Of T, Boolean)) As T
+        For Each c As Control In parent.Controls
+            Dim found = TryCast(c, T)
+            If found IsNot Nothing AndAlso pred(found) Then Return found
+            found = Find(Of T)(c, pred)
+            If found IsNot Nothing Then Return found
+        Next
+        Return Nothing
+    End Function
+
+    Private Shared Sub Click(form As Form, name As String)
+        Dim button = Find(Of Button)(form, Function(b) b.Name = name OrElse b.Text.Replace("&", "") = name)
+        button.PerformClick()
+    End Sub
+
+    Private Shared Sub ClickTool(form As Form, name As String)
+        Dim strip = Find(Of ToolStrip)(form, Function(t) t.Items.OfType(Of ToolStripItem)().Any(Function(i) i.Name = name))
+        strip.Items.OfType(Of ToolStripItem)().First(Function(i) i.Name = name).PerformClick()
+    End Sub
+
+    ''' <summary>Ticks a check box as a click does (Mono raises CheckStateChanged for clicks only).</summary>
+    Private Shared Sub Tick(form As Form, name As String)
+        ProgramUnderTest.Raise(Find(Of CheckBox)(form, Function(c) c.Name = name), "OnClick", EventArgs.Empty)
+    End Sub
+
+    ''' <summary>Types a full path into the file dialog's name box and saves.</summary>
+    Private Shared Sub SaveAs(fileDialog As Form, path As String)
+        Find(Of ComboBox)(fileDialog, Function(c) Not c.Text.Contains("(*.")).Text = path
+        Click(fileDialog, "Save")
+    End Sub
+
+    Private Shared Function MessageText(box As Form) As String
+        Return Convert.ToString(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(box))
+    End Function
+
+    ''' <summary>
+    ''' Clicks a ribbon button and answers every window it opens: <paramref name="answer"/> takes a
+    ''' window and returns True once it has dealt with it (False: not ready yet, ask again); message
+    ''' boxes it leaves are noted and answered No (or OK).
+    ''' </summary>
+    Private Sub Run(button As String, answer As Func(Of Form, Boolean))
+        Dim done As New HashSet(Of Form)
+        Dim handler As EventHandler = Sub(sender, e)
+                                          For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                              If Not f.Visible OrElse done.Contains(f) Then Continue For
+                                              done.Add(f)
+                                              If answer(f) Then Continue For
+                                              If f.GetType().Name = "MessageBoxForm" Then
+                                                  _messages.Add(MessageText(f))
+                                                  Click(f, If(Find(Of Button)(f, Function(b) b.Text.Replace("&", "") = "No") IsNot Nothing, "No", "OK"))
+                                              ElseIf TypeOf f Is PrintPreviewDialog Then
+                                                  done.Remove(f)
+                                              End If
+                                          Next
+                                      End Sub
+        AddHandler Application.Idle, handler
+        Try
+            ' Mono keeps the settings of the printer it read first and hands later PrintDocuments a
+            ' default paper of kind Custom, which the dialogs take for "no default printer"; reading
+            ' the printer list again, as the system's own list would be, gives them A4 again.
+            Drawing.Printing.PrinterSettings.InstalledPrinters.Count.ToString()
+            _program.Control(Of Object)(button).PerformClick()
+        Finally
+            RemoveHandler Application.Idle, handler
+        End Try
+    End Sub
+
+    ''' <summary>Every text cell of an .xlsx workbook.</summary>
+    Private Shared Function WorkbookTexts(path As String) As List(Of String)
+        Using zip = ZipFile.OpenRead(path)
+            Using reader As New StreamReader(zip.GetEntry("xl/sharedStrings.xml").Open())
+                Return Regex.Matches(reader.ReadToEnd(), "<t[^>]*>([^<]*)</t>").Cast(Of Match)().Select(Function(m) Net.WebUtility.HtmlDecode(m.Groups(1).Value)).ToList()
+            End Using
+        End Using
+    End Function
+
+    Private Function UnitModels() As IEnumerable(Of String)
+        Return System.OutdoorUnits.Cast(Of OutdoorUnit)().Select(Function(u) CStr(u.Master.ModelName)).Concat(System.IndoorUnits.Cast(Of IndoorUnit)().Select(Function(u) CStr(u.Master.ModelName))).ToList()
+    End Function
+
+    <PrinterFact>
+    Public Sub ExcelOutputHoldsTheProjectsUnits()
+        ' The project set to pounds, as its units tab does.
+        _program.Window.ActiveDocument.UnitSetting.UnitSettingDict(PhysicalUnitType.Weight) = PhysicalUnit.lbs
+        Dim target = Path.Combine(_program.UserFolder, "report.xlsx")
+        Run("_excelOutButton", Function(f)
+                                   If TypeOf f Is PrintDialog Then
+                                       Tick(f, "selectAllSystemCheck")
+                                       Tick(f, "selectAllCheck")
+                                       Click(f, "generateButton")
+                                       f.Close()
+                                       Return True
+                                   End If
+                                   If f.GetType().FullName.Contains("CommonDialog") Then
+                                       SaveAs(f, target)
+                                       Return True
+                                   End If
+                                   Return False
+                               End Function)
+
+        Assert.Contains("D0053M0003", _messages)
+        Dim texts = WorkbookTexts(target)
+        For Each unit In UnitModels()
+            Assert.Contains(unit, texts)
+        Next
+        Assert.Contains(texts, Function(t) t.EndsWith(" lbs"))
+        Assert.DoesNotContain(texts, Function(t) t.EndsWith(" kg"))
+    End Sub
+
+    <PrinterFact>
+    Public Sub PdfOutputHasOnePagePerSelectedSheet()
+        Dim target = Path.Combine(_program.UserFolder, "report.pdf")
+        Dim counted As Integer = 0
+        Dim previewed As Integer = 0
+        Run("_pdfOutButton", Function(f)
+                                 If TypeOf f Is PrintDialog Then
+                                     ' The project summary is ticked already; the cover, the index and the outdoor unit list are one page each too.
+                                     Dim list = Find(Of CheckedListBox)(f, Function(c) c.Name = "printItemSelectList")
+                                     For i = 0 To list.Items.Count - 1
+                                         Dim report = TryCast(list.Items(i), PrintDialog.ReportObject)
+                                         If report IsNot Nothing AndAlso {ReportNo.Cover, ReportNo.Index, ReportNo.OutdoorUnitList}.Contains(report.No) Then list.SetItemChecked(i, True)
+                                     Next
+                                     counted = CInt(Find(Of Label)(f, Function(l) l.Name = "approxPagesLabel").Text)
+                                     Click(f, "generateButton")
+                                     f.Close()
+                                     Return True
+                                 End If
+                                 If TypeOf f Is PrintPreviewDialog Then
+                                     ' The preview shows its pages once the PDF is made.
+                                     Dim pages = Find(Of ToolStrip)(f, Function(t) t.Items.OfType(Of ToolStripItem)().Any(Function(i) i.Name = "pdfOutputButton"))
+                                     If Not pages.Enabled Then Return False
+                                     previewed = CInt(pages.Items.OfType(Of ToolStripItem)().First(Function(i) i.Name = "pageOfMaxLabel").Text.TrimStart("/"c, " "c))
+                                     ClickTool(f, "pdfOutputButton")
+                                     f.Close()
+                                     Return True
+                                 End If
+                                 If f.GetType().FullName.Contains("CommonDialog") Then
+                                     SaveAs(f, target)
+                                     Return True
+                                 End If
+                                 Return False
+                             End Function)
+
+        Dim pdf = File.ReadAllBytes(target)
+        Assert.Equal("%PDF", Text.Encoding.ASCII.GetString(pdf, 0, 4))
+        Assert.Equal(4, counted)
+        Assert.Equal(4, previewed)
+        Assert.Equal(4, Regex.Matches(Text.Encoding.ASCII.GetString(pdf), "/Type\s*/Page[^s]").Count)
+    End Sub
+
+    <PrinterFact>
+    Public Sub PrintSendsThePreviewedReportToThePrinter()
+        Dim jobs = Function() Process.Start(New ProcessStartInfo("lpstat", "-W all -o") With {.UseShellExecute = False, .RedirectStandardOutput = True}).StandardOutput.ReadToEnd().Split(CChar(vbLf)).Count(Function(l) l.Trim().Length > 0)
+        Dim before = jobs()
+        Dim printer As String = Nothing
+        Run("_printButton", Function(f)
+                                If TypeOf f Is PrintDialog Then
+                                    printer = Find(Of ComboBox)(f, Function(c) c.Name = "printerComboBox").Text
+                                    Click(f, "generateButton")
+                                    f.Close()
+                                    Return True
+                                End If
+                                If TypeOf f Is PrintPreviewDialog Then
+                                    Dim strip = Find(Of ToolStrip)(f, Function(t) t.Items.OfType(Of ToolStripItem)().Any(Function(i) i.Name = "printButton"))
+                                    If Not strip.Enabled Then Return False
+                                    ClickTool(f, "printButton")
+                                    f.Close()
+                                    Return True
+                                End If
+                                If f.GetType().Name = "MessageBoxForm" AndAlso MessageText(f) = "D0053M0005" Then
+                                    Click(f, "Yes")
+                                    Return True
+                                End If
+                                Return False
+                            End Function)
+
+        Assert.Equal(Drawing.Printing.PrinterSettings.InstalledPrinters(0), printer)
+        Assert.DoesNotContain("D0053M0007", _messages.Select(Function(m) m.Split(CChar(vbCr), CChar(vbLf))(0)))
+        Assert.Equal(before + 1, jobs())
+    End Sub
+
+    <PrinterFact>
+    Public Sub ProfileAndPrintItemMadeInTheDialogAreKept()
+        Run("_excelOutButton", Function(f)
+                                   If TypeOf f Is PrintDialog Then
+                                       Click(f, "_editSystemsButton")
+                                       ClickTool(f, "_newStripButton")
+                                       ClickTool(f, "_saveStripButton")
+                                       f.Close()
+                                       Return True
+                                   End If
+                                   If TypeOf f Is printItemEditDialog Then
+                                       ClickTool(f, "newItemToolStripButton")
+                                       f.Close()
+                                       Return True
+                                   End If
+                                   If TypeOf f Is PrintItemProperty Then
+                                       Click(f, "OK")
+                                       Return True
+                                   End If
+                                   If TypeOf f Is OutputProfileProperty Then
+                                       Find(Of TextBox)(f, Function(t) t.Name = "profileNameTextBox").Text = "Site copy"
+                                       Click(f, "okButton")
+                                       Return True
+                                   End If
+                                   Return False
+                               End Function)
+
+        Dim profile = _program.AppConfig.OutputProfiles.Cast(Of OutputProfile)().Single(Function(p) p.Name = "Site copy")
+        ' The project summary is ticked when the dialog opens, and the profile keeps it.
+        Assert.True(profile.IsOutput(ReportNo.SystemOverview))
+        Assert.False(profile.IsOutput(ReportNo.EquipmentList))
+        Assert.Equal(1, _program.Window.ActiveDocument.SystemDiagramPrintItems.Count)
+    End Sub
+
+    <Fact>
+    Public Sub AutoCadExportReadsBackWithTheSystemsUnits()
+        ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
+        _program.Control(Of Object)("_autoTubeRibbonButton").PerformClick()
+        Dim folder = Path.Combine(_program.UserFolder, "cad")
+        Directory.CreateDirectory(folder)
+        Run("_cadOutButton", Function(f)
+                                 If TypeOf f Is AutoCADExport Then
+                                     Find(Of TextBox)(f, Function(t) t.Name = "_saveFolderTextBox").Text = folder
+                                     Find(Of ComboBox)(f, Function(c) c.Name = "_cadExportFileTypeComboBox").SelectedIndex = CInt(Belnedex.CadDrawing.CadPageData.FileFormats.Dxf)
+                                     Click(f, "_exportButton")
+                                     f.Close()
+                                     Return True
+                                 End If
+                                 If f.GetType().Name = "MessageBoxForm" AndAlso MessageText(f) = "D0002M0001" Then
+                                     Click(f, "OK")
+                                     Return True
+                                 End If
+                                 Return False
+                             End Function)
+
+        Assert.Contains("D0002M0004", _messages)
+        Dim dxf = Assert.Single(Directory.GetFiles(folder, "*.dxf"))
+        Dim page = UnitDxfConverter.CreateDxfShapePage(dxf, New SdoRoot())
+        Dim texts = page.Shapes.OfType(Of SdoTextShape)().Select(Function(t) t.Text).ToList()
+        For Each unit In UnitModels()
+            Assert.Contains(unit, texts)
+        Next
+        Assert.Contains(page.Shapes.Cast(Of SdoShape)(), Function(s) s.ShapeType = SdoShapeTypes.線分)
+    End Sub
+
+    ''' <summary>The mail profile the Outlook stand-in reads: one account, mails written into the outbox folder.</summary>
+    Private Function MailProfile() As String
+        Dim userData = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "Contoso Climate", "SelectionTool", "UserDatas")
+        Dim outbox = Path.Combine(_program.UserFolder, "outbox-" & Guid.NewGuid().ToString("N"))
+        File.WriteAllText(Path.Combine(userData, "Outlook.xml"), "<Outlook PickupDirectory=""" & outbox & """><Account SmtpAddress=""me@example.com"" /></Outlook>")
+        Return outbox
+    End Function
+
+    Private _mailStayedOpen As Boolean
+
+    Private Sub Mail(saveAs As String, mailTo As String, Optional thenCancel As Boolean = False)
+        Run("_mailRibbonButton", Function(f)
+                                     If f.GetType().FullName.Contains("CommonDialog") Then
+                                         Me.SaveAs(f, saveAs)
+                                         Return True
+                                     End If
+                                     If f.GetType().Name = "NewEmail" Then
+                                         Find(Of TextBox)(f, Function(t) t.Name = "toTextBox").Text = mailTo
+                                         Find(Of TextBox)(f, Function(t) t.Name = "subjectTextBox").Text = "Project"
+                                         Find(Of TextBox)(f, Function(t) t.Name = "bodyTextBox").Text = "See the attached project."
+                                         Click(f, "sendButton")
+                                         If thenCancel Then
+                                             _mailStayedOpen = f.Visible
+                                             f.Close()
+                                         End If
+                                         Return True
+                                     End If
+                                     Return False
+                                 End Function)
+    End Sub
+
+    <Fact>
+    Public Sub MailLeavesAnEmlWithTheProjectAttached()
+        Dim outbox = MailProfile()
+        Dim project = Path.Combine(_program.UserFolder, "mailed.tcst")
+        Mail(project, "ann@example.com")
+
+        Dim eml = File.ReadAllText(Assert.Single(Directory.GetFiles(outbox, "*.eml")))
+        Assert.Contains("From: me@example.com", eml)
+        Assert.Contains("To: ann@example.com", eml)
+        Dim attached = Regex.Match(eml, "name=mailed\.tcst[\s\S]*?\r?\n\r?\n([A-Za-z0-9+/=\r\n]+)").Groups(1).Value
+        Assert.Equal(File.ReadAllBytes(project), Convert.FromBase64String(attached))
+    End Sub
+
+    <Fact>
+    Public Sub MailToABadAddressIsRefused()
+        Dim outbox = MailProfile()
+        Mail(Path.Combine(_program.UserFolder, "refused.tcst"), "ann.example.com", thenCancel:=True)
+
+        Assert.Contains("D0117M0004", _messages)
+        Assert.True(_mailStayedOpen)
+        Assert.False(Directory.Exists(outbox) AndAlso Directory.GetFiles(outbox).Any())
+    End Sub
+End Class
