@@ -2536,9 +2536,11 @@ Public Module GlobalModule
         ValveMoveCross
     End Enum
 
+    ' Document.Softing2Level holds the safety level, 1 to 3; these mark a document in the middle
+    ' of an import or an upgrade, which no safety level is.
     Public Enum SoftingLevel2
-        Import
-        Upgrade
+        Import = 4
+        Upgrade = 5
     End Enum
 
     Public Enum PowerWireTypeKeys

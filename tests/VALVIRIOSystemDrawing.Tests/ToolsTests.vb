@@ -8,11 +8,23 @@ Imports System.Reflection
 ''' </summary>
 <Collection("program")>
 Public Class ToolsTests
+    Implements IDisposable
+
     Private Const Flags As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
     Private ReadOnly _program As ProgramUnderTest
 
     Public Sub New(program As ProgramUnderTest)
         _program = program
+    End Sub
+
+    ''' <summary>Answers waiting for a window that never came are dropped with their test.</summary>
+    Private Shared ReadOnly Waiting As New List(Of EventHandler)
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each handler In Waiting
+            RemoveHandler Application.Idle, handler
+        Next
+        Waiting.Clear()
     End Sub
 
 #Region "Helpers"
@@ -40,9 +52,11 @@ Public Class ToolsTests
                       Dim form = Application.OpenForms.OfType(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = typeName)
                       If form IsNot Nothing Then
                           RemoveHandler Application.Idle, handler
+                          Waiting.Remove(handler)
                           action(form)
                       End If
                   End Sub
+        Waiting.Add(handler)
         AddHandler Application.Idle, handler
     End Sub
 
@@ -53,6 +67,36 @@ Public Class ToolsTests
                                              box.DialogResult = answer
                                          End Sub)
     End Sub
+    ''' <summary>Runs action, answering every message box it shows.</summary>
+    Private Shared Sub AnsweringMessages(answer As DialogResult, action As Action, Optional texts As List(Of String) = Nothing)
+        Dim handler As EventHandler = Sub(sender, e)
+                                          For Each box In Application.OpenForms.OfType(Of Form)().Where(Function(f) f.Visible AndAlso f.GetType().Name = "MessageBoxForm").ToList()
+                                              If texts IsNot Nothing Then texts.Add(Ctl(Of String)(box, "msgbox_text"))
+                                              box.DialogResult = answer
+                                          Next
+                                      End Sub
+        AddHandler Application.Idle, handler
+        Try
+            action()
+        Finally
+            RemoveHandler Application.Idle, handler
+        End Try
+    End Sub
+
+    ''' <summary>A new project the way the start links make one (CreateDocument, SetNewDocument).</summary>
+    Private Function NewDocument() As Document
+        Dim window = _program.Window
+        Dim doc = GetType(MainWindow).GetMethod("CreateDocument", Flags).Invoke(window, Nothing)
+        GetType(MainWindow).GetMethod("SetNewDocument", Flags).Invoke(window, {doc})
+        GetType(MainWindow).GetMethod("RefreshAppMenu", Flags).Invoke(window, Nothing)
+        Return CType(doc, Document)
+    End Function
+
+    ''' <summary>Closes the project from the application menu, not saving it.</summary>
+    Private Sub CloseDocument()
+        AnsweringMessages(DialogResult.No, Sub() _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_appMenu_Close").PerformClick())
+    End Sub
+
     ''' <summary>Answers the next file or folder dialog with this path (Cancel when it is Nothing).</summary>
     Private Shared Sub WhenPathAsked(path As String)
         WhenShownNamed("DialogForm", Sub(form)
@@ -343,6 +387,41 @@ Public Class ToolsTests
             Assert.True(File.Exists(Path.Combine(target, model & "_01.pdf")))
         Finally
             File.Delete(stored)
+        End Try
+    End Sub
+#End Region
+
+#Region "Import systems"
+    <Fact>
+    Public Sub SystemsImportFromAnotherProject()
+        Dim file = Path.Combine(_program.UserFolder, "source" & Document.DefaultFileExtension)
+        Dim doc = NewDocument()
+        Try
+            Dim name = doc.TubingSystems.Cast(Of TubingSystem)().First().SystemName
+            WhenPathAsked(file)
+            Dim said As New List(Of String)
+            AnsweringMessages(DialogResult.OK, Sub() _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_appMenu_SaveAs").PerformClick(), said)
+            Console.WriteLine("said: " & String.Join("|", said) & " path " & doc.FilePath)
+            Assert.True(IO.File.Exists(file))
+            doc.TubingSystems.Cast(Of TubingSystem)().First().SystemName = "Here"
+
+            Dim listed As New List(Of String)
+            WhenPathAsked(file)
+            ProgramUnderTest.WhenShown(Of CopyWithTubingSystemsDialog)(Sub(dialog)
+                                                                           Dim grid = Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(dialog, "_systemNameGrid")
+                                                                           For r = grid.Rows.Fixed To grid.Rows.Count - 1
+                                                                               listed.Add(CStr(grid(r, 1)))
+                                                                           Next
+                                                                           grid(grid.Rows.Fixed, 0) = True
+                                                                           ProgramUnderTest.Raise(grid, "OnAfterEdit", New C1.Win.C1FlexGrid.RowColEventArgs(grid.Rows.Fixed, 0))
+                                                                           AnsweringMessages(DialogResult.OK, Sub() Ctl(Of Button)(dialog, "_okButton").PerformClick())
+                                                                       End Sub)
+            Ribbon("_importMenu_importButton").PerformClick()
+            Assert.Contains(name, listed)
+            Assert.Contains(name, doc.TubingSystems.Cast(Of TubingSystem)().Select(Function(t) t.SystemName))
+            Assert.Contains("Here", doc.TubingSystems.Cast(Of TubingSystem)().Select(Function(t) t.SystemName))
+        Finally
+            CloseDocument()
         End Try
     End Sub
 #End Region
