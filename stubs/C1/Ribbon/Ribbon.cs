@@ -57,6 +57,9 @@ namespace C1.Win.C1Ribbon
             Host = host;
             Host.Tag = this;
             Host.Click += (s, e) => OnClick(e);
+            // The host goes with this item's Dispose; left to its finalizer it would dispose its
+            // control on the finalizer thread, after the display may be gone.
+            if (host is ToolStripControlHost) GC.SuppressFinalize(host);
         }
 
         public string Name { get => Host.Name; set => Host.Name = value; }
@@ -174,7 +177,7 @@ namespace C1.Win.C1Ribbon
 
     public class RibbonTrackBar : RibbonItem
     {
-        public RibbonTrackBar() : base(new ToolStripControlHost(new TrackBar { AutoSize = false, Height = 22, TickStyle = TickStyle.None, Width = 120 }))
+        public RibbonTrackBar() : base(new ToolStripControlHost(new TrackBar { AutoSize = false, Height = 22, TickStyle = TickStyle.None, Width = 120, Maximum = 100 }))
         {
             Bar.ValueChanged += (s, e) => ValueChanged?.Invoke(this, e);
         }
@@ -430,6 +433,13 @@ namespace C1.Win.C1Ribbon
         void ISupportInitialize.BeginInit() { }
         void ISupportInitialize.EndInit() { SyncHeader(); }
 
+        /// <summary>The ribbon's items go with it.</summary>
+        protected override void Dispose(bool disposing)
+        {
+            if (disposing) foreach (var item in AllItems().ToList()) item.Dispose();
+            base.Dispose(disposing);
+        }
+
         /// <summary>Rebuilds the header strip in order: application menu, quick access links, tabs, config items.</summary>
         internal void SyncHeader()
         {
@@ -500,6 +510,9 @@ namespace C1.Win.C1Ribbon
         }
 
         public event EventHandler MinimizedChanged, SelectedTabChanged;
+
+        /// <summary>The bodies of the tabs not shown are outside the control tree, so they are disposed here too.</summary>
+        protected override void Dispose(bool disposing) { if (disposing) foreach (var t in Tabs) t.Body.Dispose(); base.Dispose(disposing); }
     }
 
     /// <summary>Status bar with left and right panes of ribbon items.</summary>
