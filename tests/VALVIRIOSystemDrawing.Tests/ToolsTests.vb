@@ -399,9 +399,7 @@ Public Class ToolsTests
         Try
             Dim name = doc.TubingSystems.Cast(Of TubingSystem)().First().SystemName
             WhenPathAsked(file)
-            Dim said As New List(Of String)
-            AnsweringMessages(DialogResult.OK, Sub() _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_appMenu_SaveAs").PerformClick(), said)
-            Console.WriteLine("said: " & String.Join("|", said) & " path " & doc.FilePath)
+            AnsweringMessages(DialogResult.OK, Sub() _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_appMenu_SaveAs").PerformClick())
             Assert.True(IO.File.Exists(file))
             doc.TubingSystems.Cast(Of TubingSystem)().First().SystemName = "Here"
 
