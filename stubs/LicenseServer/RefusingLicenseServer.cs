@@ -29,6 +29,11 @@ namespace LicenseServer
         /// </summary>
         public int RequestCount { get; private set; }
 
+        /// <summary>
+        /// The body of the last request answered.
+        /// </summary>
+        public string LastRequestBody { get; private set; } = "";
+
         private void Serve()
         {
             while (_listener.IsListening)
@@ -45,6 +50,10 @@ namespace LicenseServer
                 catch (ObjectDisposedException)
                 {
                     return;
+                }
+                using (var reader = new System.IO.StreamReader(context.Request.InputStream, Encoding.UTF8))
+                {
+                    LastRequestBody = reader.ReadToEnd();
                 }
                 RequestCount++;
                 byte[] body = Encoding.UTF8.GetBytes("{\"result\":\"NG\",\"message\":\"" + RefusalMessage + "\"}");

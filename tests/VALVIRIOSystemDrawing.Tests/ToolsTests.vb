@@ -424,4 +424,40 @@ Public Class ToolsTests
     End Sub
 #End Region
 
+#Region "Limit override"
+    <Fact>
+    Public Sub LimitOverrideRequestCarriesTheProjectAndIsRefused()
+        Dim target = Path.Combine(_program.UserFolder, "override" & Document.DefaultFileExtension)
+        Dim doc = NewDocument()
+        Dim messages As New List(Of String)
+        Dim body As String
+        Try
+            Using server = StartLicenseServer()
+                WhenShownNamed("RequestOverrideDialog", Sub(dialog)
+                                                            Ctl(Of TextBox)(dialog, "_commentTextBox").Text = "Please allow"
+                                                            WhenPathAsked(target)
+                                                            AnsweringMessages(DialogResult.OK, Sub() Ctl(Of Button)(dialog, "_sendRequestButton").PerformClick(), messages)
+                                                            Ctl(Of Button)(dialog, "_cancelButton").PerformClick()
+                                                        End Sub)
+                ' The request and receive buttons show only for registered users; this is their handler.
+                GetType(MainWindow).GetMethod("_limitOverReqButton_Click", Flags).Invoke(_program.Window, {Nothing, EventArgs.Empty})
+                body = server.LastRequestBody
+            End Using
+            Assert.Equal({LicenseServer.RefusingLicenseServer.RefusalMessage}, messages)
+            Assert.True(String.IsNullOrEmpty(doc.ActiveSystem.RequestIDforLimitOverride))
+            Assert.Contains("""comment"":""Please allow""", body)
+
+            ' The project travels with the request as the text of a project file, which opens again.
+            Dim sent = Path.Combine(_program.UserFolder, "sent" & Document.DefaultFileExtension)
+            File.WriteAllBytes(sent, Convert.FromBase64String(Text.RegularExpressions.Regex.Match(body, """filetext"":""([^""]*)""").Groups(1).Value))
+            Dim opened = CType(GetType(MainWindow).GetMethod("OpenDocumentDialogAndOpen", Flags).Invoke(_program.Window, {sent, False, True}), Document)
+            Assert.NotNull(opened)
+            Assert.Equal(doc.TubingSystems.Cast(Of TubingSystem)().Select(Function(t) t.SystemName), opened.TubingSystems.Cast(Of TubingSystem)().Select(Function(t) t.SystemName))
+            opened.Dispose()
+        Finally
+            CloseDocument()
+        End Try
+    End Sub
+#End Region
+
 End Class
