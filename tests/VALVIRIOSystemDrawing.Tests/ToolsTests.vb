@@ -179,6 +179,21 @@ Public Class ToolsTests
             timer.Enabled = False
         End Try
     End Sub
+
+    <Fact>
+    Public Sub ApplicationSettingsOkWithAProjectOpenRechecksItsSystems()
+        Dim doc = NewDocument()
+        Try
+            Dim system = doc.ActiveSystem
+            system.ErrorLists.Clear()
+            ProgramUnderTest.WhenShown(Of Application_Option)(Sub(dialog) Ctl(Of Button)(dialog, "_okButton").PerformClick())
+            Ribbon("_appSettingButton").PerformClick()
+            Assert.Same(system, doc.ActiveSystem)
+            Assert.NotNull(system.ErrorCheckClass.Results)
+        Finally
+            CloseDocument()
+        End Try
+    End Sub
 #End Region
 
 #Region "Client data"
@@ -454,6 +469,38 @@ Public Class ToolsTests
             Assert.NotNull(opened)
             Assert.Equal(doc.TubingSystems.Cast(Of TubingSystem)().Select(Function(t) t.SystemName), opened.TubingSystems.Cast(Of TubingSystem)().Select(Function(t) t.SystemName))
             opened.Dispose()
+        Finally
+            CloseDocument()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ReceivingALimitOverrideAppliesTheApprovedLimitsByCheck()
+        Dim doc = NewDocument()
+        Try
+            Dim system = doc.ActiveSystem
+            With system.LimitOverrides.Add
+                .CheckKey = 1013
+                .RequestItemID = "1"
+            End With
+            With system.LimitOverrides.Add
+                .CheckKey = 1020
+                .RequestItemID = "2"
+            End With
+            With system.ReceivedLimitOverrides.Add
+                .CheckKey = 1020
+                .LowerLimit = 5D
+                .UpperLimit = 150D
+            End With
+            system.RequestIDforLimitOverride = "42"
+            system.IsApprovalLimitOverride = True
+            GetType(MainWindow).GetMethod("_limitOverReceiveButton_Click", Flags).Invoke(_program.Window, {Nothing, EventArgs.Empty})
+            Assert.Equal(150D, system.LimitOverrides.Find(1020).UpperLimit)
+            Assert.Equal(5D, system.LimitOverrides.Find(1020).LowerLimit)
+            Assert.Null(system.LimitOverrides.Find(1013).UpperLimit)
+            Assert.Equal(0, system.ReceivedLimitOverrides.Count)
+            Assert.Equal("", system.RequestIDforLimitOverride)
+            Assert.False(system.IsApprovalLimitOverride)
         Finally
             CloseDocument()
         End Try
