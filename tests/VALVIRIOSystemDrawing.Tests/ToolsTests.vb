@@ -218,6 +218,36 @@ Public Class ToolsTests
             Next
         End Try
     End Sub
+    <Fact>
+    Public Sub ClientDataExportedToExcelImportsBack()
+        Dim clients = _program.AppConfig.UserClientData.UserClientDict
+        Dim book = Path.Combine(_program.UserFolder, "clients.xlsx")
+        Dim client As New ClientData With {.CompanyName = "Round Trip Ltd", .TownCity = "York", .Country = "United Kingdom", .Email = "info@roundtrip.example"}
+        client.UserLocales.UserLocaleDict.Add(New UserLocale With {.Description = "Depot", .TownCity = "Hull", .Country = "United Kingdom"}, 1)
+        clients.Add(client, clients.Count + 1)
+        Try
+            ProgramUnderTest.WhenShown(Of UserClientData)(Sub(dialog)
+                                                              WhenPathAsked(book)
+                                                              AnsweringMessages(DialogResult.No, Sub() Ctl(Of Button)(dialog, "_exportButton").PerformClick())
+                                                              clients.Remove(client)
+                                                              WhenPathAsked(book)
+                                                              AnsweringMessages(DialogResult.OK, Sub() Ctl(Of Button)(dialog, "_importButton").PerformClick())
+                                                              Ctl(Of Button)(dialog, "_closeButton").PerformClick()
+                                                          End Sub)
+            Ribbon("_clientButton").PerformClick()
+            Assert.True(File.Exists(book))
+            Dim back = clients.Keys.Single(Function(c) c.CompanyName = "Round Trip Ltd")
+            Assert.Equal("York", back.TownCity)
+            Assert.Equal("info@roundtrip.example", back.Email)
+            Dim depot = back.UserLocales.UserLocaleDict.Keys.Single()
+            Assert.Equal("Depot", depot.Description)
+            Assert.Equal("Hull", depot.TownCity)
+        Finally
+            For Each c In clients.Keys.Where(Function(k) k.CompanyName = "Round Trip Ltd").ToList()
+                clients.Remove(c)
+            Next
+        End Try
+    End Sub
 #End Region
 
 #Region "Unit pricing"
