@@ -34,11 +34,11 @@ namespace ExcelCreator6
             get { return _sheet.Cells[_row1, _col1, _row2, _col2]; }
         }
 
-        /// <summary>Value of the first cell; an empty cell reads "".</summary>
+        /// <summary>Value of the first cell; an empty cell reads "". An enum value is stored as its number.</summary>
         public object Value
         {
             get { return _sheet.Cells[_row1, _col1].Value ?? ""; }
-            set { Range.Value = value; }
+            set { Range.Value = value is System.Enum ? System.Convert.ToDouble(value) : value; }
         }
 
         /// <summary>Text of the first cell as shown.</summary>

@@ -278,6 +278,23 @@ Public Class ToolsTests
                         End Sub)
         Assert.Equal(1234.5D, shown)
     End Sub
+    <Fact>
+    Public Sub UnitPricesExportedToExcelImportBack()
+        Dim book = Path.Combine(_program.UserFolder, "prices.xlsx")
+        Dim back As Decimal = -1
+        WithUnitPricing(Sub(grid, dialog)
+                            grid(1, 3) = 77.25D
+                            WhenPathAsked(book)
+                            AnsweringMessages(DialogResult.No, Sub() Ctl(Of Button)(dialog, "_exportButton").PerformClick())
+                            grid(1, 3) = 0D
+                            WhenPathAsked(book)
+                            AnsweringMessages(DialogResult.OK, Sub() Ctl(Of Button)(dialog, "_importButton").PerformClick())
+                            back = CDec(grid(1, 3))
+                            Ctl(Of Button)(dialog, "_cancelButton").PerformClick()
+                        End Sub)
+        Assert.True(File.Exists(book))
+        Assert.Equal(77.25D, back)
+    End Sub
 #End Region
 
 #Region "Proxy"
