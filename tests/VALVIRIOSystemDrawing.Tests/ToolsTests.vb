@@ -194,6 +194,35 @@ Public Class ToolsTests
             CloseDocument()
         End Try
     End Sub
+    <Fact>
+    Public Sub TemperatureProfilesExportedToExcelImportBack()
+        Dim book = Path.Combine(_program.UserFolder, "profiles.xlsx")
+        Dim before As List(Of String) = Nothing
+        Dim after As List(Of String) = Nothing
+        Dim profiles = _program.AppConfig.DesignConditions
+        profiles.Add().Name = "Office summer"
+        profiles.Add().Name = "Shop winter"
+        ProgramUnderTest.WhenShown(Of Application_Option)(Sub(dialog)
+                                                              Dim tabs = Ctl(Of TabControl)(dialog, "_mainTabControl")
+                                                              tabs.SelectedTab = Ctl(Of TabPage)(dialog, "_tempretureTabPage")
+                                                              Dim list = Ctl(Of ListBox)(dialog, "_designConditionListBox")
+                                                              before = list.Items.Cast(Of Object).Select(Function(i) CStr(i)).ToList()
+                                                              WhenPathAsked(book)
+                                                              AnsweringMessages(DialogResult.No, Sub() Ctl(Of Button)(dialog, "_exportButton").PerformClick())
+                                                              WhenPathAsked(book)
+                                                              AnsweringMessages(DialogResult.OK, Sub() Ctl(Of Button)(dialog, "_importButton").PerformClick())
+                                                              after = list.Items.Cast(Of Object).Select(Function(i) CStr(i)).ToList()
+                                                              Ctl(Of Button)(dialog, "_cancelButton").PerformClick()
+                                                          End Sub)
+        Try
+            Ribbon("_appSettingButton").PerformClick()
+        Finally
+            profiles.Clear()
+        End Try
+        Assert.True(File.Exists(book))
+        Assert.Equal({"Office summer", "Shop winter"}, before)
+        Assert.Equal(before, after)
+    End Sub
 #End Region
 
 #Region "Client data"
