@@ -1,0 +1,289 @@
+Imports System.Drawing
+Imports System.IO
+Imports System.Reflection
+Imports Belnedex.DrawingObjects
+
+''' <summary>Background image, edit list, isometric 3-D view and installation diagram (jobs 11, 13, 17, 18).</summary>
+<Collection("program")>
+Public Class ViewTests
+    Implements IDisposable
+
+    Private Const Flags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
+    Private ReadOnly _program As ProgramUnderTest
+    Private ReadOnly _folder As String
+
+    Public Sub New(program As ProgramUnderTest)
+        _program = program
+        _folder = Path.Combine(program.UserFolder, "views-" + Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(_folder)
+    End Sub
+
+    ''' <summary>Closes the test's document through File, Close, answering No to saving it.</summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If _program.Window.ActiveDocument IsNot Nothing Then
+            Dim handler = Answer("No")
+            Click("_appMenu_Close")
+            RemoveHandler Application.Idle, handler
+        End If
+    End Sub
+
+    ''' <summary>Clicks a ribbon or menu item of the main window as the user does.</summary>
+    Private Sub Click(name As String)
+        Dim item = _program.Control(Of Object)(name)
+        item.GetType().GetMethod("PerformClick").Invoke(item, Nothing)
+    End Sub
+
+    ''' <summary>Answers the next message box with the button of the given text.</summary>
+    Private Shared Function Answer(buttonText As String) As EventHandler
+        Dim handler As EventHandler = Nothing
+        handler = Sub(sender, e)
+                      Dim form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().FullName.Contains("MessageBox"))
+                      If form IsNot Nothing Then
+                          RemoveHandler Application.Idle, handler
+                          form.Controls.OfType(Of Button)().First(Function(b) b.Text = buttonText).PerformClick()
+                      End If
+                  End Sub
+        AddHandler Application.Idle, handler
+        Return handler
+    End Function
+
+    Private Function Invoke(name As String, ParamArray args As Object()) As Object
+        Return GetType(MainWindow).GetMethods(Flags).First(Function(m) m.Name = name AndAlso m.GetParameters().Length = args.Length).Invoke(_program.Window, args)
+    End Function
+
+    Private Sub SetMember(name As String, value As Object)
+        Dim p = GetType(MainWindow).GetProperty(name, Flags)
+        If p IsNot Nothing Then p.SetValue(_program.Window, value) Else GetType(MainWindow).GetField(name, Flags).SetValue(_program.Window, value)
+    End Sub
+
+    ''' <summary>
+    ''' A new drawing document as the start page's drag and drop link makes it (CreateDocument,
+    ''' SetNewDocument, then its first system made the active one).
+    ''' </summary>
+    Private Function NewDocument() As Document
+        Dim doc = CType(Invoke("CreateDocument"), Document)
+        Invoke("SetNewDocument", doc)
+        Dim ts = doc.TubingSystems.ItemAt(0)
+        ts.Activate()
+        SetMember("_activeSystem", ts)
+        SetMember("_sdoActivePage", ts.SdoPage)
+        _program.Control(Of SPGDSSdoWrapper)("_sdoWrapper").ActiveSystem = ts
+        Invoke("VisibleMainPanel", True)
+        Return doc
+    End Function
+
+    ''' <summary>Answers the next file or folder dialog: the file name typed (when given), then the button clicked.</summary>
+    Private Shared Sub ChooseFile(file As String, Optional button As String = "Open")
+        Dim handler As EventHandler = Nothing
+        handler = Sub(sender, e)
+                      Dim form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().FullName.Contains("CommonDialog"))
+                      If form IsNot Nothing Then
+                          RemoveHandler Application.Idle, handler
+                          If file IsNot Nothing Then form.Controls.OfType(Of ComboBox)().Where(Function(c) c.GetType() Is GetType(ComboBox)).OrderBy(Function(c) c.Top).First().Text = file
+                          form.Controls.OfType(Of Button)().First(Function(b) b.Text = button).PerformClick()
+                      End If
+                  End Sub
+        AddHandler Application.Idle, handler
+    End Sub
+
+    Private Shared Function Find(Of T As Control)(form As Control, name As String) As T
+        Return CType(form.Controls.Find(name, True).First(), T)
+    End Function
+
+    ''' <summary>
+    ''' An outdoor unit and an indoor unit of the master data put into the system's model (placing them on
+    ''' the page is the tool box's job); models gets two indoor models of the unit's division.
+    ''' </summary>
+    Private Shared Function AddUnits(ts As TubingSystem, ByRef models As List(Of FixedIndoorUnit)) As IndoorUnit
+        Dim ou = ts.OutdoorUnits.Add()
+        ou.Master = FixedDatas.OutdoorUnits.Cast(Of FixedOutdoorUnit)().First(Function(u) Not u.HideFlag AndAlso u.Division IsNot Nothing)
+        ou.Shape = UnitShape(ts, ou, 200, 600)
+        models = FixedDatas.IndoorUnits.Cast(Of FixedIndoorUnit)().Where(Function(f) Not f.HideFlag AndAlso f.RegionKeys.Contains(ts.Document.Properties.SecondRegion) AndAlso f.SystemDivisions.ContainsKey(ts.SystemDivisionKey)).
+            GroupBy(Function(f) f.DivisionKey).First(Function(g) g.Count() >= 2).ToList()
+        Dim iu = ts.IndoorUnits.Add()
+        iu.MasterDivision = models(0).Division
+        iu.Master(False) = models(0)
+        iu.Shape = UnitShape(ts, iu, 600, 200)
+        Return iu
+    End Function
+
+    Private Shared Function UnitShape(ts As TubingSystem, unit As Object, x As Double, y As Double) As SdoImageShape
+        Dim shape = ts.SdoPage.Shapes.AddImage(New SdoPoint(x, y), New SdoSize(100, 60), New Bitmap(10, 6), ts.ConvertToActiveFloorLayerKey(ReservedLayerKeys.Unit))
+        shape.Tag = unit
+        Return shape
+    End Function
+
+    Private Function WriteImage(name As String, width As Integer, height As Integer) As String
+        Dim file = Path.Combine(_folder, name)
+        Using bmp As New Bitmap(width, height)
+            Using g = Graphics.FromImage(bmp)
+                g.Clear(Color.White)
+                g.DrawRectangle(Pens.Blue, 5, 5, width - 10, height - 10)
+            End Using
+            bmp.Save(file, If(name.EndsWith(".jpg"), Imaging.ImageFormat.Jpeg, Imaging.ImageFormat.Png))
+        End Using
+        Return file
+    End Function
+
+    ''' <summary>
+    ''' Job 11: Background Image on the ribbon, Load background image, magnification 2 set, OK: the
+    ''' image lands on the system's background layer at twice its size; the ribbon's adjust buttons
+    ''' then scale and move it, and Export writes it out.
+    ''' </summary>
+    <Fact>
+    Public Sub BackgroundImageLoadsScalesMovesAndExports()
+        Dim doc = NewDocument()
+        Dim ts = doc.ActiveSystem
+        Dim image = WriteImage("plan.png", 200, 100)
+        ProgramUnderTest.WhenShown(Of BackGroundDialog)(
+            Sub(dialog)
+                ChooseFile(image)
+                Find(Of Button)(dialog, "_insertImageButton").PerformClick()
+                Find(Of NumericUpDown)(dialog, "_horizontalMagnificationRatioNumericUpDown").Value = 2
+                Find(Of NumericUpDown)(dialog, "_vertivalMagnificationRatioNumericUpDown").Value = 2
+                Find(Of Button)(dialog, "_setButton").PerformClick()
+                Find(Of Button)(dialog, "_okButton").PerformClick()
+            End Sub)
+        Click("_backgroundImageRibbonButton")
+
+        Dim bg = doc.BackGroundCollection.Cast(Of BackGroundObject)().Single(Function(b) b.SystemKey = ts.Key)
+        Assert.NotNull(bg.Shape)
+        Assert.Equal(500 + ts.ActiveFloorKey * 1000, bg.Shape.LayerKey)
+        Assert.True(ts.SdoPage.Shapes.Contains(bg.Shape))
+        Dim width = bg.Shape.Width
+        Dim height = bg.Shape.Height
+        Assert.Equal(2.0, width / height, 2)
+
+        Dim adjust = _program.Control(Of C1.Win.C1Ribbon.RibbonCheckBox)("_adjustBgRibbonCheckBox")
+        Assert.True(adjust.Visible)
+        adjust.Checked = True
+        Click("_bgScaleUpButton")
+        Assert.Equal(width + 50, bg.Shape.Width, 3)
+        Assert.Equal(height + 25, bg.Shape.Height, 3)
+        Dim x = bg.Shape.Pin.X
+        Click("_bgRightButton")
+        Assert.Equal(x + 10, bg.Shape.Pin.X, 3)
+
+        Dim exportFolder = Directory.CreateDirectory(Path.Combine(_folder, "export")).FullName
+        doc.AppConfig.DefaultSavePath = exportFolder
+        ChooseFile(Nothing, "OK")
+        Dim openFolder = Answer("No")
+        Click("_backGroundImageExportButton")
+        RemoveHandler Application.Idle, openFolder
+        Assert.Equal(File.ReadAllBytes(image), File.ReadAllBytes(Path.Combine(exportFolder, bg.GetExportFileName())))
+    End Sub
+
+    ''' <summary>
+    ''' Job 13: Edit List on the ribbon lists the indoor units of the drawing; a model picked from the
+    ''' row's list and a new name, confirmed with OK, go into the unit.
+    ''' </summary>
+    <Fact>
+    Public Sub EditListChangesModelAndNameOfAnIndoorUnit()
+        Dim doc = NewDocument()
+        Dim models As List(Of FixedIndoorUnit) = Nothing
+        Dim iu = AddUnits(doc.ActiveSystem, models)
+        iu.UnitName = "Room A"
+
+        Dim rows = 0
+        Dim offered As IDictionary = Nothing
+        ProgramUnderTest.WhenShown(Of EditList)(
+            Sub(dialog)
+                Dim grid = Find(Of C1.Win.C1FlexGrid.C1FlexGrid)(dialog, "_editListC1FlexGrid")
+                rows = grid.Rows.Count - grid.Rows.Fixed
+                offered = grid.GetCellRange(1, 3).Style.DataMap
+                grid(1, 3) = models(1)
+                grid(1, 4) = "Room B"
+                Find(Of Button)(dialog, "_okButton").PerformClick()
+            End Sub)
+        Click("_editListRibbonButton")
+
+        Assert.Equal(1, rows)
+        Assert.True(offered.Contains(models(1)))
+        Assert.Same(models(1), iu.Master(False))
+        Assert.Equal("Room B", iu.UnitName)
+    End Sub
+
+    ''' <summary>
+    ''' Job 17: the 3D View tab shows the isometric page and its tool box for the active system;
+    ''' the tool box's AutoCAD export, through the file and option dialogs, writes a DXF that reads
+    ''' back as a drawing.
+    ''' </summary>
+    <Fact>
+    Public Sub IsometricTabShowsTheSystemAndExportsA3DDrawing()
+        Dim doc = NewDocument()
+        AddUnits(doc.ActiveSystem, Nothing)
+        Dim tab = _program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemC1DockingTab")
+        tab.SelectedTab = _program.Control(Of C1.Win.C1Command.C1DockingTabPage)("_isometricViewC1DockingTabPage")
+
+        Dim toolBox = _program.Control(Of MainWindowIsometricViewToolBox)("_isometricToolBox")
+        Assert.True(toolBox.Visible)
+        Assert.Same(doc.ActiveSystem, Find(Of ComboBox)(toolBox, "_systemComboBox").SelectedItem)
+
+        Dim file = Path.Combine(_folder, "iso.dxf")
+        ChooseFile(file, "Save")
+        ProgramUnderTest.WhenShown(Of AutoCad3DExportDialog)(Sub(dialog) Find(Of Button)(dialog, "_okButton").PerformClick())
+        Dim done = Answer("OK")
+        Find(Of Button)(toolBox, "_AutoCadDXFExportButton").PerformClick()
+        RemoveHandler Application.Idle, done
+
+        Dim db As New Teigha.DatabaseServices.Database(False, True)
+        db.DxfIn(file, Nothing)
+        Dim entities = 0
+        Using tr = db.TransactionManager.StartTransaction()
+            Dim model = CType(tr.GetObject(db.CurrentSpaceId, Teigha.DatabaseServices.OpenMode.ForRead), Teigha.DatabaseServices.BlockTableRecord)
+            For Each id In model
+                entities += 1
+            Next
+        End Using
+        Assert.True(entities > 0)
+    End Sub
+
+    ''' <summary>
+    ''' Job 18: Installation Diagram on the ribbon opens the editor; a second diagram added, a
+    ''' background picture loaded onto it, a text template written, Save then Close: the document
+    ''' keeps both diagrams, the template and the diagram's background.
+    ''' </summary>
+    <Fact>
+    Public Sub InstallationDiagramEditorSavesDiagramsBackgroundAndTextTemplate()
+        Dim doc = NewDocument()
+        Dim image = WriteImage("room.png", 120, 80)
+        doc.InstDiaglams.TextTemps(0).Caption = "Note"
+        Dim tabs = 0
+        ProgramUnderTest.WhenShown(Of InstDiaglam)(
+            Sub(editor)
+                CType(GetType(InstDiaglam).GetProperty("_addButton", Flags).GetValue(editor), ToolStripButton).PerformClick()
+                Dim tabControl = Find(Of TabControl)(editor, "_sdoTab")
+                tabs = tabControl.TabCount
+                tabControl.SelectedIndex = 1
+
+                ProgramUnderTest.WhenShown(Of BackGroundDialog)(
+                    Sub(dialog)
+                        ChooseFile(image)
+                        Find(Of Button)(dialog, "_insertImageButton").PerformClick()
+                        Find(Of Button)(dialog, "_okButton").PerformClick()
+                    End Sub)
+                Find(Of Button)(editor, "Button_LoadBGImage").PerformClick()
+
+                ProgramUnderTest.WhenShown(Of TextTemplateDialog)(
+                    Sub(dialog)
+                        Find(Of TextBox)(dialog, "_editTextBox").Text = "Outdoor units on the roof"
+                        Find(Of Button)(dialog, "_saveBtn").PerformClick()
+                        Find(Of Button)(dialog, "_okButton").PerformClick()
+                    End Sub)
+                Dim templates = Find(Of ComboBox)(editor, "_textCombo")
+                templates.SelectedIndex = templates.Items.Count - 1
+
+                CType(GetType(InstDiaglam).GetProperty("_saveButton", Flags).GetValue(editor), ToolStripButton).PerformClick()
+                Find(Of Button)(editor, "_closeBtn").PerformClick()
+            End Sub)
+        Click("_instDiagRbnBtn")
+
+        Assert.Equal(2, tabs)
+        Assert.Equal(2, doc.InstDiaglams.Count)
+        Assert.Contains(doc.InstDiaglams.TextTemps, Function(t) t.Caption = "Outdoor units on the roof")
+        Dim second = doc.InstDiaglams(1)
+        Dim bg = doc.BackGroundCollection.Cast(Of BackGroundObject)().Single(Function(b) b.ToolMode = ToolMode.InstrumentationDiagram)
+        Assert.Equal(second.Key, bg.SystemKey)
+        Assert.NotEqual("", bg.OriginImageFileName)
+    End Sub
+End Class
