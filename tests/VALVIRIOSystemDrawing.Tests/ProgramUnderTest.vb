@@ -10,11 +10,8 @@ Public Class ProgramUnderTest
     Implements IDisposable
 
     Public Sub New()
-        MyBase.New(New String() {})
-        UserFolder = Path.Combine(Path.GetTempPath(), "vsd-" + Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(UserFolder)
-        Environment.SetEnvironmentVariable("HOME", UserFolder)
-        Environment.SetEnvironmentVariable("XDG_DATA_HOME", Path.Combine(UserFolder, ".local", "share"))
+        MyBase.New(NewUserFolder())
+        UserFolder = Environment.GetEnvironmentVariable("HOME")
 
         Dim startup As String = Application.StartupPath
         ST.Common.AppDeclare.UpgradeLanguageFile(startup)
@@ -36,6 +33,15 @@ Public Class ProgramUnderTest
     End Sub
 
     Public ReadOnly Property UserFolder As String
+
+    ' The new user folder is in place before Root makes its licence manager.
+    Private Shared Function NewUserFolder() As String()
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "vsd-" + Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        Environment.SetEnvironmentVariable("HOME", folder)
+        Environment.SetEnvironmentVariable("XDG_DATA_HOME", Path.Combine(folder, ".local", "share"))
+        Return New String() {}
+    End Function
 
     Public ReadOnly Property Window As MainWindow
         Get
