@@ -20,7 +20,9 @@ namespace C1.Win.C1FlexGrid
         public int Index => _index;
         public object UserData { get; set; }
         public object Tag { get; set; }
-        public string Name { get; set; }
+        string _name;
+        /// <summary>"" when no name was given, as the grid reports it.</summary>
+        public string Name { get => _name ?? ""; set => _name = value; }
         public bool AllowEditing { get; set; } = true;
         public bool AllowResizing { get; set; } = true;
         public bool AllowMerging { get; set; }
@@ -40,7 +42,7 @@ namespace C1.Win.C1FlexGrid
         object StyleValue(string key) => _style != null && _style.Own.TryGetValue(key, out var v) ? v : null;
         void SetStyleValue(string key, object v) { if (v == null && _style == null) return; StyleNew.Set(key, v); }
         public Type DataType { get => StyleValue("DataType") as Type; set => SetStyleValue("DataType", value); }
-        public string Format { get => StyleValue("Format") as string; set => SetStyleValue("Format", value); }
+        public string Format { get => StyleValue("Format") as string ?? ""; set => SetStyleValue("Format", value); }
         public string ComboList { get => StyleValue("ComboList") as string; set => SetStyleValue("ComboList", value); }
         public string EditMask { get => StyleValue("EditMask") as string; set => SetStyleValue("EditMask", value); }
         public IDictionary DataMap { get => StyleValue("DataMap") as IDictionary; set => SetStyleValue("DataMap", value); }
@@ -92,7 +94,17 @@ namespace C1.Win.C1FlexGrid
 
         public override bool IsVisible => Visible && !_hiddenByNode;
         public bool IsNode { get => _isNode; set { _isNode = value; Grid?.LayoutChanged(); } }
-        public Node Node => _isNode ? new Node(this) : null;
+        /// <summary>This row's node, or for a data row the node row it belongs to (the nearest node row above).</summary>
+        public Node Node
+        {
+            get
+            {
+                if (_isNode) return new Node(this);
+                for (int r = _index - 1; Grid != null && r >= Grid.Rows.Fixed; r--)
+                    if (Grid.Rows[r]._isNode) return new Node(Grid.Rows[r]);
+                return null;
+            }
+        }
 
         public object this[int col] { get => Grid.GetData(_index, col); set => Grid.SetData(_index, col, value); }
         public object this[string colName] { get => Grid.GetData(_index, Grid.Cols.IndexOf(colName)); set => Grid.SetData(_index, Grid.Cols.IndexOf(colName), value); }

@@ -1,0 +1,330 @@
+Imports System.IO
+
+''' <summary>
+''' New project, open, save, close and the project's systems, run from the main window as a user
+''' runs them. Each test starts its own project and closes it again without saving.
+''' </summary>
+<Collection("program")>
+Public Class ProjectTests
+    Implements IDisposable
+
+    Private ReadOnly _program As ProgramUnderTest
+
+    Public Sub New(program As ProgramUnderTest)
+        _program = program
+    End Sub
+
+    Private ReadOnly Property Window As MainWindow
+        Get
+            Return _program.Window
+        End Get
+    End Property
+
+    Private Function SystemTabs() As List(Of String)
+        Return _program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemC1DockingTab").TabPages.Cast(Of C1.Win.C1Command.C1DockingTabPage)().Where(Function(p) p.TabVisible).Select(Function(p) p.Text).ToList()
+    End Function
+
+#Region "driving"
+    ''' <summary>
+    ''' Runs action once on the first visible open form that matches, on the UI thread from the
+    ''' loop of the dialog that shows it. A timer polls for it, since some dialogs repaint without
+    ''' pause and their loop never idles.
+    ''' </summary>
+    Private Sub WhenShown(match As Func(Of Form, Boolean), action As Action(Of Form))
+        Dim done As Boolean = False
+        Dim poll As Threading.Timer = Nothing
+        poll = New Threading.Timer(
+            Sub(state)
+                If done OrElse Not Window.IsHandleCreated Then Return
+                Window.BeginInvoke(New MethodInvoker(
+                    Sub()
+                        If done Then Return
+                        Dim form As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso match(f))
+                        If form Is Nothing Then Return
+                        done = True
+                        poll.Dispose()
+                        action(form)
+                    End Sub))
+            End Sub, Nothing, 50, 50)
+        _polls.Add(poll)
+    End Sub
+
+    Private ReadOnly _polls As New List(Of Threading.Timer)
+
+    Private Sub WhenShown(Of T As Form)(action As Action(Of T))
+        WhenShown(Function(f) TypeOf f Is T, Sub(f) action(DirectCast(f, T)))
+    End Sub
+
+    Private Shared Function Find(Of T As Control)(parent As Control, match As Func(Of T, Boolean)) As T
+        For Each child As Control In parent.Controls
+            Dim found As T = If(TypeOf child Is T AndAlso match(DirectCast(child, T)), DirectCast(child, T), Find(child, match))
+            If found IsNot Nothing Then Return found
+        Next
+        Return Nothing
+    End Function
+
+    Private Shared Sub Press(form As Form, name As String)
+        Find(Of Button)(form, Function(b) b.Name = name).PerformClick()
+    End Sub
+
+    ''' <summary>Presses a button of the next message box (or any dialog) with that caption.</summary>
+    Private Sub Answer(caption As String)
+        WhenShown(Function(f) Find(Of Button)(f, Function(b) b.Text.Replace("&", "") = caption) IsNot Nothing,
+                  Sub(f) Find(Of Button)(f, Function(b) b.Text.Replace("&", "") = caption).PerformClick())
+    End Sub
+
+    ''' <summary>Enters a path into the next open or save file dialog and confirms it.</summary>
+    Private Sub ChooseFile(filePath As String)
+        WhenShown(Function(f) f.Text = "Save As" OrElse f.Text = "Open",
+                  Sub(f)
+                      Find(Of ComboBox)(f, Function(c) c.DropDownStyle = ComboBoxStyle.DropDown AndAlso c.GetType() Is GetType(ComboBox)).Text = filePath
+                      Find(Of Button)(f, Function(b) {"Save", "Open"}.Contains(b.Text.Replace("&", ""))).PerformClick()
+                  End Sub)
+    End Sub
+
+    Private Sub OkOnFileProperty(Optional edit As Action(Of FileProperty) = Nothing)
+        WhenShown(Of FileProperty)(Sub(dialog)
+                                       If edit IsNot Nothing Then edit(dialog)
+                                       Press(dialog, "_okButton")
+                                   End Sub)
+    End Sub
+
+    Private Sub EnterText(name As String, text As String)
+        OkOnFileProperty(Sub(dialog) Find(Of TextBox)(dialog, Function(t) t.Name = name).Text = text)
+    End Sub
+
+    Private Sub ClickLink(name As String)
+        ClickLink(_program.Control(Of LinkLabel)(name))
+    End Sub
+
+    Private Shared Sub ClickLink(link As LinkLabel)
+        ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0), MouseButtons.Left))
+    End Sub
+
+    Private Sub Click(name As String)
+        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)(name).PerformClick()
+    End Sub
+
+    Private Function NewDragAndDropProject() As Document
+        OkOnFileProperty()
+        ClickLink("_startDragAndDropModeLinkLabel")
+        Return Window.ActiveDocument
+    End Function
+
+    Private Function TempProjectPath() As String
+        Return Path.Combine(_program.UserFolder, Guid.NewGuid().ToString("N") & Document.DefaultFileExtension)
+    End Function
+
+    ''' <summary>A new drag and drop project saved under a new name and closed again.</summary>
+    Private Function SavedProject() As String
+        NewDragAndDropProject()
+        Dim target = TempProjectPath()
+        ChooseFile(target)
+        Click("_appMenu_SaveAs")
+        Click("_appMenu_Close")
+        Return target
+    End Function
+
+    ''' <summary>The start page's recent entry (or its remove mark) for a path.</summary>
+    Private Function RecentLink(filePath As String, Optional remove As Boolean = False) As LinkLabel
+        Return Find(Of LinkLabel)(_program.Control(Of Panel)("_startPanel"), Function(l) filePath.Equals(l.Tag) AndAlso (l.Text = "×") = remove)
+    End Function
+#End Region
+
+    ''' <summary>Closes whatever the test left open, without saving.</summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Window.ActiveDocument IsNot Nothing Then
+            If Not Window.ActiveDocument.Saved Then Answer("No")
+            Click("_appMenu_Close")
+        End If
+        For Each poll In _polls
+            poll.Dispose()
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub NewDragAndDropProjectOpensItsSystemOnTheDrawingPage()
+        Dim doc = NewDragAndDropProject()
+
+        Assert.NotNull(doc)
+        Assert.Equal(1, doc.TubingSystems.Cast(Of TubingSystem)().Count(Function(ts) ts.OperationMode = OperationModeKeys.DragAndDropMode))
+        Assert.Contains(doc.ActiveSystem.Text, SystemTabs())
+        Assert.True(_program.Control(Of Panel)("_mainPanel").Visible)
+    End Sub
+
+    <Fact>
+    Public Sub NewDesignProjectOpensTheDesignDialogAndClosingItLeavesNoProject()
+        Dim designShown As Boolean = False
+        OkOnFileProperty()
+        WhenShown(Of DesignDialog)(Sub(design)
+                                       designShown = True
+                                       design.Close()
+                                   End Sub)
+        ClickLink("_startDesignModeLinkLabel")
+
+        Assert.True(designShown)
+        Assert.Null(Window.ActiveDocument)
+    End Sub
+
+    <Fact>
+    Public Sub NewQuotationProjectGoesBackFromTheIndoorUnitsToTheProjectDialog()
+        Dim projectDialogs As Integer = 0
+        WhenShown(Of FileProperty)(Sub(dialog)
+                                       projectDialogs += 1
+                                       WhenShown(Of SelectIndoorUnitDialog)(
+                                           Sub(units)
+                                               WhenShown(Of FileProperty)(Sub(again)
+                                                                              projectDialogs += 1
+                                                                              Press(again, "_cancelButton")
+                                                                          End Sub)
+                                               Press(units, "_backButton")
+                                           End Sub)
+                                       Press(dialog, "_okButton")
+                                   End Sub)
+        Click("_newQuotation")
+
+        Assert.Equal(2, projectDialogs)
+        Assert.Null(Window.ActiveDocument)
+    End Sub
+
+    <Fact>
+    Public Sub SaveAsThenOpenGivesBackTheProject()
+        Dim doc = NewDragAndDropProject()
+        doc.Properties.SubjectName = "Round trip"
+        Dim target = TempProjectPath()
+        Dim systems = doc.TubingSystems.Count
+
+        ChooseFile(target)
+        Click("_appMenu_SaveAs")
+        Assert.True(File.Exists(target))
+        Assert.Equal(target, doc.FilePath)
+        Assert.True(doc.Saved)
+        Click("_appMenu_Close")
+        Assert.Null(Window.ActiveDocument)
+
+        ChooseFile(target)
+        Click("_appMenu_Open")
+        Assert.NotNull(Window.ActiveDocument)
+        Assert.Equal(target, Window.ActiveDocument.FilePath)
+        Assert.Equal("Round trip", Window.ActiveDocument.Properties.SubjectName)
+        Assert.Equal(systems, Window.ActiveDocument.TubingSystems.Count)
+    End Sub
+
+    <Fact>
+    Public Sub RecentProjectOpensFromTheStartPageAndItsEntryCanBeRemoved()
+        Dim target = SavedProject()
+        Dim other = SavedProject()
+        Assert.Equal({other, target}, Window.FileAccessHistries.Take(2))
+
+        ClickLink(RecentLink(target))
+        Assert.Equal(target, Window.ActiveDocument.FilePath)
+        Assert.Equal(target, Window.FileAccessHistries.First())
+        Assert.Equal(1, Window.FileAccessHistries.Count(Function(h) h = target))
+        Click("_appMenu_Close")
+
+        ClickLink(RecentLink(target, remove:=True))
+        Assert.DoesNotContain(target, Window.FileAccessHistries)
+        Assert.Null(RecentLink(target))
+        Assert.NotNull(RecentLink(other))
+
+        Answer("OK")
+        ClickLink("_removeRecentAllLinkLabel")
+        Assert.Empty(Window.FileAccessHistries)
+        Assert.Null(RecentLink(other))
+    End Sub
+
+    <Fact>
+    Public Sub QuotationOnlyProjectFileOpensWhenDropped()
+        Dim target = Path.ChangeExtension(SavedProject(), Document.DefaultFileExtensionForQuatationOnly)
+        File.Move(Path.ChangeExtension(target, Document.DefaultFileExtension), target)
+        Dim drop As New DataObject(DataFormats.FileDrop, New String() {target})
+
+        ProgramUnderTest.Raise(Window, "OnDragDrop", New DragEventArgs(drop, 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy))
+        Assert.Equal(target, Window.ActiveDocument.FilePath)
+    End Sub
+
+    <Fact>
+    Public Sub ProjectOpensFromTheCommandLine()
+        Dim target = SavedProject()
+        Using started As New MainWindow(_program, {target})
+            ProgramUnderTest.Raise(started, "OnActivated", EventArgs.Empty)
+            Assert.Equal(target, started.ActiveDocument.FilePath)
+            started.ActiveDocument.Close(False, started)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SaveWritesTheOpenedFileAndAutosaveABackupBesideIt()
+        Dim target = SavedProject()
+        ChooseFile(target)
+        Click("_appMenu_Open")
+        Dim doc = Window.ActiveDocument
+        doc.TubingSystems.ItemAt(0).Text = "Saved again"
+        Assert.False(doc.Saved)
+
+        Click("_appMenu_Save")
+        Assert.True(doc.Saved)
+        ProgramUnderTest.Raise(_program.Control(Of Timer)("_autoSaveTimer"), "OnTick", EventArgs.Empty)
+        Assert.True(File.Exists(Path.ChangeExtension(target, Nothing) & "_autobackup" & Document.DefaultFileExtension))
+        Click("_appMenu_Close")
+
+        ChooseFile(target)
+        Click("_appMenu_Open")
+        Assert.Equal("Saved again", Window.ActiveDocument.TubingSystems.ItemAt(0).Text)
+    End Sub
+
+    <Fact>
+    Public Sub ClosingAsksToSaveAChangedProjectAndCancelKeepsIt()
+        Dim doc = NewDragAndDropProject()
+        Assert.False(doc.Saved)
+
+        Answer("Cancel")
+        Click("_appMenu_Quit")
+        Assert.True(Window.Visible)
+        Assert.Same(doc, Window.ActiveDocument)
+
+        Answer("No")
+        Click("_appMenu_Close")
+        Assert.Null(Window.ActiveDocument)
+        Assert.False(_program.Control(Of Panel)("_mainPanel").Visible)
+    End Sub
+
+    <Fact>
+    Public Sub ProjectPropertiesChangeTheProject()
+        Dim doc = NewDragAndDropProject()
+        EnterText("_projectTitleTextBox", "Renamed")
+        Click("_ribbonButton_Project")
+        Assert.Equal("Renamed", doc.Properties.SubjectName)
+    End Sub
+
+    <Fact>
+    Public Sub SystemPropertiesRenameTheSystemTab()
+        Dim doc = NewDragAndDropProject()
+        EnterText("_systemNameTextBox", "Ground floor")
+        Click("_systemRibbonButton")
+        Assert.Equal("Ground floor", doc.ActiveSystem.Text)
+        Assert.Contains("Ground floor", SystemTabs())
+    End Sub
+
+    <Fact>
+    Public Sub NewDuplicateAndDeleteSystemChangeTheSystemTabs()
+        Dim doc = NewDragAndDropProject()
+        Dim first = doc.ActiveSystem.Text
+        Dim tabs = SystemTabs().Count
+
+        EnterText("_systemNameTextBox", "Added")
+        Click("_systemAddRibbonButton")
+        Assert.Equal(tabs + 1, SystemTabs().Count)
+        Assert.Equal("Added", doc.ActiveSystem.Text)
+
+        Answer("OK")
+        Click("_systemCopyRibbonButton")
+        Assert.Equal(tabs + 2, SystemTabs().Count)
+
+        Answer("Yes")
+        _program.Control(Of ToolStripMenuItem)("_deleteSystemMenuItem").PerformClick()
+        Assert.Equal(tabs + 1, SystemTabs().Count)
+        Assert.Contains(first, SystemTabs())
+        Assert.Contains("Added", SystemTabs())
+    End Sub
+End Class
