@@ -47,29 +47,12 @@ Public Class ViewTests
         Return handler
     End Function
 
-    Private Function Invoke(name As String, ParamArray args As Object()) As Object
-        Return GetType(MainWindow).GetMethods(Flags).First(Function(m) m.Name = name AndAlso m.GetParameters().Length = args.Length).Invoke(_program.Window, args)
-    End Function
-
-    Private Sub SetMember(name As String, value As Object)
-        Dim p = GetType(MainWindow).GetProperty(name, Flags)
-        If p IsNot Nothing Then p.SetValue(_program.Window, value) Else GetType(MainWindow).GetField(name, Flags).SetValue(_program.Window, value)
-    End Sub
-
-    ''' <summary>
-    ''' A new drawing document as the start page's drag and drop link makes it (CreateDocument,
-    ''' SetNewDocument, then its first system made the active one).
-    ''' </summary>
+    ''' <summary>A new drawing: the start page's Drag & Drop Mode link, OK in the New Project dialog.</summary>
     Private Function NewDocument() As Document
-        Dim doc = CType(Invoke("CreateDocument"), Document)
-        Invoke("SetNewDocument", doc)
-        Dim ts = doc.TubingSystems.ItemAt(0)
-        ts.Activate()
-        SetMember("_activeSystem", ts)
-        SetMember("_sdoActivePage", ts.SdoPage)
-        _program.Control(Of SPGDSSdoWrapper)("_sdoWrapper").ActiveSystem = ts
-        Invoke("VisibleMainPanel", True)
-        Return doc
+        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog) Find(Of Button)(dialog, "_okButton").PerformClick())
+        Dim link = _program.Control(Of LinkLabel)("_startDragAndDropModeLinkLabel")
+        ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0), MouseButtons.Left))
+        Return _program.Window.ActiveDocument
     End Function
 
     ''' <summary>Answers the next file or folder dialog: the file name typed (when given), then the button clicked.</summary>
