@@ -305,7 +305,7 @@ Public Class ImageTempViewer
 		' Clicks right of the last column or below the last image are ignored. Clicking the image
 		' already selected does nothing.
 		Dim c As Integer = e.X \ gridSize
-		Dim i As Integer = (e.Y - Me.AutoScrollPosition.Y) \ gridSize * cols + c
+		Dim i As Integer = ((e.Y - Me.AutoScrollPosition.Y) \ gridSize) * cols + c
 		If c >= cols OrElse i > images.Count - 1 Then
 			Exit Sub
 		End If

@@ -153,9 +153,9 @@ Partial Public Class InstDiagSdoTool
         If pinPos < 0 Then
             ' The \ operator turns the operands into whole numbers before dividing and truncates
             ' toward zero. That is why negatives take the -100 offset instead of the +100 one.
-            Return CDbl(CDbl(pinPos) \ 200 * 200) - (200 \ 2)
+            Return CDbl((CDbl(pinPos) \ 200) * 200) - (200 \ 2)
         Else
-            Return CDbl(CDbl(pinPos) \ 200 * 200) + (200 \ 2)
+            Return CDbl((CDbl(pinPos) \ 200) * 200) + (200 \ 2)
         End If
     End Function
     ''' <summary>

@@ -290,8 +290,8 @@ Partial Public Class InstDiagSdoTool
                 ' This snaps to the centre of a 200-unit grid cell. For example, X=437 gives
                 ' 437\200*200+100 = 500, so delta is -63 and the pin moves to 500. The \
                 ' operator truncates toward zero, so -50 snaps to 100, not -100.
-                delta = New SdoPoint(shpPos.X - (Math.Round(shpPos.X) \ 200 * 200 + 100),
-                                     shpPos.Y - (Math.Round(shpPos.Y) \ 200 * 200 + 100))
+                delta = New SdoPoint(shpPos.X - ((Math.Round(shpPos.X) \ 200) * 200 + 100),
+                                     shpPos.Y - ((Math.Round(shpPos.Y) \ 200) * 200 + 100))
                 ' Only the first qualifying shape sets the snap reference.
                 Exit For
             End If

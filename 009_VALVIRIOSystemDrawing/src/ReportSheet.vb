@@ -1320,13 +1320,13 @@ Public MustInherit Class ReportSheet
             If Me._document Is Nothing Then
                 '欠号の観は正規化
                 If rect2.X1 < rect.X1 Then
-                    rect.X1 = Math.Max(rect2.X1, CLng(rect.X1) \ 200 * 200)
+                    rect.X1 = Math.Max(rect2.X1, (CLng(rect.X1) \ 200) * 200)
                 End If
                 If rect2.X2 > rect.X2 Then
                     rect.X2 = Math.Min(rect2.X2, (CLng(rect.X2) \ 200 + 1) * 200)
                 End If
                 If rect2.Y1 < rect.Y1 Then
-                    rect.Y1 = Math.Max(rect2.Y1, CLng(rect.Y1) \ 200 * 200)
+                    rect.Y1 = Math.Max(rect2.Y1, (CLng(rect.Y1) \ 200) * 200)
                 End If
                 If rect2.Y2 > rect.Y2 Then
                     rect.Y2 = Math.Min(rect2.Y2, (CLng(rect.Y2) \ 200 + 1) * 200)
@@ -1353,13 +1353,13 @@ Public MustInherit Class ReportSheet
                 If backgroundCollection Is Nothing OrElse backgroundCollection.Count <= 0 OrElse backgroundCollection.First.IsReportBGOn = False Then
                     '欠号の観は正規化
                     If rect2.X1 < rect.X1 Then
-                        rect.X1 = Math.Max(rect2.X1, CLng(rect.X1) \ 200 * 200)
+                        rect.X1 = Math.Max(rect2.X1, (CLng(rect.X1) \ 200) * 200)
                     End If
                     If rect2.X2 > rect.X2 Then
                         rect.X2 = Math.Min(rect2.X2, (CLng(rect.X2) \ 200 + 1) * 200)
                     End If
                     If rect2.Y1 < rect.Y1 Then
-                        rect.Y1 = Math.Max(rect2.Y1, CLng(rect.Y1) \ 200 * 200)
+                        rect.Y1 = Math.Max(rect2.Y1, (CLng(rect.Y1) \ 200) * 200)
                     End If
                     If rect2.Y2 > rect.Y2 Then
                         rect.Y2 = Math.Min(rect2.Y2, (CLng(rect.Y2) \ 200 + 1) * 200)
@@ -1369,13 +1369,13 @@ Public MustInherit Class ReportSheet
                         Case ReportBGDrawType.ReportBGDrawTypeOff
                             '欠号の観は正規化
                             If rect2.X1 < rect.X1 Then
-                                rect.X1 = Math.Max(rect2.X1, CLng(rect.X1) \ 200 * 200)
+                                rect.X1 = Math.Max(rect2.X1, (CLng(rect.X1) \ 200) * 200)
                             End If
                             If rect2.X2 > rect.X2 Then
                                 rect.X2 = Math.Min(rect2.X2, (CLng(rect.X2) \ 200 + 1) * 200)
                             End If
                             If rect2.Y1 < rect.Y1 Then
-                                rect.Y1 = Math.Max(rect2.Y1, CLng(rect.Y1) \ 200 * 200)
+                                rect.Y1 = Math.Max(rect2.Y1, (CLng(rect.Y1) \ 200) * 200)
                             End If
                             If rect2.Y2 > rect.Y2 Then
                                 rect.Y2 = Math.Min(rect2.Y2, (CLng(rect.Y2) \ 200 + 1) * 200)
@@ -1407,13 +1407,13 @@ Public MustInherit Class ReportSheet
                         Case ReportBGDrawType.ReportBGDrawTypeSameImage_Around50pixel
                             '欠号の観は正規化
                             If rect2.X1 < rect.X1 Then
-                                rect.X1 = Math.Max(rect2.X1, CLng(rect.X1) \ 200 * 200)
+                                rect.X1 = Math.Max(rect2.X1, (CLng(rect.X1) \ 200) * 200)
                             End If
                             If rect2.X2 > rect.X2 Then
                                 rect.X2 = Math.Min(rect2.X2, (CLng(rect.X2) \ 200 + 1) * 200)
                             End If
                             If rect2.Y1 < rect.Y1 Then
-                                rect.Y1 = Math.Max(rect2.Y1, CLng(rect.Y1) \ 200 * 200)
+                                rect.Y1 = Math.Max(rect2.Y1, (CLng(rect.Y1) \ 200) * 200)
                             End If
                             If rect2.Y2 > rect.Y2 Then
                                 rect.Y2 = Math.Min(rect2.Y2, (CLng(rect.Y2) \ 200 + 1) * 200)
@@ -1436,13 +1436,13 @@ Public MustInherit Class ReportSheet
                         Case Else
                             '欠号の観は正規化
                             If rect2.X1 < rect.X1 Then
-                                rect.X1 = Math.Max(rect2.X1, CLng(rect.X1) \ 200 * 200)
+                                rect.X1 = Math.Max(rect2.X1, (CLng(rect.X1) \ 200) * 200)
                             End If
                             If rect2.X2 > rect.X2 Then
                                 rect.X2 = Math.Min(rect2.X2, (CLng(rect.X2) \ 200 + 1) * 200)
                             End If
                             If rect2.Y1 < rect.Y1 Then
-                                rect.Y1 = Math.Max(rect2.Y1, CLng(rect.Y1) \ 200 * 200)
+                                rect.Y1 = Math.Max(rect2.Y1, (CLng(rect.Y1) \ 200) * 200)
                             End If
                             If rect2.Y2 > rect.Y2 Then
                                 rect.Y2 = Math.Min(rect2.Y2, (CLng(rect.Y2) \ 200 + 1) * 200)

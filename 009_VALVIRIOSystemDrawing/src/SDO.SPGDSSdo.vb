@@ -311,7 +311,7 @@ Partial Public Class SPGDSSdoWrapper
 
                     Dim OyaTubeShapeKey As Integer = ODUList(0).Key
                     If Not IsIdentical Then
-                        fl = New SdoPoint(CDbl(func.X \ 200I * 200I + 100I), CDbl(func.Y \ 200I * 200I + 100I))
+                        fl = New SdoPoint(CDbl((func.X \ 200I) * 200I + 100I), CDbl((func.Y \ 200I) * 200I + 100I))
                     End If
 
                     Dim tb As Tube = _activeSystem.PacMainTube_1
@@ -350,7 +350,7 @@ Partial Public Class SPGDSSdoWrapper
 
                     Dim OyaTubeShapeKey As Integer = ODUList(1).Key
                     If Not IsIdentical Then
-                        fl = New SdoPoint(CDbl(func.X \ 200I * 200I + 100I), CDbl(func.Y \ 200I * 200I + 100I))
+                        fl = New SdoPoint(CDbl((func.X \ 200I) * 200I + 100I), CDbl((func.Y \ 200I) * 200I + 100I))
                     End If
 
                     Dim tb As Tube = _activeSystem.PacMainTube_2
@@ -387,7 +387,7 @@ Partial Public Class SPGDSSdoWrapper
 
                     Dim OyaTubeShapeKey As Integer = ODUList(2).Key
                     If Not IsIdentical Then
-                        fl = New SdoPoint(CDbl(func.X \ 200I * 200I + 100I), CDbl(func.Y \ 200I * 200I + 100I))
+                        fl = New SdoPoint(CDbl((func.X \ 200I) * 200I + 100I), CDbl((func.Y \ 200I) * 200I + 100I))
                     End If
 
                     Dim tb As Tube = _activeSystem.PacMainTube_3

@@ -2369,9 +2369,9 @@ Public Class BackGroundDialog
         ' Widens the rectangle outward to a 200-unit block grid: X1 = 450 becomes 400 and X2 = 450
         ' becomes 600. An X2 already on the grid still grows by one block, so 600 becomes 800. The
         ' \ operator converts Double operands to Long, rounding first.
-        rect.X1 = Math.Min(rect.X1, rect.X1 \ 200 * 200)
+        rect.X1 = Math.Min(rect.X1, (rect.X1 \ 200) * 200)
         rect.X2 = Math.Max(rect.X2, (rect.X2 \ 200 + 1) * 200)
-        rect.Y1 = Math.Min(rect.Y1, rect.Y1 \ 200 * 200)
+        rect.Y1 = Math.Min(rect.Y1, (rect.Y1 \ 200) * 200)
         rect.Y2 = Math.Max(rect.Y2, (rect.Y2 \ 200 + 1) * 200)
         Return rect
 

@@ -149,7 +149,7 @@ Public Class OutputTests
                                    Return False
                                End Function)
 
-        Assert.Contains("D0053M0003", _messages)
+        Assert.Contains(MultiLanguageUtility.ResourceUtility.GetInstance.GetString("D0053M0003"), _messages)
         Dim texts = WorkbookTexts(target)
         For Each unit In UnitModels()
             Assert.Contains(unit, texts)
@@ -218,7 +218,7 @@ Public Class OutputTests
                                     f.Close()
                                     Return True
                                 End If
-                                If f.GetType().Name = "MessageBoxForm" AndAlso MessageText(f) = "D0053M0005" Then
+                                If f.GetType().Name = "MessageBoxForm" AndAlso MessageText(f) = MultiLanguageUtility.ResourceUtility.GetInstance.GetString("D0053M0005") Then
                                     Click(f, "Yes")
                                     Return True
                                 End If
@@ -226,7 +226,7 @@ Public Class OutputTests
                             End Function)
 
         Assert.Equal(Drawing.Printing.PrinterSettings.InstalledPrinters(0), printer)
-        Assert.DoesNotContain("D0053M0007", _messages.Select(Function(m) m.Split(CChar(vbCr), CChar(vbLf))(0)))
+        Assert.DoesNotContain(MultiLanguageUtility.ResourceUtility.GetInstance.GetString("D0053M0007"), _messages.Select(Function(m) m.Split(CChar(vbCr), CChar(vbLf))(0)))
         Assert.Equal(before + 1, jobs())
     End Sub
 
@@ -278,14 +278,14 @@ Public Class OutputTests
                                      f.Close()
                                      Return True
                                  End If
-                                 If f.GetType().Name = "MessageBoxForm" AndAlso MessageText(f) = "D0002M0001" Then
+                                 If f.GetType().Name = "MessageBoxForm" AndAlso MessageText(f) = MultiLanguageUtility.ResourceUtility.GetInstance.GetString("D0002M0001") Then
                                      Click(f, "OK")
                                      Return True
                                  End If
                                  Return False
                              End Function)
 
-        Assert.Contains("D0002M0004", _messages)
+        Assert.Contains(MultiLanguageUtility.ResourceUtility.GetInstance.GetString("D0002M0004"), _messages)
         Dim dxf = Assert.Single(Directory.GetFiles(folder, "*.dxf"))
         Dim page = UnitDxfConverter.CreateDxfShapePage(dxf, New SdoRoot())
         Dim texts = page.Shapes.OfType(Of SdoTextShape)().Select(Function(t) t.Text).ToList()
@@ -344,7 +344,7 @@ Public Class OutputTests
         Dim outbox = MailProfile()
         Mail(Path.Combine(_program.UserFolder, "refused.tcst"), "ann.example.com", thenCancel:=True)
 
-        Assert.Contains("D0117M0004", _messages)
+        Assert.Contains(MultiLanguageUtility.ResourceUtility.GetInstance.GetString("D0117M0004"), _messages)
         Assert.True(_mailStayedOpen)
         Assert.False(Directory.Exists(outbox) AndAlso Directory.GetFiles(outbox).Any())
     End Sub

@@ -116,10 +116,10 @@ Public Class PipingTests
         Next
         System.ErrorCheck()
         Dim rowsWithinLimits = grid.Rows.Count
-        Assert.DoesNotContain(System.ErrorLists, Function(e) e.ErrorMessage = "D0063M0112")
+        Assert.DoesNotContain(System.ErrorLists, Function(e) e.ErrorMessage = MultiLanguageUtility.ResourceUtility.GetInstance.GetString("D0063M0112"))
         System.MainTube.Length = 300D
         System.ErrorCheck()
-        Assert.Contains(System.ErrorLists, Function(e) e.ErrorMessage = "D0063M0112")
+        Assert.Contains(System.ErrorLists, Function(e) e.ErrorMessage = MultiLanguageUtility.ResourceUtility.GetInstance.GetString("D0063M0112"))
         Assert.True(grid.Rows.Count > rowsWithinLimits)
     End Sub
 

@@ -494,7 +494,7 @@ CheckEfficiency:
                     If (grid.Row - _indoorunitsC1FlexGrid.Rows.Fixed) Mod _unitRows <> 3 Then
                         ' This snaps to the last row of the current block. For example, with Fixed
                         ' 1 and _unitRows 4, Row 6 gives 1 + 3 + (5 \ 4) * 4 = 8.
-                        grid.Row = _indoorunitsC1FlexGrid.Rows.Fixed + _unitRows - 1 + (grid.Row - _indoorunitsC1FlexGrid.Rows.Fixed) \ _unitRows * _unitRows
+                        grid.Row = _indoorunitsC1FlexGrid.Rows.Fixed + _unitRows - 1 + ((grid.Row - _indoorunitsC1FlexGrid.Rows.Fixed) \ _unitRows) * _unitRows
                     End If
 
                 ElseIf grid.Row + 1 < grid.Rows.Count Then
