@@ -229,9 +229,10 @@ Public Class ViewTests
     End Sub
 
     ''' <summary>
-    ''' Job 18: Installation Diagram on the ribbon opens the editor; a second diagram added, a
-    ''' background picture loaded onto it, a text template written, Save then Close: the document
-    ''' keeps both diagrams, the template and the diagram's background.
+    ''' Job 18: Installation Diagram on the ribbon opens the editor; a second diagram added, a text on
+    ''' it edited by double-click, a background picture loaded onto it, a text template written, a
+    ''' picture added to the image viewer, Save then Close: the document keeps both diagrams, the
+    ''' template and the diagram's background.
     ''' </summary>
     <Fact>
     Public Sub InstallationDiagramEditorSavesDiagramsBackgroundAndTextTemplate()
@@ -241,12 +242,25 @@ Public Class ViewTests
         Dim picture = WriteImage("unit-" + Guid.NewGuid().ToString("N") + ".jpg", 40, 30)
         Dim tabs = 0
         Dim viewerImages = 0
+        Dim editedText As String = Nothing
         ProgramUnderTest.WhenShown(Of InstDiaglam)(
             Sub(editor)
                 CType(GetType(InstDiaglam).GetProperty("_addButton", Flags).GetValue(editor), ToolStripButton).PerformClick()
                 Dim tabControl = Find(Of TabControl)(editor, "_sdoTab")
                 tabs = tabControl.TabCount
                 tabControl.SelectedIndex = 1
+
+                Dim diagramPage = CType(tabControl.SelectedTab.Tag, InstrumentDiagram).SdoPage
+                Dim label = diagramPage.Shapes.AddText(100, 100, "Roof")
+                diagramPage.Selection.Clear()
+                label.Select()
+                ProgramUnderTest.WhenShown(Of InstDiagEditTextDialog)(
+                    Sub(dialog)
+                        Find(Of TextBox)(dialog, "commentTextBox").Text = "Roof level"
+                        Find(Of Button)(dialog, "okButton").PerformClick()
+                    End Sub)
+                diagramPage._windowPictureBox_MouseDoubleClick(Nothing, New MouseEventArgs(MouseButtons.Left, 2, 10, 10, 0))
+                editedText = label.Text
 
                 ProgramUnderTest.WhenShown(Of BackGroundDialog)(
                     Sub(dialog)
@@ -279,6 +293,7 @@ Public Class ViewTests
 
         Assert.Equal(2, tabs)
         Assert.Equal(1, viewerImages)
+        Assert.Equal("Roof level", editedText)
         Assert.True(File.Exists(Path.Combine(doc.ImageManager.ImageTempDirectory, Path.GetFileName(picture))))
         Assert.Equal(2, doc.InstDiaglams.Count)
         Assert.Contains(doc.InstDiaglams.TextTemps, Function(t) t.Caption = "Outdoor units on the roof")
