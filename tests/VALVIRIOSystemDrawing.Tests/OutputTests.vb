@@ -19,6 +19,8 @@ End Class
 ''' </summary>
 <Collection("program")>
 Public Class OutputTests
+    Implements IDisposable
+
     Private ReadOnly _program As ProgramUnderTest
     Private ReadOnly _messages As New List(Of String)
 
@@ -30,6 +32,11 @@ Public Class OutputTests
         Drop(0, 300, 100)
         Drop(1, 150, 350)
         Drop(2, 450, 350)
+    End Sub
+
+    ''' <summary>Closes the project without saving it.</summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If _program.Window.ActiveDocument IsNot Nothing Then Run("_appMenu_Close", Function(f) False)
     End Sub
 
     Private ReadOnly Property System As TubingSystem
