@@ -87,6 +87,11 @@ Public Class OutputTests
         Click(fileDialog, "Save")
     End Sub
 
+    ''' <summary>The program's text for a resource ID in the language in use.</summary>
+    Private Shared Function Resource(id As String) As String
+        Return MultiLanguageUtility.ResourceUtility.GetInstance().GetString(id)
+    End Function
+
     Private Shared Function MessageText(box As Form) As String
         Return Convert.ToString(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(box))
     End Function
@@ -156,7 +161,7 @@ Public Class OutputTests
                                    Return False
                                End Function)
 
-        Assert.Contains("D0053M0003", _messages)
+        Assert.Contains(Resource("D0053M0003"), _messages)
         Dim texts = WorkbookTexts(target)
         For Each unit In UnitModels()
             Assert.Contains(unit, texts)
@@ -211,8 +216,10 @@ Public Class OutputTests
         Dim jobs = Function() Process.Start(New ProcessStartInfo("lpstat", "-W all -o") With {.UseShellExecute = False, .RedirectStandardOutput = True}).StandardOutput.ReadToEnd().Split(CChar(vbLf)).Count(Function(l) l.Trim().Length > 0)
         Dim before = jobs()
         Dim printer As String = Nothing
+        Dim printDialog As Form = Nothing
         Run("_printButton", Function(f)
                                 If TypeOf f Is PrintDialog Then
+                                    printDialog = f
                                     printer = Find(Of ComboBox)(f, Function(c) c.Name = "printerComboBox").Text
                                     Click(f, "generateButton")
                                     f.Close()
@@ -225,7 +232,7 @@ Public Class OutputTests
                                     f.Close()
                                     Return True
                                 End If
-                                If f.GetType().Name = "MessageBoxForm" AndAlso MessageText(f) = "D0053M0005" Then
+                                If f.GetType().Name = "MessageBoxForm" AndAlso MessageText(f) = String.Format(Resource("D0053M0005"), Find(Of ComboBox)(printDialog, Function(c) c.Name = "printerComboBox").Text) Then
                                     Click(f, "Yes")
                                     Return True
                                 End If
@@ -233,7 +240,7 @@ Public Class OutputTests
                             End Function)
 
         Assert.Equal(Drawing.Printing.PrinterSettings.InstalledPrinters(0), printer)
-        Assert.DoesNotContain("D0053M0007", _messages.Select(Function(m) m.Split(CChar(vbCr), CChar(vbLf))(0)))
+        Assert.DoesNotContain(_messages, Function(m) m.StartsWith(Resource("D0053M0007")))
         Assert.Equal(before + 1, jobs())
     End Sub
 
@@ -285,14 +292,14 @@ Public Class OutputTests
                                      f.Close()
                                      Return True
                                  End If
-                                 If f.GetType().Name = "MessageBoxForm" AndAlso MessageText(f) = "D0002M0001" Then
+                                 If f.GetType().Name = "MessageBoxForm" AndAlso MessageText(f) = Resource("D0002M0001") Then
                                      Click(f, "OK")
                                      Return True
                                  End If
                                  Return False
                              End Function)
 
-        Assert.Contains("D0002M0004", _messages)
+        Assert.Contains(Resource("D0002M0004"), _messages)
         Dim dxf = Assert.Single(Directory.GetFiles(folder, "*.dxf"))
         Dim page = UnitDxfConverter.CreateDxfShapePage(dxf, New SdoRoot())
         Dim texts = page.Shapes.OfType(Of SdoTextShape)().Select(Function(t) t.Text).ToList()
@@ -351,7 +358,7 @@ Public Class OutputTests
         Dim outbox = MailProfile()
         Mail(Path.Combine(_program.UserFolder, "refused.tcst"), "ann.example.com", thenCancel:=True)
 
-        Assert.Contains("D0117M0004", _messages)
+        Assert.Contains(Resource("D0117M0004"), _messages)
         Assert.True(_mailStayedOpen)
         Assert.False(Directory.Exists(outbox) AndAlso Directory.GetFiles(outbox).Any())
     End Sub
