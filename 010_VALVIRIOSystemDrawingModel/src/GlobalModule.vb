@@ -1267,8 +1267,8 @@ Public Module GlobalModule
         ControlWiring
         PowerSupplyWiring
         FloorEdit
-        Piping
-        Wiring
+        Piping = 冷媒配管
+        Wiring = 11
         InputWiring
         Tube
         冷媒配管_斜め
@@ -1287,8 +1287,8 @@ Public Module GlobalModule
         Drawing
         CoolingPipe
         PowerSupplyLine
-        Normal
-        Move
+        Normal = 冷媒配管
+        Move = 31
         LargePacRiser
         CCM
         Airflow
@@ -1532,10 +1532,10 @@ Public Module GlobalModule
         SingleFloor
         StoryPolicy
         MultiFloor
-        SystemFloor
-        FloorSystem
-        Basement
-        StorageKey
+        SystemFloor = Building
+        FloorSystem = 25
+        Basement = Building
+        StorageKey = 27
         FloorStructureH
         FIT
         Diff_System
@@ -1647,19 +1647,19 @@ Public Module GlobalModule
     End Enum
 
     Public Enum AnglKeys
-        Angl_15
-        Angl_30
-        Angl_45
-        Angl_60
-        Angl_75
-        Angl_90
-        Angl_105
-        Angl_120
-        Angl_135
-        Angl_150
-        Angl_165
-        Angl_180
-        Angl_Default
+        Angl_15 = 15
+        Angl_30 = 30
+        Angl_45 = 45
+        Angl_60 = 60
+        Angl_75 = 75
+        Angl_90 = 90
+        Angl_105 = 105
+        Angl_120 = 120
+        Angl_135 = 135
+        Angl_150 = 150
+        Angl_165 = 165
+        Angl_180 = 180
+        Angl_Default = 0
         _15 = Angl_15
         _30 = Angl_30
         _45 = Angl_45
@@ -1848,13 +1848,13 @@ Public Module GlobalModule
     Public Enum ToolMode
         TubingSystem
         InstrumentationDiagram
-        InstrumentDiag
-        SystemDrawing
-        mode_DrawingArea
-        mode_InstrumentArea
-        InstrumentDiagramTool
-        Design
-        SelectionTool
+        InstrumentDiag = InstrumentationDiagram
+        SystemDrawing = InstrumentationDiagram
+        mode_DrawingArea = TubingSystem
+        mode_InstrumentArea = InstrumentationDiagram
+        InstrumentDiagramTool = InstrumentationDiagram
+        Design = TubingSystem
+        SelectionTool = TubingSystem
     End Enum
 
     Public Enum FlowSelectorFunctionPointKeys
@@ -2031,7 +2031,7 @@ Public Module GlobalModule
         OperationModeTypeAllRefrigeration
         QuotationMode = PropertyMode.Quotation
         DragAndDropMode = PropertyMode.DragDrop
-        Tubing = 9
+        Tubing = PropertyMode.DragDrop
         DESIGN = PropertyMode.Design
         Added = 11
         AutoMode
@@ -2484,26 +2484,26 @@ Public Module GlobalModule
 
     Public Enum SEERIndoorGroups
         None = 0
-        Group03
-        Group02
-        Group01
-        Group04
-        Group05
-        Group06
-        Group20
-        Group07
-        Group08
-        Group09
-        Group10
-        Group11
-        Group12
-        Group13
-        Group14
-        Group15
-        Group16
-        Group17
-        Group18
-        Group19
+        Group03 = 3
+        Group02 = 2
+        Group01 = 1
+        Group04 = 4
+        Group05 = 5
+        Group06 = 6
+        Group20 = 20
+        Group07 = 7
+        Group08 = 8
+        Group09 = 9
+        Group10 = 10
+        Group11 = 11
+        Group12 = 12
+        Group13 = 13
+        Group14 = 14
+        Group15 = 15
+        Group16 = 16
+        Group17 = 17
+        Group18 = 18
+        Group19 = 19
     End Enum
 
     Public Enum HWMTypes
@@ -2541,9 +2541,11 @@ Public Module GlobalModule
         ValveMoveCross
     End Enum
 
+    ' Document.Softing2Level holds the safety level, 1 to 3; these mark a document in the middle
+    ' of an import or an upgrade, which no safety level is.
     Public Enum SoftingLevel2
-        Import
-        Upgrade
+        Import = 4
+        Upgrade = 5
     End Enum
 
     Public Enum PowerWireTypeKeys

@@ -8,11 +8,23 @@ Imports System.Reflection
 ''' </summary>
 <Collection("program")>
 Public Class ToolsTests
+    Implements IDisposable
+
     Private Const Flags As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
     Private ReadOnly _program As ProgramUnderTest
 
     Public Sub New(program As ProgramUnderTest)
         _program = program
+    End Sub
+
+    ''' <summary>Answers waiting for a window that never came are dropped with their test.</summary>
+    Private Shared ReadOnly Waiting As New List(Of EventHandler)
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each handler In Waiting
+            RemoveHandler Application.Idle, handler
+        Next
+        Waiting.Clear()
     End Sub
 
 #Region "Helpers"
@@ -40,9 +52,11 @@ Public Class ToolsTests
                       Dim form = Application.OpenForms.OfType(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = typeName)
                       If form IsNot Nothing Then
                           RemoveHandler Application.Idle, handler
+                          Waiting.Remove(handler)
                           action(form)
                       End If
                   End Sub
+        Waiting.Add(handler)
         AddHandler Application.Idle, handler
     End Sub
 
@@ -53,6 +67,36 @@ Public Class ToolsTests
                                              box.DialogResult = answer
                                          End Sub)
     End Sub
+    ''' <summary>Runs action, answering every message box it shows.</summary>
+    Private Shared Sub AnsweringMessages(answer As DialogResult, action As Action, Optional texts As List(Of String) = Nothing)
+        Dim handler As EventHandler = Sub(sender, e)
+                                          For Each box In Application.OpenForms.OfType(Of Form)().Where(Function(f) f.Visible AndAlso f.GetType().Name = "MessageBoxForm").ToList()
+                                              If texts IsNot Nothing Then texts.Add(Ctl(Of String)(box, "msgbox_text"))
+                                              box.DialogResult = answer
+                                          Next
+                                      End Sub
+        AddHandler Application.Idle, handler
+        Try
+            action()
+        Finally
+            RemoveHandler Application.Idle, handler
+        End Try
+    End Sub
+
+    ''' <summary>A new project the way the start links make one (CreateDocument, SetNewDocument).</summary>
+    Private Function NewDocument() As Document
+        Dim window = _program.Window
+        Dim doc = GetType(MainWindow).GetMethod("CreateDocument", Flags).Invoke(window, Nothing)
+        GetType(MainWindow).GetMethod("SetNewDocument", Flags).Invoke(window, {doc})
+        GetType(MainWindow).GetMethod("RefreshAppMenu", Flags).Invoke(window, Nothing)
+        Return CType(doc, Document)
+    End Function
+
+    ''' <summary>Closes the project from the application menu, not saving it.</summary>
+    Private Sub CloseDocument()
+        AnsweringMessages(DialogResult.No, Sub() _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_appMenu_Close").PerformClick())
+    End Sub
+
     ''' <summary>Answers the next file or folder dialog with this path (Cancel when it is Nothing).</summary>
     Private Shared Sub WhenPathAsked(path As String)
         WhenShownNamed("DialogForm", Sub(form)
@@ -135,6 +179,50 @@ Public Class ToolsTests
             timer.Enabled = False
         End Try
     End Sub
+
+    <Fact>
+    Public Sub ApplicationSettingsOkWithAProjectOpenRechecksItsSystems()
+        Dim doc = NewDocument()
+        Try
+            Dim system = doc.ActiveSystem
+            system.ErrorLists.Clear()
+            ProgramUnderTest.WhenShown(Of Application_Option)(Sub(dialog) Ctl(Of Button)(dialog, "_okButton").PerformClick())
+            Ribbon("_appSettingButton").PerformClick()
+            Assert.Same(system, doc.ActiveSystem)
+            Assert.NotNull(system.ErrorCheckClass.Results)
+        Finally
+            CloseDocument()
+        End Try
+    End Sub
+    <Fact>
+    Public Sub TemperatureProfilesExportedToExcelImportBack()
+        Dim book = Path.Combine(_program.UserFolder, "profiles.xlsx")
+        Dim before As List(Of String) = Nothing
+        Dim after As List(Of String) = Nothing
+        Dim profiles = _program.AppConfig.DesignConditions
+        profiles.Add().Name = "Office summer"
+        profiles.Add().Name = "Shop winter"
+        ProgramUnderTest.WhenShown(Of Application_Option)(Sub(dialog)
+                                                              Dim tabs = Ctl(Of TabControl)(dialog, "_mainTabControl")
+                                                              tabs.SelectedTab = Ctl(Of TabPage)(dialog, "_tempretureTabPage")
+                                                              Dim list = Ctl(Of ListBox)(dialog, "_designConditionListBox")
+                                                              before = list.Items.Cast(Of Object).Select(Function(i) CStr(i)).ToList()
+                                                              WhenPathAsked(book)
+                                                              AnsweringMessages(DialogResult.No, Sub() Ctl(Of Button)(dialog, "_exportButton").PerformClick())
+                                                              WhenPathAsked(book)
+                                                              AnsweringMessages(DialogResult.OK, Sub() Ctl(Of Button)(dialog, "_importButton").PerformClick())
+                                                              after = list.Items.Cast(Of Object).Select(Function(i) CStr(i)).ToList()
+                                                              Ctl(Of Button)(dialog, "_cancelButton").PerformClick()
+                                                          End Sub)
+        Try
+            Ribbon("_appSettingButton").PerformClick()
+        Finally
+            profiles.Clear()
+        End Try
+        Assert.True(File.Exists(book))
+        Assert.Equal({"Office summer", "Shop winter"}, before)
+        Assert.Equal(before, after)
+    End Sub
 #End Region
 
 #Region "Client data"
@@ -155,6 +243,36 @@ Public Class ToolsTests
             Assert.Equal("United Kingdom", saved.Country)
         Finally
             For Each c In clients.Keys.Where(Function(k) k.CompanyName = "Tools Test Ltd").ToList()
+                clients.Remove(c)
+            Next
+        End Try
+    End Sub
+    <Fact>
+    Public Sub ClientDataExportedToExcelImportsBack()
+        Dim clients = _program.AppConfig.UserClientData.UserClientDict
+        Dim book = Path.Combine(_program.UserFolder, "clients.xlsx")
+        Dim client As New ClientData With {.CompanyName = "Round Trip Ltd", .TownCity = "York", .Country = "United Kingdom", .Email = "info@roundtrip.example"}
+        client.UserLocales.UserLocaleDict.Add(New UserLocale With {.Description = "Depot", .TownCity = "Hull", .Country = "United Kingdom"}, 1)
+        clients.Add(client, clients.Count + 1)
+        Try
+            ProgramUnderTest.WhenShown(Of UserClientData)(Sub(dialog)
+                                                              WhenPathAsked(book)
+                                                              AnsweringMessages(DialogResult.No, Sub() Ctl(Of Button)(dialog, "_exportButton").PerformClick())
+                                                              clients.Remove(client)
+                                                              WhenPathAsked(book)
+                                                              AnsweringMessages(DialogResult.OK, Sub() Ctl(Of Button)(dialog, "_importButton").PerformClick())
+                                                              Ctl(Of Button)(dialog, "_closeButton").PerformClick()
+                                                          End Sub)
+            Ribbon("_clientButton").PerformClick()
+            Assert.True(File.Exists(book))
+            Dim back = clients.Keys.Single(Function(c) c.CompanyName = "Round Trip Ltd")
+            Assert.Equal("York", back.TownCity)
+            Assert.Equal("info@roundtrip.example", back.Email)
+            Dim depot = back.UserLocales.UserLocaleDict.Keys.Single()
+            Assert.Equal("Depot", depot.Description)
+            Assert.Equal("Hull", depot.TownCity)
+        Finally
+            For Each c In clients.Keys.Where(Function(k) k.CompanyName = "Round Trip Ltd").ToList()
                 clients.Remove(c)
             Next
         End Try
@@ -188,6 +306,23 @@ Public Class ToolsTests
                             Ctl(Of Button)(dialog, "_saveButton").PerformClick()
                         End Sub)
         Assert.Equal(1234.5D, shown)
+    End Sub
+    <Fact>
+    Public Sub UnitPricesExportedToExcelImportBack()
+        Dim book = Path.Combine(_program.UserFolder, "prices.xlsx")
+        Dim back As Decimal = -1
+        WithUnitPricing(Sub(grid, dialog)
+                            grid(1, 3) = 77.25D
+                            WhenPathAsked(book)
+                            AnsweringMessages(DialogResult.No, Sub() Ctl(Of Button)(dialog, "_exportButton").PerformClick())
+                            grid(1, 3) = 0D
+                            WhenPathAsked(book)
+                            AnsweringMessages(DialogResult.OK, Sub() Ctl(Of Button)(dialog, "_importButton").PerformClick())
+                            back = CDec(grid(1, 3))
+                            Ctl(Of Button)(dialog, "_cancelButton").PerformClick()
+                        End Sub)
+        Assert.True(File.Exists(book))
+        Assert.Equal(77.25D, back)
     End Sub
 #End Region
 
@@ -343,6 +478,107 @@ Public Class ToolsTests
             Assert.True(File.Exists(Path.Combine(target, model & "_01.pdf")))
         Finally
             File.Delete(stored)
+        End Try
+    End Sub
+#End Region
+
+#Region "Import systems"
+    <Fact>
+    Public Sub SystemsImportFromAnotherProject()
+        Dim file = Path.Combine(_program.UserFolder, "source" & Document.DefaultFileExtension)
+        Dim doc = NewDocument()
+        Try
+            Dim name = doc.TubingSystems.Cast(Of TubingSystem)().First().SystemName
+            WhenPathAsked(file)
+            AnsweringMessages(DialogResult.OK, Sub() _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_appMenu_SaveAs").PerformClick())
+            Assert.True(IO.File.Exists(file))
+            doc.TubingSystems.Cast(Of TubingSystem)().First().SystemName = "Here"
+
+            Dim listed As New List(Of String)
+            WhenPathAsked(file)
+            ProgramUnderTest.WhenShown(Of CopyWithTubingSystemsDialog)(Sub(dialog)
+                                                                           Dim grid = Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(dialog, "_systemNameGrid")
+                                                                           For r = grid.Rows.Fixed To grid.Rows.Count - 1
+                                                                               listed.Add(CStr(grid(r, 1)))
+                                                                           Next
+                                                                           grid(grid.Rows.Fixed, 0) = True
+                                                                           ProgramUnderTest.Raise(grid, "OnAfterEdit", New C1.Win.C1FlexGrid.RowColEventArgs(grid.Rows.Fixed, 0))
+                                                                           AnsweringMessages(DialogResult.OK, Sub() Ctl(Of Button)(dialog, "_okButton").PerformClick())
+                                                                       End Sub)
+            Ribbon("_importMenu_importButton").PerformClick()
+            Assert.Contains(name, listed)
+            Assert.Contains(name, doc.TubingSystems.Cast(Of TubingSystem)().Select(Function(t) t.SystemName))
+            Assert.Contains("Here", doc.TubingSystems.Cast(Of TubingSystem)().Select(Function(t) t.SystemName))
+        Finally
+            CloseDocument()
+        End Try
+    End Sub
+#End Region
+
+#Region "Limit override"
+    <Fact>
+    Public Sub LimitOverrideRequestCarriesTheProjectAndIsRefused()
+        Dim target = Path.Combine(_program.UserFolder, "override" & Document.DefaultFileExtension)
+        Dim doc = NewDocument()
+        Dim messages As New List(Of String)
+        Dim body As String
+        Try
+            Using server = StartLicenseServer()
+                WhenShownNamed("RequestOverrideDialog", Sub(dialog)
+                                                            Ctl(Of TextBox)(dialog, "_commentTextBox").Text = "Please allow"
+                                                            WhenPathAsked(target)
+                                                            AnsweringMessages(DialogResult.OK, Sub() Ctl(Of Button)(dialog, "_sendRequestButton").PerformClick(), messages)
+                                                            Ctl(Of Button)(dialog, "_cancelButton").PerformClick()
+                                                        End Sub)
+                ' The request and receive buttons show only for registered users; this is their handler.
+                GetType(MainWindow).GetMethod("_limitOverReqButton_Click", Flags).Invoke(_program.Window, {Nothing, EventArgs.Empty})
+                body = server.LastRequestBody
+            End Using
+            Assert.Equal({LicenseServer.RefusingLicenseServer.RefusalMessage}, messages)
+            Assert.True(String.IsNullOrEmpty(doc.ActiveSystem.RequestIDforLimitOverride))
+            Assert.Contains("""comment"":""Please allow""", body)
+
+            ' The project travels with the request as the text of a project file, which opens again.
+            Dim sent = Path.Combine(_program.UserFolder, "sent" & Document.DefaultFileExtension)
+            File.WriteAllBytes(sent, Convert.FromBase64String(Text.RegularExpressions.Regex.Match(body, """filetext"":""([^""]*)""").Groups(1).Value))
+            Dim opened = CType(GetType(MainWindow).GetMethod("OpenDocumentDialogAndOpen", Flags).Invoke(_program.Window, {sent, False, True}), Document)
+            Assert.NotNull(opened)
+            Assert.Equal(doc.TubingSystems.Cast(Of TubingSystem)().Select(Function(t) t.SystemName), opened.TubingSystems.Cast(Of TubingSystem)().Select(Function(t) t.SystemName))
+            opened.Dispose()
+        Finally
+            CloseDocument()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ReceivingALimitOverrideAppliesTheApprovedLimitsByCheck()
+        Dim doc = NewDocument()
+        Try
+            Dim system = doc.ActiveSystem
+            With system.LimitOverrides.Add
+                .CheckKey = 1013
+                .RequestItemID = "1"
+            End With
+            With system.LimitOverrides.Add
+                .CheckKey = 1020
+                .RequestItemID = "2"
+            End With
+            With system.ReceivedLimitOverrides.Add
+                .CheckKey = 1020
+                .LowerLimit = 5D
+                .UpperLimit = 150D
+            End With
+            system.RequestIDforLimitOverride = "42"
+            system.IsApprovalLimitOverride = True
+            GetType(MainWindow).GetMethod("_limitOverReceiveButton_Click", Flags).Invoke(_program.Window, {Nothing, EventArgs.Empty})
+            Assert.Equal(150D, system.LimitOverrides.Find(1020).UpperLimit)
+            Assert.Equal(5D, system.LimitOverrides.Find(1020).LowerLimit)
+            Assert.Null(system.LimitOverrides.Find(1013).UpperLimit)
+            Assert.Equal(0, system.ReceivedLimitOverrides.Count)
+            Assert.Equal("", system.RequestIDforLimitOverride)
+            Assert.False(system.IsApprovalLimitOverride)
+        Finally
+            CloseDocument()
         End Try
     End Sub
 #End Region
