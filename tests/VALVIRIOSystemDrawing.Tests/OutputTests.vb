@@ -29,9 +29,9 @@ Public Class OutputTests
         ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
         Dim link = _program.Control(Of LinkLabel)("_startDragAndDropModeLinkLabel")
         ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0)))
-        Drop(0, 300, 100)
-        Drop(1, 150, 350)
-        Drop(2, 450, 350)
+        _program.DropFromToolBox(0, 300, 100)
+        _program.DropFromToolBox(1, 150, 350)
+        _program.DropFromToolBox(2, 450, 350)
     End Sub
 
     ''' <summary>Closes the project without saving it.</summary>
@@ -44,17 +44,6 @@ Public Class OutputTests
             Return _program.Control(Of TubingSystem)("_activeSystem")
         End Get
     End Property
-
-    Private Sub Drop(item As Integer, x As Integer, y As Integer)
-        Dim list = _program.Control(Of ListView)("_unitListView")
-        list.SelectedItems.Clear()
-        list.Items(item).Selected = True
-        GetType(MainWindow).GetMethod("_unitListView_Click", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(_program.Window, {list, EventArgs.Empty})
-        Dim client As Control = System.SdoPage.WindowClient
-        Dim screen = client.PointToScreen(New Point(x, y))
-        ProgramUnderTest.Raise(client, "OnDragDrop", New DragEventArgs(New DataObject(list.Items(item)), 0, screen.X, screen.Y, DragDropEffects.All, DragDropEffects.Move))
-        _program.Control(Of SPGDSSdoWrapper)("_sdoWrapper").EndDragDropMode()
-    End Sub
 
     Private Shared Function Find(Of T As Control)(parent As Control, pred As Func(Of T, Boolean)) As T
         For Each c As Control In parent.Controls

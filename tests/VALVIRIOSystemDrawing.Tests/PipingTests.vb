@@ -26,17 +26,6 @@ Public Class PipingTests
     End Property
 
     ''' <summary>Drops tool-box item <paramref name="item"/> at client point (x, y) of the drawing.</summary>
-    Private Sub Drop(item As Integer, x As Integer, y As Integer)
-        Dim list = _program.Control(Of ListView)("_unitListView")
-        list.SelectedItems.Clear()
-        list.Items(item).Selected = True
-        GetType(MainWindow).GetMethod("_unitListView_Click", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(_program.Window, {list, EventArgs.Empty})
-        Dim client As Control = System.SdoPage.WindowClient
-        Dim screen = client.PointToScreen(New Point(x, y))
-        ProgramUnderTest.Raise(client, "OnDragDrop", New DragEventArgs(New DataObject(list.Items(item)), 0, screen.X, screen.Y, DragDropEffects.All, DragDropEffects.Move))
-        _program.Control(Of SPGDSSdoWrapper)("_sdoWrapper").EndDragDropMode()
-    End Sub
-
     Private Sub Click(button As String)
         Dim item = _program.Control(Of Object)(button)
         item.PerformClick()
@@ -59,10 +48,10 @@ Public Class PipingTests
 
     ''' <summary>Outdoor unit above, three indoor units in a row below, then Automatic Piping.</summary>
     Private Sub PlaceUnitsAndPipe()
-        Drop(0, 300, 100)
-        Drop(1, 150, 350)
-        Drop(2, 450, 350)
-        Drop(1, 700, 350)
+        _program.DropFromToolBox(0, 300, 100)
+        _program.DropFromToolBox(1, 150, 350)
+        _program.DropFromToolBox(2, 450, 350)
+        _program.DropFromToolBox(1, 700, 350)
         ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
         Click("_autoTubeRibbonButton")
     End Sub
@@ -87,8 +76,8 @@ Public Class PipingTests
         Answer(DialogResult.OK, Sub() warned = True)
         Click("_autoTubeRibbonButton")
         Assert.True(warned)
-        Drop(0, 300, 100)
-        Drop(1, 150, 350)
+        _program.DropFromToolBox(0, 300, 100)
+        _program.DropFromToolBox(1, 150, 350)
         ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.Cancel)
         Click("_autoTubeRibbonButton")
         Assert.Empty(System.Tubes)

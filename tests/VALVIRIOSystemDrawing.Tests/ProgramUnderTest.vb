@@ -79,6 +79,21 @@ Public Class ProgramUnderTest
 
     ' Every window is disposed and finalized while the X connection is alive, so nothing is left
     ' for the test domain's unload to finalize.
+    ''' <summary>
+    ''' Drops tool box item <paramref name="item"/> on the active system's page at client point (x, y), as a
+    ''' user's click on the item and drag onto the page do.
+    ''' </summary>
+    Public Sub DropFromToolBox(item As Integer, x As Integer, y As Integer)
+        Dim list = Control(Of ListView)("_unitListView")
+        list.SelectedItems.Clear()
+        list.Items(item).Selected = True
+        GetType(MainWindow).GetMethod("_unitListView_Click", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(_mainWindow, {list, EventArgs.Empty})
+        Dim client As Control = Control(Of TubingSystem)("_activeSystem").SdoPage.WindowClient
+        Dim screen = client.PointToScreen(New Point(x, y))
+        Raise(client, "OnDragDrop", New DragEventArgs(New DataObject(list.Items(item)), 0, screen.X, screen.Y, DragDropEffects.All, DragDropEffects.Move))
+        Control(Of SPGDSSdoWrapper)("_sdoWrapper").EndDragDropMode()
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         For Each form As Form In Application.OpenForms.Cast(Of Form)().ToArray()
             form.Dispose()

@@ -39,17 +39,6 @@ Public Class WrapperTests
     End Function
 
     ''' <summary>Drops tool-box item <paramref name="item"/> at client point (x, y) of the drawing.</summary>
-    Private Sub Drop(item As Integer, x As Integer, y As Integer)
-        Dim list = _program.Control(Of ListView)("_unitListView")
-        list.SelectedItems.Clear()
-        list.Items(item).Selected = True
-        GetType(MainWindow).GetMethod("_unitListView_Click", Flags).Invoke(_program.Window, {list, EventArgs.Empty})
-        Dim client As Control = System.SdoPage.WindowClient
-        Dim screen = client.PointToScreen(New Point(x, y))
-        ProgramUnderTest.Raise(client, "OnDragDrop", New DragEventArgs(New DataObject(list.Items(item)), 0, screen.X, screen.Y, DragDropEffects.All, DragDropEffects.Move))
-        Wrapper.EndDragDropMode()
-    End Sub
-
     ''' <summary>The pointer, no button pressed, over the pin of a shape.</summary>
     Private Sub HoverOver(shape As SdoShape)
         Dim page = System.SdoPage
@@ -64,9 +53,9 @@ Public Class WrapperTests
 
     ''' <summary>Outdoor unit above, two indoor units below, Automatic Piping; the system in renewal mode.</summary>
     Private Function PipedRenewalSystem() As TubingSystem
-        Drop(0, 300, 100)
-        Drop(1, 150, 300)
-        Drop(1, 450, 300)
+        _program.DropFromToolBox(0, 300, 100)
+        _program.DropFromToolBox(1, 150, 300)
+        _program.DropFromToolBox(1, 450, 300)
         ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
         _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_autoTubeRibbonButton").PerformClick()
         System.RenewalMode = True
@@ -94,7 +83,7 @@ Public Class WrapperTests
 
     <Fact>
     Public Sub HoveringAUnitShowsItsTipSizedAndPaintedByTheWrapper()
-        Drop(0, 300, 100)
+        _program.DropFromToolBox(0, 300, 100)
         Dim outdoor As OutdoorUnit = System.OutdoorUnits.Cast(Of OutdoorUnit)().Single()
         HoverOver(CType(outdoor.Shape, SdoShape))
 
@@ -117,7 +106,7 @@ Public Class WrapperTests
 
     <Fact>
     Public Sub ScrollBarScrollsThePageAndClosesTheTip()
-        Drop(0, 300, 100)
+        _program.DropFromToolBox(0, 300, 100)
         Dim outdoor As SdoShape = CType(System.OutdoorUnits.Cast(Of OutdoorUnit)().Single().Shape, SdoShape)
         HoverOver(outdoor)
         Dim page = System.SdoPage
