@@ -12,6 +12,14 @@ Public Module GlobalModule
 
     ''' <summary>Marks a master-data decimal that was left unset.</summary>
     Public Const UNFIXED_DECIMAL_VALUE As Decimal = Decimal.MinValue
+
+    ''' <summary>
+    ''' Mono difference: Mono's System.Windows.Forms.DataVisualization Chart is an empty shell. Its
+    ''' BeginInit/EndInit, ChartAreas/Series.Add, DataBind and SaveImage throw NotImplementedException
+    ''' and its Titles and Legends are Nothing, so it draws no chart. The chart dialogs skip the
+    ''' chart's own calls under Mono and still work out and hold the values they would draw.
+    ''' </summary>
+    Public ReadOnly ChartCannotDraw As Boolean = Type.GetType("Mono.Runtime") IsNot Nothing
 #End Region
 
 #Region "Classes"

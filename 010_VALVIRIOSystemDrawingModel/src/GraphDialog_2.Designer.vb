@@ -30,7 +30,8 @@ Partial Class GraphDialog_2
         Me._chartTypeComboBox = New System.Windows.Forms.ComboBox()
         Me._legendButton = New System.Windows.Forms.Button()
         Me._debugSpcGrid = New C1.Win.C1FlexGrid.C1FlexGrid()
-        CType(Me._chart, System.ComponentModel.ISupportInitialize).BeginInit()
+        ' Mono difference: Mono's Chart throws on these calls (GlobalModule.ChartCannotDraw).
+        If Not ChartCannotDraw Then CType(Me._chart, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me._debugSpcGrid, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
         '
@@ -39,16 +40,16 @@ Partial Class GraphDialog_2
         Me._chart.Anchor = CType(((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         ChartArea1.Name = "ChartArea1"
-        Me._chart.ChartAreas.Add(ChartArea1)
+        If Not ChartCannotDraw Then Me._chart.ChartAreas.Add(ChartArea1)
         Legend1.Name = "Legend1"
-        Me._chart.Legends.Add(Legend1)
+        If Not ChartCannotDraw Then Me._chart.Legends.Add(Legend1)
         Me._chart.Location = New System.Drawing.Point(8, 73)
         Me._chart.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
         Me._chart.Name = "_chart"
         Series1.ChartArea = "ChartArea1"
         Series1.Legend = "Legend1"
         Series1.Name = "Series1"
-        Me._chart.Series.Add(Series1)
+        If Not ChartCannotDraw Then Me._chart.Series.Add(Series1)
         Me._chart.Size = New System.Drawing.Size(490, 499)
         Me._chart.TabIndex = 0
         Me._chart.Text = "Chart1"
@@ -106,7 +107,7 @@ Partial Class GraphDialog_2
         Me.MinimizeBox = False
         Me.Name = "GraphDialog_2"
         Me.Tag = ""
-        CType(Me._chart, System.ComponentModel.ISupportInitialize).EndInit()
+        If Not ChartCannotDraw Then CType(Me._chart, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me._debugSpcGrid, System.ComponentModel.ISupportInitialize).EndInit()
         Me.ResumeLayout(False)
 

@@ -211,10 +211,18 @@ Public Class GraphDialog_2
     ''' intervals and fonts left by the previous chart. Legends are not cleared here.
     ''' </summary>
     Private Sub ChartTypeComboBox_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _chartTypeComboBox.SelectedIndexChanged
-        _chart.Series.Clear()
-        _chart.Titles.Clear()
-        _chart.ChartAreas.Clear()
-        _chart.ChartAreas.Add(_areaName)
+        ' Mono difference (GlobalModule.ChartCannotDraw): Mono's Chart has no titles and takes no
+        ' area or series. Each chart routine below builds its table and binds it (DataSource)
+        ' before its first series, where Mono's Chart throws; the drawing stops there. Titles are
+        ' added as New Title(text), as Titles.Add(text) does: Mono's TitleCollection lacks
+        ' Add(String), and a call to it would keep the whole routine from running.
+        If Not ChartCannotDraw Then
+            _chart.Series.Clear()
+            _chart.Titles.Clear()
+            _chart.ChartAreas.Clear()
+            _chart.ChartAreas.Add(_areaName)
+        End If
+        Try
         ' SelectedIndex is compared with ChartType values. The handler therefore depends on
         ' SetComboBox adding items in enum order.
         Select Case _chartTypeComboBox.SelectedIndex
@@ -249,6 +257,8 @@ Public Class GraphDialog_2
                 Call SetAnnualOutdoorActiveHours()
 
         End Select
+        Catch ex As NotImplementedException When ChartCannotDraw
+        End Try
 
     End Sub
 
@@ -262,6 +272,8 @@ Public Class GraphDialog_2
 
         ' Each legend is switched to the opposite of its current Enabled state.
         Dim legendType As Boolean = True
+        ' Mono difference: Mono's Chart has no legends (GlobalModule.ChartCannotDraw).
+        If ChartCannotDraw Then Return
 
         For Each legend As Legend In _chart.Legends
             If legend.Enabled = legendType Then
@@ -762,7 +774,7 @@ Public Class GraphDialog_2
             _chart.Series(seriesCnt).Item("EmptyPointValue") = "Zero"
         Next
         _chart.DataBind()
-        _chart.Titles.Add(_averageDailyTemperature)
+        _chart.Titles.Add(New Title(_averageDailyTemperature))
         If _isOutput Then
             _chart.Titles(0).Font = New Font("Arial", 15, FontStyle.Regular)
         End If
@@ -955,7 +967,7 @@ Public Class GraphDialog_2
             _chart.Series(seriesCnt).Label = "#VALY"
         Next
         _chart.DataBind()
-        _chart.Titles.Add(_operationDays)
+        _chart.Titles.Add(New Title(_operationDays))
         If _isOutput Then
             _chart.Titles(0).Font = New Font("Arial", 15, FontStyle.Regular)
         End If
@@ -1113,7 +1125,7 @@ Public Class GraphDialog_2
         Next
 
         _chart.DataBind()
-        _chart.Titles.Add(_capacityTrend)
+        _chart.Titles.Add(New Title(_capacityTrend))
         If _isOutput Then
             _chart.Titles(0).Font = New Font("Arial", 15, FontStyle.Regular)
         End If
@@ -1227,7 +1239,7 @@ Public Class GraphDialog_2
         Next
 
         _chart.DataBind()
-        _chart.Titles.Add(_monthlyPowerConsumptionTrend)
+        _chart.Titles.Add(New Title(_monthlyPowerConsumptionTrend))
         If _isOutput Then
             _chart.Titles(0).Font = New Font("Arial", 15, FontStyle.Regular)
         End If
@@ -1335,7 +1347,7 @@ Public Class GraphDialog_2
         Next
 
         _chart.DataBind()
-        _chart.Titles.Add(_weeklyPowerConsumptionTrend)
+        _chart.Titles.Add(New Title(_weeklyPowerConsumptionTrend))
         If _isOutput Then
             _chart.Titles(0).Font = New Font("Arial", 15, FontStyle.Regular)
         End If
@@ -1457,7 +1469,7 @@ Public Class GraphDialog_2
                     Next
 
                     _chart.DataBind()
-                    _chart.Titles.Add(_monthlyEnergyCostTrend)
+                    _chart.Titles.Add(New Title(_monthlyEnergyCostTrend))
                     If _isOutput Then
                         _chart.Titles(0).Font = New Font("Arial", 15, FontStyle.Regular)
                     End If
@@ -1577,7 +1589,7 @@ Public Class GraphDialog_2
                     Next
 
                     _chart.DataBind()
-                    _chart.Titles.Add(_weeklyEnergyCostTrend)
+                    _chart.Titles.Add(New Title(_weeklyEnergyCostTrend))
                     If _isOutput Then
                         _chart.Titles(0).Font = New Font("Arial", 15, FontStyle.Regular)
                     End If
@@ -1689,7 +1701,7 @@ Public Class GraphDialog_2
         ' one, as the active hours chart does.
         _chart.Legends.Clear()
         _chart.DataBind()
-        _chart.Titles.Add(getString("D0066F0027"))
+        _chart.Titles.Add(New Title(getString("D0066F0027")))
         If _isOutput Then
             _chart.Titles(0).Font = New Font("Arial", 15, FontStyle.Regular)
         End If
@@ -1876,7 +1888,7 @@ Public Class GraphDialog_2
             Next
         Next
         _chart.DataBind()
-        _chart.Titles.Add(_annualEnergyCost)
+        _chart.Titles.Add(New Title(_annualEnergyCost))
         If _isOutput Then
             _chart.Titles(0).Font = New Font("Arial", 15, FontStyle.Regular)
         End If
@@ -2016,7 +2028,7 @@ Public Class GraphDialog_2
         _chart.ChartAreas(0).AxisY.MajorGrid.LineColor = Color.Gray
 
         _chart.DataBind()
-        _chart.Titles.Add(_annualOutdoorActiveHours)
+        _chart.Titles.Add(New Title(_annualOutdoorActiveHours))
         If _isOutput Then
             _chart.Titles(0).Font = New Font("Arial", 15, FontStyle.Regular)
         End If

@@ -1,0 +1,152 @@
+Imports System.Data
+Imports System.Globalization
+Imports System.IO
+Imports C1.Win.C1FlexGrid
+
+''' <summary>
+''' Seasonal power consumption: the ribbon button opens MainSPC_2, whose GraphDialog_2 runs CalSPC
+''' for the active system with the seasonal settings a project file carries for it.
+''' </summary>
+<Collection("program")>
+Public Class SeasonalPowerTests
+    Implements IDisposable
+    Private ReadOnly _program As ProgramUnderTest
+
+    Public Sub New(program As ProgramUnderTest)
+        _program = program
+    End Sub
+
+    Private Const Flags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public
+
+    ''' <summary>A control or field of a form by its designer name.</summary>
+    Private Shared Function Field(Of T)(target As Object, name As String) As T
+        Dim type As Type = target.GetType()
+        While type IsNot Nothing
+            Dim p = type.GetProperty(name, Flags Or Reflection.BindingFlags.DeclaredOnly)
+            If p IsNot Nothing Then Return CType(p.GetValue(target), T)
+            Dim f = type.GetField(name, Flags Or Reflection.BindingFlags.DeclaredOnly)
+            If f IsNot Nothing Then Return CType(f.GetValue(target), T)
+            type = type.BaseType
+        End While
+        Throw New MissingMemberException(target.GetType().Name, name)
+    End Function
+
+    ''' <summary>Closes the project the test made, without saving.</summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If _program.Window.ActiveDocument Is Nothing Then Return
+        Dim handler As EventHandler = Sub(sender, e)
+                                          For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible AndAlso f.GetType().Name = "MessageBoxForm").ToList()
+                                              Dim no = box.Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = "No")
+                                              If no IsNot Nothing Then no.PerformClick()
+                                          Next
+                                      End Sub
+        AddHandler Application.Idle, handler
+        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_appMenu_Close").PerformClick()
+        RemoveHandler Application.Idle, handler
+    End Sub
+
+    ''' <summary>A new quotation project of three indoor units and their outdoor unit, as a user makes it.</summary>
+    Private Sub NewQuotationProject()
+        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog) Field(Of Button)(dialog, "_okButton").PerformClick())
+        ProgramUnderTest.WhenShown(Of SelectIndoorUnitDialog)(
+            Sub(dialog)
+                Dim grid = Field(Of C1FlexGrid)(dialog, "_indoorunitsC1FlexGrid")
+                Dim col = Enumerable.Range(5, grid.Cols.Count - 5).First(Function(c) TypeOf grid.GetCellRange(grid.Rows.Fixed, c).UserData Is FixedIndoorUnit)
+                grid.SetData(grid.Rows.Fixed + 3, col, 3)
+                ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(piping) Field(Of Button)(piping, "OK_Button").PerformClick())
+                Field(Of Button)(dialog, "_nextButton").PerformClick()
+            End Sub)
+        Dim link = _program.Control(Of LinkLabel)("_startQuotationModeLinkLabel")
+        ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0)))
+    End Sub
+
+    ''' <summary>
+    ''' The seasonal settings of the active system as a project file carries them (no dialog of the
+    ''' program writes them): Berlin, heating in January and November, cooling in June and August, run
+    ''' Monday to Friday 8:00-17:00, thermo-off at 2 °C heating and 22 °C cooling.
+    ''' </summary>
+    Private Function SetSeasonalSettings(useSecondCoolingPeriod As Boolean) As TubingSystem
+        Dim ts = _program.Window.ActiveDocument.ActiveSystem
+        Dim data = _program.Window.ActiveDocument.SeasonalPowerConsumption.DataSPC
+        Dim key = ts.Key
+        Dim workDay As New DataSPC.SetTime With {.Eight = True, .Nine = True, .Ten = True, .Eleven = True, .Twelve = True, .Thirteen = True,
+                                                 .Fourteen = True, .Fifteen = True, .Sixteen = True, .Seventeen = True}
+        Dim week As New Dictionary(Of DataSPC.Weekly, DataSPC.SetTime)
+        For Each day As DataSPC.Weekly In [Enum].GetValues(GetType(DataSPC.Weekly))
+            week(day) = If(day >= DataSPC.Weekly.Saturday, New DataSPC.SetTime(), workDay)
+        Next
+        data.SystemKeyList.Add(key)
+        data.CountryList(key) = "Germany"
+        data.CityList(key) = "Berlin"
+        data.HeatingThermoOffValues(key) = 2D
+        data.CoolingThermoOffValues(key) = 22D
+        data.FirstHeatingPeriod(key) = New DataSPC.Period With {.StartDate = #1/1/2021#, .EndDate = #2/1/2021#}
+        data.SecondHeatingPeriod(key) = New DataSPC.Period With {.StartDate = #11/1/2021#, .EndDate = #12/1/2021#}
+        data.CoolingPeriod(key) = New DataSPC.Period With {.StartDate = #6/1/2021#, .EndDate = #7/1/2021#}
+        data.SecondCoolingPeriod(key) = New DataSPC.Period With {.StartDate = #8/1/2021#, .EndDate = #9/1/2021#}
+        data.HeatingRunTimes(key) = week
+        data.CoolingRunTimes(key) = week
+        data.UseCoolingSetting(key) = True
+        data.UseSecondCoolingPeriod(key) = useSecondCoolingPeriod
+        Return ts
+    End Function
+
+    ''' <summary>
+    ''' Weekdays from first up to the day before last on which an hour of Berlin's weather file
+    ''' meets hit.
+    ''' </summary>
+    Private Shared Function WeatherDays(first As Date, last As Date, hit As Func(Of Decimal, Boolean)) As Integer
+        Dim hours = File.ReadAllLines(Path.Combine(Application.StartupPath, "WeatherData", "WeatherData_EU_Germany_Berlin.csv")).
+            Select(Function(l) l.Split(";"c)).
+            ToLookup(Function(p) p(0).Substring(0, 5), Function(p) Decimal.Parse(p(1), CultureInfo.InvariantCulture))
+        Return Enumerable.Range(0, (last - first).Days).Select(Function(i) first.AddDays(i)).
+            Count(Function(d) d.DayOfWeek <> DayOfWeek.Saturday AndAlso d.DayOfWeek <> DayOfWeek.Sunday AndAlso
+                              hours(d.ToString("MM/dd", CultureInfo.InvariantCulture)).Any(hit))
+    End Function
+
+    ''' <summary>
+    ''' Clicks the seasonal power button and picks the operation days chart in the dialog; returns
+    ''' the heating and cooling days of the table the chart is bound to.
+    ''' </summary>
+    Private Function ShownOperationDays() As Integer()
+        Dim days As Integer() = Nothing
+        Dim shown As Boolean = False
+        ProgramUnderTest.WhenShown(Of MainSPC_2)(
+            Sub(dialog)
+                shown = True
+                Dim graph = Field(Of Panel)(dialog, "_graphPanel").Controls.OfType(Of GraphDialog_2)().Single()
+                Field(Of ComboBox)(graph, "_chartTypeComboBox").SelectedIndex = GraphDialog_2.ChartType.OperationDays
+                Dim chart As Control = Field(Of Control)(graph, "_chart")
+                days = CType(CallByName(chart, "DataSource", CallType.Get), DataSet).Tables(0).Rows.Cast(Of DataRow)().Select(Function(r) CInt(r("Operation Days"))).ToArray()
+                dialog.Close()
+            End Sub)
+        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_spcRibbonButton").PerformClick()
+        Assert.True(shown, "MainSPC_2 did not open")
+        Return days
+    End Function
+
+    Private Shared ReadOnly Heat As Func(Of Decimal, Boolean) = Function(t) t < 2D
+    Private Shared ReadOnly Cool As Func(Of Decimal, Boolean) = Function(t) t > 22D
+
+    <Fact>
+    Public Sub SeasonalPowerButtonShowsTheOperationDaysCalSPCCounts()
+        NewQuotationProject()
+        SetSeasonalSettings(False)
+        ' A run day counts once one hour is below the heating thermo-off (above the cooling one):
+        ' every January weekday, late November and late June only.
+        Dim heating = WeatherDays(#1/1/2021#, #2/1/2021#, Heat) + WeatherDays(#11/1/2021#, #12/1/2021#, Heat)
+        Dim cooling = WeatherDays(#6/1/2021#, #7/1/2021#, Cool)
+        Assert.InRange(heating, 22, 40)
+        Assert.InRange(cooling, 1, 20)
+        Assert.Equal({heating, cooling}, ShownOperationDays())
+    End Sub
+
+    <Fact>
+    Public Sub SecondCoolingPeriodTakesThePlaceOfTheSecondHeatingPeriod()
+        NewQuotationProject()
+        SetSeasonalSettings(True)
+        Dim heating = WeatherDays(#1/1/2021#, #2/1/2021#, Heat)
+        Dim cooling = WeatherDays(#6/1/2021#, #7/1/2021#, Cool) + WeatherDays(#8/1/2021#, #9/1/2021#, Cool)
+        Assert.Equal({heating, cooling}, ShownOperationDays())
+    End Sub
+End Class
