@@ -44,6 +44,13 @@ Public Class MainSPC_2
         End Get
     End Property
 
+    ' Mono difference: Mono's ShowDialog disables every other open form, the GraphDialog_2 placed
+    ' in the panel among them, so its chart list could not be used; Windows disables only
+    ' top-level windows. The graph is enabled again once this dialog shows, as there.
+    Private Sub MainSPC_2_Shown(sender As Object, e As EventArgs) Handles Me.Shown
+        If _graphDialog IsNot Nothing Then _graphDialog.Enabled = True
+    End Sub
+
     Private Sub _closeButton_Click(sender As Object, e As EventArgs) Handles _closeButton.Click
         Me.Close()
     End Sub

@@ -105,16 +105,18 @@ Public Class SeasonalPowerTests
     End Function
 
     ''' <summary>
-    ''' Clicks the seasonal power button and picks the operation days chart in the dialog; returns
-    ''' the heating and cooling days of the table the chart is bound to.
+    ''' Clicks the seasonal power button and picks the operation days chart in the dialog's chart
+    ''' list; returns the heating and cooling days of the table the chart is bound to.
     ''' </summary>
     Private Function ShownOperationDays() As Integer()
         Dim days As Integer() = Nothing
         Dim shown As Boolean = False
+        Dim listEnabled As Boolean = False
         ProgramUnderTest.WhenShown(Of MainSPC_2)(
             Sub(dialog)
                 shown = True
                 Dim graph = Field(Of Panel)(dialog, "_graphPanel").Controls.OfType(Of GraphDialog_2)().Single()
+                listEnabled = Field(Of ComboBox)(graph, "_chartTypeComboBox").Enabled
                 Field(Of ComboBox)(graph, "_chartTypeComboBox").SelectedIndex = GraphDialog_2.ChartType.OperationDays
                 Dim chart As Control = Field(Of Control)(graph, "_chart")
                 days = CType(CallByName(chart, "DataSource", CallType.Get), DataSet).Tables(0).Rows.Cast(Of DataRow)().Select(Function(r) CInt(r("Operation Days"))).ToArray()
@@ -122,6 +124,7 @@ Public Class SeasonalPowerTests
             End Sub)
         _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_spcRibbonButton").PerformClick()
         Assert.True(shown, "MainSPC_2 did not open")
+        Assert.True(listEnabled, "the chart list cannot be used")
         Return days
     End Function
 
