@@ -826,7 +826,9 @@ Partial Public Class CalSPC
             End If
         End If
 
-        If Me._seasonalPowerConsumption.ElectricityExpenseData IsNot Nothing AndAlso
+        ' The cost is worked out only for a system with electricity expense data, as the
+        ' constructor reads its rates; without them the rates are Nothing.
+        If Me._seasonalPowerConsumption.ElectricityExpenseData.ContainsKey(_ts.Key) AndAlso
            Me._seasonalPowerConsumption.ResultSPC.MonthlyEnergyCost.Count = 0 Then
             Me._errorType = CalEnergyCostTrend()
             If Me._errorType <> ErrorType.None Then

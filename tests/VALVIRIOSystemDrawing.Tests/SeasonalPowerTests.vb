@@ -105,27 +105,37 @@ Public Class SeasonalPowerTests
     End Function
 
     ''' <summary>
-    ''' Clicks the seasonal power button and picks the operation days chart in the dialog's chart
-    ''' list; returns the heating and cooling days of the table the chart is bound to.
+    ''' Clicks the seasonal power button and picks each chart in turn in the dialog's chart list;
+    ''' returns the tables the chart is bound to.
     ''' </summary>
-    Private Function ShownOperationDays() As Integer()
-        Dim days As Integer() = Nothing
+    Private Function ShownTables(ParamArray charts As GraphDialog_2.ChartType()) As DataTable()
+        Dim tables As New List(Of DataTable)
         Dim shown As Boolean = False
         Dim listEnabled As Boolean = False
         ProgramUnderTest.WhenShown(Of MainSPC_2)(
             Sub(dialog)
                 shown = True
-                Dim graph = Field(Of Panel)(dialog, "_graphPanel").Controls.OfType(Of GraphDialog_2)().Single()
-                listEnabled = Field(Of ComboBox)(graph, "_chartTypeComboBox").Enabled
-                Field(Of ComboBox)(graph, "_chartTypeComboBox").SelectedIndex = GraphDialog_2.ChartType.OperationDays
-                Dim chart As Control = Field(Of Control)(graph, "_chart")
-                days = CType(CallByName(chart, "DataSource", CallType.Get), DataSet).Tables(0).Rows.Cast(Of DataRow)().Select(Function(r) CInt(r("Operation Days"))).ToArray()
-                dialog.Close()
+                Try
+                    Dim graph = Field(Of Panel)(dialog, "_graphPanel").Controls.OfType(Of GraphDialog_2)().Single()
+                    Dim list = Field(Of ComboBox)(graph, "_chartTypeComboBox")
+                    listEnabled = list.Enabled
+                    For Each chart In charts
+                        list.SelectedIndex = chart
+                        tables.Add(CType(CallByName(Field(Of Control)(graph, "_chart"), "DataSource", CallType.Get), DataSet).Tables(0).Copy())
+                    Next
+                Finally
+                    dialog.Close()
+                End Try
             End Sub)
         _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_spcRibbonButton").PerformClick()
         Assert.True(shown, "MainSPC_2 did not open")
         Assert.True(listEnabled, "the chart list cannot be used")
-        Return days
+        Return tables.ToArray()
+    End Function
+
+    ''' <summary>The heating and cooling days the operation days chart shows.</summary>
+    Private Function ShownOperationDays() As Integer()
+        Return ShownTables(GraphDialog_2.ChartType.OperationDays)(0).Rows.Cast(Of DataRow)().Select(Function(r) CInt(r("Operation Days"))).ToArray()
     End Function
 
     Private Shared ReadOnly Heat As Func(Of Decimal, Boolean) = Function(t) t < 2D
@@ -151,5 +161,16 @@ Public Class SeasonalPowerTests
         Dim heating = WeatherDays(#1/1/2021#, #2/1/2021#, Heat)
         Dim cooling = WeatherDays(#6/1/2021#, #7/1/2021#, Cool) + WeatherDays(#8/1/2021#, #9/1/2021#, Cool)
         Assert.Equal({heating, cooling}, ShownOperationDays())
+    End Sub
+
+    <Fact>
+    Public Sub AnnualEnergyCostOfASystemWithoutElectricityRatesIsItsEnergyUseAtNoCost()
+        NewQuotationProject()
+        SetSeasonalSettings(False)
+        Dim tables = ShownTables(GraphDialog_2.ChartType.MonthlyPowerConsumptionTrend, GraphDialog_2.ChartType.AnnualEnergyCost)
+        Dim yearly = tables(0).Rows.Cast(Of DataRow)().Sum(Function(r) CDec(r("Power")))
+        Dim annual = tables(1).Rows.Cast(Of DataRow)().Select(Function(r) CDec(r("Energy Cost"))).ToArray()
+        Assert.True(yearly > 0)
+        Assert.Equal({Math.Floor(yearly * 100) / 100, 0D}, annual)
     End Sub
 End Class
