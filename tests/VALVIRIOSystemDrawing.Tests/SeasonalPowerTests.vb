@@ -65,7 +65,7 @@ Public Class SeasonalPowerTests
     ''' program writes them): Berlin, heating in January and November, cooling in June and August, run
     ''' Monday to Friday 8:00-17:00, thermo-off at 2 °C heating and 22 °C cooling.
     ''' </summary>
-    Private Function SetSeasonalSettings(useSecondCoolingPeriod As Boolean) As TubingSystem
+    Private Sub SetSeasonalSettings(useSecondCoolingPeriod As Boolean)
         Dim ts = _program.Window.ActiveDocument.ActiveSystem
         Dim data = _program.Window.ActiveDocument.SeasonalPowerConsumption.DataSPC
         Dim key = ts.Key
@@ -88,8 +88,7 @@ Public Class SeasonalPowerTests
         data.CoolingRunTimes(key) = week
         data.UseCoolingSetting(key) = True
         data.UseSecondCoolingPeriod(key) = useSecondCoolingPeriod
-        Return ts
-    End Function
+    End Sub
 
     ''' <summary>
     ''' Weekdays from first up to the day before last on which an hour of Berlin's weather file
