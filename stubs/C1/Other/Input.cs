@@ -44,6 +44,7 @@ namespace C1.Win.C1Input
         {
             base.OnKeyDown(e);
             if (e.KeyCode == Keys.Escape) { CloseDropDown(false); e.Handled = true; }
+            else if (e.KeyCode == Keys.Enter && (Options & DropDownFormOptionsFlags.NoPostOnEnter) == 0) { CloseDropDown(true); e.Handled = true; }
         }
         protected override void OnDeactivate(EventArgs e)
         {
