@@ -1,5 +1,6 @@
 Imports System.IO
 Imports System.Reflection
+Imports System.Text.RegularExpressions
 Imports Belnedex.DrawingObjects
 
 ''' <summary>
@@ -53,6 +54,35 @@ Public Class ControlFamilyTests
     Private Shared Function Find(Of T As Control)(form As Control, name As String) As T
         Return CType(form.Controls.Find(name, True).First(), T)
     End Function
+
+    ''' <summary>
+    ''' Clicks a ribbon button and answers every window it opens: <paramref name="answer"/> takes a
+    ''' window and returns True once it has dealt with it; other message boxes are answered with
+    ''' their first button.
+    ''' </summary>
+    Private Sub Run(button As String, answer As Func(Of Form, Boolean))
+        Dim done As New HashSet(Of Form)
+        Dim handler As EventHandler = Sub(sender, e)
+                                          For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                              If Not f.Visible OrElse done.Contains(f) Then Continue For
+                                              done.Add(f)
+                                              If answer(f) Then Continue For
+                                              If f.GetType().Name = "MessageBoxForm" Then
+                                                  f.Controls.OfType(Of Button)().First().PerformClick()
+                                              Else
+                                                  done.Remove(f)
+                                              End If
+                                          Next
+                                      End Sub
+        AddHandler Application.Idle, handler
+        Try
+            ' Mono hands print documents after the first a Custom paper unless the printer list is read again.
+            Drawing.Printing.PrinterSettings.InstalledPrinters.Count.ToString()
+            _program.Control(Of C1.Win.C1Ribbon.RibbonButton)(button).PerformClick()
+        Finally
+            RemoveHandler Application.Idle, handler
+        End Try
+    End Sub
 
     ''' <summary>Double-clicks the caption of a docking tab (its top row) as the user does.</summary>
     Private Shared Sub DoubleClickCaption(tab As C1.Win.C1Command.C1DockingTab)
@@ -110,6 +140,94 @@ Public Class ControlFamilyTests
         Assert.Equal({doc.ActiveSystem.Text}, listed)
         Assert.All(toolBox.IsometricDatas.Cast(Of IsometricData)(), Sub(d) Assert.False(d.IncludeInOutput))
         Assert.Equal(String.Format(MultiLanguageUtility.ResourceUtility.GetInstance().GetString("D0076F0014"), 0), dropDown.Text)
+    End Sub
+
+    ''' <summary>
+    ''' C1Pdf: PDF output with the wiring diagram ticked draws the system's drawing onto a PDF page of
+    ''' its own, which replaces the diagram sheet's page in the output.
+    ''' </summary>
+    <PrinterFact>
+    Public Sub PdfOutputHoldsTheWiringDiagramPage()
+        NewDocument()
+        _program.DropFromToolBox(0, 300, 100)
+        _program.DropFromToolBox(1, 300, 350)
+        Dim target = Path.Combine(_program.UserFolder, "diagram-" & Guid.NewGuid().ToString("N") & ".pdf")
+        Dim counted = 0
+        Run("_pdfOutButton", Function(f)
+                                 If TypeOf f Is PrintDialog Then
+                                     ProgramUnderTest.Raise(Find(Of CheckBox)(f, "selectAllSystemCheck"), "OnClick", EventArgs.Empty)
+                                     Dim list = Find(Of CheckedListBox)(f, "printItemSelectList")
+                                     For i = 0 To list.Items.Count - 1
+                                         Dim report = TryCast(list.Items(i), PrintDialog.ReportObject)
+                                         If report IsNot Nothing AndAlso report.No = ReportNo.WiringDiagram Then list.SetItemChecked(i, True)
+                                     Next
+                                     counted = CInt(Find(Of Label)(f, "approxPagesLabel").Text)
+                                     Find(Of Button)(f, "generateButton").PerformClick()
+                                     f.Close()
+                                     Return True
+                                 End If
+                                 If TypeOf f Is PrintPreviewDialog Then
+                                     Dim strip = f.Controls.Find("toolStrip", True).OfType(Of ToolStrip)().First()
+                                     If Not strip.Enabled Then Return False
+                                     strip.Items("pdfOutputButton").PerformClick()
+                                     f.Close()
+                                     Return True
+                                 End If
+                                 If f.GetType().FullName.Contains("CommonDialog") Then
+                                     f.Controls.OfType(Of ComboBox)().First(Function(c) Not c.Text.Contains("(*.")).Text = target
+                                     f.Controls.OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = "Save").PerformClick()
+                                     Return True
+                                 End If
+                                 Return False
+                             End Function)
+
+        ' The project summary and one wiring diagram page, drawn by the program into a page-sized picture.
+        Dim pdf = Text.Encoding.ASCII.GetString(File.ReadAllBytes(target))
+        Assert.Equal(2, counted)
+        Assert.Equal(2, Regex.Matches(pdf, "/Type\s*/Page[^s]").Count)
+        Assert.Contains(Regex.Matches(pdf, "/Width\s+(\d+)").Cast(Of Match)(), Function(m) CInt(m.Groups(1).Value) > 1000)
+    End Sub
+
+    ''' <summary>A control or component of a form by its designer name.</summary>
+    Private Shared Function Member(Of T)(form As Object, name As String) As T
+        Dim p = form.GetType().GetProperty(name, Flags)
+        Return CType(If(p IsNot Nothing, p.GetValue(form), form.GetType().GetField(name, Flags).GetValue(form)), T)
+    End Function
+
+    ''' <summary>
+    ''' C1Preview: Print shows the report in the preview first, one page at a time as a page-sized
+    ''' picture; choosing 50% from the zoom menu shrinks the page and ticks that item.
+    ''' </summary>
+    <PrinterFact>
+    Public Sub PrintPreviewShowsTheReportPageAndZooms()
+        NewDocument()
+        _program.DropFromToolBox(0, 300, 100)
+        _program.DropFromToolBox(1, 300, 350)
+        Dim pageWidth As Double = 0
+        Dim zoom As Double = 0
+        Dim ticked As Boolean = False
+        Run("_printButton", Function(f)
+                                If TypeOf f Is PrintDialog Then
+                                    Find(Of Button)(f, "generateButton").PerformClick()
+                                    f.Close()
+                                    Return True
+                                End If
+                                If TypeOf f Is PrintPreviewDialog Then
+                                    If Not Member(Of ToolStrip)(f, "toolStrip").Enabled Then Return False
+                                    Dim preview = Member(Of C1.Win.C1Preview.C1PrintPreviewControl)(f, "printPreview")
+                                    pageWidth = CType(preview.Document, C1.C1Preview.C1PrintDocument).PageLayout.PageSettings.Width.Inches
+                                    Member(Of ToolStripMenuItem)(f, "zoom50").PerformClick()
+                                    zoom = preview.PreviewPane.ZoomFactor
+                                    ticked = Member(Of ToolStripMenuItem)(f, "zoom50").Checked
+                                    f.Close()
+                                    Return True
+                                End If
+                                Return False
+                            End Function)
+
+        Assert.Equal(8.27, pageWidth, 2)
+        Assert.Equal(0.5, zoom)
+        Assert.True(ticked)
     End Sub
 
     ''' <summary>

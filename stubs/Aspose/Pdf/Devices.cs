@@ -53,10 +53,51 @@ namespace Aspose.Pdf.Devices
                             g.Clear(Color.White);
                             g.DrawImageUnscaled(rendered, 0, 0);
                         }
-                        png.Save(output, ImageFormat.Png);
+                        WriteWithResolution(png, output);
                     }
                 }
             }
+        }
+
+        // libgdiplus writes no pHYs chunk, so a reader would take the image for 96 dpi: the chunk
+        // with the resolution goes in after IHDR.
+        private void WriteWithResolution(Bitmap png, Stream output)
+        {
+            byte[] encoded;
+            using (MemoryStream ms = new MemoryStream())
+            {
+                png.Save(ms, ImageFormat.Png);
+                encoded = ms.ToArray();
+            }
+            uint perMetre = (uint)System.Math.Round(_resolution.X / 0.0254);
+            byte[] chunk = new byte[21];
+            byte[] type = { (byte)'p', (byte)'H', (byte)'Y', (byte)'s' };
+            PutUInt(chunk, 0, 9);
+            type.CopyTo(chunk, 4);
+            PutUInt(chunk, 8, perMetre);
+            PutUInt(chunk, 12, perMetre);
+            chunk[16] = 1;
+            PutUInt(chunk, 17, Crc(chunk, 4, 13));
+            const int afterHeader = 8 + 25;
+            output.Write(encoded, 0, afterHeader);
+            output.Write(chunk, 0, chunk.Length);
+            output.Write(encoded, afterHeader, encoded.Length - afterHeader);
+        }
+
+        private static void PutUInt(byte[] b, int at, uint v)
+        {
+            b[at] = (byte)(v >> 24); b[at + 1] = (byte)(v >> 16); b[at + 2] = (byte)(v >> 8); b[at + 3] = (byte)v;
+        }
+
+        private static uint Crc(byte[] b, int start, int count)
+        {
+            uint c = 0xFFFFFFFF;
+            for (int i = start; i < start + count; i++)
+            {
+                c ^= b[i];
+                for (int k = 0; k < 8; k++) c = (c & 1) != 0 ? 0xEDB88320 ^ (c >> 1) : c >> 1;
+            }
+            return ~c;
         }
     }
 }

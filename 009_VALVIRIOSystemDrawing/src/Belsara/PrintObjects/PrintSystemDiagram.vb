@@ -296,7 +296,7 @@ Namespace Global.Belsara.PrintObjects
             Margins = New Printing.Margins(10, 10, 10, 10)
             OutputMode = OutputModes.PDF
 
-            PdfDocument = pdfDocument
+            Me.PdfDocument = pdfDocument
 
         End Sub
 
