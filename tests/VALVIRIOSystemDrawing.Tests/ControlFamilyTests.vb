@@ -84,6 +84,25 @@ Public Class ControlFamilyTests
         End Try
     End Sub
 
+    ''' <summary>Runs <paramref name="open"/>, which shows a dialog of type T, and answers the dialog with <paramref name="action"/>.</summary>
+    Private Shared Sub Dialog(Of T As Form)(action As Action(Of T), open As Action)
+        Dim shown = False
+        Dim handler As EventHandler = Sub(sender, e)
+                                          Dim form = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible)
+                                          If form IsNot Nothing AndAlso Not shown Then
+                                              shown = True
+                                              action(form)
+                                          End If
+                                      End Sub
+        AddHandler Application.Idle, handler
+        Try
+            open()
+        Finally
+            RemoveHandler Application.Idle, handler
+        End Try
+        Assert.True(shown, GetType(T).Name & " was not shown")
+    End Sub
+
     ''' <summary>Double-clicks the caption of a docking tab (its top row) as the user does.</summary>
     Private Shared Sub DoubleClickCaption(tab As C1.Win.C1Command.C1DockingTab)
         ProgramUnderTest.Raise(tab, "OnMouseDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, 30, 8, 0))
@@ -228,6 +247,42 @@ Public Class ControlFamilyTests
         Assert.Equal(8.27, pageWidth, 2)
         Assert.Equal(0.5, zoom)
         Assert.True(ticked)
+    End Sub
+
+    ''' <summary>
+    ''' C1List: the indoor unit dialog lists the remote controllers the unit may have in its
+    ''' multi-column header combo (model, name, count); the one picked there is the unit's remote
+    ''' controller after OK.
+    ''' </summary>
+    <Fact>
+    Public Sub IndoorUnitDialogSetsTheRemoteControllerPickedInItsCombo()
+        Dim doc = NewDocument()
+        _program.DropFromToolBox(0, 300, 100)
+        _program.DropFromToolBox(1, 300, 350)
+        Dim iu = doc.ActiveSystem.IndoorUnits.Cast(Of IndoorUnit)().Single()
+        Dim offered As List(Of String) = Nothing
+        Dim page = doc.ActiveSystem.SdoPage
+        Dim r = iu.Shape.RectRegion
+        Dim pt = page.ScreenDevice.GetDevicePoint((r.X1 + r.X2) / 2, (r.Y1 + r.Y2) / 2)
+        For Each button In {MouseButtons.Left, MouseButtons.Right}
+            For Each m In {"OnMouseMove", "OnMouseDown", "OnMouseUp"}
+                ProgramUnderTest.Raise(page.WindowClient, m, New MouseEventArgs(If(m = "OnMouseMove", MouseButtons.None, button), 1, pt.X, pt.Y, 0))
+            Next
+            Application.DoEvents()
+        Next
+        _program.Control(Of ContextMenuStrip)("_editContextMenuStrip").Close()
+        Dialog(Of IndoorUnitProperty)(
+            Sub(dialog)
+                Dim combo = Find(Of C1.Win.C1List.C1Combo)(dialog, "_rmHeaderC1Combo")
+                offered = Enumerable.Range(0, combo.ListCount).Select(Function(i) CStr(combo.GetItemText(i, 0)) & "/" & CStr(combo.GetItemText(i, 1))).ToList()
+                ' The user opens the list and picks the wireless one.
+                combo.SelectedIndex = offered.IndexOf("RC-R1/Wireless remote controller")
+                ProgramUnderTest.Raise(combo, "OnSelectionChangeCommitted", EventArgs.Empty)
+                Find(Of Button)(dialog, "_okButton").PerformClick()
+            End Sub, Sub() _program.Control(Of ToolStripMenuItem)("_propertyMenuItem").PerformClick())
+
+        Assert.Contains("RC-W1/Wired remote controller", offered)
+        Assert.Equal("RC-R1", Assert.Single(iu.RemoteControllers).ModelNumber)
     End Sub
 
     ''' <summary>
