@@ -285,6 +285,36 @@ Public Class ControlFamilyTests
         Assert.Equal("RC-R1", Assert.Single(iu.RemoteControllers).ModelNumber)
     End Sub
 
+    ''' <summary>Pixels of the image that are not white.</summary>
+    Private Shared Function Drawn(image As Image) As Integer
+        Dim bmp = New Bitmap(image)
+        Return (From x In Enumerable.Range(0, bmp.Width) From y In Enumerable.Range(0, bmp.Height) Where bmp.GetPixel(x, y).ToArgb() <> Color.White.ToArgb()).Count()
+    End Function
+
+    ''' <summary>
+    ''' The Central Controls page shows a system as a thumbnail of its drawing: AutoCAD export takes
+    ''' the thumbnail again from the system's page before it exports, and so does showing the
+    ''' Central Controls tab.
+    ''' </summary>
+    <Fact>
+    Public Sub CentralControlThumbnailIsRedrawnFromItsSystemOnExportAndOnItsTab()
+        Dim doc = NewDocument()
+        _program.DropFromToolBox(0, 300, 100)
+        _program.DropFromToolBox(1, 300, 350)
+        Dim central = doc.TubingSystems.ItemOfText("Central Controls")
+        Dim thumbnail = central.SdoPage.Shapes.AddImage(New SdoPoint(300, 0), New SdoSize(520, 520), New Bitmap(52, 52), central.ConvertToActiveFloorLayerKey(ReservedLayerKeys.CentralControl))
+        thumbnail.Tag = doc.ActiveSystem.Key.ToString()
+        CentralControl.GetInstance(central).AddThumbnailGroup(thumbnail)
+
+        Dialog(Of AutoCADExport)(Sub(dialog) dialog.Close(), Sub() _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_cadOutButton").PerformClick())
+        Assert.True(Drawn(thumbnail.Image) > 0)
+
+        thumbnail.Image = New Bitmap(52, 52)
+        Dim tab = _program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemC1DockingTab")
+        tab.SelectedTab = tab.TabPages.First(Function(p) p.Tag Is central)
+        Assert.True(Drawn(thumbnail.Image) > 0)
+    End Sub
+
     ''' <summary>
     ''' The update check when the main window is shown, with a registered user: the installed
     ''' versions are written for the licence server, which refuses, so there is nothing to update and
