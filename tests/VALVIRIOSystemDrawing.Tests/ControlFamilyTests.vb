@@ -6,8 +6,9 @@ Imports Belnedex.DrawingObjects
 ''' <summary>
 ''' The ComponentOne control families as the program joins them, each through a job of the main
 ''' window that rests on it (docking panels, the isometric item drop-down, the indoor unit dialog's
-''' remote controller combo, the piping diagram's PDF pages, the report preview), and the
-''' licence server's update check at start.
+''' remote controller combo, a wiring diagram's PDF page, the report preview; the ribbon, grids and
+''' docking tabs are in the other test files), the Central Controls thumbnails, and the licence
+''' server's update check at start.
 ''' </summary>
 <Collection("program")>
 Public Class ControlFamilyTests
