@@ -792,6 +792,7 @@ Public Module GlobalModule
         ParamDataSheet = 163
     End Enum
 
+    ''' <summary>The class-name keys the quotation writes share the values of the master-table keys the unit pricing list writes.</summary>
     Public Enum UnitPriceObjectKeys
         None = 0
         InnerOption
@@ -814,24 +815,24 @@ Public Module GlobalModule
         DXKit_Details
         ERVKits
         LargePAC_ModelName
-        Indoorunit_Options
-        Outdoorunit_Options
+        Indoorunit_Options = FixedIndoorUnit_Option
+        Outdoorunit_Options = 22
         CentralControllers
-        RemoteControllers
-        Branches
-        HeaderBranches
+        RemoteControllers = FixedRemoteController
+        Branches = FixedBranch
+        HeaderBranches = 26
         FlowSelectors
         PMVKits
         ShutoffValves
         LeakDetectorIF
-        FixedOutdoorUnit_Option
-        LargePAC
+        FixedOutdoorUnit_Option = Outdoorunit_Options
+        LargePAC = 32
         ou
         noneCustom
-        FixedDXKit_Detail
-        FixedHeaderBranch
-        FixedFlowSelector
-        OutdoorOption
+        FixedDXKit_Detail = DXKit_Details
+        FixedHeaderBranch = HeaderBranches
+        FixedFlowSelector = FlowSelectors
+        OutdoorOption = 38
         SubCooling
         YJoint
         InnerFlowSelector
@@ -841,17 +842,17 @@ Public Module GlobalModule
         hj
         mfs
         UnableToGetObjectType
-        FixedLCDetail_JP
-        FixedLargePACDetail
-        FixedOutdoorUnit
-        FixedIndoorUnit
-        FixedVentilator
-        FixedERVKit
-        FixedLeakDetectorIF
-        FixedPMVKit
-        FixedShutoffValve
-        FixedCentralController
-        ERV
+        FixedLCDetail_JP = LCDetail_JP
+        FixedLargePACDetail = LargePACDetail
+        FixedOutdoorUnit = OutdoorUnit
+        FixedIndoorUnit = Indoorunit
+        FixedVentilator = Ventilator
+        FixedERVKit = ERVKits
+        FixedLeakDetectorIF = LeakDetectorIF
+        FixedPMVKit = PMVKits
+        FixedShutoffValve = ShutoffValves
+        FixedCentralController = CentralControllers
+        ERV = 58
         PMV
         Valve
         ou_largePac
