@@ -285,8 +285,9 @@ Partial Public Class FileProperty
 
                 ' Rebases elevations so the floor of the first outdoor unit sits at 0. For
                 ' example, with that floor at 30 and another at 27, they become 0 and -3.
-                ' Values are in base units.
-                If _activeSystem.OutdoorUnits.Any Then
+                ' Values are in base units. Units on no floor of the system (a system without floors)
+                ' are left as they are, as ResetLoadXmlElevation does.
+                If _activeSystem.OutdoorUnits.Any AndAlso _activeSystem.Floors.Contains(_activeSystem.OutdoorUnits.First.FloorKey) Then
                     Dim TopFloorElevation As Decimal = _activeSystem.Floors(_activeSystem.OutdoorUnits.First.FloorKey).Elevation
                     For Each f As Floor In _activeSystem.Floors
                         f.Elevation -= TopFloorElevation
@@ -297,7 +298,7 @@ Partial Public Class FileProperty
                 ' Must run after the rebase so automatic indoor unit elevations match the
                 ' shifted floors.
                 For Each i As IndoorUnit In _activeSystem.IndoorUnits
-                    If i.IsAutomaticElevation Then
+                    If i.IsAutomaticElevation AndAlso _activeSystem.Floors.Contains(i.FloorKey) Then
                         i.Elevation = _activeSystem.Floors(i.FloorKey).Elevation
                     End If
                 Next
