@@ -110,10 +110,13 @@ Public Class ModelTests
             Dim metres = 10D * tubes.Sum(Function(t) If(t.BasePipes.Gaz = d, 1, 0) + If(t.BasePipes.Liquid = d, 1, 0))
             Assert.Equal(metres, CDec(Cell(grid, 3, FixedDatas.GetPipeDiameterText(System.Document, d), 2)))
         Next
-        ' The refrigerant row holds the system's additional charge.
+        ' The refrigerant row holds the additional charge: per metre of liquid line by its diameter,
+        ' times the system type's coefficient (the units themselves add none here).
+        Dim pattern = CType(System.GetSystemOuMaster().AddChargePattern, AddChargePatternKeys)
+        Dim perMetre = tubes.Sum(Function(t) 10D * FixedDatas.GetAddRefByLiquidDiameter(t.BasePipes.Liquid, pattern, AddChargePipePosition.none))
         Dim charge = CDec(Cell(grid, 4, FixedDatas.Region_ModelEnums(System.SystemDivision.RefrigerantType).SystemModelFull, 2))
         Assert.True(charge > 0)
-        Assert.Equal(CDec(System.AdditionalChargeAmount), charge, 2)
+        Assert.Equal(perMetre * System.SystemDivision.AddChargeCalcCoef, charge, 2)
     End Sub
 
     <Fact>
