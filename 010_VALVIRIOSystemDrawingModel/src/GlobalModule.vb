@@ -1345,8 +1345,9 @@ Public Module GlobalModule
         LC = 102
         IMS = 103
         SingleSplit = 105
-        MultiSplit
-        PACKAGE
+        ' The IMS product: the dialogs list it as MultiSplit and compare it with SystemModelKey 103.
+        MultiSplit = IMS
+        PACKAGE = 107
         VRV
         LanewayDMS
         MultiDMS

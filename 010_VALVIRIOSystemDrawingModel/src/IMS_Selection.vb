@@ -134,6 +134,17 @@ Public Class IMS_Selection
             iu.Master(False) = fiu
             iu.MasterDivision = fiu.Division
         Next
+        ' The units get their shapes at once (the outdoor unit with one connection point per indoor
+        ' unit, the indoor units in a row 200 apart above it): a caller may refresh and wire the
+        ' page (the drag and drop start does) before it runs SPGDSSdoWrapper.DrawCombinationIMS.
+        ou.Shape = CType(_ts.SetIMSOutdoorUnitFunctionPoint(), Belnedex.DrawingObjects.SdoImageShape)
+        ou.Shape.Tag = ou
+        Dim pin As New Belnedex.DrawingObjects.SdoPoint(ou.Shape.Pin.X, ou.Shape.Pin.Y - 200)
+        For Each iu As IndoorUnit In _ts.IndoorUnits
+            pin = New Belnedex.DrawingObjects.SdoPoint(pin.X + 200, pin.Y)
+            iu.Shape = _ts.SpgAddSdoImageShape(_ts.SdoPage.Shapes, pin, iu.Master(False).ImageViewName(_ts.Document.Properties.ShowTopView), ObjectTypeKeys.室内機, ReservedLayerKeys.Unit, False)
+            iu.Shape.Tag = iu
+        Next
 
         Me.DialogResult = DialogResult.OK
     End Sub
