@@ -1,0 +1,115 @@
+''' <summary>
+''' IMS selection: a new drag and drop project of product IMS, its combination chosen in IMS_Selection
+''' and drawn on the system page; the tool box's IMS link opens the dialog again.
+''' </summary>
+<Collection("program")>
+Public Class ImsSelectionTests
+    Implements IDisposable
+    Private ReadOnly _program As ProgramUnderTest
+
+    Public Sub New(program As ProgramUnderTest)
+        _program = program
+    End Sub
+
+    Private Const Flags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public
+
+    ''' <summary>A control or field of a form by its designer name.</summary>
+    Private Shared Function Field(Of T)(target As Object, name As String) As T
+        Dim type As Type = target.GetType()
+        While type IsNot Nothing
+            Dim f = type.GetField(name, Flags Or Reflection.BindingFlags.DeclaredOnly)
+            If f IsNot Nothing Then Return CType(f.GetValue(target), T)
+            Dim p = type.GetProperty(name, Flags Or Reflection.BindingFlags.DeclaredOnly)
+            If p IsNot Nothing Then Return CType(p.GetValue(target), T)
+            type = type.BaseType
+        End While
+        Throw New MissingMemberException(target.GetType().Name, name)
+    End Function
+
+    ''' <summary>Closes the project the test made, without saving.</summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If _program.Window.ActiveDocument Is Nothing Then Return
+        Dim handler As EventHandler = Sub(sender, e)
+                                          For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible AndAlso f.GetType().Name = "MessageBoxForm").ToList()
+                                              Dim no = box.Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = "No")
+                                              If no IsNot Nothing Then no.PerformClick()
+                                          Next
+                                      End Sub
+        AddHandler Application.Idle, handler
+        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_appMenu_Close").PerformClick()
+        RemoveHandler Application.Idle, handler
+    End Sub
+
+    ''' <summary>Picks combination <paramref name="index"/> in the next IMS_Selection, notes what each indoor position offers and presses OK.</summary>
+    Private Shared Sub ChooseCombination(index As Integer, offered As List(Of String()))
+        ProgramUnderTest.WhenShown(Of IMS_Selection)(
+            Sub(dialog)
+                Field(Of ComboBox)(dialog, "_combinationComboBox").SelectedIndex = index
+                For pos = 1 To 5
+                    Dim cb = Field(Of ComboBox)(dialog, "_indoorUnitComboBox" & pos)
+                    If cb.Enabled Then offered.Add(cb.Items.Cast(Of String)().ToArray())
+                Next
+                Field(Of Button)(dialog, "_okButton").PerformClick()
+            End Sub)
+    End Sub
+
+    Private Function ActiveSystem() As TubingSystem
+        Return _program.Control(Of TubingSystem)("_activeSystem")
+    End Function
+
+    ''' <summary>The model names of the system's units that have a shape on its page.</summary>
+    Private Function DrawnUnits() As String()
+        Dim ts = ActiveSystem()
+        Dim shapes = ts.SdoPage.Shapes.Cast(Of Belnedex.DrawingObjects.SdoShape)().ToList()
+        Return ts.OutdoorUnits.Cast(Of OutdoorUnit)().Where(Function(u) shapes.Contains(u.Shape)).Select(Function(u) u.Master.ModelName).Concat(
+               ts.IndoorUnits.Cast(Of IndoorUnit)().Where(Function(u) shapes.Contains(u.Shape)).Select(Function(u) u.Master(False).ModelName)).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub DragAndDropStartWithImsDrawsTheChosenCombinationAndTheImsLinkChangesIt()
+        Dim offered As New List(Of String())
+        ProgramUnderTest.WhenShown(Of FileProperty)(
+            Sub(dialog)
+                Field(Of ComboBox)(dialog, "_productComboBox").SelectedItem = GlobalModule.ProductEnum.MultiSplit
+                ChooseCombination(0, offered)
+                Field(Of Button)(dialog, "_okButton").PerformClick()
+            End Sub)
+        ProgramUnderTest.Raise(_program.Control(Of LinkLabel)("_startDragAndDropModeLinkLabel"), "OnLinkClicked",
+                               New LinkLabelLinkClickedEventArgs(_program.Control(Of LinkLabel)("_startDragAndDropModeLinkLabel").Links(0), MouseButtons.Left))
+
+        Assert.True(ActiveSystem().IsIMS)
+        Assert.Equal({"OU-M080", "IU-MC028", "IU-MC036"}, DrawnUnits())
+        Assert.True(ActiveSystem().Tubes.Count >= 2, "the combination is piped")
+        Assert.True(_program.Control(Of Button)("_callIMSButton").Visible)
+
+        ' Position B of "28 + 28 + 36" is limited to the ducted unit; position A offers every unit of its rank.
+        offered.Clear()
+        ChooseCombination(1, offered)
+        ProgramUnderTest.Raise(_program.Control(Of Label)("_IMSLabel"), "OnClick", EventArgs.Empty)
+
+        Assert.Equal({"IU-MC028", "IU-MD028"}, offered(0))
+        Assert.Equal({"IU-MD028"}, offered(1))
+        Assert.Equal({"OU-M080", "IU-MC028", "IU-MD028", "IU-MC036"}, DrawnUnits())
+        Assert.Equal(4, ActiveSystem().SdoPage.Shapes.Cast(Of Belnedex.DrawingObjects.SdoShape)().Count(Function(s) TypeOf s.Tag Is IndoorUnit OrElse TypeOf s.Tag Is OutdoorUnit))
+    End Sub
+
+    <Fact>
+    Public Sub CancellingImsSelectionKeepsTheProjectDialogOpenWithNoUnits()
+        Dim reopened As FileProperty = Nothing
+        ProgramUnderTest.WhenShown(Of FileProperty)(
+            Sub(dialog)
+                Field(Of ComboBox)(dialog, "_productComboBox").SelectedItem = GlobalModule.ProductEnum.MultiSplit
+                ProgramUnderTest.WhenShown(Of IMS_Selection)(Sub(selection) Field(Of Button)(selection, "_cancelButton").PerformClick())
+                Field(Of Button)(dialog, "_okButton").PerformClick()
+                ' Still open once IMS_Selection is gone: its own Cancel ends the start.
+                If dialog.Visible Then reopened = dialog
+                Field(Of Button)(dialog, "_cancelButton").PerformClick()
+            End Sub)
+        ProgramUnderTest.Raise(_program.Control(Of LinkLabel)("_startDragAndDropModeLinkLabel"), "OnLinkClicked",
+                               New LinkLabelLinkClickedEventArgs(_program.Control(Of LinkLabel)("_startDragAndDropModeLinkLabel").Links(0), MouseButtons.Left))
+
+        Assert.NotNull(reopened)
+        Assert.True(ActiveSystem() Is Nothing OrElse ActiveSystem().IndoorUnits.Count = 0)
+    End Sub
+
+End Class
