@@ -8,7 +8,8 @@ Partial Public Class SPGDSSdoWrapper
     ''' IMS組み合せ描画
     ''' Places the units of the active system's IMS combination (set by IMS_Selection) that have no
     ''' shape yet: the outdoor unit with one connection point per indoor unit, and the indoor units in
-    ''' a row beside it, 200 apart. The caller runs the auto tubing and redraws.
+    ''' a row beside it, 200 apart (IMS_Selection already gives the units it adds these shapes). The
+    ''' caller runs the auto tubing and redraws.
     ''' </summary>
     Public Sub DrawCombinationIMS()
         If _activeSystem.IMSCombination Is Nothing OrElse _activeSystem.OutdoorUnits.Count = 0 Then
