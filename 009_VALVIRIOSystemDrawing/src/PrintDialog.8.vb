@@ -11,6 +11,10 @@ Partial Public Class PrintDialog
     ''' Determine Excel template
     ''' </summary>
     Private Sub GetDefaultPrinterPaperKind()
+        ' Mono difference: Mono keeps a printer's settings once read and gives every later
+        ' PrintDocument a default paper of kind Custom, taken below for "no default printer".
+        ' Reading the printer list drops what it keeps; on Windows the read changes nothing.
+        Drawing.Printing.PrinterSettings.InstalledPrinters.Count.ToString()
         Dim pd As New System.Drawing.Printing.PrintDocument
         Dim b As Boolean = False
         Dim isDefaultPrinterChanged As Boolean = False
