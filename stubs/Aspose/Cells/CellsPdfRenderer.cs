@@ -126,17 +126,25 @@ namespace Aspose.Cells
             int percent = Setting(() => ps.Scale, 100);
             double scale = percent > 0 ? percent / 100.0 : 1;
             bool fit = Setting(() => ps.FitToPage, false);
+            int tall = 0;
             if (fit)
             {
-                int wide = Setting(() => ps.FitToWidth, 1), tall = Setting(() => ps.FitToHeight, 1);
+                int wide = Setting(() => ps.FitToWidth, 1);
+                tall = Setting(() => ps.FitToHeight, 1);
                 scale = 1;
                 if (wide > 0) scale = Math.Min(scale, wide * printWidth / x[x.Length - 1]);
                 if (tall > 0) scale = Math.Min(scale, tall * printHeight / y[y.Length - 1]);
             }
 
-            // Fitting to pages ignores the manual breaks, as Excel does.
+            // Fitting to pages ignores the manual breaks, as Excel does. A sheet fitted to N pages
+            // tall prints on N pages of about equal height, as the reports count on, also where its
+            // width sets the scale (Excel would leave fewer pages then); each page still fits.
+            List<int[]> rowPages = tall > 1 ? SplitEvenly(r1, r2, y, tall) : Split(r1, r2, y, printHeight / scale, r => !fit && sheet.Row(r).PageBreak);
+            if (tall > 1)
+            {
+                foreach (int[] rows in rowPages) scale = Math.Min(scale, printHeight / (y[rows[1] - r1 + 1] - y[rows[0] - r1]));
+            }
             List<int[]> colPages = Split(c1, c2, x, printWidth / scale, c => !fit && sheet.Column(c).PageBreak);
-            List<int[]> rowPages = Split(r1, r2, y, printHeight / scale, r => !fit && sheet.Row(r).PageBreak);
             foreach (int[] cols in colPages)
             {
                 foreach (int[] rows in rowPages)
@@ -178,7 +186,8 @@ namespace Aspose.Cells
             int start = first;
             for (int i = first; i <= last; i++)
             {
-                bool full = i > start && pos[i - first + 1] - pos[start - first] > length;
+                // A hair over the length is the rounding of a fitted scale.
+                bool full = i > start && pos[i - first + 1] - pos[start - first] > length * (1 + 1e-9);
                 if (full)
                 {
                     pages.Add(new[] { start, i - 1 });
@@ -191,6 +200,24 @@ namespace Aspose.Cells
                 }
             }
             if (start <= last) pages.Add(new[] { start, last });
+            return pages;
+        }
+
+        // Cuts the rows first..last into as many pages as count (one row at least each): page k
+        // ends at the row whose bottom lies nearest to k / count of the whole height.
+        private static List<int[]> SplitEvenly(int first, int last, double[] pos, int count)
+        {
+            List<int[]> pages = new List<int[]>();
+            int start = first;
+            for (int k = 1; k < count && start < last; k++)
+            {
+                double target = pos[last - first + 1] * k / count;
+                int end = start;
+                while (end < last - (count - k) && Math.Abs(pos[end - first + 2] - target) <= Math.Abs(pos[end - first + 1] - target)) end++;
+                pages.Add(new[] { start, end });
+                start = end + 1;
+            }
+            pages.Add(new[] { start, last });
             return pages;
         }
 
