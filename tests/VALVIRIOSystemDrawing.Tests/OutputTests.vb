@@ -107,10 +107,6 @@ Public Class OutputTests
                                       End Sub
         AddHandler Application.Idle, handler
         Try
-            ' Mono keeps the settings of the printer it read first and hands later PrintDocuments a
-            ' default paper of kind Custom, which the dialogs take for "no default printer"; reading
-            ' the printer list again, as the system's own list would be, gives them A4 again.
-            Drawing.Printing.PrinterSettings.InstalledPrinters.Count.ToString()
             _program.Control(Of Object)(button).PerformClick()
         Finally
             RemoveHandler Application.Idle, handler
@@ -159,19 +155,18 @@ Public Class OutputTests
         Assert.DoesNotContain(texts, Function(t) t.EndsWith(" kg"))
     End Sub
 
-    <PrinterFact>
-    Public Sub PdfOutputHasOnePagePerSelectedSheet()
+    ''' <summary>
+    ''' Makes a PDF through the PDF dialog with the reports <paramref name="pick"/> ticks, and returns the
+    ''' pages the dialog counted, the pages the preview shows and the pages of the saved file.
+    ''' </summary>
+    Private Function OutputPdf(pick As Action(Of Form)) As Integer()
         Dim target = Path.Combine(_program.UserFolder, "report.pdf")
+        If File.Exists(target) Then File.Delete(target)
         Dim counted As Integer = 0
         Dim previewed As Integer = 0
         Run("_pdfOutButton", Function(f)
                                  If TypeOf f Is PrintDialog Then
-                                     ' The project summary is ticked already; the cover, the index and the outdoor unit list are one page each too.
-                                     Dim list = Find(Of CheckedListBox)(f, Function(c) c.Name = "printItemSelectList")
-                                     For i = 0 To list.Items.Count - 1
-                                         Dim report = TryCast(list.Items(i), PrintDialog.ReportObject)
-                                         If report IsNot Nothing AndAlso {ReportNo.Cover, ReportNo.Index, ReportNo.OutdoorUnitList}.Contains(report.No) Then list.SetItemChecked(i, True)
-                                     Next
+                                     pick(f)
                                      counted = CInt(Find(Of Label)(f, Function(l) l.Name = "approxPagesLabel").Text)
                                      Click(f, "generateButton")
                                      f.Close()
@@ -195,42 +190,68 @@ Public Class OutputTests
 
         Dim pdf = File.ReadAllBytes(target)
         Assert.Equal("%PDF", Text.Encoding.ASCII.GetString(pdf, 0, 4))
-        Assert.Equal(4, counted)
-        Assert.Equal(4, previewed)
-        Assert.Equal(4, Regex.Matches(Text.Encoding.ASCII.GetString(pdf), "/Type\s*/Page[^s]").Count)
+        Return {counted, previewed, Regex.Matches(Text.Encoding.ASCII.GetString(pdf), "/Type\s*/Page[^s]").Count}
+    End Function
+
+    <PrinterFact>
+    Public Sub PdfOutputHasOnePagePerSelectedSheet()
+        ' The project summary is ticked already; the cover, the index and the outdoor unit list are one page each too.
+        Dim pages = OutputPdf(Sub(f)
+                                  Dim list = Find(Of CheckedListBox)(f, Function(c) c.Name = "printItemSelectList")
+                                  For i = 0 To list.Items.Count - 1
+                                      Dim report = TryCast(list.Items(i), PrintDialog.ReportObject)
+                                      If report IsNot Nothing AndAlso {ReportNo.Cover, ReportNo.Index, ReportNo.OutdoorUnitList}.Contains(report.No) Then list.SetItemChecked(i, True)
+                                  Next
+                              End Sub)
+        Assert.Equal({4, 4, 4}, pages)
     End Sub
 
     <PrinterFact>
-    Public Sub PrintSendsThePreviewedReportToThePrinter()
+    Public Sub PdfOutputWithEveryReportTickedHasTheCountedPages()
+        ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
+        _program.Control(Of Object)("_autoTubeRibbonButton").PerformClick()
+        Dim pages = OutputPdf(Sub(f)
+                                  Tick(f, "selectAllSystemCheck")
+                                  Tick(f, "selectAllCheck")
+                              End Sub)
+        Assert.True(pages(0) > 4)
+        Assert.Equal({pages(0), pages(0), pages(0)}, pages)
+    End Sub
+
+    <PrinterFact>
+    Public Sub PrintingTwiceSendsBothPreviewedReportsToThePrinter()
         Dim jobs = Function() Process.Start(New ProcessStartInfo("lpstat", "-W all -o") With {.UseShellExecute = False, .RedirectStandardOutput = True}).StandardOutput.ReadToEnd().Split(CChar(vbLf)).Count(Function(l) l.Trim().Length > 0)
         Dim before = jobs()
         Dim printer As String = Nothing
         Dim printDialog As Form = Nothing
-        Run("_printButton", Function(f)
-                                If TypeOf f Is PrintDialog Then
-                                    printDialog = f
-                                    printer = Find(Of ComboBox)(f, Function(c) c.Name = "printerComboBox").Text
-                                    Click(f, "generateButton")
-                                    f.Close()
-                                    Return True
-                                End If
-                                If TypeOf f Is PrintPreviewDialog Then
-                                    Dim strip = Find(Of ToolStrip)(f, Function(t) t.Items.OfType(Of ToolStripItem)().Any(Function(i) i.Name = "printButton"))
-                                    If Not strip.Enabled Then Return False
-                                    ClickTool(f, "printButton")
-                                    f.Close()
-                                    Return True
-                                End If
-                                If f.GetType().Name = "MessageBoxForm" AndAlso MessageText(f) = String.Format(Resource("D0053M0005"), Find(Of ComboBox)(printDialog, Function(c) c.Name = "printerComboBox").Text) Then
-                                    Click(f, "Yes")
-                                    Return True
-                                End If
-                                Return False
-                            End Function)
+        ' Twice in a row, as a user prints a second copy.
+        For copy = 1 To 2
+            Run("_printButton", Function(f)
+                                    If TypeOf f Is PrintDialog Then
+                                        printDialog = f
+                                        printer = Find(Of ComboBox)(f, Function(c) c.Name = "printerComboBox").Text
+                                        Click(f, "generateButton")
+                                        f.Close()
+                                        Return True
+                                    End If
+                                    If TypeOf f Is PrintPreviewDialog Then
+                                        Dim strip = Find(Of ToolStrip)(f, Function(t) t.Items.OfType(Of ToolStripItem)().Any(Function(i) i.Name = "printButton"))
+                                        If Not strip.Enabled Then Return False
+                                        ClickTool(f, "printButton")
+                                        f.Close()
+                                        Return True
+                                    End If
+                                    If f.GetType().Name = "MessageBoxForm" AndAlso MessageText(f) = String.Format(Resource("D0053M0005"), Find(Of ComboBox)(printDialog, Function(c) c.Name = "printerComboBox").Text) Then
+                                        Click(f, "Yes")
+                                        Return True
+                                    End If
+                                    Return False
+                                End Function)
+        Next
 
         Assert.Equal(Drawing.Printing.PrinterSettings.InstalledPrinters(0), printer)
         Assert.DoesNotContain(_messages, Function(m) m.StartsWith(Resource("D0053M0007")))
-        Assert.Equal(before + 1, jobs())
+        Assert.Equal(before + 2, jobs())
     End Sub
 
     <PrinterFact>
