@@ -1512,8 +1512,8 @@ Public Module GlobalModule
         Building
         [Single]
         Floor
-        Vertical_VRF
-        Elevation_along_Floor
+        Vertical_VRF = Building
+        Elevation_along_Floor = 5
         Underfloor
         Large
         Separate
@@ -1700,10 +1700,10 @@ Public Module GlobalModule
         PMVKit
         HeaderBranch_1branch_4tubes
         HeaderBranch_1branch_8tubes
-        Riser_Up
-        Riser_Down
-        Riser_Through
-        shutoffValve
+        Riser_Up = Riser_Type_B
+        Riser_Down = Riser_Type_A
+        Riser_Through = Riser_Type_A_B
+        shutoffValve = 27
         LeakDetectorIF
         Riser_Type_A_B
         StoryPolicyUpperLower
@@ -2427,9 +2427,9 @@ Public Module GlobalModule
     End Enum
 
     Public Enum DefaultLayers
-        TubingLine
-        TubingLine_Lock
-        CNTNLine
+        TubingLine = ReservedLayerKeys.RefrigerantTubing
+        TubingLine_Lock = ReservedLayerKeys.RefrigerantTubing
+        CNTNLine = ReservedLayerKeys.ControlWiring
     End Enum
 
     Public Enum CategoriesEnum_CentralControl

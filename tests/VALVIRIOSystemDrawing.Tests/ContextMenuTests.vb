@@ -49,8 +49,12 @@ Public Class ContextMenuTests
     ''' <typeparamref name="T"/> onto client point (x, y) of the drawing, as UnitTests does.
     ''' </summary>
     Private Sub Drop(Of T)(x As Integer, y As Integer, Optional listName As String = "_unitListView")
+        Drop(x, y, listName, Function(tag) TypeOf tag Is T)
+    End Sub
+
+    Private Sub Drop(x As Integer, y As Integer, listName As String, isItem As Func(Of Object, Boolean))
         Dim list = _program.Control(Of ListView)(listName)
-        Dim item = list.Items.Cast(Of ListViewItem)().First(Function(i) TypeOf i.Tag Is T)
+        Dim item = list.Items.Cast(Of ListViewItem)().First(Function(i) isItem(i.Tag))
         list.SelectedItems.Clear()
         item.Selected = True
         GetType(MainWindow).GetMethod("_unitListView_Click", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(_program.Window, {list, EventArgs.Empty})
@@ -188,5 +192,34 @@ Public Class ContextMenuTests
         Assert.True(Page.Shapes.Contains(breaker.Shape))
         ' The wire is cut in two at the breaker.
         Assert.Equal(count + 1, System.PowerWires.Count)
+    End Sub
+
+    <Fact>
+    Public Sub RiserDroppedBetweenTwoFloorsIsDeletedFromItsContextMenu()
+        ' System properties: separate drawings per floor, two floors.
+        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog)
+                                                        Field(Of RadioButton)(dialog, "_separateDrawing").Checked = True
+                                                        Field(Of TabControl)(dialog, "_propertyTab").SelectedTab = Field(Of TabPage)(dialog, "_floorTabPage")
+                                                        Dim grid = Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(dialog, "_floorsGrid")
+                                                        For Each floor In {"1F", "2F"}
+                                                            Field(Of Button)(dialog, "_newFloorButton").PerformClick()
+                                                            grid(grid.Rows.Count - 1, 1) = floor
+                                                            grid(grid.Rows.Count - 1, 2) = If(floor = "1F", 0D, 3.5D)
+                                                        Next
+                                                        Field(Of Button)(dialog, "_okButton").PerformClick()
+                                                    End Sub)
+        Ribbon("_systemRibbonButton")
+        Assert.Equal(2, System.Floors.Count)
+        Drop(Of FixedOutdoorUnit)(200, 100)
+        Dim before = System.Risers.Cast(Of Riser)().ToList()
+
+        Drop(400, 300, "_accessoryListView", Function(tag) AccessoriesEnum.Riser_Up.Equals(tag))
+        ' A riser rising from this floor and its partner coming down on the floor above.
+        Dim added = System.Risers.Cast(Of Riser)().Except(before).OrderBy(Function(r) r.Floor.Elevation).ToList()
+        Assert.Equal(New RISER_TYPE_ENUM() {RISER_TYPE_ENUM.Rise, RISER_TYPE_ENUM.Descent}, added.Select(Function(r) r.Type).ToArray())
+
+        Assert.Contains("_deleteDownRiserToolStripMenuItem", RightClick(added(0).Shape))
+        MenuItem("_deleteDownRiserToolStripMenuItem")
+        Assert.Equal(before, System.Risers.Cast(Of Riser)().ToList())
     End Sub
 End Class
