@@ -1,9 +1,10 @@
 Imports Belnedex.DrawingObjects
 
 ''' <summary>
-''' The unit context menu's items beyond model, property, accessories, room and group control
-''' (UnitTests): battery kit and safety accessories of a shutoff valve and a leak-detector
-''' interface, the interface's ventilation, each opened by a right click on the dropped item.
+''' Context menu items beyond those of UnitTests (model, property, accessories, room, group
+''' control), each opened by a right click on the item on a drag and drop project's page:
+''' decorations on control and power wires, circuit breakers, risers between floors and the
+''' leak-detector interface.
 ''' </summary>
 <Collection("program")>
 Public Class ContextMenuTests
@@ -78,12 +79,6 @@ Public Class ContextMenuTests
         Return Page.ScreenDevice.GetDevicePoint((r.X1 + r.X2) / 2, (r.Y1 + r.Y2) / 2)
     End Function
 
-    ''' <summary>The client point in the middle of the longest segment of <paramref name="tube"/>.</summary>
-    Private Function OnTube(tube As Tube) As Point
-        Dim l = tube.Shape.Vertexes.GetMaxDistanceLine(False)
-        Return Page.ScreenDevice.GetDevicePoint((l.P1.X + l.P2.X) / 2, (l.P1.Y + l.P2.Y) / 2)
-    End Function
-
     Private Sub Mouse(onMethod As String, button As MouseButtons, pt As Point)
         ProgramUnderTest.Raise(Page.WindowClient, onMethod, New MouseEventArgs(button, 1, pt.X, pt.Y, 0))
     End Sub
@@ -110,19 +105,6 @@ Public Class ContextMenuTests
         Application.DoEvents()
     End Sub
 
-    ''' <summary>Runs <paramref name="action"/> on the next modal dialog shown, from its message loop.</summary>
-    Private Shared Sub OnDialog(action As Action(Of Form))
-        Dim handler As EventHandler = Nothing
-        handler = Sub(sender, e)
-                      Dim f = Application.OpenForms.OfType(Of Form)().FirstOrDefault(Function(x) x.Visible AndAlso x.Modal)
-                      If f IsNot Nothing Then
-                          RemoveHandler Application.Idle, handler
-                          action(f)
-                      End If
-                  End Sub
-        AddHandler Application.Idle, handler
-    End Sub
-
     ''' <summary>A control of a dialog by its designer name.</summary>
     Private Shared Function Field(Of T)(form As Object, name As String) As T
         Const flags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public
@@ -136,19 +118,6 @@ Public Class ContextMenuTests
         Dim c = If(field IsNot Nothing, field.GetValue(_program.Window), GetType(MainWindow).GetProperty(name, flags).GetValue(_program.Window))
         c.GetType().GetMethod("PerformClick").Invoke(c, Nothing)
         Application.DoEvents()
-    End Sub
-
-    ''' <summary>Answers the next message box with <paramref name="result"/>.</summary>
-    Private Shared Sub Answer(result As DialogResult)
-        Dim handler As EventHandler = Nothing
-        handler = Sub(sender, e)
-                      Dim box = Application.OpenForms.OfType(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = "MessageBoxForm")
-                      If box IsNot Nothing Then
-                          RemoveHandler Application.Idle, handler
-                          box.DialogResult = result
-                      End If
-                  End Sub
-        AddHandler Application.Idle, handler
     End Sub
 
     ''' <summary>Outdoor unit above, two indoor units below, then Automatic Piping.</summary>
@@ -221,5 +190,19 @@ Public Class ContextMenuTests
         Assert.Contains("_deleteDownRiserToolStripMenuItem", RightClick(added(0).Shape))
         MenuItem("_deleteDownRiserToolStripMenuItem")
         Assert.Equal(before, System.Risers.Cast(Of Riser)().ToList())
+    End Sub
+
+    <Fact>
+    Public Sub LeakDetectorInterfaceStartsInAnnouncementModeAndIsDeletedFromItsContextMenu()
+        Drop(Of FixedOutdoorUnit)(200, 100)
+        DropAccessory(Of FixedLeakDetectorIF)(450, 300)
+        Dim ld = System.LeakDetectorIFs.Cast(Of LeakDetectorIF)().Single()
+        Assert.NotNull(ld.Master)
+        ' Announcement mode shows as a disabled state item; room, battery kit and ventilation stay hidden.
+        Assert.Equal({"_deleteMenuItem", "_toolStripSeparator3", "_announcementModeOnToolStripMenuItem"}, RightClick(ld.Shape))
+        Assert.False(_program.Control(Of ToolStripMenuItem)("_announcementModeOnToolStripMenuItem").Enabled)
+        MenuItem("_deleteMenuItem")
+        Assert.Empty(System.LeakDetectorIFs)
+        Assert.False(Page.Shapes.Contains(ld.Shape))
     End Sub
 End Class
