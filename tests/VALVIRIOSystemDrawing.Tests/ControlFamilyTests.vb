@@ -23,11 +23,7 @@ Public Class ControlFamilyTests
 
     ''' <summary>Closes the test's document through File, Close, answering No to saving it.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
-        If _program.Window.ActiveDocument IsNot Nothing Then
-            Dim handler = Answer("No")
-            _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_appMenu_Close").PerformClick()
-            RemoveHandler Application.Idle, handler
-        End If
+        _program.CloseProject()
     End Sub
 
     ''' <summary>Answers the next message box with the button of the given text.</summary>

@@ -11,45 +11,21 @@ Public Class ImsSelectionTests
         _program = program
     End Sub
 
-    Private Const Flags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public
-
-    ''' <summary>A control or field of a form by its designer name.</summary>
-    Private Shared Function Field(Of T)(target As Object, name As String) As T
-        Dim type As Type = target.GetType()
-        While type IsNot Nothing
-            Dim f = type.GetField(name, Flags Or Reflection.BindingFlags.DeclaredOnly)
-            If f IsNot Nothing Then Return CType(f.GetValue(target), T)
-            Dim p = type.GetProperty(name, Flags Or Reflection.BindingFlags.DeclaredOnly)
-            If p IsNot Nothing Then Return CType(p.GetValue(target), T)
-            type = type.BaseType
-        End While
-        Throw New MissingMemberException(target.GetType().Name, name)
-    End Function
-
     ''' <summary>Closes the project the test made, without saving.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
-        If _program.Window.ActiveDocument Is Nothing Then Return
-        Dim handler As EventHandler = Sub(sender, e)
-                                          For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible AndAlso f.GetType().Name = "MessageBoxForm").ToList()
-                                              Dim no = box.Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = "No")
-                                              If no IsNot Nothing Then no.PerformClick()
-                                          Next
-                                      End Sub
-        AddHandler Application.Idle, handler
-        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_appMenu_Close").PerformClick()
-        RemoveHandler Application.Idle, handler
+        _program.CloseProject()
     End Sub
 
     ''' <summary>Picks combination <paramref name="index"/> in the next IMS_Selection, notes what each indoor position offers and presses OK.</summary>
     Private Shared Sub ChooseCombination(index As Integer, offered As List(Of String()))
         ProgramUnderTest.WhenShown(Of IMS_Selection)(
             Sub(dialog)
-                Field(Of ComboBox)(dialog, "_combinationComboBox").SelectedIndex = index
+                ProgramUnderTest.Field(Of ComboBox)(dialog, "_combinationComboBox").SelectedIndex = index
                 For pos = 1 To 5
-                    Dim cb = Field(Of ComboBox)(dialog, "_indoorUnitComboBox" & pos)
+                    Dim cb = ProgramUnderTest.Field(Of ComboBox)(dialog, "_indoorUnitComboBox" & pos)
                     If cb.Enabled Then offered.Add(cb.Items.Cast(Of String)().ToArray())
                 Next
-                Field(Of Button)(dialog, "_okButton").PerformClick()
+                ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
             End Sub)
     End Sub
 
@@ -70,9 +46,9 @@ Public Class ImsSelectionTests
         Dim offered As New List(Of String())
         ProgramUnderTest.WhenShown(Of FileProperty)(
             Sub(dialog)
-                Field(Of ComboBox)(dialog, "_productComboBox").SelectedItem = GlobalModule.ProductEnum.MultiSplit
+                ProgramUnderTest.Field(Of ComboBox)(dialog, "_productComboBox").SelectedItem = GlobalModule.ProductEnum.MultiSplit
                 ChooseCombination(0, offered)
-                Field(Of Button)(dialog, "_okButton").PerformClick()
+                ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
             End Sub)
         ProgramUnderTest.Raise(_program.Control(Of LinkLabel)("_startDragAndDropModeLinkLabel"), "OnLinkClicked",
                                New LinkLabelLinkClickedEventArgs(_program.Control(Of LinkLabel)("_startDragAndDropModeLinkLabel").Links(0), MouseButtons.Left))
@@ -98,12 +74,12 @@ Public Class ImsSelectionTests
         Dim reopened As FileProperty = Nothing
         ProgramUnderTest.WhenShown(Of FileProperty)(
             Sub(dialog)
-                Field(Of ComboBox)(dialog, "_productComboBox").SelectedItem = GlobalModule.ProductEnum.MultiSplit
-                ProgramUnderTest.WhenShown(Of IMS_Selection)(Sub(selection) Field(Of Button)(selection, "_cancelButton").PerformClick())
-                Field(Of Button)(dialog, "_okButton").PerformClick()
+                ProgramUnderTest.Field(Of ComboBox)(dialog, "_productComboBox").SelectedItem = GlobalModule.ProductEnum.MultiSplit
+                ProgramUnderTest.WhenShown(Of IMS_Selection)(Sub(selection) ProgramUnderTest.Field(Of Button)(selection, "_cancelButton").PerformClick())
+                ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
                 ' Still open once IMS_Selection is gone: its own Cancel ends the start.
                 If dialog.Visible Then reopened = dialog
-                Field(Of Button)(dialog, "_cancelButton").PerformClick()
+                ProgramUnderTest.Field(Of Button)(dialog, "_cancelButton").PerformClick()
             End Sub)
         ProgramUnderTest.Raise(_program.Control(Of LinkLabel)("_startDragAndDropModeLinkLabel"), "OnLinkClicked",
                                New LinkLabelLinkClickedEventArgs(_program.Control(Of LinkLabel)("_startDragAndDropModeLinkLabel").Links(0), MouseButtons.Left))

@@ -23,12 +23,6 @@ Public Class ModelTests
         End Get
     End Property
 
-    Private Shared Function Field(Of T)(form As Object, name As String) As T
-        Const flags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public
-        Dim p = form.GetType().GetProperty(name, flags)
-        Return CType(If(p IsNot Nothing, p.GetValue(form), form.GetType().GetField(name, flags).GetValue(form)), T)
-    End Function
-
     Private Shared Function Text(id As String) As String
         Return MultiLanguageUtility.ResourceUtility.GetInstance().GetString(id)
     End Function
@@ -40,8 +34,8 @@ Public Class ModelTests
     Private Sub PlaceUnitsAndPipe(Optional refrigerant As RefrigerantTypeKeys = RefrigerantTypeKeys.R32)
         ProgramUnderTest.WhenShown(Of FileProperty)(
             Sub(dialog)
-                Field(Of List(Of RadioButton))(dialog, "_radioButtonList").First(Function(r) TypeOf r.Tag Is FixedSystemDivision AndAlso CType(r.Tag, FixedSystemDivision).RefrigerantType = refrigerant).Checked = True
-                Field(Of Button)(dialog, "_okButton").PerformClick()
+                ProgramUnderTest.Field(Of List(Of RadioButton))(dialog, "_radioButtonList").First(Function(r) TypeOf r.Tag Is FixedSystemDivision AndAlso CType(r.Tag, FixedSystemDivision).RefrigerantType = refrigerant).Checked = True
+                ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
             End Sub)
         Dim link = _program.Control(Of LinkLabel)("_startDragAndDropModeLinkLabel")
         ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0)))
@@ -125,23 +119,23 @@ Public Class ModelTests
         Dim props = _program.Control(Of C1FlexGrid)("_unitPropertiesFlexGrid")
         Dim iu As IndoorUnit = System.IndoorUnits.Cast(Of IndoorUnit)().First()
         RightClick(iu.Shape)
-        ProgramUnderTest.WhenShown(Of IndoorUnitProperty)(Sub(d) Field(Of Button)(d, "_okButton").PerformClick())
+        ProgramUnderTest.WhenShown(Of IndoorUnitProperty)(Sub(d) ProgramUnderTest.Field(Of Button)(d, "_okButton").PerformClick())
         MenuItem("_propertyMenuItem")
         Assert.Equal(iu.Master(False).ModelName, Cell(props, 1, Text("D0001F0332"), 2))
         Assert.Equal(iu.Master(False).CoolCapacity.ToString("0.0") & " kW", Cell(props, 1, "    " & Text("D0019F0039"), 2))
 
         Dim ou As OutdoorUnit = System.OutdoorUnits.Cast(Of OutdoorUnit)().Single()
         RightClick(ou.Shape)
-        ProgramUnderTest.WhenShown(Of OutdoorUnitProperty)(Sub(d) Field(Of Button)(d, "_okButton").PerformClick())
+        ProgramUnderTest.WhenShown(Of OutdoorUnitProperty)(Sub(d) ProgramUnderTest.Field(Of Button)(d, "_okButton").PerformClick())
         MenuItem("_propertyMenuItem")
         Assert.Equal(ou.Master.CoolCapacity.ToString("0.0") & " kW", Cell(props, 1, "    " & Text("D0019F0039"), 2))
 
         RightClick(iu.Shape)
         ProgramUnderTest.WhenShown(Of UnitAccessorieDialog)(
             Sub(dialog)
-                Dim grid = Field(Of C1FlexGrid)(dialog, "_accGrid")
+                Dim grid = ProgramUnderTest.Field(Of C1FlexGrid)(dialog, "_accGrid")
                 grid.SetCellCheck(Enumerable.Range(1, grid.Rows.Count - 1).First(Function(r) TypeOf grid.GetUserData(r, 0) Is FixedIndoorUnit_Option), 0, CheckEnum.Checked)
-                Field(Of Button)(dialog, "_okButton").PerformClick()
+                ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
             End Sub)
         MenuItem("_accessoriesToolStripMenuItem")
         Dim chosen As FixedIndoorUnit_Option = Assert.Single(iu.Accessories)
@@ -154,13 +148,13 @@ Public Class ModelTests
     Private Shared Sub EditPrices(quotation As Form, prices As Dictionary(Of String, Decimal))
         ProgramUnderTest.WhenShown(Of UnitPricing)(
             Sub(dialog)
-                Dim grid = Field(Of C1FlexGrid)(dialog, "_priceFlexGrid")
+                Dim grid = ProgramUnderTest.Field(Of C1FlexGrid)(dialog, "_priceFlexGrid")
                 For r = 1 To grid.Rows.Count - 1
                     If prices.ContainsKey(CStr(grid(r, 0))) Then grid(r, 3) = prices(CStr(grid(r, 0)))
                 Next
-                Field(Of Button)(dialog, "_saveButton").PerformClick()
+                ProgramUnderTest.Field(Of Button)(dialog, "_saveButton").PerformClick()
             End Sub)
-        Field(Of ToolStripItem)(quotation, "_editToolStripButton").PerformClick()
+        ProgramUnderTest.Field(Of ToolStripItem)(quotation, "_editToolStripButton").PerformClick()
     End Sub
 
     <Fact>
@@ -171,15 +165,15 @@ Public Class ModelTests
         Dim total As String = Nothing
         ProgramUnderTest.WhenShown(Of ProjectQuotationDialog)(
             Sub(dialog)
-                Dim grid = Field(Of C1FlexGrid)(dialog, "_componentsGrid")
+                Dim grid = ProgramUnderTest.Field(Of C1FlexGrid)(dialog, "_componentsGrid")
                 EditPrices(dialog, prices)
-                Field(Of ToolStripItem)(dialog, "_getToolStripButton").PerformClick()
+                ProgramUnderTest.Field(Of ToolStripItem)(dialog, "_getToolStripButton").PerformClick()
                 For r = grid.Rows.Fixed To grid.Rows.Count - 1
                     If grid.Rows(r).IsNode OrElse Not prices.ContainsKey(CStr(grid(r, 2))) Then Continue For
                     Assert.Equal(prices(CStr(grid(r, 2))), CDec(grid(r, 4)))
                     expected += CDec(grid(r, 3)) * prices(CStr(grid(r, 2)))
                 Next
-                total = Field(Of TextBox)(dialog, "_totalTextBox").Text
+                total = ProgramUnderTest.Field(Of TextBox)(dialog, "_totalTextBox").Text
                 ' The default price list is kept with the settings; it is left as it was found.
                 EditPrices(dialog, prices.ToDictionary(Function(p) p.Key, Function(p) 0D))
                 dialog.Close()
@@ -211,13 +205,13 @@ Public Class ModelTests
         Dim cells As New Dictionary(Of String, String())
         ProgramUnderTest.WhenShown(Of FileProperty)(
             Sub(dialog)
-                Dim grid = Field(Of C1FlexGrid)(dialog, "_roomsGrid")
+                Dim grid = ProgramUnderTest.Field(Of C1FlexGrid)(dialog, "_roomsGrid")
                 For r = grid.Rows.Fixed To grid.Rows.Count - 1
                     cells(CStr(grid(r, 2))) = Enumerable.Range(23, 6).Select(Function(c) CStr(grid(r, c))).ToArray()
                 Next
                 ' Under EN378 the charge over each room's volume is checked against the limit density.
-                Field(Of CheckBox)(dialog, "_legEN378Check").Checked = True
-                Field(Of Button)(dialog, "_okButton").PerformClick()
+                ProgramUnderTest.Field(Of CheckBox)(dialog, "_legEN378Check").Checked = True
+                ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
             End Sub)
         _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_systemRibbonButton").PerformClick()
 
@@ -261,16 +255,6 @@ Public Class ModelTests
 
     ''' <summary>File ▸ Close, answering No to the save question.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
-        Dim handler As EventHandler = Nothing
-        handler = Sub(sender, e)
-                      Dim box = Application.OpenForms.OfType(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = "MessageBoxForm")
-                      If box IsNot Nothing Then
-                          RemoveHandler Application.Idle, handler
-                          box.DialogResult = DialogResult.No
-                      End If
-                  End Sub
-        AddHandler Application.Idle, handler
-        If _program.Window.ActiveDocument IsNot Nothing Then _program.Control(Of Object)("_appMenu_Close").PerformClick()
-        RemoveHandler Application.Idle, handler
+        _program.CloseProject()
     End Sub
 End Class

@@ -94,6 +94,92 @@ Public Class ProgramUnderTest
         Control(Of SPGDSSdoWrapper)("_sdoWrapper").EndDragDropMode()
     End Sub
 
+    ''' <summary>A control, field or property of <paramref name="target"/> by its designer name, through its base types.</summary>
+    Public Shared Function Field(Of T)(target As Object, name As String) As T
+        Const flags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.DeclaredOnly
+        Dim type As Type = target.GetType()
+        While type IsNot Nothing
+            Dim p = type.GetProperty(name, flags)
+            If p IsNot Nothing Then Return CType(p.GetValue(target), T)
+            Dim f = type.GetField(name, flags)
+            If f IsNot Nothing Then Return CType(f.GetValue(target), T)
+            type = type.BaseType
+        End While
+        Throw New MissingMemberException(target.GetType().Name, name)
+    End Function
+
+    ''' <summary>File ▸ Close of the open project, answering No to the save question.</summary>
+    Public Sub CloseProject()
+        If _mainWindow.ActiveDocument Is Nothing Then Return
+        Dim handler As EventHandler = Sub(sender, e)
+                                          For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible AndAlso f.GetType().Name = "MessageBoxForm").ToList()
+                                              box.DialogResult = DialogResult.No
+                                          Next
+                                      End Sub
+        AddHandler Application.Idle, handler
+        Control(Of C1.Win.C1Ribbon.RibbonButton)("_appMenu_Close").PerformClick()
+        RemoveHandler Application.Idle, handler
+    End Sub
+
+    ''' <summary>The active system's page.</summary>
+    Public ReadOnly Property Page As Belnedex.DrawingObjects.SdoPage
+        Get
+            Return Control(Of TubingSystem)("_activeSystem").SdoPage
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Drags the item of tool box list <paramref name="listName"/> whose tag <paramref name="isItem"/> picks onto
+    ''' client point (x, y) of the drawing: the list's drag start (its click handler), the drag over and drop on
+    ''' the page window, then what the list does when DoDragDrop returns.
+    ''' </summary>
+    Public Sub Drop(x As Integer, y As Integer, listName As String, isItem As Func(Of Object, Boolean))
+        Dim list = Control(Of ListView)(listName)
+        Dim item = list.Items.Cast(Of ListViewItem)().First(Function(i) isItem(i.Tag))
+        list.SelectedItems.Clear()
+        item.Selected = True
+        GetType(MainWindow).GetMethod("_unitListView_Click", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(_mainWindow, {list, EventArgs.Empty})
+        Dim client = Page.WindowClient
+        Dim screen = client.PointToScreen(New Point(x, y))
+        Dim e As New DragEventArgs(New DataObject(item), 0, screen.X, screen.Y, DragDropEffects.All, DragDropEffects.None)
+        Raise(client, "OnDragEnter", e)
+        Raise(client, "OnDragOver", e)
+        Raise(client, "OnDragDrop", e)
+        Dim wrapper = Control(Of SPGDSSdoWrapper)("_sdoWrapper")
+        wrapper.EndDragDropMode()
+        wrapper.clearGuideShape()
+    End Sub
+
+    ''' <summary>The client point of the drawing at the middle of <paramref name="shape"/>.</summary>
+    Public Function Middle(shape As Belnedex.DrawingObjects.SdoShape) As Point
+        Dim r = shape.RectRegion
+        Return Page.ScreenDevice.GetDevicePoint((r.X1 + r.X2) / 2, (r.Y1 + r.Y2) / 2)
+    End Function
+
+    ''' <summary>A mouse move, press and release at client point <paramref name="pt"/> of the drawing.</summary>
+    Public Sub ClickPage(pt As Point, Optional button As MouseButtons = MouseButtons.Left)
+        For Each m In {"OnMouseMove", "OnMouseDown", "OnMouseUp"}
+            Raise(Page.WindowClient, m, New MouseEventArgs(If(m = "OnMouseMove", MouseButtons.None, button), 1, pt.X, pt.Y, 0))
+        Next
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>Selects <paramref name="shape"/> and right-clicks it; returns the names of the context menu items shown.</summary>
+    Public Function RightClick(shape As Belnedex.DrawingObjects.SdoShape) As List(Of String)
+        Dim menu = Control(Of ContextMenuStrip)("_editContextMenuStrip")
+        ClickPage(Middle(shape))
+        ClickPage(Middle(shape), MouseButtons.Right)
+        Dim shown = menu.Items.Cast(Of ToolStripItem)().Where(Function(i) i.Available).Select(Function(i) i.Name).ToList()
+        menu.Close()
+        Return shown
+    End Function
+
+    ''' <summary>Clicks the main window's menu item <paramref name="name"/>.</summary>
+    Public Sub MenuItem(name As String)
+        Control(Of ToolStripMenuItem)(name).PerformClick()
+        Application.DoEvents()
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         For Each form As Form In Application.OpenForms.Cast(Of Form)().ToArray()
             form.Dispose()

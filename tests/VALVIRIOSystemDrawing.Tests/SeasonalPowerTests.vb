@@ -16,45 +16,21 @@ Public Class SeasonalPowerTests
         _program = program
     End Sub
 
-    Private Const Flags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public
-
-    ''' <summary>A control or field of a form by its designer name.</summary>
-    Private Shared Function Field(Of T)(target As Object, name As String) As T
-        Dim type As Type = target.GetType()
-        While type IsNot Nothing
-            Dim p = type.GetProperty(name, Flags Or Reflection.BindingFlags.DeclaredOnly)
-            If p IsNot Nothing Then Return CType(p.GetValue(target), T)
-            Dim f = type.GetField(name, Flags Or Reflection.BindingFlags.DeclaredOnly)
-            If f IsNot Nothing Then Return CType(f.GetValue(target), T)
-            type = type.BaseType
-        End While
-        Throw New MissingMemberException(target.GetType().Name, name)
-    End Function
-
     ''' <summary>Closes the project the test made, without saving.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
-        If _program.Window.ActiveDocument Is Nothing Then Return
-        Dim handler As EventHandler = Sub(sender, e)
-                                          For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible AndAlso f.GetType().Name = "MessageBoxForm").ToList()
-                                              Dim no = box.Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = "No")
-                                              If no IsNot Nothing Then no.PerformClick()
-                                          Next
-                                      End Sub
-        AddHandler Application.Idle, handler
-        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_appMenu_Close").PerformClick()
-        RemoveHandler Application.Idle, handler
+        _program.CloseProject()
     End Sub
 
     ''' <summary>A new quotation project of three indoor units and their outdoor unit, as a user makes it.</summary>
     Private Sub NewQuotationProject()
-        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog) Field(Of Button)(dialog, "_okButton").PerformClick())
+        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog) ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick())
         ProgramUnderTest.WhenShown(Of SelectIndoorUnitDialog)(
             Sub(dialog)
-                Dim grid = Field(Of C1FlexGrid)(dialog, "_indoorunitsC1FlexGrid")
+                Dim grid = ProgramUnderTest.Field(Of C1FlexGrid)(dialog, "_indoorunitsC1FlexGrid")
                 Dim col = Enumerable.Range(5, grid.Cols.Count - 5).First(Function(c) TypeOf grid.GetCellRange(grid.Rows.Fixed, c).UserData Is FixedIndoorUnit)
                 grid.SetData(grid.Rows.Fixed + 3, col, 3)
-                ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(piping) Field(Of Button)(piping, "OK_Button").PerformClick())
-                Field(Of Button)(dialog, "_nextButton").PerformClick()
+                ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(piping) ProgramUnderTest.Field(Of Button)(piping, "OK_Button").PerformClick())
+                ProgramUnderTest.Field(Of Button)(dialog, "_nextButton").PerformClick()
             End Sub)
         Dim link = _program.Control(Of LinkLabel)("_startQuotationModeLinkLabel")
         ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0)))
@@ -115,12 +91,12 @@ Public Class SeasonalPowerTests
             Sub(dialog)
                 shown = True
                 Try
-                    Dim graph = Field(Of Panel)(dialog, "_graphPanel").Controls.OfType(Of GraphDialog_2)().Single()
-                    Dim list = Field(Of ComboBox)(graph, "_chartTypeComboBox")
+                    Dim graph = ProgramUnderTest.Field(Of Panel)(dialog, "_graphPanel").Controls.OfType(Of GraphDialog_2)().Single()
+                    Dim list = ProgramUnderTest.Field(Of ComboBox)(graph, "_chartTypeComboBox")
                     listEnabled = list.Enabled
                     For Each chart In charts
                         list.SelectedIndex = chart
-                        tables.Add(CType(CallByName(Field(Of Control)(graph, "_chart"), "DataSource", CallType.Get), DataSet).Tables(0).Copy())
+                        tables.Add(CType(CallByName(ProgramUnderTest.Field(Of Control)(graph, "_chart"), "DataSource", CallType.Get), DataSet).Tables(0).Copy())
                     Next
                 Finally
                     dialog.Close()

@@ -13,34 +13,9 @@ Public Class SelectionTests
         _program = program
     End Sub
 
-    Private Const Flags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public
-
-    ''' <summary>A control or field of a form by its designer name.</summary>
-    Private Shared Function Field(Of T)(target As Object, name As String) As T
-        Dim type As Type = target.GetType()
-        While type IsNot Nothing
-            Dim f = type.GetField(name, Flags Or Reflection.BindingFlags.DeclaredOnly)
-            If f IsNot Nothing Then Return CType(f.GetValue(target), T)
-            Dim p = type.GetProperty(name, Flags Or Reflection.BindingFlags.DeclaredOnly)
-            If p IsNot Nothing Then Return CType(p.GetValue(target), T)
-            type = type.BaseType
-        End While
-        Throw New MissingMemberException(target.GetType().Name, name)
-    End Function
-
     ''' <summary>Closes the project the test made, without saving.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
-        If _program.Window.ActiveDocument Is Nothing Then Return
-        Dim handler As EventHandler = Nothing
-        handler = Sub(sender, e)
-                      For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible AndAlso f.GetType().Name = "MessageBoxForm").ToList()
-                          Dim no = AllControls(box).OfType(Of Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = "No")
-                          If no IsNot Nothing Then no.PerformClick()
-                      Next
-                  End Sub
-        AddHandler Application.Idle, handler
-        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_appMenu_Close").PerformClick()
-        RemoveHandler Application.Idle, handler
+        _program.CloseProject()
     End Sub
 
     Private Shared Iterator Function AllControls(parent As Control) As IEnumerable(Of Control)
@@ -54,14 +29,14 @@ Public Class SelectionTests
 
     ''' <summary>Types a count into the quantity cell of the first indoor unit of the first grid.</summary>
     Private Shared Sub EnterCount(dialog As SelectIndoorUnitDialog, count As Integer)
-        Dim grid = Field(Of C1FlexGrid)(dialog, "_indoorunitsC1FlexGrid")
+        Dim grid = ProgramUnderTest.Field(Of C1FlexGrid)(dialog, "_indoorunitsC1FlexGrid")
         Dim col = Enumerable.Range(5, grid.Cols.Count - 5).First(Function(c) TypeOf grid.GetCellRange(grid.Rows.Fixed, c).UserData Is FixedIndoorUnit)
         grid.SetData(grid.Rows.Fixed + 3, col, count)
     End Sub
 
     ''' <summary>The outdoor unit the select indoor unit dialog shows, or Nothing.</summary>
     Private Shared Function ShownOutdoorUnit(dialog As SelectIndoorUnitDialog) As String
-        Dim ou = TryCast(Field(Of C1FlexGrid)(dialog, "_outdoorunitC1FlexGrid").Tag, FixedOutdoorUnit)
+        Dim ou = TryCast(ProgramUnderTest.Field(Of C1FlexGrid)(dialog, "_outdoorunitC1FlexGrid").Tag, FixedOutdoorUnit)
         Return If(ou Is Nothing, Nothing, ou.ModelName(False))
     End Function
 
@@ -71,13 +46,13 @@ Public Class SelectionTests
     ''' (inspect sees the dialog then), Next and the piping pattern confirmed.
     ''' </summary>
     Private Sub NewQuotationProject(count As Integer, Optional inspect As Action(Of SelectIndoorUnitDialog) = Nothing)
-        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog) Field(Of Button)(dialog, "_okButton").PerformClick())
+        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog) ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick())
         ProgramUnderTest.WhenShown(Of SelectIndoorUnitDialog)(
             Sub(dialog)
                 If inspect IsNot Nothing Then inspect(dialog)
                 EnterCount(dialog, count)
-                ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(piping) Field(Of Button)(piping, "OK_Button").PerformClick())
-                Field(Of Button)(dialog, "_nextButton").PerformClick()
+                ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(piping) ProgramUnderTest.Field(Of Button)(piping, "OK_Button").PerformClick())
+                ProgramUnderTest.Field(Of Button)(dialog, "_nextButton").PerformClick()
             End Sub)
         Dim link = _program.Control(Of LinkLabel)("_startQuotationModeLinkLabel")
         Assert.Null(_program.Window.ActiveDocument)
@@ -108,8 +83,8 @@ Public Class SelectionTests
                                        EnterCount(dialog, count)
                                        picked.Add(ShownOutdoorUnit(dialog))
                                    Next
-                                   errorShown = Field(Of Label)(dialog, "_errorMessageLabel").Visible
-                                   nextEnabled = Field(Of Button)(dialog, "_nextButton").Enabled
+                                   errorShown = ProgramUnderTest.Field(Of Label)(dialog, "_errorMessageLabel").Visible
+                                   nextEnabled = ProgramUnderTest.Field(Of Button)(dialog, "_nextButton").Enabled
                                End Sub)
         Assert.Equal({"OU-V080", "OU-V100", "OU-V200", Nothing}, picked)
         Assert.True(errorShown)
@@ -130,11 +105,11 @@ Public Class SelectionTests
                     Sub(selectDialog)
                         ProgramUnderTest.WhenShown(Of FileProperty)(Sub(again)
                                                                         propertyDialogs += 1
-                                                                        Field(Of Button)(again, "_cancelButton").PerformClick()
+                                                                        ProgramUnderTest.Field(Of Button)(again, "_cancelButton").PerformClick()
                                                                     End Sub)
-                        Field(Of Button)(selectDialog, "_backButton").PerformClick()
+                        ProgramUnderTest.Field(Of Button)(selectDialog, "_backButton").PerformClick()
                     End Sub)
-                Field(Of Button)(dialog, "_okButton").PerformClick()
+                ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
             End Sub)
         Dim link = _program.Control(Of LinkLabel)("_startQuotationModeLinkLabel")
         ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0)))
@@ -149,11 +124,11 @@ Public Class SelectionTests
         Dim units As String() = Nothing
         ClickRibbon(Of DesignDialog)("_designRibbonButton",
                                      Sub(dialog)
-                                         Dim tree = Field(Of TreeView)(dialog, "_comboTree")
+                                         Dim tree = ProgramUnderTest.Field(Of TreeView)(dialog, "_comboTree")
                                          Dim systemNode = tree.Nodes(0).Nodes.Cast(Of TreeNode)().Single()
                                          Assert.Equal(ts.Key, CType(systemNode.Tag, TubingSystem).Key)
                                          units = systemNode.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text.Trim()).ToArray()
-                                         ProgramUnderTest.Raise(Field(Of Button)(dialog, "_pipingButton"), "OnClick", EventArgs.Empty)
+                                         ProgramUnderTest.Raise(ProgramUnderTest.Field(Of Button)(dialog, "_pipingButton"), "OnClick", EventArgs.Empty)
                                          Assert.False(dialog.Visible)
                                      End Sub)
         Assert.Equal({"IU-C028", "IU-C028", "IU-C028"}, units)
@@ -168,7 +143,7 @@ Public Class SelectionTests
         Dim expected As Decimal = 0
         ClickRibbon(Of ProjectQuotationDialog)("_projectQuotationRibbonButton",
                                                Sub(dialog)
-                                                   Dim grid = Field(Of C1FlexGrid)(dialog, "_componentsGrid")
+                                                   Dim grid = ProgramUnderTest.Field(Of C1FlexGrid)(dialog, "_componentsGrid")
                                                    ' The unit rows, found again after each edit because the subtotal rows move them.
                                                    Dim unitRows As Func(Of Integer()) = Function() Enumerable.Range(grid.Rows.Fixed, grid.Rows.Count - grid.Rows.Fixed).Where(Function(i) Not grid.Rows(i).IsNode AndAlso grid.GetUserData(i, 2) IsNot Nothing).ToArray()
                                                    For k = 0 To unitRows().Length - 1
@@ -179,10 +154,10 @@ Public Class SelectionTests
                                                        grid.Editor.Text = price.ToString()
                                                        grid.FinishEditing()
                                                    Next
-                                                   total = Field(Of TextBox)(dialog, "_totalTextBox").Text
+                                                   total = ProgramUnderTest.Field(Of TextBox)(dialog, "_totalTextBox").Text
                                                    ' A markup of 15 % raises every line by the same factor.
-                                                   Field(Of NumericUpDown)(dialog, "_markupNumericUpDown").Value = 15
-                                                   markedUp = Field(Of TextBox)(dialog, "_totalTextBox").Text
+                                                   ProgramUnderTest.Field(Of NumericUpDown)(dialog, "_markupNumericUpDown").Value = 15
+                                                   markedUp = ProgramUnderTest.Field(Of TextBox)(dialog, "_totalTextBox").Text
                                                End Sub)
         Assert.True(expected > 0)
         Assert.Equal(expected, Decimal.Parse(total, Globalization.NumberStyles.Any))
@@ -194,15 +169,15 @@ Public Class SelectionTests
         NewQuotationProject(3)
         ClickRibbon(Of ElectricalInformation)("_currentRibbonButton",
                                               Sub(dialog)
-                                                  Field(Of TextBox)(dialog, "_protectionDeviceOutdoorTextBox").Text = "32 A"
-                                                  Field(Of TextBox)(dialog, "_wireCableIndoorTextBox").Text = "14 AWG"
-                                                  Field(Of Button)(dialog, "_okButton").PerformClick()
+                                                  ProgramUnderTest.Field(Of TextBox)(dialog, "_protectionDeviceOutdoorTextBox").Text = "32 A"
+                                                  ProgramUnderTest.Field(Of TextBox)(dialog, "_wireCableIndoorTextBox").Text = "14 AWG"
+                                                  ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
                                               End Sub)
         Dim ts = _program.Window.ActiveDocument.ActiveSystem
         Assert.Equal("32 A", ts.OutdoorUnits_ProtectionDevicesSize)
         Assert.Equal("14 AWG", ts.IndoorUnits_Wirecablesize_AWG)
         Dim shownAgain As String = Nothing
-        ClickRibbon(Of ElectricalInformation)("_currentRibbonButton", Sub(dialog) shownAgain = Field(Of TextBox)(dialog, "_protectionDeviceOutdoorTextBox").Text)
+        ClickRibbon(Of ElectricalInformation)("_currentRibbonButton", Sub(dialog) shownAgain = ProgramUnderTest.Field(Of TextBox)(dialog, "_protectionDeviceOutdoorTextBox").Text)
         Assert.Equal("32 A", shownAgain)
     End Sub
 
@@ -213,7 +188,7 @@ Public Class SelectionTests
         Dim texts As String() = Nothing
         ClickRibbon(Of SeerScopDialog)("_essrScopRibbonButton",
                                        Sub(dialog)
-                                           Dim page = Field(Of C1.Win.C1Command.C1DockingTab)(dialog, "_systemDockingTab").TabPages(0)
+                                           Dim page = ProgramUnderTest.Field(Of C1.Win.C1Command.C1DockingTab)(dialog, "_systemDockingTab").TabPages(0)
                                            texts = AllControls(page).Select(Function(c) c.Text).ToArray()
                                        End Sub)
         ' OU-V080 with 4-way cassettes (indoor group 1): SEER 6.6, SCOP 4.1 in the SEER/SCOP data.
@@ -227,7 +202,7 @@ Public Class SelectionTests
         Dim cells As String() = Nothing
         ClickRibbon(Of actualCapacity_Dialog)("_actualCalcRibbonButton",
                                               Sub(dialog)
-                                                  Dim grid = Field(Of C1FlexGrid)(dialog, "_resultGrid2")
+                                                  Dim grid = ProgramUnderTest.Field(Of C1FlexGrid)(dialog, "_resultGrid2")
                                                   cells = (From r In Enumerable.Range(0, grid.Rows.Count), c In Enumerable.Range(0, grid.Cols.Count)
                                                            Select CStr(If(grid(r, c), ""))).ToArray()
                                               End Sub)
@@ -238,9 +213,9 @@ Public Class SelectionTests
     Public Sub AddSystemInTheSelectIndoorUnitDialogKeepsEachSystemsUnits()
         NewQuotationProject(3, Sub(dialog)
                                    EnterCount(dialog, 2)
-                                   ProgramUnderTest.WhenShown(Of SelectDesignSystemDialog)(Sub(d) ProgramUnderTest.Raise(Field(Of Button)(d, "_okButton"), "OnClick", EventArgs.Empty))
-                                   Field(Of ToolStripItem)(dialog, "_addSystemButton").PerformClick()
-                                   Assert.Equal(2, Field(Of ToolStripComboBox)(dialog, "_systemComboBox").Items.Count)
+                                   ProgramUnderTest.WhenShown(Of SelectDesignSystemDialog)(Sub(d) ProgramUnderTest.Raise(ProgramUnderTest.Field(Of Button)(d, "_okButton"), "OnClick", EventArgs.Empty))
+                                   ProgramUnderTest.Field(Of ToolStripItem)(dialog, "_addSystemButton").PerformClick()
+                                   Assert.Equal(2, ProgramUnderTest.Field(Of ToolStripComboBox)(dialog, "_systemComboBox").Items.Count)
                                End Sub)
         Dim systems = _program.Window.ActiveDocument.TubingSystems.Cast(Of TubingSystem)().Where(Function(t) t.IsEditable).ToList()
         Assert.Equal({2, 3}, systems.Select(Function(t) t.IndoorUnits.Count))

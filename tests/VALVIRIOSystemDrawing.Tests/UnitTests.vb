@@ -21,19 +21,12 @@ Public Class UnitTests
 
     ''' <summary>File ▸ Close, answering No to the save question.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
-        Answer(DialogResult.No)
-        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_appMenu_Close").PerformClick()
+        _program.CloseProject()
     End Sub
 
     Private ReadOnly Property System As TubingSystem
         Get
             Return _program.Control(Of TubingSystem)("_activeSystem")
-        End Get
-    End Property
-
-    Private ReadOnly Property Page As SdoPage
-        Get
-            Return System.SdoPage
         End Get
     End Property
 
@@ -60,52 +53,11 @@ Public Class UnitTests
     ''' then what the list does when DoDragDrop returns.
     ''' </summary>
     Private Sub Drop(Of T)(x As Integer, y As Integer)
-        Dim list = _program.Control(Of ListView)("_unitListView")
-        Dim item = list.Items.Cast(Of ListViewItem)().First(Function(i) TypeOf i.Tag Is T)
-        list.SelectedItems.Clear()
-        item.Selected = True
-        GetType(MainWindow).GetMethod("_unitListView_Click", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(_program.Window, {list, EventArgs.Empty})
-        Dim client = Page.WindowClient
-        Dim screen = client.PointToScreen(New Point(x, y))
-        Dim e As New DragEventArgs(New DataObject(item), 0, screen.X, screen.Y, DragDropEffects.All, DragDropEffects.None)
-        ProgramUnderTest.Raise(client, "OnDragEnter", e)
-        ProgramUnderTest.Raise(client, "OnDragOver", e)
-        ProgramUnderTest.Raise(client, "OnDragDrop", e)
-        Dim wrapper = _program.Control(Of SPGDSSdoWrapper)("_sdoWrapper")
-        wrapper.EndDragDropMode()
-        wrapper.clearGuideShape()
+        _program.Drop(x, y, "_unitListView", Function(tag) TypeOf tag Is T)
     End Sub
-
-    ''' <summary>The client point of the drawing at the middle of <paramref name="shape"/>.</summary>
-    Private Function Middle(shape As SdoShape) As Point
-        Dim r = shape.RectRegion
-        Return Page.ScreenDevice.GetDevicePoint((r.X1 + r.X2) / 2, (r.Y1 + r.Y2) / 2)
-    End Function
 
     Private Sub Mouse(onMethod As String, button As MouseButtons, pt As Point)
-        ProgramUnderTest.Raise(Page.WindowClient, onMethod, New MouseEventArgs(button, 1, pt.X, pt.Y, 0))
-    End Sub
-
-    Private Sub Click(pt As Point, Optional button As MouseButtons = MouseButtons.Left)
-        Mouse("OnMouseMove", MouseButtons.None, pt)
-        Mouse("OnMouseDown", button, pt)
-        Mouse("OnMouseUp", button, pt)
-        Application.DoEvents()
-    End Sub
-
-    ''' <summary>Selects <paramref name="shape"/> and right-clicks it; returns the names of the context menu items shown.</summary>
-    Private Function RightClick(shape As SdoShape) As List(Of String)
-        Dim menu = _program.Control(Of ContextMenuStrip)("_editContextMenuStrip")
-        Click(Middle(shape))
-        Click(Middle(shape), MouseButtons.Right)
-        Dim shown = menu.Items.Cast(Of ToolStripItem)().Where(Function(i) i.Available).Select(Function(i) i.Name).ToList()
-        menu.Close()
-        Return shown
-    End Function
-
-    Private Sub MenuItem(name As String)
-        _program.Control(Of ToolStripMenuItem)(name).PerformClick()
-        Application.DoEvents()
+        ProgramUnderTest.Raise(_program.Page.WindowClient, onMethod, New MouseEventArgs(button, 1, pt.X, pt.Y, 0))
     End Sub
 
     Private Sub Ribbon(name As String)
@@ -115,7 +67,7 @@ Public Class UnitTests
 
     ''' <summary>Ends the page's paste mode with Escape, as a user does after placing the copies.</summary>
     Private Sub Escape()
-        ProgramUnderTest.Raise(Page.WindowClient, "OnPreviewKeyDown", New PreviewKeyDownEventArgs(Keys.Escape))
+        ProgramUnderTest.Raise(_program.Page.WindowClient, "OnPreviewKeyDown", New PreviewKeyDownEventArgs(Keys.Escape))
     End Sub
 
     ''' <summary>Runs <paramref name="action"/> on the next modal dialog shown, from its message loop.</summary>
@@ -131,13 +83,6 @@ Public Class UnitTests
         AddHandler Application.Idle, handler
     End Sub
 
-    ''' <summary>A control of a dialog by its designer name.</summary>
-    Private Shared Function Field(Of T)(form As Object, name As String) As T
-        Const flags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public
-        Dim p = form.GetType().GetProperty(name, flags)
-        Return CType(If(p IsNot Nothing, p.GetValue(form), form.GetType().GetField(name, flags).GetValue(form)), T)
-    End Function
-
     <Fact>
     Public Sub UnitsDroppedFromTheToolBoxJoinTheSystemWhereTheyAreDropped()
         Drop(Of FixedOutdoorUnit)(200, 100)
@@ -146,13 +91,13 @@ Public Class UnitTests
         Dim iu = IndoorUnit()
         Assert.Single(System.IndoorUnits)
         ' Each unit stands on the unit layer at the middle of the grid cell it was dropped on.
-        Dim dropped = Page.ScreenDevice.GetWorldPoint(450, 300)
+        Dim dropped = _program.Page.ScreenDevice.GetWorldPoint(450, 300)
         Assert.Equal((CLng(dropped.X) \ 100) * 100 + 50, iu.Shape.Pin.X)
         Assert.Equal((CLng(dropped.Y) \ 100) * 100 + 50, iu.Shape.Pin.Y)
         Assert.NotEqual(ou.Shape.Pin.Y, iu.Shape.Pin.Y)
         Assert.All({CType(ou.Shape, SdoShape), iu.Shape}, Sub(s) Assert.Equal(CInt(ReservedLayerKeys.Unit), s.LayerKey))
         Assert.Same(iu, iu.Shape.Tag)
-        Assert.True(Page.CanUndo)
+        Assert.True(_program.Page.CanUndo)
     End Sub
 
     <Fact>
@@ -162,9 +107,9 @@ Public Class UnitTests
         Dim shape As SdoShape = iu.Shape
         Dim x = shape.Pin.X
 
-        Dim start = Middle(shape)
-        Click(start)
-        Assert.Same(shape, Page.Selection.Cast(Of SdoShape)().Single())
+        Dim start = _program.Middle(shape)
+        _program.ClickPage(start)
+        Assert.Same(shape, _program.Page.Selection.Cast(Of SdoShape)().Single())
         Mouse("OnMouseDown", MouseButtons.Left, start)
         For i = 1 To 10
             Mouse("OnMouseMove", MouseButtons.Left, New Point(start.X + i * 20, start.Y))
@@ -172,27 +117,27 @@ Public Class UnitTests
         Mouse("OnMouseUp", MouseButtons.Left, New Point(start.X + 200, start.Y))
         Assert.True(shape.Pin.X > x)
 
-        Assert.Contains("_RotationToolStripMenuItem", RightClick(shape))
-        MenuItem("_RotationLeft90ToolStripMenuItem")
+        Assert.Contains("_RotationToolStripMenuItem", _program.RightClick(shape))
+        _program.MenuItem("_RotationLeft90ToolStripMenuItem")
         Assert.Equal(90, iu.RotateAngle)
         Assert.Equal(90.0, shape.Angle)
 
-        Assert.Contains("_deleteMenuItem", RightClick(shape))
-        MenuItem("_deleteMenuItem")
+        Assert.Contains("_deleteMenuItem", _program.RightClick(shape))
+        _program.MenuItem("_deleteMenuItem")
         Assert.Empty(System.IndoorUnits)
-        Assert.False(Page.Shapes.Contains(shape))
+        Assert.False(_program.Page.Shapes.Contains(shape))
     End Sub
 
     <Fact>
     Public Sub UndoAfterDeleteRestoresTheUnitAndRedoDeletesItAgain()
         Drop(Of FixedIndoorUnit)(200, 300)
         Dim key = IndoorUnit().Key
-        RightClick(IndoorUnit().Shape)
-        MenuItem("_deleteMenuItem")
+        _program.RightClick(IndoorUnit().Shape)
+        _program.MenuItem("_deleteMenuItem")
         Assert.Empty(System.IndoorUnits)
         Ribbon("_undoRibbonButton")
         Assert.Equal(key, IndoorUnit().Key)
-        Assert.True(Page.Shapes.Contains(IndoorUnit().Shape))
+        Assert.True(_program.Page.Shapes.Contains(IndoorUnit().Shape))
         Ribbon("_redoRibbonButton")
         Assert.Empty(System.IndoorUnits)
     End Sub
@@ -201,10 +146,10 @@ Public Class UnitTests
     Public Sub PastedCopyIsANewUnitWithANewKeyAndUndoTakesItAway()
         Drop(Of FixedIndoorUnit)(200, 300)
         Dim original = IndoorUnit()
-        Click(Middle(original.Shape))
+        _program.ClickPage(_program.Middle(original.Shape))
         Ribbon("_copyRibbonButton")
         Ribbon("_pasteRibbonButton")
-        Click(New Point(450, 300))
+        _program.ClickPage(New Point(450, 300))
         Escape()
         Assert.Equal(2, System.IndoorUnits.Count)
         Dim copy = System.IndoorUnits.Cast(Of IndoorUnit)().Single(Function(u) u IsNot original)
@@ -222,14 +167,14 @@ Public Class UnitTests
     Public Sub CutUnitCanBePastedBack()
         Drop(Of FixedIndoorUnit)(200, 300)
         Dim master = IndoorUnit().Master(False)
-        Click(Middle(IndoorUnit().Shape))
+        _program.ClickPage(_program.Middle(IndoorUnit().Shape))
         Ribbon("_cutRibbonButton")
         Assert.Empty(System.IndoorUnits)
         Ribbon("_pasteRibbonButton")
-        Click(New Point(300, 300))
+        _program.ClickPage(New Point(300, 300))
         Escape()
         Assert.Same(master, IndoorUnit().Master(False))
-        Assert.True(Page.Shapes.Contains(IndoorUnit().Shape))
+        Assert.True(_program.Page.Shapes.Contains(IndoorUnit().Shape))
     End Sub
     <Fact>
     Public Sub UnitContextMenuOpensThePropertyAndAccessoryDialogsAndSetsTheRoom()
@@ -239,38 +184,38 @@ Public Class UnitTests
         Dim room = System.Rooms.Add()
         room.RoomName = "Office"
 
-        Assert.Equal({"_deleteMenuItem", "_toolStripSeparator2", "_roomToolStripMenuItem", "_RotationToolStripMenuItem", "_accessoriesToolStripMenuItem", "_propertyMenuItem"}, RightClick(iu.Shape))
+        Assert.Equal({"_deleteMenuItem", "_toolStripSeparator2", "_roomToolStripMenuItem", "_RotationToolStripMenuItem", "_accessoriesToolStripMenuItem", "_propertyMenuItem"}, _program.RightClick(iu.Shape))
         OnDialog(Sub(dialog)
                      Assert.IsType(Of IndoorUnitProperty)(dialog)
-                     Field(Of TextBox)(dialog, "_iuNameTextBox").Text = "IU Office"
-                     Field(Of Button)(dialog, "_okButton").PerformClick()
+                     ProgramUnderTest.Field(Of TextBox)(dialog, "_iuNameTextBox").Text = "IU Office"
+                     ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
                  End Sub)
-        MenuItem("_propertyMenuItem")
+        _program.MenuItem("_propertyMenuItem")
         Assert.Equal("IU Office", iu.UnitName)
 
-        RightClick(iu.Shape)
+        _program.RightClick(iu.Shape)
         OnDialog(Sub(dialog)
-                     Dim grid = Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(dialog, "_accGrid")
+                     Dim grid = ProgramUnderTest.Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(dialog, "_accGrid")
                      Dim row = Enumerable.Range(1, grid.Rows.Count - 1).First(Function(r) TypeOf grid.GetUserData(r, 0) Is FixedIndoorUnit_Option)
                      grid.SetCellCheck(row, 0, C1.Win.C1FlexGrid.CheckEnum.Checked)
-                     Field(Of Button)(dialog, "_okButton").PerformClick()
+                     ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
                  End Sub)
-        MenuItem("_accessoriesToolStripMenuItem")
+        _program.MenuItem("_accessoriesToolStripMenuItem")
         Assert.Equal("DP-1", Assert.Single(iu.Accessories).ModelNumber)
 
-        RightClick(iu.Shape)
+        _program.RightClick(iu.Shape)
         Dim rooms = _program.Control(Of ToolStripMenuItem)("_roomToolStripMenuItem").DropDownItems
         rooms.Cast(Of ToolStripItem)().Single(Function(i) i.Tag Is room).PerformClick()
         Assert.Same(room, iu.Room)
 
         Dim ou As OutdoorUnit = System.OutdoorUnits.Cast(Of OutdoorUnit)().Single()
-        Assert.Equal({"_deleteMenuItem", "_toolStripSeparator2", "_propertyMenuItem"}, RightClick(ou.Shape))
+        Assert.Equal({"_deleteMenuItem", "_toolStripSeparator2", "_propertyMenuItem"}, _program.RightClick(ou.Shape))
         OnDialog(Sub(dialog)
                      Assert.IsType(Of OutdoorUnitProperty)(dialog)
-                     Field(Of TextBox)(dialog, "_outdoornameTextbox").Text = "Roof"
-                     Field(Of Button)(dialog, "_okButton").PerformClick()
+                     ProgramUnderTest.Field(Of TextBox)(dialog, "_outdoornameTextbox").Text = "Roof"
+                     ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
                  End Sub)
-        MenuItem("_propertyMenuItem")
+        _program.MenuItem("_propertyMenuItem")
         Assert.Equal("Roof", ou.DrawingNumber)
     End Sub
 
@@ -284,13 +229,13 @@ Public Class UnitTests
         Dim ou As OutdoorUnit = System.OutdoorUnits.Cast(Of OutdoorUnit)().Single()
         Dim before = ou.Master
         Dim tubes = System.Tubes.Cast(Of Tube)().ToList()
-        RightClick(ou.Shape)
+        _program.RightClick(ou.Shape)
         OnDialog(Sub(dialog)
-                     Dim types = Field(Of ComboBox)(dialog, "_typeCombobox")
+                     Dim types = ProgramUnderTest.Field(Of ComboBox)(dialog, "_typeCombobox")
                      types.SelectedIndex = (types.SelectedIndex + 1) Mod types.Items.Count
-                     Field(Of Button)(dialog, "_okButton").PerformClick()
+                     ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
                  End Sub)
-        MenuItem("_propertyMenuItem")
+        _program.MenuItem("_propertyMenuItem")
         Assert.NotSame(before, ou.Master)
         Assert.Same(ou, Assert.Single(System.OutdoorUnits))
         Assert.Equal(tubes, System.Tubes.Cast(Of Tube)().ToList())
@@ -305,20 +250,20 @@ Public Class UnitTests
         Drop(Of FixedIndoorUnit)(400, 300)
         _program.Control(Of C1.Win.C1Ribbon.RibbonToggleButton)("_wireViewRibbonToggleButton").PerformClick()
         ' A rubber band around both indoor units.
-        Dim a = Middle(System.IndoorUnits.Cast(Of IndoorUnit)().First().Shape)
-        Dim b = Middle(System.IndoorUnits.Cast(Of IndoorUnit)().Last().Shape)
+        Dim a = _program.Middle(System.IndoorUnits.Cast(Of IndoorUnit)().First().Shape)
+        Dim b = _program.Middle(System.IndoorUnits.Cast(Of IndoorUnit)().Last().Shape)
         Dim from As New Point(Math.Min(a.X, b.X) - 60, Math.Min(a.Y, b.Y) - 60)
         Dim [to] As New Point(Math.Max(a.X, b.X) + 60, Math.Max(a.Y, b.Y) + 60)
         Mouse("OnMouseDown", MouseButtons.Left, from)
         Mouse("OnMouseMove", MouseButtons.Left, New Point((from.X + [to].X) \ 2, (from.Y + [to].Y) \ 2))
         Mouse("OnMouseMove", MouseButtons.Left, [to])
         Mouse("OnMouseUp", MouseButtons.Left, [to])
-        Assert.Equal(2, Page.Selection.Count)
-        Click(a, MouseButtons.Right)
+        Assert.Equal(2, _program.Page.Selection.Count)
+        _program.ClickPage(a, MouseButtons.Right)
         Dim menu = _program.Control(Of ContextMenuStrip)("_editContextMenuStrip")
         Assert.True(_program.Control(Of ToolStripMenuItem)("_setGroupControlMenuItem").Available)
         menu.Close()
-        MenuItem("_setGroupControlMenuItem")
+        _program.MenuItem("_setGroupControlMenuItem")
         Dim units = System.IndoorUnits.Cast(Of IndoorUnit)().ToList()
         Assert.Single(units, Function(u) u.GroupControl = GroupControlStats.Header)
         Assert.Single(units, Function(u) u.GroupControl = GroupControlStats.Follwer)

@@ -72,13 +72,7 @@ Public Class WrapperTests
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Dim handler As EventHandler = Sub(sender, e)
-                                          Dim box = Application.OpenForms.OfType(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name.Contains("MessageBox"))
-                                          If box IsNot Nothing Then box.DialogResult = DialogResult.No
-                                      End Sub
-        AddHandler Application.Idle, handler
-        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_appMenu_Close").PerformClick()
-        RemoveHandler Application.Idle, handler
+        _program.CloseProject()
     End Sub
 
     <Fact>
