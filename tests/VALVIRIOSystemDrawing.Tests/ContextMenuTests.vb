@@ -14,9 +14,7 @@ Public Class ContextMenuTests
 
     Public Sub New(program As ProgramUnderTest)
         _program = program
-        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
-        Dim link = _program.Control(Of LinkLabel)("_startDragAndDropModeLinkLabel")
-        ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0)))
+        _program.NewDragAndDropProject()
     End Sub
 
     ''' <summary>File ▸ Close, answering No to the save question.</summary>

@@ -26,28 +26,6 @@ Public Class ControlFamilyTests
         _program.CloseProject()
     End Sub
 
-    ''' <summary>Answers the next message box with the button of the given text.</summary>
-    Private Shared Function Answer(buttonText As String) As EventHandler
-        Dim handler As EventHandler = Nothing
-        handler = Sub(sender, e)
-                      Dim form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().FullName.Contains("MessageBox"))
-                      If form IsNot Nothing Then
-                          RemoveHandler Application.Idle, handler
-                          form.Controls.OfType(Of Button)().First(Function(b) b.Text = buttonText).PerformClick()
-                      End If
-                  End Sub
-        AddHandler Application.Idle, handler
-        Return handler
-    End Function
-
-    ''' <summary>A new drawing: the start page's Drag & Drop Mode link, OK in the New Project dialog.</summary>
-    Private Function NewDocument() As Document
-        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog) Find(Of Button)(dialog, "_okButton").PerformClick())
-        Dim link = _program.Control(Of LinkLabel)("_startDragAndDropModeLinkLabel")
-        ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0), MouseButtons.Left))
-        Return _program.Window.ActiveDocument
-    End Function
-
     Private Shared Function Find(Of T As Control)(form As Control, name As String) As T
         Return CType(form.Controls.Find(name, True).First(), T)
     End Function
@@ -112,7 +90,7 @@ Public Class ControlFamilyTests
     ''' </summary>
     <Fact>
     Public Sub ToolBoxFloatsAndDocksBackIntoItsOwnDock()
-        NewDocument()
+        _program.NewDragAndDropProject()
         Dim tab = _program.Control(Of C1.Win.C1Command.C1DockingTab)("_toolBoxC1DockingTab")
         Dim dock = _program.Control(Of C1.Win.C1Command.C1CommandDock)("_toolBoxC1CommandDock")
 
@@ -134,7 +112,7 @@ Public Class ControlFamilyTests
     ''' </summary>
     <Fact>
     Public Sub IsometricItemListLeavesAnUntickedSystemOutOfTheOutput()
-        Dim doc = NewDocument()
+        Dim doc = _program.NewDragAndDropProject()
         _program.DropFromToolBox(0, 300, 100)
         _program.DropFromToolBox(1, 300, 350)
         Dim tab = _program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemC1DockingTab")
@@ -164,7 +142,7 @@ Public Class ControlFamilyTests
     ''' </summary>
     <PrinterFact>
     Public Sub PdfOutputHoldsTheWiringDiagramPage()
-        NewDocument()
+        _program.NewDragAndDropProject()
         _program.DropFromToolBox(0, 300, 100)
         _program.DropFromToolBox(1, 300, 350)
         Dim target = Path.Combine(_program.UserFolder, "diagram-" & Guid.NewGuid().ToString("N") & ".pdf")
@@ -216,7 +194,7 @@ Public Class ControlFamilyTests
     ''' </summary>
     <PrinterFact>
     Public Sub PrintPreviewShowsTheReportPageAndZooms()
-        NewDocument()
+        _program.NewDragAndDropProject()
         _program.DropFromToolBox(0, 300, 100)
         _program.DropFromToolBox(1, 300, 350)
         Dim pageWidth As Double = 0
@@ -253,7 +231,7 @@ Public Class ControlFamilyTests
     ''' </summary>
     <Fact>
     Public Sub IndoorUnitDialogSetsTheRemoteControllerPickedInItsCombo()
-        Dim doc = NewDocument()
+        Dim doc = _program.NewDragAndDropProject()
         _program.DropFromToolBox(0, 300, 100)
         _program.DropFromToolBox(1, 300, 350)
         Dim iu = doc.ActiveSystem.IndoorUnits.Cast(Of IndoorUnit)().Single()
@@ -295,7 +273,7 @@ Public Class ControlFamilyTests
     ''' </summary>
     <Fact>
     Public Sub CentralControlThumbnailIsRedrawnFromItsSystemOnExportAndOnItsTab()
-        Dim doc = NewDocument()
+        Dim doc = _program.NewDragAndDropProject()
         _program.DropFromToolBox(0, 300, 100)
         _program.DropFromToolBox(1, 300, 350)
         Dim central = doc.TubingSystems.ItemOfText("Central Controls")

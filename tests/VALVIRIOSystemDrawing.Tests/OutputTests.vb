@@ -26,9 +26,7 @@ Public Class OutputTests
 
     Public Sub New(program As ProgramUnderTest)
         _program = program
-        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
-        Dim link = _program.Control(Of LinkLabel)("_startDragAndDropModeLinkLabel")
-        ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0)))
+        _program.NewDragAndDropProject()
         _program.DropFromToolBox(0, 300, 100)
         _program.DropFromToolBox(1, 150, 350)
         _program.DropFromToolBox(2, 450, 350)

@@ -180,6 +180,28 @@ Public Class ProgramUnderTest
         Application.DoEvents()
     End Sub
 
+    ''' <summary>A new project: the start page's Drag &amp; Drop Mode link, OK in the New Project dialog.</summary>
+    Public Function NewDragAndDropProject() As Document
+        WhenShown(Of FileProperty)(Sub(dialog) Field(Of Button)(dialog, "_okButton").PerformClick())
+        Dim link = Control(Of LinkLabel)("_startDragAndDropModeLinkLabel")
+        Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0), MouseButtons.Left))
+        Return _mainWindow.ActiveDocument
+    End Function
+
+    ''' <summary>Answers the next message box with the button of the given text; returns the waiting handler.</summary>
+    Public Shared Function Answer(buttonText As String) As EventHandler
+        Dim handler As EventHandler = Nothing
+        handler = Sub(sender, e)
+                      Dim form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().FullName.Contains("MessageBox"))
+                      If form IsNot Nothing Then
+                          RemoveHandler Application.Idle, handler
+                          form.Controls.OfType(Of Button)().First(Function(b) b.Text = buttonText).PerformClick()
+                      End If
+                  End Sub
+        AddHandler Application.Idle, handler
+        Return handler
+    End Function
+
     Public Sub Dispose() Implements IDisposable.Dispose
         For Each form As Form In Application.OpenForms.Cast(Of Form)().ToArray()
             form.Dispose()

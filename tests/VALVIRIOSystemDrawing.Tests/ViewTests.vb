@@ -21,7 +21,7 @@ Public Class ViewTests
     ''' <summary>Closes the test's document through File, Close, answering No to saving it.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
         If _program.Window.ActiveDocument IsNot Nothing Then
-            Dim handler = Answer("No")
+            Dim handler = ProgramUnderTest.Answer("No")
             Click("_appMenu_Close")
             RemoveHandler Application.Idle, handler
         End If
@@ -32,28 +32,6 @@ Public Class ViewTests
         Dim item = _program.Control(Of Object)(name)
         item.GetType().GetMethod("PerformClick").Invoke(item, Nothing)
     End Sub
-
-    ''' <summary>Answers the next message box with the button of the given text.</summary>
-    Private Shared Function Answer(buttonText As String) As EventHandler
-        Dim handler As EventHandler = Nothing
-        handler = Sub(sender, e)
-                      Dim form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().FullName.Contains("MessageBox"))
-                      If form IsNot Nothing Then
-                          RemoveHandler Application.Idle, handler
-                          form.Controls.OfType(Of Button)().First(Function(b) b.Text = buttonText).PerformClick()
-                      End If
-                  End Sub
-        AddHandler Application.Idle, handler
-        Return handler
-    End Function
-
-    ''' <summary>A new drawing: the start page's Drag & Drop Mode link, OK in the New Project dialog.</summary>
-    Private Function NewDocument() As Document
-        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog) Find(Of Button)(dialog, "_okButton").PerformClick())
-        Dim link = _program.Control(Of LinkLabel)("_startDragAndDropModeLinkLabel")
-        ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0), MouseButtons.Left))
-        Return _program.Window.ActiveDocument
-    End Function
 
     ''' <summary>Answers the next file or folder dialog: the file name typed (when given), then the button clicked.</summary>
     Private Shared Sub ChooseFile(file As String, Optional button As String = "Open")
@@ -115,7 +93,7 @@ Public Class ViewTests
     ''' </summary>
     <Fact>
     Public Sub BackgroundImageLoadsScalesMovesAndExports()
-        Dim doc = NewDocument()
+        Dim doc = _program.NewDragAndDropProject()
         Dim ts = doc.ActiveSystem
         Dim image = WriteImage("plan.png", 200, 100)
         ProgramUnderTest.WhenShown(Of BackGroundDialog)(
@@ -150,7 +128,7 @@ Public Class ViewTests
         Dim exportFolder = Directory.CreateDirectory(Path.Combine(_folder, "export")).FullName
         doc.AppConfig.DefaultSavePath = exportFolder
         ChooseFile(Nothing, "OK")
-        Dim openFolder = Answer("No")
+        Dim openFolder = ProgramUnderTest.Answer("No")
         Click("_backGroundImageExportButton")
         RemoveHandler Application.Idle, openFolder
         Assert.Equal(File.ReadAllBytes(image), File.ReadAllBytes(Path.Combine(exportFolder, bg.GetExportFileName())))
@@ -162,7 +140,7 @@ Public Class ViewTests
     ''' </summary>
     <Fact>
     Public Sub EditListChangesModelAndNameOfAnIndoorUnit()
-        Dim doc = NewDocument()
+        Dim doc = _program.NewDragAndDropProject()
         Dim models As List(Of FixedIndoorUnit) = Nothing
         Dim iu = AddUnits(doc.ActiveSystem, models)
         iu.UnitName = "Room A"
@@ -193,7 +171,7 @@ Public Class ViewTests
     ''' </summary>
     <Fact>
     Public Sub IsometricTabShowsTheSystemAndExportsA3DDrawing()
-        Dim doc = NewDocument()
+        Dim doc = _program.NewDragAndDropProject()
         AddUnits(doc.ActiveSystem, Nothing)
         Dim tab = _program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemC1DockingTab")
         Dim page = _program.Control(Of C1.Win.C1Command.C1DockingTabPage)("_isometricViewC1DockingTabPage")
@@ -212,7 +190,7 @@ Public Class ViewTests
         Dim file = Path.Combine(_folder, "iso.dxf")
         ChooseFile(file, "Save")
         ProgramUnderTest.WhenShown(Of AutoCad3DExportDialog)(Sub(dialog) Find(Of Button)(dialog, "_okButton").PerformClick())
-        Dim done = Answer("OK")
+        Dim done = ProgramUnderTest.Answer("OK")
         Find(Of Button)(toolBox, "_AutoCadDXFExportButton").PerformClick()
         RemoveHandler Application.Idle, done
 
@@ -236,7 +214,7 @@ Public Class ViewTests
     ''' </summary>
     <Fact>
     Public Sub InstallationDiagramEditorSavesDiagramsBackgroundAndTextTemplate()
-        Dim doc = NewDocument()
+        Dim doc = _program.NewDragAndDropProject()
         Dim image = WriteImage("room.png", 120, 80)
         doc.InstDiaglams.TextTemps(0).Caption = "Note"
         Dim picture = WriteImage("unit-" + Guid.NewGuid().ToString("N") + ".jpg", 40, 30)

@@ -15,9 +15,7 @@ Public Class WrapperTests
 
     Public Sub New(program As ProgramUnderTest)
         _program = program
-        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
-        Dim link = _program.Control(Of LinkLabel)("_startDragAndDropModeLinkLabel")
-        ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0)))
+        _program.NewDragAndDropProject()
     End Sub
 
     Private ReadOnly Property System As TubingSystem
