@@ -899,6 +899,9 @@ Public Class CalcR32RefrigerantInfo
         Me._graph = New Chart()
         Me._graph.Width = 480
         Me._graph.Height = 320
+        ' Mono difference (GlobalModule.ChartCannotDraw): Mono's Chart takes no series, area or
+        ' legend, so under Mono the chart stays blank; CreateChart still binds its table.
+        If ChartCannotDraw Then Return
 
         'Series設定を消去する（初期化）
         Me._graph.Series.Clear()
@@ -989,7 +992,11 @@ Public Class CalcR32RefrigerantInfo
         Me._graph.Legends.Clear()
 
         'Legendの設定
-        Dim chartLegend As Legend = Me._graph.Legends.Add("Legend1")
+        ' Mono difference (GlobalModule.ChartCannotDraw): added as New Legend(name), as
+        ' Legends.Add(name) does; Mono's LegendCollection lacks Add(String), and a call to it
+        ' would keep this whole routine from running.
+        Dim chartLegend As New Legend("Legend1")
+        Me._graph.Legends.Add(chartLegend)
         ' Legend position values are percentages of the chart size.
         chartLegend.Position.Auto = False
 
@@ -1014,12 +1021,15 @@ Public Class CalcR32RefrigerantInfo
 
         End If
 
-        Me._graph.Titles.Clear()
+        ' Mono difference (GlobalModule.ChartCannotDraw): Mono's Chart has no titles. The title is
+        ' added as New Title(text), as Titles.Add(text) does: Mono's TitleCollection lacks
+        ' Add(String), and a call to it would keep this whole routine from running.
+        If Not ChartCannotDraw Then Me._graph.Titles.Clear()
 
         '部屋名：ＸＸＸＸＸの場合の満足条件
         Dim strRoomName As String = Me._roomName & ":" & ResourceUtility.GetInstance().GetString("D0005F0214")
         ''グラフタイトル
-        Me._graph.Titles.Add(strRoomName)
+        If Not ChartCannotDraw Then Me._graph.Titles.Add(New Title(strRoomName))
 
         Dim xMin As Integer = CalcR32RefrigerantInfo.AreaMin
         Dim xMax As Integer = CalcR32RefrigerantInfo.AreaMax
@@ -1033,6 +1043,13 @@ Public Class CalcR32RefrigerantInfo
             xMax = areaRoomMax + 100
             xMin = xMax - 225
 
+        End If
+
+        ' Mono difference (GlobalModule.ChartCannotDraw): Mono's Chart has no area, series or legend
+        ' to set; under Mono it gets only the table it would draw.
+        If ChartCannotDraw Then
+            Me._graph.DataSource = Me.GetData(xMin, xMax)
+            Return
         End If
 
         Dim xAxis As Axis = Me._graph.ChartAreas(0).AxisX

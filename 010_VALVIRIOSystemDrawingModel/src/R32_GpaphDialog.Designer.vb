@@ -35,7 +35,8 @@ Partial Class R32_GpaphDialog
         Me._dummyChart = New System.Windows.Forms.DataVisualization.Charting.Chart()
         Me._bottomPanel.SuspendLayout()
         Me._graphPanel.SuspendLayout()
-        CType(Me._dummyChart, System.ComponentModel.ISupportInitialize).BeginInit()
+        ' Mono difference: Mono's Chart throws on these calls (GlobalModule.ChartCannotDraw).
+        If Not ChartCannotDraw Then CType(Me._dummyChart, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
         '
         '_bottomPanel
@@ -92,16 +93,16 @@ Partial Class R32_GpaphDialog
         '_dummyChart
         '
         ChartArea1.Name = "ChartArea1"
-        Me._dummyChart.ChartAreas.Add(ChartArea1)
+        If Not ChartCannotDraw Then Me._dummyChart.ChartAreas.Add(ChartArea1)
         Me._dummyChart.Dock = System.Windows.Forms.DockStyle.Fill
         Legend1.Name = "Legend1"
-        Me._dummyChart.Legends.Add(Legend1)
+        If Not ChartCannotDraw Then Me._dummyChart.Legends.Add(Legend1)
         Me._dummyChart.Location = New System.Drawing.Point(5, 5)
         Me._dummyChart.Name = "_dummyChart"
         Series1.ChartArea = "ChartArea1"
         Series1.Legend = "Legend1"
         Series1.Name = "Series1"
-        Me._dummyChart.Series.Add(Series1)
+        If Not ChartCannotDraw Then Me._dummyChart.Series.Add(Series1)
         Me._dummyChart.Size = New System.Drawing.Size(480, 320)
         Me._dummyChart.TabIndex = 0
         Me._dummyChart.Text = "Chart1"
@@ -123,7 +124,7 @@ Partial Class R32_GpaphDialog
         Me._bottomPanel.ResumeLayout(False)
         Me._bottomPanel.PerformLayout()
         Me._graphPanel.ResumeLayout(False)
-        CType(Me._dummyChart, System.ComponentModel.ISupportInitialize).EndInit()
+        If Not ChartCannotDraw Then CType(Me._dummyChart, System.ComponentModel.ISupportInitialize).EndInit()
         Me.ResumeLayout(False)
 
     End Sub
