@@ -1232,8 +1232,10 @@ Public Class ReportSheetOf_08
                     ' The bitmap is disposed inside the Using block. The stream it was created
                     ' from then stays open for the bitmap's whole lifetime, as GDI+ requires.
                     Using memStream As New MemoryStream
-                        rpRiValue.R32Graph.SaveImage(memStream, ChartImageFormat.Bmp)
-                        Dim bitmap As System.Drawing.Bitmap = New System.Drawing.Bitmap(memStream)
+                        ' Mono difference (GlobalModule.ChartCannotDraw): Mono's Chart saves no
+                        ' image; a blank picture of the chart's size takes its place.
+                        If Not ChartCannotDraw Then rpRiValue.R32Graph.SaveImage(memStream, ChartImageFormat.Bmp)
+                        Dim bitmap As System.Drawing.Bitmap = If(ChartCannotDraw, New System.Drawing.Bitmap(rpRiValue.R32Graph.Width, rpRiValue.R32Graph.Height), New System.Drawing.Bitmap(memStream))
 
                         If lr_fg = 0 Then
                             exSheet.SetValue(Ckey.LRoomName, offsets(ctr), 0, rpRiValue.RoomName)

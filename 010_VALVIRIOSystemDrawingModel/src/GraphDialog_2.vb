@@ -841,6 +841,9 @@ Public Class GraphDialog_2
     ''' currently displayed.
     ''' </summary>
     Public Sub GetAverageChart()
+        ' Mono difference (GlobalModule.ChartCannotDraw): Mono's Chart neither draws nor saves a
+        ' picture; the report's place for it stays blank.
+        If ChartCannotDraw Then Return
         Dim bitmap As Bitmap
         Using memoryStream As New System.IO.MemoryStream()
             _chart.SaveImage(memoryStream, ChartImageFormat.Bmp)
@@ -976,6 +979,9 @@ Public Class GraphDialog_2
     End Sub
 
     Public Sub GetOperationDaysChart()
+        ' Mono difference (GlobalModule.ChartCannotDraw): Mono's Chart neither draws nor saves a
+        ' picture; the report's place for it stays blank.
+        If ChartCannotDraw Then Return
         ' Resets the chart as the combo handler does, then redraws and saves. The combo box
         ' selection is left unchanged, so the displayed chart may afterwards differ from the
         ' selected item.
@@ -1141,6 +1147,9 @@ Public Class GraphDialog_2
     End Sub
 
     Public Sub GetCapacityChart()
+        ' Mono difference (GlobalModule.ChartCannotDraw): Mono's Chart neither draws nor saves a
+        ' picture; the report's place for it stays blank.
+        If ChartCannotDraw Then Return
         _chart.Series.Clear()
         _chart.Titles.Clear()
         _chart.ChartAreas.Clear()
@@ -1248,6 +1257,9 @@ Public Class GraphDialog_2
     End Sub
 
     Public Sub GetMonthlyPowerChart()
+        ' Mono difference (GlobalModule.ChartCannotDraw): Mono's Chart neither draws nor saves a
+        ' picture; the report's place for it stays blank.
+        If ChartCannotDraw Then Return
         _chart.Series.Clear()
         _chart.Titles.Clear()
         _chart.ChartAreas.Clear()
@@ -1356,6 +1368,9 @@ Public Class GraphDialog_2
     End Sub
 
     Public Sub GetWeeklyPowerChart()
+        ' Mono difference (GlobalModule.ChartCannotDraw): Mono's Chart neither draws nor saves a
+        ' picture; the report's place for it stays blank.
+        If ChartCannotDraw Then Return
         _chart.Series.Clear()
         _chart.Titles.Clear()
         _chart.ChartAreas.Clear()
@@ -1480,6 +1495,9 @@ Public Class GraphDialog_2
     End Sub
 
     Public Sub GetMonthlyCostChart()
+        ' Mono difference (GlobalModule.ChartCannotDraw): Mono's Chart neither draws nor saves a
+        ' picture; the report's place for it stays blank.
+        If ChartCannotDraw Then Return
         _chart.Series.Clear()
         _chart.Titles.Clear()
         _chart.ChartAreas.Clear()
@@ -1600,6 +1618,9 @@ Public Class GraphDialog_2
     End Sub
 
     Public Sub GetWeeklyCostChart()
+        ' Mono difference (GlobalModule.ChartCannotDraw): Mono's Chart neither draws nor saves a
+        ' picture; the report's place for it stays blank.
+        If ChartCannotDraw Then Return
         _chart.Series.Clear()
         _chart.Titles.Clear()
         _chart.ChartAreas.Clear()
@@ -1747,6 +1768,9 @@ Public Class GraphDialog_2
     End Function
 
     Public Sub GetTotalTemperatureChart()
+        ' Mono difference (GlobalModule.ChartCannotDraw): Mono's Chart neither draws nor saves a
+        ' picture; the report's place for it stays blank.
+        If ChartCannotDraw Then Return
         _chart.Series.Clear()
         _chart.Titles.Clear()
         _chart.ChartAreas.Clear()
@@ -1909,6 +1933,9 @@ Public Class GraphDialog_2
     End Function
 
     Public Sub GetAnnualEnergyCostChart()
+        ' Mono difference (GlobalModule.ChartCannotDraw): Mono's Chart neither draws nor saves a
+        ' picture; the report's place for it stays blank.
+        If ChartCannotDraw Then Return
         _chart.Series.Clear()
         _chart.Titles.Clear()
         _chart.ChartAreas.Clear()
@@ -2085,6 +2112,9 @@ Public Class GraphDialog_2
     End Function
 
     Public Sub GetAnnualOutdoorActiveHoursChart()
+        ' Mono difference (GlobalModule.ChartCannotDraw): Mono's Chart neither draws nor saves a
+        ' picture; the report's place for it stays blank.
+        If ChartCannotDraw Then Return
         _chart.Series.Clear()
         _chart.Titles.Clear()
         _chart.ChartAreas.Clear()

@@ -1,0 +1,201 @@
+Imports System.Data
+Imports System.IO
+Imports System.IO.Compression
+Imports System.Text.RegularExpressions
+Imports Belnedex.DrawingObjects
+
+''' <summary>
+''' The chart dialogs and chart reports under Mono, whose Chart draws nothing
+''' (GlobalModule.ChartCannotDraw): the R32 graph from the system properties, the PQ graph from the
+''' indoor unit properties, and output with the R32 graph and seasonal power reports ticked. Each
+''' test starts an R32 drag-and-drop project (one outdoor, three indoor units, Automatic Piping).
+''' </summary>
+<Collection("program")>
+Public Class ChartDialogTests
+    Implements IDisposable
+
+    Private ReadOnly _program As ProgramUnderTest
+
+    Public Sub New(program As ProgramUnderTest)
+        _program = program
+        ProgramUnderTest.WhenShown(Of FileProperty)(
+            Sub(dialog)
+                Field(Of List(Of RadioButton))(dialog, "_radioButtonList").First(Function(r) TypeOf r.Tag Is FixedSystemDivision AndAlso CType(r.Tag, FixedSystemDivision).RefrigerantType = RefrigerantTypeKeys.R32).Checked = True
+                Field(Of Button)(dialog, "_okButton").PerformClick()
+            End Sub)
+        Dim link = _program.Control(Of LinkLabel)("_startDragAndDropModeLinkLabel")
+        ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0)))
+        _program.DropFromToolBox(0, 300, 100)
+        _program.DropFromToolBox(1, 150, 350)
+        _program.DropFromToolBox(2, 450, 350)
+        _program.DropFromToolBox(1, 700, 350)
+        ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
+        _program.Control(Of Object)("_autoTubeRibbonButton").PerformClick()
+    End Sub
+
+    ''' <summary>File ▸ Close, answering No to the save question.</summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If _program.Window.ActiveDocument Is Nothing Then Return
+        Dim handler As EventHandler = Sub(sender, e)
+                                          For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible AndAlso f.GetType().Name = "MessageBoxForm").ToList()
+                                              box.DialogResult = DialogResult.No
+                                          Next
+                                      End Sub
+        AddHandler Application.Idle, handler
+        _program.Control(Of Object)("_appMenu_Close").PerformClick()
+        RemoveHandler Application.Idle, handler
+    End Sub
+
+    Private ReadOnly Property System As TubingSystem
+        Get
+            Return _program.Control(Of TubingSystem)("_activeSystem")
+        End Get
+    End Property
+
+    Private Shared Function Field(Of T)(target As Object, name As String) As T
+        Const flags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public
+        Dim p = target.GetType().GetProperty(name, flags)
+        Return CType(If(p IsNot Nothing, p.GetValue(target), target.GetType().GetField(name, flags).GetValue(target)), T)
+    End Function
+
+    Private Shared Function Find(Of T As Control)(parent As Control, name As String) As T
+        Return CType(parent.Controls.Find(name, True).First(Function(c) TypeOf c Is T), T)
+    End Function
+
+    ''' <summary>A new room of the active system with the indoor unit put into it from its context menu.</summary>
+    Private Function RoomOf(name As String, area As Decimal, volume As Decimal, iu As IndoorUnit) As Room
+        Dim room = System.Rooms.Add()
+        room.RoomName = name
+        room.Area = area
+        room.Volume = volume
+        Dim page = System.SdoPage
+        Dim r = iu.Shape.RectRegion
+        Dim pt = page.ScreenDevice.GetDevicePoint((r.X1 + r.X2) / 2, (r.Y1 * 3 + r.Y2) / 4)
+        For Each button In {MouseButtons.Left, MouseButtons.Right}
+            ProgramUnderTest.Raise(page.WindowClient, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, pt.X, pt.Y, 0))
+            ProgramUnderTest.Raise(page.WindowClient, "OnMouseDown", New MouseEventArgs(button, 1, pt.X, pt.Y, 0))
+            ProgramUnderTest.Raise(page.WindowClient, "OnMouseUp", New MouseEventArgs(button, 1, pt.X, pt.Y, 0))
+            Application.DoEvents()
+        Next
+        _program.Control(Of ContextMenuStrip)("_editContextMenuStrip").Close()
+        _program.Control(Of ToolStripMenuItem)("_roomToolStripMenuItem").DropDownItems.Cast(Of ToolStripItem)().Single(Function(i) i.Tag Is room).PerformClick()
+        Return room
+    End Function
+
+    ''' <summary>
+    ''' The graph button of the system properties' rooms tab opens the R32 graph of the first room;
+    ''' the chart is bound to the table CalcR32RefrigerantInfo works out for it, whose marker
+    ''' stands at the room's area with the system's charge.
+    ''' </summary>
+    <Fact>
+    Public Sub R32GraphButtonShowsTheSystemChargeAtTheRoomsArea()
+        RoomOf("Office", 12D, 30D, System.IndoorUnits.Cast(Of IndoorUnit)().First())
+        Dim markers As Decimal()() = Nothing
+        ProgramUnderTest.WhenShown(Of FileProperty)(
+            Sub(dialog)
+                ProgramUnderTest.WhenShown(Of R32_GpaphDialog)(
+                    Sub(graph)
+                        Dim chart = Field(Of Panel)(graph, "_graphPanel").Controls(0)
+                        Dim table = CType(CallByName(chart, "DataSource", CallType.Get), DataSet).Tables(0)
+                        markers = table.Rows.Cast(Of DataRow)().Where(Function(r) Not r.IsNull(4)).Select(Function(r) {CDec(r(0)), CDec(r(4))}).ToArray()
+                        Field(Of Button)(graph, "_closeButton").PerformClick()
+                    End Sub)
+                ProgramUnderTest.Raise(Field(Of Button)(dialog, "_showGraphButton"), "OnClick", EventArgs.Empty)
+                dialog.DialogResult = DialogResult.Cancel
+            End Sub)
+        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_systemRibbonButton").PerformClick()
+
+        Dim charge = CDec(System.AdditionalChargeAmount(True))
+        Assert.True(charge > 0)
+        Assert.Equal({12D, charge}, Assert.Single(markers))
+    End Sub
+
+    ''' <summary>
+    ''' Seasonal settings for the active system as a project file carries them (no dialog of the
+    ''' program writes them): Berlin, heating in January and November, cooling in July, weekdays
+    ''' 8:00-17:00.
+    ''' </summary>
+    Private Sub SetSeasonalSettings()
+        Dim data = _program.Window.ActiveDocument.SeasonalPowerConsumption.DataSPC
+        Dim key = System.Key
+        Dim workDay As New DataSPC.SetTime With {.Eight = True, .Nine = True, .Ten = True, .Eleven = True, .Twelve = True, .Thirteen = True,
+                                                 .Fourteen = True, .Fifteen = True, .Sixteen = True, .Seventeen = True}
+        Dim week As New Dictionary(Of DataSPC.Weekly, DataSPC.SetTime)
+        For Each day As DataSPC.Weekly In [Enum].GetValues(GetType(DataSPC.Weekly))
+            week(day) = If(day >= DataSPC.Weekly.Saturday, New DataSPC.SetTime(), workDay)
+        Next
+        data.SystemKeyList.Add(key)
+        data.CountryList(key) = "Germany"
+        data.CityList(key) = "Berlin"
+        data.HeatingThermoOffValues(key) = 2D
+        data.CoolingThermoOffValues(key) = 22D
+        data.FirstHeatingPeriod(key) = New DataSPC.Period With {.StartDate = #1/1/2021#, .EndDate = #2/1/2021#}
+        data.SecondHeatingPeriod(key) = New DataSPC.Period With {.StartDate = #11/1/2021#, .EndDate = #12/1/2021#}
+        data.CoolingPeriod(key) = New DataSPC.Period With {.StartDate = #7/1/2021#, .EndDate = #8/1/2021#}
+        data.SecondCoolingPeriod(key) = New DataSPC.Period With {.StartDate = #8/1/2021#, .EndDate = #9/1/2021#}
+        data.HeatingRunTimes(key) = week
+        data.CoolingRunTimes(key) = week
+        data.UseCoolingSetting(key) = True
+        data.UseSecondCoolingPeriod(key) = False
+    End Sub
+
+    ''' <summary>Every text cell and the sheet names of an .xlsx workbook.</summary>
+    Private Shared Function WorkbookTexts(path As String) As List(Of String)
+        Using zip = ZipFile.OpenRead(path)
+            Dim read = Function(entry As String) New StreamReader(zip.GetEntry(entry).Open()).ReadToEnd()
+            Return Regex.Matches(read("xl/sharedStrings.xml"), "<t[^>]*>([^<]*)</t>").Cast(Of Match)().Select(Function(m) Net.WebUtility.HtmlDecode(m.Groups(1).Value)).
+                Concat(Regex.Matches(read("xl/workbook.xml"), "<sheet [^>]*name=""([^""]*)""").Cast(Of Match)().Select(Function(m) Net.WebUtility.HtmlDecode(m.Groups(1).Value))).ToList()
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' Excel output with the seasonal power report ticked for a system with seasonal settings: the
+    ''' table sheet with the electricity CalSPC works out, and the sheet of charts (ReportSheetOf_24,
+    ''' its pictures blank under Mono).
+    ''' </summary>
+    <PrinterFact>
+    Public Sub SeasonalPowerReportHoldsItsFiguresAndItsChartSheet()
+        SetSeasonalSettings()
+        Dim target = Path.Combine(_program.UserFolder, "charts.xlsx")
+        Dim done As New HashSet(Of Form)
+        Dim handler As EventHandler =
+            Sub(sender, e)
+                For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(o) o.Visible AndAlso Not done.Contains(o)).ToList()
+                    done.Add(f)
+                    If TypeOf f Is PrintDialog Then
+                        ProgramUnderTest.Raise(Find(Of CheckBox)(f, "selectAllSystemCheck"), "OnClick", EventArgs.Empty)
+                        Dim list = Find(Of CheckedListBox)(f, "printItemSelectList")
+                        For i = 0 To list.Items.Count - 1
+                            Dim report = TryCast(list.Items(i), PrintDialog.ReportObject)
+                            If report IsNot Nothing Then list.SetItemChecked(i, report.No = ReportNo.RptSPC01)
+                        Next
+                        Find(Of Button)(f, "generateButton").PerformClick()
+                        f.Close()
+                    ElseIf f.GetType().FullName.Contains("CommonDialog") Then
+                        FindAll(Of ComboBox)(f).First(Function(c) Not c.Text.Contains("(*.")).Text = target
+                        FindAll(Of Button)(f).First(Function(b) b.Text.Replace("&", "") = "Save").PerformClick()
+                    ElseIf f.GetType().Name = "MessageBoxForm" Then
+                        FindAll(Of Button)(f).First(Function(b) {"No", "OK"}.Contains(b.Text.Replace("&", ""))).PerformClick()
+                    End If
+                Next
+            End Sub
+        AddHandler Application.Idle, handler
+        Try
+            _program.Control(Of Object)("_excelOutButton").PerformClick()
+        Finally
+            RemoveHandler Application.Idle, handler
+        End Try
+
+        Dim texts = WorkbookTexts(target)
+        Assert.Contains(texts, Function(t) t.EndsWith("_" & System.SystemName.Trim & "_" & MultiLanguageUtility.ResourceUtility.GetInstance().GetString("D0066F0001").Trim))
+        ' The table sheet's cooling, heating and yearly electricity as CalSPC works them out.
+        Dim figures = texts.Where(Function(t) Regex.IsMatch(t, "^\d+\.\d\d$")).Select(Function(t) Decimal.Parse(t, Globalization.CultureInfo.InvariantCulture)).ToArray()
+        Assert.Equal(3, figures.Length)
+        Assert.True(figures(0) > 0 AndAlso figures(1) > 0)
+        Assert.InRange(figures(2) - figures(0) - figures(1), -0.01D, 0.01D)
+    End Sub
+
+    Private Shared Function FindAll(Of T As Control)(parent As Control) As IEnumerable(Of T)
+        Return parent.Controls.Cast(Of Control)().SelectMany(Function(c) If(TypeOf c Is T, {CType(c, T)}, Enumerable.Empty(Of T)()).Concat(FindAll(Of T)(c)))
+    End Function
+End Class
