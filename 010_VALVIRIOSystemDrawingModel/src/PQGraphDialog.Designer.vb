@@ -29,7 +29,8 @@ Partial Class PQGraphDialog
         Me._closeButton = New System.Windows.Forms.Button()
         Me._mainChart = New System.Windows.Forms.DataVisualization.Charting.Chart()
         Me._bottomPanel.SuspendLayout()
-        CType(Me._mainChart, System.ComponentModel.ISupportInitialize).BeginInit()
+        ' Mono difference: Mono's Chart throws on these calls (GlobalModule.ChartCannotDraw).
+        If Not ChartCannotDraw Then CType(Me._mainChart, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
         '
         '_bottomPanel
@@ -55,16 +56,16 @@ Partial Class PQGraphDialog
         '_mainChart
         '
         ChartArea7.Name = "ChartArea1"
-        Me._mainChart.ChartAreas.Add(ChartArea7)
+        If Not ChartCannotDraw Then Me._mainChart.ChartAreas.Add(ChartArea7)
         Me._mainChart.Dock = System.Windows.Forms.DockStyle.Fill
         Legend7.Name = "Legend1"
-        Me._mainChart.Legends.Add(Legend7)
+        If Not ChartCannotDraw Then Me._mainChart.Legends.Add(Legend7)
         Me._mainChart.Location = New System.Drawing.Point(0, 0)
         Me._mainChart.Name = "_mainChart"
         Series13.ChartArea = "ChartArea1"
         Series13.Legend = "Legend1"
         Series13.Name = "Series1"
-        Me._mainChart.Series.Add(Series13)
+        If Not ChartCannotDraw Then Me._mainChart.Series.Add(Series13)
         Me._mainChart.Size = New System.Drawing.Size(464, 595)
         Me._mainChart.TabIndex = 1
         Me._mainChart.Text = "Chart1"
@@ -83,7 +84,7 @@ Partial Class PQGraphDialog
         Me.ShowInTaskbar = False
         Me.Text = "PQGraph"
         Me._bottomPanel.ResumeLayout(False)
-        CType(Me._mainChart, System.ComponentModel.ISupportInitialize).EndInit()
+        If Not ChartCannotDraw Then CType(Me._mainChart, System.ComponentModel.ISupportInitialize).EndInit()
         Me.ResumeLayout(False)
 
     End Sub

@@ -75,6 +75,11 @@ Public Class PQGraphDialog
         Dim hiSensibleAirVolume As Decimal = 0
 
         Dim tempMaxValue As Decimal = Me.GetMaxPressure()
+        ' Mono difference (GlobalModule.ChartCannotDraw): Mono's Chart has no titles and takes no
+        ' area, series or point, so under Mono the chart stays blank. The title below is added as
+        ' New Title(text), as Titles.Add(text) does: Mono's TitleCollection lacks Add(String),
+        ' and a call to it would keep this whole routine from running.
+        If ChartCannotDraw Then Return
 
         'Chartに表示中のデータをクリアする。
         Me._mainChart.Titles.Clear()
@@ -86,7 +91,7 @@ Public Class PQGraphDialog
         If _targetIu.DuctResult.maximumAV <> 0 Then
             Me._mainChart.ChartAreas.Add("")
             ' Chart タイトルの表示
-            Me._mainChart.Titles.Add("")
+            Me._mainChart.Titles.Add(New Title(""))
             ' "D0001F1433", "SA", "SA"
             Me._mainChart.Titles(0).Text = resource.GetString("D0001F1433")
             Me._mainChart.Titles(0).Font = New Font("Arial", 10, FontStyle.Regular, GraphicsUnit.Point, 0)

@@ -111,6 +111,50 @@ Public Class ChartDialogTests
     End Sub
 
     ''' <summary>
+    ''' An indoor unit's properties switched to the ducted model whose PQ lines the master data
+    ''' holds: its air volume runs the duct calculation, and the graph button opens the PQ graph
+    ''' (blank under Mono) of the unit with the external static pressure that calculation works out.
+    ''' </summary>
+    <Fact>
+    Public Sub PQGraphButtonShowsTheUnitWithItsCalculatedPressure()
+        Dim iu = System.IndoorUnits.Cast(Of IndoorUnit)().First()
+        Dim graphed As IndoorUnit = Nothing
+        Dim page = System.SdoPage
+        Dim r = iu.Shape.RectRegion
+        Dim pt = page.ScreenDevice.GetDevicePoint((r.X1 + r.X2) / 2, (r.Y1 * 3 + r.Y2) / 4)
+        For Each button In {MouseButtons.Left, MouseButtons.Right}
+            ProgramUnderTest.Raise(page.WindowClient, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, pt.X, pt.Y, 0))
+            ProgramUnderTest.Raise(page.WindowClient, "OnMouseDown", New MouseEventArgs(button, 1, pt.X, pt.Y, 0))
+            ProgramUnderTest.Raise(page.WindowClient, "OnMouseUp", New MouseEventArgs(button, 1, pt.X, pt.Y, 0))
+            Application.DoEvents()
+        Next
+        _program.Control(Of ContextMenuStrip)("_editContextMenuStrip").Close()
+        ProgramUnderTest.WhenShown(Of IndoorUnitProperty)(
+            Sub(dialog)
+                Field(Of ComboBox)(dialog, "_typeComboBox").SelectedItem = "Ducted"
+                Dim models = Field(Of ComboBox)(dialog, "_modelComboBox")
+                models.SelectedItem = models.Items.Cast(Of Object)().Single(Function(m) CStr(m).StartsWith("IU-D056 "))
+                Field(Of NumericUpDown)(dialog, "_airVolumeNum").Value = 700
+                ProgramUnderTest.WhenShown(Of PQGraphDialog)(
+                    Sub(graph)
+                        graphed = Field(Of IndoorUnit)(graph, "_targetIu")
+                        Field(Of Button)(graph, "_closeButton").PerformClick()
+                    End Sub)
+                Field(Of Button)(dialog, "_showGraphButton").PerformClick()
+                dialog.DialogResult = DialogResult.Cancel
+            End Sub)
+        _program.Control(Of ToolStripMenuItem)("_propertyMenuItem").PerformClick()
+
+        Assert.Equal("IU-D056", graphed.Master(False).ModelName)
+        ' The fan speed's PQ line of the model is linear: pressure = Factor7 + Factor6 x air volume.
+        Dim line = Assert.Single(graphed.DuctResult.FactorList)
+        Assert.Equal("DP1", line.FormulaID)
+        Assert.True(graphed.RequireAirVolume > 0)
+        Assert.Equal(Math.Round(line.Factor7 + line.Factor6 * graphed.RequireAirVolume, 2), graphed.DuctResult.CalcPressure)
+        Assert.True(graphed.DuctResult.CalcPressure > 0)
+    End Sub
+
+    ''' <summary>
     ''' Seasonal settings for the active system as a project file carries them (no dialog of the
     ''' program writes them): Berlin, heating in January and November, cooling in July, weekdays
     ''' 8:00-17:00.
