@@ -62,12 +62,8 @@ Public Class ChartDialogTests
         Return CType(parent.Controls.Find(name, True).First(Function(c) TypeOf c Is T), T)
     End Function
 
-    ''' <summary>A new room of the active system with the indoor unit put into it from its context menu.</summary>
-    Private Function RoomOf(name As String, area As Decimal, volume As Decimal, iu As IndoorUnit) As Room
-        Dim room = System.Rooms.Add()
-        room.RoomName = name
-        room.Area = area
-        room.Volume = volume
+    ''' <summary>Clicks the unit's icon, then right-clicks it (the context menu is closed again).</summary>
+    Private Sub RightClick(iu As IndoorUnit)
         Dim page = System.SdoPage
         Dim r = iu.Shape.RectRegion
         Dim pt = page.ScreenDevice.GetDevicePoint((r.X1 + r.X2) / 2, (r.Y1 * 3 + r.Y2) / 4)
@@ -78,6 +74,15 @@ Public Class ChartDialogTests
             Application.DoEvents()
         Next
         _program.Control(Of ContextMenuStrip)("_editContextMenuStrip").Close()
+    End Sub
+
+    ''' <summary>A new room of the active system with the indoor unit put into it from its context menu.</summary>
+    Private Function RoomOf(name As String, area As Decimal, volume As Decimal, iu As IndoorUnit) As Room
+        Dim room = System.Rooms.Add()
+        room.RoomName = name
+        room.Area = area
+        room.Volume = volume
+        RightClick(iu)
         _program.Control(Of ToolStripMenuItem)("_roomToolStripMenuItem").DropDownItems.Cast(Of ToolStripItem)().Single(Function(i) i.Tag Is room).PerformClick()
         Return room
     End Function
@@ -100,6 +105,7 @@ Public Class ChartDialogTests
                         markers = table.Rows.Cast(Of DataRow)().Where(Function(r) Not r.IsNull(4)).Select(Function(r) {CDec(r(0)), CDec(r(4))}).ToArray()
                         Field(Of Button)(graph, "_closeButton").PerformClick()
                     End Sub)
+                ' The button lies on the Rooms tab.
                 ProgramUnderTest.Raise(Field(Of Button)(dialog, "_showGraphButton"), "OnClick", EventArgs.Empty)
                 dialog.DialogResult = DialogResult.Cancel
             End Sub)
@@ -119,16 +125,7 @@ Public Class ChartDialogTests
     Public Sub PQGraphButtonShowsTheUnitWithItsCalculatedPressure()
         Dim iu = System.IndoorUnits.Cast(Of IndoorUnit)().First()
         Dim graphed As IndoorUnit = Nothing
-        Dim page = System.SdoPage
-        Dim r = iu.Shape.RectRegion
-        Dim pt = page.ScreenDevice.GetDevicePoint((r.X1 + r.X2) / 2, (r.Y1 * 3 + r.Y2) / 4)
-        For Each button In {MouseButtons.Left, MouseButtons.Right}
-            ProgramUnderTest.Raise(page.WindowClient, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, pt.X, pt.Y, 0))
-            ProgramUnderTest.Raise(page.WindowClient, "OnMouseDown", New MouseEventArgs(button, 1, pt.X, pt.Y, 0))
-            ProgramUnderTest.Raise(page.WindowClient, "OnMouseUp", New MouseEventArgs(button, 1, pt.X, pt.Y, 0))
-            Application.DoEvents()
-        Next
-        _program.Control(Of ContextMenuStrip)("_editContextMenuStrip").Close()
+        RightClick(iu)
         ProgramUnderTest.WhenShown(Of IndoorUnitProperty)(
             Sub(dialog)
                 Field(Of ComboBox)(dialog, "_typeComboBox").SelectedItem = "Ducted"
