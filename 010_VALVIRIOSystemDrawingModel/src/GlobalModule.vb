@@ -1524,8 +1524,8 @@ Public Module GlobalModule
         TwoOrMoreFloorStructure
         MultiUnit
         Stack
-        CommonDrawing
-        SeparateDrawing
+        CommonDrawing = Building
+        SeparateDrawing = 17
         SpecifiedFloor
         NoFloor
         Multiple
