@@ -1510,8 +1510,8 @@ Public Module GlobalModule
     Public Enum FloorStructureKey
         None = 0
         Building
-        [Single]
-        Floor
+        [Single] = None
+        Floor = 3
         Vertical_VRF
         Elevation_along_Floor
         Underfloor
@@ -1524,7 +1524,7 @@ Public Module GlobalModule
         TwoOrMoreFloorStructure
         MultiUnit
         Stack
-        CommonDrawing = Building
+        CommonDrawing = [Single]
         SeparateDrawing = 17
         SpecifiedFloor
         NoFloor
@@ -1532,7 +1532,7 @@ Public Module GlobalModule
         SingleFloor
         StoryPolicy
         MultiFloor
-        SystemFloor = Building
+        SystemFloor = [Single]
         FloorSystem = 25
         Basement = Building
         StorageKey = 27
