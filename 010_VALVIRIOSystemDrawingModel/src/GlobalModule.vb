@@ -2034,11 +2034,11 @@ Public Module GlobalModule
         Tubing = PropertyMode.DragDrop
         DESIGN = PropertyMode.Design
         Added = 11
-        AutoMode
+        AutoMode = DESIGN
         Cooling = Quotation
         DragDrop = PropertyMode.DragDrop
-        Normal = 15
-        FromVisioExchange
+        Normal = Quotation
+        FromVisioExchange = 16
         HEX = Quotation
         DD = DragDrop
         Editing = 19
