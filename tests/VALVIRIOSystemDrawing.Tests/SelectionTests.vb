@@ -143,20 +143,18 @@ Public Class SelectionTests
     End Sub
 
     <Fact>
-    Public Sub DesignDialogShowsTheSystemsAndPipesThem()
+    Public Sub DesignDialogLeavesOutTheSeparateDrawingSystemOfAQuotationAndPipingKeepsIt()
         NewQuotationProject(3)
         Dim ts = _program.Window.ActiveDocument.ActiveSystem
-        Dim units As String() = Nothing
+        Dim systemNodes As Integer = -1
         ClickRibbon(Of DesignDialog)("_designRibbonButton",
                                      Sub(dialog)
-                                         Dim tree = Field(Of TreeView)(dialog, "_comboTree")
-                                         Dim systemNode = tree.Nodes(0).Nodes.Cast(Of TreeNode)().Single()
-                                         Assert.Equal(ts.Key, CType(systemNode.Tag, TubingSystem).Key)
-                                         units = systemNode.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text.Trim()).ToArray()
+                                         ' The tree lists the single-drawing systems a design-mode project makes (DesignModeTests).
+                                         systemNodes = Field(Of TreeView)(dialog, "_comboTree").Nodes(0).Nodes.Count
                                          ProgramUnderTest.Raise(Field(Of Button)(dialog, "_pipingButton"), "OnClick", EventArgs.Empty)
                                          Assert.False(dialog.Visible)
                                      End Sub)
-        Assert.Equal({"IU-C028", "IU-C028", "IU-C028"}, units)
+        Assert.Equal(0, systemNodes)
         Assert.Equal(3, ts.IndoorUnits.Count)
     End Sub
 
