@@ -135,4 +135,40 @@ Public Class DesignModeTests
         Assert.IsType(Of Tube)(Assert.Single(iu.InItems))
         Assert.Same(ou, Assert.Single(ts.MainTube.InItems))
     End Sub
+    <Fact>
+    Public Sub CombinationTabWaitsForAnIndoorUnit()
+        Dim message As String = Nothing
+        Dim tabAfter As Integer = -1
+        NewDesignProject(
+            Sub(design)
+                WhenReady(Function() Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = "MessageBoxForm"),
+                          Sub(box)
+                              message = CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(box))
+                              box.Controls.OfType(Of Button)().First().PerformClick()
+                              WhenOnTop(design, Sub(d)
+                                                    tabAfter = Find(Of TabControl)(design, "_mainTabControl").SelectedIndex
+                                                    design.Close()
+                                                End Sub)
+                          End Sub)
+                Find(Of TabControl)(design, "_mainTabControl").SelectedIndex = 1
+            End Sub)
+        Assert.Equal(MultiLanguageUtility.ResourceUtility.GetInstance.GetString("D0061M0004"), message)
+        Assert.Equal(0, tabAfter)
+    End Sub
+
+    <Fact>
+    Public Sub CancellingTheOutdoorUnitOfASecondSystemDropsThatSystem()
+        Dim systems As String() = Nothing
+        NewDesignProject(
+            Sub(design)
+                NewIndoorUnit(design, Sub(d0) NewSystem(design, "_okButton", Sub(d1) NewSystem(design, "_cancelButton",
+                    Sub(d2)
+                        systems = SystemNodes(design).Cast(Of TreeNode)().Select(Function(n) n.Text).ToArray()
+                        design.Close()
+                    End Sub)))
+            End Sub)
+        ' The first New fills the project's empty System 1; the second makes a new system, gone again on Cancel.
+        Assert.Equal({"System 1 - OU-V080"}, systems)
+        Assert.Null(_program.Window.ActiveDocument)
+    End Sub
 End Class
