@@ -12,6 +12,14 @@ Public Module GlobalModule
 
     ''' <summary>Marks a master-data decimal that was left unset.</summary>
     Public Const UNFIXED_DECIMAL_VALUE As Decimal = Decimal.MinValue
+
+    ''' <summary>
+    ''' Mono difference: Mono's System.Windows.Forms.DataVisualization Chart is an empty shell. Its
+    ''' BeginInit/EndInit, ChartAreas/Series.Add, DataBind and SaveImage throw NotImplementedException
+    ''' and its Titles and Legends are Nothing, so it draws no chart. The chart dialogs skip the
+    ''' chart's own calls under Mono and still work out and hold the values they would draw.
+    ''' </summary>
+    Public ReadOnly ChartCannotDraw As Boolean = Type.GetType("Mono.Runtime") IsNot Nothing
 #End Region
 
 #Region "Classes"
@@ -792,6 +800,7 @@ Public Module GlobalModule
         ParamDataSheet = 163
     End Enum
 
+    ''' <summary>The class-name keys the quotation writes share the values of the master-table keys the unit pricing list writes.</summary>
     Public Enum UnitPriceObjectKeys
         None = 0
         InnerOption
@@ -814,24 +823,24 @@ Public Module GlobalModule
         DXKit_Details
         ERVKits
         LargePAC_ModelName
-        Indoorunit_Options
-        Outdoorunit_Options
+        Indoorunit_Options = FixedIndoorUnit_Option
+        Outdoorunit_Options = 22
         CentralControllers
-        RemoteControllers
-        Branches
-        HeaderBranches
+        RemoteControllers = FixedRemoteController
+        Branches = FixedBranch
+        HeaderBranches = 26
         FlowSelectors
         PMVKits
         ShutoffValves
         LeakDetectorIF
-        FixedOutdoorUnit_Option
-        LargePAC
+        FixedOutdoorUnit_Option = Outdoorunit_Options
+        LargePAC = 32
         ou
         noneCustom
-        FixedDXKit_Detail
-        FixedHeaderBranch
-        FixedFlowSelector
-        OutdoorOption
+        FixedDXKit_Detail = DXKit_Details
+        FixedHeaderBranch = HeaderBranches
+        FixedFlowSelector = FlowSelectors
+        OutdoorOption = 38
         SubCooling
         YJoint
         InnerFlowSelector
@@ -841,17 +850,17 @@ Public Module GlobalModule
         hj
         mfs
         UnableToGetObjectType
-        FixedLCDetail_JP
-        FixedLargePACDetail
-        FixedOutdoorUnit
-        FixedIndoorUnit
-        FixedVentilator
-        FixedERVKit
-        FixedLeakDetectorIF
-        FixedPMVKit
-        FixedShutoffValve
-        FixedCentralController
-        ERV
+        FixedLCDetail_JP = LCDetail_JP
+        FixedLargePACDetail = LargePACDetail
+        FixedOutdoorUnit = OutdoorUnit
+        FixedIndoorUnit = Indoorunit
+        FixedVentilator = Ventilator
+        FixedERVKit = ERVKits
+        FixedLeakDetectorIF = LeakDetectorIF
+        FixedPMVKit = PMVKits
+        FixedShutoffValve = ShutoffValves
+        FixedCentralController = CentralControllers
+        ERV = 58
         PMV
         Valve
         ou_largePac
@@ -1345,8 +1354,9 @@ Public Module GlobalModule
         LC = 102
         IMS = 103
         SingleSplit = 105
-        MultiSplit
-        PACKAGE
+        ' The IMS product: the dialogs list it as MultiSplit and compare it with SystemModelKey 103.
+        MultiSplit = IMS
+        PACKAGE = 107
         VRV
         LanewayDMS
         MultiDMS
@@ -1512,8 +1522,8 @@ Public Module GlobalModule
         Building
         [Single] = None
         Floor = 3
-        Vertical_VRF
-        Elevation_along_Floor
+        Vertical_VRF = Building
+        Elevation_along_Floor = 5
         Underfloor
         Large
         Separate
@@ -1700,10 +1710,10 @@ Public Module GlobalModule
         PMVKit
         HeaderBranch_1branch_4tubes
         HeaderBranch_1branch_8tubes
-        Riser_Up
-        Riser_Down
-        Riser_Through
-        shutoffValve
+        Riser_Up = Riser_Type_B
+        Riser_Down = Riser_Type_A
+        Riser_Through = Riser_Type_A_B
+        shutoffValve = 27
         LeakDetectorIF
         Riser_Type_A_B
         StoryPolicyUpperLower
@@ -2427,9 +2437,9 @@ Public Module GlobalModule
     End Enum
 
     Public Enum DefaultLayers
-        TubingLine
-        TubingLine_Lock
-        CNTNLine
+        TubingLine = ReservedLayerKeys.RefrigerantTubing
+        TubingLine_Lock = ReservedLayerKeys.RefrigerantTubing
+        CNTNLine = ReservedLayerKeys.ControlWiring
     End Enum
 
     Public Enum CategoriesEnum_CentralControl

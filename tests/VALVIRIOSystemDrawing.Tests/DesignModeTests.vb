@@ -13,15 +13,6 @@ Public Class DesignModeTests
         _program = program
     End Sub
 
-    ''' <summary>A control of a form by its designer name.</summary>
-    Private Shared Function Find(Of T As Control)(parent As Control, name As String) As T
-        For Each child As Control In parent.Controls
-            Dim found As T = If(TypeOf child Is T AndAlso child.Name = name, DirectCast(child, T), Find(Of T)(child, name))
-            If found IsNot Nothing Then Return found
-        Next
-        Return Nothing
-    End Function
-
     ''' <summary>Runs action once, on the UI thread, when ready gives a form (a timer polls, as some dialogs never idle).</summary>
     Private Sub WhenReady(Of T)(ready As Func(Of T), action As Action(Of T))
         Dim done As Boolean = False
@@ -57,22 +48,12 @@ Public Class DesignModeTests
         For Each poll In _polls
             poll.Dispose()
         Next
-        If _program.Window.ActiveDocument Is Nothing Then Return
-        Dim handler As EventHandler = Sub(sender, e)
-                                          For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible AndAlso f.GetType().Name = "MessageBoxForm").ToList()
-                                              For Each b In box.Controls.OfType(Of Button)().Where(Function(x) x.Text.Replace("&", "") = "No").ToList()
-                                                  b.PerformClick()
-                                              Next
-                                          Next
-                                      End Sub
-        AddHandler Application.Idle, handler
-        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_appMenu_Close").PerformClick()
-        RemoveHandler Application.Idle, handler
+        _program.CloseProject()
     End Sub
 
     ''' <summary>A new design-mode project from the start page: New Project confirmed, then design runs on the design dialog.</summary>
     Private Sub NewDesignProject(design As Action(Of DesignDialog))
-        WhenShown(Of FileProperty)(Sub(d) Find(Of Button)(d, "_okButton").PerformClick())
+        WhenShown(Of FileProperty)(Sub(d) ProgramUnderTest.Field(Of Button)(d, "_okButton").PerformClick())
         WhenShown(Of DesignDialog)(design)
         Dim link = _program.Control(Of LinkLabel)("_startDesignModeLinkLabel")
         ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0), MouseButtons.Left))
@@ -81,12 +62,12 @@ Public Class DesignModeTests
     ''' <summary>New on the indoor unit tab: the first type (it brings its first model), OK; then runs on the dialog.</summary>
     Private Sub NewIndoorUnit(design As DesignDialog, [then] As Action(Of DesignDialog))
         WhenShown(Of IndoorUnitProperty)(Sub(iu)
-                                             Find(Of ComboBox)(iu, "_typeComboBox").SelectedIndex = 0
-                                             Find(Of Button)(iu, "_okButton").PerformClick()
+                                             ProgramUnderTest.Field(Of ComboBox)(iu, "_typeComboBox").SelectedIndex = 0
+                                             ProgramUnderTest.Field(Of Button)(iu, "_okButton").PerformClick()
                                              WhenOnTop(design, [then])
                                          End Sub)
-        Find(Of TabControl)(design, "_mainTabControl").SelectedIndex = 0
-        Find(Of Button)(design, "_newButton").PerformClick()
+        ProgramUnderTest.Field(Of TabControl)(design, "_mainTabControl").SelectedIndex = 0
+        ProgramUnderTest.Field(Of Button)(design, "_newButton").PerformClick()
     End Sub
 
     ''' <summary>New on the combination tab: the first system type, OK, then OK or Cancel in the outdoor unit dialog; then runs on the dialog.</summary>
@@ -94,17 +75,17 @@ Public Class DesignModeTests
         WhenShown(Of SelectDesignSystemDialog)(
             Sub(sys)
                 WhenShown(Of OutdoorUnitProperty)(Sub(ou)
-                                                      Find(Of Button)(ou, outdoorUnitButton).PerformClick()
+                                                      ProgramUnderTest.Field(Of Button)(ou, outdoorUnitButton).PerformClick()
                                                       WhenOnTop(design, [then])
                                                   End Sub)
-                Find(Of Button)(sys, "_okButton").PerformClick()
+                ProgramUnderTest.Field(Of Button)(sys, "_okButton").PerformClick()
             End Sub)
-        Find(Of TabControl)(design, "_mainTabControl").SelectedIndex = 1
-        Find(Of Button)(design, "_newButton").PerformClick()
+        ProgramUnderTest.Field(Of TabControl)(design, "_mainTabControl").SelectedIndex = 1
+        ProgramUnderTest.Field(Of Button)(design, "_newButton").PerformClick()
     End Sub
 
     Private Shared Function SystemNodes(design As DesignDialog) As TreeNodeCollection
-        Return Find(Of TreeView)(design, "_comboTree").Nodes(0).Nodes
+        Return ProgramUnderTest.Field(Of TreeView)(design, "_comboTree").Nodes(0).Nodes
     End Function
 
     <Fact>
@@ -115,12 +96,12 @@ Public Class DesignModeTests
                 NewIndoorUnit(design, Sub(d1) NewSystem(design, "_okButton",
                     Sub(d2)
                         ' The unit, still in no system, goes into the new system, and Piping Schematic ends the dialog.
-                        Find(Of TreeView)(design, "_comboTree").SelectedNode = SystemNodes(design)(0)
-                        Dim grid = Find(Of C1.Win.C1FlexGrid.C1FlexGrid)(design, "_comboIuGrid")
+                        ProgramUnderTest.Field(Of TreeView)(design, "_comboTree").SelectedNode = SystemNodes(design)(0)
+                        Dim grid = ProgramUnderTest.Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(design, "_comboIuGrid")
                         grid.Select(grid.Rows.Fixed, 1)
-                        Find(Of Button)(design, "_addButton").PerformClick()
+                        ProgramUnderTest.Field(Of Button)(design, "_addButton").PerformClick()
                         tree = SystemNodes(design).Cast(Of TreeNode)().Select(Function(n) n.Text & ":" & String.Join(",", n.Nodes.Cast(Of TreeNode)().Select(Function(c) c.Text.Trim()))).ToArray()
-                        Find(Of Button)(design, "_pipingButton").PerformClick()
+                        ProgramUnderTest.Field(Of Button)(design, "_pipingButton").PerformClick()
                     End Sub))
             End Sub)
 
@@ -146,11 +127,11 @@ Public Class DesignModeTests
                               message = CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(box))
                               box.Controls.OfType(Of Button)().First().PerformClick()
                               WhenOnTop(design, Sub(d)
-                                                    tabAfter = Find(Of TabControl)(design, "_mainTabControl").SelectedIndex
+                                                    tabAfter = ProgramUnderTest.Field(Of TabControl)(design, "_mainTabControl").SelectedIndex
                                                     design.Close()
                                                 End Sub)
                           End Sub)
-                Find(Of TabControl)(design, "_mainTabControl").SelectedIndex = 1
+                ProgramUnderTest.Field(Of TabControl)(design, "_mainTabControl").SelectedIndex = 1
             End Sub)
         Assert.Equal(MultiLanguageUtility.ResourceUtility.GetInstance.GetString("D0061M0004"), message)
         Assert.Equal(0, tabAfter)

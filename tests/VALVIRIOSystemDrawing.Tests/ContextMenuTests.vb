@@ -1,0 +1,136 @@
+Imports Belnedex.DrawingObjects
+
+''' <summary>
+''' Context menu items beyond those of UnitTests (model, property, accessories, room, group
+''' control), each opened by a right click on the item on a drag and drop project's page:
+''' decorations on control and power wires, circuit breakers, risers between floors and the
+''' leak-detector interface.
+''' </summary>
+<Collection("program")>
+Public Class ContextMenuTests
+    Implements IDisposable
+
+    Private ReadOnly _program As ProgramUnderTest
+
+    Public Sub New(program As ProgramUnderTest)
+        _program = program
+        _program.NewDragAndDropProject()
+    End Sub
+
+    ''' <summary>File ▸ Close, answering No to the save question.</summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        _program.CloseProject()
+    End Sub
+
+    Private ReadOnly Property System As TubingSystem
+        Get
+            Return _program.Control(Of TubingSystem)("_activeSystem")
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Drags the item of tool box list <paramref name="listName"/> whose tag is a
+    ''' <typeparamref name="T"/> onto client point (x, y) of the drawing, as UnitTests does.
+    ''' </summary>
+    Private Sub Drop(Of T)(x As Integer, y As Integer, Optional listName As String = "_unitListView")
+        _program.Drop(x, y, listName, Function(tag) TypeOf tag Is T)
+    End Sub
+
+    Private Sub DropAccessory(Of T)(x As Integer, y As Integer)
+        Drop(Of T)(x, y, "_accessoryListView")
+    End Sub
+
+    Private Sub Ribbon(name As String)
+        Const flags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public
+        Dim field = GetType(MainWindow).GetField(name, flags)
+        Dim c = If(field IsNot Nothing, field.GetValue(_program.Window), GetType(MainWindow).GetProperty(name, flags).GetValue(_program.Window))
+        c.GetType().GetMethod("PerformClick").Invoke(c, Nothing)
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>Outdoor unit above, two indoor units below, then Automatic Piping.</summary>
+    Private Sub PlaceUnitsAndPipe()
+        Drop(Of FixedOutdoorUnit)(300, 100)
+        Drop(Of FixedIndoorUnit)(150, 400)
+        Drop(Of FixedIndoorUnit)(450, 400)
+        ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
+        Ribbon("_autoTubeRibbonButton")
+    End Sub
+
+    <Fact>
+    Public Sub ControlWireGetsADecorationFromItsContextMenu()
+        PlaceUnitsAndPipe()
+        Ribbon("_wireViewRibbonToggleButton")
+        Ribbon("_autoWiringRibbonToggleButton")
+        Dim wire = System.ControlWires.Cast(Of ControlWire)().First()
+        Assert.Contains("_addDecorationMenuItem", _program.RightClick(wire.Shape))
+        Dim before = System.DecorationLineDataList.Count
+        _program.MenuItem("_addDecorationMenuItem")
+        Assert.True(System.DecorationLineDataList.Count > before)
+        Assert.All(System.DecorationLineDataList.Skip(before), Sub(d) Assert.True(_program.Page.Shapes.Contains(d.Shape)))
+    End Sub
+
+    <Fact>
+    Public Sub PowerWireGetsADecorationAndACircuitBreakerFromItsContextMenu()
+        PlaceUnitsAndPipe()
+        Ribbon("_powerWiringViewRibbonToggleButton")
+        Ribbon("_autoPowerWiringRibbonToggleButton")
+        ' Indoor unit supply wires long enough for a breaker (two of them: each item on its own wire).
+        Dim wires = System.PowerWires.Cast(Of PowerWire)().Where(Function(w) _program.RightClick(w.Shape).Contains("_addCircuitBreakerMenuItem")).Take(2).ToList()
+        Assert.Contains("_addPowerDecorationMenuItem", _program.RightClick(wires(0).Shape))
+        _program.MenuItem("_addPowerDecorationMenuItem")
+        Assert.NotEmpty(System.PowerDecorationLineDataList)
+
+        Dim count = System.PowerWires.Count
+        Dim breakers = System.CircuitBreakerDataList.ToList()
+        _program.RightClick(wires(1).Shape)
+        _program.MenuItem("_addCircuitBreakerMenuItem")
+        Dim breaker = Assert.Single(System.CircuitBreakerDataList.Except(breakers))
+        Assert.True(_program.Page.Shapes.Contains(breaker.Shape))
+        ' The wire is cut in two at the breaker.
+        Assert.Equal(count + 1, System.PowerWires.Count)
+    End Sub
+
+    <Fact>
+    Public Sub RiserDroppedBetweenTwoFloorsIsDeletedFromItsContextMenu()
+        ' System properties: separate drawings per floor, two floors.
+        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog)
+                                                        ProgramUnderTest.Field(Of RadioButton)(dialog, "_separateDrawing").Checked = True
+                                                        ProgramUnderTest.Field(Of TabControl)(dialog, "_propertyTab").SelectedTab = ProgramUnderTest.Field(Of TabPage)(dialog, "_floorTabPage")
+                                                        Dim grid = ProgramUnderTest.Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(dialog, "_floorsGrid")
+                                                        For Each floor In {"1F", "2F"}
+                                                            ProgramUnderTest.Field(Of Button)(dialog, "_newFloorButton").PerformClick()
+                                                            grid(grid.Rows.Count - 1, 1) = floor
+                                                            grid(grid.Rows.Count - 1, 2) = If(floor = "1F", 0D, 3.5D)
+                                                        Next
+                                                        ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
+                                                    End Sub)
+        Ribbon("_systemRibbonButton")
+        Assert.Equal(2, System.Floors.Count)
+        Drop(Of FixedOutdoorUnit)(200, 100)
+        Dim before = System.Risers.Cast(Of Riser)().ToList()
+
+        _program.Drop(400, 300, "_accessoryListView", Function(tag) AccessoriesEnum.Riser_Up.Equals(tag))
+        ' A riser rising from this floor and its partner coming down on the floor above.
+        Dim added = System.Risers.Cast(Of Riser)().Except(before).OrderBy(Function(r) r.Floor.Elevation).ToList()
+        Assert.Equal(New RISER_TYPE_ENUM() {RISER_TYPE_ENUM.Rise, RISER_TYPE_ENUM.Descent}, added.Select(Function(r) r.Type).ToArray())
+
+        Assert.Contains("_deleteDownRiserToolStripMenuItem", _program.RightClick(added(0).Shape))
+        _program.MenuItem("_deleteDownRiserToolStripMenuItem")
+        Assert.Equal(before, System.Risers.Cast(Of Riser)().ToList())
+    End Sub
+
+    <Fact>
+    Public Sub LeakDetectorInterfaceStartsInAnnouncementModeAndIsDeletedFromItsContextMenu()
+        Drop(Of FixedOutdoorUnit)(200, 100)
+        DropAccessory(Of FixedLeakDetectorIF)(450, 300)
+        Dim ld = System.LeakDetectorIFs.Cast(Of LeakDetectorIF)().Single()
+        Assert.NotNull(ld.Master)
+        ' Announcement mode shows as a disabled state item; room, battery kit and ventilation stay hidden.
+        Assert.Equal({"_deleteMenuItem", "_toolStripSeparator3", "_announcementModeOnToolStripMenuItem"}, _program.RightClick(ld.Shape))
+        Assert.False(_program.Control(Of ToolStripMenuItem)("_announcementModeOnToolStripMenuItem").Enabled)
+        _program.MenuItem("_deleteMenuItem")
+        Assert.Empty(System.LeakDetectorIFs)
+        Assert.False(_program.Page.Shapes.Contains(ld.Shape))
+    End Sub
+End Class
