@@ -1520,8 +1520,8 @@ Public Module GlobalModule
     Public Enum FloorStructureKey
         None = 0
         Building
-        [Single]
-        Floor
+        [Single] = None
+        Floor = 3
         Vertical_VRF = Building
         Elevation_along_Floor = 5
         Underfloor
@@ -1534,15 +1534,15 @@ Public Module GlobalModule
         TwoOrMoreFloorStructure
         MultiUnit
         Stack
-        CommonDrawing
-        SeparateDrawing
+        CommonDrawing = [Single]
+        SeparateDrawing = 17
         SpecifiedFloor
         NoFloor
         Multiple
         SingleFloor
         StoryPolicy
         MultiFloor
-        SystemFloor = Building
+        SystemFloor = [Single]
         FloorSystem = 25
         Basement = Building
         StorageKey = 27
@@ -2044,11 +2044,11 @@ Public Module GlobalModule
         Tubing = PropertyMode.DragDrop
         DESIGN = PropertyMode.Design
         Added = 11
-        AutoMode
+        AutoMode = DESIGN
         Cooling = Quotation
         DragDrop = PropertyMode.DragDrop
-        Normal = 15
-        FromVisioExchange
+        Normal = Quotation
+        FromVisioExchange = 16
         HEX = Quotation
         DD = DragDrop
         Editing = 19
