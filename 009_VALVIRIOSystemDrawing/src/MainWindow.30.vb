@@ -15,12 +15,12 @@ Partial Class MainWindow
     Private Sub _fssvGraph_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles _fssv_GraphMenu.Click
 
         Dim checkTag As Object = Nothing
-        ' This takes the first selected shape that is an outdoor unit, an indoor unit, or a
+        ' This takes the first selected shape that is a flow selector, a shutoff valve, or a
         ' comment owned by one of them. Other shapes are passed over. If nothing qualifies, no
         ' dialog opens.
         For Each shape As SdoShape In _sdoActivePage.Selection
             Select Case GetObjectType(shape.Tag)
-                Case ObjectTypeKeys.室外機
+                Case ObjectTypeKeys.電磁弁
                     checkTag = shape.Tag
                 Case ObjectTypeKeys.テキスト
                     Dim tmpComment As Comment = TryCast(shape.Tag, Comment)
@@ -28,10 +28,10 @@ Partial Class MainWindow
                     ' A selected comment stands for its owner, so the dialog receives the unit and
                     ' not the comment. Comments owned by anything else are ignored.
                     Dim checkTagForComment As ObjectTypeKeys = GetObjectType(tmpComment.OwnerObject)
-                    If checkTagForComment = ObjectTypeKeys.室外機 OrElse checkTagForComment = ObjectTypeKeys.室内機 Then
+                    If checkTagForComment = ObjectTypeKeys.電磁弁 OrElse checkTagForComment = ObjectTypeKeys.シャットオフバルブ Then
                         checkTag = tmpComment.OwnerObject
                     End If
-                Case ObjectTypeKeys.室内機
+                Case ObjectTypeKeys.シャットオフバルブ
                     checkTag = shape.Tag
             End Select
 

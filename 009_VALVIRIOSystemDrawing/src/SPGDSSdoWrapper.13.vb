@@ -391,9 +391,11 @@ Partial Public Class SPGDSSdoWrapper
         End If
 
         Dim shapes As New SdoShapeCollection(_sdoActivePage)
-        Dim shape As SdoImageShape = _activeSystem.SpgAddSdoImageShape(shapes, New SdoPoint(0, 0), imageName, objectType, ReservedLayerKeys.Unit, isFlexAirStand)
+        ' Flow selectors and shutoff valves go on the accessory layer, where the tube split looks for them.
+        Dim layerKey As ReservedLayerKeys = If(objectType = ObjectTypeKeys.電磁弁 OrElse objectType = ObjectTypeKeys.シャットオフバルブ, ReservedLayerKeys.Accessories, ReservedLayerKeys.Unit)
+        Dim shape As SdoImageShape = _activeSystem.SpgAddSdoImageShape(shapes, New SdoPoint(0, 0), imageName, objectType, layerKey, isFlexAirStand)
         shape.Tag = baseObject
-        ' The drop copies the shape onto the page's active layer, so that is the unit layer.
+        ' The drop copies the shape onto the page's active layer, so that is the shape's layer.
         _sdoActivePage.ActiveLayerKey = _activeSystem.ConvertToActiveFloorLayerKey(shape.LayerKey)
 
         If _sdoActivePage.Selection.Count > 0 Then

@@ -31,7 +31,8 @@ Partial Class FS_SV_PipeLimitDialog
         Me._bottomPanel.SuspendLayout()
         Me._mainTabControl.SuspendLayout()
         Me.TabPage1.SuspendLayout()
-        CType(Me._chart, System.ComponentModel.ISupportInitialize).BeginInit()
+        ' Mono difference: Mono's Chart throws on these calls (Model.GlobalModule.ChartCannotDraw).
+        If Not Model.GlobalModule.ChartCannotDraw Then CType(Me._chart, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
         '
         '_bottomPanel
@@ -77,7 +78,7 @@ Partial Class FS_SV_PipeLimitDialog
         '_chart
         '
         ChartArea1.Name = "ChtArea"
-        Me._chart.ChartAreas.Add(ChartArea1)
+        If Not Model.GlobalModule.ChartCannotDraw Then Me._chart.ChartAreas.Add(ChartArea1)
         Me._chart.Dock = System.Windows.Forms.DockStyle.Fill
         Me._chart.Location = New System.Drawing.Point(3, 3)
         Me._chart.Name = "_chart"
@@ -99,7 +100,7 @@ Partial Class FS_SV_PipeLimitDialog
         Me._bottomPanel.ResumeLayout(False)
         Me._mainTabControl.ResumeLayout(False)
         Me.TabPage1.ResumeLayout(False)
-        CType(Me._chart, System.ComponentModel.ISupportInitialize).EndInit()
+        If Not Model.GlobalModule.ChartCannotDraw Then CType(Me._chart, System.ComponentModel.ISupportInitialize).EndInit()
         Me.ResumeLayout(False)
 
     End Sub

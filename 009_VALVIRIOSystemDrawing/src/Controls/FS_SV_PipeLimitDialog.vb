@@ -239,7 +239,12 @@ Partial Public Class FS_SV_PipeLimitDialog
             chart.Size = New System.Drawing.Size(670, 331)
             ' Each room gets a new chart. The designer's _chart sat on TabPage1, which was cleared
             ' above.
-            chart.ChartAreas.Add(New System.Windows.Forms.DataVisualization.Charting.ChartArea)
+            ' Mono difference (GlobalModule.ChartCannotDraw): Mono's Chart has no titles and takes no
+            ' area or series; the room's table is still worked out and bound (DataSource), the drawing
+            ' stops at the first series. The title is added as New Title(text), as Titles.Add(text)
+            ' does: Mono's TitleCollection lacks Add(String), and a call to it would keep the whole
+            ' method from running.
+            If Not GlobalModule.ChartCannotDraw Then chart.ChartAreas.Add(New System.Windows.Forms.DataVisualization.Charting.ChartArea)
 
             ' The tab for this room is already added, so it stays empty when leaving here.
             If iduR32mRELCode = 0 OrElse roomList.Count = 0 Then Exit For 'IDUキー無し
@@ -256,7 +261,7 @@ Partial Public Class FS_SV_PipeLimitDialog
 
             'グラフタイトル
             textTitle = String.Concat(roomList(i).RoomName.ToString, " - ", hp.ToString, "HP")
-            chart.Titles().Add(textTitle)
+            If Not GlobalModule.ChartCannotDraw Then chart.Titles().Add(New DataVisualization.Charting.Title(textTitle))
 
             'IDU Area Height取得
             Dim iduArea As Decimal = Math.Round(roomList(i).Area, 0, MidpointRounding.AwayFromZero)
@@ -274,6 +279,7 @@ Partial Public Class FS_SV_PipeLimitDialog
             'データバインド
             chart.DataSource = ds
 
+            Try
             'Series作成
             For j As Integer = 1 To ds.Tables(0).Columns.Count - 1
 
@@ -344,6 +350,8 @@ Partial Public Class FS_SV_PipeLimitDialog
             ' Target 0 builds the permitted label and any other value builds the not-permitted
             ' label. Both read _maxArea, so they must come after MakeData for the same room.
             chart.Annotations().Add(Me.MakeChartAnnotation(1, ds, chart.ChartAreas(0).AxisX, chart.ChartAreas(0).AxisY))
+            Catch ex As NotImplementedException When GlobalModule.ChartCannotDraw
+            End Try
 
             '追加した部屋タブページにバインドされたチャートコントロールを追加
             Me._mainTabControl.TabPages.Item(i).Controls.Add(chart)
