@@ -388,7 +388,7 @@ Public Class Comments
     <NonSerialized()> Private _ts As TubingSystem = Nothing
     Public Sub New(ByVal document As Document, ByVal ts As TubingSystem)
         MyBase.New(document)
-        _objectType = ObjectTypeKeys.ヘッダー
+        _objectType = ObjectTypeKeys.テキスト
         _ts = ts
     End Sub
 

@@ -144,6 +144,9 @@ Public Class ValveTests
         Assert.Contains(iu, System.Connection.GetBottomConnectedIndoorUnits(sv, Nothing))
         Assert.Equal("SV-S", sv.Master.Model)
 
+        ' A pipe's text offers the text items, not those of a header branch.
+        Dim pipeText = System.Comments.Cast(Of Comment)().First(Function(c) sv.OutItems.Contains(c.OwnerObject))
+        Assert.Equal({"_resetMenuItem"}, RightClick(CType(pipeText.Shape, SdoShape)))
         ' Zoomed in, as the valve is small and its pipe and texts run over it.
         For i = 1 To 4
             Ribbon("_zoomInRibbonButton")
@@ -167,13 +170,51 @@ Public Class ValveTests
         MenuItem("_fssvACCMenu")
         Assert.Equal("LDIF-K1", Assert.Single(sv.LeakDetectors).ModelNumber)
 
-        RightClick(sv.Shape)
-        Dim shown As Form = Nothing
+        ' Safety Device Location: one tab per room below the valve, with the pipe length limit
+        ' worked out over the floor area (a 2.5 m high room) up to the valve's cap of 500 m.
+        Dim room = System.Rooms.Add()
+        room.RoomName = "Office"
+        room.Area = 100
+        room.Volume = 250
+        iu.Room = room
+        Assert.Contains("_fssv_GraphMenu", RightClick(sv.Shape))
+        Dim tabs As String() = Nothing
+        Dim limits As DataTable = Nothing
         ProgramUnderTest.WhenShown(Of FS_SV_PipeLimitDialog)(Sub(dialog)
-                                                                  shown = dialog
+                                                                  Dim tabControl = Field(Of TabControl)(dialog, "_mainTabControl")
+                                                                  tabs = tabControl.TabPages.Cast(Of TabPage)().Select(Function(t) t.Text).ToArray()
+                                                                  Dim chart = tabControl.TabPages(0).Controls(0)
+                                                                  limits = CType(chart.GetType().GetProperty("DataSource").GetValue(chart), DataSet).Tables(0)
                                                                   dialog.Close()
                                                               End Sub)
         MenuItem("_fssv_GraphMenu")
-        Assert.NotNull(shown)
+        Assert.Equal({"Office"}, tabs)
+        Dim limit = Function(area As Integer) limits.Rows.Cast(Of DataRow)().Where(Function(r) CInt(r("Area")) = area).Select(Function(r) CDec(r("Limit"))).Single()
+        Assert.InRange(limit(100), 1D, 499D)
+        Assert.Equal(500D, limits.Rows.Cast(Of DataRow)().Max(Function(r) CDec(r("Limit"))))
+    End Sub
+
+    ''' <summary>
+    ''' The R32 limit of the pipe length below a shutoff valve grows with the floor area of the
+    ''' room it serves: a small room's limit is 0 (every length exceeds it), a large room's is not.
+    ''' </summary>
+    <Fact>
+    Public Sub ShutoffValveDownLengthLimitIsExceededInASmallRoomOnly()
+        PlaceUnitsAndPipe(150, 450)
+        Dim iu = System.IndoorUnits.Cast(Of IndoorUnit)().OrderBy(Function(u) u.Shape.Pin.X).First()
+        DropValveOnPipeTo(iu)
+        Dim room = System.Rooms.Add()
+        room.RoomName = "Office"
+        iu.Room = room
+
+        room.Area = 10
+        System.ErrorCheck()
+        Assert.True(room.FsSvLengthError)
+        Assert.Equal(0D, room.R32Information.LimitLength)
+
+        room.Area = 100
+        System.ErrorCheck()
+        Assert.False(room.FsSvLengthError)
+        Assert.True(room.R32Information.LimitLength > 0D)
     End Sub
 End Class
