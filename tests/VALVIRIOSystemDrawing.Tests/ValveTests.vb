@@ -1,0 +1,157 @@
+Imports Belnedex.DrawingObjects
+
+''' <summary>
+''' Shutoff valves on pipes: dropped from the tool box onto a pipe of a drag and drop project,
+''' connected and given a model, and their context menu items (battery kit, safety accessories,
+''' safety device location).
+''' </summary>
+<Collection("program")>
+Public Class ValveTests
+    Implements IDisposable
+
+    Private ReadOnly _program As ProgramUnderTest
+
+    Public Sub New(program As ProgramUnderTest)
+        _program = program
+        _program.NewDragAndDropProject()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        _program.CloseProject()
+    End Sub
+
+    Private ReadOnly Property System As TubingSystem
+        Get
+            Return _program.Control(Of TubingSystem)("_activeSystem")
+        End Get
+    End Property
+
+    Private Sub Ribbon(name As String)
+        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)(name).PerformClick()
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>
+    ''' Selects <paramref name="shape"/> and right-clicks it near its left edge (the middle of a
+    ''' valve lies under its pipe and texts); returns the names of the menu items shown, sub-items
+    ''' included.
+    ''' </summary>
+    Private Function RightClick(shape As SdoShape) As List(Of String)
+        Dim r = shape.RectRegion
+        Dim pt = _program.Page.ScreenDevice.GetDevicePoint(r.X1 + 2, (r.Y1 + r.Y2) / 2)
+        Dim menu = _program.Control(Of ContextMenuStrip)("_editContextMenuStrip")
+        _program.ClickPage(pt)
+        _program.ClickPage(pt, MouseButtons.Right)
+        Dim shown = menu.Items.OfType(Of ToolStripMenuItem)().Where(Function(i) i.Available).
+            SelectMany(Function(i) {i}.Concat(i.DropDownItems.OfType(Of ToolStripMenuItem)().Where(Function(s) s.Available))).Select(Function(i) i.Name).ToList()
+        menu.Close()
+        Return shown
+    End Function
+
+    ''' <summary>Outdoor unit above, two indoor units below, then Automatic Piping.</summary>
+    Private Sub PlaceUnitsAndPipe()
+        _program.Drop(300, 100, "_unitListView", Function(tag) TypeOf tag Is FixedOutdoorUnit)
+        _program.Drop(150, 400, "_unitListView", Function(tag) TypeOf tag Is FixedIndoorUnit)
+        _program.Drop(450, 400, "_unitListView", Function(tag) TypeOf tag Is FixedIndoorUnit)
+        ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
+        Ribbon("_autoTubeRibbonButton")
+    End Sub
+
+    ''' <summary>The middle of the longest straight run of the pipe that feeds <paramref name="iu"/>, on screen.</summary>
+    Private Function OnPipeTo(iu As IndoorUnit) As Point
+        Dim pipe = System.Tubes.Cast(Of Tube)().First(Function(t) t.OutItems.Contains(iu))
+        Dim v = Enumerable.Range(0, pipe.Shape.Vertexes.Count).Select(Function(k) pipe.Shape.Vertexes.Item(k)).ToList()
+        Dim i = Enumerable.Range(0, v.Count - 1).OrderByDescending(Function(k) Math.Abs(v(k + 1).X - v(k).X) + Math.Abs(v(k + 1).Y - v(k).Y)).First()
+        Return _program.Page.ScreenDevice.GetDevicePoint((v(i).X + v(i + 1).X) / 2, (v(i).Y + v(i + 1).Y) / 2)
+    End Function
+
+    Private Function DropValveOnPipeTo(iu As IndoorUnit) As ShutoffValve
+        Dim pt = OnPipeTo(iu)
+        _program.Drop(pt.X, pt.Y, "_accessoryListView", Function(tag) TypeOf tag Is FixedShutoffValve)
+        Return System.ShutoffValves.Cast(Of ShutoffValve)().Single()
+    End Function
+
+    <Fact>
+    Public Sub ShutoffValveDroppedOnAPipeIsConnectedAndItsContextMenuChangesIt()
+        PlaceUnitsAndPipe()
+        Dim iu = System.IndoorUnits.Cast(Of IndoorUnit)().OrderBy(Function(u) u.Shape.Pin.X).First()
+        Dim sv = DropValveOnPipeTo(iu)
+        ' The pipe is cut at the valve: a pipe in, a pipe out to the indoor unit, and a model.
+        Assert.IsType(Of Tube)(Assert.Single(sv.InItems))
+        Assert.Contains(iu, System.Connection.GetBottomConnectedIndoorUnits(sv, Nothing))
+        Assert.Equal("SV-S", sv.Master.Model)
+
+        ' A pipe's text offers the text items, not those of a header branch.
+        Dim pipeText = System.Comments.Cast(Of Comment)().First(Function(c) sv.OutItems.Contains(c.OwnerObject))
+        Assert.Equal({"_resetMenuItem"}, RightClick(CType(pipeText.Shape, SdoShape)))
+        ' Zoomed in, as the valve is small and its pipe and texts run over it.
+        For i = 1 To 4
+            Ribbon("_zoomInRibbonButton")
+        Next
+        Assert.Superset(New HashSet(Of String) From {"_fssvAccGroupMenu", "_fssvBTMenu", "_fssvACCMenu", "_fssv_GraphMenu"}, New HashSet(Of String)(RightClick(sv.Shape)))
+        ProgramUnderTest.WhenShown(Of BatteryKitDialog)(Sub(dialog)
+                                                             Dim combo = ProgramUnderTest.Field(Of ComboBox)(dialog, "_no1Combo")
+                                                             combo.SelectedItem = combo.Items.OfType(Of FixedIndoorUnit_Option)().First()
+                                                             ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
+                                                         End Sub)
+        _program.MenuItem("_fssvBTMenu")
+        Assert.Equal("BK-1", Assert.Single(sv.Options).ModelNumber)
+
+        RightClick(sv.Shape)
+        ProgramUnderTest.WhenShown(Of UnitAccessorieDialog)(Sub(dialog)
+                                                                 Dim grid = ProgramUnderTest.Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(dialog, "_accGrid")
+                                                                 Dim row = Enumerable.Range(1, grid.Rows.Count - 1).First(Function(r) TypeOf grid.GetUserData(r, 0) Is FixedIndoorUnit_Option)
+                                                                 grid.SetCellCheck(row, 0, C1.Win.C1FlexGrid.CheckEnum.Checked)
+                                                                 ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
+                                                             End Sub)
+        _program.MenuItem("_fssvACCMenu")
+        Assert.Equal("LDIF-K1", Assert.Single(sv.LeakDetectors).ModelNumber)
+
+        ' Safety Device Location: one tab per room below the valve, with the pipe length limit
+        ' worked out over the floor area (a 2.5 m high room) up to the valve's cap of 500 m.
+        Dim room = System.Rooms.Add()
+        room.RoomName = "Office"
+        room.Area = 100
+        room.Volume = 250
+        iu.Room = room
+        Assert.Contains("_fssv_GraphMenu", RightClick(sv.Shape))
+        Dim tabs As String() = Nothing
+        Dim limits As DataTable = Nothing
+        ProgramUnderTest.WhenShown(Of FS_SV_PipeLimitDialog)(Sub(dialog)
+                                                                  Dim tabControl = ProgramUnderTest.Field(Of TabControl)(dialog, "_mainTabControl")
+                                                                  tabs = tabControl.TabPages.Cast(Of TabPage)().Select(Function(t) t.Text).ToArray()
+                                                                  Dim chart = tabControl.TabPages(0).Controls(0)
+                                                                  limits = CType(chart.GetType().GetProperty("DataSource").GetValue(chart), DataSet).Tables(0)
+                                                                  dialog.Close()
+                                                              End Sub)
+        _program.MenuItem("_fssv_GraphMenu")
+        Assert.Equal({"Office"}, tabs)
+        Dim limit = Function(area As Integer) limits.Rows.Cast(Of DataRow)().Where(Function(r) CInt(r("Area")) = area).Select(Function(r) CDec(r("Limit"))).Single()
+        Assert.InRange(limit(100), 1D, 499D)
+        Assert.Equal(500D, limits.Rows.Cast(Of DataRow)().Max(Function(r) CDec(r("Limit"))))
+    End Sub
+
+    ''' <summary>
+    ''' The R32 limit of the pipe length below a shutoff valve grows with the floor area of the
+    ''' room it serves: a small room's limit is 0 (every length exceeds it), a large room's is not.
+    ''' </summary>
+    <Fact>
+    Public Sub ShutoffValveDownLengthLimitIsExceededInASmallRoomOnly()
+        PlaceUnitsAndPipe()
+        Dim iu = System.IndoorUnits.Cast(Of IndoorUnit)().OrderBy(Function(u) u.Shape.Pin.X).First()
+        DropValveOnPipeTo(iu)
+        Dim room = System.Rooms.Add()
+        room.RoomName = "Office"
+        iu.Room = room
+
+        room.Area = 10
+        System.ErrorCheck()
+        Assert.True(room.FsSvLengthError)
+        Assert.Equal(0D, room.R32Information.LimitLength)
+
+        room.Area = 100
+        System.ErrorCheck()
+        Assert.False(room.FsSvLengthError)
+        Assert.True(room.R32Information.LimitLength > 0D)
+    End Sub
+End Class
