@@ -391,10 +391,15 @@ Partial Public Class SPGDSSdoWrapper
         End If
 
         Dim shapes As New SdoShapeCollection(_sdoActivePage)
-        Dim shape As SdoImageShape = _activeSystem.SpgAddSdoImageShape(shapes, New SdoPoint(0, 0), imageName, objectType, ReservedLayerKeys.Unit, isFlexAirStand)
-        shape.Tag = baseObject
-        ' The drop copies the shape onto the page's active layer, so that is the unit layer.
-        _sdoActivePage.ActiveLayerKey = _activeSystem.ConvertToActiveFloorLayerKey(shape.LayerKey)
+        If TypeOf baseObject Is FixedCentralController Then
+            ' 管理コントローラーは集中制御の図形（中央制御レイヤー）で配置する
+            shapes = CentralControl.GetInstance(_activeSystem).ControllerImages.getControllerShape(baseObject)
+        Else
+            Dim shape As SdoImageShape = _activeSystem.SpgAddSdoImageShape(shapes, New SdoPoint(0, 0), imageName, objectType, ReservedLayerKeys.Unit, isFlexAirStand)
+            shape.Tag = baseObject
+            ' The drop copies the shape onto the page's active layer, so that is the unit layer.
+            _sdoActivePage.ActiveLayerKey = _activeSystem.ConvertToActiveFloorLayerKey(shape.LayerKey)
+        End If
 
         If _sdoActivePage.Selection.Count > 0 Then
             _sdoActivePage.Selection.Clear()
@@ -462,8 +467,11 @@ Partial Public Class SPGDSSdoWrapper
             Dim obj As Object = GetDragObject(e)
             If obj IsNot Nothing Then
                 Dim worldPt As SdoPoint = _sdoActivePage.ScreenDevice.GetWorldPoint(_windowClientForDrop.PointToClient(New Point(e.X, e.Y)))
+                ' 集中制御画面では中央制御が配置できるかを判定する
+                If TypeOf obj Is FixedCentralController Then
+                    CentralControl.GetInstance(_activeSystem).DragOver(CType(e.Data.GetData(GetType(ListViewItem)), ListViewItem), worldPt, e.Effect)
                 ' ガイドを描き、配置できるかを判定する
-                If DrawDropGuide(obj, worldPt, True) Then
+                ElseIf DrawDropGuide(obj, worldPt, True) Then
                     e.Effect = DragDropEffects.Move
                 Else
                     e.Effect = DragDropEffects.None
@@ -483,6 +491,18 @@ Partial Public Class SPGDSSdoWrapper
 
         ' マウス座標を取得
         Dim worldPt As SdoPoint = _sdoActivePage.ScreenDevice.GetWorldPoint(_windowClientForDrop.PointToClient(New Point(e.X, e.Y)))
+
+        ' 管理コントローラーはサムネイルグループまたは既存のコントローラーに追加する
+        If TypeOf _activeDragShapes(0).Tag Is FixedCentralController Then
+            Dim central As CentralControl = CentralControl.GetInstance(_activeSystem)
+            central.ControllerImages.AddController(CentralControl.GetThumbnailGroups().GetGroup(worldPt), worldPt, _activeDragShapes)
+            central.RefreshDraw()
+            SetRefreshFlg_ErrorList(True)
+            AfterEditProcedure(True)
+            CentralControlImage.RefreshImage(_activeSystem.Document, Nothing)
+            _sdoActivePage.Draw()
+            Exit Sub
+        End If
 
         Dim sourceShapeList As New SdoShapeList
         For Each sp As SdoShape In _activeDragShapes

@@ -237,6 +237,7 @@ Public Module GlobalModule
         If TypeOf obj Is FixedPMVKit Then Return ObjectTypeKeys.PMVキット
         If TypeOf obj Is FixedShutoffValve Then Return ObjectTypeKeys.シャットオフバルブ
         If TypeOf obj Is FixedLeakDetectorIF Then Return ObjectTypeKeys.LeakDetectorIF
+        If TypeOf obj Is FixedCentralController Then Return ObjectTypeKeys.マルチコントローラ
         If TypeOf obj Is AccessoriesEnum Then
             Select Case CType(obj, AccessoriesEnum)
                 Case AccessoriesEnum.BallValve
