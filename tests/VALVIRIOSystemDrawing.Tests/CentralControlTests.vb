@@ -1,0 +1,239 @@
+Imports Belnedex.DrawingObjects
+
+''' <summary>
+''' The Central Controls tab of a drag and drop project: each system shows there as a thumbnail,
+''' central controllers are dropped from its tool box onto a thumbnail, and the page's context menu
+''' sets addresses, links systems on one TCC link and joins relay interfaces with RS485.
+''' </summary>
+<Collection("program")>
+Public Class CentralControlTests
+    Implements IDisposable
+
+    Private ReadOnly _program As ProgramUnderTest
+
+    ''' <summary>A new drag and drop project whose first system has an outdoor and an indoor unit.</summary>
+    Public Sub New(program As ProgramUnderTest)
+        _program = program
+        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
+        Dim link = _program.Control(Of LinkLabel)("_startDragAndDropModeLinkLabel")
+        ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0)))
+        AddUnits()
+    End Sub
+
+    ''' <summary>File ▸ Close, answering No to the save question.</summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Dim handler As EventHandler = Nothing
+        handler = Sub(sender, e)
+                      Dim box = Application.OpenForms.OfType(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = "MessageBoxForm")
+                      If box IsNot Nothing Then
+                          RemoveHandler Application.Idle, handler
+                          box.DialogResult = DialogResult.No
+                      End If
+                  End Sub
+        AddHandler Application.Idle, handler
+        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_appMenu_Close").PerformClick()
+    End Sub
+
+#Region "driving"
+    Private ReadOnly Property Doc As Document
+        Get
+            Return _program.Window.ActiveDocument
+        End Get
+    End Property
+
+    Private ReadOnly Property Page As SdoPage
+        Get
+            Return _program.Control(Of TubingSystem)("_activeSystem").SdoPage
+        End Get
+    End Property
+
+    Private ReadOnly Property Central As CentralControl
+        Get
+            Return CentralControl.GetInstance(Doc.TubingSystems.ItemOfText("Central Controls"))
+        End Get
+    End Property
+
+    Private Sub AddUnits()
+        _program.DropFromToolBox(0, 300, 100)
+        _program.DropFromToolBox(1, 300, 350)
+    End Sub
+
+    ''' <summary>System ▸ New System, confirming its properties, with an outdoor and an indoor unit.</summary>
+    Private Function NewSystem() As TubingSystem
+        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
+        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_systemAddRibbonButton").PerformClick()
+        AddUnits()
+        Return _program.Control(Of TubingSystem)("_activeSystem")
+    End Function
+
+    Private Sub ShowTab(text As String)
+        Dim tab = _program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemC1DockingTab")
+        tab.SelectedTab = tab.TabPages.Cast(Of C1.Win.C1Command.C1DockingTabPage)().First(Function(p) CType(p.Tag, TubingSystem).Text = text)
+        Application.DoEvents()
+    End Sub
+
+    Private Function ThumbnailOf(system As TubingSystem) As SdoImageShape
+        Return CentralControl.GetThumbnailImageGroup(system.Key.ToString).Items.Single(Function(t) t.SystemKey = system.Key.ToString).tagetObject
+    End Function
+
+    ''' <summary>Drags the Central Controls tool box item of controller master key onto the middle of shape.</summary>
+    Private Function DropController(masterKey As Integer, onto As SdoShape) As CentralControllerImage
+        Dim list = _program.Control(Of ListView)("_controllersListView")
+        Dim item = list.Items.Cast(Of ListViewItem)().First(Function(i) CType(i.Tag, FixedCentralController).Key = masterKey)
+        list.SelectedItems.Clear()
+        item.Selected = True
+        GetType(MainWindow).GetMethod("_controllersListView_Click", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(_program.Window, {list, EventArgs.Empty})
+        Dim screen = Page.WindowClient.PointToScreen(Middle(onto))
+        Dim e As New DragEventArgs(New DataObject(item), 0, screen.X, screen.Y, DragDropEffects.All, DragDropEffects.None)
+        ProgramUnderTest.Raise(Page.WindowClient, "OnDragEnter", e)
+        ProgramUnderTest.Raise(Page.WindowClient, "OnDragOver", e)
+        Assert.Equal(DragDropEffects.Move, e.Effect)
+        ProgramUnderTest.Raise(Page.WindowClient, "OnDragDrop", e)
+        _program.Control(Of SPGDSSdoWrapper)("_sdoWrapper").EndDragDropMode()
+        Return Central.ControllerImages.Last(Function(c) c.MasterKey = masterKey)
+    End Function
+
+    Private Function Middle(shape As SdoShape) As Point
+        Dim r = shape.RectRegion
+        Return Page.ScreenDevice.GetDevicePoint((r.X1 + r.X2) / 2, (r.Y1 + r.Y2) / 2)
+    End Function
+
+    Private Sub Mouse(onMethod As String, button As MouseButtons, pt As Point)
+        ProgramUnderTest.Raise(Page.WindowClient, onMethod, New MouseEventArgs(button, 1, pt.X, pt.Y, 0))
+    End Sub
+
+    ''' <summary>
+    ''' Selects shapes (a click on the first, the others added as a Ctrl click does) and right-clicks
+    ''' the first; returns the names of the context menu items shown.
+    ''' </summary>
+    Private Function RightClick(ParamArray shapes As SdoShape()) As List(Of String)
+        Dim pt = Middle(shapes(0))
+        For Each button In {MouseButtons.Left, MouseButtons.Right}
+            If button = MouseButtons.Right Then
+                For Each other In shapes.Skip(1)
+                    Page.Selection.Add(other)
+                Next
+            End If
+            Mouse("OnMouseMove", MouseButtons.None, pt)
+            Mouse("OnMouseDown", button, pt)
+            Mouse("OnMouseUp", button, pt)
+            Application.DoEvents()
+        Next
+        Dim menu = _program.Control(Of ContextMenuStrip)("_editContextMenuStrip")
+        Dim shown = menu.Items.Cast(Of ToolStripItem)().Where(Function(i) i.Available).Select(Function(i) i.Name).ToList()
+        menu.Close()
+        Return shown
+    End Function
+
+    Private Sub MenuItem(name As String)
+        _program.Control(Of ToolStripMenuItem)(name).PerformClick()
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>A control of a dialog by its designer name.</summary>
+    Private Shared Function Field(Of T)(form As Object, name As String) As T
+        Const flags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public
+        Dim p = form.GetType().GetProperty(name, flags)
+        Return CType(If(p IsNot Nothing, p.GetValue(form), form.GetType().GetField(name, flags).GetValue(form)), T)
+    End Function
+
+    ''' <summary>Sets the cell of column (a ColumnKeys name) in the first row whose address item matches.</summary>
+    Private Shared Sub SetCell(dialog As AddressSettingDialog, column As String, row As Func(Of ControllerAddressItem, Boolean), value As String)
+        Dim grid = Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(dialog, "_mainGrid")
+        Dim col = Field(Of IDictionary)(dialog, "_cols").Keys.Cast(Of Object)().Select(Function(k) k.ToString()).ToList().IndexOf(column)
+        grid(Enumerable.Range(1, grid.Rows.Count - 1).First(Function(r) row(CType(grid.GetUserData(r, 0), ControllerAddressItem))), col) = value
+    End Sub
+
+    ''' <summary>Clicks a context menu item whose dialog edit then confirms.</summary>
+    Private Sub MenuItem(Of T As Form)(name As String, edit As Action(Of T))
+        ProgramUnderTest.WhenShown(Of T)(Sub(dialog)
+                                             edit(dialog)
+                                             Field(Of Button)(dialog, "_okButton").PerformClick()
+                                         End Sub)
+        MenuItem(name)
+    End Sub
+#End Region
+
+    ''' <summary>
+    ''' Showing the Central Controls tab gives every system a thumbnail drawn from its page, a new
+    ''' system one more, right of the first.
+    ''' </summary>
+    <Fact>
+    Public Sub ShowingTheTabGivesEachSystemAThumbnailOfItsDrawing()
+        Dim first = _program.Control(Of TubingSystem)("_activeSystem")
+        ShowTab("Central Controls")
+        Dim thumbnail = ThumbnailOf(first)
+        Assert.Contains(thumbnail, Page.Shapes.Cast(Of SdoShape)())
+        Dim bmp = New Bitmap(thumbnail.Image)
+        Assert.True((From x In Enumerable.Range(0, bmp.Width) From y In Enumerable.Range(0, bmp.Height) Where bmp.GetPixel(x, y).ToArgb() <> Color.White.ToArgb()).Any())
+
+        ShowTab(first.Text)
+        Dim second = NewSystem()
+        ShowTab("Central Controls")
+        Assert.Equal(2, CentralControl.GetThumbnailGroups().Count)
+        Assert.True(ThumbnailOf(second).Pin.X > ThumbnailOf(first).Pin.X)
+    End Sub
+
+    ''' <summary>
+    ''' A central controller dropped from the tool box onto a system's thumbnail heads that system's
+    ''' TCC link, wired down to the thumbnail.
+    ''' </summary>
+    <Fact>
+    Public Sub ControllerDroppedOnAThumbnailHeadsItsSystem()
+        Dim system = _program.Control(Of TubingSystem)("_activeSystem")
+        ShowTab("Central Controls")
+        Dim wires = Page.Shapes.Cast(Of SdoShape)().Count(Function(s) TypeOf s.Tag Is ControlWire)
+        Dim manager = DropController(2, ThumbnailOf(system))
+        Assert.True(manager.IsManager)
+        Assert.Equal(CentralControl.GetThumbnailImageGroup(system.Key.ToString).Key, manager.GroupKey)
+        Assert.Same(manager, CentralControl.SearchParentMost(system.Key))
+        Assert.True(Page.Shapes.Cast(Of SdoShape)().Count(Function(s) TypeOf s.Tag Is ControlWire) > wires)
+    End Sub
+
+    ''' <summary>Address setting from a thumbnail's context menu sets the system address of its outdoor unit.</summary>
+    <Fact>
+    Public Sub AddressSettingOnAThumbnailSetsItsSystemAddress()
+        Dim system = _program.Control(Of TubingSystem)("_activeSystem")
+        ShowTab("Central Controls")
+        Assert.Contains("_addressSettingMenuItem", RightClick(ThumbnailOf(system)))
+        MenuItem(Of AddressSettingDialog)("_addressSettingMenuItem", Sub(dialog) SetCell(dialog, "系統アドレス", Function(a) a.LinkedObjectType = ObjectTypeKeys.室外機, "5"))
+        Assert.Equal("5", system.OutdoorUnits.First.Address.SystemAddress)
+    End Sub
+
+    ''' <summary>The relay interface's context menu names it and sets its address.</summary>
+    <Fact>
+    Public Sub RelayInterfaceAddressIsSetFromItsContextMenu()
+        Dim system = _program.Control(Of TubingSystem)("_activeSystem")
+        ShowTab("Central Controls")
+        Dim relay = DropController(3, ThumbnailOf(system))
+        Assert.Contains("_settingOfRelayIFAddressToolStripMenuItem", RightClick(relay.ImageShape))
+        MenuItem(Of RelayInterfaceDialog)("_settingOfRelayIFAddressToolStripMenuItem",
+                                          Sub(dialog)
+                                              Field(Of TextBox)(dialog, "_netRelayNameTextBox").Text = "Relay A"
+                                              Field(Of NumericUpDown)(dialog, "_netRelayAddress").Value = 3
+                                          End Sub)
+        Assert.Equal("Relay A", relay.NetRelayName)
+        Assert.Equal(3, relay.NetRelayAddress)
+    End Sub
+
+    ''' <summary>
+    ''' Relay interfaces of two systems selected together are joined with RS485; two thumbnails
+    ''' selected together go onto one TCC link.
+    ''' </summary>
+    <Fact>
+    Public Sub RelayInterfacesJoinWithRs485AndSystemsShareATccLink()
+        Dim first = _program.Control(Of TubingSystem)("_activeSystem")
+        ShowTab(first.Text)
+        Dim second = NewSystem()
+        ShowTab("Central Controls")
+        Dim relays = {DropController(3, ThumbnailOf(first)), DropController(3, ThumbnailOf(second))}
+        Assert.Contains("_joinWithRS485MenuItem", RightClick(relays(0).ImageShape, relays(1).ImageShape))
+        MenuItem("_joinWithRS485MenuItem")
+        Dim joined = Central.ControllerImages.JoinRs485Setting
+        Assert.Equal(joined(relays(0).Key), joined(relays(1).Key))
+
+        Assert.Contains("_makeTCCLinkMenuItem", RightClick(ThumbnailOf(first), ThumbnailOf(second)))
+        MenuItem("_makeTCCLinkMenuItem")
+        Assert.Same(CentralControl.GetThumbnailImageGroup(first.Key.ToString), CentralControl.GetThumbnailImageGroup(second.Key.ToString))
+    End Sub
+End Class
