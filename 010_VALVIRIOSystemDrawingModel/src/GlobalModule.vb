@@ -330,8 +330,10 @@ Public Module GlobalModule
         Return subCategoryKey.ToString()
     End Function
 
+    ''' <summary>The central control of ts's document (of its Central Controls system; Nothing without one).</summary>
     Public Function GetInstanceCC(ts As TubingSystem) As CentralControl
-        Return CentralControl.GetInstance(ts)
+        Dim central As TubingSystem = ts.OwnerCollection.ItemOfText("Central Controls")
+        Return If(central Is Nothing, Nothing, CentralControl.GetInstance(central))
     End Function
 #End Region
 

@@ -236,4 +236,21 @@ Public Class CentralControlTests
         MenuItem("_makeTCCLinkMenuItem")
         Assert.Same(CentralControl.GetThumbnailImageGroup(first.Key.ToString), CentralControl.GetThumbnailImageGroup(second.Key.ToString))
     End Sub
+
+    ''' <summary>
+    ''' Editing a system's properties keeps the Central Controls page: its thumbnail and the
+    ''' controller on it stay.
+    ''' </summary>
+    <Fact>
+    Public Sub SystemPropertiesKeepTheSystemsControllers()
+        Dim system = _program.Control(Of TubingSystem)("_activeSystem")
+        ShowTab("Central Controls")
+        Dim manager = DropController(2, ThumbnailOf(system))
+        ShowTab(system.Text)
+        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog) Field(Of Button)(dialog, "_okButton").PerformClick())
+        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_systemRibbonButton").PerformClick()
+        ShowTab("Central Controls")
+        Assert.Same(manager, CentralControl.SearchParentMost(system.Key))
+        Assert.Contains(manager.ImageShape, Page.Shapes.Cast(Of SdoShape)())
+    End Sub
 End Class
