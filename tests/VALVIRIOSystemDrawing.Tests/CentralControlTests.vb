@@ -253,4 +253,47 @@ Public Class CentralControlTests
         Assert.Same(manager, CentralControl.SearchParentMost(system.Key))
         Assert.Contains(manager.ImageShape, Page.Shapes.Cast(Of SdoShape)())
     End Sub
+
+    ''' <summary>
+    ''' A saved project opens with its Central Controls page: the system's thumbnail and the
+    ''' controller that heads it.
+    ''' </summary>
+    <Fact>
+    Public Sub SavedProjectOpensWithItsThumbnailsAndControllers()
+        Dim system = _program.Control(Of TubingSystem)("_activeSystem")
+        ShowTab("Central Controls")
+        DropController(2, ThumbnailOf(system))
+        Dim target = IO.Path.Combine(_program.UserFolder, Guid.NewGuid().ToString("N") & Document.DefaultFileExtension)
+        ChooseFile(target)
+        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_appMenu_SaveAs").PerformClick()
+        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_appMenu_Close").PerformClick()
+
+        ChooseFile(target)
+        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_appMenu_Open").PerformClick()
+        Dim opened = Doc.TubingSystems.Item(system.Key)
+        ShowTab("Central Controls")
+        Assert.Single(CentralControl.GetThumbnailGroups())
+        Assert.Contains(ThumbnailOf(opened), Page.Shapes.Cast(Of SdoShape)())
+        Assert.True(CentralControl.SearchParentMost(opened.Key).IsManager)
+    End Sub
+
+    ''' <summary>Enters a path into the next open or save file dialog and confirms it (polled: the dialog's loop may not idle).</summary>
+    Private Sub ChooseFile(filePath As String)
+        Dim poll As Threading.Timer = Nothing
+        poll = New Threading.Timer(
+            Sub(state) _program.Window.BeginInvoke(New MethodInvoker(
+                Sub()
+                    Dim f = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(x) x.Visible AndAlso (x.Text = "Save As" OrElse x.Text = "Open"))
+                    If f Is Nothing OrElse poll Is Nothing Then Return
+                    poll.Dispose()
+                    poll = Nothing
+                    Dim all = f.Controls.Cast(Of Control)().SelectMany(Function(c) Descendants(c)).ToList()
+                    all.OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown AndAlso c.GetType() Is GetType(ComboBox)).Text = filePath
+                    all.OfType(Of Button)().First(Function(b) {"Save", "Open"}.Contains(b.Text.Replace("&", ""))).PerformClick()
+                End Sub)), Nothing, 50, 50)
+    End Sub
+
+    Private Shared Function Descendants(c As Control) As IEnumerable(Of Control)
+        Return {c}.Concat(c.Controls.Cast(Of Control)().SelectMany(Function(x) Descendants(x)))
+    End Function
 End Class
