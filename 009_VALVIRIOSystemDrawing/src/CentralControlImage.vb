@@ -10,7 +10,8 @@ Imports VALVIRIO.SystemDrawing.Model
 Public Class CentralControlImage
 
     ''' <summary>
-    ''' Redraws the thumbnail of ts, or of every system when ts is Nothing, from that system's page,
+    ''' Redraws the thumbnail of ts, or of every system when ts is Nothing or the Central Controls
+    ''' system itself (as its tab passes it), from that system's page,
     ''' and takes the controller images again from the image manager. Nothing happens while the
     ''' central control groups belong to another document.
     ''' </summary>
@@ -23,7 +24,7 @@ Public Class CentralControlImage
         For Each group As ThumbnailImageGroup In groups
             For Each thumb As ThumbnailImage In group.Items
                 Dim key As Integer
-                If ts IsNot Nothing AndAlso thumb.SystemKey <> ts.Key.ToString Then Continue For
+                If ts IsNot Nothing AndAlso ts IsNot groups.TubingSystem AndAlso thumb.SystemKey <> ts.Key.ToString Then Continue For
                 If Not Integer.TryParse(thumb.SystemKey, key) OrElse Not document.TubingSystems.Contains(key) Then Continue For
 
                 Dim img As Bitmap = GetSystemImage(document.TubingSystems.Item(key).SdoPage, thumb.tagetObject)

@@ -230,6 +230,7 @@ Partial Class MainWindow
         tmpTabPageTubingKey = _activeSystem.Document.TubingSystems.ItemOfText("Central Controls").SdoPage
 
         ' A system without a thumbnail gets one right of the others, 600 apart as the groups are laid out.
+        Dim central As CentralControl = CentralControl.GetInstance(ts)
         For Each system As TubingSystem In _activeSystem.Document.TubingSystems.Where(Function(s) Not s.IsFixedTab AndAlso Not s.IsTempTubingSystem AndAlso CentralControl.GetThumbnailImageGroup(s.Key.ToString) Is Nothing).ToList
             tmpTabPageSDO = system.SdoPage
             Dim thumbnail As SdoImageShape = tmpTabPageTubingKey.Shapes.AddImage(New SdoPoint(0, 0), New SdoSize(520, 520), New Bitmap(260, 260), ts.ConvertToActiveFloorLayerKey(ReservedLayerKeys.CentralControls))
@@ -237,7 +238,7 @@ Partial Class MainWindow
             Dim right As Double = CentralControl.GetThumbnailGroups().GetGetMinMaxX()(1)
             thumbnail.Pin = New SdoPoint(If(right > 0, right + 80 + 260, 300), 260)
             thumbnail.Tag = system.Key.ToString
-            CentralControl.GetInstance(ts).AddThumbnailGroup(thumbnail)
+            central.AddThumbnailGroup(thumbnail)
             CentralControlImage.RefreshImage(_activeSystem.Document, system)
         Next
 

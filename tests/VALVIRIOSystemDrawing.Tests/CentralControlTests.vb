@@ -93,6 +93,12 @@ Public Class CentralControlTests
         Return Central.ControllerImages.Last(Function(c) c.MasterKey = masterKey)
     End Function
 
+    ''' <summary>Whether the thumbnail's image has anything drawn on it (neither white nor transparent).</summary>
+    Private Shared Function Drawn(thumbnail As SdoImageShape) As Boolean
+        Dim bmp = New Bitmap(thumbnail.Image)
+        Return (From x In Enumerable.Range(0, bmp.Width) From y In Enumerable.Range(0, bmp.Height) Let c = bmp.GetPixel(x, y) Where c.A > 0 AndAlso c.ToArgb() <> Color.White.ToArgb()).Any()
+    End Function
+
     Private Function Middle(shape As SdoShape) As Point
         Dim r = shape.RectRegion
         Return Page.ScreenDevice.GetDevicePoint((r.X1 + r.X2) / 2, (r.Y1 + r.Y2) / 2)
@@ -164,13 +170,14 @@ Public Class CentralControlTests
         ShowTab("Central Controls")
         Dim thumbnail = ThumbnailOf(first)
         Assert.Contains(thumbnail, Page.Shapes.Cast(Of SdoShape)())
-        Dim bmp = New Bitmap(thumbnail.Image)
-        Assert.True((From x In Enumerable.Range(0, bmp.Width) From y In Enumerable.Range(0, bmp.Height) Where bmp.GetPixel(x, y).ToArgb() <> Color.White.ToArgb()).Any())
+        Assert.True(Drawn(thumbnail))
 
         ShowTab(first.Text)
         Dim second = NewSystem()
+        thumbnail.Image = New Bitmap(260, 260)
         ShowTab("Central Controls")
         Assert.Equal(2, CentralControl.GetThumbnailGroups().Count)
+        Assert.True(Drawn(thumbnail))
         Assert.True(ThumbnailOf(second).Pin.X > ThumbnailOf(first).Pin.X)
     End Sub
 
