@@ -237,6 +237,7 @@ Public Module GlobalModule
         If TypeOf obj Is FixedPMVKit Then Return ObjectTypeKeys.PMVキット
         If TypeOf obj Is FixedShutoffValve Then Return ObjectTypeKeys.シャットオフバルブ
         If TypeOf obj Is FixedLeakDetectorIF Then Return ObjectTypeKeys.LeakDetectorIF
+        If TypeOf obj Is FixedCentralController Then Return ObjectTypeKeys.マルチコントローラ
         If TypeOf obj Is AccessoriesEnum Then
             Select Case CType(obj, AccessoriesEnum)
                 Case AccessoriesEnum.BallValve
@@ -329,8 +330,10 @@ Public Module GlobalModule
         Return subCategoryKey.ToString()
     End Function
 
+    ''' <summary>The central control of ts's document (of its Central Controls system; Nothing without one).</summary>
     Public Function GetInstanceCC(ts As TubingSystem) As CentralControl
-        Return CentralControl.GetInstance(ts)
+        Dim central As TubingSystem = ts.OwnerCollection.ItemOfText("Central Controls")
+        Return If(central Is Nothing, Nothing, CentralControl.GetInstance(central))
     End Function
 #End Region
 
