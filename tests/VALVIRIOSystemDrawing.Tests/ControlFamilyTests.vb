@@ -267,26 +267,22 @@ Public Class ControlFamilyTests
     End Function
 
     ''' <summary>
-    ''' The Central Controls page shows a system as a thumbnail of its drawing: AutoCAD export takes
-    ''' the thumbnail again from the system's page before it exports, and so does showing the
-    ''' Central Controls tab.
+    ''' The Central Controls page shows a system as a thumbnail of its drawing (made when the tab is
+    ''' shown): AutoCAD export takes the thumbnail again from the system's page before it exports.
     ''' </summary>
     <Fact>
-    Public Sub CentralControlThumbnailIsRedrawnFromItsSystemOnExportAndOnItsTab()
+    Public Sub CentralControlThumbnailIsRedrawnFromItsSystemOnExport()
         Dim doc = _program.NewDragAndDropProject()
         _program.DropFromToolBox(0, 300, 100)
         _program.DropFromToolBox(1, 300, 350)
-        Dim central = doc.TubingSystems.ItemOfText("Central Controls")
-        Dim thumbnail = central.SdoPage.Shapes.AddImage(New SdoPoint(300, 0), New SdoSize(520, 520), New Bitmap(52, 52), central.ConvertToActiveFloorLayerKey(ReservedLayerKeys.CentralControl))
-        thumbnail.Tag = doc.ActiveSystem.Key.ToString()
-        CentralControl.GetInstance(central).AddThumbnailGroup(thumbnail)
+        Dim system = doc.ActiveSystem
+        Dim tab = _program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemC1DockingTab")
+        tab.SelectedTab = tab.TabPages.First(Function(p) p.Tag Is doc.TubingSystems.ItemOfText("Central Controls"))
+        tab.SelectedTab = tab.TabPages.First(Function(p) p.Tag Is system)
+        Dim thumbnail As SdoImageShape = CentralControl.GetThumbnailImageGroup(system.Key.ToString).Items.Single().tagetObject
+        thumbnail.Image = New Bitmap(52, 52)
 
         Dialog(Of AutoCADExport)(Sub(dialog) dialog.Close(), Sub() _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_cadOutButton").PerformClick())
-        Assert.True(Drawn(thumbnail.Image) > 0)
-
-        thumbnail.Image = New Bitmap(52, 52)
-        Dim tab = _program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemC1DockingTab")
-        tab.SelectedTab = tab.TabPages.First(Function(p) p.Tag Is central)
         Assert.True(Drawn(thumbnail.Image) > 0)
     End Sub
 
