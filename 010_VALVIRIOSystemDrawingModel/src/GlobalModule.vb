@@ -1025,10 +1025,28 @@ Public Module GlobalModule
 
     Public Enum DxInnerMark
         None = 0
-        Connect_Kit1
-        TCC4_LiqBranchUpToLiqBranchDown
+        ' TCEU inner pipes: DxKitProperty3.MakeButtonList walks each group as one range (first To last).
         BranchToBranch1
+        BranchToBranch2
+        BranchToBranch3
+        BranchToBranch4
+        BranchToBranchBD
+        SubcoolHE
+        BranchToFS1
+        BranchToFS2
+        BranchToFS3
+        BranchToFS4
+        BranchToFS5
+        BranchToFS6
+        SlideAdjust
+        Connect_Kit1
         Connect_Kit2
+        Connect_Kit3
+        Connect_Kit4
+        Connect_Kit5
+        Connect_Kit6
+        ConnectExtB4
+        TCC4_LiqBranchUpToLiqBranchDown
         TCC4_LiqConnect_Kit1
         TCC4_LiqConnect_Kit2
         TCC4_LiqConnect_Kit3
@@ -1045,7 +1063,6 @@ Public Module GlobalModule
         TCTC6_Br1_to_Br4_Liq
         TCTC6_Br2_to_Br3_Liq
         TCTC6_Br2_to_Br5_Liq
-        Connect_Kit3
         V4TCTC_Br1_to_Br2_liq
         TCTC5_Br3_to_Dx1_Liq
         TCTC5_Br3_to_Dx2_Liq
@@ -1056,14 +1073,9 @@ Public Module GlobalModule
         TCTC6_Br5_to_Dx3_Liq
         TCTC6_Br5_to_Dx4_Liq
         TCTC6_Br3_to_Dx5_Liq
-        BranchToFS1
-        BranchToBranch2
         TCTC5_Br1_to_Br2_Gas
-        Connect_Kit4
         V4TCTC_Br2_to_Br3_liq
         TCTC6_Br1_to_Br2_Gas
-        BranchToFS2
-        BranchToBranch3
         TCC4_GasBranchUpToAhu1
         TCC4_GasBranchDownToAhu3
         TCTC5_Br1_to_Br3_Gas
@@ -1072,16 +1084,12 @@ Public Module GlobalModule
         TCTC6_Br1_to_Br4_Gas
         TCTC6_Br2_to_Br5_Gas
         suction1
-        Connect_Kit5
-        BranchToFS3
         TCC2_AhuToBranch
         TCC4_GasBranchDownToAhu2
         TCC3_BranchToAhu1
         TCC3_BranchToAhu2
         TCC4_GasBranchUpToBranchDown
         V4TCTC_Br3_to_Dx4
-        BranchToFS4
-        BranchToBranch4
         TCC1_AhuToKit
         TCC4_GasConnect_Kit1
         TCC4_GasConnect_Kit2
@@ -1093,8 +1101,6 @@ Public Module GlobalModule
         TCTC6_Dx1_to_AHU1_Liq
         TCTC5_Dx5_to_AHU5_Liq
         TCTC6_Dx6_to_AHU6_Liq
-        Connect_Kit6
-        BranchToFS5
         V4TCTC_Br1_to_Br2_gas
         V4TCTC_Br2_to_Br3_gas
         TCC2_GasConnect_Kit1
@@ -1119,8 +1125,6 @@ Public Module GlobalModule
         TCTC6_Dx4_to_AHU4_Liq
         TCTC6_Dx5_to_AHU5_Liq
         discharge1
-        BranchToFS6
-        BranchToBranchBD
         TCTC4_Br1_to_Br2
         TCTC4_Br1_to_Br3
         TCTC4_Br2_to_Dx1_Liq
@@ -1129,9 +1133,6 @@ Public Module GlobalModule
         TCTC4_Br3_to_Dx4_Liq
         V4TCTC_Br2_to_Dx2
         V4TCTC_Br3_to_DX3
-        SubcoolHE
-        SlideAdjust
-        ConnectExtB4
         connection1
         Pt1_AhuToKit
         Pt2_AhuToBranch
