@@ -154,12 +154,12 @@ Public Class FixedIndoorUnitDivision
     OutdoorUnit = -1
   End Enum
 
-  ''' <summary>TypeEnum の値 (1:U形 3,4:V-dx キット)</summary>
+  ''' <summary>TypeEnum の値 (1:U形 3,4,8:DX キット, FixedIndoorUnit.IsDxKit と同じ)</summary>
   Public Enum CassetTypes
     天吊自動首振り形 = 1
     天井カセットパッケージ形 = 3
     天吊形 = 4
-    角型カセット形 = 5
+    角型カセット形 = 8
   End Enum
 
   ''' <summary>温水ユニット (HWM) の室内機区分キー</summary>
