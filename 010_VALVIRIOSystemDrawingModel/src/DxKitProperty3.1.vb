@@ -47,7 +47,6 @@ Partial Public Class DxKitProperty3
         leftStringFormat.LineAlignment = System.Drawing.StringAlignment.Center
 
         For Each btn As Windows.Forms.Button In _tubeButtons.Values
-            btn.Visible = False
             btn.Tag = Nothing
         Next
 

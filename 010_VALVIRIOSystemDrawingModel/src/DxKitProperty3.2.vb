@@ -269,13 +269,16 @@ Partial Public Class DxKitProperty3
             End Select
         End If
         ' A button becomes visible only once its Tag is set, so buttons created for pipes the
-        ' outline does not use stay hidden.
+        ' outline does not use stay hidden. The outline drawing only clears the tags: hiding a
+        ' button that lies over the picture while it paints would paint the picture again, without end.
         For Each btn As Button In _tubeButtons.Values
             If Not btn.Tag Is Nothing Then
                 btn.Visible = True
                 ' Brought to the front so the button stays above the outline drawn behind it.
                 btn.BringToFront()
                 btn.Refresh()
+            Else
+                btn.Visible = False
             End If
         Next
     End Sub

@@ -59,11 +59,10 @@ Partial Public Class DxKitProperty3
         sfFar.Alignment = StringAlignment.Far
         sfFar.LineAlignment = StringAlignment.Center
 
-        'インナー配管ボタンを一旦非表示にする
+        'インナー配管ボタンのタグを一旦消す (表示は pictureBox_Paint で決まる)
         For Each btn As Button In _tubeButtons.Values
             ' Only the segments positioned further down get a mark in Tag again. A button left
             ' with Nothing has no segment in this layout.
-            btn.Visible = False
             btn.Tag = Nothing
         Next
 
@@ -643,9 +642,8 @@ Partial Public Class DxKitProperty3
         sfNear.Alignment = StringAlignment.Near
         sfNear.LineAlignment = StringAlignment.Center
 
-        'インナー配管ボタンを一旦非表示にする
+        'インナー配管ボタンのタグを一旦消す (表示は pictureBox_Paint で決まる)
         For Each btn As Button In _tubeButtons.Values
-            btn.Visible = False
             btn.Tag = Nothing
         Next
 

@@ -67,11 +67,10 @@ Partial Public Class DxKitProperty3
 
 
         Dim btnTemp As Button
-        ' Every pipe button is reset to hidden with no tag. Only the buttons placed below
+        ' Every pipe button's tag is cleared. Only the buttons placed below
         ' receive a position and a tag again.
         For Each tubeBtn In _tubeButtons.Values
             btnTemp = CType(tubeBtn, Button)
-            btnTemp.Visible = False
             btnTemp.Tag = Nothing
         Next
         Dim imgDX As Image = _document.ImageManager.GetImage(_dxKit.Master(False).ImageName)
@@ -377,7 +376,6 @@ Partial Public Class DxKitProperty3
         Dim btnTemp As Button
         For Each tubeBtn In _tubeButtons.Values
             btnTemp = CType(tubeBtn, Button)
-            btnTemp.Visible = False
             btnTemp.Tag = Nothing
         Next
 

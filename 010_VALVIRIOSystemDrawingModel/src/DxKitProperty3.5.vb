@@ -64,11 +64,10 @@ Partial Public Class DxKitProperty3
         Dim nameLocation As Point = Nothing
         Dim innerMark As DxInnerMark
 
-        'Hide tube buttons
+        'Clear tube button tags (pictureBox_Paint shows or hides them)
         For Each dxbutton As Button In _tubeButtons.Values
             ' Tag is set again only for the marks placed in this pass, so a button whose Tag is
             ' still Nothing was not placed by this drawing.
-            dxbutton.Visible = False
             dxbutton.Tag = Nothing
         Next
 

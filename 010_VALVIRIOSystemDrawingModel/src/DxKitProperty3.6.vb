@@ -47,10 +47,9 @@ Partial Public Class DxKitProperty3
         leftStringFormat.Alignment = System.Drawing.StringAlignment.Near
         leftStringFormat.LineAlignment = System.Drawing.StringAlignment.Center
 
-        ' Every tube button is hidden and its Tag cleared before this layout places its own, so no
+        ' Every tube button's Tag is cleared before this layout places its own, so no
         ' button keeps an earlier drawing's state unless SetTubeButton sets it again.
         For Each btn As Windows.Forms.Button In _tubeButtons.Values
-            btn.Visible = False
             btn.Tag = Nothing
         Next
 

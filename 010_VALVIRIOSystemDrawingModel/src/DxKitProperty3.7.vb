@@ -38,9 +38,8 @@ Partial Public Class DxKitProperty3
         strFmtLeft.Alignment = StringAlignment.Near
         strFmtLeft.LineAlignment = StringAlignment.Center
 
-        ' いったんチューブの編集ボタンをすべて非表示にする.
+        ' いったんチューブの編集ボタンのタグをすべて消す (表示は pictureBox_Paint で決まる).
         For Each ctrl As Button In _tubeButtons.Values
-            ctrl.Visible = False
             ctrl.Tag = Nothing
         Next
 
