@@ -135,21 +135,35 @@ Public Class DxKitTests
 
         Dim grid As List(Of String()) = Nothing
         Dim shownColumns As Integer = 0
+        Dim paints As Integer = 0
         ' The dialog fills its grid when it is shown; the names typed into the pipe name row are
         ' then confirmed with OK.
         ProgramUnderTest.WhenShown(Of DxKitProperty3)(
             Sub(dialog)
-                Dim dataGrid = Field(Of C1FlexGrid)(dialog, "_dataGrid")
-                grid = Rows(dataGrid)
-                shownColumns = dataGrid.Cols.Cast(Of Column)().Count(Function(c) c.Visible)
-                dataGrid(4, 1) = "AHU-1"
-                dataGrid(4, 2) = "AHU-2"
-                Field(Of Button)(dialog, "_okBtn").PerformClick()
+                ' Once shown, the drawing of the kit's pipes settles: over ten turns of a timer it
+                ' is not painted again and again.
+                AddHandler Field(Of PictureBox)(dialog, "_pictBox").Paint, Sub() paints += 1
+                Dim ticks = 0
+                Dim timer As New Timer With {.Interval = 30}
+                AddHandler timer.Tick,
+                    Sub()
+                        ticks += 1
+                        If ticks < 10 Then Return
+                        timer.Dispose()
+                        Dim dataGrid = Field(Of C1FlexGrid)(dialog, "_dataGrid")
+                        grid = Rows(dataGrid)
+                        shownColumns = dataGrid.Cols.Cast(Of Column)().Count(Function(c) c.Visible)
+                        dataGrid(4, 1) = "AHU-1"
+                        dataGrid(4, 2) = "AHU-2"
+                        Field(Of Button)(dialog, "_okBtn").PerformClick()
+                    End Sub
+                timer.Start()
             End Sub)
         MenuItem("_dxDetailStripMenuItem")
 
         ' One column of titles and one for each valve kit of the kit's detail: capacity,
         ' controller (one for the kit), valve kit, level.
+        Assert.InRange(paints, 0, 3)
         Assert.Equal(3, shownColumns)
         Assert.Equal({"2 HP", "2 HP"}, {grid(0)(1), grid(0)(2)})
         Assert.Equal({"DXC-01", Nothing}, {grid(1)(1), grid(1)(2)})
