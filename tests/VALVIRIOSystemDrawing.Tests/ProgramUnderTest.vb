@@ -111,14 +111,16 @@ Public Class ProgramUnderTest
     ''' <summary>File ▸ Close of the open project, answering No to the save question.</summary>
     Public Sub CloseProject()
         If _mainWindow.ActiveDocument Is Nothing Then Return
-        Dim handler As EventHandler = Sub(sender, e)
-                                          For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible AndAlso f.GetType().Name = "MessageBoxForm").ToList()
-                                              box.DialogResult = DialogResult.No
-                                          Next
-                                      End Sub
-        AddHandler Application.Idle, handler
-        Control(Of C1.Win.C1Ribbon.RibbonButton)("_appMenu_Close").PerformClick()
-        RemoveHandler Application.Idle, handler
+        ' A timer, not Application.Idle: the question may not be visible yet when the modal loop first idles.
+        Using timer As New Timer With {.Interval = 50}
+            AddHandler timer.Tick, Sub(sender, e)
+                                       For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible AndAlso f.GetType().Name = "MessageBoxForm").ToList()
+                                           box.DialogResult = DialogResult.No
+                                       Next
+                                   End Sub
+            timer.Start()
+            Control(Of C1.Win.C1Ribbon.RibbonButton)("_appMenu_Close").PerformClick()
+        End Using
     End Sub
 
     ''' <summary>The active system's page.</summary>
