@@ -134,19 +134,31 @@ Public Class IMS_Selection
             iu.Master(False) = fiu
             iu.MasterDivision = fiu.Division
         Next
-        ' The units get their shapes at once (the outdoor unit with one connection point per indoor
-        ' unit, the indoor units in a row 200 apart above it): a caller may refresh and wire the
-        ' page (the drag and drop start does) before it runs SPGDSSdoWrapper.DrawCombinationIMS.
-        ou.Shape = CType(_ts.SetIMSOutdoorUnitFunctionPoint(), Belnedex.DrawingObjects.SdoImageShape)
-        ou.Shape.Tag = ou
-        Dim pin As New Belnedex.DrawingObjects.SdoPoint(ou.Shape.Pin.X, ou.Shape.Pin.Y - 200)
-        For Each iu As IndoorUnit In _ts.IndoorUnits
-            pin = New Belnedex.DrawingObjects.SdoPoint(pin.X + 200, pin.Y)
-            iu.Shape = _ts.SpgAddSdoImageShape(_ts.SdoPage.Shapes, pin, iu.Master(False).ImageViewName(_ts.Document.Properties.ShowTopView), ObjectTypeKeys.室内機, ReservedLayerKeys.Unit, False)
-            iu.Shape.Tag = iu
-        Next
+        ' The units get their shapes at once: a caller may refresh and wire the page (the drag and
+        ' drop start does) before it runs SPGDSSdoWrapper.DrawCombinationIMS.
+        PlaceUnits(_ts)
 
         Me.DialogResult = DialogResult.OK
+    End Sub
+
+    ''' <summary>
+    ''' Places the units of the system's IMS combination that have no shape yet: the outdoor unit with
+    ''' one connection point per indoor unit, and the indoor units in a row beside it, 200 apart.
+    ''' </summary>
+    Public Shared Sub PlaceUnits(ts As TubingSystem)
+        Dim ou As OutdoorUnit = ts.OutdoorUnits.Typical
+        If ou.Shape Is Nothing Then
+            ou.Shape = CType(ts.SetIMSOutdoorUnitFunctionPoint(), Belnedex.DrawingObjects.SdoImageShape)
+            ou.Shape.Tag = ou
+        End If
+        Dim pin As New Belnedex.DrawingObjects.SdoPoint(ou.Shape.Pin.X, ou.Shape.Pin.Y - 200)
+        For Each iu As IndoorUnit In ts.IndoorUnits
+            pin = New Belnedex.DrawingObjects.SdoPoint(pin.X + 200, pin.Y)
+            If iu.Shape Is Nothing Then
+                iu.Shape = ts.SpgAddSdoImageShape(ts.SdoPage.Shapes, pin, iu.Master(False).ImageViewName(ts.Document.Properties.ShowTopView), ObjectTypeKeys.室内機, ReservedLayerKeys.Unit, False)
+                iu.Shape.Tag = iu
+            End If
+        Next
     End Sub
 
 End Class
