@@ -232,7 +232,6 @@ Partial Class MainWindow
         ' A system without a thumbnail gets one right of the others, 600 apart as the groups are laid out.
         Dim central As CentralControl = CentralControl.GetInstance(ts)
         For Each system As TubingSystem In _activeSystem.Document.TubingSystems.Where(Function(s) Not s.IsFixedTab AndAlso Not s.IsTempTubingSystem AndAlso CentralControl.GetThumbnailImageGroup(s.Key.ToString) Is Nothing).ToList
-            tmpTabPageSDO = system.SdoPage
             Dim thumbnail As SdoImageShape = tmpTabPageTubingKey.Shapes.AddImage(New SdoPoint(0, 0), New SdoSize(520, 520), New Bitmap(260, 260), ts.ConvertToActiveFloorLayerKey(ReservedLayerKeys.CentralControls))
             thumbnail.PinType = SdoShapePinTypes.CenterMiddle
             Dim right As Double = CentralControl.GetThumbnailGroups().GetGetMinMaxX()(1)
