@@ -1,0 +1,58 @@
+''' <summary>
+''' Flow selectors of a 3-way system and the FS switch item of their context menu.
+''' </summary>
+<Collection("program")>
+Public Class FlowSelectorTests
+    Implements IDisposable
+
+    Private ReadOnly _program As ProgramUnderTest
+
+    Public Sub New(program As ProgramUnderTest)
+        _program = program
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        _program.CloseProject()
+    End Sub
+
+    Private ReadOnly Property System As TubingSystem
+        Get
+            Return _program.Control(Of TubingSystem)("_activeSystem")
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' New drag and drop project of the 3-way division, outdoor unit and two indoor units,
+    ''' Automatic Piping (a series 3 flow selector on each indoor unit's pipe); the FS switch item
+    ''' of a flow selector makes it a series 4 one and back.
+    ''' </summary>
+    <Fact>
+    Public Sub FlowSelectorOnAPipeIsSwitchedBetweenSeries3And4()
+        ProgramUnderTest.WhenShown(Of FileProperty)(
+            Sub(dialog)
+                ProgramUnderTest.Field(Of List(Of RadioButton))(dialog, "_radioButtonList").First(Function(r) TypeOf r.Tag Is FixedSystemDivision AndAlso CType(r.Tag, FixedSystemDivision).Is3way).Checked = True
+                ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
+            End Sub)
+        Dim link = _program.Control(Of LinkLabel)("_startDragAndDropModeLinkLabel")
+        ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0)))
+        Assert.True(System.SystemDivision.Is3way)
+        _program.Drop(300, 100, "_unitListView", Function(tag) TypeOf tag Is FixedOutdoorUnit)
+        _program.Drop(150, 400, "_unitListView", Function(tag) TypeOf tag Is FixedIndoorUnit)
+        _program.Drop(450, 400, "_unitListView", Function(tag) TypeOf tag Is FixedIndoorUnit)
+        ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
+        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_autoTubeRibbonButton").PerformClick()
+        Application.DoEvents()
+
+        ' Automatic Piping puts a single flow selector on each indoor unit's pipe, connected.
+        Dim iu = System.IndoorUnits.Cast(Of IndoorUnit)().OrderBy(Function(u) u.Shape.Pin.X).First()
+        Dim fs = System.FlowSelectors.Cast(Of FlowSelector)().Single(Function(f) System.Connection.GetBottomConnectedIndoorUnits(f, Nothing).Contains(iu))
+        Assert.Equal(3, fs.Master.SeriesKey)
+
+        Assert.Contains("_switchFsSeriesToolStripMenuItem", _program.RightClick(fs.Shape))
+        _program.MenuItem("_switchFsSeriesToolStripMenuItem")
+        Assert.Equal(4, fs.Master.SeriesKey)
+        Assert.Contains("_switchFsSeriesToolStripMenuItem", _program.RightClick(fs.Shape))
+        _program.MenuItem("_switchFsSeriesToolStripMenuItem")
+        Assert.Equal(3, fs.Master.SeriesKey)
+    End Sub
+End Class
