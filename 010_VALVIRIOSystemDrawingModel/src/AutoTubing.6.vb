@@ -227,6 +227,9 @@ Partial Public Class AutoTubing
                 shape = _ts.SpgAddSdoImageShape(_ts.SdoPage.Shapes, pt, "tc_singlefs_3", ObjectTypeKeys.電磁弁, CType(_ts.ConvertToActiveFloorLayerKey(11), GlobalModule.ReservedLayerKeys), False)
             End If
             shape.PinType = CType(4, SdoShapePinTypes)
+            ' Centring the picture moves its function points along. A single flow selector's one
+            ' point was made on the pin, where the tube is split, so it goes back there.
+            If Not fs.Master.IsMulti Then shape.FunctionPoints(0).Location = shape.Pin
             fs.Shape = shape
             fs.Direction = GlobalModule.FlowSelectorDirectionKeys.down
             fs.SetImageSize(shape, useFsUnit)

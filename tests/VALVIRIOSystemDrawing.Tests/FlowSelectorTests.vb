@@ -23,11 +23,11 @@ Public Class FlowSelectorTests
 
     ''' <summary>
     ''' New drag and drop project of the 3-way division, outdoor unit and two indoor units,
-    ''' Automatic Piping (a series 3 flow selector on each indoor unit's pipe); the FS switch item
-    ''' of a flow selector makes it a series 4 one and back.
+    ''' Automatic Piping: a series 3 flow selector sits on each indoor unit's pipe, joined to the
+    ''' pipe on both sides. The FS switch item of a flow selector makes it a series 4 one and back.
     ''' </summary>
     <Fact>
-    Public Sub FlowSelectorOnAPipeIsSwitchedBetweenSeries3And4()
+    Public Sub AutoPipingJoinsFlowSelectorsToTheirPipesAndFsSwitchTurnsTheirSeries()
         ProgramUnderTest.WhenShown(Of FileProperty)(
             Sub(dialog)
                 ProgramUnderTest.Field(Of List(Of RadioButton))(dialog, "_radioButtonList").First(Function(r) TypeOf r.Tag Is FixedSystemDivision AndAlso CType(r.Tag, FixedSystemDivision).Is3way).Checked = True
@@ -43,10 +43,15 @@ Public Class FlowSelectorTests
         _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_autoTubeRibbonButton").PerformClick()
         Application.DoEvents()
 
-        ' Automatic Piping puts a single flow selector on each indoor unit's pipe, connected.
+        ' Each flow selector has a pipe in and a pipe out.
+        Assert.Equal(2, System.FlowSelectors.Count)
+        For Each f As FlowSelector In System.FlowSelectors
+            Assert.IsType(Of Tube)(Assert.Single(f.InItems))
+            Assert.IsType(Of Tube)(Assert.Single(f.OutItems))
+            Assert.Equal(3, f.Master.SeriesKey)
+        Next
         Dim iu = System.IndoorUnits.Cast(Of IndoorUnit)().OrderBy(Function(u) u.Shape.Pin.X).First()
         Dim fs = System.FlowSelectors.Cast(Of FlowSelector)().Single(Function(f) System.Connection.GetBottomConnectedIndoorUnits(f, Nothing).Contains(iu))
-        Assert.Equal(3, fs.Master.SeriesKey)
 
         Assert.Contains("_switchFsSeriesToolStripMenuItem", _program.RightClick(fs.Shape))
         _program.MenuItem("_switchFsSeriesToolStripMenuItem")
