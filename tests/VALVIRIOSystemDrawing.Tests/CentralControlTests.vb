@@ -22,16 +22,7 @@ Public Class CentralControlTests
 
     ''' <summary>File ▸ Close, answering No to the save question.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
-        Dim handler As EventHandler = Nothing
-        handler = Sub(sender, e)
-                      Dim box = Application.OpenForms.OfType(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = "MessageBoxForm")
-                      If box IsNot Nothing Then
-                          RemoveHandler Application.Idle, handler
-                          box.DialogResult = DialogResult.No
-                      End If
-                  End Sub
-        AddHandler Application.Idle, handler
-        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_appMenu_Close").PerformClick()
+        _program.CloseProject()
     End Sub
 
 #Region "driving"
@@ -276,7 +267,7 @@ Public Class CentralControlTests
         Dim target = IO.Path.Combine(_program.UserFolder, Guid.NewGuid().ToString("N") & Document.DefaultFileExtension)
         ChooseFile(target)
         _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_appMenu_SaveAs").PerformClick()
-        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_appMenu_Close").PerformClick()
+        _program.CloseProject()
 
         ChooseFile(target)
         _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_appMenu_Open").PerformClick()
@@ -287,20 +278,14 @@ Public Class CentralControlTests
         Assert.True(CentralControl.SearchParentMost(opened.Key).IsManager)
     End Sub
 
-    ''' <summary>Enters a path into the next open or save file dialog and confirms it (polled: the dialog's loop may not idle).</summary>
+    ''' <summary>Enters a path into the next open or save file dialog and confirms it.</summary>
     Private Sub ChooseFile(filePath As String)
-        Dim poll As Threading.Timer = Nothing
-        poll = New Threading.Timer(
-            Sub(state) _program.Window.BeginInvoke(New MethodInvoker(
-                Sub()
-                    Dim f = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(x) x.Visible AndAlso (x.Text = "Save As" OrElse x.Text = "Open"))
-                    If f Is Nothing OrElse poll Is Nothing Then Return
-                    poll.Dispose()
-                    poll = Nothing
-                    Dim all = f.Controls.Cast(Of Control)().SelectMany(Function(c) Descendants(c)).ToList()
-                    all.OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown AndAlso c.GetType() Is GetType(ComboBox)).Text = filePath
-                    all.OfType(Of Button)().First(Function(b) {"Save", "Open"}.Contains(b.Text.Replace("&", ""))).PerformClick()
-                End Sub)), Nothing, 50, 50)
+        ProgramUnderTest.WhenShown(Function(f) f.Text = "Save As" OrElse f.Text = "Open",
+                                   Sub(f)
+                                       Dim all = f.Controls.Cast(Of Control)().SelectMany(Function(c) Descendants(c)).ToList()
+                                       all.OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown AndAlso c.GetType() Is GetType(ComboBox)).Text = filePath
+                                       all.OfType(Of Button)().First(Function(b) {"Save", "Open"}.Contains(b.Text.Replace("&", ""))).PerformClick()
+                                   End Sub)
     End Sub
 
     Private Shared Function Descendants(c As Control) As IEnumerable(Of Control)

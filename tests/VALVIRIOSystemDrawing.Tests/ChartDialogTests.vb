@@ -35,15 +35,7 @@ Public Class ChartDialogTests
 
     ''' <summary>File ▸ Close, answering No to the save question.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
-        If _program.Window.ActiveDocument Is Nothing Then Return
-        Dim handler As EventHandler = Sub(sender, e)
-                                          For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible AndAlso f.GetType().Name = "MessageBoxForm").ToList()
-                                              box.DialogResult = DialogResult.No
-                                          Next
-                                      End Sub
-        AddHandler Application.Idle, handler
-        _program.Control(Of Object)("_appMenu_Close").PerformClick()
-        RemoveHandler Application.Idle, handler
+        _program.CloseProject()
     End Sub
 
     Private ReadOnly Property System As TubingSystem
@@ -198,34 +190,27 @@ Public Class ChartDialogTests
     Public Sub SeasonalPowerReportHoldsItsFiguresAndItsChartSheet()
         SetSeasonalSettings()
         Dim target = Path.Combine(_program.UserFolder, "charts.xlsx")
-        Dim done As New HashSet(Of Form)
-        Dim handler As EventHandler =
-            Sub(sender, e)
-                For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(o) o.Visible AndAlso Not done.Contains(o)).ToList()
-                    done.Add(f)
-                    If TypeOf f Is PrintDialog Then
-                        ProgramUnderTest.Raise(Find(Of CheckBox)(f, "selectAllSystemCheck"), "OnClick", EventArgs.Empty)
-                        Dim list = Find(Of CheckedListBox)(f, "printItemSelectList")
-                        For i = 0 To list.Items.Count - 1
-                            Dim report = TryCast(list.Items(i), PrintDialog.ReportObject)
-                            If report IsNot Nothing Then list.SetItemChecked(i, report.No = ReportNo.RptSPC01)
-                        Next
-                        Find(Of Button)(f, "generateButton").PerformClick()
-                        f.Close()
-                    ElseIf f.GetType().FullName.Contains("CommonDialog") Then
-                        FindAll(Of ComboBox)(f).First(Function(c) Not c.Text.Contains("(*.")).Text = target
-                        FindAll(Of Button)(f).First(Function(b) b.Text.Replace("&", "") = "Save").PerformClick()
-                    ElseIf f.GetType().Name = "MessageBoxForm" Then
-                        FindAll(Of Button)(f).First(Function(b) {"No", "OK"}.Contains(b.Text.Replace("&", ""))).PerformClick()
-                    End If
-                Next
-            End Sub
-        AddHandler Application.Idle, handler
-        Try
+        Using ProgramUnderTest.Answering(
+            Function(f)
+                If TypeOf f Is PrintDialog Then
+                    ProgramUnderTest.Raise(Find(Of CheckBox)(f, "selectAllSystemCheck"), "OnClick", EventArgs.Empty)
+                    Dim list = Find(Of CheckedListBox)(f, "printItemSelectList")
+                    For i = 0 To list.Items.Count - 1
+                        Dim report = TryCast(list.Items(i), PrintDialog.ReportObject)
+                        If report IsNot Nothing Then list.SetItemChecked(i, report.No = ReportNo.RptSPC01)
+                    Next
+                    Find(Of Button)(f, "generateButton").PerformClick()
+                    f.Close()
+                ElseIf f.GetType().FullName.Contains("CommonDialog") Then
+                    FindAll(Of ComboBox)(f).First(Function(c) Not c.Text.Contains("(*.")).Text = target
+                    FindAll(Of Button)(f).First(Function(b) b.Text.Replace("&", "") = "Save").PerformClick()
+                ElseIf f.GetType().Name = "MessageBoxForm" Then
+                    FindAll(Of Button)(f).First(Function(b) {"No", "OK"}.Contains(b.Text.Replace("&", ""))).PerformClick()
+                End If
+                Return True
+            End Function)
             _program.Control(Of Object)("_excelOutButton").PerformClick()
-        Finally
-            RemoveHandler Application.Idle, handler
-        End Try
+        End Using
 
         Dim texts = WorkbookTexts(target)
         Assert.Contains(texts, Function(t) t.EndsWith("_" & System.SystemName.Trim & "_" & MultiLanguageUtility.ResourceUtility.GetInstance().GetString("D0066F0001").Trim))

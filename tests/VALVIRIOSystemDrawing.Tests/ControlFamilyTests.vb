@@ -36,45 +36,27 @@ Public Class ControlFamilyTests
     ''' their first button.
     ''' </summary>
     Private Sub Run(button As String, answer As Func(Of Form, Boolean))
-        Dim done As New HashSet(Of Form)
-        Dim handler As EventHandler = Sub(sender, e)
-                                          For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                                              If Not f.Visible OrElse done.Contains(f) Then Continue For
-                                              done.Add(f)
-                                              If answer(f) Then Continue For
-                                              If f.GetType().Name = "MessageBoxForm" Then
-                                                  f.Controls.OfType(Of Button)().First().PerformClick()
-                                              Else
-                                                  done.Remove(f)
-                                              End If
-                                          Next
-                                      End Sub
-        AddHandler Application.Idle, handler
-        Try
+        Using ProgramUnderTest.Answering(Function(f)
+                                             If answer(f) Then Return True
+                                             If Not ProgramUnderTest.IsMessageBox(f) Then Return False
+                                             f.Controls.OfType(Of Button)().First().PerformClick()
+                                             Return True
+                                         End Function)
             ' Mono hands print documents after the first a Custom paper unless the printer list is read again.
             Drawing.Printing.PrinterSettings.InstalledPrinters.Count.ToString()
             _program.Control(Of C1.Win.C1Ribbon.RibbonButton)(button).PerformClick()
-        Finally
-            RemoveHandler Application.Idle, handler
-        End Try
+        End Using
     End Sub
 
     ''' <summary>Runs <paramref name="open"/>, which shows a dialog of type T, and answers the dialog with <paramref name="action"/>.</summary>
     Private Shared Sub Dialog(Of T As Form)(action As Action(Of T), open As Action)
         Dim shown = False
-        Dim handler As EventHandler = Sub(sender, e)
-                                          Dim form = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible)
-                                          If form IsNot Nothing AndAlso Not shown Then
-                                              shown = True
-                                              action(form)
-                                          End If
-                                      End Sub
-        AddHandler Application.Idle, handler
-        Try
+        Using ProgramUnderTest.WhenShown(Of T)(Sub(form)
+                                                   shown = True
+                                                   action(form)
+                                               End Sub)
             open()
-        Finally
-            RemoveHandler Application.Idle, handler
-        End Try
+        End Using
         Assert.True(shown, GetType(T).Name & " was not shown")
     End Sub
 
@@ -298,13 +280,10 @@ Public Class ControlFamilyTests
         Dim status = config.DataStatusFlg
         Dim versionFile = Path.Combine(Root.AppDeclare.UserDataDirectory, "VersionInfo.json")
         Dim shown = False
-        Dim closeUpdater As EventHandler = Sub(sender, e)
-                                               For Each updater In Application.OpenForms.OfType(Of SelectionToolUpdater)().ToList()
-                                                   shown = True
-                                                   updater.Close()
-                                               Next
-                                           End Sub
-        AddHandler Application.Idle, closeUpdater
+        Dim closeUpdater = ProgramUnderTest.WhenShown(Of SelectionToolUpdater)(Sub(updater)
+                                                                                    shown = True
+                                                                                    updater.Close()
+                                                                                End Sub)
         Try
             config.RegId = "1"
             config.DataStatusFlg = 2
@@ -312,7 +291,7 @@ Public Class ControlFamilyTests
             ProgramUnderTest.Raise(_program.Window, "OnShown", EventArgs.Empty)
             Application.DoEvents()
         Finally
-            RemoveHandler Application.Idle, closeUpdater
+            closeUpdater.Dispose()
             config.RegId = regId
             config.DataStatusFlg = status
         End Try

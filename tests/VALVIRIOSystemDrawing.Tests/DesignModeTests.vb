@@ -7,77 +7,48 @@ Public Class DesignModeTests
     Implements IDisposable
 
     Private ReadOnly _program As ProgramUnderTest
-    Private ReadOnly _polls As New List(Of Threading.Timer)
 
     Public Sub New(program As ProgramUnderTest)
         _program = program
     End Sub
 
-    ''' <summary>Runs action once, on the UI thread, when ready gives a form (a timer polls, as some dialogs never idle).</summary>
-    Private Sub WhenReady(Of T)(ready As Func(Of T), action As Action(Of T))
-        Dim done As Boolean = False
-        Dim poll As Threading.Timer = Nothing
-        poll = New Threading.Timer(
-            Sub(state)
-                If done OrElse Not _program.Window.IsHandleCreated Then Return
-                _program.Window.BeginInvoke(New MethodInvoker(
-                    Sub()
-                        If done Then Return
-                        Dim found = ready()
-                        If found Is Nothing Then Return
-                        done = True
-                        poll.Dispose()
-                        action(found)
-                    End Sub))
-            End Sub, Nothing, 50, 50)
-        _polls.Add(poll)
-    End Sub
-
-    ''' <summary>Runs action once on the first visible form of type T.</summary>
-    Private Sub WhenShown(Of T As Form)(action As Action(Of T))
-        WhenReady(Function() Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible), action)
-    End Sub
-
     ''' <summary>Runs action on form once no dialog it owns is shown any more.</summary>
-    Private Sub WhenOnTop(Of T As Form)(form As T, action As Action(Of T))
-        WhenReady(Function() If(Application.OpenForms.Cast(Of Form)().Any(Function(f) f.Visible AndAlso f.Owner Is form), Nothing, form), action)
+    Private Shared Sub WhenOnTop(Of T As Form)(form As T, action As Action(Of T))
+        ProgramUnderTest.WhenShown(Function(f) f Is form AndAlso Not Application.OpenForms.Cast(Of Form)().Any(Function(o) o.Visible AndAlso o.Owner Is form), Sub(f) action(form))
     End Sub
 
     ''' <summary>Closes the project the test made, without saving.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each poll In _polls
-            poll.Dispose()
-        Next
         _program.CloseProject()
     End Sub
 
     ''' <summary>A new design-mode project from the start page: New Project confirmed, then design runs on the design dialog.</summary>
     Private Sub NewDesignProject(design As Action(Of DesignDialog))
-        WhenShown(Of FileProperty)(Sub(d) ProgramUnderTest.Field(Of Button)(d, "_okButton").PerformClick())
-        WhenShown(Of DesignDialog)(design)
+        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(d) ProgramUnderTest.Field(Of Button)(d, "_okButton").PerformClick())
+        ProgramUnderTest.WhenShown(Of DesignDialog)(design)
         Dim link = _program.Control(Of LinkLabel)("_startDesignModeLinkLabel")
         ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0), MouseButtons.Left))
     End Sub
 
     ''' <summary>New on the indoor unit tab: the first type (it brings its first model), OK; then runs on the dialog.</summary>
     Private Sub NewIndoorUnit(design As DesignDialog, [then] As Action(Of DesignDialog))
-        WhenShown(Of IndoorUnitProperty)(Sub(iu)
-                                             ProgramUnderTest.Field(Of ComboBox)(iu, "_typeComboBox").SelectedIndex = 0
-                                             ProgramUnderTest.Field(Of Button)(iu, "_okButton").PerformClick()
-                                             WhenOnTop(design, [then])
-                                         End Sub)
+        ProgramUnderTest.WhenShown(Of IndoorUnitProperty)(Sub(iu)
+                                                              ProgramUnderTest.Field(Of ComboBox)(iu, "_typeComboBox").SelectedIndex = 0
+                                                              ProgramUnderTest.Field(Of Button)(iu, "_okButton").PerformClick()
+                                                              WhenOnTop(design, [then])
+                                                          End Sub)
         ProgramUnderTest.Field(Of TabControl)(design, "_mainTabControl").SelectedIndex = 0
         ProgramUnderTest.Field(Of Button)(design, "_newButton").PerformClick()
     End Sub
 
     ''' <summary>New on the combination tab: the first system type, OK, then OK or Cancel in the outdoor unit dialog; then runs on the dialog.</summary>
     Private Sub NewSystem(design As DesignDialog, outdoorUnitButton As String, [then] As Action(Of DesignDialog))
-        WhenShown(Of SelectDesignSystemDialog)(
+        ProgramUnderTest.WhenShown(Of SelectDesignSystemDialog)(
             Sub(sys)
-                WhenShown(Of OutdoorUnitProperty)(Sub(ou)
-                                                      ProgramUnderTest.Field(Of Button)(ou, outdoorUnitButton).PerformClick()
-                                                      WhenOnTop(design, [then])
-                                                  End Sub)
+                ProgramUnderTest.WhenShown(Of OutdoorUnitProperty)(Sub(ou)
+                                                                       ProgramUnderTest.Field(Of Button)(ou, outdoorUnitButton).PerformClick()
+                                                                       WhenOnTop(design, [then])
+                                                                   End Sub)
                 ProgramUnderTest.Field(Of Button)(sys, "_okButton").PerformClick()
             End Sub)
         ProgramUnderTest.Field(Of TabControl)(design, "_mainTabControl").SelectedIndex = 1
@@ -122,15 +93,15 @@ Public Class DesignModeTests
         Dim tabAfter As Integer = -1
         NewDesignProject(
             Sub(design)
-                WhenReady(Function() Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = "MessageBoxForm"),
-                          Sub(box)
-                              message = CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(box))
-                              box.Controls.OfType(Of Button)().First().PerformClick()
-                              WhenOnTop(design, Sub(d)
-                                                    tabAfter = ProgramUnderTest.Field(Of TabControl)(design, "_mainTabControl").SelectedIndex
-                                                    design.Close()
-                                                End Sub)
-                          End Sub)
+                ProgramUnderTest.WhenShown(AddressOf ProgramUnderTest.IsMessageBox,
+                    Sub(box)
+                        message = ProgramUnderTest.Field(Of String)(box, "msgbox_text")
+                        box.Controls.OfType(Of Button)().First().PerformClick()
+                        WhenOnTop(design, Sub(d)
+                                              tabAfter = ProgramUnderTest.Field(Of TabControl)(design, "_mainTabControl").SelectedIndex
+                                              design.Close()
+                                          End Sub)
+                    End Sub)
                 ProgramUnderTest.Field(Of TabControl)(design, "_mainTabControl").SelectedIndex = 1
             End Sub)
         Assert.Equal(MultiLanguageUtility.ResourceUtility.GetInstance.GetString("D0061M0004"), message)

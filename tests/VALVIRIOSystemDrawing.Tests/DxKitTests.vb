@@ -108,12 +108,12 @@ Public Class DxKitTests
         Dim kit = PlaceDxKit()
         _program.ClickPage(_program.Middle(kit.Shape))
         Ribbon("_copyRibbonButton")
-        Dim refused = ProgramUnderTest.Answer("OK")
-        Ribbon("_pasteRibbonButton")
-        _program.ClickPage(New Point(300, 400))
-        ProgramUnderTest.Raise(_program.Page.WindowClient, "OnPreviewKeyDown", New PreviewKeyDownEventArgs(Keys.Escape))
         ' The paste is refused with a message box (answered OK), and no unit is added.
-        RemoveHandler Application.Idle, refused
+        Using ProgramUnderTest.Answer("OK")
+            Ribbon("_pasteRibbonButton")
+            _program.ClickPage(New Point(300, 400))
+            ProgramUnderTest.Raise(_program.Page.WindowClient, "OnPreviewKeyDown", New PreviewKeyDownEventArgs(Keys.Escape))
+        End Using
         Assert.Same(kit, System.IndoorUnits.Cast(Of IndoorUnit)().Single())
     End Sub
 

@@ -34,7 +34,7 @@ Public Class OutputTests
 
     ''' <summary>Closes the project without saving it.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
-        If _program.Window.ActiveDocument IsNot Nothing Then Run("_appMenu_Close", Function(f) False)
+        _program.CloseProject()
     End Sub
 
     Private ReadOnly Property System As TubingSystem
@@ -89,26 +89,16 @@ Public Class OutputTests
     ''' boxes it leaves are noted and answered No (or OK).
     ''' </summary>
     Private Sub Run(button As String, answer As Func(Of Form, Boolean))
-        Dim done As New HashSet(Of Form)
-        Dim handler As EventHandler = Sub(sender, e)
-                                          For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                                              If Not f.Visible OrElse done.Contains(f) Then Continue For
-                                              done.Add(f)
-                                              If answer(f) Then Continue For
-                                              If f.GetType().Name = "MessageBoxForm" Then
-                                                  _messages.Add(MessageText(f))
-                                                  Click(f, If(Find(Of Button)(f, Function(b) b.Text.Replace("&", "") = "No") IsNot Nothing, "No", "OK"))
-                                              ElseIf TypeOf f Is PrintPreviewDialog Then
-                                                  done.Remove(f)
-                                              End If
-                                          Next
-                                      End Sub
-        AddHandler Application.Idle, handler
-        Try
+        Using ProgramUnderTest.Answering(Function(f)
+                                             If answer(f) Then Return True
+                                             If ProgramUnderTest.IsMessageBox(f) Then
+                                                 _messages.Add(MessageText(f))
+                                                 Click(f, If(Find(Of Button)(f, Function(b) b.Text.Replace("&", "") = "No") IsNot Nothing, "No", "OK"))
+                                             End If
+                                             Return Not TypeOf f Is PrintPreviewDialog
+                                         End Function)
             _program.Control(Of Object)(button).PerformClick()
-        Finally
-            RemoveHandler Application.Idle, handler
-        End Try
+        End Using
     End Sub
 
     ''' <summary>Every text cell of an .xlsx workbook.</summary>

@@ -29,21 +29,6 @@ Public Class PipingTests
         item.PerformClick()
     End Sub
 
-    ''' <summary>Answers the next message box with <paramref name="result"/>; returns the waiting handler.</summary>
-    Private Shared Function Answer(result As DialogResult, Optional seen As Action = Nothing) As EventHandler
-        Dim handler As EventHandler = Nothing
-        handler = Sub(sender, e)
-                      Dim box = Application.OpenForms.OfType(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name.Contains("MessageBox"))
-                      If box IsNot Nothing Then
-                          RemoveHandler Application.Idle, handler
-                          If seen IsNot Nothing Then seen()
-                          box.DialogResult = result
-                      End If
-                  End Sub
-        AddHandler Application.Idle, handler
-        Return handler
-    End Function
-
     ''' <summary>Outdoor unit above, three indoor units in a row below, then Automatic Piping.</summary>
     Private Sub PlaceUnitsAndPipe()
         _program.DropFromToolBox(0, 300, 100)
@@ -71,7 +56,7 @@ Public Class PipingTests
     <Fact>
     Public Sub AutoPipingWarnsWithoutUnitsAndDrawsNothingOnCancel()
         Dim warned = False
-        Answer(DialogResult.OK, Sub() warned = True)
+        ProgramUnderTest.Answer("OK", Sub() warned = True)
         Click("_autoTubeRibbonButton")
         Assert.True(warned)
         _program.DropFromToolBox(0, 300, 100)
@@ -113,7 +98,7 @@ Public Class PipingTests
     <Fact>
     Public Sub ClearPipingRemovesEveryTubeAndBranch()
         PlaceUnitsAndPipe()
-        Answer(DialogResult.Yes)
+        ProgramUnderTest.Answer("Yes")
         Click("_clearPipeRibbonButton")
         Assert.Empty(System.Tubes)
         Assert.Empty(System.Branches)
@@ -127,10 +112,10 @@ Public Class PipingTests
         Click("_wireViewRibbonToggleButton")
         Assert.False(page.Layers(ReservedLayerKeys.RefrigerantTubing).Visible)
         Assert.True(page.Layers(ReservedLayerKeys.ControlWiring).Visible)
-        Answer(DialogResult.Yes)
+        ProgramUnderTest.Answer("Yes")
         Click("_clearWireRibbonButton")
         Assert.Empty(System.ControlWires)
-        Answer(DialogResult.Yes)
+        ProgramUnderTest.Answer("Yes")
         Click("_autoWiringRibbonToggleButton")
         Assert.NotEmpty(System.ControlWires)
 
@@ -139,7 +124,7 @@ Public Class PipingTests
         Click("_autoPowerWiringRibbonToggleButton")
         Dim wired = System.PowerWires.Count
         Assert.True(wired > 0)
-        Answer(DialogResult.Yes)
+        ProgramUnderTest.Answer("Yes")
         Click("_clearPowerWireRibbonButton")
         Assert.True(System.PowerWires.Count < wired)
 
@@ -174,10 +159,8 @@ Public Class PipingTests
         Assert.False(System.SdoPage.Layers(ReservedLayerKeys.Grid).Visible)
     End Sub
 
+    ''' <summary>File ▸ Close, answering No to the save question.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
-        ' A save question, if any, is answered No; none left waiting for a later test.
-        Dim waiting = Answer(DialogResult.No)
-        Click("_appMenu_Close")
-        RemoveHandler Application.Idle, waiting
+        _program.CloseProject()
     End Sub
 End Class

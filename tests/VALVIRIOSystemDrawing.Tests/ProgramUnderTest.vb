@@ -49,20 +49,60 @@ Public Class ProgramUnderTest
         End Get
     End Property
 
+    Private Shared ReadOnly Waiting As New List(Of Timer)
+
     ''' <summary>
-    ''' Runs action once on the first visible open form of type T, from the message loop of the
-    ''' dialog that shows it; drives modal dialogs as a user would.
+    ''' Hands each visible open form to answer, which returns True once it has dealt with it (False: again
+    ''' later), until the timer returned is disposed. The timer ticks in the loops of modal dialogs too, where an
+    ''' Application.Idle handler may run before a dialog is shown and then never again. answer runs from the loop
+    ''' (BeginInvoke), not from the Tick, which Mono does not raise again while it runs: what answer opens is
+    ''' answered too.
     ''' </summary>
-    Public Shared Sub WhenShown(Of T As Form)(action As Action(Of T))
-        Dim handler As EventHandler = Nothing
-        handler = Sub(sender, e)
-                      Dim form As T = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible)
-                      If form IsNot Nothing Then
-                          RemoveHandler Application.Idle, handler
-                          action(form)
-                      End If
-                  End Sub
-        AddHandler Application.Idle, handler
+    Public Shared Function Answering(answer As Func(Of Form, Boolean)) As Timer
+        Dim done As New HashSet(Of Form)
+        Dim timer As New Timer With {.Interval = 50}
+        AddHandler timer.Tick, Sub()
+                                   For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(o) o.Visible AndAlso o.IsHandleCreated AndAlso done.Add(o)).ToList()
+                                       f.BeginInvoke(New MethodInvoker(Sub() If timer.Enabled AndAlso Not (f.Visible AndAlso answer(f)) Then done.Remove(f)))
+                                   Next
+                               End Sub
+        Waiting.Add(timer)
+        timer.Start()
+        Return timer
+    End Function
+
+    ''' <summary>Runs action once on the first visible open form that matches, from the loop that shows it.</summary>
+    Public Shared Function WhenShown(match As Func(Of Form, Boolean), action As Action(Of Form)) As Timer
+        Dim timer As Timer = Nothing
+        timer = Answering(Function(f)
+                              If Not match(f) Then Return False
+                              timer.Dispose()
+                              action(f)
+                              Return True
+                          End Function)
+        Return timer
+    End Function
+
+    Public Shared Function WhenShown(Of T As Form)(action As Action(Of T)) As Timer
+        Return WhenShown(Function(f) TypeOf f Is T, Sub(f) action(CType(f, T)))
+    End Function
+
+    Public Shared Function IsMessageBox(form As Form) As Boolean
+        Return form.GetType().Name = "MessageBoxForm"
+    End Function
+
+    ''' <summary>Presses the button <paramref name="caption"/> of the next message box, shown to seen first.</summary>
+    Public Shared Function Answer(caption As String, Optional seen As Action(Of Form) = Nothing) As Timer
+        Return WhenShown(AddressOf IsMessageBox, Sub(box)
+                                                     If seen IsNot Nothing Then seen(box)
+                                                     box.Controls.OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = caption).PerformClick()
+                                                 End Sub)
+    End Function
+
+    ''' <summary>Drops every answer still waiting.</summary>
+    Public Shared Sub StopWaiting()
+        Waiting.ForEach(Sub(t) t.Dispose())
+        Waiting.Clear()
     End Sub
 
     ''' <summary>A control or component of the main window by its designer name.</summary>
@@ -108,17 +148,18 @@ Public Class ProgramUnderTest
         Throw New MissingMemberException(target.GetType().Name, name)
     End Function
 
-    ''' <summary>File ▸ Close of the open project, answering No to the save question.</summary>
+    ''' <summary>
+    ''' Drops the answers the test still waits for, then File ▸ Close of the open project, answering No to the
+    ''' save question. A saved project may ask too: Saved compares a new save with the file, and the time of its
+    ''' zip entry steps every two seconds.
+    ''' </summary>
     Public Sub CloseProject()
+        StopWaiting()
         If _mainWindow.ActiveDocument Is Nothing Then Return
-        ' A timer, not Application.Idle: the question may not be visible yet when the modal loop first idles.
-        Using timer As New Timer With {.Interval = 50}
-            AddHandler timer.Tick, Sub(sender, e)
-                                       For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible AndAlso f.GetType().Name = "MessageBoxForm").ToList()
-                                           box.DialogResult = DialogResult.No
-                                       Next
-                                   End Sub
-            timer.Start()
+        Using Answering(Function(f)
+                            If IsMessageBox(f) Then f.DialogResult = DialogResult.No
+                            Return True
+                        End Function)
             Control(Of C1.Win.C1Ribbon.RibbonButton)("_appMenu_Close").PerformClick()
         End Using
     End Sub
@@ -188,20 +229,6 @@ Public Class ProgramUnderTest
         Dim link = Control(Of LinkLabel)("_startDragAndDropModeLinkLabel")
         Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0), MouseButtons.Left))
         Return _mainWindow.ActiveDocument
-    End Function
-
-    ''' <summary>Answers the next message box with the button of the given text; returns the waiting handler.</summary>
-    Public Shared Function Answer(buttonText As String) As EventHandler
-        Dim handler As EventHandler = Nothing
-        handler = Sub(sender, e)
-                      Dim form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().FullName.Contains("MessageBox"))
-                      If form IsNot Nothing Then
-                          RemoveHandler Application.Idle, handler
-                          form.Controls.OfType(Of Button)().First(Function(b) b.Text = buttonText).PerformClick()
-                      End If
-                  End Sub
-        AddHandler Application.Idle, handler
-        Return handler
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose

@@ -25,36 +25,6 @@ Public Class ProjectTests
     End Function
 
 #Region "driving"
-    ''' <summary>
-    ''' Runs action once on the first visible open form that matches, on the UI thread from the
-    ''' loop of the dialog that shows it. A timer polls for it, since some dialogs repaint without
-    ''' pause and their loop never idles.
-    ''' </summary>
-    Private Sub WhenShown(match As Func(Of Form, Boolean), action As Action(Of Form))
-        Dim done As Boolean = False
-        Dim poll As Threading.Timer = Nothing
-        poll = New Threading.Timer(
-            Sub(state)
-                If done OrElse Not Window.IsHandleCreated Then Return
-                Window.BeginInvoke(New MethodInvoker(
-                    Sub()
-                        If done Then Return
-                        Dim form As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso match(f))
-                        If form Is Nothing Then Return
-                        done = True
-                        poll.Dispose()
-                        action(form)
-                    End Sub))
-            End Sub, Nothing, 50, 50)
-        _polls.Add(poll)
-    End Sub
-
-    Private ReadOnly _polls As New List(Of Threading.Timer)
-
-    Private Sub WhenShown(Of T As Form)(action As Action(Of T))
-        WhenShown(Function(f) TypeOf f Is T, Sub(f) action(DirectCast(f, T)))
-    End Sub
-
     Private Shared Function Find(Of T As Control)(parent As Control, match As Func(Of T, Boolean)) As T
         For Each child As Control In parent.Controls
             Dim found As T = If(TypeOf child Is T AndAlso match(DirectCast(child, T)), DirectCast(child, T), Find(child, match))
@@ -67,26 +37,20 @@ Public Class ProjectTests
         Find(Of Button)(form, Function(b) b.Name = name).PerformClick()
     End Sub
 
-    ''' <summary>Presses a button of the next message box (or any dialog) with that caption.</summary>
-    Private Sub Answer(caption As String)
-        WhenShown(Function(f) Find(Of Button)(f, Function(b) b.Text.Replace("&", "") = caption) IsNot Nothing,
-                  Sub(f) Find(Of Button)(f, Function(b) b.Text.Replace("&", "") = caption).PerformClick())
-    End Sub
-
     ''' <summary>Enters a path into the next open or save file dialog and confirms it.</summary>
     Private Sub ChooseFile(filePath As String)
-        WhenShown(Function(f) f.Text = "Save As" OrElse f.Text = "Open",
-                  Sub(f)
-                      Find(Of ComboBox)(f, Function(c) c.DropDownStyle = ComboBoxStyle.DropDown AndAlso c.GetType() Is GetType(ComboBox)).Text = filePath
-                      Find(Of Button)(f, Function(b) {"Save", "Open"}.Contains(b.Text.Replace("&", ""))).PerformClick()
-                  End Sub)
+        ProgramUnderTest.WhenShown(Function(f) f.Text = "Save As" OrElse f.Text = "Open",
+                                   Sub(f)
+                                       Find(Of ComboBox)(f, Function(c) c.DropDownStyle = ComboBoxStyle.DropDown AndAlso c.GetType() Is GetType(ComboBox)).Text = filePath
+                                       Find(Of Button)(f, Function(b) {"Save", "Open"}.Contains(b.Text.Replace("&", ""))).PerformClick()
+                                   End Sub)
     End Sub
 
     Private Sub OkOnFileProperty(Optional edit As Action(Of FileProperty) = Nothing)
-        WhenShown(Of FileProperty)(Sub(dialog)
-                                       If edit IsNot Nothing Then edit(dialog)
-                                       Press(dialog, "_okButton")
-                                   End Sub)
+        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog)
+                                                        If edit IsNot Nothing Then edit(dialog)
+                                                        Press(dialog, "_okButton")
+                                                    End Sub)
     End Sub
 
     Private Sub EnterText(name As String, text As String)
@@ -105,23 +69,27 @@ Public Class ProjectTests
         _program.Control(Of C1.Win.C1Ribbon.RibbonButton)(name).PerformClick()
     End Sub
 
-    Private Function NewDragAndDropProject() As Document
-        OkOnFileProperty()
-        ClickLink("_startDragAndDropModeLinkLabel")
-        Return Window.ActiveDocument
-    End Function
-
     Private Function TempProjectPath() As String
         Return Path.Combine(_program.UserFolder, Guid.NewGuid().ToString("N") & Document.DefaultFileExtension)
     End Function
 
+    ''' <summary>
+    ''' Waits for the start of a two-second step of the clock. Saved compares a new save with the file, and the
+    ''' time of its zip entry steps every two seconds: a save now and its check fall in one step.
+    ''' </summary>
+    Private Shared Sub WaitForTwoSecondStep()
+        Do While Date.Now.Second Mod 2 = 1 OrElse Date.Now.Millisecond > 200
+            Threading.Thread.Sleep(10)
+        Loop
+    End Sub
+
     ''' <summary>A new drag and drop project saved under a new name and closed again.</summary>
     Private Function SavedProject() As String
-        NewDragAndDropProject()
+        _program.NewDragAndDropProject()
         Dim target = TempProjectPath()
         ChooseFile(target)
         Click("_appMenu_SaveAs")
-        Click("_appMenu_Close")
+        _program.CloseProject()
         Return target
     End Function
 
@@ -133,18 +101,12 @@ Public Class ProjectTests
 
     ''' <summary>Closes whatever the test left open, without saving.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
-        If Window.ActiveDocument IsNot Nothing Then
-            If Not Window.ActiveDocument.Saved Then Answer("No")
-            Click("_appMenu_Close")
-        End If
-        For Each poll In _polls
-            poll.Dispose()
-        Next
+        _program.CloseProject()
     End Sub
 
     <Fact>
     Public Sub NewDragAndDropProjectOpensItsSystemOnTheDrawingPage()
-        Dim doc = NewDragAndDropProject()
+        Dim doc = _program.NewDragAndDropProject()
 
         Assert.NotNull(doc)
         Assert.Equal(1, doc.TubingSystems.Cast(Of TubingSystem)().Count(Function(ts) ts.OperationMode = OperationModeKeys.DragAndDropMode))
@@ -156,10 +118,10 @@ Public Class ProjectTests
     Public Sub NewDesignProjectOpensTheDesignDialogAndClosingItLeavesNoProject()
         Dim designShown As Boolean = False
         OkOnFileProperty()
-        WhenShown(Of DesignDialog)(Sub(design)
-                                       designShown = True
-                                       design.Close()
-                                   End Sub)
+        ProgramUnderTest.WhenShown(Of DesignDialog)(Sub(design)
+                                                        designShown = True
+                                                        design.Close()
+                                                    End Sub)
         ClickLink("_startDesignModeLinkLabel")
 
         Assert.True(designShown)
@@ -169,18 +131,19 @@ Public Class ProjectTests
     <Fact>
     Public Sub NewQuotationProjectGoesBackFromTheIndoorUnitsToTheProjectDialog()
         Dim projectDialogs As Integer = 0
-        WhenShown(Of FileProperty)(Sub(dialog)
-                                       projectDialogs += 1
-                                       WhenShown(Of SelectIndoorUnitDialog)(
-                                           Sub(units)
-                                               WhenShown(Of FileProperty)(Sub(again)
-                                                                              projectDialogs += 1
-                                                                              Press(again, "_cancelButton")
-                                                                          End Sub)
-                                               Press(units, "_backButton")
-                                           End Sub)
-                                       Press(dialog, "_okButton")
-                                   End Sub)
+        ProgramUnderTest.WhenShown(Of FileProperty)(
+            Sub(dialog)
+                projectDialogs += 1
+                ProgramUnderTest.WhenShown(Of SelectIndoorUnitDialog)(
+                    Sub(units)
+                        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(again)
+                                                                        projectDialogs += 1
+                                                                        Press(again, "_cancelButton")
+                                                                    End Sub)
+                        Press(units, "_backButton")
+                    End Sub)
+                Press(dialog, "_okButton")
+            End Sub)
         Click("_newQuotation")
 
         Assert.Equal(2, projectDialogs)
@@ -189,17 +152,18 @@ Public Class ProjectTests
 
     <Fact>
     Public Sub SaveAsThenOpenGivesBackTheProject()
-        Dim doc = NewDragAndDropProject()
+        Dim doc = _program.NewDragAndDropProject()
         doc.Properties.SubjectName = "Round trip"
         Dim target = TempProjectPath()
         Dim systems = doc.TubingSystems.Count
 
+        WaitForTwoSecondStep()
         ChooseFile(target)
         Click("_appMenu_SaveAs")
         Assert.True(File.Exists(target))
         Assert.Equal(target, doc.FilePath)
         Assert.True(doc.Saved)
-        Click("_appMenu_Close")
+        _program.CloseProject()
         Assert.Null(Window.ActiveDocument)
 
         ChooseFile(target)
@@ -220,14 +184,14 @@ Public Class ProjectTests
         Assert.Equal(target, Window.ActiveDocument.FilePath)
         Assert.Equal(target, Window.FileAccessHistries.First())
         Assert.Equal(1, Window.FileAccessHistries.Count(Function(h) h = target))
-        Click("_appMenu_Close")
+        _program.CloseProject()
 
         ClickLink(RecentLink(target, remove:=True))
         Assert.DoesNotContain(target, Window.FileAccessHistries)
         Assert.Null(RecentLink(target))
         Assert.NotNull(RecentLink(other))
 
-        Answer("OK")
+        ProgramUnderTest.Answer("OK")
         ClickLink("_removeRecentAllLinkLabel")
         Assert.Empty(Window.FileAccessHistries)
         Assert.Null(RecentLink(other))
@@ -262,11 +226,12 @@ Public Class ProjectTests
         doc.TubingSystems.ItemAt(0).Text = "Saved again"
         Assert.False(doc.Saved)
 
+        WaitForTwoSecondStep()
         Click("_appMenu_Save")
         Assert.True(doc.Saved)
         ProgramUnderTest.Raise(_program.Control(Of Timer)("_autoSaveTimer"), "OnTick", EventArgs.Empty)
         Assert.True(File.Exists(Path.ChangeExtension(target, Nothing) & "_autobackup" & Document.DefaultFileExtension))
-        Click("_appMenu_Close")
+        _program.CloseProject()
 
         ChooseFile(target)
         Click("_appMenu_Open")
@@ -275,15 +240,15 @@ Public Class ProjectTests
 
     <Fact>
     Public Sub ClosingAsksToSaveAChangedProjectAndCancelKeepsIt()
-        Dim doc = NewDragAndDropProject()
+        Dim doc = _program.NewDragAndDropProject()
         Assert.False(doc.Saved)
 
-        Answer("Cancel")
+        ProgramUnderTest.Answer("Cancel")
         Click("_appMenu_Quit")
         Assert.True(Window.Visible)
         Assert.Same(doc, Window.ActiveDocument)
 
-        Answer("No")
+        ProgramUnderTest.Answer("No")
         Click("_appMenu_Close")
         Assert.Null(Window.ActiveDocument)
         Assert.False(_program.Control(Of Panel)("_mainPanel").Visible)
@@ -291,7 +256,7 @@ Public Class ProjectTests
 
     <Fact>
     Public Sub ProjectPropertiesChangeTheProject()
-        Dim doc = NewDragAndDropProject()
+        Dim doc = _program.NewDragAndDropProject()
         EnterText("_projectTitleTextBox", "Renamed")
         Click("_ribbonButton_Project")
         Assert.Equal("Renamed", doc.Properties.SubjectName)
@@ -299,7 +264,7 @@ Public Class ProjectTests
 
     <Fact>
     Public Sub SystemPropertiesRenameTheSystemTab()
-        Dim doc = NewDragAndDropProject()
+        Dim doc = _program.NewDragAndDropProject()
         EnterText("_systemNameTextBox", "Ground floor")
         Click("_systemRibbonButton")
         Assert.Equal("Ground floor", doc.ActiveSystem.Text)
@@ -308,7 +273,7 @@ Public Class ProjectTests
 
     <Fact>
     Public Sub NewDuplicateAndDeleteSystemChangeTheSystemTabs()
-        Dim doc = NewDragAndDropProject()
+        Dim doc = _program.NewDragAndDropProject()
         Dim first = doc.ActiveSystem.Text
         Dim tabs = SystemTabs().Count
 
@@ -317,11 +282,11 @@ Public Class ProjectTests
         Assert.Equal(tabs + 1, SystemTabs().Count)
         Assert.Equal("Added", doc.ActiveSystem.Text)
 
-        Answer("OK")
+        ProgramUnderTest.Answer("OK")
         Click("_systemCopyRibbonButton")
         Assert.Equal(tabs + 2, SystemTabs().Count)
 
-        Answer("Yes")
+        ProgramUnderTest.Answer("Yes")
         _program.Control(Of ToolStripMenuItem)("_deleteSystemMenuItem").PerformClick()
         Assert.Equal(tabs + 1, SystemTabs().Count)
         Assert.Contains(first, SystemTabs())

@@ -35,26 +35,9 @@ End Class
 Public Class UnregisteredStartTests
     Private Const ChildVariable As String = "VSD_UNREGISTERED_START"
 
-    ''' <summary>Runs action once on the first visible open form that matches, from the Idle of the loop showing it.</summary>
-    Private Shared Sub OnIdle(match As Func(Of Form, Boolean), action As Action(Of Form))
-        Dim handler As EventHandler = Nothing
-        handler = Sub(sender, e)
-                      Dim form As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso match(f))
-                      If form IsNot Nothing Then
-                          RemoveHandler Application.Idle, handler
-                          action(form)
-                      End If
-                  End Sub
-        AddHandler Application.Idle, handler
-    End Sub
-
     Private Shared Sub Press(form As Form, name As String)
         DirectCast(form.Controls.Find(name, True)(0), Button).PerformClick()
     End Sub
-
-    Private Shared Function IsMessageBox(form As Form) As Boolean
-        Return form.GetType().Name = "MessageBoxForm"
-    End Function
 
     ''' <summary>Writes the text of a message box to the report and presses its OK.</summary>
     Private Shared Sub ReportAndConfirm(box As Form, report As String)
@@ -98,27 +81,27 @@ Public Class UnregisteredStartTests
 
     ''' <summary>In the child process: the program's start, each dialog answered as above.</summary>
     Private Shared Sub StartAndAnswer(report As String)
-        OnIdle(Function(f) TypeOf f Is UserRegistrationScalable,
-               Sub(agreement)
-                   OnIdle(Function(f) TypeOf f Is UserRegistration,
-                          Sub(registration)
-                              For Each entry In {"_firstNameTextBox", "_lastNameTextBox", "_companyTextBox", "_mailTextBox"}
-                                  registration.Controls.Find(entry, True)(0).Text = "x@y.z"
-                              Next
-                              OnIdle(AddressOf IsMessageBox,
-                                     Sub(refusal)
-                                         OnIdle(Function(f) TypeOf f Is UserRegistrationScalable,
-                                                Sub(again)
-                                                    OnIdle(AddressOf IsMessageBox, Sub(ending) ReportAndConfirm(ending, report))
-                                                    Press(again, "cancel_Button")
-                                                End Sub)
-                                         ReportAndConfirm(refusal, report)
-                                         Press(registration, "_previousButton")
-                                     End Sub)
-                              Press(registration, "_registButton")
-                          End Sub)
-                   Press(agreement, "ok_Button")
-               End Sub)
+        ProgramUnderTest.WhenShown(Of UserRegistrationScalable)(
+            Sub(agreement)
+                ProgramUnderTest.WhenShown(Of UserRegistration)(
+                    Sub(registration)
+                        For Each entry In {"_firstNameTextBox", "_lastNameTextBox", "_companyTextBox", "_mailTextBox"}
+                            registration.Controls.Find(entry, True)(0).Text = "x@y.z"
+                        Next
+                        ProgramUnderTest.WhenShown(AddressOf ProgramUnderTest.IsMessageBox,
+                            Sub(refusal)
+                                ProgramUnderTest.WhenShown(Of UserRegistrationScalable)(
+                                    Sub(again)
+                                        ProgramUnderTest.WhenShown(AddressOf ProgramUnderTest.IsMessageBox, Sub(ending) ReportAndConfirm(ending, report))
+                                        Press(again, "cancel_Button")
+                                    End Sub)
+                                ReportAndConfirm(refusal, report)
+                                Press(registration, "_previousButton")
+                            End Sub)
+                        Press(registration, "_registButton")
+                    End Sub)
+                Press(agreement, "ok_Button")
+            End Sub)
         GetType(Root).GetMethod("Run", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(New Root(New String() {}), Nothing)
     End Sub
 End Class

@@ -18,13 +18,8 @@ Public Class ToolsTests
     End Sub
 
     ''' <summary>Answers waiting for a window that never came are dropped with their test.</summary>
-    Private Shared ReadOnly Waiting As New List(Of EventHandler)
-
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each handler In Waiting
-            RemoveHandler Application.Idle, handler
-        Next
-        Waiting.Clear()
+        ProgramUnderTest.StopWaiting()
     End Sub
 
 #Region "Helpers"
@@ -47,17 +42,7 @@ Public Class ToolsTests
 
     ''' <summary>Runs action on the first visible open form whose type has this name.</summary>
     Private Shared Sub WhenShownNamed(typeName As String, action As Action(Of Form))
-        Dim handler As EventHandler = Nothing
-        handler = Sub(sender, e)
-                      Dim form = Application.OpenForms.OfType(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = typeName)
-                      If form IsNot Nothing Then
-                          RemoveHandler Application.Idle, handler
-                          Waiting.Remove(handler)
-                          action(form)
-                      End If
-                  End Sub
-        Waiting.Add(handler)
-        AddHandler Application.Idle, handler
+        ProgramUnderTest.WhenShown(Function(f) f.GetType().Name = typeName, action)
     End Sub
 
     ''' <summary>Answers the next message box, noting its text.</summary>
@@ -69,18 +54,15 @@ Public Class ToolsTests
     End Sub
     ''' <summary>Runs action, answering every message box it shows.</summary>
     Private Shared Sub AnsweringMessages(answer As DialogResult, action As Action, Optional texts As List(Of String) = Nothing)
-        Dim handler As EventHandler = Sub(sender, e)
-                                          For Each box In Application.OpenForms.OfType(Of Form)().Where(Function(f) f.Visible AndAlso f.GetType().Name = "MessageBoxForm").ToList()
-                                              If texts IsNot Nothing Then texts.Add(Ctl(Of String)(box, "msgbox_text"))
-                                              box.DialogResult = answer
-                                          Next
-                                      End Sub
-        AddHandler Application.Idle, handler
-        Try
+        Using ProgramUnderTest.Answering(Function(box)
+                                             If ProgramUnderTest.IsMessageBox(box) Then
+                                                 If texts IsNot Nothing Then texts.Add(Ctl(Of String)(box, "msgbox_text"))
+                                                 box.DialogResult = answer
+                                             End If
+                                             Return True
+                                         End Function)
             action()
-        Finally
-            RemoveHandler Application.Idle, handler
-        End Try
+        End Using
     End Sub
 
     ''' <summary>A new project the way the start links make one (CreateDocument, SetNewDocument).</summary>
@@ -91,11 +73,6 @@ Public Class ToolsTests
         GetType(MainWindow).GetMethod("RefreshAppMenu", Flags).Invoke(window, Nothing)
         Return CType(doc, Document)
     End Function
-
-    ''' <summary>Closes the project from the application menu, not saving it.</summary>
-    Private Sub CloseDocument()
-        AnsweringMessages(DialogResult.No, Sub() _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_appMenu_Close").PerformClick())
-    End Sub
 
     ''' <summary>Answers the next file or folder dialog with this path (Cancel when it is Nothing).</summary>
     Private Shared Sub WhenPathAsked(path As String)
@@ -191,7 +168,7 @@ Public Class ToolsTests
             Assert.Same(system, doc.ActiveSystem)
             Assert.NotNull(system.ErrorCheckClass.Results)
         Finally
-            CloseDocument()
+            _program.CloseProject()
         End Try
     End Sub
     <Fact>
@@ -510,7 +487,7 @@ Public Class ToolsTests
             Assert.Contains(name, doc.TubingSystems.Cast(Of TubingSystem)().Select(Function(t) t.SystemName))
             Assert.Contains("Here", doc.TubingSystems.Cast(Of TubingSystem)().Select(Function(t) t.SystemName))
         Finally
-            CloseDocument()
+            _program.CloseProject()
         End Try
     End Sub
 #End Region
@@ -546,7 +523,7 @@ Public Class ToolsTests
             Assert.Equal(doc.TubingSystems.Cast(Of TubingSystem)().Select(Function(t) t.SystemName), opened.TubingSystems.Cast(Of TubingSystem)().Select(Function(t) t.SystemName))
             opened.Dispose()
         Finally
-            CloseDocument()
+            _program.CloseProject()
         End Try
     End Sub
 
@@ -578,7 +555,7 @@ Public Class ToolsTests
             Assert.Equal("", system.RequestIDforLimitOverride)
             Assert.False(system.IsApprovalLimitOverride)
         Finally
-            CloseDocument()
+            _program.CloseProject()
         End Try
     End Sub
 #End Region

@@ -32,19 +32,6 @@ Public Class UnitTests
         Return System.IndoorUnits.Cast(Of IndoorUnit)().First()
     End Function
 
-    ''' <summary>Answers the next message box with <paramref name="result"/>.</summary>
-    Private Shared Sub Answer(result As DialogResult)
-        Dim handler As EventHandler = Nothing
-        handler = Sub(sender, e)
-                      Dim box = Application.OpenForms.OfType(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = "MessageBoxForm")
-                      If box IsNot Nothing Then
-                          RemoveHandler Application.Idle, handler
-                          box.DialogResult = result
-                      End If
-                  End Sub
-        AddHandler Application.Idle, handler
-    End Sub
-
     ''' <summary>
     ''' Drags the tool box item whose tag is a <typeparamref name="T"/> onto client point (x, y) of
     ''' the drawing: the list's drag start (its click handler), then the drop on the page window,
@@ -70,15 +57,7 @@ Public Class UnitTests
 
     ''' <summary>Runs <paramref name="action"/> on the next modal dialog shown, from its message loop.</summary>
     Private Shared Sub OnDialog(action As Action(Of Form))
-        Dim handler As EventHandler = Nothing
-        handler = Sub(sender, e)
-                      Dim f = Application.OpenForms.OfType(Of Form)().FirstOrDefault(Function(x) x.Visible AndAlso x.Modal)
-                      If f IsNot Nothing Then
-                          RemoveHandler Application.Idle, handler
-                          action(f)
-                      End If
-                  End Sub
-        AddHandler Application.Idle, handler
+        ProgramUnderTest.WhenShown(Function(f) f.Modal, action)
     End Sub
 
     <Fact>

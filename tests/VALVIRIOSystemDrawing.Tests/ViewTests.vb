@@ -20,11 +20,7 @@ Public Class ViewTests
 
     ''' <summary>Closes the test's document through File, Close, answering No to saving it.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
-        If _program.Window.ActiveDocument IsNot Nothing Then
-            Dim handler = ProgramUnderTest.Answer("No")
-            Click("_appMenu_Close")
-            RemoveHandler Application.Idle, handler
-        End If
+        _program.CloseProject()
     End Sub
 
     ''' <summary>Clicks a ribbon or menu item of the main window as the user does.</summary>
@@ -35,16 +31,11 @@ Public Class ViewTests
 
     ''' <summary>Answers the next file or folder dialog: the file name typed (when given), then the button clicked.</summary>
     Private Shared Sub ChooseFile(file As String, Optional button As String = "Open")
-        Dim handler As EventHandler = Nothing
-        handler = Sub(sender, e)
-                      Dim form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().FullName.Contains("CommonDialog"))
-                      If form IsNot Nothing Then
-                          RemoveHandler Application.Idle, handler
-                          If file IsNot Nothing Then form.Controls.OfType(Of ComboBox)().Where(Function(c) c.GetType() Is GetType(ComboBox)).OrderBy(Function(c) c.Top).First().Text = file
-                          form.Controls.OfType(Of Button)().First(Function(b) b.Text = button).PerformClick()
-                      End If
-                  End Sub
-        AddHandler Application.Idle, handler
+        ProgramUnderTest.WhenShown(Function(f) f.GetType().FullName.Contains("CommonDialog"),
+                                   Sub(form)
+                                       If file IsNot Nothing Then form.Controls.OfType(Of ComboBox)().Where(Function(c) c.GetType() Is GetType(ComboBox)).OrderBy(Function(c) c.Top).First().Text = file
+                                       form.Controls.OfType(Of Button)().First(Function(b) b.Text = button).PerformClick()
+                                   End Sub)
     End Sub
 
     Private Shared Function Find(Of T As Control)(form As Control, name As String) As T
@@ -128,9 +119,9 @@ Public Class ViewTests
         Dim exportFolder = Directory.CreateDirectory(Path.Combine(_folder, "export")).FullName
         doc.AppConfig.DefaultSavePath = exportFolder
         ChooseFile(Nothing, "OK")
-        Dim openFolder = ProgramUnderTest.Answer("No")
-        Click("_backGroundImageExportButton")
-        RemoveHandler Application.Idle, openFolder
+        Using ProgramUnderTest.Answer("No")
+            Click("_backGroundImageExportButton")
+        End Using
         Assert.Equal(File.ReadAllBytes(image), File.ReadAllBytes(Path.Combine(exportFolder, bg.GetExportFileName())))
     End Sub
 
@@ -190,9 +181,9 @@ Public Class ViewTests
         Dim file = Path.Combine(_folder, "iso.dxf")
         ChooseFile(file, "Save")
         ProgramUnderTest.WhenShown(Of AutoCad3DExportDialog)(Sub(dialog) Find(Of Button)(dialog, "_okButton").PerformClick())
-        Dim done = ProgramUnderTest.Answer("OK")
-        Find(Of Button)(toolBox, "_AutoCadDXFExportButton").PerformClick()
-        RemoveHandler Application.Idle, done
+        Using ProgramUnderTest.Answer("OK")
+            Find(Of Button)(toolBox, "_AutoCadDXFExportButton").PerformClick()
+        End Using
 
         Dim db As New Teigha.DatabaseServices.Database(False, True)
         db.DxfIn(file, Nothing)
