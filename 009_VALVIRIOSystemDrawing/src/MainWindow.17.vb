@@ -192,6 +192,15 @@ Partial Public Class MainWindow
                         RefreshSystemInformation(False)
                     End If
 
+                    ' The system's thumbnail leaves the Central Controls page, and a group it leaves empty takes its controllers.
+                    Dim central As CentralControl = GlobalModule.GetInstanceCC(deleteTub)
+                    Dim thumbnailGroup As ThumbnailImageGroup = If(central Is Nothing, Nothing, CentralControl.GetThumbnailImageGroup(deleteTub.Key.ToString))
+                    If thumbnailGroup IsNot Nothing Then
+                        Dim thumbnail As SdoImageShape = thumbnailGroup.Items.First(Function(t) t.SystemKey = deleteTub.Key.ToString).tagetObject
+                        central.RemoveThumbnail(thumbnail)
+                        thumbnail.OwnerCollection.Remove(thumbnail, True)
+                    End If
+
                     ' The document is taken before Dispose, because it is still needed for the
                     ' removal and the checks that follow.
                     Dim ownerDocument As Document = deleteTub.Document

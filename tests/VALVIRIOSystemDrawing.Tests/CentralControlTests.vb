@@ -185,6 +185,29 @@ Public Class CentralControlTests
     End Sub
 
     ''' <summary>
+    ''' Deleting a system (the tab's Delete System) takes its thumbnail off the Central Controls page,
+    ''' with the controllers of the group it leaves empty.
+    ''' </summary>
+    <Fact>
+    Public Sub DeletingASystemTakesItsThumbnailAndItsGroupsControllers()
+        Dim first = _program.Control(Of TubingSystem)("_activeSystem")
+        Dim second = NewSystem()
+        ShowTab("Central Controls")
+        Dim thumbnail = ThumbnailOf(second)
+        Dim manager = DropController(2, thumbnail)
+        ShowTab(second.Text)
+        ProgramUnderTest.Answer("Yes")
+        _program.Control(Of ToolStripMenuItem)("_deleteSystemMenuItem").PerformClick()
+        ShowTab("Central Controls")
+        Assert.Null(CentralControl.GetThumbnailImageGroup(second.Key.ToString))
+        Assert.Single(CentralControl.GetThumbnailGroups())
+        Assert.DoesNotContain(thumbnail, Page.Shapes.Cast(Of SdoShape)())
+        Assert.DoesNotContain(manager, Central.ControllerImages)
+        Assert.DoesNotContain(manager.ImageShape, Page.Shapes.Cast(Of SdoShape)())
+        Assert.Contains(ThumbnailOf(first), Page.Shapes.Cast(Of SdoShape)())
+    End Sub
+
+    ''' <summary>
     ''' A central controller dropped from the tool box onto a system's thumbnail heads that system's
     ''' TCC link, wired down to the thumbnail.
     ''' </summary>
