@@ -80,8 +80,7 @@ Partial Public Class CentralControl
 #Region "Voids"
 	''' <summary>
 	''' Returns the single shared instance, rebuilt for whichever TubingSystem is passed. The
-	''' system is identified only by GetHashCode, so a different object with an equal hash keeps
-	''' the cached groups and images. A Nothing ts throws here.
+	''' system is identified by GetHashCode and by the cached groups' own system. A Nothing ts throws here.
 	''' </summary>
 	Public Shared Function GetInstance(ByRef ts As TubingSystem) As CentralControl
 		If _instance Is Nothing Then _instance = New CentralControl
@@ -90,7 +89,9 @@ Partial Public Class CentralControl
 			Dim tsHash As Integer = ts.GetHashCode
 			' Switching to another system disposes the cached groups, images and address
 			' items, so references obtained earlier must not be used after this call.
-			If tsHash <> _instance._tsHashCode Then
+			' Mono derives an object's hash from its address, so a new project's system can get the
+			' hash of the closed project's one: the cached groups' own system is compared too.
+			If tsHash <> _instance._tsHashCode OrElse (_instance._thumbnailGroups IsNot Nothing AndAlso _instance._thumbnailGroups.TubingSystem IsNot ts) Then
 				If _instance._thumbnailGroups IsNot Nothing Then
 					_instance._thumbnailGroups.Clear()
 					_instance._thumbnailGroups.Dispose()

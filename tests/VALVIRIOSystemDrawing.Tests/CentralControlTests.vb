@@ -165,9 +165,6 @@ Public Class CentralControlTests
 
         ShowTab(first.Text)
         Dim second = NewSystem()
-        ' The second system gets an outdoor unit: the Central Controls error check of a later project still walks
-        ' these thumbnails and reads each system's division (README).
-        _program.DropFromToolBox(0, 300, 100)
         thumbnail.Image = New Bitmap(260, 260)
         ShowTab("Central Controls")
         Assert.Equal(2, CentralControl.GetThumbnailGroups().Count)
