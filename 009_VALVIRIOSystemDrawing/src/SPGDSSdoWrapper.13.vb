@@ -318,6 +318,14 @@ Partial Public Class SPGDSSdoWrapper
         End If
     End Sub
 
+    ''' <summary>移動後：ShapeMovingで外したユニットのコメント、配管サイズ等を移動先で描き直す</summary>
+    Private Sub _sdoActivePage_ShapeMoved(ByVal sender As Object, ByVal e As SdoShapesEventArgs) Handles _sdoActivePage.ShapeMoved
+        SetRefreshFlg_All(True)
+        AfterEditProcedure(True)
+        SetUndoRedoEnabled()
+        _sdoActivePage.Draw()
+    End Sub
+
     ''' <summary>座標の補正（自動配管と同じ規則）</summary>
     Private Function GetCorrectedPoint(ByVal pt As SdoPoint, Optional ByVal targetBranch As Object = Nothing) As SdoPoint
         Return New AutoTubing(_activeSystem).GetCorrectedPoint(pt, targetBranch)

@@ -246,4 +246,21 @@ Public Class UnitTests
         Assert.Single(units, Function(u) u.GroupControl = GroupControlStats.Follwer)
         Assert.Single(units.Select(Function(u) u.GroupName).Distinct())
     End Sub
+
+    <Fact>
+    Public Sub UnitDraggedWithTheMouseKeepsItsLabelsBesideIt()
+        Drop(Of FixedIndoorUnit)(200, 300)
+        Dim iu = IndoorUnit()
+        Dim label = Function() System.Comments.Cast(Of Comment)().Single(Function(c) c.OwnerObject Is iu AndAlso c.Status = CommentStatusKeys.IU_ModelNumber).Shape
+        Dim offset = label().Pin.X - iu.Shape.Pin.X
+        Dim start = _program.Middle(iu.Shape)
+        _program.ClickPage(start)
+        Mouse("OnMouseDown", MouseButtons.Left, start)
+        For i = 1 To 10
+            Mouse("OnMouseMove", MouseButtons.Left, New Point(start.X + i * 20, start.Y))
+        Next
+        Mouse("OnMouseUp", MouseButtons.Left, New Point(start.X + 200, start.Y))
+        Assert.True(_program.Page.Shapes.Contains(label()))
+        Assert.Equal(iu.Shape.Pin.X + offset, label().Pin.X)
+    End Sub
 End Class
