@@ -43,11 +43,12 @@ Public Class FlowSelectorTests
         _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_autoTubeRibbonButton").PerformClick()
         Application.DoEvents()
 
-        ' Each flow selector has a pipe in and a pipe out.
+        ' Each flow selector has a pipe in and a sized pipe out.
         Assert.Equal(2, System.FlowSelectors.Count)
         For Each f As FlowSelector In System.FlowSelectors
             Assert.IsType(Of Tube)(Assert.Single(f.InItems))
-            Assert.IsType(Of Tube)(Assert.Single(f.OutItems))
+            ' The pipe below a single series 3 flow selector is sized from the FromFS rows.
+            Assert.True(Assert.IsType(Of Tube)(Assert.Single(f.OutItems)).BasePipes.Gaz > 0)
             Assert.Equal(3, f.Master.SeriesKey)
         Next
         Dim iu = System.IndoorUnits.Cast(Of IndoorUnit)().OrderBy(Function(u) u.Shape.Pin.X).First()
