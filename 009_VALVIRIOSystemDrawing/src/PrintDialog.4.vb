@@ -381,7 +381,7 @@ Partial Public Class PrintDialog
             End If
         End If
 
-        ' Isometric views count only outside simple mode, matching where the IsometricView report
+        ' Isometric views count only outside simple mode, matching where the isometric report (29)
         ' is offered.
         If Not RootConstants.IsSimpleMode Then
             For Each isometric As IsometricData In _document.IsometricDataCollection
