@@ -1899,7 +1899,7 @@ Public Class ReportSheetOf_07
             If ts.SetOutdoorUnit IsNot Nothing Then
                 systemOu = ts.SetOutdoorUnit
             ElseIf ts.OutdoorUnits Is Nothing = False AndAlso ts.OutdoorUnits.Count > 0 Then
-                systemOu = ts.OutdoorUnits(0).Master
+                systemOu = ts.OutdoorUnits.ItemAt(0).Master
             ElseIf ts.isLargePAC Then
                 systemOu = ts.LargePACDetail.OutdoorUnit
             End If

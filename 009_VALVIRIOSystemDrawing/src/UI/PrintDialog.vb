@@ -9,7 +9,7 @@ Partial Public Class PrintDialog
     ''' Compared against the saved Lighting option count minus one to decide whether the nested
     ''' layout applies.
     ''' </summary>
-    Private ReadOnly _outdoorIndoorProfileItemCnt As Integer
+    Private ReadOnly _outdoorIndoorProfileItemCnt As Integer = OutdoorIndoorProfileItems.Ou_NumberOfIndoorUnits
 
 
     Private Sub ReadSalesData()
