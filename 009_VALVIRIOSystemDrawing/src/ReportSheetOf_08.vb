@@ -393,7 +393,7 @@ Public Class ReportSheetOf_08
         MyBase.New(document, pageNumber)
 
         _tsList.Add(ts)
-        BaseSheetName = GetSheetName(8)
+        BaseSheetName = GetSheetName(49)
         InsertAfterSheetName = GetSheetName(1)
         IndexName = TubingSystem.SystemName.Trim
         SubIndexName = TubingSystem.SystemName.Trim & " " & GetString("D0059F0001").Trim
