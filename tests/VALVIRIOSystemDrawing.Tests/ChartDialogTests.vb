@@ -236,6 +236,63 @@ Public Class ChartDialogTests
         Assert.InRange(figures(2) - figures(0) - figures(1), -0.01D, 0.01D)
     End Sub
 
+    ''' <summary>
+    ''' Excel output offers the system details report (ReportSheetOf_08, report 8) of an R32 system:
+    ''' ticked with its safety equipment option, its sheet holds the room and the room's R32 graph
+    ''' (a blank picture under Mono).
+    ''' </summary>
+    <PrinterFact>
+    Public Sub PrintDialogOffersTheR32GraphReport()
+        RoomOf("Office", 12D, 30D, System.IndoorUnits.Cast(Of IndoorUnit)().First())
+        Dim target = Path.Combine(_program.UserFolder, "r32.xlsx")
+        Dim sheet As ReportSheetOf_08 = Nothing
+        Dim done As New HashSet(Of Form)
+        Dim handler As EventHandler =
+            Sub(sender, e)
+                For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(o) o.Visible AndAlso Not done.Contains(o)).ToList()
+                    done.Add(f)
+                    If TypeOf f Is PrintDialog Then
+                        ProgramUnderTest.Raise(Find(Of CheckBox)(f, "selectAllSystemCheck"), "OnClick", EventArgs.Empty)
+                        Dim list = Find(Of CheckedListBox)(f, "printItemSelectList")
+                        For i = 0 To list.Items.Count - 1
+                            Dim report = TryCast(list.Items(i), PrintDialog.ReportObject)
+                            If report Is Nothing Then Continue For
+                            list.SetItemChecked(i, report.No = ReportNo.SystemDiagram)
+                            If report.No = ReportNo.SystemDiagram Then sheet = report.Reports.OfType(Of ReportSheetOf_08)().Single()
+                        Next
+                        ' Ticking the report selects it, so its options show.
+                        Find(Of CheckBox)(f, "sdOption4").Checked = True
+                        Find(Of Button)(f, "generateButton").PerformClick()
+                        f.Close()
+                    ElseIf f.GetType().FullName.Contains("CommonDialog") Then
+                        FindAll(Of ComboBox)(f).First(Function(c) Not c.Text.Contains("(*.")).Text = target
+                        FindAll(Of Button)(f).First(Function(b) b.Text.Replace("&", "") = "Save").PerformClick()
+                    ElseIf f.GetType().Name = "MessageBoxForm" Then
+                        FindAll(Of Button)(f).First(Function(b) {"No", "OK"}.Contains(b.Text.Replace("&", ""))).PerformClick()
+                    End If
+                Next
+            End Sub
+        AddHandler Application.Idle, handler
+        Try
+            _program.Control(Of Object)("_excelOutButton").PerformClick()
+        Finally
+            RemoveHandler Application.Idle, handler
+        End Try
+
+        Assert.True(sheet.ShowSafetyEquipment)
+        Assert.False(sheet.ExcludeR32Graph)
+        Assert.Contains("Office", WorkbookTexts(target))
+        ' Besides each page's header logo in column A, the system details sheet carries the room's R32 graph.
+        Dim sheetName = "_" & System.SystemName.Trim & "_" & MultiLanguageUtility.ResourceUtility.GetInstance().GetString("D0059F0001").Trim
+        Using zip = ZipFile.OpenRead(target)
+            Dim read = Function(entry As String) New StreamReader(zip.GetEntry(entry).Open()).ReadToEnd()
+            Dim id = Regex.Match(read("xl/workbook.xml"), "<sheet [^>]*name=""\d+" & Regex.Escape(sheetName) & """[^>]*r:id=""(\w+)""").Groups(1).Value
+            Dim part = Regex.Match(read("xl/_rels/workbook.xml.rels"), "Id=""" & id & """[^>]*Target=""[^""]*/([^""/]+)""").Groups(1).Value
+            Dim drawing = Regex.Match(read("xl/worksheets/_rels/" & part & ".rels"), "Target=""\.\./(drawings/[^""]+)""").Groups(1).Value
+            Assert.Contains(Regex.Matches(read("xl/" & drawing), "<xdr:from>\s*<xdr:col>(\d+)<").Cast(Of Match)(), Function(m) m.Groups(1).Value <> "0")
+        End Using
+    End Sub
+
     Private Shared Function FindAll(Of T As Control)(parent As Control) As IEnumerable(Of T)
         Return parent.Controls.Cast(Of Control)().SelectMany(Function(c) If(TypeOf c Is T, {CType(c, T)}, Enumerable.Empty(Of T)()).Concat(FindAll(Of T)(c)))
     End Function
