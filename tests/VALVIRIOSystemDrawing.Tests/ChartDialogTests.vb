@@ -257,8 +257,8 @@ Public Class ChartDialogTests
                         For i = 0 To list.Items.Count - 1
                             Dim report = TryCast(list.Items(i), PrintDialog.ReportObject)
                             If report Is Nothing Then Continue For
-                            list.SetItemChecked(i, report.No = ReportNo.SystemDiagram)
-                            If report.No = ReportNo.SystemDiagram Then sheet = report.Reports.OfType(Of ReportSheetOf_08)().Single()
+                            list.SetItemChecked(i, report.No = ReportNo.Rpt08)
+                            If report.No = ReportNo.Rpt08 Then sheet = report.Reports.OfType(Of ReportSheetOf_08)().Single()
                         Next
                         ' Ticking the report selects it, so its options show.
                         Find(Of CheckBox)(f, "sdOption4").Checked = True

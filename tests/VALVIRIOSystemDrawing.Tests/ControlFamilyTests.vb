@@ -153,7 +153,7 @@ Public Class ControlFamilyTests
                                      Dim list = Find(Of CheckedListBox)(f, "printItemSelectList")
                                      For i = 0 To list.Items.Count - 1
                                          Dim report = TryCast(list.Items(i), PrintDialog.ReportObject)
-                                         If report IsNot Nothing AndAlso report.No = ReportNo.WiringDiagram Then list.SetItemChecked(i, True)
+                                         If report IsNot Nothing AndAlso report.No = ReportNo.CadWiring Then list.SetItemChecked(i, True)
                                      Next
                                      counted = CInt(Find(Of Label)(f, "approxPagesLabel").Text)
                                      Find(Of Button)(f, "generateButton").PerformClick()
