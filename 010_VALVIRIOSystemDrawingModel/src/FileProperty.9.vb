@@ -195,7 +195,7 @@ Partial Public Class FileProperty
 
         ' Area is converted to the base unit and rounded to an integer, with ties going to even
         ' (12.5 becomes 12). Height and volume keep their decimals.
-        info.RoomName = g(row, 2).ToString
+        info.RoomName = CStr(g(row, 2))
         info.Area = CInt(GetBaseArea(CDbl(g(row, 12))))
         info.Height = CDec(GetBaseVolume(CDbl(g(row, 13))))
         info.Volume = CDec(GetBaseVolume(CDbl(g(row, 14))))

@@ -292,4 +292,21 @@ Public Class ProjectTests
         Assert.Contains(first, SystemTabs())
         Assert.Contains("Added", SystemTabs())
     End Sub
+
+    <Fact>
+    Public Sub SystemPropertiesKeepTheNamedNewRoomAndDropTheBlankOne()
+        Dim doc = _program.NewDragAndDropProject()
+        OkOnFileProperty(Sub(dialog)
+                             Dim grid = ProgramUnderTest.Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(dialog, "_roomsGrid")
+                             ' The Rooms tab, New, then the name typed into the row's name cell; a second New row stays unnamed.
+                             ProgramUnderTest.Field(Of TabControl)(dialog, "_propertyTab").SelectedTab = ProgramUnderTest.Field(Of TabPage)(dialog, "_roomTabPage")
+                             Press(dialog, "_newRoomButton")
+                             grid.StartEditing(grid.Rows.Count - 1, 2, "H"c)
+                             grid.Editor.Text = "Hall"
+                             grid.FinishEditing()
+                             Press(dialog, "_newRoomButton")
+                         End Sub)
+        Click("_systemRibbonButton")
+        Assert.Equal({"Hall"}, doc.ActiveSystem.Rooms.Cast(Of Room)().Select(Function(r) r.RoomName).ToArray())
+    End Sub
 End Class

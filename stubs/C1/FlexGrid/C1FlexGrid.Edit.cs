@@ -61,6 +61,7 @@ namespace C1.Win.C1FlexGrid
             string list = st.ComboList;
             _editMap = st.DataMap;
             bool ellipsis = list == "..." || list == "|...";
+            if (list == "...") { key = '\0'; text = null; }   // "..." is a button only: typing does not go into the cell ("|..." takes it)
             if (ed == null)
             {
                 if (_editMap != null || (!string.IsNullOrEmpty(list) && !ellipsis))
@@ -77,6 +78,7 @@ namespace C1.Win.C1FlexGrid
                 else
                     ed = _textEditor ?? (_textEditor = new GridTextEditor());
             }
+            if (ed == _textEditor) _textEditor.ReadOnly = list == "...";
             if (ed.Parent != this) { ed.Parent?.Controls.Remove(ed); Controls.Add(ed); }
             ed.Font = st.Font;
             LoadEditor(ed, row, col, data, key, text);
