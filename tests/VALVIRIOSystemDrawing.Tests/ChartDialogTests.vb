@@ -190,27 +190,7 @@ Public Class ChartDialogTests
     Public Sub SeasonalPowerReportHoldsItsFiguresAndItsChartSheet()
         SetSeasonalSettings()
         Dim target = Path.Combine(_program.UserFolder, "charts.xlsx")
-        Using ProgramUnderTest.Answering(
-            Function(f)
-                If TypeOf f Is PrintDialog Then
-                    ProgramUnderTest.Raise(Find(Of CheckBox)(f, "selectAllSystemCheck"), "OnClick", EventArgs.Empty)
-                    Dim list = Find(Of CheckedListBox)(f, "printItemSelectList")
-                    For i = 0 To list.Items.Count - 1
-                        Dim report = TryCast(list.Items(i), PrintDialog.ReportObject)
-                        If report IsNot Nothing Then list.SetItemChecked(i, report.No = ReportNo.RptSPC01)
-                    Next
-                    Find(Of Button)(f, "generateButton").PerformClick()
-                    f.Close()
-                ElseIf f.GetType().FullName.Contains("CommonDialog") Then
-                    FindAll(Of ComboBox)(f).First(Function(c) Not c.Text.Contains("(*.")).Text = target
-                    FindAll(Of Button)(f).First(Function(b) b.Text.Replace("&", "") = "Save").PerformClick()
-                ElseIf f.GetType().Name = "MessageBoxForm" Then
-                    FindAll(Of Button)(f).First(Function(b) {"No", "OK"}.Contains(b.Text.Replace("&", ""))).PerformClick()
-                End If
-                Return True
-            End Function)
-            _program.Control(Of Object)("_excelOutButton").PerformClick()
-        End Using
+        ExcelOutput(target, Function(report) report.No = ReportNo.RptSPC01)
 
         Dim texts = WorkbookTexts(target)
         Assert.Contains(texts, Function(t) t.EndsWith("_" & System.SystemName.Trim & "_" & MultiLanguageUtility.ResourceUtility.GetInstance().GetString("D0066F0001").Trim))
@@ -231,38 +211,11 @@ Public Class ChartDialogTests
         RoomOf("Office", 12D, 30D, System.IndoorUnits.Cast(Of IndoorUnit)().First())
         Dim target = Path.Combine(_program.UserFolder, "r32.xlsx")
         Dim sheet As ReportSheetOf_08 = Nothing
-        Dim done As New HashSet(Of Form)
-        Dim handler As EventHandler =
-            Sub(sender, e)
-                For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(o) o.Visible AndAlso Not done.Contains(o)).ToList()
-                    done.Add(f)
-                    If TypeOf f Is PrintDialog Then
-                        ProgramUnderTest.Raise(Find(Of CheckBox)(f, "selectAllSystemCheck"), "OnClick", EventArgs.Empty)
-                        Dim list = Find(Of CheckedListBox)(f, "printItemSelectList")
-                        For i = 0 To list.Items.Count - 1
-                            Dim report = TryCast(list.Items(i), PrintDialog.ReportObject)
-                            If report Is Nothing Then Continue For
-                            list.SetItemChecked(i, report.No = ReportNo.Rpt08)
-                            If report.No = ReportNo.Rpt08 Then sheet = report.Reports.OfType(Of ReportSheetOf_08)().Single()
-                        Next
-                        ' Ticking the report selects it, so its options show.
+        ExcelOutput(target, Function(report) report.No = ReportNo.Rpt08,
+                    Sub(f)
                         Find(Of CheckBox)(f, "sdOption4").Checked = True
-                        Find(Of Button)(f, "generateButton").PerformClick()
-                        f.Close()
-                    ElseIf f.GetType().FullName.Contains("CommonDialog") Then
-                        FindAll(Of ComboBox)(f).First(Function(c) Not c.Text.Contains("(*.")).Text = target
-                        FindAll(Of Button)(f).First(Function(b) b.Text.Replace("&", "") = "Save").PerformClick()
-                    ElseIf f.GetType().Name = "MessageBoxForm" Then
-                        FindAll(Of Button)(f).First(Function(b) {"No", "OK"}.Contains(b.Text.Replace("&", ""))).PerformClick()
-                    End If
-                Next
-            End Sub
-        AddHandler Application.Idle, handler
-        Try
-            _program.Control(Of Object)("_excelOutButton").PerformClick()
-        Finally
-            RemoveHandler Application.Idle, handler
-        End Try
+                        sheet = Find(Of CheckedListBox)(f, "printItemSelectList").Items.OfType(Of PrintDialog.ReportObject)().Single(Function(r) r.No = ReportNo.Rpt08).Reports.OfType(Of ReportSheetOf_08)().Single()
+                    End Sub)
 
         Assert.True(sheet.ShowSafetyEquipment)
         Assert.False(sheet.ExcludeR32Graph)
@@ -275,6 +228,33 @@ Public Class ChartDialogTests
             Dim part = Regex.Match(read("xl/_rels/workbook.xml.rels"), "Id=""" & id & """[^>]*Target=""[^""]*/([^""/]+)""").Groups(1).Value
             Dim drawing = Regex.Match(read("xl/worksheets/_rels/" & part & ".rels"), "Target=""\.\./(drawings/[^""]+)""").Groups(1).Value
             Assert.Contains(Regex.Matches(read("xl/" & drawing), "<xdr:from>\s*<xdr:col>(\d+)<").Cast(Of Match)(), Function(m) m.Groups(1).Value <> "0")
+        End Using
+    End Sub
+
+    ''' <summary>Excel output of the reports <paramref name="tick"/> picks (after <paramref name="options"/>) into <paramref name="target"/>.</summary>
+    Private Sub ExcelOutput(target As String, tick As Func(Of PrintDialog.ReportObject, Boolean), Optional options As Action(Of Form) = Nothing)
+        Using ProgramUnderTest.Answering(
+            Function(f)
+                If TypeOf f Is PrintDialog Then
+                    ProgramUnderTest.Raise(Find(Of CheckBox)(f, "selectAllSystemCheck"), "OnClick", EventArgs.Empty)
+                    Dim list = Find(Of CheckedListBox)(f, "printItemSelectList")
+                    For i = 0 To list.Items.Count - 1
+                        Dim report = TryCast(list.Items(i), PrintDialog.ReportObject)
+                        If report IsNot Nothing Then list.SetItemChecked(i, tick(report))
+                    Next
+                    ' Ticking a report selects it, so its options show.
+                    If options IsNot Nothing Then options(f)
+                    Find(Of Button)(f, "generateButton").PerformClick()
+                    f.Close()
+                ElseIf f.GetType().FullName.Contains("CommonDialog") Then
+                    FindAll(Of ComboBox)(f).First(Function(c) Not c.Text.Contains("(*.")).Text = target
+                    FindAll(Of Button)(f).First(Function(b) b.Text.Replace("&", "") = "Save").PerformClick()
+                ElseIf f.GetType().Name = "MessageBoxForm" Then
+                    FindAll(Of Button)(f).First(Function(b) {"No", "OK"}.Contains(b.Text.Replace("&", ""))).PerformClick()
+                End If
+                Return True
+            End Function)
+            _program.Control(Of Object)("_excelOutButton").PerformClick()
         End Using
     End Sub
 
