@@ -32,12 +32,6 @@ Public Class CentralControlTests
         End Get
     End Property
 
-    Private ReadOnly Property Page As SdoPage
-        Get
-            Return _program.Control(Of TubingSystem)("_activeSystem").SdoPage
-        End Get
-    End Property
-
     Private ReadOnly Property Central As CentralControl
         Get
             Return CentralControl.GetInstance(Doc.TubingSystems.ItemOfText("Central Controls"))
@@ -74,12 +68,12 @@ Public Class CentralControlTests
         list.SelectedItems.Clear()
         item.Selected = True
         GetType(MainWindow).GetMethod("_controllersListView_Click", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(_program.Window, {list, EventArgs.Empty})
-        Dim screen = Page.WindowClient.PointToScreen(Middle(onto))
+        Dim screen = _program.Page.WindowClient.PointToScreen(_program.Middle(onto))
         Dim e As New DragEventArgs(New DataObject(item), 0, screen.X, screen.Y, DragDropEffects.All, DragDropEffects.None)
-        ProgramUnderTest.Raise(Page.WindowClient, "OnDragEnter", e)
-        ProgramUnderTest.Raise(Page.WindowClient, "OnDragOver", e)
+        ProgramUnderTest.Raise(_program.Page.WindowClient, "OnDragEnter", e)
+        ProgramUnderTest.Raise(_program.Page.WindowClient, "OnDragOver", e)
         Assert.Equal(DragDropEffects.Move, e.Effect)
-        ProgramUnderTest.Raise(Page.WindowClient, "OnDragDrop", e)
+        ProgramUnderTest.Raise(_program.Page.WindowClient, "OnDragDrop", e)
         _program.Control(Of SPGDSSdoWrapper)("_sdoWrapper").EndDragDropMode()
         Return Central.ControllerImages.Last(Function(c) c.MasterKey = masterKey)
     End Function
@@ -90,54 +84,10 @@ Public Class CentralControlTests
         Return (From x In Enumerable.Range(0, bmp.Width) From y In Enumerable.Range(0, bmp.Height) Let c = bmp.GetPixel(x, y) Where c.A > 0 AndAlso c.ToArgb() <> Color.White.ToArgb()).Any()
     End Function
 
-    Private Function Middle(shape As SdoShape) As Point
-        Dim r = shape.RectRegion
-        Return Page.ScreenDevice.GetDevicePoint((r.X1 + r.X2) / 2, (r.Y1 + r.Y2) / 2)
-    End Function
-
-    Private Sub Mouse(onMethod As String, button As MouseButtons, pt As Point)
-        ProgramUnderTest.Raise(Page.WindowClient, onMethod, New MouseEventArgs(button, 1, pt.X, pt.Y, 0))
-    End Sub
-
-    ''' <summary>
-    ''' Selects shapes (a click on the first, the others added as a Ctrl click does) and right-clicks
-    ''' the first; returns the names of the context menu items shown.
-    ''' </summary>
-    Private Function RightClick(ParamArray shapes As SdoShape()) As List(Of String)
-        Dim pt = Middle(shapes(0))
-        For Each button In {MouseButtons.Left, MouseButtons.Right}
-            If button = MouseButtons.Right Then
-                For Each other In shapes.Skip(1)
-                    Page.Selection.Add(other)
-                Next
-            End If
-            Mouse("OnMouseMove", MouseButtons.None, pt)
-            Mouse("OnMouseDown", button, pt)
-            Mouse("OnMouseUp", button, pt)
-            Application.DoEvents()
-        Next
-        Dim menu = _program.Control(Of ContextMenuStrip)("_editContextMenuStrip")
-        Dim shown = menu.Items.Cast(Of ToolStripItem)().Where(Function(i) i.Available).Select(Function(i) i.Name).ToList()
-        menu.Close()
-        Return shown
-    End Function
-
-    Private Sub MenuItem(name As String)
-        _program.Control(Of ToolStripMenuItem)(name).PerformClick()
-        Application.DoEvents()
-    End Sub
-
-    ''' <summary>A control of a dialog by its designer name.</summary>
-    Private Shared Function Field(Of T)(form As Object, name As String) As T
-        Const flags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public
-        Dim p = form.GetType().GetProperty(name, flags)
-        Return CType(If(p IsNot Nothing, p.GetValue(form), form.GetType().GetField(name, flags).GetValue(form)), T)
-    End Function
-
     ''' <summary>Sets the cell of column (a ColumnKeys name) in the first row whose address item matches.</summary>
     Private Shared Sub SetCell(dialog As AddressSettingDialog, column As String, row As Func(Of ControllerAddressItem, Boolean), value As String)
-        Dim grid = Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(dialog, "_mainGrid")
-        Dim col = Field(Of IDictionary)(dialog, "_cols").Keys.Cast(Of Object)().Select(Function(k) k.ToString()).ToList().IndexOf(column)
+        Dim grid = ProgramUnderTest.Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(dialog, "_mainGrid")
+        Dim col = ProgramUnderTest.Field(Of IDictionary)(dialog, "_cols").Keys.Cast(Of Object)().Select(Function(k) k.ToString()).ToList().IndexOf(column)
         grid(Enumerable.Range(1, grid.Rows.Count - 1).First(Function(r) row(CType(grid.GetUserData(r, 0), ControllerAddressItem))), col) = value
     End Sub
 
@@ -145,9 +95,9 @@ Public Class CentralControlTests
     Private Sub MenuItem(Of T As Form)(name As String, edit As Action(Of T))
         ProgramUnderTest.WhenShown(Of T)(Sub(dialog)
                                              edit(dialog)
-                                             Field(Of Button)(dialog, "_okButton").PerformClick()
+                                             ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
                                          End Sub)
-        MenuItem(name)
+        _program.MenuItem(name)
     End Sub
 #End Region
 
@@ -160,7 +110,7 @@ Public Class CentralControlTests
         Dim first = _program.Control(Of TubingSystem)("_activeSystem")
         ShowTab("Central Controls")
         Dim thumbnail = ThumbnailOf(first)
-        Assert.Contains(thumbnail, Page.Shapes.Cast(Of SdoShape)())
+        Assert.Contains(thumbnail, _program.Page.Shapes.Cast(Of SdoShape)())
         Assert.True(Drawn(thumbnail))
 
         ShowTab(first.Text)
@@ -189,10 +139,10 @@ Public Class CentralControlTests
         ShowTab("Central Controls")
         Assert.Null(CentralControl.GetThumbnailImageGroup(second.Key.ToString))
         Assert.Single(CentralControl.GetThumbnailGroups())
-        Assert.DoesNotContain(thumbnail, Page.Shapes.Cast(Of SdoShape)())
+        Assert.DoesNotContain(thumbnail, _program.Page.Shapes.Cast(Of SdoShape)())
         Assert.DoesNotContain(manager, Central.ControllerImages)
-        Assert.DoesNotContain(manager.ImageShape, Page.Shapes.Cast(Of SdoShape)())
-        Assert.Contains(ThumbnailOf(first), Page.Shapes.Cast(Of SdoShape)())
+        Assert.DoesNotContain(manager.ImageShape, _program.Page.Shapes.Cast(Of SdoShape)())
+        Assert.Contains(ThumbnailOf(first), _program.Page.Shapes.Cast(Of SdoShape)())
     End Sub
 
     ''' <summary>
@@ -203,12 +153,12 @@ Public Class CentralControlTests
     Public Sub ControllerDroppedOnAThumbnailHeadsItsSystem()
         Dim system = _program.Control(Of TubingSystem)("_activeSystem")
         ShowTab("Central Controls")
-        Dim wires = Page.Shapes.Cast(Of SdoShape)().Count(Function(s) TypeOf s.Tag Is ControlWire)
+        Dim wires = _program.Page.Shapes.Cast(Of SdoShape)().Count(Function(s) TypeOf s.Tag Is ControlWire)
         Dim manager = DropController(2, ThumbnailOf(system))
         Assert.True(manager.IsManager)
         Assert.Equal(CentralControl.GetThumbnailImageGroup(system.Key.ToString).Key, manager.GroupKey)
         Assert.Same(manager, CentralControl.SearchParentMost(system.Key))
-        Assert.True(Page.Shapes.Cast(Of SdoShape)().Count(Function(s) TypeOf s.Tag Is ControlWire) > wires)
+        Assert.True(_program.Page.Shapes.Cast(Of SdoShape)().Count(Function(s) TypeOf s.Tag Is ControlWire) > wires)
     End Sub
 
     ''' <summary>Address setting from a thumbnail's context menu sets the system address of its outdoor unit.</summary>
@@ -216,7 +166,7 @@ Public Class CentralControlTests
     Public Sub AddressSettingOnAThumbnailSetsItsSystemAddress()
         Dim system = _program.Control(Of TubingSystem)("_activeSystem")
         ShowTab("Central Controls")
-        Assert.Contains("_addressSettingMenuItem", RightClick(ThumbnailOf(system)))
+        Assert.Contains("_addressSettingMenuItem", _program.RightClick(ThumbnailOf(system)))
         MenuItem(Of AddressSettingDialog)("_addressSettingMenuItem", Sub(dialog) SetCell(dialog, "系統アドレス", Function(a) a.LinkedObjectType = ObjectTypeKeys.室外機, "5"))
         Assert.Equal("5", system.OutdoorUnits.First.Address.SystemAddress)
     End Sub
@@ -227,11 +177,11 @@ Public Class CentralControlTests
         Dim system = _program.Control(Of TubingSystem)("_activeSystem")
         ShowTab("Central Controls")
         Dim relay = DropController(3, ThumbnailOf(system))
-        Assert.Contains("_settingOfRelayIFAddressToolStripMenuItem", RightClick(relay.ImageShape))
+        Assert.Contains("_settingOfRelayIFAddressToolStripMenuItem", _program.RightClick(relay.ImageShape))
         MenuItem(Of RelayInterfaceDialog)("_settingOfRelayIFAddressToolStripMenuItem",
                                           Sub(dialog)
-                                              Field(Of TextBox)(dialog, "_netRelayNameTextBox").Text = "Relay A"
-                                              Field(Of NumericUpDown)(dialog, "_netRelayAddress").Value = 3
+                                              ProgramUnderTest.Field(Of TextBox)(dialog, "_netRelayNameTextBox").Text = "Relay A"
+                                              ProgramUnderTest.Field(Of NumericUpDown)(dialog, "_netRelayAddress").Value = 3
                                           End Sub)
         Assert.Equal("Relay A", relay.NetRelayName)
         Assert.Equal(3, relay.NetRelayAddress)
@@ -248,13 +198,13 @@ Public Class CentralControlTests
         Dim second = NewSystem()
         ShowTab("Central Controls")
         Dim relays = {DropController(3, ThumbnailOf(first)), DropController(3, ThumbnailOf(second))}
-        Assert.Contains("_joinWithRS485MenuItem", RightClick(relays(0).ImageShape, relays(1).ImageShape))
-        MenuItem("_joinWithRS485MenuItem")
+        Assert.Contains("_joinWithRS485MenuItem", _program.RightClick(relays(0).ImageShape, relays(1).ImageShape))
+        _program.MenuItem("_joinWithRS485MenuItem")
         Dim joined = Central.ControllerImages.JoinRs485Setting
         Assert.Equal(joined(relays(0).Key), joined(relays(1).Key))
 
-        Assert.Contains("_makeTCCLinkMenuItem", RightClick(ThumbnailOf(first), ThumbnailOf(second)))
-        MenuItem("_makeTCCLinkMenuItem")
+        Assert.Contains("_makeTCCLinkMenuItem", _program.RightClick(ThumbnailOf(first), ThumbnailOf(second)))
+        _program.MenuItem("_makeTCCLinkMenuItem")
         Assert.Same(CentralControl.GetThumbnailImageGroup(first.Key.ToString), CentralControl.GetThumbnailImageGroup(second.Key.ToString))
     End Sub
 
@@ -268,11 +218,11 @@ Public Class CentralControlTests
         ShowTab("Central Controls")
         Dim manager = DropController(2, ThumbnailOf(system))
         ShowTab(system.Text)
-        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog) Field(Of Button)(dialog, "_okButton").PerformClick())
+        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog) ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick())
         _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_systemRibbonButton").PerformClick()
         ShowTab("Central Controls")
         Assert.Same(manager, CentralControl.SearchParentMost(system.Key))
-        Assert.Contains(manager.ImageShape, Page.Shapes.Cast(Of SdoShape)())
+        Assert.Contains(manager.ImageShape, _program.Page.Shapes.Cast(Of SdoShape)())
     End Sub
 
     ''' <summary>
@@ -294,7 +244,7 @@ Public Class CentralControlTests
         Dim opened = Doc.TubingSystems.Item(system.Key)
         ShowTab("Central Controls")
         Assert.Single(CentralControl.GetThumbnailGroups())
-        Assert.Contains(ThumbnailOf(opened), Page.Shapes.Cast(Of SdoShape)())
+        Assert.Contains(ThumbnailOf(opened), _program.Page.Shapes.Cast(Of SdoShape)())
         Assert.True(CentralControl.SearchParentMost(opened.Key).IsManager)
     End Sub
 

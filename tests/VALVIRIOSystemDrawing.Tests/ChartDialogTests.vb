@@ -20,8 +20,8 @@ Public Class ChartDialogTests
         _program = program
         ProgramUnderTest.WhenShown(Of FileProperty)(
             Sub(dialog)
-                Field(Of List(Of RadioButton))(dialog, "_radioButtonList").First(Function(r) TypeOf r.Tag Is FixedSystemDivision AndAlso CType(r.Tag, FixedSystemDivision).RefrigerantType = RefrigerantTypeKeys.R32).Checked = True
-                Field(Of Button)(dialog, "_okButton").PerformClick()
+                ProgramUnderTest.Field(Of List(Of RadioButton))(dialog, "_radioButtonList").First(Function(r) TypeOf r.Tag Is FixedSystemDivision AndAlso CType(r.Tag, FixedSystemDivision).RefrigerantType = RefrigerantTypeKeys.R32).Checked = True
+                ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
             End Sub)
         Dim link = _program.Control(Of LinkLabel)("_startDragAndDropModeLinkLabel")
         ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0)))
@@ -43,12 +43,6 @@ Public Class ChartDialogTests
             Return _program.Control(Of TubingSystem)("_activeSystem")
         End Get
     End Property
-
-    Private Shared Function Field(Of T)(target As Object, name As String) As T
-        Const flags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public
-        Dim p = target.GetType().GetProperty(name, flags)
-        Return CType(If(p IsNot Nothing, p.GetValue(target), target.GetType().GetField(name, flags).GetValue(target)), T)
-    End Function
 
     Private Shared Function Find(Of T As Control)(parent As Control, name As String) As T
         Return CType(parent.Controls.Find(name, True).First(Function(c) TypeOf c Is T), T)
@@ -92,13 +86,13 @@ Public Class ChartDialogTests
             Sub(dialog)
                 ProgramUnderTest.WhenShown(Of R32_GpaphDialog)(
                     Sub(graph)
-                        Dim chart = Field(Of Panel)(graph, "_graphPanel").Controls(0)
+                        Dim chart = ProgramUnderTest.Field(Of Panel)(graph, "_graphPanel").Controls(0)
                         Dim table = CType(CallByName(chart, "DataSource", CallType.Get), DataSet).Tables(0)
                         markers = table.Rows.Cast(Of DataRow)().Where(Function(r) Not r.IsNull(4)).Select(Function(r) {CDec(r(0)), CDec(r(4))}).ToArray()
-                        Field(Of Button)(graph, "_closeButton").PerformClick()
+                        ProgramUnderTest.Field(Of Button)(graph, "_closeButton").PerformClick()
                     End Sub)
                 ' The button lies on the Rooms tab.
-                ProgramUnderTest.Raise(Field(Of Button)(dialog, "_showGraphButton"), "OnClick", EventArgs.Empty)
+                ProgramUnderTest.Raise(ProgramUnderTest.Field(Of Button)(dialog, "_showGraphButton"), "OnClick", EventArgs.Empty)
                 dialog.DialogResult = DialogResult.Cancel
             End Sub)
         _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_systemRibbonButton").PerformClick()
@@ -120,16 +114,16 @@ Public Class ChartDialogTests
         RightClick(iu)
         ProgramUnderTest.WhenShown(Of IndoorUnitProperty)(
             Sub(dialog)
-                Field(Of ComboBox)(dialog, "_typeComboBox").SelectedItem = "Ducted"
-                Dim models = Field(Of ComboBox)(dialog, "_modelComboBox")
+                ProgramUnderTest.Field(Of ComboBox)(dialog, "_typeComboBox").SelectedItem = "Ducted"
+                Dim models = ProgramUnderTest.Field(Of ComboBox)(dialog, "_modelComboBox")
                 models.SelectedItem = models.Items.Cast(Of Object)().Single(Function(m) CStr(m).StartsWith("IU-D056 "))
-                Field(Of NumericUpDown)(dialog, "_airVolumeNum").Value = 700
+                ProgramUnderTest.Field(Of NumericUpDown)(dialog, "_airVolumeNum").Value = 700
                 ProgramUnderTest.WhenShown(Of PQGraphDialog)(
                     Sub(graph)
-                        graphed = Field(Of IndoorUnit)(graph, "_targetIu")
-                        Field(Of Button)(graph, "_closeButton").PerformClick()
+                        graphed = ProgramUnderTest.Field(Of IndoorUnit)(graph, "_targetIu")
+                        ProgramUnderTest.Field(Of Button)(graph, "_closeButton").PerformClick()
                     End Sub)
-                Field(Of Button)(dialog, "_showGraphButton").PerformClick()
+                ProgramUnderTest.Field(Of Button)(dialog, "_showGraphButton").PerformClick()
                 dialog.DialogResult = DialogResult.Cancel
             End Sub)
         _program.Control(Of ToolStripMenuItem)("_propertyMenuItem").PerformClick()

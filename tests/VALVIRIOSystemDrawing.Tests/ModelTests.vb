@@ -62,10 +62,6 @@ Public Class ModelTests
         _program.Control(Of ContextMenuStrip)("_editContextMenuStrip").Close()
     End Sub
 
-    Private Sub MenuItem(name As String)
-        _program.Control(Of ToolStripMenuItem)(name).PerformClick()
-    End Sub
-
     ''' <summary>Column <paramref name="col"/> of the grid row whose column <paramref name="keyCol"/> reads key.</summary>
     Private Shared Function Cell(grid As C1FlexGrid, keyCol As Integer, key As String, col As Integer) As Object
         Dim row = Enumerable.Range(0, grid.Rows.Count).Single(Function(r) CStr(grid(r, keyCol)) = key)
@@ -120,14 +116,14 @@ Public Class ModelTests
         Dim iu As IndoorUnit = System.IndoorUnits.Cast(Of IndoorUnit)().First()
         RightClick(iu.Shape)
         ProgramUnderTest.WhenShown(Of IndoorUnitProperty)(Sub(d) ProgramUnderTest.Field(Of Button)(d, "_okButton").PerformClick())
-        MenuItem("_propertyMenuItem")
+        _program.MenuItem("_propertyMenuItem")
         Assert.Equal(iu.Master(False).ModelName, Cell(props, 1, Text("D0001F0332"), 2))
         Assert.Equal(iu.Master(False).CoolCapacity.ToString("0.0") & " kW", Cell(props, 1, "    " & Text("D0019F0039"), 2))
 
         Dim ou As OutdoorUnit = System.OutdoorUnits.Cast(Of OutdoorUnit)().Single()
         RightClick(ou.Shape)
         ProgramUnderTest.WhenShown(Of OutdoorUnitProperty)(Sub(d) ProgramUnderTest.Field(Of Button)(d, "_okButton").PerformClick())
-        MenuItem("_propertyMenuItem")
+        _program.MenuItem("_propertyMenuItem")
         Assert.Equal(ou.Master.CoolCapacity.ToString("0.0") & " kW", Cell(props, 1, "    " & Text("D0019F0039"), 2))
 
         RightClick(iu.Shape)
@@ -137,7 +133,7 @@ Public Class ModelTests
                 grid.SetCellCheck(Enumerable.Range(1, grid.Rows.Count - 1).First(Function(r) TypeOf grid.GetUserData(r, 0) Is FixedIndoorUnit_Option), 0, CheckEnum.Checked)
                 ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
             End Sub)
-        MenuItem("_accessoriesToolStripMenuItem")
+        _program.MenuItem("_accessoriesToolStripMenuItem")
         Dim chosen As FixedIndoorUnit_Option = Assert.Single(iu.Accessories)
         Dim accessories = _program.Control(Of C1FlexGrid)("_accessoriesFlexGrid")
         Assert.Equal(1D, CDec(Cell(accessories, 2, chosen.ModelNumber, 1)))

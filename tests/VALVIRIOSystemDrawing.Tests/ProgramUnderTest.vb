@@ -207,11 +207,17 @@ Public Class ProgramUnderTest
         Application.DoEvents()
     End Sub
 
-    ''' <summary>Selects <paramref name="shape"/> and right-clicks it; returns the names of the context menu items shown.</summary>
-    Public Function RightClick(shape As Belnedex.DrawingObjects.SdoShape) As List(Of String)
+    ''' <summary>
+    ''' Selects the first of <paramref name="shapes"/> (the others added as a Ctrl click does) and right-clicks it;
+    ''' returns the names of the context menu items shown.
+    ''' </summary>
+    Public Function RightClick(ParamArray shapes As Belnedex.DrawingObjects.SdoShape()) As List(Of String)
         Dim menu = Control(Of ContextMenuStrip)("_editContextMenuStrip")
-        ClickPage(Middle(shape))
-        ClickPage(Middle(shape), MouseButtons.Right)
+        ClickPage(Middle(shapes(0)))
+        For Each other In shapes.Skip(1)
+            Page.Selection.Add(other)
+        Next
+        ClickPage(Middle(shapes(0)), MouseButtons.Right)
         Dim shown = menu.Items.Cast(Of ToolStripItem)().Where(Function(i) i.Available).Select(Function(i) i.Name).ToList()
         menu.Close()
         Return shown
