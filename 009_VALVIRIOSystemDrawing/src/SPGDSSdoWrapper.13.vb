@@ -326,6 +326,18 @@ Partial Public Class SPGDSSdoWrapper
         _sdoActivePage.Draw()
     End Sub
 
+    ''' <summary>Undo/Redoで位置の戻ったユニット：ShapeMovingと同じくコメントを外し、ボタンのAfterEditProcedureが戻った位置で描き直す</summary>
+    Private Sub _sdoActivePage_ShapeRestoring(ByVal sender As Object, ByVal e As SdoShapesEventArgs) Handles _sdoActivePage.ShapeRestoring
+        Dim owners = (From s As SdoShape In e.ShapeList Where {ObjectTypeKeys.室外機, ObjectTypeKeys.室内機, ObjectTypeKeys.全熱交換ユニット, ObjectTypeKeys.ERVKit, ObjectTypeKeys.Damper}.Contains(GetObjectType(s.Tag)) Select s.Tag).ToList()
+        For Each cmt As Comment In (From c As Comment In _activeSystem.Comments Where owners.Contains(c.OwnerObject) AndAlso Not e.ShapeList.Contains(c.Shape)).ToList()
+            If cmt.Shape.ParentShape IsNot Nothing Then _sdoActivePage.Shapes.Remove(cmt.Shape.ParentShape, True)
+            If cmt.LeadLine IsNot Nothing Then _sdoActivePage.Shapes.Remove(CType(cmt.LeadLine, SdoShape).Key, True)
+            _sdoActivePage.Shapes.Remove(cmt.Shape, True)
+            If cmt.ImageShape IsNot Nothing Then _sdoActivePage.Shapes.Remove(cmt.ImageShape, True)
+            _activeSystem.Comments.Remove(cmt)
+        Next
+    End Sub
+
     ''' <summary>座標の補正（自動配管と同じ規則）</summary>
     Private Function GetCorrectedPoint(ByVal pt As SdoPoint, Optional ByVal targetBranch As Object = Nothing) As SdoPoint
         Return New AutoTubing(_activeSystem).GetCorrectedPoint(pt, targetBranch)
