@@ -20,7 +20,8 @@ Public Class ChartDialogTests
         _program = program
         ProgramUnderTest.WhenShown(Of FileProperty)(
             Sub(dialog)
-                ProgramUnderTest.Field(Of List(Of RadioButton))(dialog, "_radioButtonList").First(Function(r) TypeOf r.Tag Is FixedSystemDivision AndAlso CType(r.Tag, FixedSystemDivision).RefrigerantType = RefrigerantTypeKeys.R32).Checked = True
+                Dim type = ProgramUnderTest.Field(Of ComboBox)(dialog, "_typeComboBox")
+                type.SelectedItem = type.Items.Cast(Of FixedSystemDivision)().First(Function(d) d.RefrigerantType = RefrigerantTypeKeys.R32)
                 ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
             End Sub)
         Dim link = _program.Control(Of LinkLabel)("_startDragAndDropModeLinkLabel")

@@ -34,7 +34,8 @@ Public Class ModelTests
     Private Sub PlaceUnitsAndPipe(Optional refrigerant As RefrigerantTypeKeys = RefrigerantTypeKeys.R32)
         ProgramUnderTest.WhenShown(Of FileProperty)(
             Sub(dialog)
-                ProgramUnderTest.Field(Of List(Of RadioButton))(dialog, "_radioButtonList").First(Function(r) TypeOf r.Tag Is FixedSystemDivision AndAlso CType(r.Tag, FixedSystemDivision).RefrigerantType = refrigerant).Checked = True
+                Dim type = ProgramUnderTest.Field(Of ComboBox)(dialog, "_typeComboBox")
+                type.SelectedItem = type.Items.Cast(Of FixedSystemDivision)().First(Function(d) d.RefrigerantType = refrigerant)
                 ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
             End Sub)
         Dim link = _program.Control(Of LinkLabel)("_startDragAndDropModeLinkLabel")
