@@ -70,6 +70,13 @@ Public Class ThumbnailImage
     End Property
 
     ''' <summary>
+    ''' The system key: CentralControl's look-ups compare a thumbnail's ToString with it.
+    ''' </summary>
+    Public Overrides Function ToString() As String
+        Return SystemKey
+    End Function
+
+    ''' <summary>
     ''' X座標を取得する
     ''' </summary>
     ''' <returns></returns>

@@ -123,6 +123,19 @@ Public Class CentralControlTests
     End Sub
 
     ''' <summary>
+    ''' A central controller dropped onto a system's thumbnail gives the system's outdoor unit its
+    ''' U3,U4 central control line on the system's page.
+    ''' </summary>
+    <Fact>
+    Public Sub SystemUnderACentralControllerIsWiredToIt()
+        Dim system = _program.Control(Of TubingSystem)("_activeSystem")
+        ShowTab("Central Controls")
+        DropController(2, ThumbnailOf(system))
+        ShowTab(system.Text)
+        Assert.Contains(system.SdoPage.Shapes.OfType(Of SdoTextShape)(), Function(t) t.Text.Contains("U3,U4"))
+    End Sub
+
+    ''' <summary>
     ''' Deleting a system (the tab's Delete System) takes its thumbnail off the Central Controls page,
     ''' with the controllers of the group it leaves empty.
     ''' </summary>
