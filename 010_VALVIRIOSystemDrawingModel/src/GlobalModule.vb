@@ -2096,8 +2096,8 @@ Public Module GlobalModule
 
     Public Enum DxkitDDCMode
         None = 0
-        HighAmbient
         Standard
+        HighAmbient
         Basic
     End Enum
 
