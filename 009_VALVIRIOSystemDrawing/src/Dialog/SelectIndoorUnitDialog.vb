@@ -311,7 +311,7 @@ Partial Public Class SelectIndoorUnitDialog
         Dim WarmupPeriodColumnIndex As Integer = 0
         Dim widthSum As Integer
         Dim heightSum As Integer
-        Dim weightUnitText As String = _unitSet.GetUnitText(Model.GlobalModule.PhysicalUnitType.Weight, False)
+        Dim weightUnitText As String = _unitSet.GetUnitText(Model.GlobalModule.PhysicalUnitType.Power, False)
         '能力表の初期化
         With _totalC1FlexGrid
             '幅、高さ設定
