@@ -548,6 +548,10 @@ Partial Public Class FileProperty
             If Not (_activeSystem Is Nothing) Then
                 SetCoolingOnlyEnabled(False)
                 SetAntiCorrosionEnabled(False)
+                _leakDetectorCheck.Checked = _activeSystem.DefaultSet_LeakDetector
+                _batteryKitCheck.Checked = _activeSystem.DefaultSet_BattryKit
+                _legEN378Check.Checked = _activeSystem.LegislCompEN378
+                _legEN378ToxCheck.Checked = _activeSystem.LegislCompEN378_Tox
             End If
         End If
     End Sub
