@@ -326,6 +326,14 @@ Partial Public Class SPGDSSdoWrapper
         _sdoActivePage.Draw()
     End Sub
 
+    ''' <summary>After a paste by a click on the page: labels, results and error list are refreshed as after a move</summary>
+    Private Sub _sdoActivePage_ShapeAdded(ByVal sender As Object, ByVal e As SdoShapesEventArgs) Handles _sdoActivePage.ShapeAdded
+        If e.ActionType <> ShapeEventActionTypes.Paste Then Exit Sub
+        SetRefreshFlg_All(True)
+        AfterEditProcedure(True)
+        SetUndoRedoEnabled()
+    End Sub
+
     ''' <summary>座標の補正（自動配管と同じ規則）</summary>
     Private Function GetCorrectedPoint(ByVal pt As SdoPoint, Optional ByVal targetBranch As Object = Nothing) As SdoPoint
         Return New AutoTubing(_activeSystem).GetCorrectedPoint(pt, targetBranch)
