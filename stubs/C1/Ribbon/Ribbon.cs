@@ -310,7 +310,7 @@ namespace C1.Win.C1Ribbon
 
     public class RibbonTab : Component
     {
-        internal readonly FlowLayoutPanel Body = new FlowLayoutPanel { Dock = DockStyle.Fill, WrapContents = false, AutoScroll = false, Padding = new Padding(2) };
+        internal readonly FlowLayoutPanel Body = new FlowLayoutPanel { Dock = DockStyle.Fill, WrapContents = false, AutoScroll = true, Padding = new Padding(2) };
         internal readonly ToolStripButton Header = new ToolStripButton { DisplayStyle = ToolStripItemDisplayStyle.Text };
         bool _visible = true;
 
