@@ -88,6 +88,21 @@ Public Class ControlFamilyTests
     End Sub
 
     ''' <summary>
+    ''' C1Command: the tool box's accessory tab shows its list inside the tool box, where the user drags
+    ''' a shut-off valve from (its page window was made outside the form while the tab was cleared).
+    ''' </summary>
+    <Fact>
+    Public Sub ToolBoxAccessoryTabShowsItsListInsideTheToolBox()
+        _program.NewDragAndDropProject()
+        Dim tab = _program.Control(Of C1.Win.C1Command.C1DockingTab)("_toolBoxC1DockingTab")
+        Dim page = _program.Control(Of C1.Win.C1Command.C1DockingTabPage)("_accessoryTabPage")
+        tab.SelectedTab = page
+        Application.DoEvents()
+        Assert.NotEmpty(_program.Control(Of ListView)("_accessoryListView").Items)
+        Assert.Equal(tab.PointToScreen(page.Location), page.PointToScreen(Point.Empty))
+    End Sub
+
+    ''' <summary>
     ''' C1Input: on the 3D View tab the tool box's item drop-down opens the item list form named by
     ''' its DropDownFormClassName; unticking the system there and closing the list with Enter leaves
     ''' the system out of the output, and the drop-down counts no item.
