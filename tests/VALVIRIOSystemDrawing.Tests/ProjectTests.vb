@@ -309,4 +309,57 @@ Public Class ProjectTests
         Click("_systemRibbonButton")
         Assert.Equal({"Hall"}, doc.ActiveSystem.Rooms.Cast(Of Room)().Select(Function(r) r.RoomName).ToArray())
     End Sub
+
+    ''' <summary>A new project left at the Dx kit (DDC) mode Standard is not taken for High Ambient.</summary>
+    <Fact>
+    Public Sub NewProjectLeftAtDxKitModeStandardIsNotHighAmbient()
+        Dim shown As Object = Nothing
+        ProgramUnderTest.WhenShown(Of FileProperty)(
+            Sub(dialog)
+                shown = ProgramUnderTest.Field(Of ComboBox)(dialog, "_cmbDxKitDDC").SelectedItem
+                ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
+            End Sub)
+        Dim link = _program.Control(Of LinkLabel)("_startDragAndDropModeLinkLabel")
+        ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0), MouseButtons.Left))
+        Assert.Equal(DxkitDDCMode.Standard, shown)
+        Assert.False(_program.Window.ActiveDocument.ActiveSystem.SelectHiAmbient)
+    End Sub
+
+    ''' <summary>Project Properties' OK keeps the active system's leak detector and battery kit defaults.</summary>
+    <Fact>
+    Public Sub ProjectPropertiesOkKeepsTheSystemsLeakDetectorAndBatteryKitDefaults()
+        Dim system = _program.NewDragAndDropProject().ActiveSystem
+        Assert.True(system.DefaultSet_LeakDetector)
+        Assert.True(system.DefaultSet_BattryKit)
+        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog) ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick())
+        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_ribbonButton_Project").PerformClick()
+        Assert.True(system.DefaultSet_LeakDetector)
+        Assert.True(system.DefaultSet_BattryKit)
+    End Sub
+
+    ''' <summary>
+    ''' Each division the Type list offers is the one the dialog hands to the new system: the radios of the
+    ''' type, shown or not, do not put another division in its place (the three VRF divisions once shared
+    ''' one system category, so each choice gave the first division).
+    ''' </summary>
+    <Fact>
+    Public Sub EachTypeOfTheListIsTheDivisionTheDialogGives()
+        Dim given As New List(Of Tuple(Of Object, Object))
+        ProgramUnderTest.WhenShown(Of FileProperty)(
+            Sub(dialog)
+                Dim type = ProgramUnderTest.Field(Of ComboBox)(dialog, "_typeComboBox")
+                For Each division In type.Items.Cast(Of FixedSystemDivision)().ToList()
+                    type.SelectedItem = division
+                    given.Add(Tuple.Create(Of Object, Object)(division, GetType(FileProperty).GetMethod("GetSystemDivision", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(dialog, Nothing)))
+                Next
+                ProgramUnderTest.Field(Of Button)(dialog, "_cancelButton").PerformClick()
+            End Sub)
+        Dim link = _program.Control(Of LinkLabel)("_startDragAndDropModeLinkLabel")
+        ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0)))
+
+        Assert.Equal(3, given.Count)
+        For Each pair In given
+            Assert.Same(pair.Item1, pair.Item2)
+        Next
+    End Sub
 End Class

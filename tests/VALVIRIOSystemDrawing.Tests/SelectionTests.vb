@@ -219,4 +219,21 @@ Public Class SelectionTests
         Assert.Equal({2, 3}, systems.Select(Function(t) t.IndoorUnits.Count))
         Assert.All(systems, Sub(t) Assert.Equal(1, t.OutdoorUnits.Count))
     End Sub
+
+    ''' <summary>The quotation's indoor unit dialog shows its capacity totals in the capacity unit.</summary>
+    <Fact>
+    Public Sub QuotationGridShowsCapacitiesInTheCapacityUnit()
+        Dim units As New List(Of Object)
+        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog) ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick())
+        ProgramUnderTest.WhenShown(Of SelectIndoorUnitDialog)(
+            Sub(dialog)
+                units.Add(ProgramUnderTest.Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(dialog, "_totalC1FlexGrid")(1, 2))
+                units.Add(ProgramUnderTest.Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(dialog, "_outdoorunitC1FlexGrid")(1, 2))
+                dialog.DialogResult = DialogResult.Cancel
+            End Sub)
+        Dim link = _program.Control(Of LinkLabel)("_startQuotationModeLinkLabel")
+        ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0)))
+        Dim kW = UnitSetting.PhysicalUnitText(PhysicalUnit.kW)
+        Assert.Equal({kW, kW}, units)
+    End Sub
 End Class

@@ -247,12 +247,14 @@ Public Class UnitTests
         Assert.Single(units.Select(Function(u) u.GroupName).Distinct())
     End Sub
 
+    ''' <summary>A unit dragged with the mouse keeps its labels beside it, also when the ribbon's Undo and Redo move it back and forth.</summary>
     <Fact>
     Public Sub UnitDraggedWithTheMouseKeepsItsLabelsBesideIt()
         Drop(Of FixedIndoorUnit)(200, 300)
         Dim iu = IndoorUnit()
         Dim label = Function() System.Comments.Cast(Of Comment)().Single(Function(c) c.OwnerObject Is iu AndAlso c.Status = CommentStatusKeys.IU_ModelNumber).Shape
         Dim offset = label().Pin.X - iu.Shape.Pin.X
+        Dim home = iu.Shape.Pin.X
         Dim start = _program.Middle(iu.Shape)
         _program.ClickPage(start)
         Mouse("OnMouseDown", MouseButtons.Left, start)
@@ -262,5 +264,32 @@ Public Class UnitTests
         Mouse("OnMouseUp", MouseButtons.Left, New Point(start.X + 200, start.Y))
         Assert.True(_program.Page.Shapes.Contains(label()))
         Assert.Equal(iu.Shape.Pin.X + offset, label().Pin.X)
+        Dim moved = iu.Shape.Pin.X
+        Assert.NotEqual(home, moved)
+
+        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_undoRibbonButton").PerformClick()
+        Assert.Equal(home, iu.Shape.Pin.X)
+        Assert.True(_program.Page.Shapes.Contains(label()))
+        Assert.Equal(home + offset, label().Pin.X)
+
+        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_redoRibbonButton").PerformClick()
+        Assert.Equal(moved, iu.Shape.Pin.X)
+        Assert.Equal(moved + offset, label().Pin.X)
+    End Sub
+
+    ''' <summary>A unit pasted by a click on the page gets its labels.</summary>
+    <Fact>
+    Public Sub UnitPastedByAClickGetsItsLabels()
+        Dim system = _program.Control(Of TubingSystem)("_activeSystem")
+        _program.Drop(200, 300, "_unitListView", Function(tag) TypeOf tag Is FixedIndoorUnit)
+        Dim original = system.IndoorUnits.Cast(Of IndoorUnit)().Single()
+        _program.ClickPage(_program.Middle(original.Shape))
+        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_copyRibbonButton").PerformClick()
+        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_pasteRibbonButton").PerformClick()
+        _program.ClickPage(New Point(450, 300))
+        ProgramUnderTest.Raise(_program.Page.WindowClient, "OnPreviewKeyDown", New PreviewKeyDownEventArgs(Keys.Escape))
+        Dim copy = system.IndoorUnits.Cast(Of IndoorUnit)().Single(Function(u) u IsNot original)
+        Dim label = system.Comments.Cast(Of Comment)().Single(Function(c) c.OwnerObject Is copy AndAlso c.Status = CommentStatusKeys.IU_ModelNumber)
+        Assert.True(_program.Page.Shapes.Contains(label.Shape))
     End Sub
 End Class
