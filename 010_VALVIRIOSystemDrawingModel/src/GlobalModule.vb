@@ -1305,14 +1305,12 @@ Public Module GlobalModule
         LargePacRiser
         CCM
         Airflow
-        InitMode
         PowerSupplyWire
         Symbol
         wire
         RemoteUnit
         Line
         LightSensor
-        ObjectPipeConnection
         Magic
         WiringType
         LargePacBranch
@@ -1330,6 +1328,9 @@ Public Module GlobalModule
         LinkLine
         DecorationLine
         冷媒配管_操作配線
+        ' The initial mode a system is built with and returns to from the Central Controls tab: refrigerant piping.
+        InitMode = 冷媒配管
+        ObjectPipeConnection = 冷媒配管
     End Enum
 
     Public Enum FanSpeeds

@@ -123,6 +123,21 @@ Public Class CentralControlTests
     End Sub
 
     ''' <summary>
+    ''' Leaving the Central Controls tab for a system brings the system back in its initial piping view,
+    ''' with the tool box's units usable.
+    ''' </summary>
+    <Fact>
+    Public Sub LeavingTheTabReturnsTheSystemToPipingView()
+        Dim system = _program.Control(Of TubingSystem)("_activeSystem")
+        ShowTab("Central Controls")
+        Assert.True(_program.Control(Of C1.Win.C1Ribbon.RibbonToggleButton)("_wireViewRibbonToggleButton").Pressed)
+        ShowTab(system.Text)
+        Assert.True(_program.Control(Of C1.Win.C1Ribbon.RibbonToggleButton)("_pipeViewRibbonToggleButton").Pressed)
+        Assert.Equal(GlobalModule.InputModeTypes.Normal, _program.Control(Of SPGDSSdoWrapper)("_sdoWrapper").InputMode)
+        Assert.True(_program.Control(Of ListView)("_unitListView").Enabled)
+    End Sub
+
+    ''' <summary>
     ''' A central controller dropped onto a system's thumbnail gives the system's outdoor unit its
     ''' U3,U4 central control line on the system's page.
     ''' </summary>
