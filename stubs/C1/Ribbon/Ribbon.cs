@@ -64,12 +64,19 @@ namespace C1.Win.C1Ribbon
 
         public string Name { get => Host.Name; set => Host.Name = value; }
         public object Tag { get; set; }
-        public virtual string Text { get => Host.Text; set { Host.Text = value; } }
+        public virtual string Text { get => _text ?? Host.Text; set { _text = value; ShowText(); } }
         public virtual bool Enabled { get => Host.Enabled; set => Host.Enabled = value; }
         /// <summary>The value set, not whether the parent is on screen.</summary>
         public virtual bool Visible { get => _visible; set { _visible = value; Host.Visible = value; } }
         public string ToolTip { get => Host.ToolTipText; set => Host.ToolTipText = value; }
-        public string Description { get; set; }
+        public string Description { get => _description; set { _description = value; ShowText(); } }
+        string _text, _description;
+        /// <summary>A menu lists an item without a text by its description (the program's menus set only that).</summary>
+        void ShowText()
+        {
+            if (string.IsNullOrEmpty(_text) && (Owner is RibbonMenu || Owner is RibbonApplicationMenu)) Host.Text = _description;
+            else if (_text != null) Host.Text = _text;
+        }
         public bool CanBeAddedToQat { get; set; } = true;
         public SupportedGroupSizing SupportedGroupSizing { get; set; }
         public bool AllowImageScaling { get; set; }
@@ -86,7 +93,7 @@ namespace C1.Win.C1Ribbon
         }
         /// <summary>The group, menu or toolbar that holds this item.</summary>
         internal object Owner;
-        internal void SetOwner(object owner) { Owner = owner; UpdateImage(); }
+        internal void SetOwner(object owner) { Owner = owner; UpdateImage(); ShowText(); }
         public RibbonGroup Group => Owner as RibbonGroup ?? (Owner as RibbonItem)?.Group;
         public C1Ribbon Ribbon => Group?.Tab?.Ribbon;
 
