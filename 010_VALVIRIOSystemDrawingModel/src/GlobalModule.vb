@@ -1361,8 +1361,9 @@ Public Module GlobalModule
         ' The IMS product: the dialogs list it as MultiSplit and compare it with SystemModelKey 103.
         MultiSplit = IMS
         PACKAGE = 107
-        VRV
-        LanewayDMS
+        ' The system properties handler names the VRF product VRV.
+        VRV = VRF
+        LanewayDMS = 109
         MultiDMS
         SplitPLFY
         [Nothing]
