@@ -1297,9 +1297,11 @@ Public Module GlobalModule
         PowerWire
         Component
         IMS
-        Drawing
-        CoolingPipe
-        PowerSupplyLine
+        ' The installation diagram's system tree tags its diagrams ControlWire (refrigerant piping),
+        ' Pipe (control wire) and CentralPipe (power wire); its layer lookup reads them under these names.
+        Drawing = ControlWire
+        CoolingPipe = Pipe
+        PowerSupplyLine = CentralPipe
         Normal = 冷媒配管
         Move = 31
         LargePacRiser
@@ -1309,10 +1311,11 @@ Public Module GlobalModule
         PowerSupplyWire
         Symbol
         wire
-        RemoteUnit
-        Line
-        LightSensor
-        ObjectPipeConnection
+        ' The installation diagram's drop guide reads the same three diagrams under these names.
+        RemoteUnit = ControlWire
+        Line = Pipe
+        LightSensor = CentralPipe
+        ObjectPipeConnection = 42
         Magic
         WiringType
         LargePacBranch
