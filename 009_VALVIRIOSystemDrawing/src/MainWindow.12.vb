@@ -247,9 +247,9 @@ Partial Public Class MainWindow
             ' [マルチ変更（VRF⇒マルチ）]メニューアイテム使用可否制御
             '---------------------------------------------------------------------------------------
             Select Case _activeSystem.Product
-                ' Auto tubing, clear pipe and the clipboard commands are enabled only for VRV and
+                ' Auto tubing, clear pipe and the clipboard commands are enabled only for VRF and
                 ' Simple products.
-                Case GlobalModule.ProductEnum.VRV, GlobalModule.ProductEnum.Simple
+                Case GlobalModule.ProductEnum.VRF, GlobalModule.ProductEnum.Simple
                     _autoTubeRibbonButton.Enabled = True
                     _clearPipeRibbonButton.Enabled = True
                     _cutRibbonButton.Enabled = True
@@ -274,8 +274,8 @@ Partial Public Class MainWindow
             _editorsRibbonGroup.Visible = False
         End If
         If _activeSystem IsNot Nothing Then
-            ' The SPC button is shown only for VRV systems.
-            _spcRibbonButton.Visible = (_activeSystem.Product = GlobalModule.ProductEnum.VRV)
+            ' The SPC button is shown only for VRF systems.
+            _spcRibbonButton.Visible = (_activeSystem.Product = GlobalModule.ProductEnum.VRF)
         End If
         ' The system dialog is disposed here on every path past the early return. The ventilator
         ' dialog is disposed in its own branch.

@@ -253,9 +253,9 @@ Partial Public Class MainWindow
             End Select
 
             ' In the isometric tab the button's visibility is left as it was; elsewhere it is
-            ' shown only for ACP.
+            ' shown only for VRF.
             If tabType <> MainwindowTabType.Isometric AndAlso Not _activeSystem Is Nothing Then
-                _spcRibbonButton.Visible = (_activeSystem.Product = ProductEnum.ACP) 'ACP時のみ表示
+                _spcRibbonButton.Visible = (_activeSystem.Product = ProductEnum.VRF)
             End If
 
             ' This runs after the Select so that simple mode overrides whatever the tab-specific

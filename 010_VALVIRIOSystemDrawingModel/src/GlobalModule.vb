@@ -1364,9 +1364,8 @@ Public Module GlobalModule
         ' The IMS product: the dialogs list it as MultiSplit and compare it with SystemModelKey 103.
         MultiSplit = IMS
         PACKAGE = 107
-        ' The system properties handler names the VRF product VRV.
-        VRV = VRF
-        LanewayDMS = 109
+        VRV
+        LanewayDMS
         MultiDMS
         SplitPLFY
         [Nothing]

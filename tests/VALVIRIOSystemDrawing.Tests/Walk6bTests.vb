@@ -17,7 +17,7 @@ Public Class Walk6bTests
 
     ''' <summary>
     ''' OK in the System Properties of a VRF system keeps the editing and piping buttons and the
-    ''' seasonal power consumption button as they were.
+    ''' seasonal power consumption button as they were; so does going to another tab and back.
     ''' </summary>
     <Fact>
     Public Sub SystemPropertiesOkKeepsTheVrfSystemsButtons()
@@ -29,6 +29,13 @@ Public Class Walk6bTests
         For Each name In {"_autoTubeRibbonButton", "_clearPipeRibbonButton", "_cutRibbonButton", "_copyRibbonButton", "_pasteRibbonButton"}
             Assert.True(_program.Control(Of C1.Win.C1Ribbon.RibbonButton)(name).Enabled, name)
         Next
-        Assert.True(_program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_spcRibbonButton").Visible)
+        Dim spc = _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_spcRibbonButton")
+        Assert.True(spc.Visible)
+
+        Dim tabs = _program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemC1DockingTab")
+        Dim systemTab = tabs.SelectedIndex
+        tabs.SelectedIndex = tabs.TabPages.IndexOf(tabs.TabPages.Cast(Of C1.Win.C1Command.C1DockingTabPage)().First(Function(p) p.Text = "Central Controls"))
+        tabs.SelectedIndex = systemTab
+        Assert.True(spc.Visible)
     End Sub
 End Class
