@@ -1297,9 +1297,11 @@ Public Module GlobalModule
         PowerWire
         Component
         IMS
-        Drawing
-        CoolingPipe
-        PowerSupplyLine
+        ' The installation diagram's system tree tags its diagrams ControlWire (refrigerant piping),
+        ' Pipe (control wire) and CentralPipe (power wire); its layer lookup reads them under these names.
+        Drawing = ControlWire
+        CoolingPipe = Pipe
+        PowerSupplyLine = CentralPipe
         Normal = 冷媒配管
         Move = 31
         LargePacRiser
@@ -1308,9 +1310,6 @@ Public Module GlobalModule
         PowerSupplyWire
         Symbol
         wire
-        RemoteUnit
-        Line
-        LightSensor
         Magic
         WiringType
         LargePacBranch
@@ -1331,6 +1330,10 @@ Public Module GlobalModule
         ' The initial mode a system is built with and returns to from the Central Controls tab: refrigerant piping.
         InitMode = 冷媒配管
         ObjectPipeConnection = 冷媒配管
+        ' The installation diagram's drop guide reads the same three diagrams under these names.
+        RemoteUnit = ControlWire
+        Line = Pipe
+        LightSensor = CentralPipe
     End Enum
 
     Public Enum FanSpeeds
