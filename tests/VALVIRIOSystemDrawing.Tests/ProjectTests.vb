@@ -362,4 +362,28 @@ Public Class ProjectTests
             Assert.Same(pair.Item1, pair.Item2)
         Next
     End Sub
+
+    ''' <summary>
+    ''' OK in the System Properties of a VRF system keeps the editing and piping buttons and the
+    ''' seasonal power consumption button as they were; so does going to another tab and back.
+    ''' </summary>
+    <Fact>
+    Public Sub SystemPropertiesOkKeepsTheVrfSystemsButtons()
+        Dim doc = _program.NewDragAndDropProject()
+        Assert.Equal(GlobalModule.ProductEnum.VRF, doc.ActiveSystem.Product)
+        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog) ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick())
+        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_systemRibbonButton").PerformClick()
+
+        For Each name In {"_autoTubeRibbonButton", "_clearPipeRibbonButton", "_cutRibbonButton", "_copyRibbonButton", "_pasteRibbonButton"}
+            Assert.True(_program.Control(Of C1.Win.C1Ribbon.RibbonButton)(name).Enabled, name)
+        Next
+        Dim spc = _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_spcRibbonButton")
+        Assert.True(spc.Visible)
+
+        Dim tabs = _program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemC1DockingTab")
+        Dim systemTab = tabs.SelectedIndex
+        tabs.SelectedIndex = tabs.TabPages.IndexOf(tabs.TabPages.Cast(Of C1.Win.C1Command.C1DockingTabPage)().First(Function(p) p.Text = "Central Controls"))
+        tabs.SelectedIndex = systemTab
+        Assert.True(spc.Visible)
+    End Sub
 End Class
