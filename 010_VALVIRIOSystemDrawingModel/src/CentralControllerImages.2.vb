@@ -173,11 +173,12 @@ Partial Public Class CentralControllerImages
         _tubingSystem.SdoPage.Shapes.RefreshAll()
 
         ' Keys are collected first so the Shapes collection isn't changed while it is being
-        ' enumerated. Every central-control polyline is removed here and redrawn below.
+        ' enumerated. Every central-control polyline is removed here, with its wire, and redrawn below.
         Dim remove_ShapeKeyList As New List(Of Integer)
         For Each shape In _tubingSystem.SdoPage.Shapes
             If TypeOf (shape) Is SdoPolylineShape AndAlso shape.LayerKey = ReservedLayerKeys.CentralControl Then
                 remove_ShapeKeyList.Add(shape.Key)
+                _tubingSystem.RemoveLineConnectedObject(shape)
             End If
         Next
         For shp_No = 0 To remove_ShapeKeyList.Count - 1

@@ -503,7 +503,7 @@ Public Module GlobalModule
         BranchText = 120
         ControlWire = 2
         ControlConnector = 902
-        CentralControl = 12
+        CentralControl = 2
         PowerSupplyWire = 4
         WiringText = 903
         ControlWireU3U4 = 904
