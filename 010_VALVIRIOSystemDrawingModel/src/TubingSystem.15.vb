@@ -812,7 +812,7 @@ Partial Public Class TubingSystem
         '2017/10/17 追加 電力計算で結線作成の品番よう変数
         If parent.HasAttribute("PowerWiringCreateCount") Then
 
-            _powerWiringCreateCount = CInt(ConvertValue.ToBool(XmlTools.GetValue(parent, "PowerWiringCreateCount")))
+            _powerWiringCreateCount = ConvertValue.ToInt(XmlTools.GetValue(parent, "PowerWiringCreateCount"))
         End If
 
 
