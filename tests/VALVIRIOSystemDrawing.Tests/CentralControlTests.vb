@@ -254,8 +254,9 @@ Public Class CentralControlTests
     End Sub
 
     ''' <summary>
-    ''' A saved project opens with its Central Controls page: the system's thumbnail and the
-    ''' controller that heads it.
+    ''' A saved project opens with its Central Controls page: the system's thumbnail, the
+    ''' controller that heads it and its one link line (the redraw on opening kept the saved line
+    ''' and drew a second).
     ''' </summary>
     <Fact>
     Public Sub SavedProjectOpensWithItsThumbnailsAndControllers()
@@ -263,30 +264,19 @@ Public Class CentralControlTests
         ShowTab("Central Controls")
         DropController(2, ThumbnailOf(system))
         Dim target = IO.Path.Combine(_program.UserFolder, Guid.NewGuid().ToString("N") & Document.DefaultFileExtension)
-        ChooseFile(target)
+        ProgramUnderTest.ChooseFile(target)
         _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_appMenu_SaveAs").PerformClick()
         _program.CloseProject()
 
-        ChooseFile(target)
+        ProgramUnderTest.ChooseFile(target)
         _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_appMenu_Open").PerformClick()
         Dim opened = Doc.TubingSystems.Item(system.Key)
         ShowTab("Central Controls")
         Assert.Single(CentralControl.GetThumbnailGroups())
         Assert.Contains(ThumbnailOf(opened), _program.Page.Shapes.Cast(Of SdoShape)())
         Assert.True(CentralControl.SearchParentMost(opened.Key).IsManager)
+        Dim central = Doc.TubingSystems.ItemOfText("Central Controls")
+        Assert.Single(central.ControlWires.Cast(Of ControlWire)())
+        Assert.Single(central.SdoPage.Shapes.Cast(Of SdoShape)(), Function(s) TypeOf s.Tag Is ControlWire)
     End Sub
-
-    ''' <summary>Enters a path into the next open or save file dialog and confirms it.</summary>
-    Private Sub ChooseFile(filePath As String)
-        ProgramUnderTest.WhenShown(Function(f) f.Text = "Save As" OrElse f.Text = "Open",
-                                   Sub(f)
-                                       Dim all = f.Controls.Cast(Of Control)().SelectMany(Function(c) Descendants(c)).ToList()
-                                       all.OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown AndAlso c.GetType() Is GetType(ComboBox)).Text = filePath
-                                       all.OfType(Of Button)().First(Function(b) {"Save", "Open"}.Contains(b.Text.Replace("&", ""))).PerformClick()
-                                   End Sub)
-    End Sub
-
-    Private Shared Function Descendants(c As Control) As IEnumerable(Of Control)
-        Return {c}.Concat(c.Controls.Cast(Of Control)().SelectMany(Function(x) Descendants(x)))
-    End Function
 End Class

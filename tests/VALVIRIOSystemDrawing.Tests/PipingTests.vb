@@ -163,4 +163,24 @@ Public Class PipingTests
     Public Sub Dispose() Implements IDisposable.Dispose
         _program.CloseProject()
     End Sub
+
+    ''' <summary>
+    ''' The count of power wiring items drawn (the circuit breakers' and supply texts' numbering)
+    ''' comes back from a saved project as saved (it was read as a True/False value).
+    ''' </summary>
+    <Fact>
+    Public Sub PowerWiringCountComesBackFromASavedProject()
+        PlaceUnitsAndPipe()
+        Click("_powerWiringViewRibbonToggleButton")
+        Click("_autoPowerWiringRibbonToggleButton")
+        Dim drawn = System.PowerWiringCreateCount
+        Assert.True(drawn > 0)
+        Dim target = IO.Path.Combine(_program.UserFolder, Guid.NewGuid().ToString("N") & Document.DefaultFileExtension)
+        ProgramUnderTest.ChooseFile(target)
+        Click("_appMenu_SaveAs")
+        _program.CloseProject()
+        ProgramUnderTest.ChooseFile(target)
+        Click("_appMenu_Open")
+        Assert.Equal(drawn, _program.Window.ActiveDocument.TubingSystems.ItemAt(0).PowerWiringCreateCount)
+    End Sub
 End Class

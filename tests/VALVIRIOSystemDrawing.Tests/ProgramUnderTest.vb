@@ -148,6 +148,20 @@ Public Class ProgramUnderTest
         Throw New MissingMemberException(target.GetType().Name, name)
     End Function
 
+    ''' <summary>Enters a path into the next open or save file dialog and confirms it.</summary>
+    Public Shared Sub ChooseFile(filePath As String)
+        WhenShown(Function(f) f.Text = "Save As" OrElse f.Text = "Open",
+                  Sub(f)
+                      Dim all = Descendants(f).ToList()
+                      all.OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown AndAlso c.GetType() Is GetType(ComboBox)).Text = filePath
+                      all.OfType(Of Button)().First(Function(b) {"Save", "Open"}.Contains(b.Text.Replace("&", ""))).PerformClick()
+                  End Sub)
+    End Sub
+
+    Private Shared Function Descendants(c As Control) As IEnumerable(Of Control)
+        Return {c}.Concat(c.Controls.Cast(Of Control)().SelectMany(Function(x) Descendants(x)))
+    End Function
+
     ''' <summary>
     ''' Drops the answers the test still waits for, then File ▸ Close of the open project, answering No to the
     ''' save question. A saved project may ask too: Saved compares a new save with the file, and the time of its

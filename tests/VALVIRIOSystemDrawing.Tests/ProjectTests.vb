@@ -37,15 +37,6 @@ Public Class ProjectTests
         Find(Of Button)(form, Function(b) b.Name = name).PerformClick()
     End Sub
 
-    ''' <summary>Enters a path into the next open or save file dialog and confirms it.</summary>
-    Private Sub ChooseFile(filePath As String)
-        ProgramUnderTest.WhenShown(Function(f) f.Text = "Save As" OrElse f.Text = "Open",
-                                   Sub(f)
-                                       Find(Of ComboBox)(f, Function(c) c.DropDownStyle = ComboBoxStyle.DropDown AndAlso c.GetType() Is GetType(ComboBox)).Text = filePath
-                                       Find(Of Button)(f, Function(b) {"Save", "Open"}.Contains(b.Text.Replace("&", ""))).PerformClick()
-                                   End Sub)
-    End Sub
-
     Private Sub OkOnFileProperty(Optional edit As Action(Of FileProperty) = Nothing)
         ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog)
                                                         If edit IsNot Nothing Then edit(dialog)
@@ -87,7 +78,7 @@ Public Class ProjectTests
     Private Function SavedProject() As String
         _program.NewDragAndDropProject()
         Dim target = TempProjectPath()
-        ChooseFile(target)
+        ProgramUnderTest.ChooseFile(target)
         Click("_appMenu_SaveAs")
         _program.CloseProject()
         Return target
@@ -158,7 +149,7 @@ Public Class ProjectTests
         Dim systems = doc.TubingSystems.Count
 
         WaitForTwoSecondStep()
-        ChooseFile(target)
+        ProgramUnderTest.ChooseFile(target)
         Click("_appMenu_SaveAs")
         Assert.True(File.Exists(target))
         Assert.Equal(target, doc.FilePath)
@@ -166,7 +157,7 @@ Public Class ProjectTests
         _program.CloseProject()
         Assert.Null(Window.ActiveDocument)
 
-        ChooseFile(target)
+        ProgramUnderTest.ChooseFile(target)
         Click("_appMenu_Open")
         Assert.NotNull(Window.ActiveDocument)
         Assert.Equal(target, Window.ActiveDocument.FilePath)
@@ -220,7 +211,7 @@ Public Class ProjectTests
     <Fact>
     Public Sub SaveWritesTheOpenedFileAndAutosaveABackupBesideIt()
         Dim target = SavedProject()
-        ChooseFile(target)
+        ProgramUnderTest.ChooseFile(target)
         Click("_appMenu_Open")
         Dim doc = Window.ActiveDocument
         doc.TubingSystems.ItemAt(0).Text = "Saved again"
@@ -233,7 +224,7 @@ Public Class ProjectTests
         Assert.True(File.Exists(Path.ChangeExtension(target, Nothing) & "_autobackup" & Document.DefaultFileExtension))
         _program.CloseProject()
 
-        ChooseFile(target)
+        ProgramUnderTest.ChooseFile(target)
         Click("_appMenu_Open")
         Assert.Equal("Saved again", Window.ActiveDocument.TubingSystems.ItemAt(0).Text)
     End Sub
