@@ -193,11 +193,10 @@ Partial Public Class InstDiagSdoTool
     ''' <param name="sender">発行元オブジェクト</param>
     ''' <param name="e">return値</param>
     Private Sub SdoPage_ShapeAdding(sender As Object, e As Belnedex.DrawingObjects.SdoCancelShapesEventArgs) Handles _sdoActivePage.ShapeAdding
-        ' Pastes are handed off before the checks below, so the undo/redo and missing-diagram
-        ' cancels do not apply to them.
+        ' Pasted or dropped systems, legends and controllers are handed off before the checks
+        ' below, so the undo/redo and missing-diagram cancels do not apply to them.
         If Me._sdoActivePage.ActionMode = SdoActionModes.貼り付け Then
-            SdoPage_ShapePasting(sender, e)
-            Return
+            If SdoPage_ShapePasting(sender, e) Then Return
         End If
         If Me._instDiaglam.ActiveInstrumentDiagram Is Nothing Then
             e.Cancel = True
@@ -398,12 +397,13 @@ Partial Public Class InstDiagSdoTool
 
     ''' <summary>
     ''' Shape Pastingイベント：システム・凡例・コントローラの貼り付けを各処理に渡す
+    ''' False when none of them takes the shapes (pictures, text templates), which are then added
+    ''' as drawn ones.
     ''' </summary>
-    Private Sub SdoPage_ShapePasting(ByVal sender As Object, ByVal e As SdoCancelShapesEventArgs)
-        If e.ShapeList.Count = 0 Then Return
-        If ShapePasting_System(e) OrElse ShapePasting_Legend(e) Then Return
-        ShapePasting_CCtrlr(e)
-    End Sub
+    Private Function SdoPage_ShapePasting(ByVal sender As Object, ByVal e As SdoCancelShapesEventArgs) As Boolean
+        If e.ShapeList.Count = 0 Then Return True
+        Return ShapePasting_System(e) OrElse ShapePasting_Legend(e) OrElse ShapePasting_CCtrlr(e)
+    End Function
 
     ''' <summary>
     ''' 線の文字位置：最も長い線分の中点と、線分の向きに合わせたピン種別、その線分の両端

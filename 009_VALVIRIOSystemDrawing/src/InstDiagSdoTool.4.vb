@@ -313,7 +313,7 @@ Partial Public Class InstDiagSdoTool
             _sdoActivePage.OperationModeCustomShapeUniqueName = "ToolBoxInput"
 
             ' マウス入力モードを設定
-            _sdoActivePage.ActionMode = SdoActionModes.選択
+            _sdoActivePage.ActionMode = SdoActionModes.貼り付け
 
             ' Drop対象のコントロール
             _windowClientForDrop = _sdoActivePage.WindowClient

@@ -280,4 +280,57 @@ Public Class ViewTests
             Assert.DoesNotContain(pages(0).Shapes.Cast(Of SdoShape)(), Function(shape) shape.ShapeType = SdoShapeTypes.イメージ)
         End Using
     End Sub
+
+    ''' <summary>
+    ''' Job 18: a system's Refrigerant piping dragged from the editor's Diagrams tree onto the page (the tree's
+    ''' drag start, the drop on the page while the drag runs, the drag ended) brings the system's diagram with
+    ''' its texts and its name as a caption, without asking for any text.
+    ''' </summary>
+    <Fact>
+    Public Sub InstallationDiagramDropOfASystemBringsItsTextsWithoutAsking()
+        Dim ts = _program.NewDragAndDropProject().ActiveSystem
+        _program.DropFromToolBox(0, 300, 100)
+        _program.DropFromToolBox(1, 300, 350)
+        Dim asked = 0
+        Dim texts As List(Of String) = Nothing
+        Dim systems = 0
+        ProgramUnderTest.WhenShown(Of InstDiaglam)(
+            Sub(editor)
+                Find(Of CheckBox)(editor, "_showAllCheckBox").Checked = True
+                Dim tree = Find(Of TreeView)(editor, "_tree")
+                Dim node = tree.Nodes(0).Nodes.Cast(Of TreeNode)().First(Function(n) n.Text = "Refrigerant piping")
+                Dim diagram = CType(Find(Of TabControl)(editor, "_sdoTab").SelectedTab.Tag, InstrumentDiagram)
+                Dim client = diagram.SdoPage.WindowClient
+                ' The drop comes from a timer, which ticks in the drag's loop; the drag then ends as a cancelled one.
+                Dim drop As New Timer With {.Interval = 100}
+                AddHandler drop.Tick, Sub()
+                                          drop.Dispose()
+                                          Dim pt = client.PointToScreen(New Point(200, 150))
+                                          Dim e As New DragEventArgs(New DataObject(node), 0, pt.X, pt.Y, DragDropEffects.All, DragDropEffects.None)
+                                          For Each m In {"OnDragEnter", "OnDragOver", "OnDragDrop"}
+                                              ProgramUnderTest.Raise(client, m, e)
+                                          Next
+                                          AddHandler tree.QueryContinueDrag, Sub(o, q) q.Action = DragAction.Cancel
+                                      End Sub
+                drop.Start()
+                Using ProgramUnderTest.Answering(Function(f)
+                                                     If Not TypeOf f Is InstDiagEditTextDialog Then Return False
+                                                     asked += 1
+                                                     f.DialogResult = DialogResult.OK
+                                                     Return True
+                                                 End Function)
+                    GetType(InstDiaglam).GetMethod("_tree_ItemDrag", Flags).Invoke(editor, {tree, New ItemDragEventArgs(MouseButtons.Left, node)})
+                End Using
+                texts = diagram.SdoPage.Shapes.OfType(Of SdoTextShape)().Select(Function(t) t.Text).ToList()
+                systems = diagram.SysItems.Count
+                ProgramUnderTest.Answer("OK")
+                Find(Of Button)(editor, "_closeBtn").PerformClick()
+            End Sub)
+        Click("_instDiagRbnBtn")
+
+        Assert.Equal(0, asked)
+        Assert.Equal(1, systems)
+        Assert.Contains(ts.SystemName, texts)
+        Assert.Contains(ts.OutdoorUnits.First().Master.ModelName, texts)
+    End Sub
 End Class
