@@ -123,4 +123,40 @@ Public Class DesignModeTests
         Assert.Equal({"System 1 - OU-V080"}, systems)
         Assert.Null(_program.Window.ActiveDocument)
     End Sub
+
+    ''' <summary>
+    ''' A new system's Type list names each VRF division of the master data, and the one picked is the
+    ''' division whose outdoor units the outdoor unit dialog then offers (the heat recovery division
+    ''' was missing: no indoor unit listed its outdoor unit).
+    ''' </summary>
+    <Fact>
+    Public Sub NewSystemTypeListGivesEachVrfDivision()
+        Dim vrf = FixedDatas.SystemDivisions.Cast(Of FixedSystemDivision)().Where(Function(d) d.SystemModelKey = GlobalModule.ProductEnum.VRF AndAlso Not d.HideFlag).OrderBy(Function(d) d.Key).ToArray()
+        Dim listed As String() = Nothing
+        Dim given As New List(Of Integer())
+        Dim pick As Action(Of DesignDialog, Integer) = Nothing
+        pick = Sub(design, i)
+                   ProgramUnderTest.WhenShown(Of SelectDesignSystemDialog)(
+                       Sub(sys)
+                           Dim type = ProgramUnderTest.Field(Of ComboBox)(sys, "_typeComboBox")
+                           listed = type.Items.Cast(Of Object)().Select(Function(o) type.GetItemText(o)).ToArray()
+                           type.SelectedItem = type.Items.Cast(Of FixedSystemDivision)().FirstOrDefault(Function(d) d.Key = vrf(i).Key)
+                           ProgramUnderTest.WhenShown(Of OutdoorUnitProperty)(
+                               Sub(ou)
+                                   Try
+                                       given.Add(ProgramUnderTest.Field(Of ComboBox)(ou, "_typeCombobox").Items.Cast(Of String)().Select(Function(m) FixedDatas.OutdoorUnits.Cast(Of FixedOutdoorUnit)().First(Function(u) u.ModelName = m).DivisionKey).Distinct().ToArray())
+                                   Finally
+                                       ProgramUnderTest.Field(Of Button)(ou, "_cancelButton").PerformClick()
+                                       WhenOnTop(design, Sub(d) If i + 1 < vrf.Length Then pick(design, i + 1) Else design.Close())
+                                   End Try
+                               End Sub)
+                           ProgramUnderTest.Field(Of Button)(sys, "_okButton").PerformClick()
+                       End Sub)
+                   ProgramUnderTest.Field(Of TabControl)(design, "_mainTabControl").SelectedIndex = 1
+                   ProgramUnderTest.Field(Of Button)(design, "_newButton").PerformClick()
+               End Sub
+        NewDesignProject(Sub(design) NewIndoorUnit(design, Sub(d) pick(design, 0)))
+        Assert.Equal(vrf.Select(Function(d) d.DivisionName).OrderBy(Function(n) n), listed.OrderBy(Function(n) n))
+        Assert.Equal(vrf.Select(Function(d) {d.Key}), given)
+    End Sub
 End Class
