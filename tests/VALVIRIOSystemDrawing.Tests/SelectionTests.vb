@@ -236,4 +236,30 @@ Public Class SelectionTests
         Dim kW = UnitSetting.PhysicalUnitText(PhysicalUnit.kW)
         Assert.Equal({kW, kW}, units)
     End Sub
+
+    ''' <summary>
+    ''' A quantity cell typed twice as a user types it (the first key on the grid opens the editor,
+    ''' the next keys go in at the editor's caret, Enter commits) gives the total of each count.
+    ''' </summary>
+    <Fact>
+    Public Sub TypingAQuantityTwiceGivesTheTotalOfEachCount()
+        Dim totals As New List(Of String)
+        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog) ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick())
+        ProgramUnderTest.WhenShown(Of SelectIndoorUnitDialog)(
+            Sub(dialog)
+                Dim grid = ProgramUnderTest.Field(Of C1FlexGrid)(dialog, "_indoorunitsC1FlexGrid")
+                Dim col = Enumerable.Range(5, grid.Cols.Count - 5).First(Function(c) TypeOf grid.GetCellRange(grid.Rows.Fixed, c).UserData Is FixedIndoorUnit)
+                For Each count In {"25", "12"}
+                    grid.Select(grid.Rows.Fixed + 3, col)
+                    ProgramUnderTest.Raise(grid, "OnKeyPress", New KeyPressEventArgs(count(0)))
+                    AllControls(grid.Editor).OfType(Of TextBox)().Single().SelectedText = count.Substring(1)
+                    ProgramUnderTest.Raise(grid.Editor, "OnKeyDown", New KeyEventArgs(Keys.Enter))
+                    totals.Add(CStr(ProgramUnderTest.Field(Of C1FlexGrid)(dialog, "_totalC1FlexGrid")(0, 1)))
+                Next
+                dialog.DialogResult = DialogResult.Cancel
+            End Sub)
+        Dim link = _program.Control(Of LinkLabel)("_startQuotationModeLinkLabel")
+        ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0)))
+        Assert.Equal({"25.00", "12.00"}, totals)
+    End Sub
 End Class

@@ -91,6 +91,7 @@ namespace C1.Win.C1FlexGrid
             {
                 if (key != '\0' || text != null) tb.SelectionStart = tb.TextLength; else tb.SelectAll();
             }
+            else if (ed is UpDownBase ud && (key != '\0' || text != null)) ud.Select(ud.Text.Length, 0);   // typing goes on after the first key
             OnSetupEditor(new RowColEventArgs(row, col));
             Invalidate();
             return true;
