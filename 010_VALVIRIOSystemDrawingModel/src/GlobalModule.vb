@@ -562,7 +562,7 @@ Public Module GlobalModule
         TubingSystemName = 919
         UserInterface = 109
         Equipment = 10
-        Indoor_LeakDetectorIF = 10
+        Indoor_LeakDetectorIF = 920
         WiredLine = 2
         PullBox = 4
         操作配線 = 2

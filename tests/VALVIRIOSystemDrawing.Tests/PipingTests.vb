@@ -133,6 +133,20 @@ Public Class PipingTests
         Assert.False(page.Layers(ReservedLayerKeys.PowerSupplyWiring).Visible)
     End Sub
 
+    ''' <summary>
+    ''' The power wiring view draws a leak detector interface only at units that have one (every
+    ''' indoor unit got one: the interface layer key was the units' layer).
+    ''' </summary>
+    <Fact>
+    Public Sub PowerWiringDrawsNoLeakDetectorInterfaceAtUnitsWithoutOne()
+        PlaceUnitsAndPipe()
+        Click("_powerWiringViewRibbonToggleButton")
+        Click("_autoPowerWiringRibbonToggleButton")
+        Assert.NotEmpty(System.PowerWires)
+        Assert.DoesNotContain(System.SdoPage.Shapes.Cast(Of SdoShape), Function(s) TypeOf s.Tag Is IuAccIcon AndAlso
+            CType(s.Tag, IuAccIcon).Type = IuAccType.Iu_LeacDetectorInterface AndAlso Not CType(s.Tag, IuAccIcon).OwnerIU.HasLeakDetectorInterface)
+    End Sub
+
     <Fact>
     Public Sub ZoomInThenOutReturnsToTheStartZoom()
         Dim page = System.SdoPage
