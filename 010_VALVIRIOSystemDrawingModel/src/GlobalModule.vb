@@ -1431,7 +1431,7 @@ Public Module GlobalModule
     End Enum
 
     Public Enum AgeNumber
-        None = -1
+        None = 0
         TypeNew = 0
         TypeOld_1 = 1
         Mixed0and1 = 2
@@ -1441,15 +1441,15 @@ Public Module GlobalModule
         NotMixed
         [NEW]
         OLD
-        One
-        AgeOne
+        One = TypeOld_1
+        AgeOne = 10
         State_2
         State_1
         AQ
         New_0
         AGE_NULL
-        AgelessControlType
-        NonSet
+        AgelessControlType = 1001
+        NonSet = 17
         AgeNonSet
         Heritage
         Current
