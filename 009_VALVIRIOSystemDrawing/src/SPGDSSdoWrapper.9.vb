@@ -957,10 +957,10 @@ Partial Public Class SPGDSSdoWrapper
                                 Case CommentStatusKeys.TS_Name
                                     _activeSystem.NameComment = Nothing
                                 Case CommentStatusKeys.Normal
-                                    ' A free-style text on the active floor's text layer that
+                                    ' A text on the active floor's size text layer that
                                     ' belongs to a tube that stays makes the tube reset its size
                                     ' text.
-                                    If deletingShape.LayerKey = _activeSystem.ConvertToActiveFloorLayerKey(GlobalModule.ReservedLayerKeys.FreeText) Then
+                                    If deletingShape.LayerKey = _activeSystem.ConvertToActiveFloorLayerKey(GlobalModule.ReservedLayerKeys.Text) Then
                                         If commentItem.OwnerObject IsNot Nothing AndAlso TypeOf commentItem.OwnerObject Is Tube Then
                                             Dim tubeItem As Tube = CType(commentItem.OwnerObject, Tube)
                                             If _activeSystem.Tubes.Contains(tubeItem.Key) Then
@@ -1077,7 +1077,7 @@ Partial Public Class SPGDSSdoWrapper
                                         End If
 
                                     Case CommentStatusKeys.Normal
-                                        If childShapeRow.LayerKey = _activeSystem.ConvertToActiveFloorLayerKey(GlobalModule.ReservedLayerKeys.FreeText) Then
+                                        If childShapeRow.LayerKey = _activeSystem.ConvertToActiveFloorLayerKey(GlobalModule.ReservedLayerKeys.Text) Then
                                             If commentItem.OwnerObject IsNot Nothing AndAlso TypeOf commentItem.OwnerObject Is Tube Then
                                                 Dim tubeItem As Tube = CType(commentItem.OwnerObject, Tube)
                                                 ' When the owning tube stays, the comment is kept.

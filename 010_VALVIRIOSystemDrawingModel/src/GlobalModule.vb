@@ -571,6 +571,7 @@ Public Module GlobalModule
         情報シンボル内蔵記号 = 120
         文消しの四角 = 102
         Riser = 10
+        Text = TubingLength
     End Enum
 
     Public Enum FirstRegionKeys

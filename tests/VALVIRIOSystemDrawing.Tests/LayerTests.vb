@@ -1,3 +1,5 @@
+Imports Belnedex.DrawingObjects
+
 ''' <summary>
 ''' Enum values the first code fixes by number (layer keys, generation numbers), through the jobs
 ''' that run on them.
@@ -33,9 +35,32 @@ Public Class LayerTests
                     CType(editor.Controls.Find("_closeBtn", True).First(), Button).PerformClick()
                 End Using
             End Sub)
-        Dim ribbonButton = _program.Control(Of Object)("_instDiagRbnBtn")
-        ribbonButton.GetType().GetMethod("PerformClick").Invoke(ribbonButton, Nothing)
+        Click("_instDiagRbnBtn")
         Dim texts = MultiLanguageUtility.ResourceUtility.GetInstance()
         Assert.Equal({texts.GetString("D0121F0010"), texts.GetString("D0121F0011"), texts.GetString("D0121F0012")}, shown)
+    End Sub
+    ''' <summary>
+    ''' Deleting a pipe's size text puts it back at the pipe when the drawing is refreshed (the
+    ''' delete handler looked for it on the free text layer, so the pipe kept the deleted text).
+    ''' </summary>
+    <Fact>
+    Public Sub DeletedPipeSizeTextComesBack()
+        _program.DropFromToolBox(0, 300, 100)
+        _program.DropFromToolBox(1, 300, 350)
+        ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
+        Click("_autoTubeRibbonButton")
+        Dim ts = _program.Control(Of TubingSystem)("_activeSystem")
+        Dim pipe = ts.Tubes.Cast(Of Tube)().First(Function(t) t.SizeText IsNot Nothing)
+        Dim text = CType(pipe.SizeText.Shape, SdoShape)
+        ts.SdoPage.Selection.Clear()
+        text.Select()
+        Click("_deleteRibbonButton")
+        Assert.False(ts.SdoPage.Shapes.Contains(text))
+        Assert.True(ts.SdoPage.Shapes.Contains(CType(pipe.SizeText.Shape, SdoShape)))
+    End Sub
+
+    Private Sub Click(name As String)
+        Dim item = _program.Control(Of Object)(name)
+        item.GetType().GetMethod("PerformClick").Invoke(item, Nothing)
     End Sub
 End Class
