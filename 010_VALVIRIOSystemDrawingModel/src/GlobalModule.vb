@@ -562,7 +562,7 @@ Public Module GlobalModule
         TubingSystemName = 919
         UserInterface = 109
         Equipment = 10
-        Indoor_LeakDetectorIF = 10
+        Indoor_LeakDetectorIF = 920
         WiredLine = 2
         PullBox = 4
         操作配線 = 2
@@ -571,6 +571,7 @@ Public Module GlobalModule
         情報シンボル内蔵記号 = 120
         文消しの四角 = 102
         Riser = 10
+        Text = TubingLength
     End Enum
 
     Public Enum FirstRegionKeys
@@ -1431,7 +1432,7 @@ Public Module GlobalModule
     End Enum
 
     Public Enum AgeNumber
-        None = -1
+        None = 0
         TypeNew = 0
         TypeOld_1 = 1
         Mixed0and1 = 2
@@ -1441,15 +1442,15 @@ Public Module GlobalModule
         NotMixed
         [NEW]
         OLD
-        One
-        AgeOne
+        One = TypeOld_1
+        AgeOne = 10
         State_2
         State_1
         AQ
         New_0
         AGE_NULL
-        AgelessControlType
-        NonSet
+        AgelessControlType = 1001
+        NonSet = 17
         AgeNonSet
         Heritage
         Current
