@@ -367,7 +367,7 @@ Partial Public Class InstDiagSdoTool
         Dim isTextTemp As Boolean = False
 
         ' Name
-        If GetObjectType(dragObj) = ObjectTypeKeys.室外機 Then
+        If GetObjectType(dragObj) = ObjectTypeKeys.マルチコントローラ Then
             isName = True
         ElseIf TypeOf dragObj Is InputModeTypes Then
             Dim kind = CType(dragObj, InputModeTypes)

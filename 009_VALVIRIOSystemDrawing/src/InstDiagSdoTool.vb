@@ -302,7 +302,7 @@ Partial Public Class InstDiagSdoTool
         If (selectedShape.Tag Is Nothing) Then Return False
         If (Me._instDiaglam.ActiveInstrumentDiagram Is Nothing) Then Return False
         If (selectedShape.LayerKey <> 30) Then Return False
-        If (GetObjectType(selectedShape.Tag) <> ObjectTypeKeys.Controller) Then Return False
+        If (GetObjectType(selectedShape.Tag) <> ObjectTypeKeys.マルチコントローラ) Then Return False
 
         ' Holding Ctrl keeps the dropped position. Otherwise the pin is moved to GetBlockPinPos of
         ' each coordinate.
