@@ -370,6 +370,7 @@ Partial Public Class InstDiagSdoTool
 
                         End If
                     Case SdoShapeTypes.イメージ
+                        replaceImage(shape)
                         Me.AddUniqueCollection(_instDiaglam.ActiveInstrumentDiagram.Images, shape)
                     Case SdoShapeTypes.グループ
 
