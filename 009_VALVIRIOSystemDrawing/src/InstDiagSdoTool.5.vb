@@ -240,12 +240,12 @@ Partial Public Class InstDiagSdoTool
         Dim imageShape As SdoShape = shapes.AddImage(New SdoPoint(0, 0), New SdoSize(img.Size), img, -1)
         imageShape.PinType = SdoShapePinTypes.CenterMiddle
         ' The shape layer and the active layer below must stay the same value.
-        imageShape.LayerKey = 10
+        imageShape.LayerKey = InstDiagramConst.LayerKeys.Image
         imageShape.AspectLocked = True
         imageShape.SizeLocked = False
         imageShape.Tag = img.Tag
         imageShape.Refresh()
-        _sdoActivePage.ActiveLayerKey = 10
+        _sdoActivePage.ActiveLayerKey = InstDiagramConst.LayerKeys.Image
 
         Return shapes
 
@@ -261,7 +261,7 @@ Partial Public Class InstDiagSdoTool
 
         Dim shapes As New SdoShapeCollection(Nothing)
 
-        Dim layer As InstDiagramConst.LayerKeys = InstDiagramConst.LayerKeys.Grid
+        Dim layer As InstDiagramConst.LayerKeys = InstDiagramConst.LayerKeys.TextTemp
 
         Dim text As SdoTextShape = shapes.AddText(New SdoPoint(0, 0), textTemp.Caption, layer)
         text.PinType = SdoShapePinTypes.CenterMiddle
