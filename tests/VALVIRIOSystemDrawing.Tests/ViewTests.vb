@@ -333,4 +333,102 @@ Public Class ViewTests
         Assert.Contains(ts.SystemName, texts)
         Assert.Contains(ts.OutdoorUnits.First().Master.ModelName, texts)
     End Sub
+    ''' <summary>
+    ''' Drags data onto client point pt of the diagram's page while startDrag (a drag source's handler, which blocks
+    ''' in DoDragDrop) runs: a timer ticking in the drag's loop enters and moves over the page, drops where the page
+    ''' took the drag, and ends the drag as a cancelled one.
+    ''' </summary>
+    Private Shared Sub DragOnto(diagram As InstrumentDiagram, source As Control, data As Object, pt As Point, startDrag As Action)
+        Dim client = diagram.SdoPage.WindowClient
+        Dim drop As New Timer With {.Interval = 100}
+        AddHandler drop.Tick, Sub()
+                                  drop.Dispose()
+                                  Dim screen = client.PointToScreen(pt)
+                                  Dim e As New DragEventArgs(New DataObject(data), 0, screen.X, screen.Y, DragDropEffects.All, DragDropEffects.None)
+                                  ProgramUnderTest.Raise(client, "OnDragEnter", e)
+                                  ProgramUnderTest.Raise(client, "OnDragOver", e)
+                                  If e.Effect <> DragDropEffects.None Then ProgramUnderTest.Raise(client, "OnDragDrop", e)
+                                  AddHandler source.QueryContinueDrag, Sub(o, q) q.Action = DragAction.Cancel
+                              End Sub
+        drop.Start()
+        startDrag()
+    End Sub
+
+    ''' <summary>
+    ''' Job 18: a central controller of the project dragged from the editor's Controller list onto the page is
+    ''' taken (the drop guide reads the controller's object type) and placed with its model number as a label.
+    ''' </summary>
+    <Fact>
+    Public Sub InstallationDiagramDropOfAControllerPlacesItWithItsName()
+        Dim ts = _program.NewDragAndDropProject().ActiveSystem
+        _program.DropFromToolBox(0, 300, 100)
+        _program.DropFromToolBox(1, 300, 350)
+        Dim tab = _program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemC1DockingTab")
+        tab.SelectedTab = tab.TabPages.Cast(Of C1.Win.C1Command.C1DockingTabPage)().First(Function(p) CType(p.Tag, TubingSystem).Text = "Central Controls")
+        Application.DoEvents()
+        Dim thumbnail = CentralControl.GetThumbnailImageGroup(ts.Key.ToString).Items.Single(Function(t) t.SystemKey = ts.Key.ToString).tagetObject
+        ' The Central Controls page's own drop of a controller onto the system's thumbnail.
+        Dim controllers = _program.Control(Of ListView)("_controllersListView")
+        controllers.Items.Cast(Of ListViewItem)().First(Function(i) CType(i.Tag, FixedCentralController).Key = 2).Selected = True
+        GetType(MainWindow).GetMethod("_controllersListView_Click", Flags).Invoke(_program.Window, {controllers, EventArgs.Empty})
+        Dim screen = _program.Page.WindowClient.PointToScreen(_program.Middle(thumbnail))
+        Dim dropped As New DragEventArgs(New DataObject(controllers.SelectedItems(0)), 0, screen.X, screen.Y, DragDropEffects.All, DragDropEffects.Move)
+        ProgramUnderTest.Raise(_program.Page.WindowClient, "OnDragDrop", dropped)
+        _program.Control(Of SPGDSSdoWrapper)("_sdoWrapper").EndDragDropMode()
+        Dim comments = -1
+        Dim texts As List(Of String) = Nothing
+        Dim model As String = Nothing
+        ProgramUnderTest.WhenShown(Of InstDiaglam)(
+            Sub(editor)
+                Dim list = Find(Of ListView)(editor, "_ctrlList")
+                list.Items(0).Selected = True
+                model = CType(list.Items(0).Tag, FixedCentralController).ModelNumber
+                Dim diagram = CType(Find(Of TabControl)(editor, "_sdoTab").SelectedTab.Tag, InstrumentDiagram)
+                DragOnto(diagram, list, list.Items(0), New Point(200, 150),
+                         Sub() GetType(InstDiaglam).GetMethod("controllersListView_ItemDrag", Flags).Invoke(editor, {list, New ItemDragEventArgs(MouseButtons.Left, list.Items(0))}))
+                comments = diagram.CtrlComments.Count
+                texts = diagram.SdoPage.Shapes.OfType(Of SdoTextShape)().Select(Function(t) t.Text).ToList()
+                ProgramUnderTest.Answer("OK")
+                Find(Of Button)(editor, "_closeBtn").PerformClick()
+            End Sub)
+        Click("_instDiagRbnBtn")
+
+        Assert.Equal(1, comments)
+        Assert.Contains(model, texts)
+    End Sub
+    ''' <summary>
+    ''' Job 18: a picture of the editor's image templates (one added first, the first one picked) dragged onto the
+    ''' page is copied into the diagram's storage and shown from the copy, so it stays whole when the drag lets go
+    ''' of the template's picture.
+    ''' </summary>
+    <Fact>
+    Public Sub InstallationDiagramDropOfAPictureShowsTheDiagramsCopy()
+        Dim doc = _program.NewDragAndDropProject()
+        Dim picture = WriteImage("drop-" + Guid.NewGuid().ToString("N") + ".png", 40, 30)
+        Dim shown As String = Nothing
+        Dim width = 0
+        ProgramUnderTest.WhenShown(Of InstDiaglam)(
+            Sub(editor)
+                Find(Of TabControl)(editor, "_toolTab").SelectedTab = Find(Of TabPage)(editor, "_templateTabPage")
+                Dim viewer = Find(Of ImageTempViewer)(editor, "_imageTempViewer")
+                ChooseFile(picture)
+                Find(Of Button)(editor, "_addImageTempBtn").PerformClick()
+                Dim diagram = CType(Find(Of TabControl)(editor, "_sdoTab").SelectedTab.Tag, InstrumentDiagram)
+                DragOnto(diagram, viewer, New Bitmap(40, 30), New Point(200, 150),
+                         Sub() ProgramUnderTest.Raise(viewer, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)))
+                Dim shape = diagram.SdoPage.Shapes.OfType(Of SdoImageShape)().Single()
+                shown = CStr(shape.Tag)
+                Try
+                    width = shape.Image.Width
+                Catch ex As ArgumentException
+                End Try
+                ProgramUnderTest.Answer("OK")
+                Find(Of Button)(editor, "_closeBtn").PerformClick()
+            End Sub)
+        Click("_instDiagRbnBtn")
+        File.Delete(Path.Combine(doc.ImageManager.ImageTempDirectory, Path.GetFileName(picture)))
+
+        Assert.StartsWith(doc.InstDiaglams.ImageTemporary.FullPath, shown)
+        Assert.True(width > 0)
+    End Sub
 End Class
