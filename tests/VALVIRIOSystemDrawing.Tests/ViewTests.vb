@@ -264,6 +264,7 @@ Public Class ViewTests
         Assert.Equal(1, viewerImages)
         Assert.Equal("Roof level", editedText)
         Assert.True(File.Exists(Path.Combine(doc.ImageManager.ImageTempDirectory, Path.GetFileName(picture))))
+        File.Delete(Path.Combine(doc.ImageManager.ImageTempDirectory, Path.GetFileName(picture)))
         Assert.Equal(2, doc.InstDiaglams.Count)
         Assert.Contains(doc.InstDiaglams.TextTemps, Function(t) t.Caption = "Outdoor units on the roof")
         Dim second = doc.InstDiaglams(1)
