@@ -545,10 +545,8 @@ Partial Public Class SPGDSSdoWrapper
         ' ドロップ位置に貼り付ける（ShapeAddingで系統のユニットになる）
         If _sdoActivePage.PasteActionSub(sourceShapeList, worldPt, 1, 1, 0, 0, undoAction, "New", pasteLayerList, pasteShapeList) IsNot Nothing Then
             _sdoActivePage.UndoBuffers.Add(undoAction)
+            ' The page's ShapeAdded of a paste refreshes labels, results and the error list, as for a paste by a click.
             _sdoActivePage.OnShapeAdded(New SdoShapesEventArgs(ShapeEventActionTypes.Paste, undoAction, pasteShapeList, Nothing))
-            SetRefreshFlg_All(True)
-            AfterEditProcedure(False)
-            SetUndoRedoEnabled()
         End If
 
         _sdoActivePage.Draw()
