@@ -301,26 +301,14 @@ Public Class ViewTests
                 Dim tree = Find(Of TreeView)(editor, "_tree")
                 Dim node = tree.Nodes(0).Nodes.Cast(Of TreeNode)().First(Function(n) n.Text = "Refrigerant piping")
                 Dim diagram = CType(Find(Of TabControl)(editor, "_sdoTab").SelectedTab.Tag, InstrumentDiagram)
-                Dim client = diagram.SdoPage.WindowClient
-                ' The drop comes from a timer, which ticks in the drag's loop; the drag then ends as a cancelled one.
-                Dim drop As New Timer With {.Interval = 100}
-                AddHandler drop.Tick, Sub()
-                                          drop.Dispose()
-                                          Dim pt = client.PointToScreen(New Point(200, 150))
-                                          Dim e As New DragEventArgs(New DataObject(node), 0, pt.X, pt.Y, DragDropEffects.All, DragDropEffects.None)
-                                          For Each m In {"OnDragEnter", "OnDragOver", "OnDragDrop"}
-                                              ProgramUnderTest.Raise(client, m, e)
-                                          Next
-                                          AddHandler tree.QueryContinueDrag, Sub(o, q) q.Action = DragAction.Cancel
-                                      End Sub
-                drop.Start()
                 Using ProgramUnderTest.Answering(Function(f)
                                                      If Not TypeOf f Is InstDiagEditTextDialog Then Return False
                                                      asked += 1
                                                      f.DialogResult = DialogResult.OK
                                                      Return True
                                                  End Function)
-                    GetType(InstDiaglam).GetMethod("_tree_ItemDrag", Flags).Invoke(editor, {tree, New ItemDragEventArgs(MouseButtons.Left, node)})
+                    DragOnto(diagram, tree, node, New Point(200, 150),
+                             Sub() GetType(InstDiaglam).GetMethod("_tree_ItemDrag", Flags).Invoke(editor, {tree, New ItemDragEventArgs(MouseButtons.Left, node)}))
                 End Using
                 texts = diagram.SdoPage.Shapes.OfType(Of SdoTextShape)().Select(Function(t) t.Text).ToList()
                 systems = diagram.SysItems.Count
