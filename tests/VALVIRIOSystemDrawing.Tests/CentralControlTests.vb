@@ -61,23 +61,6 @@ Public Class CentralControlTests
         Return CentralControl.GetThumbnailImageGroup(system.Key.ToString).Items.Single(Function(t) t.SystemKey = system.Key.ToString).tagetObject
     End Function
 
-    ''' <summary>Drags the Central Controls tool box item of controller master key onto the middle of shape.</summary>
-    Private Function DropController(masterKey As Integer, onto As SdoShape) As CentralControllerImage
-        Dim list = _program.Control(Of ListView)("_controllersListView")
-        Dim item = list.Items.Cast(Of ListViewItem)().First(Function(i) CType(i.Tag, FixedCentralController).Key = masterKey)
-        list.SelectedItems.Clear()
-        item.Selected = True
-        GetType(MainWindow).GetMethod("_controllersListView_Click", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(_program.Window, {list, EventArgs.Empty})
-        Dim screen = _program.Page.WindowClient.PointToScreen(_program.Middle(onto))
-        Dim e As New DragEventArgs(New DataObject(item), 0, screen.X, screen.Y, DragDropEffects.All, DragDropEffects.None)
-        ProgramUnderTest.Raise(_program.Page.WindowClient, "OnDragEnter", e)
-        ProgramUnderTest.Raise(_program.Page.WindowClient, "OnDragOver", e)
-        Assert.Equal(DragDropEffects.Move, e.Effect)
-        ProgramUnderTest.Raise(_program.Page.WindowClient, "OnDragDrop", e)
-        _program.Control(Of SPGDSSdoWrapper)("_sdoWrapper").EndDragDropMode()
-        Return Central.ControllerImages.Last(Function(c) c.MasterKey = masterKey)
-    End Function
-
     ''' <summary>Whether the thumbnail's image has anything drawn on it (neither white nor transparent).</summary>
     Private Shared Function Drawn(thumbnail As SdoImageShape) As Boolean
         Dim bmp = New Bitmap(thumbnail.Image)
@@ -145,7 +128,7 @@ Public Class CentralControlTests
     Public Sub SystemUnderACentralControllerIsWiredToIt()
         Dim system = _program.Control(Of TubingSystem)("_activeSystem")
         ShowTab("Central Controls")
-        DropController(2, ThumbnailOf(system))
+        _program.DropController(2, ThumbnailOf(system))
         ShowTab(system.Text)
         Assert.Contains(system.SdoPage.Shapes.OfType(Of SdoTextShape)(), Function(t) t.Text.Contains("U3,U4"))
     End Sub
@@ -160,7 +143,7 @@ Public Class CentralControlTests
         Dim second = NewSystem()
         ShowTab("Central Controls")
         Dim thumbnail = ThumbnailOf(second)
-        Dim manager = DropController(2, thumbnail)
+        Dim manager = _program.DropController(2, thumbnail)
         ShowTab(second.Text)
         ProgramUnderTest.Answer("Yes")
         _program.Control(Of ToolStripMenuItem)("_deleteSystemMenuItem").PerformClick()
@@ -182,7 +165,7 @@ Public Class CentralControlTests
         Dim system = _program.Control(Of TubingSystem)("_activeSystem")
         ShowTab("Central Controls")
         Dim wires = _program.Page.Shapes.Cast(Of SdoShape)().Count(Function(s) TypeOf s.Tag Is ControlWire)
-        Dim manager = DropController(2, ThumbnailOf(system))
+        Dim manager = _program.DropController(2, ThumbnailOf(system))
         Assert.True(manager.IsManager)
         Assert.Equal(CentralControl.GetThumbnailImageGroup(system.Key.ToString).Key, manager.GroupKey)
         Assert.Same(manager, CentralControl.SearchParentMost(system.Key))
@@ -204,7 +187,7 @@ Public Class CentralControlTests
     Public Sub RelayInterfaceAddressIsSetFromItsContextMenu()
         Dim system = _program.Control(Of TubingSystem)("_activeSystem")
         ShowTab("Central Controls")
-        Dim relay = DropController(3, ThumbnailOf(system))
+        Dim relay = _program.DropController(3, ThumbnailOf(system))
         Assert.Contains("_settingOfRelayIFAddressToolStripMenuItem", _program.RightClick(relay.ImageShape))
         MenuItem(Of RelayInterfaceDialog)("_settingOfRelayIFAddressToolStripMenuItem",
                                           Sub(dialog)
@@ -225,7 +208,7 @@ Public Class CentralControlTests
         ShowTab(first.Text)
         Dim second = NewSystem()
         ShowTab("Central Controls")
-        Dim relays = {DropController(3, ThumbnailOf(first)), DropController(3, ThumbnailOf(second))}
+        Dim relays = {_program.DropController(3, ThumbnailOf(first)), _program.DropController(3, ThumbnailOf(second))}
         Assert.Contains("_joinWithRS485MenuItem", _program.RightClick(relays(0).ImageShape, relays(1).ImageShape))
         _program.MenuItem("_joinWithRS485MenuItem")
         Dim joined = Central.ControllerImages.JoinRs485Setting
@@ -244,7 +227,7 @@ Public Class CentralControlTests
     Public Sub SystemPropertiesKeepTheSystemsControllers()
         Dim system = _program.Control(Of TubingSystem)("_activeSystem")
         ShowTab("Central Controls")
-        Dim manager = DropController(2, ThumbnailOf(system))
+        Dim manager = _program.DropController(2, ThumbnailOf(system))
         ShowTab(system.Text)
         ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog) ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick())
         _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_systemRibbonButton").PerformClick()
@@ -262,7 +245,7 @@ Public Class CentralControlTests
     Public Sub SavedProjectOpensWithItsThumbnailsAndControllers()
         Dim system = _program.Control(Of TubingSystem)("_activeSystem")
         ShowTab("Central Controls")
-        DropController(2, ThumbnailOf(system))
+        _program.DropController(2, ThumbnailOf(system))
         Dim target = IO.Path.Combine(_program.UserFolder, Guid.NewGuid().ToString("N") & Document.DefaultFileExtension)
         ProgramUnderTest.ChooseFile(target)
         _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_appMenu_SaveAs").PerformClick()

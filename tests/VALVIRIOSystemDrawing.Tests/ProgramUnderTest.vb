@@ -238,6 +238,23 @@ Public Class ProgramUnderTest
     End Function
 
     ''' <summary>Clicks the main window's menu item <paramref name="name"/>.</summary>
+    ''' <summary>Drags the Central Controls tool box item of controller master key onto the middle of shape.</summary>
+    Public Function DropController(masterKey As Integer, onto As Belnedex.DrawingObjects.SdoShape) As CentralControllerImage
+        Dim list = Control(Of ListView)("_controllersListView")
+        Dim item = list.Items.Cast(Of ListViewItem)().First(Function(i) CType(i.Tag, FixedCentralController).Key = masterKey)
+        list.SelectedItems.Clear()
+        item.Selected = True
+        GetType(MainWindow).GetMethod("_controllersListView_Click", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(_mainWindow, {list, EventArgs.Empty})
+        Dim screen = Page.WindowClient.PointToScreen(Middle(onto))
+        Dim e As New DragEventArgs(New DataObject(item), 0, screen.X, screen.Y, DragDropEffects.All, DragDropEffects.None)
+        Raise(Page.WindowClient, "OnDragEnter", e)
+        Raise(Page.WindowClient, "OnDragOver", e)
+        Assert.Equal(DragDropEffects.Move, e.Effect)
+        Raise(Page.WindowClient, "OnDragDrop", e)
+        Control(Of SPGDSSdoWrapper)("_sdoWrapper").EndDragDropMode()
+        Return CentralControl.GetInstance(_mainWindow.ActiveDocument.TubingSystems.ItemOfText("Central Controls")).ControllerImages.Last(Function(c) c.MasterKey = masterKey)
+    End Function
+
     Public Sub MenuItem(name As String)
         Control(Of ToolStripMenuItem)(name).PerformClick()
         Application.DoEvents()

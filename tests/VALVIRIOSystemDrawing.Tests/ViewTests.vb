@@ -357,13 +357,7 @@ Public Class ViewTests
         Application.DoEvents()
         Dim thumbnail = CentralControl.GetThumbnailImageGroup(ts.Key.ToString).Items.Single(Function(t) t.SystemKey = ts.Key.ToString).tagetObject
         ' The Central Controls page's own drop of a controller onto the system's thumbnail.
-        Dim controllers = _program.Control(Of ListView)("_controllersListView")
-        controllers.Items.Cast(Of ListViewItem)().First(Function(i) CType(i.Tag, FixedCentralController).Key = 2).Selected = True
-        GetType(MainWindow).GetMethod("_controllersListView_Click", Flags).Invoke(_program.Window, {controllers, EventArgs.Empty})
-        Dim screen = _program.Page.WindowClient.PointToScreen(_program.Middle(thumbnail))
-        Dim dropped As New DragEventArgs(New DataObject(controllers.SelectedItems(0)), 0, screen.X, screen.Y, DragDropEffects.All, DragDropEffects.Move)
-        ProgramUnderTest.Raise(_program.Page.WindowClient, "OnDragDrop", dropped)
-        _program.Control(Of SPGDSSdoWrapper)("_sdoWrapper").EndDragDropMode()
+        _program.DropController(2, thumbnail)
         Dim comments = -1
         Dim texts As List(Of String) = Nothing
         Dim model As String = Nothing
