@@ -4,8 +4,8 @@ Imports System.IO
 Imports C1.Win.C1FlexGrid
 
 ''' <summary>
-''' Seasonal power consumption: the ribbon button opens MainSPC_2, whose GraphDialog_2 runs CalSPC
-''' for the active system with the seasonal settings a project file carries for it.
+''' Seasonal power consumption: the ribbon button opens MainSPC_2, where the active system's seasonal
+''' settings are entered, and whose GraphDialog_2 runs CalSPC for the system with its settings.
 ''' </summary>
 <Collection("program")>
 Public Class SeasonalPowerTests
@@ -37,9 +37,9 @@ Public Class SeasonalPowerTests
     End Sub
 
     ''' <summary>
-    ''' The seasonal settings of the active system as a project file carries them (no dialog of the
-    ''' program writes them): Berlin, heating in January and November, cooling in June and August, run
-    ''' Monday to Friday 8:00-17:00, thermo-off at 2 °C heating and 22 °C cooling.
+    ''' The seasonal settings of the active system as a project file carries them: Berlin, heating in
+    ''' January and November, cooling in June and August, run Monday to Friday 8:00-17:00, thermo-off
+    ''' at 2 °C heating and 22 °C cooling.
     ''' </summary>
     Private Sub SetSeasonalSettings(useSecondCoolingPeriod As Boolean)
         Dim ts = _program.Window.ActiveDocument.ActiveSystem
@@ -80,10 +80,10 @@ Public Class SeasonalPowerTests
     End Function
 
     ''' <summary>
-    ''' Clicks the seasonal power button and picks each chart in turn in the dialog's chart list;
-    ''' returns the tables the chart is bound to.
+    ''' Clicks the seasonal power button, enters settings in the dialog if enter is given, and picks
+    ''' each chart in turn in the dialog's chart list; returns the tables the chart is bound to.
     ''' </summary>
-    Private Function ShownTables(ParamArray charts As GraphDialog_2.ChartType()) As DataTable()
+    Private Function ShownTables(enter As Action(Of MainSPC_2), ParamArray charts As GraphDialog_2.ChartType()) As DataTable()
         Dim tables As New List(Of DataTable)
         Dim shown As Boolean = False
         Dim listEnabled As Boolean = False
@@ -91,6 +91,7 @@ Public Class SeasonalPowerTests
             Sub(dialog)
                 shown = True
                 Try
+                    If enter IsNot Nothing Then enter(dialog)
                     Dim graph = ProgramUnderTest.Field(Of Panel)(dialog, "_graphPanel").Controls.OfType(Of GraphDialog_2)().Single()
                     Dim list = ProgramUnderTest.Field(Of ComboBox)(graph, "_chartTypeComboBox")
                     listEnabled = list.Enabled
@@ -109,8 +110,8 @@ Public Class SeasonalPowerTests
     End Function
 
     ''' <summary>The heating and cooling days the operation days chart shows.</summary>
-    Private Function ShownOperationDays() As Integer()
-        Return ShownTables(GraphDialog_2.ChartType.OperationDays)(0).Rows.Cast(Of DataRow)().Select(Function(r) CInt(r("Operation Days"))).ToArray()
+    Private Function ShownOperationDays(Optional enter As Action(Of MainSPC_2) = Nothing) As Integer()
+        Return ShownTables(enter, GraphDialog_2.ChartType.OperationDays)(0).Rows.Cast(Of DataRow)().Select(Function(r) CInt(r("Operation Days"))).ToArray()
     End Function
 
     Private Shared ReadOnly Heat As Func(Of Decimal, Boolean) = Function(t) t < 2D
@@ -130,6 +131,33 @@ Public Class SeasonalPowerTests
     End Sub
 
     <Fact>
+    Public Sub SettingsEnteredInTheDialogForANewSystemAreStoredAndCalculated()
+        NewQuotationProject()
+        Dim shown = ShownOperationDays(
+            Sub(dialog)
+                ProgramUnderTest.Field(Of NumericUpDown)(dialog, "_heatingThermoOffNumericUpDown").Value = 2D
+                ProgramUnderTest.Field(Of NumericUpDown)(dialog, "_coolingThermoOffNumericUpDown").Value = 22D
+                For Each period In New Dictionary(Of String, Date) From {{"_firstHeatingStartPicker", #1/1/2021#}, {"_firstHeatingEndPicker", #2/1/2021#},
+                    {"_secondHeatingStartPicker", #11/1/2021#}, {"_secondHeatingEndPicker", #12/1/2021#}, {"_coolingStartPicker", #6/1/2021#}, {"_coolingEndPicker", #7/1/2021#}}
+                    ProgramUnderTest.Field(Of DateTimePicker)(dialog, period.Key).Value = period.Value
+                Next
+                ' Every hour of the weekdays, none at the weekend.
+                For Each grid In {"_heatingRunTimeDataGridView", "_coolingRunTimeDataGridView"}
+                    For Each day In {DataSPC.Weekly.Saturday, DataSPC.Weekly.Sunday}
+                        For Each cell As DataGridViewCell In ProgramUnderTest.Field(Of DataGridView)(dialog, grid).Rows(day).Cells
+                            cell.Value = False
+                        Next
+                    Next
+                Next
+                ProgramUnderTest.Field(Of Button)(dialog, "_calculateButton").PerformClick()
+            End Sub)
+        Dim heating = WeatherDays(#1/1/2021#, #2/1/2021#, Heat) + WeatherDays(#11/1/2021#, #12/1/2021#, Heat)
+        Dim cooling = WeatherDays(#6/1/2021#, #7/1/2021#, Cool)
+        Assert.Equal({heating, cooling}, shown)
+        Assert.Contains(_program.Window.ActiveDocument.ActiveSystem.Key, _program.Window.ActiveDocument.SeasonalPowerConsumption.DataSPC.SystemKeyList)
+    End Sub
+
+    <Fact>
     Public Sub SecondCoolingPeriodTakesThePlaceOfTheSecondHeatingPeriod()
         NewQuotationProject()
         SetSeasonalSettings(True)
@@ -142,7 +170,7 @@ Public Class SeasonalPowerTests
     Public Sub AnnualEnergyCostOfASystemWithoutElectricityRatesIsItsEnergyUseAtNoCost()
         NewQuotationProject()
         SetSeasonalSettings(False)
-        Dim tables = ShownTables(GraphDialog_2.ChartType.MonthlyPowerConsumptionTrend, GraphDialog_2.ChartType.AnnualEnergyCost)
+        Dim tables = ShownTables(Nothing, GraphDialog_2.ChartType.MonthlyPowerConsumptionTrend, GraphDialog_2.ChartType.AnnualEnergyCost)
         Dim yearly = tables(0).Rows.Cast(Of DataRow)().Sum(Function(r) CDec(r("Power")))
         Dim annual = tables(1).Rows.Cast(Of DataRow)().Select(Function(r) CDec(r("Energy Cost"))).ToArray()
         Assert.True(yearly > 0)
