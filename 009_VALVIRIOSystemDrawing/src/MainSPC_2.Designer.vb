@@ -72,7 +72,7 @@ Partial Class MainSPC_2
         Me._tabControl.Location = New System.Drawing.Point(12, 12)
         Me._tabControl.Name = "_tabControl"
         Me._tabControl.SelectedIndex = 0
-        Me._tabControl.Size = New System.Drawing.Size(860, 640)
+        Me._tabControl.Size = New System.Drawing.Size(860, 610)
         Me._tabControl.TabIndex = 0
         '
         '_settingTabPage
@@ -106,7 +106,7 @@ Partial Class MainSPC_2
         Me._settingTabPage.Controls.Add(Me._calculateButton)
         Me._settingTabPage.Location = New System.Drawing.Point(4, 24)
         Me._settingTabPage.Name = "_settingTabPage"
-        Me._settingTabPage.Size = New System.Drawing.Size(852, 612)
+        Me._settingTabPage.Size = New System.Drawing.Size(852, 582)
         Me._settingTabPage.TabIndex = 0
         Me._settingTabPage.Tag = "D0066F0002"
         Me._settingTabPage.Text = "Setting"
@@ -117,7 +117,7 @@ Partial Class MainSPC_2
         Me._chartTabPage.Controls.Add(Me._graphPanel)
         Me._chartTabPage.Location = New System.Drawing.Point(4, 24)
         Me._chartTabPage.Name = "_chartTabPage"
-        Me._chartTabPage.Size = New System.Drawing.Size(852, 612)
+        Me._chartTabPage.Size = New System.Drawing.Size(852, 582)
         Me._chartTabPage.TabIndex = 1
         Me._chartTabPage.Tag = "D0066F0001"
         Me._chartTabPage.Text = "Seasonal Charts"
@@ -128,13 +128,13 @@ Partial Class MainSPC_2
         Me._graphPanel.Dock = System.Windows.Forms.DockStyle.Fill
         Me._graphPanel.Location = New System.Drawing.Point(0, 0)
         Me._graphPanel.Name = "_graphPanel"
-        Me._graphPanel.Size = New System.Drawing.Size(852, 612)
+        Me._graphPanel.Size = New System.Drawing.Size(852, 582)
         Me._graphPanel.TabIndex = 0
         '
         '_countryLabel
         '
         Me._countryLabel.AutoSize = True
-        Me._countryLabel.Location = New System.Drawing.Point(12, 15)
+        Me._countryLabel.Location = New System.Drawing.Point(12, 13)
         Me._countryLabel.Name = "_countryLabel"
         Me._countryLabel.TabIndex = 0
         Me._countryLabel.Tag = "D0025F0013"
@@ -143,7 +143,7 @@ Partial Class MainSPC_2
         '_countryComboBox
         '
         Me._countryComboBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me._countryComboBox.Location = New System.Drawing.Point(170, 12)
+        Me._countryComboBox.Location = New System.Drawing.Point(170, 10)
         Me._countryComboBox.Name = "_countryComboBox"
         Me._countryComboBox.Size = New System.Drawing.Size(160, 23)
         Me._countryComboBox.TabIndex = 1
@@ -151,7 +151,7 @@ Partial Class MainSPC_2
         '_cityLabel
         '
         Me._cityLabel.AutoSize = True
-        Me._cityLabel.Location = New System.Drawing.Point(420, 15)
+        Me._cityLabel.Location = New System.Drawing.Point(420, 13)
         Me._cityLabel.Name = "_cityLabel"
         Me._cityLabel.TabIndex = 2
         Me._cityLabel.Tag = "D0066F0003"
@@ -160,7 +160,7 @@ Partial Class MainSPC_2
         '_cityComboBox
         '
         Me._cityComboBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me._cityComboBox.Location = New System.Drawing.Point(580, 12)
+        Me._cityComboBox.Location = New System.Drawing.Point(580, 10)
         Me._cityComboBox.Name = "_cityComboBox"
         Me._cityComboBox.Size = New System.Drawing.Size(160, 23)
         Me._cityComboBox.TabIndex = 3
@@ -168,7 +168,7 @@ Partial Class MainSPC_2
         '_heatingThermoOffLabel
         '
         Me._heatingThermoOffLabel.AutoSize = True
-        Me._heatingThermoOffLabel.Location = New System.Drawing.Point(12, 45)
+        Me._heatingThermoOffLabel.Location = New System.Drawing.Point(12, 41)
         Me._heatingThermoOffLabel.Name = "_heatingThermoOffLabel"
         Me._heatingThermoOffLabel.TabIndex = 4
         Me._heatingThermoOffLabel.Tag = "D0066F0042"
@@ -177,7 +177,7 @@ Partial Class MainSPC_2
         '_heatingThermoOffNumericUpDown
         '
         Me._heatingThermoOffNumericUpDown.DecimalPlaces = 1
-        Me._heatingThermoOffNumericUpDown.Location = New System.Drawing.Point(170, 42)
+        Me._heatingThermoOffNumericUpDown.Location = New System.Drawing.Point(170, 38)
         Me._heatingThermoOffNumericUpDown.Maximum = New Decimal(New Integer() {50, 0, 0, 0})
         Me._heatingThermoOffNumericUpDown.Minimum = New Decimal(New Integer() {50, 0, 0, -2147483648})
         Me._heatingThermoOffNumericUpDown.Name = "_heatingThermoOffNumericUpDown"
@@ -187,7 +187,7 @@ Partial Class MainSPC_2
         '_coolingThermoOffLabel
         '
         Me._coolingThermoOffLabel.AutoSize = True
-        Me._coolingThermoOffLabel.Location = New System.Drawing.Point(420, 45)
+        Me._coolingThermoOffLabel.Location = New System.Drawing.Point(420, 41)
         Me._coolingThermoOffLabel.Name = "_coolingThermoOffLabel"
         Me._coolingThermoOffLabel.TabIndex = 6
         Me._coolingThermoOffLabel.Tag = "D0066F0043"
@@ -196,7 +196,7 @@ Partial Class MainSPC_2
         '_coolingThermoOffNumericUpDown
         '
         Me._coolingThermoOffNumericUpDown.DecimalPlaces = 1
-        Me._coolingThermoOffNumericUpDown.Location = New System.Drawing.Point(580, 42)
+        Me._coolingThermoOffNumericUpDown.Location = New System.Drawing.Point(580, 38)
         Me._coolingThermoOffNumericUpDown.Maximum = New Decimal(New Integer() {50, 0, 0, 0})
         Me._coolingThermoOffNumericUpDown.Minimum = New Decimal(New Integer() {50, 0, 0, -2147483648})
         Me._coolingThermoOffNumericUpDown.Name = "_coolingThermoOffNumericUpDown"
@@ -206,7 +206,7 @@ Partial Class MainSPC_2
         '_firstHeatingLabel
         '
         Me._firstHeatingLabel.AutoSize = True
-        Me._firstHeatingLabel.Location = New System.Drawing.Point(12, 75)
+        Me._firstHeatingLabel.Location = New System.Drawing.Point(12, 69)
         Me._firstHeatingLabel.Name = "_firstHeatingLabel"
         Me._firstHeatingLabel.TabIndex = 8
         Me._firstHeatingLabel.Tag = "D0066F0004"
@@ -215,7 +215,7 @@ Partial Class MainSPC_2
         '_firstHeatingStartPicker
         '
         Me._firstHeatingStartPicker.Format = System.Windows.Forms.DateTimePickerFormat.[Short]
-        Me._firstHeatingStartPicker.Location = New System.Drawing.Point(170, 72)
+        Me._firstHeatingStartPicker.Location = New System.Drawing.Point(170, 66)
         Me._firstHeatingStartPicker.Name = "_firstHeatingStartPicker"
         Me._firstHeatingStartPicker.Size = New System.Drawing.Size(110, 23)
         Me._firstHeatingStartPicker.TabIndex = 9
@@ -223,7 +223,7 @@ Partial Class MainSPC_2
         '_firstHeatingEndPicker
         '
         Me._firstHeatingEndPicker.Format = System.Windows.Forms.DateTimePickerFormat.[Short]
-        Me._firstHeatingEndPicker.Location = New System.Drawing.Point(290, 72)
+        Me._firstHeatingEndPicker.Location = New System.Drawing.Point(290, 66)
         Me._firstHeatingEndPicker.Name = "_firstHeatingEndPicker"
         Me._firstHeatingEndPicker.Size = New System.Drawing.Size(110, 23)
         Me._firstHeatingEndPicker.TabIndex = 10
@@ -231,7 +231,7 @@ Partial Class MainSPC_2
         '_secondHeatingLabel
         '
         Me._secondHeatingLabel.AutoSize = True
-        Me._secondHeatingLabel.Location = New System.Drawing.Point(420, 75)
+        Me._secondHeatingLabel.Location = New System.Drawing.Point(420, 69)
         Me._secondHeatingLabel.Name = "_secondHeatingLabel"
         Me._secondHeatingLabel.TabIndex = 11
         Me._secondHeatingLabel.Tag = "D0066F0005"
@@ -240,7 +240,7 @@ Partial Class MainSPC_2
         '_secondHeatingStartPicker
         '
         Me._secondHeatingStartPicker.Format = System.Windows.Forms.DateTimePickerFormat.[Short]
-        Me._secondHeatingStartPicker.Location = New System.Drawing.Point(580, 72)
+        Me._secondHeatingStartPicker.Location = New System.Drawing.Point(580, 66)
         Me._secondHeatingStartPicker.Name = "_secondHeatingStartPicker"
         Me._secondHeatingStartPicker.Size = New System.Drawing.Size(110, 23)
         Me._secondHeatingStartPicker.TabIndex = 12
@@ -248,7 +248,7 @@ Partial Class MainSPC_2
         '_secondHeatingEndPicker
         '
         Me._secondHeatingEndPicker.Format = System.Windows.Forms.DateTimePickerFormat.[Short]
-        Me._secondHeatingEndPicker.Location = New System.Drawing.Point(700, 72)
+        Me._secondHeatingEndPicker.Location = New System.Drawing.Point(700, 66)
         Me._secondHeatingEndPicker.Name = "_secondHeatingEndPicker"
         Me._secondHeatingEndPicker.Size = New System.Drawing.Size(110, 23)
         Me._secondHeatingEndPicker.TabIndex = 13
@@ -256,7 +256,7 @@ Partial Class MainSPC_2
         '_coolingLabel
         '
         Me._coolingLabel.AutoSize = True
-        Me._coolingLabel.Location = New System.Drawing.Point(12, 105)
+        Me._coolingLabel.Location = New System.Drawing.Point(12, 97)
         Me._coolingLabel.Name = "_coolingLabel"
         Me._coolingLabel.TabIndex = 14
         Me._coolingLabel.Tag = "D0066F0006"
@@ -265,7 +265,7 @@ Partial Class MainSPC_2
         '_coolingStartPicker
         '
         Me._coolingStartPicker.Format = System.Windows.Forms.DateTimePickerFormat.[Short]
-        Me._coolingStartPicker.Location = New System.Drawing.Point(170, 102)
+        Me._coolingStartPicker.Location = New System.Drawing.Point(170, 94)
         Me._coolingStartPicker.Name = "_coolingStartPicker"
         Me._coolingStartPicker.Size = New System.Drawing.Size(110, 23)
         Me._coolingStartPicker.TabIndex = 15
@@ -273,7 +273,7 @@ Partial Class MainSPC_2
         '_coolingEndPicker
         '
         Me._coolingEndPicker.Format = System.Windows.Forms.DateTimePickerFormat.[Short]
-        Me._coolingEndPicker.Location = New System.Drawing.Point(290, 102)
+        Me._coolingEndPicker.Location = New System.Drawing.Point(290, 94)
         Me._coolingEndPicker.Name = "_coolingEndPicker"
         Me._coolingEndPicker.Size = New System.Drawing.Size(110, 23)
         Me._coolingEndPicker.TabIndex = 16
@@ -281,7 +281,7 @@ Partial Class MainSPC_2
         '_secondCoolingLabel
         '
         Me._secondCoolingLabel.AutoSize = True
-        Me._secondCoolingLabel.Location = New System.Drawing.Point(420, 105)
+        Me._secondCoolingLabel.Location = New System.Drawing.Point(420, 97)
         Me._secondCoolingLabel.Name = "_secondCoolingLabel"
         Me._secondCoolingLabel.TabIndex = 17
         Me._secondCoolingLabel.Tag = "D0066F0007"
@@ -290,7 +290,7 @@ Partial Class MainSPC_2
         '_secondCoolingStartPicker
         '
         Me._secondCoolingStartPicker.Format = System.Windows.Forms.DateTimePickerFormat.[Short]
-        Me._secondCoolingStartPicker.Location = New System.Drawing.Point(580, 102)
+        Me._secondCoolingStartPicker.Location = New System.Drawing.Point(580, 94)
         Me._secondCoolingStartPicker.Name = "_secondCoolingStartPicker"
         Me._secondCoolingStartPicker.Size = New System.Drawing.Size(110, 23)
         Me._secondCoolingStartPicker.TabIndex = 18
@@ -298,7 +298,7 @@ Partial Class MainSPC_2
         '_secondCoolingEndPicker
         '
         Me._secondCoolingEndPicker.Format = System.Windows.Forms.DateTimePickerFormat.[Short]
-        Me._secondCoolingEndPicker.Location = New System.Drawing.Point(700, 102)
+        Me._secondCoolingEndPicker.Location = New System.Drawing.Point(700, 94)
         Me._secondCoolingEndPicker.Name = "_secondCoolingEndPicker"
         Me._secondCoolingEndPicker.Size = New System.Drawing.Size(110, 23)
         Me._secondCoolingEndPicker.TabIndex = 19
@@ -306,7 +306,7 @@ Partial Class MainSPC_2
         '_useCoolingCheckBox
         '
         Me._useCoolingCheckBox.AutoSize = True
-        Me._useCoolingCheckBox.Location = New System.Drawing.Point(12, 135)
+        Me._useCoolingCheckBox.Location = New System.Drawing.Point(12, 122)
         Me._useCoolingCheckBox.Name = "_useCoolingCheckBox"
         Me._useCoolingCheckBox.TabIndex = 20
         Me._useCoolingCheckBox.Tag = "D0066F0008"
@@ -316,7 +316,7 @@ Partial Class MainSPC_2
         '_useSecondCoolingCheckBox
         '
         Me._useSecondCoolingCheckBox.AutoSize = True
-        Me._useSecondCoolingCheckBox.Location = New System.Drawing.Point(420, 135)
+        Me._useSecondCoolingCheckBox.Location = New System.Drawing.Point(420, 122)
         Me._useSecondCoolingCheckBox.Name = "_useSecondCoolingCheckBox"
         Me._useSecondCoolingCheckBox.TabIndex = 21
         Me._useSecondCoolingCheckBox.Tag = "D0066F0009"
@@ -326,7 +326,7 @@ Partial Class MainSPC_2
         '_heatingRunTimeLabel
         '
         Me._heatingRunTimeLabel.AutoSize = True
-        Me._heatingRunTimeLabel.Location = New System.Drawing.Point(12, 168)
+        Me._heatingRunTimeLabel.Location = New System.Drawing.Point(12, 148)
         Me._heatingRunTimeLabel.Name = "_heatingRunTimeLabel"
         Me._heatingRunTimeLabel.TabIndex = 22
         Me._heatingRunTimeLabel.Tag = "D0066F0010"
@@ -338,16 +338,16 @@ Partial Class MainSPC_2
         Me._heatingRunTimeDataGridView.AllowUserToDeleteRows = False
         Me._heatingRunTimeDataGridView.AllowUserToResizeColumns = False
         Me._heatingRunTimeDataGridView.AllowUserToResizeRows = False
-        Me._heatingRunTimeDataGridView.Location = New System.Drawing.Point(12, 186)
+        Me._heatingRunTimeDataGridView.Location = New System.Drawing.Point(12, 166)
         Me._heatingRunTimeDataGridView.Name = "_heatingRunTimeDataGridView"
         Me._heatingRunTimeDataGridView.RowHeadersWidth = 70
-        Me._heatingRunTimeDataGridView.Size = New System.Drawing.Size(828, 170)
+        Me._heatingRunTimeDataGridView.Size = New System.Drawing.Size(828, 180)
         Me._heatingRunTimeDataGridView.TabIndex = 23
         '
         '_coolingRunTimeLabel
         '
         Me._coolingRunTimeLabel.AutoSize = True
-        Me._coolingRunTimeLabel.Location = New System.Drawing.Point(12, 366)
+        Me._coolingRunTimeLabel.Location = New System.Drawing.Point(12, 352)
         Me._coolingRunTimeLabel.Name = "_coolingRunTimeLabel"
         Me._coolingRunTimeLabel.TabIndex = 24
         Me._coolingRunTimeLabel.Tag = "D0066F0011"
@@ -359,16 +359,15 @@ Partial Class MainSPC_2
         Me._coolingRunTimeDataGridView.AllowUserToDeleteRows = False
         Me._coolingRunTimeDataGridView.AllowUserToResizeColumns = False
         Me._coolingRunTimeDataGridView.AllowUserToResizeRows = False
-        Me._coolingRunTimeDataGridView.Location = New System.Drawing.Point(12, 384)
+        Me._coolingRunTimeDataGridView.Location = New System.Drawing.Point(12, 370)
         Me._coolingRunTimeDataGridView.Name = "_coolingRunTimeDataGridView"
         Me._coolingRunTimeDataGridView.RowHeadersWidth = 70
-        Me._coolingRunTimeDataGridView.Size = New System.Drawing.Size(828, 170)
+        Me._coolingRunTimeDataGridView.Size = New System.Drawing.Size(828, 180)
         Me._coolingRunTimeDataGridView.TabIndex = 25
         '
         '_calculateButton
         '
-        Me._calculateButton.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me._calculateButton.Location = New System.Drawing.Point(752, 574)
+        Me._calculateButton.Location = New System.Drawing.Point(752, 556)
         Me._calculateButton.Name = "_calculateButton"
         Me._calculateButton.Size = New System.Drawing.Size(88, 23)
         Me._calculateButton.TabIndex = 26
@@ -380,7 +379,7 @@ Partial Class MainSPC_2
         '
         Me._closeButton.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me._closeButton.DialogResult = System.Windows.Forms.DialogResult.Cancel
-        Me._closeButton.Location = New System.Drawing.Point(797, 662)
+        Me._closeButton.Location = New System.Drawing.Point(797, 630)
         Me._closeButton.Name = "_closeButton"
         Me._closeButton.Size = New System.Drawing.Size(75, 23)
         Me._closeButton.TabIndex = 1
@@ -393,7 +392,7 @@ Partial Class MainSPC_2
         Me.AutoScaleDimensions = New System.Drawing.SizeF(96.0!, 96.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Dpi
         Me.CancelButton = Me._closeButton
-        Me.ClientSize = New System.Drawing.Size(884, 697)
+        Me.ClientSize = New System.Drawing.Size(884, 665)
         Me.Controls.Add(Me._tabControl)
         Me.Controls.Add(Me._closeButton)
         Me.Font = New System.Drawing.Font("Arial", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
