@@ -640,7 +640,7 @@ Public Class GraphDialog_2
 
                 End Select
             Next
-            Dim systemKey As Integer = _dataSPC.SystemKeyList(0)
+            Dim systemKey As Integer = _tubingSystem.Key
             Dim firstHeatingPeriod As DataSPC.Period = _dataSPC.FirstHeatingPeriod(systemKey)
             Dim secondHeatingPeriod As DataSPC.Period = _dataSPC.SecondHeatingPeriod(systemKey)
             Dim coolingPeriod As DataSPC.Period = _dataSPC.CoolingPeriod(systemKey)
@@ -2005,7 +2005,7 @@ Public Class GraphDialog_2
                 _chart.Series(temp).ChartType = SeriesChartType.RangeColumn
                 _chart.Series(temp).Color = Color.Blue
 
-                Dim systemKey As Integer = _dataSPC.SystemKeyList(0)
+                Dim systemKey As Integer = _tubingSystem.Key
                 ' Cooling bars are drawn wider when the heating thermo-off value is not below the
                 ' cooling one.
                 If _dataSPC.HeatingThermoOffValues(systemKey) - _
