@@ -56,7 +56,7 @@ Partial Public Class PrintDialog
         Dim backupProfile As OutputProfile = Nothing
         Dim selectedIndex As Integer = -1
 
-        If _OutputFrom = OutputFrom.FromElse Then
+        If _OutputFrom = OutputFrom.FromProfile Then
             profiles = New OutputProfiles()
             nowProfile = profiles.Add()
             backupProfile = New OutputProfiles().Add()
@@ -98,10 +98,10 @@ Partial Public Class PrintDialog
                 End If
         End Select
 
-        ' This restore runs only on the Dialog path, in reverse of the setup above.
+        ' This restore runs only on the profile path, in reverse of the setup above.
         ' ResetNowSetting runs before the copy is removed. The selected index is put back before
         ' the option panel is redrawn.
-        If _OutputFrom = OutputFrom.FromElse Then
+        If _OutputFrom = OutputFrom.FromProfile Then
             ResetNowSetting(dummyList, nowProfile)
             printItemSelectList.Parent.Controls.Remove(dummyList)
             printItemList.SelectedIndex = selectedIndex
@@ -115,7 +115,7 @@ Partial Public Class PrintDialog
         End If
 
         dummyList.Dispose()
-        ' profiles is set only on the Dialog path, so this also tells whether nowProfile exists.
+        ' profiles is set only on the profile path, so this also tells whether nowProfile exists.
         ' nowProfile is disposed before its collection.
         If profiles IsNot Nothing Then
             nowProfile.Dispose()

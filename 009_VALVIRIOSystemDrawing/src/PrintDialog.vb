@@ -92,7 +92,7 @@ Partial Public Class PrintDialog
 
 #Region "プライベート変数"
 
-    Private _OutputFrom As OutputFrom
+    Private _OutputFrom As OutputFrom = OutputFrom.FromElse
     Private _outputMode As GlobalModule.OutputMode
 
     Private _isAllSystemCheck As Boolean

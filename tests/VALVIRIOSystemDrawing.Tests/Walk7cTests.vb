@@ -1,0 +1,76 @@
+''' <summary>
+''' Gaps found re-walking jobs 15-21 by hand (the lead folds each test into the fitting class).
+''' Each test starts a drag-and-drop project with one outdoor and two indoor units dropped from the tool box.
+''' </summary>
+<Collection("program")>
+Public Class Walk7cTests
+    Implements IDisposable
+
+    Private ReadOnly _program As ProgramUnderTest
+
+    Public Sub New(program As ProgramUnderTest)
+        _program = program
+        _program.NewDragAndDropProject()
+        _program.DropFromToolBox(0, 300, 100)
+        _program.DropFromToolBox(1, 150, 350)
+        _program.DropFromToolBox(2, 450, 350)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        _program.CloseProject()
+    End Sub
+
+    Private Shared Function Find(Of T As Control)(parent As Control, pred As Func(Of T, Boolean)) As T
+        For Each c As Control In parent.Controls
+            Dim found = TryCast(c, T)
+            If found IsNot Nothing AndAlso pred(found) Then Return found
+            found = Find(Of T)(c, pred)
+            If found IsNot Nothing Then Return found
+        Next
+        Return Nothing
+    End Function
+
+    <PrinterFact>
+    Public Sub PdfOutputFromTheProfilesTabFollowsTheProfileAndFromThePrintingTabTheList()
+        Dim previewed As New List(Of Integer)
+        Dim dialog As PrintDialog = Nothing
+        Using ProgramUnderTest.Answering(Function(f)
+                                             If TypeOf f Is PrintDialog Then
+                                                 dialog = CType(f, PrintDialog)
+                                                 ' The list: cover, index, project summary and outdoor unit list, a page each.
+                                                 Dim list = Find(Of CheckedListBox)(f, Function(c) c.Name = "printItemSelectList")
+                                                 For i = 0 To list.Items.Count - 1
+                                                     Dim report = TryCast(list.Items(i), PrintDialog.ReportObject)
+                                                     If report IsNot Nothing AndAlso {ReportNo.Cover, ReportNo.Index, ReportNo.OutdoorUnitList}.Contains(report.No) Then list.SetItemChecked(i, True)
+                                                 Next
+                                                 ' A new profile keeps the project summary alone.
+                                                 Dim tabs = Find(Of TabControl)(f, Function(t) t.Name = "printSettingTabControl")
+                                                 tabs.SelectedTab = tabs.TabPages.Cast(Of TabPage)().First(Function(p) p.Name = "outputProfileTabPage")
+                                                 Find(Of ToolStrip)(f, Function(t) t.Name = "_menuToolStrip").Items("_newStripButton").PerformClick()
+                                                 Find(Of Button)(f, Function(b) b.Name = "generateButton").PerformClick()
+                                                 tabs.SelectedIndex = 0
+                                                 Find(Of Button)(f, Function(b) b.Name = "generateButton").PerformClick()
+                                                 f.Close()
+                                                 Return True
+                                             End If
+                                             If TypeOf f Is OutputProfileProperty Then
+                                                 Find(Of TextBox)(f, Function(t) t.Name = "profileNameTextBox").Text = "Summary only"
+                                                 Find(Of Button)(f, Function(b) b.Name = "okButton").PerformClick()
+                                                 Return True
+                                             End If
+                                             If TypeOf f Is PrintPreviewDialog Then
+                                                 Dim strip = Find(Of ToolStrip)(f, Function(t) t.Items.ContainsKey("pageOfMaxLabel"))
+                                                 If Not strip.Enabled Then Return False
+                                                 previewed.Add(CInt(strip.Items("pageOfMaxLabel").Text.TrimStart("/"c, " "c)))
+                                                 f.Close()
+                                                 Return True
+                                             End If
+                                             Return False
+                                         End Function)
+            _program.Control(Of Object)("_pdfOutButton").PerformClick()
+        End Using
+        Dim profiles = _program.AppConfig.OutputProfiles
+        profiles.Remove(profiles.Cast(Of OutputProfile)().Single(Function(p) p.Name = "Summary only"))
+        Assert.Equal({1, 4}, previewed)
+    End Sub
+End Class
