@@ -509,6 +509,9 @@ Partial Public Class PrintDialog
         If e.NewValue = CheckState.Checked Then
             index = index.GetValueOrDefault(printItemList.Items.Count)
             printItemList.Items.Insert(index.Value, repObj)
+            ' Mono keeps the selected index on an insert (Windows moves it on with the item), so the
+            ' selection is cleared first and setting it shows the new report's options.
+            printItemList.SelectedIndex = -1
             printItemList.SelectedIndex = index.Value
         ElseIf e.NewValue = CheckState.Unchecked AndAlso index.HasValue Then
             printItemList.Items.RemoveAt(index.Value)

@@ -73,4 +73,47 @@ Public Class Walk7cTests
         profiles.Remove(profiles.Cast(Of OutputProfile)().Single(Function(p) p.Name = "Summary only"))
         Assert.Equal({1, 4}, previewed)
     End Sub
+    <PrinterFact>
+    Public Sub InstallationDiagramTickedBeforeTheSelectedReportPrintsItsDiagrams()
+        ' A diagram made in the editor and saved.
+        ProgramUnderTest.WhenShown(Of InstDiaglam)(
+            Sub(editor)
+                CType(GetType(InstDiaglam).GetProperty("_saveButton", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(editor), ToolStripButton).PerformClick()
+                Find(Of Button)(editor, Function(b) b.Name = "_closeBtn").PerformClick()
+            End Sub)
+        _program.Control(Of Object)("_instDiagRbnBtn").PerformClick()
+
+        Dim diagrams = _program.Window.ActiveDocument.InstDiaglams.Count
+        Dim previewed As New List(Of Integer)
+        Dim shown As Boolean = False
+        Using ProgramUnderTest.Answering(Function(f)
+                                             If TypeOf f Is PrintDialog Then
+                                                 Dim list = Find(Of CheckedListBox)(f, Function(c) c.Name = "printItemSelectList")
+                                                 Dim generate = Find(Of Button)(f, Function(b) b.Name = "generateButton")
+                                                 Find(Of CheckedListBox)(f, Function(c) c.Name = "systemSelectList").SetItemChecked(0, True)
+                                                 Dim diagram = Enumerable.Range(0, list.Items.Count).First(Function(i) TypeOf list.Items(i) Is PrintDialog.ReportObject AndAlso CType(list.Items(i), PrintDialog.ReportObject).No = ReportNo.InstrumentDiagram)
+                                                 ' The report listed next is ticked first: it is selected where the diagram's report goes in.
+                                                 list.SetItemChecked(diagram + 1, True)
+                                                 generate.PerformClick()
+                                                 list.SetItemChecked(diagram, True)
+                                                 shown = Find(Of Panel)(f, Function(p) p.Name = "idOptions").Visible
+                                                 generate.PerformClick()
+                                                 f.Close()
+                                                 Return True
+                                             End If
+                                             If TypeOf f Is PrintPreviewDialog Then
+                                                 Dim strip = Find(Of ToolStrip)(f, Function(t) t.Items.ContainsKey("pageOfMaxLabel"))
+                                                 If Not strip.Enabled Then Return False
+                                                 previewed.Add(CInt(strip.Items("pageOfMaxLabel").Text.TrimStart("/"c, " "c)))
+                                                 f.Close()
+                                                 Return True
+                                             End If
+                                             Return False
+                                         End Function)
+            _program.Control(Of Object)("_pdfOutButton").PerformClick()
+        End Using
+        Assert.True(shown)
+        Assert.Equal(2, previewed.Count)
+        Assert.Equal(previewed(0) + diagrams, previewed(1))
+    End Sub
 End Class
