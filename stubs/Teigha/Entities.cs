@@ -453,6 +453,8 @@ namespace Teigha.DatabaseServices
         public override void TransformBy(Matrix3d m) => Position = Position.TransformBy(m);
         internal override IEnumerable<Point3d[]> Outline()
         {
+            // An empty text (an attribute that only carries a tag) has no extents, as in the CAD SDK.
+            if (string.IsNullOrEmpty(TextString)) yield break;
             var x = new Vector3d(Math.Cos(Rotation), Math.Sin(Rotation), 0); var y = new Vector3d(-x.Y, x.X, 0); double w = TextString.Length * Height * 0.8 * WidthFactor;
             yield return new[] { Position, Position + x * w, Position + x * w + y * Height, Position + y * Height };
         }

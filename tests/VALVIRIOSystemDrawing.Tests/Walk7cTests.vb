@@ -116,4 +116,27 @@ Public Class Walk7cTests
         Assert.Equal(2, previewed.Count)
         Assert.Equal(previewed(0) + diagrams, previewed(1))
     End Sub
+    <Fact>
+    Public Sub IsometricViewPutsEachUnitsLabelOverTheUnit()
+        Dim tab = _program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemC1DockingTab")
+        Dim page = _program.Control(Of C1.Win.C1Command.C1DockingTabPage)("_isometricViewC1DockingTabPage")
+        ' The user clicks the 3D View tab: the mouse moves onto its header and goes down.
+        tab.Refresh()
+        Dim header = CType(tab.GetType().GetField("_tabRects", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(tab), Dictionary(Of Integer, Rectangle))(tab.TabPages.IndexOf(page))
+        ProgramUnderTest.Raise(tab, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, header.X + 5, header.Y + 5, 0))
+        ProgramUnderTest.Raise(tab, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, header.X + 5, header.Y + 5, 0))
+
+        Dim db = _program.Control(Of IsometricDrawingPage)("_isometricPage").DrawingPage.Database
+        Using tr = db.TransactionManager.StartTransaction()
+            Dim read = Function(id As Teigha.DatabaseServices.ObjectId) tr.GetObject(id, Teigha.DatabaseServices.OpenMode.ForRead)
+            Dim model = CType(read(db.CurrentSpaceId), Teigha.DatabaseServices.BlockTableRecord)
+            Dim blocks = model.Cast(Of Teigha.DatabaseServices.ObjectId)().Select(read).OfType(Of Teigha.DatabaseServices.BlockReference)().ToList()
+            Dim labels = blocks.Where(Function(b) b.Layer = "OuIuTextLayer").ToList()
+            Assert.Equal(3, labels.Count)
+            For Each label In labels
+                Dim unit = blocks.Single(Function(b) b.AttributeCollection.Cast(Of Teigha.DatabaseServices.ObjectId)().Any(Function(a) CType(read(a), Teigha.DatabaseServices.AttributeReference).Tag = label.Name))
+                Assert.True(Math.Abs(label.Position.X - unit.Position.X) < 200 AndAlso Math.Abs(label.Position.Y - unit.Position.Y) < 200, $"{label.Name} at {label.Position}, unit at {unit.Position}")
+            Next
+        End Using
+    End Sub
 End Class
