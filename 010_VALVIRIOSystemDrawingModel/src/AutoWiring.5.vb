@@ -184,9 +184,6 @@ Partial Public Class AutoWiring
         End If
 
 
-        ' The wiring starts on the row with the largest Y and then moves to rows with smaller Y.
-        Dim lowestYPoint As Double = AddElementList.Max(Function(item As SdoShape) item.Pin.Y)
-
         ' With no outdoor unit (ventilators), every element counts as being on the left.
         Dim LeftElements As IEnumerable(Of SdoShape) = From items As SdoShape In AddElementList Where OutdoorUnit Is Nothing OrElse items.Pin.X < OutdoorUnit.Pin.X
         If Not LeftElements.Any Then
@@ -194,6 +191,8 @@ Partial Public Class AutoWiring
             Return retList
         End If
 
+        ' The wiring starts on the row of the left elements with the largest Y and then moves to rows with smaller Y.
+        Dim lowestYPoint As Double = LeftElements.Max(Function(item As SdoShape) item.Pin.Y)
         Dim width1 As Double = LeftElements.Min(Function(i As SdoShape) i.Pin.X)
         Dim width2 As Double = LeftElements.Max(Function(i As SdoShape) i.Pin.X)
 
