@@ -458,7 +458,7 @@ Public Module GlobalModule
         LengthSmall = Length
         LengthUnit = Length
         RefrigerantDensity = Dencity
-        Celsius = 44
+        Celsius = PhysicalUnit.Celsius
         Temperature_Fahrenheit = 45
     End Enum
 

@@ -84,10 +84,10 @@ Partial Public Class IndoorUnitProperty
         beforeCheck = False
         tempKey = CType(CurrentDocument.UnitSetting.UnitSettingDict(PhysicalUnitType.Temperature), PhysicalUnitType)
 
-        ' Limits are checked here only when the unit has no room. beforeCheck becomes True only in
-        ' Fahrenheit, so in Celsius the fourth argument of CheckDesignConditions is always False.
+        ' Limits are checked here only when the unit has no room. beforeCheck is True in Celsius, where
+        ' the limits (in Celsius) are not converted, as the other callers of CheckDesignConditions pass it.
         If _indoorUnit Is Nothing OrElse _indoorUnit.Room Is Nothing Then
-            If tempKey = PhysicalUnitType.Temperature_Fahrenheit Then
+            If tempKey = PhysicalUnitType.Celsius Then
                 beforeCheck = True
             End If
 
