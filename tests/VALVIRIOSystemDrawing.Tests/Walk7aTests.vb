@@ -71,4 +71,16 @@ Public Class Walk7aTests
         Assert.Equal(tabs.ClientSize.Width, tabs.SelectedTab.Width)
         Assert.True(tabs.SelectedTab.Top > 0)
     End Sub
+
+    ' The Delete key is the shortcut of the ribbon's hidden delete button.
+    <Fact>
+    Public Sub DeleteKeyDeletesTheSelectedUnit()
+        _program.Drop(200, 300, "_unitListView", Function(tag) TypeOf tag Is FixedIndoorUnit)
+        _program.ClickPage(_program.Middle(System.IndoorUnits.Cast(Of IndoorUnit)().First().Shape))
+        Dim key = Message.Create(_program.Page.WindowClient.Handle, &H100, New IntPtr(Keys.Delete), IntPtr.Zero)
+        Dim args As Object() = {key, Keys.Delete}
+        Dim handled = GetType(C1.Win.C1Ribbon.C1RibbonForm).GetMethod("ProcessCmdKey", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(_program.Window, args)
+        Assert.True(CBool(handled))
+        Assert.Empty(System.IndoorUnits)
+    End Sub
 End Class

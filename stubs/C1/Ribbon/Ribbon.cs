@@ -27,7 +27,7 @@ namespace C1.Win.C1Ribbon
     }
     public delegate void QatItemsChangedEventHandler(object sender, QatItemsChangedEventArgs e);
 
-    /// <summary>The form a ribbon sits on; it also fires ribbon buttons' ShortcutKeys.</summary>
+    /// <summary>The form a ribbon sits on; it also fires ribbon buttons' ShortcutKeys, hidden buttons' too (the Delete key is a hidden button's).</summary>
     public class C1RibbonForm : Form
     {
         public VisualStyle VisualStyleHolder { get; set; } = VisualStyle.Office2010Blue;
@@ -37,7 +37,7 @@ namespace C1.Win.C1Ribbon
         {
             foreach (var rb in Controls.OfType<C1Ribbon>())
             {
-                var hit = rb.AllItems().OfType<RibbonButton>().FirstOrDefault(b => b.ShortcutKeys == keyData && keyData != Keys.None && b.Enabled && b.Visible);
+                var hit = rb.AllItems().OfType<RibbonButton>().FirstOrDefault(b => b.ShortcutKeys == keyData && keyData != Keys.None && b.Enabled);
                 if (hit != null) { hit.PerformClick(); return true; }
             }
             return base.ProcessCmdKey(ref msg, keyData);
