@@ -1284,8 +1284,9 @@ Public Module GlobalModule
         Piping = 冷媒配管
         Wiring = 11
         InputWiring
-        Tube
-        冷媒配管_斜め
+        ' The drawing wrapper's mode for refrigerant pipes (drawn, pasted, undone) is the piping view's mode.
+        Tube = 冷媒配管
+        冷媒配管_斜め = 14
         [Select]
         PowerWiring
         InputPowerWiring

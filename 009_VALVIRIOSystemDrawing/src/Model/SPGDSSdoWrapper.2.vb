@@ -354,7 +354,7 @@ Partial Public Class SPGDSSdoWrapper
                             End If
                         End If
 
-                    Case SdoShapeTypes.線分, SdoShapeTypes.ポリライン
+                    Case SdoShapeTypes.線分, SdoShapeTypes.ポリライン, SdoShapeTypes.直角ポリライン
 
                         If e.ActionType = ShapeEventActionTypes.UndoRedo Then
                             If shape.Tag IsNot Nothing Then
