@@ -111,7 +111,7 @@ namespace C1.Win.C1FlexGrid
                     if (key != '\0' || text != null) decimal.TryParse(display, NumberStyles.Any, CultureInfo.CurrentCulture, out v);
                     else if (data != null) { try { v = Convert.ToDecimal(data, CultureInfo.CurrentCulture); } catch (Exception) { } }
                     nud.Value = Math.Max(nud.Minimum, Math.Min(nud.Maximum, v));
-                    if (key != '\0') nud.Text = display;
+                    nud.Text = display;   // an unchanged Value leaves the last cell's typed text, which ReadEditor would commit
                     break;
                 case ComboBox cb:
                     int i = cb.FindStringExact(display);
