@@ -458,7 +458,7 @@ Public Module GlobalModule
         LengthSmall = Length
         LengthUnit = Length
         RefrigerantDensity = Dencity
-        Celsius = 44
+        Celsius = PhysicalUnit.Celsius
         Temperature_Fahrenheit = 45
     End Enum
 
@@ -1284,8 +1284,9 @@ Public Module GlobalModule
         Piping = 冷媒配管
         Wiring = 11
         InputWiring
-        Tube
-        冷媒配管_斜め
+        ' The drawing wrapper's mode for refrigerant pipes (drawn, pasted, undone) is the piping view's mode.
+        Tube = 冷媒配管
+        冷媒配管_斜め = 14
         [Select]
         PowerWiring
         InputPowerWiring
