@@ -133,4 +133,25 @@ Public Class ContextMenuTests
         Assert.Empty(System.LeakDetectorIFs)
         Assert.False(_program.Page.Shapes.Contains(ld.Shape))
     End Sub
+
+    ' Temperatures shown in Celsius are checked against the limits in Celsius: the project's own design
+    ' conditions are within them.
+    <Fact>
+    Public Sub IndoorUnitPropertiesShowTheProjectsDesignConditionsWithinTheirLimits()
+        _program.Drop(200, 100, "_unitListView", Function(tag) TypeOf tag Is FixedOutdoorUnit)
+        _program.Drop(200, 300, "_unitListView", Function(tag) TypeOf tag Is FixedIndoorUnit)
+        _program.RightClick(System.IndoorUnits.Cast(Of IndoorUnit)().First().Shape)
+        Dim colours As New List(Of Color)
+        ProgramUnderTest.WhenShown(Of IndoorUnitProperty)(
+            Sub(dialog)
+                For Each name In {"_dbCoolingUpDown", "_wbCoolingUpDown", "_dbHeatingUpDown"}
+                    colours.Add(ProgramUnderTest.Field(Of NumericUpDown)(dialog, name).BackColor)
+                Next
+                ProgramUnderTest.Field(Of Button)(dialog, "_cancelButton").PerformClick()
+            End Sub)
+        _program.MenuItem("_propertyMenuItem")
+        Assert.Equal(3, colours.Count)
+        Assert.DoesNotContain(Color.Red, colours)
+    End Sub
+
 End Class

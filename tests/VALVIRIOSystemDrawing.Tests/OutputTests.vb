@@ -360,4 +360,93 @@ Public Class OutputTests
         Assert.True(_mailStayedOpen)
         Assert.False(Directory.Exists(outbox) AndAlso Directory.GetFiles(outbox).Any())
     End Sub
+
+    <PrinterFact>
+    Public Sub PdfOutputFromTheProfilesTabFollowsTheProfileAndFromThePrintingTabTheList()
+        Dim previewed As New List(Of Integer)
+        Dim dialog As PrintDialog = Nothing
+        Using ProgramUnderTest.Answering(Function(f)
+                                             If TypeOf f Is PrintDialog Then
+                                                 dialog = CType(f, PrintDialog)
+                                                 ' The list: cover, index, project summary and outdoor unit list, a page each.
+                                                 Dim list = Find(Of CheckedListBox)(f, Function(c) c.Name = "printItemSelectList")
+                                                 For i = 0 To list.Items.Count - 1
+                                                     Dim report = TryCast(list.Items(i), PrintDialog.ReportObject)
+                                                     If report IsNot Nothing AndAlso {ReportNo.Cover, ReportNo.Index, ReportNo.OutdoorUnitList}.Contains(report.No) Then list.SetItemChecked(i, True)
+                                                 Next
+                                                 ' A new profile keeps the project summary alone.
+                                                 Dim tabs = Find(Of TabControl)(f, Function(t) t.Name = "printSettingTabControl")
+                                                 tabs.SelectedTab = tabs.TabPages.Cast(Of TabPage)().First(Function(p) p.Name = "outputProfileTabPage")
+                                                 Find(Of ToolStrip)(f, Function(t) t.Name = "_menuToolStrip").Items("_newStripButton").PerformClick()
+                                                 Find(Of Button)(f, Function(b) b.Name = "generateButton").PerformClick()
+                                                 tabs.SelectedIndex = 0
+                                                 Find(Of Button)(f, Function(b) b.Name = "generateButton").PerformClick()
+                                                 f.Close()
+                                                 Return True
+                                             End If
+                                             If TypeOf f Is OutputProfileProperty Then
+                                                 Find(Of TextBox)(f, Function(t) t.Name = "profileNameTextBox").Text = "Summary only"
+                                                 Find(Of Button)(f, Function(b) b.Name = "okButton").PerformClick()
+                                                 Return True
+                                             End If
+                                             If TypeOf f Is PrintPreviewDialog Then
+                                                 Dim strip = Find(Of ToolStrip)(f, Function(t) t.Items.ContainsKey("pageOfMaxLabel"))
+                                                 If Not strip.Enabled Then Return False
+                                                 previewed.Add(CInt(strip.Items("pageOfMaxLabel").Text.TrimStart("/"c, " "c)))
+                                                 f.Close()
+                                                 Return True
+                                             End If
+                                             Return False
+                                         End Function)
+            _program.Control(Of Object)("_pdfOutButton").PerformClick()
+        End Using
+        Dim profiles = _program.AppConfig.OutputProfiles
+        profiles.Remove(profiles.Cast(Of OutputProfile)().Single(Function(p) p.Name = "Summary only"))
+        Assert.Equal({1, 4}, previewed)
+    End Sub
+
+    <PrinterFact>
+    Public Sub InstallationDiagramTickedBeforeTheSelectedReportPrintsItsDiagrams()
+        ' A diagram made in the editor and saved.
+        ProgramUnderTest.WhenShown(Of InstDiaglam)(
+            Sub(editor)
+                CType(GetType(InstDiaglam).GetProperty("_saveButton", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(editor), ToolStripButton).PerformClick()
+                Find(Of Button)(editor, Function(b) b.Name = "_closeBtn").PerformClick()
+            End Sub)
+        _program.Control(Of Object)("_instDiagRbnBtn").PerformClick()
+
+        Dim diagrams = _program.Window.ActiveDocument.InstDiaglams.Count
+        Dim previewed As New List(Of Integer)
+        Dim shown As Boolean = False
+        Using ProgramUnderTest.Answering(Function(f)
+                                             If TypeOf f Is PrintDialog Then
+                                                 Dim list = Find(Of CheckedListBox)(f, Function(c) c.Name = "printItemSelectList")
+                                                 Dim generate = Find(Of Button)(f, Function(b) b.Name = "generateButton")
+                                                 Find(Of CheckedListBox)(f, Function(c) c.Name = "systemSelectList").SetItemChecked(0, True)
+                                                 Dim diagram = Enumerable.Range(0, list.Items.Count).First(Function(i) TypeOf list.Items(i) Is PrintDialog.ReportObject AndAlso CType(list.Items(i), PrintDialog.ReportObject).No = ReportNo.InstrumentDiagram)
+                                                 ' The report listed next is ticked first: it is selected where the diagram's report goes in.
+                                                 list.SetItemChecked(diagram + 1, True)
+                                                 generate.PerformClick()
+                                                 list.SetItemChecked(diagram, True)
+                                                 shown = Find(Of Panel)(f, Function(p) p.Name = "idOptions").Visible
+                                                 generate.PerformClick()
+                                                 f.Close()
+                                                 Return True
+                                             End If
+                                             If TypeOf f Is PrintPreviewDialog Then
+                                                 Dim strip = Find(Of ToolStrip)(f, Function(t) t.Items.ContainsKey("pageOfMaxLabel"))
+                                                 If Not strip.Enabled Then Return False
+                                                 previewed.Add(CInt(strip.Items("pageOfMaxLabel").Text.TrimStart("/"c, " "c)))
+                                                 f.Close()
+                                                 Return True
+                                             End If
+                                             Return False
+                                         End Function)
+            _program.Control(Of Object)("_pdfOutButton").PerformClick()
+        End Using
+        Assert.True(shown)
+        Assert.Equal(2, previewed.Count)
+        Assert.Equal(previewed(0) + diagrams, previewed(1))
+    End Sub
+
 End Class

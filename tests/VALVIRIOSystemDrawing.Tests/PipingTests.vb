@@ -197,4 +197,26 @@ Public Class PipingTests
         Click("_appMenu_Open")
         Assert.Equal(drawn, _program.Window.ActiveDocument.TubingSystems.ItemAt(0).PowerWiringCreateCount)
     End Sub
+
+    ' Piped indoor units copied with their pipes and branches are pasted as new pipes of the system: the pipes
+    ' are right-angle polylines drawn in the piping view's mode.
+    <Fact>
+    Public Sub PipedUnitsCopiedWithTheirPipesArePastedAsNewPipes()
+        _program.DropFromToolBox(0, 300, 100)
+        _program.DropFromToolBox(1, 150, 350)
+        _program.DropFromToolBox(1, 450, 350)
+        ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
+        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_autoTubeRibbonButton").PerformClick()
+        Dim tubes = System.Tubes.Count
+        For Each shape As Belnedex.DrawingObjects.SdoShape In _program.Page.Shapes
+            If TypeOf shape.Tag Is IndoorUnit OrElse TypeOf shape.Tag Is Branch OrElse (TypeOf shape.Tag Is Tube AndAlso Not CType(shape.Tag, Tube).InItems.OfType(Of OutdoorUnit)().Any()) Then _program.Page.Selection.Add(shape)
+        Next
+        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_copyRibbonButton").PerformClick()
+        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_pasteRibbonButton").PerformClick()
+        _program.ClickPage(New Point(500, 200))
+        Assert.Equal(4, System.IndoorUnits.Count)
+        Assert.True(System.Tubes.Count > tubes)
+        Assert.All(_program.Page.Shapes.Cast(Of Belnedex.DrawingObjects.SdoShape)().Select(Function(s) TryCast(s.Tag, Tube)).Where(Function(t) t IsNot Nothing), Sub(t) Assert.Contains(t, System.Tubes.Cast(Of Tube)()))
+    End Sub
+
 End Class

@@ -262,4 +262,32 @@ Public Class SelectionTests
         ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0)))
         Assert.Equal({"25.00", "12.00"}, totals)
     End Sub
+
+    ' Enter in the select indoor unit dialog's quantity editor moves to the next unit and opens its editor
+    ' (the dialog's KeyDownEdit); that editor shows the next unit's own count, not the one just typed.
+    <Fact>
+    Public Sub EnterAfterAQuantityMovesToTheNextUnitWithItsOwnCount()
+        Dim counts As New List(Of Object)
+        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog) ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick())
+        ProgramUnderTest.WhenShown(Of SelectIndoorUnitDialog)(
+            Sub(dialog)
+                Dim grid = ProgramUnderTest.Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(dialog, "_indoorunitsC1FlexGrid")
+                Dim units = Enumerable.Range(5, grid.Cols.Count - 5).Where(Function(c) TypeOf grid.GetCellRange(grid.Rows.Fixed, c).UserData Is FixedIndoorUnit).ToList()
+                grid.Select(grid.Rows.Fixed + 3, units(0))
+                grid.StartEditing()
+                grid.Editor.Text = "2"
+                Dim type As Type = grid.GetType()
+                While type.GetMethod("HandleEditorKey", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic) Is Nothing
+                    type = type.BaseType
+                End While
+                type.GetMethod("HandleEditorKey", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(grid, {Keys.Enter})
+                grid.FinishEditing()
+                counts.AddRange(units.Take(2).Select(Function(c) grid(grid.Rows.Fixed + 3, c)))
+                ProgramUnderTest.Field(Of Button)(dialog, "_closeButton").PerformClick()
+            End Sub)
+        Dim link = _program.Control(Of LinkLabel)("_startQuotationModeLinkLabel")
+        ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0)))
+        Assert.Equal({2, 0}, counts.Select(Function(c) CInt(c)))
+    End Sub
+
 End Class

@@ -292,4 +292,27 @@ Public Class UnitTests
         Dim label = system.Comments.Cast(Of Comment)().Single(Function(c) c.OwnerObject Is copy AndAlso c.Status = CommentStatusKeys.IU_ModelNumber)
         Assert.True(_program.Page.Shapes.Contains(label.Shape))
     End Sub
+
+    ' The drop refreshes the control wiring, which routes from the lowest row of the units left of the
+    ' outdoor unit; here the lowest row holds only a unit right of it.
+    <Fact>
+    Public Sub UnitDroppedLeftOfTheOutdoorUnitAboveTheLowestRowJoinsTheSystem()
+        _program.Drop(300, 100, "_unitListView", Function(tag) TypeOf tag Is FixedOutdoorUnit)
+        _program.Drop(450, 250, "_unitListView", Function(tag) TypeOf tag Is FixedIndoorUnit)
+        _program.Drop(150, 400, "_unitListView", Function(tag) TypeOf tag Is FixedIndoorUnit)
+        Assert.Equal(2, System.IndoorUnits.Count)
+    End Sub
+
+    ' The Delete key is the shortcut of the ribbon's hidden delete button.
+    <Fact>
+    Public Sub DeleteKeyDeletesTheSelectedUnit()
+        _program.Drop(200, 300, "_unitListView", Function(tag) TypeOf tag Is FixedIndoorUnit)
+        _program.ClickPage(_program.Middle(System.IndoorUnits.Cast(Of IndoorUnit)().First().Shape))
+        Dim key = Message.Create(_program.Page.WindowClient.Handle, &H100, New IntPtr(Keys.Delete), IntPtr.Zero)
+        Dim args As Object() = {key, Keys.Delete}
+        Dim handled = GetType(C1.Win.C1Ribbon.C1RibbonForm).GetMethod("ProcessCmdKey", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(_program.Window, args)
+        Assert.True(CBool(handled))
+        Assert.Empty(System.IndoorUnits)
+    End Sub
+
 End Class

@@ -156,14 +156,16 @@ Public Class ViewTests
     End Sub
 
     ''' <summary>
-    ''' Job 17: the 3D View tab shows the isometric page and its tool box for the active system;
+    ''' Job 17: the 3D View tab shows the isometric page (each unit's label over the unit) and its tool box for the active system;
     ''' the tool box's AutoCAD export, through the file and option dialogs, writes a DXF that reads
     ''' back as a drawing.
     ''' </summary>
     <Fact>
     Public Sub IsometricTabShowsTheSystemAndExportsA3DDrawing()
         Dim doc = _program.NewDragAndDropProject()
-        AddUnits(doc.ActiveSystem, Nothing)
+        _program.DropFromToolBox(0, 300, 100)
+        _program.DropFromToolBox(1, 150, 350)
+        _program.DropFromToolBox(2, 450, 350)
         Dim tab = _program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemC1DockingTab")
         Dim page = _program.Control(Of C1.Win.C1Command.C1DockingTabPage)("_isometricViewC1DockingTabPage")
         ' The user clicks the 3D View tab: the mouse moves onto its header and goes down.
@@ -173,6 +175,19 @@ Public Class ViewTests
         ProgramUnderTest.Raise(tab, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, header.X + 5, header.Y + 5, 0))
         ProgramUnderTest.Raise(tab, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, header.X + 5, header.Y + 5, 0))
         Assert.Same(page, tab.SelectedTab)
+
+        ' Each unit's label stands over its unit (a unit's tag-only attribute adds nothing to its extents).
+        Dim isometric = _program.Control(Of IsometricDrawingPage)("_isometricPage").DrawingPage.Database
+        Using tr = isometric.TransactionManager.StartTransaction()
+            Dim read = Function(id As Teigha.DatabaseServices.ObjectId) tr.GetObject(id, Teigha.DatabaseServices.OpenMode.ForRead)
+            Dim blocks = CType(read(isometric.CurrentSpaceId), Teigha.DatabaseServices.BlockTableRecord).Cast(Of Teigha.DatabaseServices.ObjectId)().Select(read).OfType(Of Teigha.DatabaseServices.BlockReference)().ToList()
+            Dim labels = blocks.Where(Function(b) b.Layer = "OuIuTextLayer").ToList()
+            Assert.NotEmpty(labels)
+            For Each label In labels
+                Dim unit = blocks.Single(Function(b) b.AttributeCollection.Cast(Of Teigha.DatabaseServices.ObjectId)().Any(Function(a) CType(read(a), Teigha.DatabaseServices.AttributeReference).Tag = label.Name))
+                Assert.True(Math.Abs(label.Position.X - unit.Position.X) < 200 AndAlso Math.Abs(label.Position.Y - unit.Position.Y) < 200, $"{label.Name} at {label.Position}, unit at {unit.Position}")
+            Next
+        End Using
 
         Dim toolBox = _program.Control(Of MainWindowIsometricViewToolBox)("_isometricToolBox")
         Assert.True(toolBox.Visible)
