@@ -2864,7 +2864,7 @@ Conti:
                        ' Only a Branch owner that is not Nothing and is missing from Branches is
                        ' removed here. A JointsNumber comment with no owner fails every TryCast
                        ' in this chain and is kept.
-                       If targetBranchItem IsNot Nothing AndAlso Not _tubingSystem.Branches.Contains(targetBranchItem.Key) Then
+                       If targetBranchItem IsNot Nothing AndAlso _tubingSystem.Branches.IndexOf(targetBranchItem) < 0 Then
 
                            Dim discommentshape As SdoTextShape = tmpComment.Shape
                            ' A joint label that has a drawer line is not removed; it only beeps.
@@ -2928,7 +2928,7 @@ Conti:
                        ' has left Tubes are removed; comments with no owner or another owner type
                        ' are left alone.
                        Dim targetPipeItem As Tube = TryCast(tmpComment.OwnerObject, Tube)
-                       If Not targetPipeItem Is Nothing AndAlso Not _tubingSystem.Tubes.Contains(targetPipeItem.Key) Then
+                       If Not targetPipeItem Is Nothing AndAlso _tubingSystem.Tubes.IndexOf(targetPipeItem) < 0 Then
                            _tubingSystem.RemoveUndoBuffer(_tubingSystem.SdoPage, tmpComment.Shape.Key)
                            _tubingSystem.SdoPage.Shapes.Remove(tmpComment.Shape, True)
                            _tubingSystem.Comments.Remove(tmpComment)
