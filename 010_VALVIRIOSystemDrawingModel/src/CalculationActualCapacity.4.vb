@@ -36,9 +36,9 @@ Partial Public Class CalculationActualCapacity
 
 		'幹線相当長の補正係数テーブルにアクセスする。
 		Dim ceh_c = From r In FixedDatas.ActualCapacityCalculations
-					Where r.FormulaID = ou.FormulaB
+					Where r.FormulaID = ou.FormulaD
 		Dim ceh_h = From r In FixedDatas.ActualCapacityCalculations
-					Where r.FormulaID = ou.FormulaG
+					Where r.FormulaID = ou.FormulaI
 
 		'2014/02/20 バグ修正 
 		'補正係数変数初期化1 ⇒ 0.97は係数*100の設定ではないため、scdを修正

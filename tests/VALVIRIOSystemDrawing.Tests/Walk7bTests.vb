@@ -50,6 +50,28 @@ Public Class Walk7bTests
         Assert.All(owners.OfType(Of Branch)(), Sub(b) Assert.True(System.Branches.IndexOf(b) >= 0))
     End Sub
 
+    ''' <summary>
+    ''' An IMS system started from the Drag &amp; Drop link gets its outdoor unit's capacity corrected for pipe
+    ''' length by the pipe-length formula, not the outdoor-temperature one (which left 1.35 % of the rating).
+    ''' </summary>
+    <Fact>
+    Public Sub ImsOutdoorUnitCapacityIsCorrectedByThePipeLengthFormula()
+        _program.CloseProject()
+        ProgramUnderTest.WhenShown(Of FileProperty)(
+            Sub(dialog)
+                ProgramUnderTest.Field(Of ComboBox)(dialog, "_productComboBox").SelectedItem = GlobalModule.ProductEnum.MultiSplit
+                ProgramUnderTest.WhenShown(Of IMS_Selection)(Sub(selection) ProgramUnderTest.Field(Of Button)(selection, "_okButton").PerformClick())
+                ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
+            End Sub)
+        Dim link = _program.Control(Of LinkLabel)("_startDragAndDropModeLinkLabel")
+        ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0), MouseButtons.Left))
+        Assert.True(System.IsIMS)
+        System.Calculation()
+        Dim rated = System.IMSCombination.CoolCapacity
+        Assert.InRange(System.CorrectedOUCapacityCool, rated * 0.9D, rated * 1.1D)
+        Assert.InRange(System.CorrectedOUCapacityHeat, System.IMSCombination.HeatCapacity * 0.9D, System.IMSCombination.HeatCapacity * 1.1D)
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         _program.CloseProject()
     End Sub
