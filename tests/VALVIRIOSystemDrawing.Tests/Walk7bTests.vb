@@ -50,12 +50,8 @@ Public Class Walk7bTests
         Assert.All(owners.OfType(Of Branch)(), Sub(b) Assert.True(System.Branches.IndexOf(b) >= 0))
     End Sub
 
-    ''' <summary>
-    ''' An IMS system started from the Drag &amp; Drop link gets its outdoor unit's capacity corrected for pipe
-    ''' length by the pipe-length formula, not the outdoor-temperature one (which left 1.35 % of the rating).
-    ''' </summary>
-    <Fact>
-    Public Sub ImsOutdoorUnitCapacityIsCorrectedByThePipeLengthFormula()
+    ''' <summary>Closes the test's project and starts an IMS one from the Drag &amp; Drop link (first combination).</summary>
+    Private Sub NewImsProject()
         _program.CloseProject()
         ProgramUnderTest.WhenShown(Of FileProperty)(
             Sub(dialog)
@@ -65,6 +61,15 @@ Public Class Walk7bTests
             End Sub)
         Dim link = _program.Control(Of LinkLabel)("_startDragAndDropModeLinkLabel")
         ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0), MouseButtons.Left))
+    End Sub
+
+    ''' <summary>
+    ''' An IMS system started from the Drag &amp; Drop link gets its outdoor unit's capacity corrected for pipe
+    ''' length by the pipe-length formula, not the outdoor-temperature one (which left 1.35 % of the rating).
+    ''' </summary>
+    <Fact>
+    Public Sub ImsOutdoorUnitCapacityIsCorrectedByThePipeLengthFormula()
+        NewImsProject()
         Assert.True(System.IsIMS)
         System.Calculation()
         Dim rated = System.IMSCombination.CoolCapacity
