@@ -1,5 +1,4 @@
 Imports Belnedex.DrawingObjects
-Imports C1.Win.C1Ribbon
 
 ''' <summary>Walk of jobs 8-14 (piping, wiring, view, background, dialogs, lists, calculations).</summary>
 <Collection("program")>
