@@ -57,6 +57,11 @@ Public Class ImsSelectionTests
         Assert.Equal({"OU-M080", "IU-MC028", "IU-MC036"}, DrawnUnits())
         Assert.True(ActiveSystem().Tubes.Count >= 2, "the combination is piped")
         Assert.True(_program.Control(Of Button)("_callIMSButton").Visible)
+        ' The outdoor unit's capacity is corrected for pipe length by the pipe-length formula (the
+        ' outdoor-temperature one left 1.35 % of the rating).
+        ActiveSystem().Calculation()
+        Assert.InRange(ActiveSystem().CorrectedOUCapacityCool, ActiveSystem().IMSCombination.CoolCapacity * 0.9D, ActiveSystem().IMSCombination.CoolCapacity * 1.1D)
+        Assert.InRange(ActiveSystem().CorrectedOUCapacityHeat, ActiveSystem().IMSCombination.HeatCapacity * 0.9D, ActiveSystem().IMSCombination.HeatCapacity * 1.1D)
 
         ' Position B of "28 + 28 + 36" is limited to the ducted unit; position A offers every unit of its rank.
         offered.Clear()

@@ -219,4 +219,23 @@ Public Class PipingTests
         Assert.All(_program.Page.Shapes.Cast(Of Belnedex.DrawingObjects.SdoShape)().Select(Function(s) TryCast(s.Tag, Tube)).Where(Function(t) t IsNot Nothing), Sub(t) Assert.Contains(t, System.Tubes.Cast(Of Tube)()))
     End Sub
 
+    ''' <summary>
+    ''' Automatic piping run again (the vertical pattern after the normal one) leaves no length or joint label
+    ''' of the replaced pipes and joints: the new ones take the cleared ones' keys, and the labels were
+    ''' told from the new by key.
+    ''' </summary>
+    <Fact>
+    Public Sub AutoPipingAgainLeavesNoLabelOfTheReplacedPipes()
+        PlaceUnitsAndPipe()
+        ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog)
+                                                                      ProgramUnderTest.Field(Of RadioButton)(dialog, "BranchButton").Checked = True
+                                                                      dialog.DialogResult = DialogResult.OK
+                                                                  End Sub)
+        Click("_autoTubeRibbonButton")
+        Dim owners = System.SdoPage.Shapes.Cast(Of SdoShape)().Select(Function(s) TryCast(s.Tag, Comment)).Where(Function(c) c IsNot Nothing).Select(Function(c) c.OwnerObject).ToList()
+        Assert.Equal(System.Tubes.Count, owners.OfType(Of Tube)().Count())
+        Assert.All(owners.OfType(Of Tube)(), Sub(t) Assert.True(System.Tubes.IndexOf(t) >= 0))
+        Assert.All(owners.OfType(Of Branch)(), Sub(b) Assert.True(System.Branches.IndexOf(b) >= 0))
+    End Sub
+
 End Class
