@@ -288,4 +288,52 @@ Public Class DrawingObjectsTests
         End Using
     End Sub
 
+    ' A picture larger than one tile is cut into 1024-pixel tiles that join again without seams,
+    ' as a background image (SdoDivideImage.FromImage, Shapes.AddImage); its tiles are saved as
+    ' files beside the page XML, read back, and drawn by the page.
+    <Fact>
+    Public Sub DivideImage_TilesSaveLoadAndDrawTheWholePicture()
+        Dim colors = {Color.Red, Color.Lime, Color.Blue, Color.Yellow}
+        Dim source As New Bitmap(1100, 1100)
+        Using g = Graphics.FromImage(source)
+            For i = 0 To 3
+                g.FillRectangle(New SolidBrush(colors(i)), If(i Mod 2 = 0, 0, 1024), If(i < 2, 0, 1024), 1024, 1024)
+            Next
+        End Using
+        Dim divide = SdoDivideImage.FromImage(source)
+        Assert.Equal(4, divide.Items.Count)
+        Dim page As New SdoPage(New SdoRoot())
+        page.Shapes.AddImage(New SdoPoint(0, 0), divide)
+        Dim folder = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+        Dim sb As New StringBuilder()
+        Using w = XmlWriter.Create(sb)
+            w.WriteStartElement("Page")
+            page.WriteXml(w, New SdoWriteXmlIOArgs(folder))
+            w.WriteEndElement()
+        End Using
+        Dim doc As New XmlDocument()
+        doc.LoadXml(sb.ToString())
+        Dim page2 As New SdoPage(New SdoRoot())
+        page2.LoadXml(doc.DocumentElement, New SdoReadXmlIOArgs(folder))
+        Dim loaded = DirectCast(page2.Shapes.Cast(Of SdoShape).Single(), SdoImageShape).DivideImage
+        Dim corners = {New Point(1020, 1020), New Point(1027, 1020), New Point(1020, 1027), New Point(1099, 1099)}
+        Using whole = DirectCast(loaded.ToOneImage(), Bitmap)
+            Assert.Equal(New Size(1100, 1100), whole.Size)
+            Assert.Equal(colors.Select(Function(c) c.ToArgb()), corners.Select(Function(c) whole.GetPixel(c.X, c.Y).ToArgb()))
+        End Using
+        Using bmp As New Bitmap(110, 110), g = Graphics.FromImage(bmp)
+            Dim device As New SdoDevice(New SdoDeviceSurface(g, New SizeF(110, 110)), False)
+            device.ViewWorldSize = New SdoSize(1100, 1100)
+            device.ViewWorldLeftTop = New SdoPoint(0, 1100)
+            Dim args As New SdoShapeDrawArgs(device)
+            args.PrintMode = True
+            args.PaperDraw = False
+            args.GridDraw = False
+            page2.Draw(args)
+            ' The world's Y axis points up: the picture's top rows are drawn at the top.
+            Assert.Equal(colors.Select(Function(c) c.ToArgb()),
+                {New Point(50, 50), New Point(106, 50), New Point(50, 106), New Point(106, 106)}.Select(Function(c) bmp.GetPixel(c.X, c.Y).ToArgb()))
+        End Using
+    End Sub
+
 End Class

@@ -28,6 +28,10 @@ namespace ST.Common.Tests
             FileSecretHelper.DecryptFile(secret, back, "pw");
             Assert.Equal("air conditioning project data", File.ReadAllText(back));
             Assert.ThrowsAny<Exception>(() => FileSecretHelper.DecryptFile(secret, back + "2", "other"));
+            // The keyless pair (DES under the helper's own key) round-trips as well.
+            FileSecretHelper.EncryptFile(plain, secret + "2");
+            FileSecretHelper.DecryptFile(secret + "2", back + "3");
+            Assert.Equal("air conditioning project data", File.ReadAllText(back + "3"));
         }
 
         [Theory]
@@ -36,9 +40,16 @@ namespace ST.Common.Tests
         public void DownloadWritesTheFileOrReportsAnError(string content, string expectedError)
         {
             string dest = TempFile("") + ".copy";
+            string error = Download(new DownLoadFileHelper<int>("http://localhost:18640/data", dest), content);
+            Assert.Equal(expectedError, error);
+            Assert.Equal(expectedError == null, File.Exists(dest) && File.ReadAllText(dest) == content);
+        }
+
+        // Serves content once to the helper's download; gives the error it reports, if any.
+        private static string Download(DownLoadFileHelper<int> helper, string content)
+        {
             var done = new ManualResetEvent(false);
             string error = null;
-            var helper = new DownLoadFileHelper<int>("http://localhost:18640/data", dest);
             helper.DownloadCompleted = tag => done.Set();
             helper.DownloadError = (tag, message) => { error = message; done.Set(); };
             using (var listener = new HttpListener())
@@ -52,8 +63,21 @@ namespace ST.Common.Tests
                 context.Response.Close();
                 Assert.True(done.WaitOne(10000));
             }
-            Assert.Equal(expectedError, error);
-            Assert.Equal(expectedError == null, File.Exists(dest) && File.ReadAllText(dest) == content);
+            return error;
+        }
+
+        // An encrypted download is kept only in encrypted form; DecryptFile0 gives it back in memory.
+        [Fact]
+        public void EncryptedDownloadDecryptsToTheData()
+        {
+            string dest = TempFile("") + ".enc";
+            var helper = new DownLoadFileHelper<int>("http://localhost:18640/data", dest) { Isencrypt = true };
+            Assert.Null(Download(helper, "downloaded master data"));
+            Assert.DoesNotContain("master", File.ReadAllText(dest));
+            using (var reader = new StreamReader(FileSecretHelper.DecryptFile0(dest, "CRYPTO_KEY_PLACEHOLDER")))
+            {
+                Assert.Equal("downloaded master data", reader.ReadToEnd());
+            }
         }
 
         [Fact]
