@@ -1661,9 +1661,9 @@ Public Module GlobalModule
         Three_One
         One_PW1
         _460
-        _230V
-        _230V_Single_Phase
-        _460V
+        _230V = V208_230
+        _230V_Single_Phase = Age
+        _460V = _460
     End Enum
 
     Public Enum AnglKeys

@@ -290,4 +290,30 @@ Public Class SelectionTests
         Assert.Equal({2, 0}, counts.Select(Function(c) CInt(c)))
     End Sub
 
+    ''' <summary>
+    ''' With outdoor units of 200/220 V in three and single phase, the voltage choice shows; three phase
+    ''' ticked and Next keep that choice with the system under the key the dialogs read it back by.
+    ''' </summary>
+    <Fact>
+    Public Sub VoltageChoiceIsKeptWithTheSystemUnderTheKeyItIsReadBy()
+        Const flags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
+        Dim ous = FixedDatas.OutdoorUnits.Cast(Of FixedOutdoorUnit)().Where(Function(u) u.ModelName(False) = "OU-V120" OrElse u.ModelName(False) = "OU-V200").ToList()
+        Dim voltage = GetType(FixedOutdoorUnit).GetField("_voltage", flags)
+        Dim phase = GetType(FixedOutdoorUnit).GetField("_phase", flags)
+        Dim shown As Boolean = False
+        Try
+            ous.ForEach(Sub(u) voltage.SetValue(u, 2))
+            phase.SetValue(ous(0), 1)
+            NewQuotationProject(9, Sub(dialog)
+                                       shown = ProgramUnderTest.Field(Of GroupBox)(dialog, "_ouSelectVoltageGroupBox").Visible
+                                       ProgramUnderTest.Field(Of RadioButton)(dialog, "_autosize230VRadioButton").PerformClick()
+                                   End Sub)
+        Finally
+            ous.ForEach(Sub(u) voltage.SetValue(u, 0))
+            phase.SetValue(ous(0), 0)
+        End Try
+        Assert.True(shown)
+        Assert.Equal(GlobalModule.AutoSizeOptionKey.V208_230, _program.Window.ActiveDocument.ActiveSystem.AutosizeOptionKey)
+    End Sub
+
 End Class
