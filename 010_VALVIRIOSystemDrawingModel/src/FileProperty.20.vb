@@ -274,6 +274,11 @@ Partial Public Class FileProperty
             Case PropertyMode.Room
                 Text = getString("DO001O0032")
 
+                ' The grids are set up first: the callers select the room tab, and Mono raises
+                ' SelectedIndexChanged (which loads that tab) when a tab before it is removed.
+                floorInitialize()
+                roomTabInitialize()
+
                 SafelyRemoveTab(tabpages, 9) 'パイピングファクタ
                 SafelyRemoveTab(tabpages, 8) 'ダクト
                 SafelyRemoveTab(tabpages, 7) '条件タブ 20140717
@@ -282,9 +287,6 @@ Partial Public Class FileProperty
                 SafelyRemoveTab(tabpages, 2) '部品割り振り
                 SafelyRemoveTab(tabpages, 1) '概要
                 SafelyRemoveTab(tabpages, 0) 'システム（室内機、ベースユニット）
-
-                floorInitialize()
-                roomTabInitialize()
 
             Case PropertyMode.DesignCondition
                 Text = getString("DO001O0033")

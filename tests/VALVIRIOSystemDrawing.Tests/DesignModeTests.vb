@@ -159,4 +159,47 @@ Public Class DesignModeTests
         Assert.Equal(vrf.Select(Function(d) d.DivisionName).OrderBy(Function(n) n), listed.OrderBy(Function(n) n))
         Assert.Equal(vrf.Select(Function(d) {d.Key}), given)
     End Sub
+    ''' <summary>
+    ''' Rooms... in the properties of a unit of the new system (a double click on it in the Combination
+    ''' tree) opens the floors and rooms on the Rooms tab, its grid set up.
+    ''' </summary>
+    <Fact>
+    Public Sub RoomsButtonOfASystemsUnitOpensTheRoomList()
+        Dim tabs As String() = Nothing
+        Dim selected As String = Nothing
+        Dim columns As Integer = 0
+        NewDesignProject(
+            Sub(design)
+                NewIndoorUnit(design, Sub(d1) NewSystem(design, "_okButton",
+                    Sub(d2)
+                        Dim tree = ProgramUnderTest.Field(Of TreeView)(design, "_comboTree")
+                        tree.SelectedNode = SystemNodes(design)(0)
+                        Dim grid = ProgramUnderTest.Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(design, "_comboIuGrid")
+                        grid.Select(grid.Rows.Fixed, 1)
+                        ProgramUnderTest.Field(Of Button)(design, "_addButton").PerformClick()
+                        ProgramUnderTest.WhenShown(Of IndoorUnitProperty)(
+                            Sub(iu)
+                                ProgramUnderTest.WhenShown(Of FileProperty)(
+                                    Sub(rooms)
+                                        Dim tab = ProgramUnderTest.Field(Of TabControl)(rooms, "_propertyTab")
+                                        tabs = tab.TabPages.Cast(Of TabPage)().Select(Function(t) t.Name).ToArray()
+                                        selected = tab.SelectedTab.Name
+                                        columns = ProgramUnderTest.Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(rooms, "_roomsGrid").Cols.Count
+                                        ProgramUnderTest.Field(Of Button)(rooms, "_cancelButton").PerformClick()
+                                        WhenOnTop(iu, Sub(f)
+                                                          ProgramUnderTest.Field(Of Button)(iu, "_cancelButton").PerformClick()
+                                                          WhenOnTop(design, Sub(d) design.Close())
+                                                      End Sub)
+                                    End Sub)
+                                ProgramUnderTest.Field(Of Button)(iu, "_locatRoomsButton").PerformClick()
+                            End Sub)
+                        tree.SelectedNode = SystemNodes(design)(0).Nodes(0)
+                        ProgramUnderTest.Raise(tree, "OnDoubleClick", EventArgs.Empty)
+                    End Sub))
+            End Sub)
+        Assert.Equal({"_floorTabPage", "_roomTabPage"}, tabs.Take(2))
+        Assert.Equal("_roomTabPage", selected)
+        Assert.True(columns > 2)
+    End Sub
+
 End Class
