@@ -1275,8 +1275,9 @@ Public Module GlobalModule
         冷媒配管
         操作配線
         電源配線
-        ControlWire
-        Pipe
+        ' The drawing wrapper's mode for control wires (drawn, pasted, undone) is the wiring view's mode (Wiring).
+        ControlWire = 11
+        Pipe = 5
         Refrigerant
         ControlWiring
         PowerSupplyWiring
@@ -1309,8 +1310,9 @@ Public Module GlobalModule
         LargePacRiser
         CCM
         Airflow
-        PowerSupplyWire
-        Symbol
+        ' The drawing wrapper's mode for power wires (drawn, pasted, undone) is the power wiring view's mode.
+        PowerSupplyWire = [Select]
+        Symbol = 36
         wire
         Magic
         WiringType

@@ -238,4 +238,33 @@ Public Class PipingTests
         Assert.All(owners.OfType(Of Branch)(), Sub(b) Assert.True(System.Branches.IndexOf(b) >= 0))
     End Sub
 
+    ' A control wire drawn by hand in the wiring view (its P button, two clicks on the page, a right click to end)
+    ' becomes a control wire of the system.
+    <Fact>
+    Public Sub ControlWireDrawnInTheWiringViewJoinsTheSystem()
+        PlaceUnitsAndPipe()
+        Click("_wireViewRibbonToggleButton")
+        Dim wires = System.ControlWires.Cast(Of ControlWire)().ToList()
+        _program.Control(Of Button)("_pmodeBtn").PerformClick()
+        _program.ClickPage(New Point(200, 250))
+        _program.ClickPage(New Point(600, 250))
+        _program.ClickPage(New Point(600, 250), MouseButtons.Right)
+        Dim drawn = Assert.Single(System.ControlWires.Cast(Of ControlWire)().Except(wires))
+        Assert.Same(drawn, drawn.Shape.Tag)
+    End Sub
+
+    ' A power wire drawn by hand in the power wiring view becomes a power wire of the system.
+    <Fact>
+    Public Sub PowerWireDrawnInThePowerWiringViewJoinsTheSystem()
+        PlaceUnitsAndPipe()
+        Click("_powerWiringViewRibbonToggleButton")
+        Dim wires = System.PowerWires.Cast(Of PowerWire)().ToList()
+        _program.Control(Of Button)("_pmodeBtn").PerformClick()
+        _program.ClickPage(New Point(200, 250))
+        _program.ClickPage(New Point(600, 250))
+        _program.ClickPage(New Point(600, 250), MouseButtons.Right)
+        Dim drawn = Assert.Single(System.PowerWires.Cast(Of PowerWire)().Except(wires))
+        Assert.Same(drawn, drawn.Shape.Tag)
+    End Sub
+
 End Class
