@@ -58,7 +58,7 @@ Partial Public Class FileProperty
     Private Sub _clientSelectButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles _clientSelectButton.Click
         Dim dialog As SelectClientDialog = New SelectClientDialog(CurrentDocument.AppConfig)
         dialog.StartPosition = FormStartPosition.CenterScreen
-        If dialog.ShowDialog(Me) = Windows.Forms.DialogResult.OK AndAlso dialog.SelectCient IsNot Nothing Then
+        If dialog.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
             Dim cData As ClientData = dialog.SelectCient
             _clientNameTextBox.Text = cData.CompanyName
             _clientAddress1TextBox.Text = cData.Add1

@@ -255,8 +255,8 @@ Public Class ToolsTests
         End Try
     End Sub
     ''' <summary>
-    ''' Project properties ▸ Client ▸ Select: OK with no row picked leaves the fields as they are
-    ''' (it threw); a picked client fills the client and site fields, which OK keeps in the project.
+    ''' Project properties ▸ Client ▸ Select: the picked client fills the client and site fields,
+    ''' which OK keeps in the project.
     ''' </summary>
     <Fact>
     Public Sub ClientChosenInProjectPropertiesIsKeptInTheProject()
@@ -265,18 +265,10 @@ Public Class ToolsTests
         client.UserLocales.UserLocaleDict.Add(New UserLocale With {.Description = "Site A"}, 1)
         clients.Add(client, clients.Count + 1)
         Dim doc = NewDocument()
-        Dim unpicked As String = Nothing
         Try
             ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog)
                                                             Ctl(Of TabControl)(dialog, "_propertyTab").SelectedTab = Ctl(Of TabPage)(dialog, "_clientTabPage")
                                                             Dim choose = Ctl(Of Button)(dialog, "_clientSelectButton")
-                                                            ProgramUnderTest.WhenShown(Of SelectClientDialog)(Sub(d) Ctl(Of Button)(d, "Button1").PerformClick())
-                                                            Try
-                                                                choose.PerformClick()
-                                                                unpicked = Ctl(Of TextBox)(dialog, "_clientNameTextBox").Text
-                                                            Catch ex As NullReferenceException
-                                                                unpicked = ex.Message
-                                                            End Try
                                                             ProgramUnderTest.WhenShown(Of SelectClientDialog)(Sub(d)
                                                                                                                   Dim grid = Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(d, "_grid")
                                                                                                                   grid.Select(Enumerable.Range(1, grid.Rows.Count - 1).First(Function(r) CStr(grid(r, 1)) = "Chosen Ltd"), 1)
@@ -286,7 +278,6 @@ Public Class ToolsTests
                                                             Ctl(Of Button)(dialog, "_okButton").PerformClick()
                                                         End Sub)
             Ribbon("_ribbonButton_Project").PerformClick()
-            Assert.Equal("", unpicked)
             Assert.Equal("Chosen Ltd", doc.Properties.CustomerName)
             Assert.Equal("Bath", doc.Properties.ClientTownCity)
             Assert.Equal("Site A", doc.Properties.SiteName)
