@@ -238,33 +238,28 @@ Public Class PipingTests
         Assert.All(owners.OfType(Of Branch)(), Sub(b) Assert.True(System.Branches.IndexOf(b) >= 0))
     End Sub
 
-    ' A control wire drawn by hand in the wiring view (its P button, two clicks on the page, a right click to end)
-    ' becomes a control wire of the system.
+    ' A control wire drawn by hand in the wiring view and a power wire drawn in the power wiring view (the P button,
+    ' two clicks on the page, a right click to end) become wires of the system.
     <Fact>
-    Public Sub ControlWireDrawnInTheWiringViewJoinsTheSystem()
+    Public Sub WiresDrawnInTheWiringViewsJoinTheSystem()
         PlaceUnitsAndPipe()
+        Dim draw = Sub()
+                       _program.Control(Of Button)("_pmodeBtn").PerformClick()
+                       _program.ClickPage(New Point(200, 250))
+                       _program.ClickPage(New Point(600, 250))
+                       _program.ClickPage(New Point(600, 250), MouseButtons.Right)
+                   End Sub
         Click("_wireViewRibbonToggleButton")
-        Dim wires = System.ControlWires.Cast(Of ControlWire)().ToList()
-        _program.Control(Of Button)("_pmodeBtn").PerformClick()
-        _program.ClickPage(New Point(200, 250))
-        _program.ClickPage(New Point(600, 250))
-        _program.ClickPage(New Point(600, 250), MouseButtons.Right)
-        Dim drawn = Assert.Single(System.ControlWires.Cast(Of ControlWire)().Except(wires))
-        Assert.Same(drawn, drawn.Shape.Tag)
-    End Sub
+        Dim controlWires = System.ControlWires.Cast(Of ControlWire)().ToList()
+        draw()
+        Dim drawnControl = Assert.Single(System.ControlWires.Cast(Of ControlWire)().Except(controlWires))
+        Assert.Same(drawnControl, drawnControl.Shape.Tag)
 
-    ' A power wire drawn by hand in the power wiring view becomes a power wire of the system.
-    <Fact>
-    Public Sub PowerWireDrawnInThePowerWiringViewJoinsTheSystem()
-        PlaceUnitsAndPipe()
         Click("_powerWiringViewRibbonToggleButton")
-        Dim wires = System.PowerWires.Cast(Of PowerWire)().ToList()
-        _program.Control(Of Button)("_pmodeBtn").PerformClick()
-        _program.ClickPage(New Point(200, 250))
-        _program.ClickPage(New Point(600, 250))
-        _program.ClickPage(New Point(600, 250), MouseButtons.Right)
-        Dim drawn = Assert.Single(System.PowerWires.Cast(Of PowerWire)().Except(wires))
-        Assert.Same(drawn, drawn.Shape.Tag)
+        Dim powerWires = System.PowerWires.Cast(Of PowerWire)().ToList()
+        draw()
+        Dim drawnPower = Assert.Single(System.PowerWires.Cast(Of PowerWire)().Except(powerWires))
+        Assert.Same(drawnPower, drawnPower.Shape.Tag)
     End Sub
 
 End Class
