@@ -1297,8 +1297,9 @@ Public Module GlobalModule
         instUnit
         SingleDrawing_Easy
         SingleDrawing_Normal
-        PowerWire
-        Component
+        ' The view a system is duplicated in (and the error list's power wire row) reads the power wiring view's mode.
+        PowerWire = [Select]
+        Component = 25
         IMS
         ' The installation diagram's system tree tags its diagrams ControlWire (refrigerant piping),
         ' Pipe (control wire) and CentralPipe (power wire); its layer lookup reads them under these names.
@@ -1313,8 +1314,9 @@ Public Module GlobalModule
         ' The drawing wrapper's mode for power wires (drawn, pasted, undone) is the power wiring view's mode.
         PowerSupplyWire = [Select]
         Symbol = 36
-        wire
-        Magic
+        ' The view a system is duplicated in reads the wiring view's mode.
+        wire = Wiring
+        Magic = 38
         WiringType
         LargePacBranch
         BlockEdit

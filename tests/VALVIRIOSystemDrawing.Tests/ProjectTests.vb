@@ -273,9 +273,14 @@ Public Class ProjectTests
         Assert.Equal(tabs + 1, SystemTabs().Count)
         Assert.Equal("Added", doc.ActiveSystem.Text)
 
+        ' Duplicated in the wiring view, the copy opens in the wiring view.
+        Dim wireView = _program.Control(Of C1.Win.C1Ribbon.RibbonToggleButton)("_wireViewRibbonToggleButton")
+        wireView.PerformClick()
         ProgramUnderTest.Answer("OK")
         Click("_systemCopyRibbonButton")
         Assert.Equal(tabs + 2, SystemTabs().Count)
+        Assert.True(wireView.Pressed)
+        Assert.Equal(InputModeTypes.Wiring, _program.Control(Of SPGDSSdoWrapper)("_sdoWrapper").InputMode)
 
         ProgramUnderTest.Answer("Yes")
         _program.Control(Of ToolStripMenuItem)("_deleteSystemMenuItem").PerformClick()
