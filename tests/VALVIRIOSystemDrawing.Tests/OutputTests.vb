@@ -63,6 +63,16 @@ Public Class OutputTests
         strip.Items.OfType(Of ToolStripItem)().First(Function(i) i.Name = name).PerformClick()
     End Sub
 
+    ''' <summary>Answers a print preview once its pages are made: notes their count and closes it.</summary>
+    Private Shared Function NotePreviewedPages(f As Form, previewed As List(Of Integer)) As Boolean
+        If Not TypeOf f Is PrintPreviewDialog Then Return False
+        Dim strip = Find(Of ToolStrip)(f, Function(t) t.Items.ContainsKey("pageOfMaxLabel"))
+        If Not strip.Enabled Then Return False
+        previewed.Add(CInt(strip.Items("pageOfMaxLabel").Text.TrimStart("/"c, " "c)))
+        f.Close()
+        Return True
+    End Function
+
     ''' <summary>Ticks a check box as a click does (Mono raises CheckStateChanged for clicks only).</summary>
     Private Shared Sub Tick(form As Form, name As String)
         ProgramUnderTest.Raise(Find(Of CheckBox)(form, Function(c) c.Name = name), "OnClick", EventArgs.Empty)
@@ -389,14 +399,7 @@ Public Class OutputTests
                                                  Find(Of Button)(f, Function(b) b.Name = "okButton").PerformClick()
                                                  Return True
                                              End If
-                                             If TypeOf f Is PrintPreviewDialog Then
-                                                 Dim strip = Find(Of ToolStrip)(f, Function(t) t.Items.ContainsKey("pageOfMaxLabel"))
-                                                 If Not strip.Enabled Then Return False
-                                                 previewed.Add(CInt(strip.Items("pageOfMaxLabel").Text.TrimStart("/"c, " "c)))
-                                                 f.Close()
-                                                 Return True
-                                             End If
-                                             Return False
+                                             Return NotePreviewedPages(f, previewed)
                                          End Function)
             _program.Control(Of Object)("_pdfOutButton").PerformClick()
         End Using
@@ -433,14 +436,7 @@ Public Class OutputTests
                                                  f.Close()
                                                  Return True
                                              End If
-                                             If TypeOf f Is PrintPreviewDialog Then
-                                                 Dim strip = Find(Of ToolStrip)(f, Function(t) t.Items.ContainsKey("pageOfMaxLabel"))
-                                                 If Not strip.Enabled Then Return False
-                                                 previewed.Add(CInt(strip.Items("pageOfMaxLabel").Text.TrimStart("/"c, " "c)))
-                                                 f.Close()
-                                                 Return True
-                                             End If
-                                             Return False
+                                             Return NotePreviewedPages(f, previewed)
                                          End Function)
             _program.Control(Of Object)("_pdfOutButton").PerformClick()
         End Using

@@ -173,6 +173,11 @@ Public Class ProjectTests
 
         ClickLink(RecentLink(target))
         Assert.Equal(target, Window.ActiveDocument.FilePath)
+        ' The start page is hidden while the project's system pages are made; its system page still fills the
+        ' docking tab below the tab strip, as after File > Open.
+        Dim tabs = _program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemC1DockingTab")
+        Assert.Equal(tabs.ClientSize.Width, tabs.SelectedTab.Width)
+        Assert.True(tabs.SelectedTab.Top > 0)
         Assert.Equal(target, Window.FileAccessHistries.First())
         Assert.Equal(1, Window.FileAccessHistries.Count(Function(h) h = target))
         _program.CloseProject()
@@ -381,27 +386,6 @@ Public Class ProjectTests
         tabs.SelectedIndex = tabs.TabPages.IndexOf(tabs.TabPages.Cast(Of C1.Win.C1Command.C1DockingTabPage)().First(Function(p) p.Text = "Central Controls"))
         tabs.SelectedIndex = systemTab
         Assert.True(spc.Visible)
-    End Sub
-
-    ' The start page is hidden while the recent project's system pages are made; its system page still
-    ' fills the docking tab below the tab strip, as after File > Open.
-    <Fact>
-    Public Sub ProjectOpenedFromARecentEntryFillsTheDrawingArea()
-        _program.NewDragAndDropProject()
-        Dim target = IO.Path.Combine(_program.UserFolder, Guid.NewGuid().ToString("N") & Document.DefaultFileExtension)
-        ProgramUnderTest.ChooseFile(target)
-        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_appMenu_SaveAs").PerformClick()
-        _program.CloseProject()
-        Dim links As New List(Of LinkLabel)
-        Dim gather As Action(Of Control) = Sub(c)
-                                               If TypeOf c Is LinkLabel AndAlso target.Equals(c.Tag) AndAlso c.Text <> "×" Then links.Add(CType(c, LinkLabel))
-                                               For Each child As Control In c.Controls : gather(child) : Next
-                                           End Sub
-        gather(_program.Control(Of Panel)("_startPanel"))
-        ProgramUnderTest.Raise(links.Single(), "OnLinkClicked", New LinkLabelLinkClickedEventArgs(links.Single().Links(0), MouseButtons.Left))
-        Dim tabs = _program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemC1DockingTab")
-        Assert.Equal(tabs.ClientSize.Width, tabs.SelectedTab.Width)
-        Assert.True(tabs.SelectedTab.Top > 0)
     End Sub
 
 End Class
