@@ -2647,9 +2647,10 @@ Public Module GlobalModule
         MainTubeDiameter = -5
     End Enum
 
+    ''' <summary>FixedRemoteController.ExceptKey kinds Application settings leaves out; 0 (no ExceptKey) is an ordinary controller.</summary>
     Public Enum ExceptKeys
-        IduOnly
-        RegionORDataNothing
+        IduOnly = 2
+        RegionORDataNothing = 1
     End Enum
 
     Public Enum DivisionEnum

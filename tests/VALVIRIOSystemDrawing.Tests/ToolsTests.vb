@@ -171,6 +171,35 @@ Public Class ToolsTests
             _program.CloseProject()
         End Try
     End Sub
+    ''' <summary>
+    ''' The remote controller list offers the master data's controllers; the one chosen is the
+    ''' default a new indoor unit gets.
+    ''' </summary>
+    <Fact>
+    Public Sub ApplicationSettingsRemoteControllerIsGivenToNewIndoorUnits()
+        Dim config = _program.AppConfig
+        Dim wasKey = config.DefaultRemoconKey
+        Dim offered As New List(Of String)
+        Try
+            ProgramUnderTest.WhenShown(Of Application_Option)(Sub(dialog)
+                                                                  Dim combo = Ctl(Of ComboBox)(dialog, "_remoteComboBox")
+                                                                  offered.AddRange(combo.Items.Cast(Of Object)().Select(Function(item) combo.GetItemText(item)))
+                                                                  combo.SelectedIndex = offered.IndexOf("RC-R1   -   Wireless remote controller")
+                                                                  Ctl(Of Button)(dialog, "_okButton").PerformClick()
+                                                              End Sub)
+            Ribbon("_appSettingButton").PerformClick()
+            Assert.Contains("RC-W1   -   Wired remote controller", offered)
+            Dim doc = _program.NewDragAndDropProject()
+            _program.DropFromToolBox(0, 300, 100)
+            _program.DropFromToolBox(1, 300, 350)
+            Dim iu = doc.ActiveSystem.IndoorUnits.Cast(Of IndoorUnit)().Single()
+            Assert.Equal("RC-R1", Assert.Single(iu.RemoteControllers).ModelNumber)
+        Finally
+            config.DefaultRemoconKey = wasKey
+            _program.CloseProject()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub TemperatureProfilesExportedToExcelImportBack()
         Dim book = Path.Combine(_program.UserFolder, "profiles.xlsx")
