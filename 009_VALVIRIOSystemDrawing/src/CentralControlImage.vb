@@ -11,9 +11,10 @@ Public Class CentralControlImage
 
     ''' <summary>
     ''' Redraws the thumbnail of ts, or of every system when ts is Nothing or the Central Controls
-    ''' system itself (as its tab passes it), from that system's page,
-    ''' and takes the controller images again from the image manager. Nothing happens while the
-    ''' central control groups belong to another document.
+    ''' system itself (as its tab passes it), from that system's page (in the latter two cases a
+    ''' ventilator's thumbnail takes the ventilator's image), and takes the controller images again
+    ''' from the image manager. Nothing happens while the central control groups belong to another
+    ''' document.
     ''' </summary>
     Public Shared Sub RefreshImage(ByVal document As Model.Document, Optional ByVal ts As TubingSystem = Nothing)
         Dim groups As ThumbnailImageGroups = CentralControl.GetThumbnailGroups()
@@ -25,6 +26,11 @@ Public Class CentralControlImage
             For Each thumb As ThumbnailImage In group.Items
                 Dim key As Integer
                 If ts IsNot Nothing AndAlso ts IsNot groups.TubingSystem AndAlso thumb.SystemKey <> ts.Key.ToString Then Continue For
+                If thumb.SystemKey.StartsWith(CentralControl._thumbnailHeatExchangerTagKey) Then
+                    ' A ventilator's thumbnail shows the ventilator's own image.
+                    Dim ventilator As Tuple(Of TubingSystem, Ventilator) = CentralControl.GetInstance(groups.TubingSystem).getVentilatorInstance(thumb.SystemKey)
+                    If ventilator IsNot Nothing Then thumb.tagetObject.Image = ventilator.Item2.Shape.Image
+                End If
                 If Not Integer.TryParse(thumb.SystemKey, key) OrElse Not document.TubingSystems.Contains(key) Then Continue For
 
                 Dim img As Bitmap = GetSystemImage(document.TubingSystems.Item(key).SdoPage, thumb.tagetObject)

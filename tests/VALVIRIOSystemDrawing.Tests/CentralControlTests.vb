@@ -262,4 +262,28 @@ Public Class CentralControlTests
         Assert.Single(central.ControlWires.Cast(Of ControlWire)())
         Assert.Single(central.SdoPage.Shapes.Cast(Of SdoShape)(), Function(s) TypeOf s.Tag Is ControlWire)
     End Sub
+
+    ''' <summary>
+    ''' Each ventilator placed from the Ventilators tab gets a thumbnail of its own (key "HE" and its key),
+    ''' right of the others and showing its image: a central controller dropped onto the second's heads
+    ''' that ventilator, wired down to it, and the thumbnail's address setting lists the ventilator's row.
+    ''' </summary>
+    <Fact>
+    Public Sub VentilatorThumbnailTakesACentralControllerAndItsAddress()
+        ShowTab("Ventilators")
+        _program.Drop(300, 200, "_heatExchangerListView", Function(tag) True)
+        _program.Drop(500, 200, "_heatExchangerListView", Function(tag) True)
+        Dim ventilator = _program.Control(Of TubingSystem)("_activeSystem").Ventilators.Cast(Of Ventilator)().Last()
+        ShowTab("Central Controls")
+        Dim thumbnail = CentralControl.GetThumbnailImageGroup("HE" & ventilator.Key).Items.Single().tagetObject
+        Assert.Same(ventilator.Shape.Image, thumbnail.Image)
+        Dim wires = _program.Page.Shapes.Cast(Of SdoShape)().Count(Function(s) TypeOf s.Tag Is ControlWire)
+        Dim manager = _program.DropController(2, thumbnail)
+        Assert.Same(manager, CentralControl.SearchParentMostVentilator(ventilator.Key, False))
+        Assert.True(_program.Page.Shapes.Cast(Of SdoShape)().Count(Function(s) TypeOf s.Tag Is ControlWire) > wires)
+
+        Assert.Contains("_addressSettingMenuItem", _program.RightClick(thumbnail))
+        MenuItem(Of AddressSettingDialog)("_addressSettingMenuItem", Sub(dialog) SetCell(dialog, "室内アドレス", Function(a) a Is ventilator.Address, "7"))
+        Assert.Equal("7", ventilator.Address.IndoorUnitAddress)
+    End Sub
 End Class
