@@ -212,11 +212,16 @@ Partial Public Class MainWindow
                         '見積の場合
                         QuotationEnd()
                     Else
+                        ' A drop on the start page shows the project, as File > Open does.
+                        VisibleMainPanel(True)
+                        _ribbonSizeChanger_Down_Click(Nothing, Nothing)
+                        _c1Ribbon.SelectedTab = _ribbonTab_Home
                         RefreshSystemTabAndSdoPages(False)
                         _sdoActivePage.Activate()
                         _sdoActivePage.Draw()
                     End If
                     _activeDocument.SaveLoadedFile()
+                    RefreshAppMenu()
                 End If
             End If
         End If

@@ -535,6 +535,7 @@ Partial Public Class MainWindow
         '
         'MainWindow
         '
+        Me.AllowDrop = True
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.None
         Me.ClientSize = New System.Drawing.Size(1348, 697)
         Me.Controls.Add(Me._startPanel)

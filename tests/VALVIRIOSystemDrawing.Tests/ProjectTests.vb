@@ -193,14 +193,21 @@ Public Class ProjectTests
         Assert.Null(RecentLink(other))
     End Sub
 
+    ''' <summary>
+    ''' The window takes file drops; a project dropped on the start page opens and is shown with its path, as
+    ''' after File > Open.
+    ''' </summary>
     <Fact>
     Public Sub QuotationOnlyProjectFileOpensWhenDropped()
         Dim target = Path.ChangeExtension(SavedProject(), Document.DefaultFileExtensionForQuatationOnly)
         File.Move(Path.ChangeExtension(target, Document.DefaultFileExtension), target)
         Dim drop As New DataObject(DataFormats.FileDrop, New String() {target})
 
+        Assert.True(Window.AllowDrop)
         ProgramUnderTest.Raise(Window, "OnDragDrop", New DragEventArgs(drop, 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy))
         Assert.Equal(target, Window.ActiveDocument.FilePath)
+        Assert.True(_program.Control(Of Panel)("_mainPanel").Visible)
+        Assert.Contains(target, _program.Control(Of C1.Win.C1Ribbon.RibbonLabel)("_filePathLabel").Text)
     End Sub
 
     <Fact>
