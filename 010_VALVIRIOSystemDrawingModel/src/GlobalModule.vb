@@ -634,7 +634,7 @@ Public Module GlobalModule
         Temperature
         PowerConsumption
         AirFlowRateHour
-        Meter
+        Meter = metre
     End Enum
 
     Public Enum ReportNo

@@ -162,6 +162,22 @@ Public Class SelectionTests
         Assert.Equal(expected * 1.15D, Decimal.Parse(markedUp, Globalization.NumberStyles.Any))
     End Sub
 
+    ''' <summary>The quotation's pipe grid gives its lengths and price per length in the project's length unit (metre).</summary>
+    <Fact>
+    Public Sub QuotationPipeGridShowsTheLengthUnit()
+        NewQuotationProject(3)
+        Dim caption As String = Nothing
+        Dim lengthFormat As String = Nothing
+        ClickRibbon(Of ProjectQuotationDialog)("_projectQuotationRibbonButton",
+                                               Sub(dialog)
+                                                   Dim grid = ProgramUnderTest.Field(Of C1FlexGrid)(dialog, "_pipeGrid")
+                                                   caption = grid.Cols(5).Caption
+                                                   lengthFormat = grid.Cols(4).Format
+                                               End Sub)
+        Assert.Equal("Price / m", caption)
+        Assert.Equal("#,0.00m", lengthFormat)
+    End Sub
+
     <Fact>
     Public Sub ElectricCurrentInformationIsKeptWithTheSystem()
         NewQuotationProject(3)
