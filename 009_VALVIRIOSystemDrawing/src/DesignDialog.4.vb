@@ -26,7 +26,8 @@ Partial Public Class DesignDialog
             End If
         End If
 
-        destTs.Import(sourceTs, False, True, )
+        ' Settings only: the objects below are matched in place, so their shapes stay single on the page.
+        destTs.Import(sourceTs, False, False, False)
 
         ' The top-view setting picks which image name each unit reports; names for the top
         ' view end in "@TopView".

@@ -86,6 +86,14 @@ Public Class DesignModeTests
         ' The piping joins the indoor unit to the outdoor unit.
         Assert.IsType(Of Tube)(Assert.Single(iu.InItems))
         Assert.Same(ou, Assert.Single(ts.MainTube.InItems))
+
+        ' Design again and Piping Schematic again: the system keeps its one pipe, and the page one shape of each.
+        ProgramUnderTest.WhenShown(Of DesignDialog)(Sub(d) ProgramUnderTest.Field(Of Button)(d, "_pipingButton").PerformClick())
+        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_designRibbonButton").PerformClick()
+        Dim tube = Assert.Single(ts.Tubes.Cast(Of Tube)())
+        Assert.Same(tube, Assert.Single(Assert.Single(ts.IndoorUnits.Cast(Of IndoorUnit)()).InItems))
+        Dim shapes = ts.SdoPage.Shapes.Cast(Of Belnedex.DrawingObjects.SdoShape)()
+        Assert.Equal({1, 1, 1}, {GetType(OutdoorUnit), GetType(IndoorUnit), GetType(Tube)}.Select(Function(t) shapes.Count(Function(s) t.IsInstanceOfType(s.Tag))))
     End Sub
     <Fact>
     Public Sub CombinationTabWaitsForAnIndoorUnit()
