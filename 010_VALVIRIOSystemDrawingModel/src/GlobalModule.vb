@@ -880,8 +880,8 @@ Public Module GlobalModule
         None = 0
         Header
         Follwer
-        Individual
-        Group
+        Individual = 0
+        Group = 4
         Independent
         Subordinate
         grp_Y

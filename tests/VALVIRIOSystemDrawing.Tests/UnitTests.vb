@@ -196,6 +196,36 @@ Public Class UnitTests
         Assert.Equal("Roof", ou.DrawingNumber)
     End Sub
 
+    ''' <summary>
+    ''' The property dialog's remote controllers: the header and follower remotes picked in their combos are
+    ''' the unit's after OK, and the dialog opened again shows them, so a second OK keeps them.
+    ''' </summary>
+    <Fact>
+    Public Sub PropertyDialogShowsTheRemoteControllersChosenWhenOpenedAgain()
+        Drop(Of FixedOutdoorUnit)(200, 100)
+        Drop(Of FixedIndoorUnit)(200, 300)
+        Dim iu = IndoorUnit()
+        Dim shown As String = Nothing
+        For Each pick In {True, False}
+            _program.RightClick(iu.Shape)
+            OnDialog(Sub(dialog)
+                         For Each name In {"_rmHeaderC1Combo", "_rmFollwerC1Combo"}
+                             Dim combo = ProgramUnderTest.Field(Of C1.Win.C1List.C1Combo)(dialog, name)
+                             If pick Then
+                                 combo.SelectedIndex = Enumerable.Range(0, combo.ListCount).First(Function(i) CStr(combo.GetItemText(i, 0)) = If(name = "_rmHeaderC1Combo", "RC-W1", "RC-R1"))
+                                 ProgramUnderTest.Raise(combo, "OnSelectionChangeCommitted", EventArgs.Empty)
+                             Else
+                                 shown &= combo.Text & " "
+                             End If
+                         Next
+                         ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
+                     End Sub)
+            _program.MenuItem("_propertyMenuItem")
+        Next
+        Assert.Equal("RC-W1 RC-R1 ", shown)
+        Assert.Equal({"RC-W1", "RC-R1"}, iu.RemoteControllers.Select(Function(r) r.ModelNumber))
+    End Sub
+
     <Fact>
     Public Sub ModelChangeInThePropertyDialogKeepsTheUnitsConnections()
         Drop(Of FixedOutdoorUnit)(200, 100)
