@@ -176,9 +176,9 @@ Partial Public Class TubingSystem
                 End If
 
 
-                Dim enumerIU = (From item In Document.IndoorUnitGroups.GetIndoorUnitList(indoorUnit.GroupName, -1) Where item.GroupName = indoorUnit.GroupName)
-                Dim enumerVT = (From item In Document.IndoorUnitGroups.GetVentilatorList(indoorUnit.GroupName, -1) Where item.GroupName = indoorUnit.GroupName)
-                Dim enumerEV = (From item In Document.IndoorUnitGroups.GetERVKitList(indoorUnit.GroupName, -1) Where item.GroupName = indoorUnit.GroupName)
+                Dim enumerIU = (From item In Document.IndoorUnitGroups.GetIndoorUnitList(indoorUnit.GroupName, -1) Where item.GroupName = indoorUnit.GroupName).ToList()
+                Dim enumerVT = (From item In Document.IndoorUnitGroups.GetVentilatorList(indoorUnit.GroupName, -1) Where item.GroupName = indoorUnit.GroupName).ToList()
+                Dim enumerEV = (From item In Document.IndoorUnitGroups.GetERVKitList(indoorUnit.GroupName, -1) Where item.GroupName = indoorUnit.GroupName).ToList()
 
                 'グループナンバーをクリア
                 For Each indoorUnitFollower As IndoorUnit In enumerIU
@@ -286,7 +286,7 @@ Partial Public Class TubingSystem
 
                 Dim ventilator As Ventilator = CType(shp.Tag, Ventilator)
 
-                Dim enumerVT = (From item In Document.IndoorUnitGroups.GetVentilatorList(ventilator.GroupName, -1) Where item.GroupName = ventilator.GroupName)
+                Dim enumerVT = (From item In Document.IndoorUnitGroups.GetVentilatorList(ventilator.GroupName, -1) Where item.GroupName = ventilator.GroupName).ToList()
 
                 For Each v As Ventilator In enumerVT
                     v.GroupName = String.Empty

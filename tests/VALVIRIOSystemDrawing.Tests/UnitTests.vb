@@ -247,6 +247,23 @@ Public Class UnitTests
         Assert.Single(units.Select(Function(u) u.GroupName).Distinct())
     End Sub
 
+    ''' <summary>Release Group Control on the group's header alone releases its follower too.</summary>
+    <Fact>
+    Public Sub ReleasingTheGroupHeaderReleasesTheWholeGroup()
+        Drop(Of FixedOutdoorUnit)(200, 100)
+        Drop(Of FixedIndoorUnit)(150, 300)
+        Drop(Of FixedIndoorUnit)(400, 300)
+        _program.Control(Of C1.Win.C1Ribbon.RibbonToggleButton)("_wireViewRibbonToggleButton").PerformClick()
+        Dim units = System.IndoorUnits.Cast(Of IndoorUnit)().ToList()
+        Assert.Contains("_setGroupControlMenuItem", _program.RightClick(units(0).Shape, units(1).Shape))
+        _program.MenuItem("_setGroupControlMenuItem")
+        Dim header = units.Single(Function(u) u.GroupControl = GroupControlStats.Header)
+        Assert.Contains("_releaseGroupControlMenuItem", _program.RightClick(header.Shape))
+        _program.MenuItem("_releaseGroupControlMenuItem")
+        Assert.All(units, Sub(u) Assert.Equal(GroupControlStats.Individual, u.GroupControl))
+        Assert.All(units, Sub(u) Assert.Equal(String.Empty, u.GroupName))
+    End Sub
+
     ''' <summary>A unit dragged with the mouse keeps its labels beside it, also when the ribbon's Undo and Redo move it back and forth.</summary>
     <Fact>
     Public Sub UnitDraggedWithTheMouseKeepsItsLabelsBesideIt()
