@@ -153,6 +153,36 @@ Public Class OutputTests
         Assert.DoesNotContain(texts, Function(t) t.EndsWith(" kg"))
     End Sub
 
+    <PrinterFact>
+    Public Sub ExcelTotalEquipmentListHoldsEveryUnitModel()
+        ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
+        _program.Control(Of Object)("_autoTubeRibbonButton").PerformClick()
+        Dim target = Path.Combine(_program.UserFolder, "total.xlsx")
+        Run("_excelOutButton", Function(f)
+                                   If TypeOf f Is PrintDialog Then
+                                       Tick(f, "selectAllSystemCheck")
+                                       Dim list = Find(Of CheckedListBox)(f, Function(c) c.Name = "printItemSelectList")
+                                       For i = 0 To list.Items.Count - 1
+                                           Dim report = TryCast(list.Items(i), PrintDialog.ReportObject)
+                                           If report IsNot Nothing AndAlso report.No = ReportNo.Rpt20 Then list.SetItemChecked(i, True)
+                                       Next
+                                       Click(f, "generateButton")
+                                       f.Close()
+                                       Return True
+                                   End If
+                                   If f.GetType().FullName.Contains("CommonDialog") Then
+                                       SaveAs(f, target)
+                                       Return True
+                                   End If
+                                   Return False
+                               End Function)
+
+        Dim texts = WorkbookTexts(target)
+        For Each unit In UnitModels()
+            Assert.Contains(unit, texts)
+        Next
+    End Sub
+
     ''' <summary>
     ''' Makes a PDF through the PDF dialog with the reports <paramref name="pick"/> ticks, and returns the
     ''' pages the dialog counted, the pages the preview shows and the pages of the saved file.
