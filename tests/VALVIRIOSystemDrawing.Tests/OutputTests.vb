@@ -153,18 +153,18 @@ Public Class OutputTests
         Assert.DoesNotContain(texts, Function(t) t.EndsWith(" kg"))
     End Sub
 
-    <PrinterFact>
-    Public Sub ExcelTotalEquipmentListHoldsEveryUnitModel()
+    ''' <summary>Excel output of one report for every system of the piped project: the workbook's texts.</summary>
+    Private Function ExcelReportTexts(no As ReportNo) As List(Of String)
         ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
         _program.Control(Of Object)("_autoTubeRibbonButton").PerformClick()
-        Dim target = Path.Combine(_program.UserFolder, "total.xlsx")
+        Dim target = Path.Combine(_program.UserFolder, "report-" & CInt(no) & ".xlsx")
         Run("_excelOutButton", Function(f)
                                    If TypeOf f Is PrintDialog Then
                                        Tick(f, "selectAllSystemCheck")
                                        Dim list = Find(Of CheckedListBox)(f, Function(c) c.Name = "printItemSelectList")
                                        For i = 0 To list.Items.Count - 1
                                            Dim report = TryCast(list.Items(i), PrintDialog.ReportObject)
-                                           If report IsNot Nothing AndAlso report.No = ReportNo.Rpt20 Then list.SetItemChecked(i, True)
+                                           If report IsNot Nothing AndAlso report.No = no Then list.SetItemChecked(i, True)
                                        Next
                                        Click(f, "generateButton")
                                        f.Close()
@@ -176,10 +176,22 @@ Public Class OutputTests
                                    End If
                                    Return False
                                End Function)
+        Return WorkbookTexts(target)
+    End Function
 
-        Dim texts = WorkbookTexts(target)
+    <PrinterFact>
+    Public Sub ExcelTotalEquipmentListHoldsEveryUnitModel()
+        Dim texts = ExcelReportTexts(ReportNo.Rpt20)
         For Each unit In UnitModels()
             Assert.Contains(unit, texts)
+        Next
+    End Sub
+
+    <PrinterFact>
+    Public Sub ExcelIndoorUnitListHoldsEveryIndoorUnitModel()
+        Dim texts = ExcelReportTexts(ReportNo.Rpt22)
+        For Each unit In System.IndoorUnits.Cast(Of IndoorUnit)()
+            Assert.Contains(CStr(unit.Master.ModelName), texts)
         Next
     End Sub
 
