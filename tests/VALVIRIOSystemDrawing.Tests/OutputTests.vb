@@ -153,6 +153,48 @@ Public Class OutputTests
         Assert.DoesNotContain(texts, Function(t) t.EndsWith(" kg"))
     End Sub
 
+    ''' <summary>Excel output of one report for every system of the piped project: the workbook's texts.</summary>
+    Private Function ExcelReportTexts(no As ReportNo) As List(Of String)
+        ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
+        _program.Control(Of Object)("_autoTubeRibbonButton").PerformClick()
+        Dim target = Path.Combine(_program.UserFolder, "report-" & CInt(no) & ".xlsx")
+        Run("_excelOutButton", Function(f)
+                                   If TypeOf f Is PrintDialog Then
+                                       Tick(f, "selectAllSystemCheck")
+                                       Dim list = Find(Of CheckedListBox)(f, Function(c) c.Name = "printItemSelectList")
+                                       For i = 0 To list.Items.Count - 1
+                                           Dim report = TryCast(list.Items(i), PrintDialog.ReportObject)
+                                           If report IsNot Nothing AndAlso report.No = no Then list.SetItemChecked(i, True)
+                                       Next
+                                       Click(f, "generateButton")
+                                       f.Close()
+                                       Return True
+                                   End If
+                                   If f.GetType().FullName.Contains("CommonDialog") Then
+                                       SaveAs(f, target)
+                                       Return True
+                                   End If
+                                   Return False
+                               End Function)
+        Return WorkbookTexts(target)
+    End Function
+
+    <PrinterFact>
+    Public Sub ExcelTotalEquipmentListHoldsEveryUnitModel()
+        Dim texts = ExcelReportTexts(ReportNo.Rpt20)
+        For Each unit In UnitModels()
+            Assert.Contains(unit, texts)
+        Next
+    End Sub
+
+    <PrinterFact>
+    Public Sub ExcelIndoorUnitListHoldsEveryIndoorUnitModel()
+        Dim texts = ExcelReportTexts(ReportNo.Rpt22)
+        For Each unit In System.IndoorUnits.Cast(Of IndoorUnit)()
+            Assert.Contains(CStr(unit.Master.ModelName), texts)
+        Next
+    End Sub
+
     ''' <summary>
     ''' Makes a PDF through the PDF dialog with the reports <paramref name="pick"/> ticks, and returns the
     ''' pages the dialog counted, the pages the preview shows and the pages of the saved file.
