@@ -180,18 +180,15 @@ Public Class OutputTests
     End Function
 
     <PrinterFact>
-    Public Sub ExcelTotalEquipmentListHoldsEveryUnitModel()
-        Dim texts = ExcelReportTexts(ReportNo.Rpt20)
+    Public Sub ExcelListReportsHoldEveryUnitModel()
+        ' Each list report alone: the total equipment list holds every unit, the indoor unit list every indoor unit.
+        Dim totals = ExcelReportTexts(ReportNo.Rpt20)
         For Each unit In UnitModels()
-            Assert.Contains(unit, texts)
+            Assert.Contains(unit, totals)
         Next
-    End Sub
-
-    <PrinterFact>
-    Public Sub ExcelIndoorUnitListHoldsEveryIndoorUnitModel()
-        Dim texts = ExcelReportTexts(ReportNo.Rpt22)
+        Dim indoor = ExcelReportTexts(ReportNo.Rpt22)
         For Each unit In System.IndoorUnits.Cast(Of IndoorUnit)()
-            Assert.Contains(CStr(unit.Master.ModelName), texts)
+            Assert.Contains(CStr(unit.Master.ModelName), indoor)
         Next
     End Sub
 
