@@ -322,7 +322,7 @@ Partial Public Class Application_Option
         ' Internal Setting
         _sourceAppConfig.Internal.DB.Cooling = _activeUnitSetting.UnitToBaseUnit(GlobalModule.PhysicalUnitType.Temperature, _intCoolDBNumeric.Value)
         _sourceAppConfig.Internal.WB.Cooling = _activeUnitSetting.UnitToBaseUnit(GlobalModule.PhysicalUnitType.Temperature, _intCoolWBNumeric.Value)
-        _sourceAppConfig.Internal.RH.Cooling = _activeUnitSetting.UnitToBaseUnit(GlobalModule.PhysicalUnitType.Temperature, _intCoolRHNumeric.Value)
+        _sourceAppConfig.Internal.RH.Cooling = _intCoolRHNumeric.Value
         _sourceAppConfig.Internal.DB.Heating = _activeUnitSetting.UnitToBaseUnit(GlobalModule.PhysicalUnitType.Temperature, _intHeatDBNumeric.Value)
         ' Outdoor Setting
         _sourceAppConfig.Outdoor.DB.Cooling = _activeUnitSetting.UnitToBaseUnit(GlobalModule.PhysicalUnitType.Temperature, _outCoolDBNumeric.Value)
@@ -331,7 +331,7 @@ Partial Public Class Application_Option
         _sourceAppConfig.FreshAir.WB.Cooling = _activeUnitSetting.UnitToBaseUnit(GlobalModule.PhysicalUnitType.Temperature, _afaCoolWBNumeric.Value)
         _sourceAppConfig.FreshAir.DB.Heating = _activeUnitSetting.UnitToBaseUnit(GlobalModule.PhysicalUnitType.Temperature, _afaHeatDBNumeric.Value)
         _sourceAppConfig.FreshAir.DB.Cooling = _activeUnitSetting.UnitToBaseUnit(GlobalModule.PhysicalUnitType.Temperature, _afaCoolDBNumeric.Value)
-        _sourceAppConfig.FreshAir.RH.Cooling = _activeUnitSetting.UnitToBaseUnit(GlobalModule.PhysicalUnitType.Temperature, _afaRHNumeric.Value)
+        _sourceAppConfig.FreshAir.RH.Cooling = _afaRHNumeric.Value
         ' Design Conditions
         _sourceAppConfig.DesignConditions.Import(_activeDesignConditions)
 

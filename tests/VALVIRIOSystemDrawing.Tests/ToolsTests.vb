@@ -171,6 +171,31 @@ Public Class ToolsTests
             _program.CloseProject()
         End Try
     End Sub
+    ''' <summary>Relative humidities are kept as entered (percent), also when temperatures show in °F.</summary>
+    <Fact>
+    Public Sub ApplicationSettingsKeepTheHumiditiesAsEnteredInFahrenheit()
+        Dim config = _program.AppConfig
+        Dim units = config.UnitSetting.UnitSettingDict
+        Dim wasUnit = units(GlobalModule.PhysicalUnitType.Temperature)
+        Dim wasInternal = config.Internal.RH.Cooling, wasFreshAir = config.FreshAir.RH.Cooling
+        Dim shownRH As Decimal
+        Try
+            units(GlobalModule.PhysicalUnitType.Temperature) = GlobalModule.PhysicalUnit.FahrenHeit
+            ProgramUnderTest.WhenShown(Of Application_Option)(Sub(dialog)
+                                                                  Ctl(Of NumericUpDown)(dialog, "_afaRHNumeric").Value = 55
+                                                                  shownRH = Ctl(Of NumericUpDown)(dialog, "_intCoolRHNumeric").Value
+                                                                  Ctl(Of Button)(dialog, "_okButton").PerformClick()
+                                                              End Sub)
+            Ribbon("_appSettingButton").PerformClick()
+            Assert.Equal(55D, config.FreshAir.RH.Cooling)
+            Assert.Equal(shownRH, config.Internal.RH.Cooling)
+        Finally
+            units(GlobalModule.PhysicalUnitType.Temperature) = wasUnit
+            config.Internal.RH.Cooling = wasInternal
+            config.FreshAir.RH.Cooling = wasFreshAir
+        End Try
+    End Sub
+
     ''' <summary>
     ''' The remote controller list offers the master data's controllers; the one chosen is the
     ''' default a new indoor unit gets.
