@@ -155,6 +155,24 @@ Public Class ViewTests
         Assert.Equal("Room B", iu.UnitName)
     End Sub
 
+    ''' <summary>A name typed and left in the cell's editor is kept when OK is clicked, as a user does.</summary>
+    <Fact>
+    Public Sub EditListKeepsANameStillBeingTypedOnOk()
+        Dim doc = _program.NewDragAndDropProject()
+        Dim models As List(Of FixedIndoorUnit) = Nothing
+        Dim iu = AddUnits(doc.ActiveSystem, models)
+        ProgramUnderTest.WhenShown(Of EditList)(
+            Sub(dialog)
+                Dim grid = Find(Of C1.Win.C1FlexGrid.C1FlexGrid)(dialog, "_editListC1FlexGrid")
+                grid.StartEditing(1, 4, ControlChars.NullChar, "Room C")
+                Dim ok = Find(Of Button)(dialog, "_okButton")
+                ok.Focus()
+                ok.PerformClick()
+            End Sub)
+        Click("_editListRibbonButton")
+        Assert.Equal("Room C", iu.UnitName)
+    End Sub
+
     ''' <summary>
     ''' Job 17: the 3D View tab shows the isometric page (each unit's label over the unit) and its tool box for the active system;
     ''' the tool box's AutoCAD export, through the file and option dialogs, writes a DXF that reads

@@ -1118,6 +1118,7 @@ namespace C1.Win.C1FlexGrid
 
         protected override void OnGotFocus(EventArgs e) { base.OnGotFocus(e); Invalidate(); }
         protected override void OnLostFocus(EventArgs e) { base.OnLostFocus(e); Invalidate(); }
+        protected override void OnLeave(EventArgs e) { if (IsEditing) FinishEditing(); base.OnLeave(e); }
 
         // ---------------------------------------------------------------- events
         public event RowColEventHandler CellChanged, AfterEdit, BeforeEdit, StartEdit, SetupEditor, CellChecked, CellButtonClick,
