@@ -1317,8 +1317,10 @@ Public Module GlobalModule
         ' The view a system is duplicated in reads the wiring view's mode.
         wire = Wiring
         Magic = 38
-        WiringType
-        LargePacBranch
+        ' The tab change redraws and shows the power wires again in this mode when the wiring view's Power Wiring box
+        ' is checked: the wiring view's mode.
+        WiringType = Wiring
+        LargePacBranch = 40
         BlockEdit
         EditIndoorOutdoor
         EditIndoorPipeing

@@ -262,4 +262,25 @@ Public Class PipingTests
         Assert.Same(drawnPower, drawnPower.Shape.Tag)
     End Sub
 
+    ''' <summary>
+    ''' The power wires stay shown after a tab change (to the 3D View and back) in the wiring view with its Power
+    ''' Wiring box checked: the tab change hid them and showed them again only in a mode no view set.
+    ''' </summary>
+    <Fact>
+    Public Sub PowerWiresStayShownAfterATabChange()
+        PlaceUnitsAndPipe()
+        Dim ts = System
+        Dim power = ts.SdoPage.Layers(ts.ConvertToActiveFloorLayerKey(ReservedLayerKeys.PowerSupplyWiring))
+        Dim tab = _program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemC1DockingTab")
+        Dim away = Sub()
+                       tab.SelectedTab = _program.Control(Of C1.Win.C1Command.C1DockingTabPage)("_isometricViewC1DockingTabPage")
+                       tab.SelectedTab = ts.TabPage
+                   End Sub
+        Click("_wireViewRibbonToggleButton")
+        _program.Control(Of RibbonCheckBox)("_wireVisCheck").Checked = True
+        away()
+        Assert.True(power.Visible)
+        Assert.True(ts.SdoPage.Layers(ts.ConvertToActiveFloorLayerKey(ReservedLayerKeys.ControlWiring)).Visible)
+    End Sub
+
 End Class
