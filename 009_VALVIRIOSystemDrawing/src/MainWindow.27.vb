@@ -96,10 +96,10 @@ Partial Public Class MainWindow
                     _activeSystem.Drawing.RefreshInformationLayer(False, False)
                     _sdoWrapper.ChangedUnitView(Nothing)
                     If _activeSystem.InputMode <> GlobalModule.InputModeTypes.Magic Then '面積検索モードではない
-                        ' Outside Magic input mode, both 10" wiring layers start hidden and
-                        ' unselectable here. The power wiring branch below then shows them
-                        ' again but keeps them unselectable, so they end up visible only when
-                        ' power wiring is drawn.
+                        ' Outside Magic input mode (the power wiring view's), both 10" wiring
+                        ' layers start hidden and unselectable here. The power wiring branch below
+                        ' then shows them again but keeps them unselectable, as the wiring view
+                        ' shows them when its Power Wiring box is checked.
                         _sdoActivePage.Layers(_activeSystem.ConvertToActiveFloorLayerKey(GlobalModule.BaseStringsID4.St_Ten_LowerLeftLine_Layer)).Visible = False     '10"右下側配線を非表示にする
                         _sdoActivePage.Layers(_activeSystem.ConvertToActiveFloorLayerKey(GlobalModule.BaseStringsID4.St_Ten_UpperRightLine_Layer)).Visible = False    '10"右上側配線を非表示にする
                         _sdoActivePage.Layers(_activeSystem.ConvertToActiveFloorLayerKey(GlobalModule.BaseStringsID4.St_Ten_LowerLeftLine_Layer)).Enabled = False   '10"右下側配線を選択不可にする

@@ -1316,7 +1316,8 @@ Public Module GlobalModule
         Symbol = 36
         ' The view a system is duplicated in reads the wiring view's mode.
         wire = Wiring
-        Magic = 38
+        ' The tab change leaves the power wire layers as the view set them only in this mode: the power wiring view's.
+        Magic = [Select]
         ' The tab change redraws and shows the power wires again in this mode when the wiring view's Power Wiring box
         ' is checked: the wiring view's mode.
         WiringType = Wiring

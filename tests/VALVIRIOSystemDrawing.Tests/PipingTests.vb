@@ -263,8 +263,9 @@ Public Class PipingTests
     End Sub
 
     ''' <summary>
-    ''' The power wires stay shown after a tab change (to the 3D View and back) in the wiring view with its Power
-    ''' Wiring box checked: the tab change hid them and showed them again only in a mode no view set.
+    ''' The power wires stay shown after a tab change (to the 3D View and back) in the power wiring view and in the
+    ''' wiring view with its Power Wiring box checked: the tab change hid them but in a mode no view set and showed
+    ''' them again only in another such mode.
     ''' </summary>
     <Fact>
     Public Sub PowerWiresStayShownAfterATabChange()
@@ -281,6 +282,11 @@ Public Class PipingTests
         away()
         Assert.True(power.Visible)
         Assert.True(ts.SdoPage.Layers(ts.ConvertToActiveFloorLayerKey(ReservedLayerKeys.ControlWiring)).Visible)
+        Click("_powerWiringViewRibbonToggleButton")
+        Click("_autoPowerWiringRibbonToggleButton")
+        away()
+        Assert.True(power.Visible)
+        Assert.True(power.Enabled)
     End Sub
 
 End Class
