@@ -262,4 +262,31 @@ Public Class PipingTests
         Assert.Same(drawnPower, drawnPower.Shape.Tag)
     End Sub
 
+    ''' <summary>
+    ''' The power wires stay shown after a tab change (to the 3D View and back) in the power wiring view and in the
+    ''' wiring view with its Power Wiring box checked: the tab change hid them but in a mode no view set and showed
+    ''' them again only in another such mode.
+    ''' </summary>
+    <Fact>
+    Public Sub PowerWiresStayShownAfterATabChange()
+        PlaceUnitsAndPipe()
+        Dim ts = System
+        Dim power = ts.SdoPage.Layers(ts.ConvertToActiveFloorLayerKey(ReservedLayerKeys.PowerSupplyWiring))
+        Dim tab = _program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemC1DockingTab")
+        Dim away = Sub()
+                       tab.SelectedTab = _program.Control(Of C1.Win.C1Command.C1DockingTabPage)("_isometricViewC1DockingTabPage")
+                       tab.SelectedTab = ts.TabPage
+                   End Sub
+        Click("_wireViewRibbonToggleButton")
+        _program.Control(Of RibbonCheckBox)("_wireVisCheck").Checked = True
+        away()
+        Assert.True(power.Visible)
+        Assert.True(ts.SdoPage.Layers(ts.ConvertToActiveFloorLayerKey(ReservedLayerKeys.ControlWiring)).Visible)
+        Click("_powerWiringViewRibbonToggleButton")
+        Click("_autoPowerWiringRibbonToggleButton")
+        away()
+        Assert.True(power.Visible)
+        Assert.True(power.Enabled)
+    End Sub
+
 End Class
