@@ -128,24 +128,9 @@ Public Class OutputTests
     Public Sub ExcelOutputHoldsTheProjectsUnits()
         ' The project set to pounds, as its units tab does.
         _program.Window.ActiveDocument.UnitSetting.UnitSettingDict(PhysicalUnitType.Weight) = PhysicalUnit.lbs
-        Dim target = Path.Combine(_program.UserFolder, "report.xlsx")
-        Run("_excelOutButton", Function(f)
-                                   If TypeOf f Is PrintDialog Then
-                                       Tick(f, "selectAllSystemCheck")
-                                       Tick(f, "selectAllCheck")
-                                       Click(f, "generateButton")
-                                       f.Close()
-                                       Return True
-                                   End If
-                                   If f.GetType().FullName.Contains("CommonDialog") Then
-                                       SaveAs(f, target)
-                                       Return True
-                                   End If
-                                   Return False
-                               End Function)
+        Dim texts = ExcelTexts("report.xlsx", Sub(f) Tick(f, "selectAllCheck"))
 
         Assert.Contains(Resource("D0053M0003"), _messages)
-        Dim texts = WorkbookTexts(target)
         For Each unit In UnitModels()
             Assert.Contains(unit, texts)
         Next
@@ -153,19 +138,13 @@ Public Class OutputTests
         Assert.DoesNotContain(texts, Function(t) t.EndsWith(" kg"))
     End Sub
 
-    ''' <summary>Excel output of one report for every system of the piped project: the workbook's texts.</summary>
-    Private Function ExcelReportTexts(no As ReportNo) As List(Of String)
-        ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
-        _program.Control(Of Object)("_autoTubeRibbonButton").PerformClick()
-        Dim target = Path.Combine(_program.UserFolder, "report-" & CInt(no) & ".xlsx")
+    ''' <summary>Excel output for every system of the reports <paramref name="pick"/> ticks, saved as <paramref name="name"/>: the workbook's texts.</summary>
+    Private Function ExcelTexts(name As String, pick As Action(Of Form)) As List(Of String)
+        Dim target = Path.Combine(_program.UserFolder, name)
         Run("_excelOutButton", Function(f)
                                    If TypeOf f Is PrintDialog Then
                                        Tick(f, "selectAllSystemCheck")
-                                       Dim list = Find(Of CheckedListBox)(f, Function(c) c.Name = "printItemSelectList")
-                                       For i = 0 To list.Items.Count - 1
-                                           Dim report = TryCast(list.Items(i), PrintDialog.ReportObject)
-                                           If report IsNot Nothing AndAlso report.No = no Then list.SetItemChecked(i, True)
-                                       Next
+                                       pick(f)
                                        Click(f, "generateButton")
                                        f.Close()
                                        Return True
@@ -177,6 +156,19 @@ Public Class OutputTests
                                    Return False
                                End Function)
         Return WorkbookTexts(target)
+    End Function
+
+    ''' <summary>Excel output of one report for every system of the piped project: the workbook's texts.</summary>
+    Private Function ExcelReportTexts(no As ReportNo) As List(Of String)
+        ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
+        _program.Control(Of Object)("_autoTubeRibbonButton").PerformClick()
+        Return ExcelTexts("report-" & CInt(no) & ".xlsx", Sub(f)
+                                                              Dim list = Find(Of CheckedListBox)(f, Function(c) c.Name = "printItemSelectList")
+                                                              For i = 0 To list.Items.Count - 1
+                                                                  Dim report = TryCast(list.Items(i), PrintDialog.ReportObject)
+                                                                  If report IsNot Nothing AndAlso report.No = no Then list.SetItemChecked(i, True)
+                                                              Next
+                                                          End Sub)
     End Function
 
     <PrinterFact>

@@ -250,8 +250,9 @@ Public Class UnitTests
         Assert.All(System.IndoorUnits.Cast(Of IndoorUnit)(), Sub(u) Assert.IsType(Of Tube)(Assert.Single(u.InItems)))
     End Sub
 
+    ''' <summary>Group control set on two units selected in the wiring view; Release Group Control on the header alone releases the follower too.</summary>
     <Fact>
-    Public Sub GroupControlIsSetOnIndoorUnitsSelectedInTheWiringView()
+    Public Sub GroupControlIsSetOnIndoorUnitsSelectedInTheWiringViewAndReleasedThroughItsHeader()
         Drop(Of FixedOutdoorUnit)(200, 100)
         Drop(Of FixedIndoorUnit)(150, 300)
         Drop(Of FixedIndoorUnit)(400, 300)
@@ -275,18 +276,6 @@ Public Class UnitTests
         Assert.Single(units, Function(u) u.GroupControl = GroupControlStats.Header)
         Assert.Single(units, Function(u) u.GroupControl = GroupControlStats.Follwer)
         Assert.Single(units.Select(Function(u) u.GroupName).Distinct())
-    End Sub
-
-    ''' <summary>Release Group Control on the group's header alone releases its follower too.</summary>
-    <Fact>
-    Public Sub ReleasingTheGroupHeaderReleasesTheWholeGroup()
-        Drop(Of FixedOutdoorUnit)(200, 100)
-        Drop(Of FixedIndoorUnit)(150, 300)
-        Drop(Of FixedIndoorUnit)(400, 300)
-        _program.Control(Of C1.Win.C1Ribbon.RibbonToggleButton)("_wireViewRibbonToggleButton").PerformClick()
-        Dim units = System.IndoorUnits.Cast(Of IndoorUnit)().ToList()
-        Assert.Contains("_setGroupControlMenuItem", _program.RightClick(units(0).Shape, units(1).Shape))
-        _program.MenuItem("_setGroupControlMenuItem")
         Dim header = units.Single(Function(u) u.GroupControl = GroupControlStats.Header)
         Assert.Contains("_releaseGroupControlMenuItem", _program.RightClick(header.Shape))
         _program.MenuItem("_releaseGroupControlMenuItem")
