@@ -40,6 +40,8 @@ Partial Public Class InstDiaglam
 
                 Dim nsShp As SdoShape = userShapes.Add(shp.ShapeType, -1, -1)
                 nsShp.Import(shp)
+                ' Import keeps the source page's child keys, which are not keys of userShapes; AddGroup parents every copy.
+                nsShp.ChildShapeKeys.Clear()
                 ' Every copy starts on the Wiring layer. The tag check further down may override
                 ' this, so it must stay after this assignment.
                 nsShp.LayerKey = InstDiagramConst.LayerKeys.Wire

@@ -338,6 +338,51 @@ Public Class ViewTests
         Assert.Contains(ts.OutdoorUnits.First().Master.ModelName, texts)
     End Sub
     ''' <summary>
+    ''' Job 18: a piped system with its power wiring drawn again and again (each drawing keys its shapes after
+    ''' every key the page gave before, so its pull boxes' groups hold keys above the page's shape count)
+    ''' dragged onto the diagram: the drag starts and drops the system as one group.
+    ''' </summary>
+    <Fact>
+    Public Sub InstallationDiagramDropOfASystemWhoseKeysOutgrewItsShapes()
+        Dim ts = _program.NewDragAndDropProject().ActiveSystem
+        _program.DropFromToolBox(0, 300, 100)
+        _program.DropFromToolBox(1, 150, 350)
+        _program.DropFromToolBox(2, 450, 350)
+        _program.DropFromToolBox(1, 700, 350)
+        ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
+        Click("_autoTubeRibbonButton")
+        Click("_powerWiringViewRibbonToggleButton")
+        Click("_autoPowerWiringRibbonToggleButton")
+        For i = 1 To 15
+            ProgramUnderTest.Answer("Yes")
+            Click("_autoPowerWiringRibbonToggleButton")
+        Next
+        Dim shapes = ts.SdoPage.Shapes
+        Assert.Contains(shapes.OfType(Of SdoGroupShape)(), Function(g) g.ChildShapeKeys.Cast(Of Integer)().Any(Function(k) k >= shapes.Count))
+        Dim failure As Exception = Nothing
+        Dim systems = -1
+        ProgramUnderTest.WhenShown(Of InstDiaglam)(
+            Sub(editor)
+                Find(Of CheckBox)(editor, "_showAllCheckBox").Checked = True
+                Dim tree = Find(Of TreeView)(editor, "_tree")
+                Dim node = tree.Nodes(0).Nodes.Cast(Of TreeNode)().First(Function(n) n.Text = "Refrigerant piping")
+                Dim diagram = CType(Find(Of TabControl)(editor, "_sdoTab").SelectedTab.Tag, InstrumentDiagram)
+                Try
+                    DragOnto(diagram, tree, node, New Point(200, 150),
+                             Sub() GetType(InstDiaglam).GetMethod("_tree_ItemDrag", Flags).Invoke(editor, {tree, New ItemDragEventArgs(MouseButtons.Left, node)}))
+                Catch ex As TargetInvocationException
+                    failure = ex.InnerException
+                End Try
+                systems = diagram.SysItems.Count
+                ProgramUnderTest.Answer("OK")
+                Find(Of Button)(editor, "_closeBtn").PerformClick()
+            End Sub)
+        Click("_instDiagRbnBtn")
+
+        Assert.Null(failure)
+        Assert.Equal(1, systems)
+    End Sub
+    ''' <summary>
     ''' Drags data onto client point pt of the diagram's page while startDrag (a drag source's handler, which blocks
     ''' in DoDragDrop) runs: a timer ticking in the drag's loop enters and moves over the page, drops where the page
     ''' took the drag, and ends the drag as a cancelled one.
