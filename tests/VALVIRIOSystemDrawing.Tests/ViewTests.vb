@@ -325,9 +325,24 @@ Public Class ViewTests
         Dim ts = _program.NewDragAndDropProject().ActiveSystem
         _program.DropFromToolBox(0, 300, 100)
         _program.DropFromToolBox(1, 300, 350)
+        Dim drop = DropRefrigerantPiping()
+
+        Assert.Equal(0, drop.Asked)
+        Assert.Equal(1, drop.Systems)
+        Assert.Contains(ts.SystemName, drop.Texts)
+        Assert.Contains(ts.OutdoorUnits.First().Master.ModelName, drop.Texts)
+    End Sub
+
+    ''' <summary>
+    ''' Opens the editor, ticks Show all systems, drags the first system's Refrigerant piping from the Diagrams tree onto
+    ''' the page (the tree's drag start, the drop on the page while the drag runs, the drag ended) and closes the editor:
+    ''' what the drag threw, how often it asked for a text, the page's texts and the diagram's systems.
+    ''' </summary>
+    Private Function DropRefrigerantPiping() As (Failure As Exception, Asked As Integer, Texts As List(Of String), Systems As Integer)
+        Dim failure As Exception = Nothing
         Dim asked = 0
         Dim texts As List(Of String) = Nothing
-        Dim systems = 0
+        Dim systems = -1
         ProgramUnderTest.WhenShown(Of InstDiaglam)(
             Sub(editor)
                 Find(Of CheckBox)(editor, "_showAllCheckBox").Checked = True
@@ -340,8 +355,12 @@ Public Class ViewTests
                                                      f.DialogResult = DialogResult.OK
                                                      Return True
                                                  End Function)
-                    DragOnto(diagram, tree, node, New Point(200, 150),
-                             Sub() GetType(InstDiaglam).GetMethod("_tree_ItemDrag", Flags).Invoke(editor, {tree, New ItemDragEventArgs(MouseButtons.Left, node)}))
+                    Try
+                        DragOnto(diagram, tree, node, New Point(200, 150),
+                                 Sub() GetType(InstDiaglam).GetMethod("_tree_ItemDrag", Flags).Invoke(editor, {tree, New ItemDragEventArgs(MouseButtons.Left, node)}))
+                    Catch ex As TargetInvocationException
+                        failure = ex.InnerException
+                    End Try
                 End Using
                 texts = diagram.SdoPage.Shapes.OfType(Of SdoTextShape)().Select(Function(t) t.Text).ToList()
                 systems = diagram.SysItems.Count
@@ -349,12 +368,8 @@ Public Class ViewTests
                 Find(Of Button)(editor, "_closeBtn").PerformClick()
             End Sub)
         Click("_instDiagRbnBtn")
-
-        Assert.Equal(0, asked)
-        Assert.Equal(1, systems)
-        Assert.Contains(ts.SystemName, texts)
-        Assert.Contains(ts.OutdoorUnits.First().Master.ModelName, texts)
-    End Sub
+        Return (failure, asked, texts, systems)
+    End Function
     ''' <summary>
     ''' Job 18: a piped system with its power wiring drawn again and again (each drawing keys its shapes after
     ''' every key the page gave before, so its pull boxes' groups hold keys above the page's shape count)
@@ -377,28 +392,10 @@ Public Class ViewTests
         Next
         Dim shapes = ts.SdoPage.Shapes
         Assert.Contains(shapes.OfType(Of SdoGroupShape)(), Function(g) g.ChildShapeKeys.Cast(Of Integer)().Any(Function(k) k >= shapes.Count))
-        Dim failure As Exception = Nothing
-        Dim systems = -1
-        ProgramUnderTest.WhenShown(Of InstDiaglam)(
-            Sub(editor)
-                Find(Of CheckBox)(editor, "_showAllCheckBox").Checked = True
-                Dim tree = Find(Of TreeView)(editor, "_tree")
-                Dim node = tree.Nodes(0).Nodes.Cast(Of TreeNode)().First(Function(n) n.Text = "Refrigerant piping")
-                Dim diagram = CType(Find(Of TabControl)(editor, "_sdoTab").SelectedTab.Tag, InstrumentDiagram)
-                Try
-                    DragOnto(diagram, tree, node, New Point(200, 150),
-                             Sub() GetType(InstDiaglam).GetMethod("_tree_ItemDrag", Flags).Invoke(editor, {tree, New ItemDragEventArgs(MouseButtons.Left, node)}))
-                Catch ex As TargetInvocationException
-                    failure = ex.InnerException
-                End Try
-                systems = diagram.SysItems.Count
-                ProgramUnderTest.Answer("OK")
-                Find(Of Button)(editor, "_closeBtn").PerformClick()
-            End Sub)
-        Click("_instDiagRbnBtn")
+        Dim drop = DropRefrigerantPiping()
 
-        Assert.Null(failure)
-        Assert.Equal(1, systems)
+        Assert.Null(drop.Failure)
+        Assert.Equal(1, drop.Systems)
     End Sub
     ''' <summary>
     ''' Drags data onto client point pt of the diagram's page while startDrag (a drag source's handler, which blocks
