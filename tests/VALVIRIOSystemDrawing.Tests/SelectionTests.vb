@@ -45,8 +45,12 @@ Public Class SelectionTests
     ''' confirmed, the count of the first indoor unit entered in the select indoor unit dialog
     ''' (inspect sees the dialog then), Next and the piping pattern confirmed.
     ''' </summary>
-    Private Sub NewQuotationProject(count As Integer, Optional inspect As Action(Of SelectIndoorUnitDialog) = Nothing)
-        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog) ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick())
+    Private Sub NewQuotationProject(count As Integer, Optional inspect As Action(Of SelectIndoorUnitDialog) = Nothing, Optional refrigerant As RefrigerantTypeKeys = RefrigerantTypeKeys.R32)
+        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog)
+                                                        Dim type = ProgramUnderTest.Field(Of ComboBox)(dialog, "_typeComboBox")
+                                                        type.SelectedItem = type.Items.Cast(Of FixedSystemDivision)().First(Function(d) d.RefrigerantType = refrigerant)
+                                                        ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
+                                                    End Sub)
         ProgramUnderTest.WhenShown(Of SelectIndoorUnitDialog)(
             Sub(dialog)
                 If inspect IsNot Nothing Then inspect(dialog)
@@ -160,6 +164,19 @@ Public Class SelectionTests
         Assert.True(expected > 0)
         Assert.Equal(expected, Decimal.Parse(total, Globalization.NumberStyles.Any))
         Assert.Equal(expected * 1.15D, Decimal.Parse(markedUp, Globalization.NumberStyles.Any))
+    End Sub
+
+    ''' <summary>An R454B system's refrigerant lines are priced too: its refrigerant type has its region model row.</summary>
+    <Fact>
+    Public Sub ProjectQuotationListsTheRefrigerantOfAnR454BSystem()
+        NewQuotationProject(3, refrigerant:=RefrigerantTypeKeys.R454B)
+        Dim descriptions As String() = Nothing
+        ClickRibbon(Of ProjectQuotationDialog)("_projectQuotationRibbonButton",
+                                               Sub(dialog)
+                                                   Dim grid = ProgramUnderTest.Field(Of C1FlexGrid)(dialog, "_refrigerantGrid")
+                                                   descriptions = Enumerable.Range(grid.Rows.Fixed, grid.Rows.Count - grid.Rows.Fixed).Select(Function(r) CStr(grid(r, 2))).ToArray()
+                                               End Sub)
+        Assert.Contains(_program.Window.ActiveDocument.ActiveSystem.GetSystemOuMaster.Division.DivisionName, descriptions)
     End Sub
 
     ''' <summary>The quotation's pipe grid gives its lengths and price per length in the project's length unit (metre).</summary>
