@@ -395,4 +395,21 @@ Public Class ProjectTests
         Assert.True(spc.Visible)
     End Sub
 
+    ''' <summary>System Properties show a new system's design conditions, its fresh air intake ones too, within their limits.</summary>
+    <Fact>
+    Public Sub SystemPropertiesShowTheNewSystemsDesignConditionsWithinTheirLimits()
+        _program.NewDragAndDropProject()
+        Dim colours As New Dictionary(Of String, Color)
+        ProgramUnderTest.WhenShown(Of FileProperty)(
+            Sub(dialog)
+                For Each name In {"_intCoolDBNumeric", "_outCoolDBNumeric", "_afaCoolDBNumeric", "_afaCoolWBNumeric", "_afaRHNumeric", "_afaHeatDBNumeric"}
+                    colours(name) = ProgramUnderTest.Field(Of NumericUpDown)(dialog, name).BackColor
+                Next
+                Press(dialog, "_cancelButton")
+            End Sub)
+        Click("_systemRibbonButton")
+        Assert.Equal(6, colours.Count)
+        Assert.All(colours, Sub(c) Assert.NotEqual(Color.Red, c.Value))
+    End Sub
+
 End Class
