@@ -989,11 +989,13 @@ Partial Public Class SPGDSSdoWrapper
     Public Sub DecoLineDelete4PowerWireing(ByVal deleteList As List(Of SdoShape))
         For Each lineData As TubingSystem.PowerDecorationLineData In _activeSystem.PowerDecorationLineDataList
             If lineData.Shape Is Nothing Then Continue For
+            ' A mark crosses its wire at its middle; its ends lie beside the wire.
+            Dim middle As New SdoPoint((lineData.Pin1.X + lineData.Pin2.X) / 2, (lineData.Pin1.Y + lineData.Pin2.Y) / 2)
             Dim onWire As Boolean = False
             For Each wire As PowerWire In _activeSystem.PowerWires
                 If wire.Shape Is Nothing Then Continue For
                 For Each line As SdoLine In CType(wire.Shape, SdoShape).Vertexes.ToLineList(False)
-                    If SdoTools.PointOnLine(lineData.Pin1, line.P1, line.P2) OrElse SdoTools.PointOnLine(lineData.Pin2, line.P1, line.P2) Then
+                    If SdoTools.PointOnLine(middle, line.P1, line.P2) Then
                         onWire = True
                         Exit For
                     End If

@@ -89,6 +89,9 @@ Public Class ContextMenuTests
         Assert.True(_program.Page.Shapes.Contains(breaker.Shape))
         ' The wire is cut in two at the breaker.
         Assert.Equal(count + 1, System.PowerWires.Count)
+        ' The decoration on the other wire stays.
+        Assert.NotEmpty(System.PowerDecorationLineDataList)
+        Assert.All(System.PowerDecorationLineDataList, Sub(d) Assert.True(_program.Page.Shapes.Contains(d.Shape)))
     End Sub
 
     <Fact>
