@@ -330,6 +330,8 @@ Partial Public Class IndoorUnitProperty
         _accGroupHeight = GroupBox3.Height
         _accGridheight = _accGrid.Height
         _root = root
+        ' The units' dialog works on the active document the base constructor took from root.
+        CurrentDocument = _adoc
         _notFreshAirControls = New List(Of Control)
         MakeNotFreshAirControls()
         initializeAccGrid()

@@ -412,4 +412,27 @@ Public Class ProjectTests
         Assert.All(colours, Sub(c) Assert.NotEqual(Color.Red, c.Value))
     End Sub
 
+    ''' <summary>An opened project's indoor unit shows its property dialog, of the opened project (not of the one closed before).</summary>
+    <Fact>
+    Public Sub IndoorUnitPropertiesOpenInAnOpenedProject()
+        _program.NewDragAndDropProject()
+        _program.Drop(200, 100, "_unitListView", Function(tag) TypeOf tag Is FixedOutdoorUnit)
+        _program.Drop(200, 300, "_unitListView", Function(tag) TypeOf tag Is FixedIndoorUnit)
+        Dim target = TempProjectPath()
+        ProgramUnderTest.ChooseFile(target)
+        Click("_appMenu_SaveAs")
+        _program.CloseProject()
+        ProgramUnderTest.ChooseFile(target)
+        Click("_appMenu_Open")
+
+        Dim shown As Document = Nothing
+        _program.RightClick(Window.ActiveDocument.ActiveSystem.IndoorUnits.Cast(Of IndoorUnit)().First().Shape)
+        ProgramUnderTest.WhenShown(Of IndoorUnitProperty)(Sub(dialog)
+                                                              shown = dialog.CurrentDocument
+                                                              Press(dialog, "_cancelButton")
+                                                          End Sub)
+        _program.MenuItem("_propertyMenuItem")
+        Assert.Same(Window.ActiveDocument, shown)
+    End Sub
+
 End Class
