@@ -42,6 +42,8 @@ Public Class BranchProperty
         End If
         _targetInstance = target
 
+        ' The dialog works on the active document the base constructor took from root.
+        CurrentDocument = _adoc
         ' The active system's ratio, when there is one, replaces the default auto value.
         If CurrentDocument IsNot Nothing Then
             If CurrentDocument.ActiveSystem IsNot Nothing Then

@@ -128,6 +128,8 @@ Public Class VentilatorProperty
             Me.Close()
         End If
         _root = root
+        ' The dialog works on the active document the base constructor took from root.
+        CurrentDocument = _adoc
         _ts = CurrentDocument.ActiveSystem
         _unitSet = CurrentDocument.UnitSetting
         '系統区分をリストにしておく

@@ -412,12 +412,15 @@ Public Class ProjectTests
         Assert.All(colours, Sub(c) Assert.NotEqual(Color.Red, c.Value))
     End Sub
 
-    ''' <summary>An opened project's indoor unit shows its property dialog, of the opened project (not of the one closed before).</summary>
+    ''' <summary>An opened project's indoor unit and ventilator property dialogs work on the opened project (not on the one closed before).</summary>
     <Fact>
-    Public Sub IndoorUnitPropertiesOpenInAnOpenedProject()
+    Public Sub PropertyDialogsOfAnOpenedProjectWorkOnIt()
         _program.NewDragAndDropProject()
         _program.Drop(200, 100, "_unitListView", Function(tag) TypeOf tag Is FixedOutdoorUnit)
         _program.Drop(200, 300, "_unitListView", Function(tag) TypeOf tag Is FixedIndoorUnit)
+        Dim tabs = _program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemC1DockingTab")
+        tabs.SelectedIndex = tabs.TabPages.IndexOf(tabs.TabPages.Cast(Of C1.Win.C1Command.C1DockingTabPage)().First(Function(p) p.Text = "Ventilators"))
+        _program.Drop(300, 200, "_heatExchangerListView", Function(tag) True)
         Dim target = TempProjectPath()
         ProgramUnderTest.ChooseFile(target)
         Click("_appMenu_SaveAs")
@@ -425,14 +428,20 @@ Public Class ProjectTests
         ProgramUnderTest.ChooseFile(target)
         Click("_appMenu_Open")
 
-        Dim shown As Document = Nothing
-        _program.RightClick(Window.ActiveDocument.ActiveSystem.IndoorUnits.Cast(Of IndoorUnit)().First().Shape)
-        ProgramUnderTest.WhenShown(Of IndoorUnitProperty)(Sub(dialog)
-                                                              shown = dialog.CurrentDocument
-                                                              Press(dialog, "_cancelButton")
-                                                          End Sub)
-        _program.MenuItem("_propertyMenuItem")
-        Assert.Same(Window.ActiveDocument, shown)
+        Dim shown As New List(Of Document)
+        For Each name In {"Ventilators", Window.ActiveDocument.TubingSystems.Cast(Of TubingSystem)().First().Text}
+            tabs.SelectedIndex = tabs.TabPages.IndexOf(tabs.TabPages.Cast(Of C1.Win.C1Command.C1DockingTabPage)().First(Function(p) p.Text = name))
+            Dim system = _program.Control(Of TubingSystem)("_activeSystem")
+            _program.RightClick(If(name = "Ventilators", system.Ventilators.Cast(Of Ventilator)().First().Shape, system.IndoorUnits.Cast(Of IndoorUnit)().First().Shape))
+            ProgramUnderTest.WhenShown(Function(f) TypeOf f Is VentilatorProperty OrElse TypeOf f Is IndoorUnitProperty,
+                                       Sub(dialog)
+                                           shown.Add(CType(dialog, DialogBaseBase).CurrentDocument)
+                                           Press(dialog, "_cancelButton")
+                                       End Sub)
+            _program.MenuItem("_propertyMenuItem")
+        Next
+        Assert.Equal(2, shown.Count)
+        Assert.All(shown, Sub(d) Assert.Same(Window.ActiveDocument, d))
     End Sub
 
 End Class
