@@ -19,7 +19,7 @@ Partial Public Class TubingSystem
            Dim shape As SdoImageShape = shapes.AddImage(pt, size, image, -1)
 
            With shape
-               .PinType = SdoShapePinTypes.CenterBottom
+               .PinType = SdoShapePinTypes.CenterMiddle
                Select Case shapeType
                    Case ObjectTypeKeys.室外機
                        .FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, pt.X, pt.Y, 0, False, False, "")

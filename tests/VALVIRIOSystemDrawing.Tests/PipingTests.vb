@@ -134,6 +134,22 @@ Public Class PipingTests
     End Sub
 
     ''' <summary>
+    ''' Automatic Wiring switched off (manual wiring) links the automatic wires from the outdoor unit to the indoor
+    ''' units, so the error list tells of no open control wire: the units' images sat above their pins, and the
+    ''' first wire, which starts 30 below the outdoor unit's pin, began outside its rectangle.
+    ''' </summary>
+    <Fact>
+    Public Sub ManualWiringKeepsTheAutomaticWiresConnected()
+        PlaceUnitsAndPipe()
+        Click("_wireViewRibbonToggleButton")
+        Click("_autoWiringRibbonToggleButton")
+        Assert.True(System.SeparateFloorManualWiringFlag)
+        Assert.All(System.ControlWires.Cast(Of ControlWire)(), Sub(cw) Assert.True(cw.InItems.Count > 0 AndAlso cw.OutItems.Count > 0))
+        Assert.Contains(System.ControlWires.Cast(Of ControlWire)(), Function(cw) cw.InItems.Contains(System.OutdoorUnits.First))
+        Assert.DoesNotContain(System.ErrorLists, Function(e) e.ErrorMessage = MultiLanguageUtility.ResourceUtility.GetInstance.GetString("D0063M0324"))
+    End Sub
+
+    ''' <summary>
     ''' The power wiring view draws a leak detector interface only at units that have one (every
     ''' indoor unit got one: the interface layer key was the units' layer).
     ''' </summary>
