@@ -62,7 +62,7 @@ Public Class ContextMenuTests
         PlaceUnitsAndPipe()
         Ribbon("_wireViewRibbonToggleButton")
         Ribbon("_autoWiringRibbonToggleButton")
-        Dim wire = System.ControlWires.Cast(Of ControlWire)().First()
+        Dim wire = System.ControlWires.Cast(Of ControlWire)().OrderByDescending(Function(w) w.Shape.RectRegion.Height).First()
         Assert.Contains("_addDecorationMenuItem", _program.RightClick(wire.Shape))
         Dim before = System.DecorationLineDataList.Count
         _program.MenuItem("_addDecorationMenuItem")

@@ -53,7 +53,7 @@ Public Class ModelTests
         Dim page = System.SdoPage
         Dim r = shape.RectRegion
         ' The upper part of the icon: its name label lies over the middle.
-        Dim pt = page.ScreenDevice.GetDevicePoint((r.X1 + r.X2) / 2, (r.Y1 * 3 + r.Y2) / 4)
+        Dim pt = page.ScreenDevice.GetDevicePoint((r.X1 + r.X2) / 2, (r.Y1 + r.Y2 * 3) / 4)
         For Each button In {MouseButtons.Left, MouseButtons.Right}
             ProgramUnderTest.Raise(page.WindowClient, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, pt.X, pt.Y, 0))
             ProgramUnderTest.Raise(page.WindowClient, "OnMouseDown", New MouseEventArgs(button, 1, pt.X, pt.Y, 0))
