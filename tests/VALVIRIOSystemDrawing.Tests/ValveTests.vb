@@ -32,13 +32,13 @@ Public Class ValveTests
     End Sub
 
     ''' <summary>
-    ''' Selects <paramref name="shape"/> and right-clicks it near its left edge (the middle of a
+    ''' Selects <paramref name="shape"/> and right-clicks it near a corner (the middle of a
     ''' valve lies under its pipe and texts); returns the names of the menu items shown, sub-items
     ''' included.
     ''' </summary>
     Private Function RightClick(shape As SdoShape) As List(Of String)
         Dim r = shape.RectRegion
-        Dim pt = _program.Page.ScreenDevice.GetDevicePoint(r.X1 + 2, (r.Y1 + r.Y2) / 2)
+        Dim pt = _program.Page.ScreenDevice.GetDevicePoint(r.X1 + 1, r.Y1 + 1)
         Dim menu = _program.Control(Of ContextMenuStrip)("_editContextMenuStrip")
         _program.ClickPage(pt)
         _program.ClickPage(pt, MouseButtons.Right)
