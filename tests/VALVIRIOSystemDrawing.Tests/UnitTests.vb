@@ -174,7 +174,14 @@ Public Class UnitTests
         OnDialog(Sub(dialog)
                      Dim grid = ProgramUnderTest.Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(dialog, "_accGrid")
                      Dim row = Enumerable.Range(1, grid.Rows.Count - 1).First(Function(r) TypeOf grid.GetUserData(r, 0) Is FixedIndoorUnit_Option)
-                     grid.SetCellCheck(row, 0, C1.Win.C1FlexGrid.CheckEnum.Checked)
+                     ' Ticked as a user does: a click on the middle of the 13-pixel box the check
+                     ' cell (also the tree column) shows, which must lie inside that cell.
+                     Dim cell = grid.GetCellRect(row, 0)
+                     Dim y = cell.Top + cell.Height \ 2
+                     Dim x = Enumerable.Range(cell.Left, cell.Width).First(Function(px) grid.HitTest(px, y).Type = C1.Win.C1FlexGrid.HitTestTypeEnum.Checkbox) + 6
+                     For Each m In {"OnMouseDown", "OnMouseUp"}
+                         ProgramUnderTest.Raise(grid, m, New MouseEventArgs(MouseButtons.Left, 1, x, y, 0))
+                     Next
                      ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
                  End Sub)
         _program.MenuItem("_accessoriesToolStripMenuItem")

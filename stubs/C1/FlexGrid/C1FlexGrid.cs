@@ -311,7 +311,9 @@ namespace C1.Win.C1FlexGrid
                 case AllowMergingEnum.Nodes:
                     if (!Rows[row]._isNode) return single;
                     int c1 = col, c2 = col;
-                    while (c2 + 1 < Cols.Count && GetData(row, c2 + 1) == null && GetData(row, col) != null) c2++;
+                    while (c1 > 0 && GetData(row, c1) == null) c1--;   // an empty cell belongs to the caption on its left
+                    if (GetData(row, c1) == null) return single;
+                    while (c2 + 1 < Cols.Count && GetData(row, c2 + 1) == null) c2++;
                     return GetCellRange(row, c1, row, c2);
                 default:
                     return ContentMerge(row, col);
@@ -880,7 +882,7 @@ namespace C1.Win.C1FlexGrid
             const int s = 13;
             bool alone = GetData(row, col) is bool || (GetData(row, col) == null && GetDataType(row, col) == typeof(bool));
             int x = alone ? rc.Left + (rc.Width - s) / 2 : rc.Left + 3;
-            if (col == Tree.Column && Tree.Column >= 0 && !alone) x += (NodeLevelOf(Rows[row]) + 1) * Tree.Indent;
+            if (col == Tree.Column && Tree.Column >= 0 && !alone) x += (NodeLevelOf(Rows[row]) + (Rows[row]._isNode ? 1 : 0)) * Tree.Indent;   // a data row has no glyph of its own: its box lines up with its node's caption
             return new Rectangle(x, rc.Top + (rc.Height - s) / 2, s, s);
         }
         Rectangle GlyphRect(Rectangle rc, Row r)
