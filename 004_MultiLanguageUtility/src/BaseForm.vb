@@ -204,49 +204,59 @@ Public Class BaseForm
 #Region "Closing a modal form after the click"
 
     ' Mono raises the close events of a modal form as soon as its DialogResult is set, so a
-    ' button with a DialogResult closes the form before its Click handlers run. Windows closes
-    ' the form when the message is done: such a close is held until then here, as there.
-    Private _heldResult As DialogResult = DialogResult.None
+    ' button with a DialogResult closes the form before its Click handlers run, and a cancelled
+    ' close sets the result back to None. Windows only keeps the result and checks it once the
+    ' message is done, in the form's own modal loop (not in the loop of a message box or dialog
+    ' the Click shows): the result the form then holds closes it, None keeps it open. Here Mono
+    ' takes the close as raised already, so a set only keeps the result, and a timer checks it
+    ' between the messages of the form's own loop, as there.
+    Private Shared ReadOnly CloseRaised As Reflection.FieldInfo = GetType(Form).GetField("close_raised", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
     Private _holding As Boolean = False
-    Private _closingHeld As Boolean = False
+    Private _loops As Integer = 0
 
-    Protected Overrides Sub OnClosing(ByVal e As System.ComponentModel.CancelEventArgs)
-        If Not _closingHeld AndAlso Modal AndAlso DialogResult <> DialogResult.None AndAlso
-            New Diagnostics.StackTrace().GetFrames().Any(Function(f) f.GetMethod().DeclaringType Is GetType(Form) AndAlso f.GetMethod().Name = "set_DialogResult") Then
-            If _heldResult = DialogResult.None Then BeginInvoke(New MethodInvoker(AddressOf CloseHeld))
-            _heldResult = DialogResult
-            _holding = True
-            e.Cancel = True
-            Return
-        End If
-        ' Closed another way meanwhile (Close in the same Click): the result set stays, as there.
-        If _heldResult <> DialogResult.None AndAlso DialogResult = DialogResult.None Then
-            DialogResult = _heldResult
-        End If
-        _heldResult = DialogResult.None
-        MyBase.OnClosing(e)
+    Private Shared Function MessageLoops() As Integer
+        Return New Diagnostics.StackTrace().GetFrames().Count(Function(f) f.GetMethod().DeclaringType Is GetType(Application) AndAlso (f.GetMethod().Name = "RunLoop" OrElse f.GetMethod().Name = "DoEvents"))
+    End Function
+
+    Private Sub Hold(ByVal holding As Boolean)
+        _holding = holding
+        CloseRaised.SetValue(Me, holding)
     End Sub
 
-    Protected Overrides Sub OnFormClosing(ByVal e As FormClosingEventArgs)
-        If _holding Then
-            _holding = False
-            Return
+    Protected Overrides Sub OnShown(ByVal e As EventArgs)
+        If Modal AndAlso CloseRaised IsNot Nothing Then
+            _loops = MessageLoops()
+            Hold(True)
+            Dim check As New Timer With {.Interval = 10}
+            AddHandler check.Tick, Sub()
+                                       If IsDisposed OrElse Not Modal Then
+                                           check.Dispose()
+                                       ElseIf _holding AndAlso DialogResult <> DialogResult.None AndAlso MessageLoops() = _loops Then
+                                           Hold(False)
+                                           DialogResult = DialogResult
+                                           If DialogResult = DialogResult.None Then Hold(True)
+                                       End If
+                                   End Sub
+            check.Start()
         End If
-        MyBase.OnFormClosing(e)
+        MyBase.OnShown(e)
     End Sub
 
-    Private Sub CloseHeld()
-        Dim result As DialogResult = _heldResult
-        _heldResult = DialogResult.None
-        If result = DialogResult.None OrElse IsDisposed OrElse Not Modal Then
+    ' Close (and the title bar's close) raises the closing events at once, as there.
+    Protected Overrides Sub WndProc(ByRef m As Message)
+        If m.Msg = &H10 AndAlso _holding Then
+            Hold(False)
+            MyBase.WndProc(m)
+            If Visible Then Hold(True)
             Return
         End If
-        _closingHeld = True
-        Try
-            DialogResult = result
-        Finally
-            _closingHeld = False
-        End Try
+        MyBase.WndProc(m)
+    End Sub
+
+    ' Hidden by its code, the form closes once its loop ends, with the events Mono raises then.
+    Protected Overrides Sub OnVisibleChanged(ByVal e As EventArgs)
+        If _holding AndAlso Not Visible Then Hold(False)
+        MyBase.OnVisibleChanged(e)
     End Sub
 
 #End Region

@@ -77,18 +77,23 @@ Public Class ImsSelectionTests
     <Fact>
     Public Sub CancellingImsSelectionKeepsTheProjectDialogOpenWithNoUnits()
         Dim reopened As FileProperty = Nothing
+        Dim cancel As Timer = Nothing
         ProgramUnderTest.WhenShown(Of FileProperty)(
             Sub(dialog)
                 ProgramUnderTest.Field(Of ComboBox)(dialog, "_productComboBox").SelectedItem = GlobalModule.ProductEnum.MultiSplit
                 ProgramUnderTest.WhenShown(Of IMS_Selection)(Sub(selection) ProgramUnderTest.Field(Of Button)(selection, "_cancelButton").PerformClick())
                 ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
-                ' Still open once IMS_Selection is gone: its own Cancel ends the start.
-                If dialog.Visible Then reopened = dialog
-                ProgramUnderTest.Field(Of Button)(dialog, "_cancelButton").PerformClick()
+                ' Still open once IMS_Selection is gone and the OK click is done: its own Cancel, a click of its own, ends the start.
+                cancel = ProgramUnderTest.WhenShown(Function(f) f Is dialog,
+                                                    Sub(f)
+                                                        reopened = dialog
+                                                        ProgramUnderTest.Field(Of Button)(dialog, "_cancelButton").PerformClick()
+                                                    End Sub)
             End Sub)
         ProgramUnderTest.Raise(_program.Control(Of LinkLabel)("_startDragAndDropModeLinkLabel"), "OnLinkClicked",
                                New LinkLabelLinkClickedEventArgs(_program.Control(Of LinkLabel)("_startDragAndDropModeLinkLabel").Links(0), MouseButtons.Left))
 
+        cancel.Dispose()
         Assert.NotNull(reopened)
         Assert.True(ActiveSystem() Is Nothing OrElse ActiveSystem().IndoorUnits.Count = 0)
     End Sub

@@ -166,6 +166,34 @@ Public Class SelectionTests
         Assert.Equal(expected * 1.15D, Decimal.Parse(markedUp, Globalization.NumberStyles.Any))
     End Sub
 
+    ''' <summary>Close with a quote number that is no whole number warns and keeps the dialog open; corrected, Close keeps the quotation.</summary>
+    <Fact>
+    Public Sub ProjectQuotationStaysOpenOnABadQuoteNumberAndKeepsTheCorrectedOne()
+        NewQuotationProject(3)
+        Dim warned As Boolean = False
+        Dim answered As Boolean = False
+        Dim corrected As Timer = Nothing
+        ProgramUnderTest.WhenShown(Of ProjectQuotationDialog)(
+            Sub(dialog)
+                Dim number = ProgramUnderTest.Field(Of TextBox)(dialog, "_quoteNumberTextBox")
+                Dim close = ProgramUnderTest.Field(Of Button)(dialog, "_closeButton")
+                number.Text = "Q-7"
+                ProgramUnderTest.Answer("OK", Sub(box) warned = True)
+                ' The warning answered and the Click done, the dialog is still there: the number put right and Close clicked again.
+                corrected = ProgramUnderTest.WhenShown(Function(f) f Is dialog AndAlso answered,
+                                                        Sub(f)
+                                                            number.Text = "77"
+                                                            close.PerformClick()
+                                                        End Sub)
+                close.PerformClick()
+                answered = True
+            End Sub)
+        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_projectQuotationRibbonButton").PerformClick()
+        corrected.Dispose()
+        Assert.True(warned)
+        Assert.Equal(77, _program.Window.ActiveDocument.Properties.QuotationData.QuoteNumber)
+    End Sub
+
     ''' <summary>An R454B system's refrigerant lines are priced too: its refrigerant type has its region model row.</summary>
     <Fact>
     Public Sub ProjectQuotationListsTheRefrigerantOfAnR454BSystem()
