@@ -224,7 +224,8 @@ Public Class BaseForm
     End Sub
 
     Protected Overrides Sub OnShown(ByVal e As EventArgs)
-        If Modal AndAlso CloseRaised IsNot Nothing Then
+        If Modal AndAlso CloseRaised IsNot Nothing AndAlso Not CBool(CloseRaised.GetValue(Me)) Then
+            DialogResult = DialogResult.None ' left from an earlier show: ShowDialog starts without one there
             _loops = MessageLoops()
             Hold(True)
             Dim check As New Timer With {.Interval = 10}
