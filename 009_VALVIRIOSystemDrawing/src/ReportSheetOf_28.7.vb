@@ -367,19 +367,15 @@ Partial Public Class ReportSheetOf_28
         Public TCTC6_FirstTubeLen As Integer
         Public TCTC6_LiqOffsetY As Integer
         Public TCTC6_BrTopTxtOffsetY As Integer
-        ''' <summary>
-        ''' This array and the other TCTC6 arrays are Nothing until assigned, so reading them before
-        ''' that throws NullReferenceException.
-        ''' </summary>
-        Public TCTC6_BrPs() As Point
+        Public TCTC6_BrPs() As Point = {}
         Public TCTC6_GasInfoToAhuP As Point
         Public TCTC6_GasInfoOffsetY As Integer
-        Public TCTC6_GasBrToBrElboXs() As Integer
-        Public TCTC6_GasInfoBrToBrPs() As Point
+        Public TCTC6_GasBrToBrElboXs() As Integer = {}
+        Public TCTC6_GasInfoBrToBrPs() As Point = {}
         Public TCTC6_LiqInfoDxToAhuP As Point
         Public TCTC6_LiqInfoToDxP As Point
-        Public TCTC6_LiqBrToBrElboXs() As Integer
-        Public TCTC6_LiqInfoBrToBrPs() As Point
+        Public TCTC6_LiqBrToBrElboXs() As Integer = {}
+        Public TCTC6_LiqInfoBrToBrPs() As Point = {}
         Public TCTC6_AHUDmP As Point
 
         Public TCTC6_AHUDmS As Size

@@ -1583,8 +1583,8 @@ Public Module GlobalModule
         TCEU
         R2
         TCCN
-        DX
-        TC
+        DX = TCEU
+        TC = 7
         ACETC
         TcTcEf
         Switch
