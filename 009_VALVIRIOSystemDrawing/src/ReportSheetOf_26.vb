@@ -67,7 +67,7 @@ Public Class ReportSheetOf_27 : Inherits ReportSheet
 			.SetValue(Ckey.Title, 0, 0, GetString("D0059F0014").Trim)
 
 
-			If checkTS(TubingSystem) AndAlso TubingSystem.Ventilators IsNot Nothing Then
+			If checkTS(TubingSystem, True) AndAlso TubingSystem.Ventilators IsNot Nothing Then
 				For Each ventilator In TubingSystem.Ventilators
 					' The template row is copied one row down before it is filled, so a fresh
 					' template always sits just below the last filled row. The DeleteRow after the
@@ -173,7 +173,7 @@ Public Class ReportSheetOf_27 : Inherits ReportSheet
 			'Title
 			.SetValue(Ckey.Title, 0, 0, GetString("D0059F0015").Trim)
 
-			If checkTS(TubingSystem) AndAlso TubingSystem.ERVKits IsNot Nothing Then
+			If checkTS(TubingSystem, True) AndAlso TubingSystem.ERVKits IsNot Nothing Then
 				For Each ervKit In TubingSystem.ERVKits
 					.CopyRow(baseRowNo + ervKitCNT, baseline, baseRowNo + ervKitCNT + 1, True)
 

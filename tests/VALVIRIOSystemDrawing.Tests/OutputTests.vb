@@ -184,6 +184,29 @@ Public Class OutputTests
         Next
     End Sub
 
+    ''' <summary>The Dx kit details of a system with a DX kit give the kit's controller and valve kit (DXC-01, DXV-056 in the shipped data).</summary>
+    <PrinterFact>
+    Public Sub ExcelDxKitDetailsHoldTheKitsParts()
+        _program.DropFromToolBox(3, 600, 350)
+        Dim texts = ExcelReportTexts(ReportNo.Rpt28)
+        Assert.Contains("DXC-01", texts)
+        Assert.Contains("DXV-056", texts)
+    End Sub
+
+    ''' <summary>The ventilators' system diagram and unit list each give every ventilator's model.</summary>
+    <PrinterFact>
+    Public Sub ExcelVentilatorReportsHoldTheVentilators()
+        Dim tab = _program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemC1DockingTab")
+        tab.SelectedTab = tab.TabPages.Cast(Of C1.Win.C1Command.C1DockingTabPage)().First(Function(p) CType(p.Tag, TubingSystem).Text = "Ventilators")
+        Application.DoEvents()
+        _program.Drop(300, 200, "_heatExchangerListView", Function(tag) True)
+        Dim model = CStr(System.Ventilators.Cast(Of Ventilator)().Single().Master.ModelName)
+        tab.SelectedIndex = 0
+        Application.DoEvents()
+        Assert.Contains(model, ExcelReportTexts(ReportNo.Rpt26))
+        Assert.Contains(model, ExcelReportTexts(ReportNo.Rpt27))
+    End Sub
+
     ''' <summary>
     ''' Makes a PDF through the PDF dialog with the reports <paramref name="pick"/> ticks, and returns the
     ''' pages the dialog counted, the pages the preview shows and the pages of the saved file.
