@@ -184,18 +184,17 @@ Public Class OutputTests
         Next
     End Sub
 
-    ''' <summary>The Dx kit details of a system with a DX kit give the kit's controller and valve kit (DXC-01, DXV-056 in the shipped data).</summary>
+    ''' <summary>
+    ''' The Dx kit details give the kit's controller and valve kit (DXC-01, DXV-056 in the shipped data); the
+    ''' ventilators' system diagram and unit list each give every ventilator's model.
+    ''' </summary>
     <PrinterFact>
-    Public Sub ExcelDxKitDetailsHoldTheKitsParts()
+    Public Sub ExcelDxKitAndVentilatorReportsHoldTheirUnits()
         _program.DropFromToolBox(3, 600, 350)
         Dim texts = ExcelReportTexts(ReportNo.Rpt28)
         Assert.Contains("DXC-01", texts)
         Assert.Contains("DXV-056", texts)
-    End Sub
 
-    ''' <summary>The ventilators' system diagram and unit list each give every ventilator's model.</summary>
-    <PrinterFact>
-    Public Sub ExcelVentilatorReportsHoldTheVentilators()
         Dim tab = _program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemC1DockingTab")
         tab.SelectedTab = tab.TabPages.Cast(Of C1.Win.C1Command.C1DockingTabPage)().First(Function(p) CType(p.Tag, TubingSystem).Text = "Ventilators")
         Application.DoEvents()
