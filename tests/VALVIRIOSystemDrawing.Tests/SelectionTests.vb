@@ -194,31 +194,25 @@ Public Class SelectionTests
         Assert.Equal(77, _program.Window.ActiveDocument.Properties.QuotationData.QuoteNumber)
     End Sub
 
-    ''' <summary>An R454B system's refrigerant lines are priced too: its refrigerant type has its region model row.</summary>
+    ''' <summary>
+    ''' An R454B system's refrigerant lines are priced too (its refrigerant type has its region model row); the pipe
+    ''' grid gives its lengths and price per length in the project's length unit (metre).
+    ''' </summary>
     <Fact>
-    Public Sub ProjectQuotationListsTheRefrigerantOfAnR454BSystem()
+    Public Sub ProjectQuotationListsTheRefrigerantOfAnR454BSystemAndThePipeLengthUnit()
         NewQuotationProject(3, refrigerant:=RefrigerantTypeKeys.R454B)
         Dim descriptions As String() = Nothing
-        ClickRibbon(Of ProjectQuotationDialog)("_projectQuotationRibbonButton",
-                                               Sub(dialog)
-                                                   Dim grid = ProgramUnderTest.Field(Of C1FlexGrid)(dialog, "_refrigerantGrid")
-                                                   descriptions = Enumerable.Range(grid.Rows.Fixed, grid.Rows.Count - grid.Rows.Fixed).Select(Function(r) CStr(grid(r, 2))).ToArray()
-                                               End Sub)
-        Assert.Contains(_program.Window.ActiveDocument.ActiveSystem.GetSystemOuMaster.Division.DivisionName, descriptions)
-    End Sub
-
-    ''' <summary>The quotation's pipe grid gives its lengths and price per length in the project's length unit (metre).</summary>
-    <Fact>
-    Public Sub QuotationPipeGridShowsTheLengthUnit()
-        NewQuotationProject(3)
         Dim caption As String = Nothing
         Dim lengthFormat As String = Nothing
         ClickRibbon(Of ProjectQuotationDialog)("_projectQuotationRibbonButton",
                                                Sub(dialog)
-                                                   Dim grid = ProgramUnderTest.Field(Of C1FlexGrid)(dialog, "_pipeGrid")
-                                                   caption = grid.Cols(5).Caption
-                                                   lengthFormat = grid.Cols(4).Format
+                                                   Dim grid = ProgramUnderTest.Field(Of C1FlexGrid)(dialog, "_refrigerantGrid")
+                                                   descriptions = Enumerable.Range(grid.Rows.Fixed, grid.Rows.Count - grid.Rows.Fixed).Select(Function(r) CStr(grid(r, 2))).ToArray()
+                                                   Dim pipes = ProgramUnderTest.Field(Of C1FlexGrid)(dialog, "_pipeGrid")
+                                                   caption = pipes.Cols(5).Caption
+                                                   lengthFormat = pipes.Cols(4).Format
                                                End Sub)
+        Assert.Contains(_program.Window.ActiveDocument.ActiveSystem.GetSystemOuMaster.Division.DivisionName, descriptions)
         Assert.Equal("Price / m", caption)
         Assert.Equal("#,0.00m", lengthFormat)
     End Sub
