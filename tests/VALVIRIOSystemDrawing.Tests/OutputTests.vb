@@ -120,6 +120,19 @@ Public Class OutputTests
         End Using
     End Function
 
+    ''' <summary>The text cells of each sheet of an .xlsx workbook.</summary>
+    Private Shared Function SheetTexts(path As String) As List(Of List(Of String))
+        Using zip = ZipFile.OpenRead(path)
+            Dim read = Function(entry As ZipArchiveEntry)
+                           Using reader As New StreamReader(entry.Open())
+                               Return reader.ReadToEnd()
+                           End Using
+                       End Function
+            Dim strings = Regex.Matches(read(zip.GetEntry("xl/sharedStrings.xml")), "<si>([\s\S]*?)</si>").Cast(Of Match)().Select(Function(si) String.Concat(Regex.Matches(si.Value, "<t[^>]*>([^<]*)</t>").Cast(Of Match)().Select(Function(t) Net.WebUtility.HtmlDecode(t.Groups(1).Value)))).ToList()
+            Return zip.Entries.Where(Function(e) e.FullName.StartsWith("xl/worksheets/sheet")).Select(Function(e) Regex.Matches(read(e), "t=""s""[^>]*><v>(\d+)</v>").Cast(Of Match)().Select(Function(m) strings(CInt(m.Groups(1).Value))).ToList()).ToList()
+        End Using
+    End Function
+
     Private Function UnitModels() As IEnumerable(Of String)
         Return System.OutdoorUnits.Cast(Of OutdoorUnit)().Select(Function(u) CStr(u.Master.ModelName)).Concat(System.IndoorUnits.Cast(Of IndoorUnit)().Select(Function(u) CStr(u.Master.ModelName))).ToList()
     End Function
@@ -136,6 +149,10 @@ Public Class OutputTests
         Next
         Assert.Contains(texts, Function(t) t.EndsWith(" lbs"))
         Assert.DoesNotContain(texts, Function(t) t.EndsWith(" kg"))
+        ' The piping and wiring diagram's size legend keeps its label column (A,B of the control wires) beside its size column.
+        Dim legends = SheetTexts(Path.Combine(_program.UserFolder, "report.xlsx")).Where(Function(sheet) sheet.Contains(Resource("D0113F0000"))).ToList()
+        Assert.NotEmpty(legends)
+        Assert.All(legends, Sub(sheet) Assert.Contains("A,B", sheet))
     End Sub
 
     ''' <summary>Excel output for every system of the reports <paramref name="pick"/> ticks, saved as <paramref name="name"/>: the workbook's texts.</summary>
