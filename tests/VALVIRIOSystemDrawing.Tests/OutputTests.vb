@@ -203,7 +203,7 @@ Public Class OutputTests
 
     ''' <summary>
     ''' The Dx kit details give the kit's controller and valve kit (DXC-01, DXV-056 in the shipped data); the
-    ''' ventilators' system diagram and unit list each give every ventilator's model.
+    ''' ventilators' system diagram and unit list each give every ventilator's model, the unit list under its column headings.
     ''' </summary>
     <PrinterFact>
     Public Sub ExcelDxKitAndVentilatorReportsHoldTheirUnits()
@@ -220,7 +220,10 @@ Public Class OutputTests
         tab.SelectedIndex = 0
         Application.DoEvents()
         Assert.Contains(model, ExcelReportTexts(ReportNo.Rpt26))
-        Assert.Contains(model, ExcelReportTexts(ReportNo.Rpt27))
+        Dim unitList = ExcelReportTexts(ReportNo.Rpt27)
+        Assert.Contains(model, unitList)
+        ' The unit list heads its columns (Total MOCP among them).
+        Assert.Contains(Resource("D0103F0029"), unitList)
     End Sub
 
     ''' <summary>
