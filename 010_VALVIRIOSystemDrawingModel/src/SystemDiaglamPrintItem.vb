@@ -176,8 +176,9 @@ Public Class SystemDiaglamPrintItem
                 ' keeps only the layer part.
                 If shape.LayerKey \ 1000 = detail.FloorKey Then
                     If layers.Contains(shape.LayerKey Mod 1000) Then
-                        ' Connection points are not copied to the print.
-                        If Not shape.ShapeType = SdoShapeTypes.点 Then
+                        ' Connection points are not copied to the print, nor groups (as the paste preview
+                        ' leaves them out): their children are copied one by one.
+                        If Not shape.ShapeType = SdoShapeTypes.点 AndAlso Not shape.ShapeType = SdoShapeTypes.グループ Then
                             Dim sdoshape As SdoShape = shapes.Add(shape.ShapeType, -1, -1)
                             sdoshape.Import(shape)
                             sdoshape.LayerKey = sdoshape.LayerKey Mod 1000

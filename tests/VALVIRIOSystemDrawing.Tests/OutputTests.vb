@@ -201,6 +201,18 @@ Public Class OutputTests
         Next
     End Sub
 
+    ''' <summary>Drops a ventilator onto the Ventilators tab and goes back to the first system: the ventilator's model.</summary>
+    Private Function DropVentilator() As String
+        Dim tab = _program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemC1DockingTab")
+        tab.SelectedTab = tab.TabPages.Cast(Of C1.Win.C1Command.C1DockingTabPage)().First(Function(p) CType(p.Tag, TubingSystem).Text = "Ventilators")
+        Application.DoEvents()
+        _program.Drop(300, 200, "_heatExchangerListView", Function(tag) True)
+        Dim model = CStr(System.Ventilators.Cast(Of Ventilator)().Single().Master.ModelName)
+        tab.SelectedIndex = 0
+        Application.DoEvents()
+        Return model
+    End Function
+
     ''' <summary>
     ''' The Dx kit details give the kit's controller and valve kit (DXC-01, DXV-056 in the shipped data); the
     ''' ventilators' system diagram and unit list each give every ventilator's model, the unit list under its column headings.
@@ -212,13 +224,7 @@ Public Class OutputTests
         Assert.Contains("DXC-01", texts)
         Assert.Contains("DXV-056", texts)
 
-        Dim tab = _program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemC1DockingTab")
-        tab.SelectedTab = tab.TabPages.Cast(Of C1.Win.C1Command.C1DockingTabPage)().First(Function(p) CType(p.Tag, TubingSystem).Text = "Ventilators")
-        Application.DoEvents()
-        _program.Drop(300, 200, "_heatExchangerListView", Function(tag) True)
-        Dim model = CStr(System.Ventilators.Cast(Of Ventilator)().Single().Master.ModelName)
-        tab.SelectedIndex = 0
-        Application.DoEvents()
+        Dim model = DropVentilator()
         Assert.Contains(model, ExcelReportTexts(ReportNo.Rpt26))
         Dim unitList = ExcelReportTexts(ReportNo.Rpt27)
         Assert.Contains(model, unitList)
@@ -327,6 +333,8 @@ Public Class OutputTests
 
     <PrinterFact>
     Public Sub ProfileAndPrintItemMadeInTheDialogAreKept()
+        DropVentilator()
+        Dim pasted = 0
         Run("_excelOutButton", Function(f)
                                    If TypeOf f Is PrintDialog Then
                                        Click(f, "_editSystemsButton")
@@ -337,6 +345,16 @@ Public Class OutputTests
                                    End If
                                    If TypeOf f Is printItemEditDialog Then
                                        ClickTool(f, "newItemToolStripButton")
+                                       ' The ventilators' control wiring pasted onto the new item's page.
+                                       Dim tree = Find(Of TreeView)(f, Function(t) t.Name = "systemTreeView")
+                                       tree.SelectedNode = tree.Nodes(0).Nodes(0)
+                                       ProgramUnderTest.Raise(tree, "OnNodeMouseClick", New TreeNodeMouseClickEventArgs(tree.SelectedNode, MouseButtons.Left, 1, 0, 0))
+                                       Dim page = ProgramUnderTest.Field(Of SdoPage)(f, "_sdoPage")
+                                       Dim before = page.Shapes.Count
+                                       For Each m In {"OnMouseMove", "OnMouseDown", "OnMouseUp"}
+                                           ProgramUnderTest.Raise(page.WindowClient, m, New MouseEventArgs(If(m = "OnMouseMove", MouseButtons.None, MouseButtons.Left), 1, 50, 50, 0))
+                                       Next
+                                       pasted = page.Shapes.Count - before
                                        f.Close()
                                        Return True
                                    End If
@@ -356,7 +374,10 @@ Public Class OutputTests
         ' The project summary is ticked when the dialog opens, and the profile keeps it.
         Assert.True(profile.IsOutput(ReportNo.SystemOverview))
         Assert.False(profile.IsOutput(ReportNo.EquipmentList))
-        Assert.Equal(1, _program.Window.ActiveDocument.SystemDiagramPrintItems.Count)
+        Dim item = Assert.Single(_program.Window.ActiveDocument.SystemDiagramPrintItems.Cast(Of SystemDiaglamPrintItem)())
+        ' It keeps the pasted diagram, drawn on its page (the ventilator's image and name).
+        Assert.Single(item.Details)
+        Assert.True(pasted > 0)
     End Sub
 
     <Fact>
