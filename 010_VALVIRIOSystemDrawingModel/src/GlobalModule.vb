@@ -1278,10 +1278,12 @@ Public Module GlobalModule
         ' The drawing wrapper's mode for control wires (drawn, pasted, undone) is the wiring view's mode (Wiring).
         ControlWire = 11
         Pipe = 5
-        Refrigerant
-        ControlWiring
-        PowerSupplyWiring
-        FloorEdit
+        ' The print item dialog tags a system diagram's details with these; the print item reads them under the
+        ' piping and wiring modes' names.
+        Refrigerant = 冷媒配管
+        ControlWiring = 操作配線
+        PowerSupplyWiring = 電源配線
+        FloorEdit = 9
         Piping = 冷媒配管
         Wiring = 11
         InputWiring

@@ -378,6 +378,13 @@ Public Class OutputTests
         ' It keeps the pasted diagram, drawn on its page (the ventilator's image and name).
         Assert.Single(item.Details)
         Assert.True(pasted > 0)
+        ' A system's refrigerant piping, tagged as the dialog tags it, brings the system's pipes onto the item's page.
+        ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
+        _program.Control(Of Object)("_autoTubeRibbonButton").PerformClick()
+        item.Details.Add(New PrintItemDetail(System, Nothing, InputModeTypes.Refrigerant, New SdoPoint(0, 0)))
+        Dim printed As New SdoPage(New SdoRoot())
+        item.InitShapes(printed.Shapes)
+        Assert.Contains(printed.Shapes.Cast(Of SdoShape)(), Function(s) s.LayerKey = ReservedLayerKeys.RefrigerantTubing)
     End Sub
 
     <Fact>
