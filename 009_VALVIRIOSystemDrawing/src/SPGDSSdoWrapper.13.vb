@@ -700,7 +700,7 @@ Partial Public Class SPGDSSdoWrapper
 #Region "図形位置チェック"
 
     ''' <summary>検索する図形の種類（ユニット）</summary>
-    Private Const ArcType As SdoShapeTypes = SdoShapeTypes.円弧
+    Private Const ArcType As SdoShapeTypes = SdoShapeTypes.イメージ
     ''' <summary>検索する図形の種類（配管）</summary>
     Private Const LineType As SdoShapeTypes = SdoShapeTypes.線分
 

@@ -346,6 +346,25 @@ Public Class UnitTests
         Assert.Equal(2, System.IndoorUnits.Count)
     End Sub
 
+    ' The drop guide looks for a unit's image under the point: a page break, ball valve or end cap is refused on an indoor unit.
+    <Fact>
+    Public Sub AccessoryIsRefusedOnAnIndoorUnit()
+        Drop(Of FixedIndoorUnit)(200, 300)
+        Dim pt = _program.Page.WindowClient.PointToScreen(_program.Middle(IndoorUnit().Shape))
+        Dim list = _program.Control(Of ListView)("_accessoryListView")
+        Dim items = list.Items.Cast(Of ListViewItem)().Where(Function(i) TypeOf i.Tag Is AccessoriesEnum).ToList()
+        Assert.NotEmpty(items)
+        For Each item In items
+            list.SelectedItems.Clear()
+            item.Selected = True
+            GetType(MainWindow).GetMethod("_unitListView_Click", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(_program.Window, {list, EventArgs.Empty})
+            Dim e As New DragEventArgs(New DataObject(item), 0, pt.X, pt.Y, DragDropEffects.All, DragDropEffects.None)
+            ProgramUnderTest.Raise(_program.Page.WindowClient, "OnDragOver", e)
+            _program.Control(Of SPGDSSdoWrapper)("_sdoWrapper").EndDragDropMode()
+            Assert.Equal(DragDropEffects.None, e.Effect)
+        Next
+    End Sub
+
     ' The Delete key is the shortcut of the ribbon's hidden delete button.
     <Fact>
     Public Sub DeleteKeyDeletesTheSelectedUnit()
