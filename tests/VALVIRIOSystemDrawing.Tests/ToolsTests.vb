@@ -225,6 +225,53 @@ Public Class ToolsTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The default region, frequency, system type, remote controller and temperature unit are
+    ''' written when the program ends and shown again when it starts.
+    ''' </summary>
+    <Fact>
+    Public Sub ApplicationSettingsAreShownAgainAfterARestart()
+        Dim field = GetType(Root).GetField("_appConfig", Flags)
+        Dim was = _program.AppConfig
+        Dim chosen As New List(Of String)
+        Dim shown As New List(Of String)
+        Dim names = {"_region2ndComboBox", "_systemTypeComboBox", "_remoteComboBox"}
+        Dim saved = {was.SecondRegion, CType(was.DefaultSystem, Object), was.DefaultRemoconKey, was.DefaultFrequency, was.UnitSetting.UnitSettingDict(GlobalModule.PhysicalUnitType.Temperature)}
+        ProgramUnderTest.WhenShown(Of Application_Option)(Sub(dialog)
+                                                              ' The last of each list; the frequency before the system type, whose list it rebuilds.
+                                                              For Each name In names
+                                                                  Dim combo = Ctl(Of ComboBox)(dialog, name)
+                                                                  combo.SelectedIndex = combo.Items.Count - 1
+                                                                  Ctl(Of RadioButton)(dialog, "_60HzRadioBtn").Checked = True
+                                                              Next
+                                                              Dim grid = Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(Ctl(Of Object)(dialog, "_unitSettiongControl1"), "grid")
+                                                              grid(1, 1) = "°F"
+                                                              chosen.AddRange(names.Select(Function(n) Ctl(Of ComboBox)(dialog, n).Text).Concat({"°F"}))
+                                                              Ctl(Of Button)(dialog, "_okButton").PerformClick()
+                                                          End Sub)
+        Ribbon("_appSettingButton").PerformClick()
+        Try
+            was.Dispose()
+            field.SetValue(_program, New AppConfig(New ST.Common.AppDeclare(ST.Common.AppDeclare.Applications.Tubing)))
+            ProgramUnderTest.WhenShown(Of Application_Option)(Sub(dialog)
+                                                                  shown.AddRange(names.Select(Function(n) Ctl(Of ComboBox)(dialog, n).Text))
+                                                                  shown.Add(CStr(Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(Ctl(Of Object)(dialog, "_unitSettiongControl1"), "grid")(1, 1)))
+                                                                  Ctl(Of Button)(dialog, "_cancelButton").PerformClick()
+                                                              End Sub)
+            Ribbon("_appSettingButton").PerformClick()
+            Assert.Equal(GlobalModule.FrequencyKeys.Hz60, _program.AppConfig.DefaultFrequency)
+        Finally
+            With _program.AppConfig
+                .SecondRegion = CType(saved(0), GlobalModule.SecondRegionKeys)
+                .DefaultSystem = CType(saved(1), GlobalModule.SystemTypeKeys)
+                .DefaultRemoconKey = CInt(saved(2))
+                .DefaultFrequency = CType(saved(3), GlobalModule.FrequencyKeys)
+                .UnitSetting.UnitSettingDict(GlobalModule.PhysicalUnitType.Temperature) = CType(saved(4), GlobalModule.PhysicalUnit)
+            End With
+        End Try
+        Assert.Equal(chosen, shown)
+    End Sub
+
     <Fact>
     Public Sub TemperatureProfilesExportedToExcelImportBack()
         Dim book = Path.Combine(_program.UserFolder, "profiles.xlsx")
