@@ -586,6 +586,12 @@ Public Class ToolsTests
             Dim exported = RunSubmittal(False, target)
             Assert.Contains(model & "_01.pdf|" & model, exported.Completed)
             Assert.True(File.Exists(Path.Combine(target, model & "_01.pdf")))
+
+            ' Imported back, the exported file replaces the stored one when the user chooses Replace.
+            File.WriteAllText(stored, "%PDF-1.4 old")
+            WhenShownNamed("SubmittalMessage", Sub(prompt) Ctl(Of Button)(prompt, "_replaceButton").PerformClick())
+            Assert.Contains(model & "_01.pdf|" & model, RunSubmittal(True, target).Completed)
+            Assert.Equal("%PDF-1.4", File.ReadAllText(stored))
         Finally
             File.Delete(stored)
         End Try
@@ -596,9 +602,12 @@ Public Class ToolsTests
     <Fact>
     Public Sub SystemsImportFromAnotherProject()
         Dim file = Path.Combine(_program.UserFolder, "source" & Document.DefaultFileExtension)
-        Dim doc = NewDocument()
+        Dim doc = _program.NewDragAndDropProject()
         Try
             Dim name = doc.TubingSystems.Cast(Of TubingSystem)().First().SystemName
+            ' The system holds an outdoor unit and a DX kit.
+            _program.Drop(200, 100, "_unitListView", Function(tag) TypeOf tag Is FixedOutdoorUnit)
+            _program.Drop(450, 300, "_unitListView", Function(tag) TypeOf tag Is FixedIndoorUnit AndAlso CType(tag, FixedIndoorUnit).Division.TypeName = "DX kit")
             WhenPathAsked(file)
             AnsweringMessages(DialogResult.OK, Sub() _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_appMenu_SaveAs").PerformClick())
             Assert.True(IO.File.Exists(file))
@@ -617,7 +626,9 @@ Public Class ToolsTests
                                                                        End Sub)
             Ribbon("_importMenu_importButton").PerformClick()
             Assert.Contains(name, listed)
-            Assert.Contains(name, doc.TubingSystems.Cast(Of TubingSystem)().Select(Function(t) t.SystemName))
+            Dim imported = doc.TubingSystems.Cast(Of TubingSystem)().Single(Function(t) t.SystemName = name)
+            Assert.True(Assert.Single(imported.IndoorUnits.Cast(Of IndoorUnit)()).IsDxKit)
+            Assert.Single(imported.OutdoorUnits.Cast(Of OutdoorUnit)())
             Assert.Contains("Here", doc.TubingSystems.Cast(Of TubingSystem)().Select(Function(t) t.SystemName))
         Finally
             _program.CloseProject()
