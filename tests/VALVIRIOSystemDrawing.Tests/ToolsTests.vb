@@ -198,7 +198,7 @@ Public Class ToolsTests
 
     ''' <summary>
     ''' The remote controller list offers the master data's controllers; the one chosen is the
-    ''' default a new indoor unit gets.
+    ''' default a new indoor unit gets, and Update puts it on the open project's indoor units.
     ''' </summary>
     <Fact>
     Public Sub ApplicationSettingsRemoteControllerIsGivenToNewIndoorUnits()
@@ -219,6 +219,16 @@ Public Class ToolsTests
             _program.DropFromToolBox(1, 300, 350)
             Dim iu = doc.ActiveSystem.IndoorUnits.Cast(Of IndoorUnit)().Single()
             Assert.Equal("RC-R1", Assert.Single(iu.RemoteControllers).ModelNumber)
+
+            ' Update, confirmed, gives the open project's indoor units the controller chosen, also when the dialog is then cancelled.
+            ProgramUnderTest.WhenShown(Of Application_Option)(Sub(dialog)
+                                                                  Dim combo = Ctl(Of ComboBox)(dialog, "_remoteComboBox")
+                                                                  combo.SelectedIndex = offered.IndexOf("RC-W1   -   Wired remote controller")
+                                                                  AnsweringMessages(DialogResult.OK, Sub() Ctl(Of Button)(dialog, "_remoconUpdateButton").PerformClick())
+                                                                  Ctl(Of Button)(dialog, "_cancelButton").PerformClick()
+                                                              End Sub)
+            Ribbon("_appSettingButton").PerformClick()
+            Assert.Equal("RC-W1", Assert.Single(iu.RemoteControllers).ModelNumber)
         Finally
             config.DefaultRemoconKey = wasKey
             _program.CloseProject()
