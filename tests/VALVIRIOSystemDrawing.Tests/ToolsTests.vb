@@ -198,7 +198,7 @@ Public Class ToolsTests
 
     ''' <summary>
     ''' The remote controller list offers the master data's controllers; the one chosen is the
-    ''' default a new indoor unit gets.
+    ''' default a new indoor unit gets, and Update puts it on the open project's indoor units.
     ''' </summary>
     <Fact>
     Public Sub ApplicationSettingsRemoteControllerIsGivenToNewIndoorUnits()
@@ -219,10 +219,67 @@ Public Class ToolsTests
             _program.DropFromToolBox(1, 300, 350)
             Dim iu = doc.ActiveSystem.IndoorUnits.Cast(Of IndoorUnit)().Single()
             Assert.Equal("RC-R1", Assert.Single(iu.RemoteControllers).ModelNumber)
+
+            ' Update, confirmed, gives the open project's indoor units the controller chosen, also when the dialog is then cancelled.
+            ProgramUnderTest.WhenShown(Of Application_Option)(Sub(dialog)
+                                                                  Dim combo = Ctl(Of ComboBox)(dialog, "_remoteComboBox")
+                                                                  combo.SelectedIndex = offered.IndexOf("RC-W1   -   Wired remote controller")
+                                                                  AnsweringMessages(DialogResult.OK, Sub() Ctl(Of Button)(dialog, "_remoconUpdateButton").PerformClick())
+                                                                  Ctl(Of Button)(dialog, "_cancelButton").PerformClick()
+                                                              End Sub)
+            Ribbon("_appSettingButton").PerformClick()
+            Assert.Equal("RC-W1", Assert.Single(iu.RemoteControllers).ModelNumber)
         Finally
             config.DefaultRemoconKey = wasKey
             _program.CloseProject()
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' The default region, frequency, system type, remote controller and temperature unit are
+    ''' written when the program ends and shown again when it starts.
+    ''' </summary>
+    <Fact>
+    Public Sub ApplicationSettingsAreShownAgainAfterARestart()
+        Dim field = GetType(Root).GetField("_appConfig", Flags)
+        Dim was = _program.AppConfig
+        Dim chosen As New List(Of String)
+        Dim shown As New List(Of String)
+        Dim names = {"_region2ndComboBox", "_systemTypeComboBox", "_remoteComboBox"}
+        Dim saved = {was.SecondRegion, CType(was.DefaultSystem, Object), was.DefaultRemoconKey, was.DefaultFrequency, was.UnitSetting.UnitSettingDict(GlobalModule.PhysicalUnitType.Temperature)}
+        ProgramUnderTest.WhenShown(Of Application_Option)(Sub(dialog)
+                                                              ' The last of each list; the frequency before the system type, whose list it rebuilds.
+                                                              For Each name In names
+                                                                  Dim combo = Ctl(Of ComboBox)(dialog, name)
+                                                                  combo.SelectedIndex = combo.Items.Count - 1
+                                                                  Ctl(Of RadioButton)(dialog, "_60HzRadioBtn").Checked = True
+                                                              Next
+                                                              Dim grid = Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(Ctl(Of Object)(dialog, "_unitSettiongControl1"), "grid")
+                                                              grid(1, 1) = "°F"
+                                                              chosen.AddRange(names.Select(Function(n) Ctl(Of ComboBox)(dialog, n).Text).Concat({"°F"}))
+                                                              Ctl(Of Button)(dialog, "_okButton").PerformClick()
+                                                          End Sub)
+        Ribbon("_appSettingButton").PerformClick()
+        Try
+            was.Dispose()
+            field.SetValue(_program, New AppConfig(New ST.Common.AppDeclare(ST.Common.AppDeclare.Applications.Tubing)))
+            ProgramUnderTest.WhenShown(Of Application_Option)(Sub(dialog)
+                                                                  shown.AddRange(names.Select(Function(n) Ctl(Of ComboBox)(dialog, n).Text))
+                                                                  shown.Add(CStr(Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(Ctl(Of Object)(dialog, "_unitSettiongControl1"), "grid")(1, 1)))
+                                                                  Ctl(Of Button)(dialog, "_cancelButton").PerformClick()
+                                                              End Sub)
+            Ribbon("_appSettingButton").PerformClick()
+            Assert.Equal(GlobalModule.FrequencyKeys.Hz60, _program.AppConfig.DefaultFrequency)
+        Finally
+            With _program.AppConfig
+                .SecondRegion = CType(saved(0), GlobalModule.SecondRegionKeys)
+                .DefaultSystem = CType(saved(1), GlobalModule.SystemTypeKeys)
+                .DefaultRemoconKey = CInt(saved(2))
+                .DefaultFrequency = CType(saved(3), GlobalModule.FrequencyKeys)
+                .UnitSetting.UnitSettingDict(GlobalModule.PhysicalUnitType.Temperature) = CType(saved(4), GlobalModule.PhysicalUnit)
+            End With
+        End Try
+        Assert.Equal(chosen, shown)
     End Sub
 
     <Fact>
@@ -539,6 +596,12 @@ Public Class ToolsTests
             Dim exported = RunSubmittal(False, target)
             Assert.Contains(model & "_01.pdf|" & model, exported.Completed)
             Assert.True(File.Exists(Path.Combine(target, model & "_01.pdf")))
+
+            ' Imported back, the exported file replaces the stored one when the user chooses Replace.
+            File.WriteAllText(stored, "%PDF-1.4 old")
+            WhenShownNamed("SubmittalMessage", Sub(prompt) Ctl(Of Button)(prompt, "_replaceButton").PerformClick())
+            Assert.Contains(model & "_01.pdf|" & model, RunSubmittal(True, target).Completed)
+            Assert.Equal("%PDF-1.4", File.ReadAllText(stored))
         Finally
             File.Delete(stored)
         End Try
@@ -549,9 +612,12 @@ Public Class ToolsTests
     <Fact>
     Public Sub SystemsImportFromAnotherProject()
         Dim file = Path.Combine(_program.UserFolder, "source" & Document.DefaultFileExtension)
-        Dim doc = NewDocument()
+        Dim doc = _program.NewDragAndDropProject()
         Try
             Dim name = doc.TubingSystems.Cast(Of TubingSystem)().First().SystemName
+            ' The system holds an outdoor unit and a DX kit.
+            _program.Drop(200, 100, "_unitListView", Function(tag) TypeOf tag Is FixedOutdoorUnit)
+            _program.Drop(450, 300, "_unitListView", Function(tag) TypeOf tag Is FixedIndoorUnit AndAlso CType(tag, FixedIndoorUnit).Division.TypeName = "DX kit")
             WhenPathAsked(file)
             AnsweringMessages(DialogResult.OK, Sub() _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_appMenu_SaveAs").PerformClick())
             Assert.True(IO.File.Exists(file))
@@ -570,7 +636,9 @@ Public Class ToolsTests
                                                                        End Sub)
             Ribbon("_importMenu_importButton").PerformClick()
             Assert.Contains(name, listed)
-            Assert.Contains(name, doc.TubingSystems.Cast(Of TubingSystem)().Select(Function(t) t.SystemName))
+            Dim imported = doc.TubingSystems.Cast(Of TubingSystem)().Single(Function(t) t.SystemName = name)
+            Assert.True(Assert.Single(imported.IndoorUnits.Cast(Of IndoorUnit)()).IsDxKit)
+            Assert.Single(imported.OutdoorUnits.Cast(Of OutdoorUnit)())
             Assert.Contains("Here", doc.TubingSystems.Cast(Of TubingSystem)().Select(Function(t) t.SystemName))
         Finally
             _program.CloseProject()
