@@ -326,6 +326,7 @@ Partial Public Class MainWindow
                         ' refresh draws the rebuilt control wiring.
                         _activeSystem.RemakeShapeControlWiringObjects(_activeSystem.ActiveFloorKey)    'BUG-3622対応によりこの処理を追加
                         RefreshSystemTabAndSdoPages(False)
+                        _sdoActivePage.Activate()
                         Dim ribbonTab As C1.Win.C1Ribbon.RibbonTab
                         For Each ribbonTab In _c1Ribbon.Tabs
                             ribbonTab.Visible = True

@@ -126,6 +126,29 @@ Public Class ViewTests
     End Sub
 
     ''' <summary>
+    ''' Job 10: a project zoomed in and saved with a display option ticked, closed and opened again by File ▸ Open:
+    ''' the option comes back ticked, and the zoom label beside the slider shows the opened page's zoom (the open
+    ''' set the page's zoom, already 100, to 100, so nothing told the label).
+    ''' </summary>
+    <Fact>
+    Public Sub OpenedProjectShowsItsZoomAndDisplayOptions()
+        _program.NewDragAndDropProject()
+        _program.DropFromToolBox(0, 300, 100)
+        Click("_zoomInRibbonButton")
+        _program.Control(Of C1.Win.C1Ribbon.RibbonCheckBox)("_showEquivalentLengthRibbonCheckBox").Checked = True
+        Dim target = Path.Combine(_folder, "zoom" & Document.DefaultFileExtension)
+        ProgramUnderTest.ChooseFile(target)
+        Click("_appMenu_SaveAs")
+        _program.CloseProject()
+        _program.Control(Of C1.Win.C1Ribbon.RibbonCheckBox)("_showEquivalentLengthRibbonCheckBox").Checked = False
+        ProgramUnderTest.ChooseFile(target)
+        Click("_appMenu_Open")
+
+        Assert.True(_program.Control(Of C1.Win.C1Ribbon.RibbonCheckBox)("_showEquivalentLengthRibbonCheckBox").Checked)
+        Assert.Equal(_program.Page.Zoom.ToString("0") & "%", _program.Control(Of C1.Win.C1Ribbon.RibbonLabel)("_zoomLabel").Text)
+    End Sub
+
+    ''' <summary>
     ''' Job 13: Edit List on the ribbon lists the indoor units of the drawing; a model picked from the
     ''' row's list and a new name, confirmed with OK, go into the unit.
     ''' </summary>
