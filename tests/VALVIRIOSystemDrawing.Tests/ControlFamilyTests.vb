@@ -88,6 +88,26 @@ Public Class ControlFamilyTests
     End Sub
 
     ''' <summary>
+    ''' C1Command: the Central Controls tab folds the System Information panel away (auto-hide); back on the
+    ''' system's tab it opens again beside the drawing, which, with its scroll bars, stays clear of the
+    ''' panels (the opened dock was brought to the front, so the drawing was laid out under it).
+    ''' </summary>
+    <Fact>
+    Public Sub PanelsOpenedAgainAfterCentralControlsLeaveTheDrawingClear()
+        Dim doc = _program.NewDragAndDropProject()
+        Dim system = doc.ActiveSystem
+        Dim tab = _program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemC1DockingTab")
+        tab.SelectedTab = tab.TabPages.First(Function(p) p.Tag Is doc.TubingSystems.ItemOfText("Central Controls"))
+        Assert.True(_program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemInformationC1DockingTab").AutoHiding)
+        tab.SelectedTab = tab.TabPages.First(Function(p) p.Tag Is system)
+        Dim drawing = tab.RectangleToScreen(tab.ClientRectangle)
+        For Each panel In {"_systemInformationC1CommandDock", "_errorListC1CommandDock"}
+            Dim dock = _program.Control(Of C1.Win.C1Command.C1CommandDock)(panel)
+            Assert.False(drawing.IntersectsWith(dock.RectangleToScreen(dock.ClientRectangle)), panel)
+        Next
+    End Sub
+
+    ''' <summary>
     ''' C1Command: the tool box's accessory tab shows its list inside the tool box, where the user drags
     ''' a shut-off valve from (its page window was made outside the form while the tab was cleared).
     ''' </summary>
