@@ -697,6 +697,7 @@ LABEL_UPDATEINPUTTYPEBUTTON_ACTUALLY:
             LoadDisplayOption()
             _loadDispOpt = False
             RefreshSystemTabAndSdoPages(False)
+            _sdoActivePage.Activate()
             For Each tab As RibbonTab In _c1Ribbon.Tabs
                 tab.Visible = True
             Next

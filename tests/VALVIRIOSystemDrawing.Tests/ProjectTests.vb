@@ -218,6 +218,20 @@ Public Class ProjectTests
             Assert.Equal(target, started.ActiveDocument.FilePath)
             started.ActiveDocument.Close(False, started)
         End Using
+
+        ' The program's window started so (no zoom shown yet): Shown shows the project, its zoom beside the slider.
+        Dim field = Function(name As String) GetType(MainWindow).GetField(name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+        field("_commandLineArgs").SetValue(Window, New String() {target})
+        field("_initializeActivated").SetValue(Window, True)
+        _program.Control(Of C1.Win.C1Ribbon.RibbonLabel)("_zoomLabel").Text = ""
+        Try
+            ProgramUnderTest.Raise(Window, "OnActivated", EventArgs.Empty)
+            ProgramUnderTest.Raise(Window, "OnShown", EventArgs.Empty)
+            Assert.Equal("100%", _program.Control(Of C1.Win.C1Ribbon.RibbonLabel)("_zoomLabel").Text)
+        Finally
+            field("_commandLineArgs").SetValue(Window, New String() {})
+            field("_bootLoadStatus").SetValue(Window, 0)
+        End Try
     End Sub
 
     <Fact>
