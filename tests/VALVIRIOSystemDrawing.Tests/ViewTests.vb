@@ -3,7 +3,7 @@ Imports System.IO
 Imports System.Reflection
 Imports Belnedex.DrawingObjects
 
-''' <summary>Background image, edit list, isometric 3-D view and installation diagram (jobs 11, 13, 17, 18).</summary>
+''' <summary>Zoom and display options of an opened project, background image, edit list, isometric 3-D view and installation diagram (jobs 10, 11, 13, 17, 18).</summary>
 <Collection("program")>
 Public Class ViewTests
     Implements IDisposable
