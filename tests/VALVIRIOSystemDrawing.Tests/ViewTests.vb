@@ -3,7 +3,7 @@ Imports System.IO
 Imports System.Reflection
 Imports Belnedex.DrawingObjects
 
-''' <summary>Background image, edit list, isometric 3-D view and installation diagram (jobs 11, 13, 17, 18).</summary>
+''' <summary>Zoom and display options of an opened project, background image, edit list, isometric 3-D view and installation diagram (jobs 10, 11, 13, 17, 18).</summary>
 <Collection("program")>
 Public Class ViewTests
     Implements IDisposable
@@ -123,6 +123,29 @@ Public Class ViewTests
             Click("_backGroundImageExportButton")
         End Using
         Assert.Equal(File.ReadAllBytes(image), File.ReadAllBytes(Path.Combine(exportFolder, bg.GetExportFileName())))
+    End Sub
+
+    ''' <summary>
+    ''' Job 10: a project zoomed in and saved with a display option ticked, closed and opened again by File ▸ Open:
+    ''' the option comes back ticked, and the zoom label beside the slider shows the opened page's zoom (the open
+    ''' set the page's zoom, already 100, to 100, so nothing told the label).
+    ''' </summary>
+    <Fact>
+    Public Sub OpenedProjectShowsItsZoomAndDisplayOptions()
+        _program.NewDragAndDropProject()
+        _program.DropFromToolBox(0, 300, 100)
+        Click("_zoomInRibbonButton")
+        _program.Control(Of C1.Win.C1Ribbon.RibbonCheckBox)("_showEquivalentLengthRibbonCheckBox").Checked = True
+        Dim target = Path.Combine(_folder, "zoom" & Document.DefaultFileExtension)
+        ProgramUnderTest.ChooseFile(target)
+        Click("_appMenu_SaveAs")
+        _program.CloseProject()
+        _program.Control(Of C1.Win.C1Ribbon.RibbonCheckBox)("_showEquivalentLengthRibbonCheckBox").Checked = False
+        ProgramUnderTest.ChooseFile(target)
+        Click("_appMenu_Open")
+
+        Assert.True(_program.Control(Of C1.Win.C1Ribbon.RibbonCheckBox)("_showEquivalentLengthRibbonCheckBox").Checked)
+        Assert.Equal(_program.Page.Zoom.ToString("0") & "%", _program.Control(Of C1.Win.C1Ribbon.RibbonLabel)("_zoomLabel").Text)
     End Sub
 
     ''' <summary>
