@@ -457,7 +457,7 @@ Public Module GlobalModule
         StaticPressure = Pressure
         LengthSmall = Length
         LengthUnit = Length
-        RefrigerantDensity = Dencity
+        RefrigerantDensity = Weight
         Celsius = PhysicalUnit.Celsius
         Temperature_Fahrenheit = 45
     End Enum
