@@ -195,24 +195,28 @@ Public Class SelectionTests
     End Sub
 
     ''' <summary>
-    ''' An R454B system's refrigerant lines are priced too (its refrigerant type has its region model row); the pipe
-    ''' grid gives its lengths and price per length in the project's length unit (metre).
+    ''' An R454B system's refrigerant lines are priced too (its refrigerant type has its region model row), their
+    ''' amounts headed by the weight unit; the pipe grid gives its lengths and price per length in the project's
+    ''' length unit (metre).
     ''' </summary>
     <Fact>
     Public Sub ProjectQuotationListsTheRefrigerantOfAnR454BSystemAndThePipeLengthUnit()
         NewQuotationProject(3, refrigerant:=RefrigerantTypeKeys.R454B)
         Dim descriptions As String() = Nothing
+        Dim amountCaption As String = Nothing
         Dim caption As String = Nothing
         Dim lengthFormat As String = Nothing
         ClickRibbon(Of ProjectQuotationDialog)("_projectQuotationRibbonButton",
                                                Sub(dialog)
                                                    Dim grid = ProgramUnderTest.Field(Of C1FlexGrid)(dialog, "_refrigerantGrid")
                                                    descriptions = Enumerable.Range(grid.Rows.Fixed, grid.Rows.Count - grid.Rows.Fixed).Select(Function(r) CStr(grid(r, 2))).ToArray()
+                                                   amountCaption = grid.Cols(3).Caption
                                                    Dim pipes = ProgramUnderTest.Field(Of C1FlexGrid)(dialog, "_pipeGrid")
                                                    caption = pipes.Cols(5).Caption
                                                    lengthFormat = pipes.Cols(4).Format
                                                End Sub)
         Assert.Contains(_program.Window.ActiveDocument.ActiveSystem.GetSystemOuMaster.Division.DivisionName, descriptions)
+        Assert.EndsWith("(" & UnitSetting.PhysicalUnitText(PhysicalUnit.kg) & ")", amountCaption)
         Assert.Equal("Price / m", caption)
         Assert.Equal("#,0.00m", lengthFormat)
     End Sub
@@ -234,19 +238,33 @@ Public Class SelectionTests
         Assert.Equal("32 A", shownAgain)
     End Sub
 
+    ''' <summary>Each system gets its tab: a heat pump and, added beside it, a heat recovery system.</summary>
     <Fact>
     Public Sub SeerScopShowsTheValuesOfTheSystemsOutdoorUnitAndIndoorGroup()
-        NewQuotationProject(3)
+        NewQuotationProject(3, Sub(dialog)
+                                   EnterCount(dialog, 2)
+                                   ProgramUnderTest.WhenShown(Of SelectDesignSystemDialog)(
+                                       Sub(d)
+                                           Dim type = ProgramUnderTest.Field(Of ComboBox)(d, "_typeComboBox")
+                                           type.SelectedItem = type.Items.Cast(Of FixedSystemDivision)().Single(Function(v) v.Is3Way)
+                                           ProgramUnderTest.Raise(ProgramUnderTest.Field(Of Button)(d, "_okButton"), "OnClick", EventArgs.Empty)
+                                       End Sub)
+                                   ProgramUnderTest.Field(Of ToolStripItem)(dialog, "_addSystemButton").PerformClick()
+                               End Sub)
         Assert.True(GlobalModule.IsSeerRegion(False))
-        Dim texts As String() = Nothing
+        Dim texts As String()() = Nothing
         ClickRibbon(Of SeerScopDialog)("_essrScopRibbonButton",
                                        Sub(dialog)
-                                           Dim page = ProgramUnderTest.Field(Of C1.Win.C1Command.C1DockingTab)(dialog, "_systemDockingTab").TabPages(0)
-                                           texts = AllControls(page).Select(Function(c) c.Text).ToArray()
+                                           Dim pages = ProgramUnderTest.Field(Of C1.Win.C1Command.C1DockingTab)(dialog, "_systemDockingTab").TabPages
+                                           texts = pages.Cast(Of Control)().Select(Function(page) AllControls(page).Select(Function(c) c.Text).ToArray()).ToArray()
                                        End Sub)
-        ' OU-V080 with 4-way cassettes (indoor group 1): SEER 6.6, SCOP 4.1 in the SEER/SCOP data.
-        Assert.Contains("6.60", texts)
-        Assert.Contains("4.10", texts)
+        Assert.Equal({"OU-V080", "OU-R080"}, _program.Window.ActiveDocument.TubingSystems.Cast(Of TubingSystem)().Where(Function(t) t.IsEditable).Select(Function(t) t.GetSystemOuMaster.ModelName))
+        ' OU-V080 and OU-R080 with 4-way cassettes (indoor group 1): SEER 6.6, SCOP 4.1 in the SEER/SCOP data.
+        Assert.Equal(2, texts.Length)
+        Assert.All(texts, Sub(t)
+                              Assert.Contains("6.60", t)
+                              Assert.Contains("4.10", t)
+                          End Sub)
     End Sub
 
     <Fact>
