@@ -1788,8 +1788,8 @@ Public Module GlobalModule
     End Enum
 
     Public Enum PhaseKeys
-        SinglePhase
-        TriplePhase
+        SinglePhase = 1
+        TriplePhase = 0
         [Single] = SinglePhase
         Single_Phase = SinglePhase
         One = SinglePhase
@@ -2474,8 +2474,8 @@ Public Module GlobalModule
     End Enum
 
     Public Enum VoltageKeys
-        _230V
-        _460V
+        _230V = 2
+        _460V = 1
         V230
         V460
         V200

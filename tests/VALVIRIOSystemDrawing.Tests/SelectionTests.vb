@@ -364,8 +364,9 @@ Public Class SelectionTests
     End Sub
 
     ''' <summary>
-    ''' With outdoor units of 200/220 V in three and single phase, the voltage choice shows; three phase
-    ''' ticked and Next keep that choice with the system under the key the dialogs read it back by.
+    ''' With outdoor units of 200/220 V in three and single phase, the voltage choice shows and each choice
+    ''' offers the smallest outdoor unit of its voltage and phase; three phase ticked and Next keep that
+    ''' choice with the system under the key the dialogs read it back by.
     ''' </summary>
     <Fact>
     Public Sub VoltageChoiceIsKeptWithTheSystemUnderTheKeyItIsReadBy()
@@ -374,18 +375,26 @@ Public Class SelectionTests
         Dim voltage = GetType(FixedOutdoorUnit).GetField("_voltage", flags)
         Dim phase = GetType(FixedOutdoorUnit).GetField("_phase", flags)
         Dim shown As Boolean = False
+        Dim offered As New List(Of String)
         Try
             ous.ForEach(Sub(u) voltage.SetValue(u, 2))
             phase.SetValue(ous(0), 1)
             NewQuotationProject(9, Sub(dialog)
                                        shown = ProgramUnderTest.Field(Of GroupBox)(dialog, "_ouSelectVoltageGroupBox").Visible
-                                       ProgramUnderTest.Field(Of RadioButton)(dialog, "_autosize230VRadioButton").PerformClick()
+                                       For Each choice In {"_autosizeSinglePhaseRadioButton", "_autosize230VRadioButton"}
+                                           ProgramUnderTest.Field(Of RadioButton)(dialog, choice).PerformClick()
+                                           EnterCount(dialog, 9)
+                                           offered.Add(ShownOutdoorUnit(dialog))
+                                       Next
                                    End Sub)
         Finally
             ous.ForEach(Sub(u) voltage.SetValue(u, 0))
             phase.SetValue(ous(0), 0)
         End Try
         Assert.True(shown)
+        ' OU-V120 is the 200/220 V single phase unit, OU-V200 the three phase one.
+        Assert.Equal({"OU-V120", "OU-V200"}, offered)
+        Assert.Equal("OU-V200", _program.Window.ActiveDocument.ActiveSystem.GetSystemOuMaster.ModelName)
         Assert.Equal(GlobalModule.AutoSizeOptionKey.V208_230, _program.Window.ActiveDocument.ActiveSystem.AutosizeOptionKey)
     End Sub
 
