@@ -457,7 +457,7 @@ Public Module GlobalModule
         StaticPressure = Pressure
         LengthSmall = Length
         LengthUnit = Length
-        RefrigerantDensity = Dencity
+        RefrigerantDensity = Weight
         Celsius = PhysicalUnit.Celsius
         Temperature_Fahrenheit = 45
     End Enum
@@ -1790,8 +1790,8 @@ Public Module GlobalModule
     End Enum
 
     Public Enum PhaseKeys
-        SinglePhase
-        TriplePhase
+        SinglePhase = 1
+        TriplePhase = 0
         [Single] = SinglePhase
         Single_Phase = SinglePhase
         One = SinglePhase
@@ -2476,8 +2476,8 @@ Public Module GlobalModule
     End Enum
 
     Public Enum VoltageKeys
-        _230V
-        _460V
+        _230V = 2
+        _460V = 1
         V230
         V460
         V200
