@@ -2444,8 +2444,8 @@ Public Module GlobalModule
     End Enum
 
     Public Enum UnitTypeEnum
-        DX套件_3
-        DX套件_4
+        DX套件_3 = 3
+        DX套件_4 = 4
         TU套件
     End Enum
 

@@ -349,6 +349,9 @@ Public Class OutputTests
                                  If TypeOf f Is AutoCADExport Then
                                      Find(Of TextBox)(f, Function(t) t.Name = "_saveFolderTextBox").Text = folder
                                      Find(Of ComboBox)(f, Function(c) c.Name = "_cadExportFileTypeComboBox").SelectedIndex = CInt(Belnedex.CadDrawing.CadPageData.FileFormats.Dxf)
+                                     ' The refrigerant piping schematic too, with the Dx kit details shown.
+                                     Tick(f, "_schematicCheckBox")
+                                     Tick(f, "_showDxDretailCheck")
                                      Click(f, "_exportButton")
                                      f.Close()
                                      Return True
@@ -361,7 +364,8 @@ Public Class OutputTests
                              End Function)
 
         Assert.Contains(Resource("D0002M0004"), _messages)
-        Dim dxf = Assert.Single(Directory.GetFiles(folder, "*.dxf"))
+        Assert.Single(Directory.GetFiles(folder, "*_Drawing.dxf"))
+        Dim dxf = Assert.Single(Directory.GetFiles(folder, "*_1.dxf"))
         Dim page = UnitDxfConverter.CreateDxfShapePage(dxf, New SdoRoot())
         Dim texts = page.Shapes.OfType(Of SdoTextShape)().Select(Function(t) t.Text).ToList()
         For Each unit In UnitModels()
