@@ -174,7 +174,7 @@ Public Class ViewTests
     End Sub
 
     ''' <summary>
-    ''' Job 17: the 3D View tab shows the isometric page (each unit's label over the unit) and its tool box for the active system;
+    ''' Job 17: the 3D View tab shows the isometric page of a piped system (each unit's label over the unit) and its tool box for the active system;
     ''' the tool box's AutoCAD export, through the file and option dialogs, writes a DXF that reads
     ''' back as a drawing.
     ''' </summary>
@@ -184,6 +184,13 @@ Public Class ViewTests
         _program.DropFromToolBox(0, 300, 100)
         _program.DropFromToolBox(1, 150, 350)
         _program.DropFromToolBox(2, 450, 350)
+        ' Piped, the pipes' lengths entered, diameters in inches (as the project's units tab sets them).
+        ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
+        Click("_autoTubeRibbonButton")
+        For Each t As Tube In doc.ActiveSystem.Tubes
+            t.Length = 5D
+        Next
+        doc.UnitSetting.UnitSettingDict(PhysicalUnitType.Diameter) = PhysicalUnit.inch
         Dim tab = _program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemC1DockingTab")
         Dim page = _program.Control(Of C1.Win.C1Command.C1DockingTabPage)("_isometricViewC1DockingTabPage")
         ' The user clicks the 3D View tab: the mouse moves onto its header and goes down.
@@ -228,6 +235,10 @@ Public Class ViewTests
             Next
         End Using
         Assert.True(entities > 0)
+        ' The legend gives each pipe's diameters with one inch mark each.
+        Dim written = IO.File.ReadAllText(file)
+        Assert.Matches("\d"" \d", written)
+        Assert.DoesNotContain("""""", written)
     End Sub
 
     ''' <summary>
