@@ -1555,8 +1555,8 @@ Public Module GlobalModule
         SeparateDrawing = 17
         SpecifiedFloor
         NoFloor
-        Multiple
-        SingleFloor
+        Multiple = Building
+        SingleFloor = 21
         StoryPolicy
         MultiFloor
         SystemFloor = [Single]

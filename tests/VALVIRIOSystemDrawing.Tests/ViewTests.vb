@@ -173,6 +173,18 @@ Public Class ViewTests
         Assert.Equal("Room C", iu.UnitName)
     End Sub
 
+    ''' <summary>The user clicks the 3D View tab: the mouse moves onto its header and goes down.</summary>
+    Private Sub ClickIsometricTab()
+        Dim tab = _program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemC1DockingTab")
+        Dim page = _program.Control(Of C1.Win.C1Command.C1DockingTabPage)("_isometricViewC1DockingTabPage")
+        tab.Refresh()
+        Dim headers = CType(tab.GetType().GetField("_tabRects", Flags).GetValue(tab), Dictionary(Of Integer, Rectangle))
+        Dim header = headers(tab.TabPages.IndexOf(page))
+        ProgramUnderTest.Raise(tab, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, header.X + 5, header.Y + 5, 0))
+        ProgramUnderTest.Raise(tab, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, header.X + 5, header.Y + 5, 0))
+        Assert.Same(page, tab.SelectedTab)
+    End Sub
+
     ''' <summary>
     ''' Job 17: the 3D View tab shows the isometric page of a piped system (each unit's label over the unit) and its tool box for the active system;
     ''' the tool box's AutoCAD export, through the file and option dialogs, writes a DXF that reads
@@ -191,15 +203,7 @@ Public Class ViewTests
             t.Length = 5D
         Next
         doc.UnitSetting.UnitSettingDict(PhysicalUnitType.Diameter) = PhysicalUnit.inch
-        Dim tab = _program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemC1DockingTab")
-        Dim page = _program.Control(Of C1.Win.C1Command.C1DockingTabPage)("_isometricViewC1DockingTabPage")
-        ' The user clicks the 3D View tab: the mouse moves onto its header and goes down.
-        tab.Refresh()
-        Dim headers = CType(tab.GetType().GetField("_tabRects", Flags).GetValue(tab), Dictionary(Of Integer, Rectangle))
-        Dim header = headers(tab.TabPages.IndexOf(page))
-        ProgramUnderTest.Raise(tab, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, header.X + 5, header.Y + 5, 0))
-        ProgramUnderTest.Raise(tab, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, header.X + 5, header.Y + 5, 0))
-        Assert.Same(page, tab.SelectedTab)
+        ClickIsometricTab()
 
         ' Each unit's label stands over its unit (a unit's tag-only attribute adds nothing to its extents).
         Dim isometric = _program.Control(Of IsometricDrawingPage)("_isometricPage").DrawingPage.Database
@@ -239,6 +243,34 @@ Public Class ViewTests
         Dim written = IO.File.ReadAllText(file)
         Assert.Matches("\d"" \d", written)
         Assert.DoesNotContain("""""", written)
+    End Sub
+
+    ''' <summary>
+    ''' A system drawn per floor (system properties: separate drawings, floors 1F and 2F): the 3D
+    ''' tool box lists its floors, and choosing 1F (where the outdoor unit stands) shows that floor's isometric page.
+    ''' </summary>
+    <Fact>
+    Public Sub IsometricToolBoxListsTheFloorsOfASystemDrawnPerFloor()
+        _program.NewDragAndDropProject()
+        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog)
+                                                        ProgramUnderTest.Field(Of RadioButton)(dialog, "_separateDrawing").Checked = True
+                                                        ProgramUnderTest.Field(Of TabControl)(dialog, "_propertyTab").SelectedTab = ProgramUnderTest.Field(Of TabPage)(dialog, "_floorTabPage")
+                                                        Dim grid = ProgramUnderTest.Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(dialog, "_floorsGrid")
+                                                        For Each floor In {"1F", "2F"}
+                                                            ProgramUnderTest.Field(Of Button)(dialog, "_newFloorButton").PerformClick()
+                                                            grid(grid.Rows.Count - 1, 1) = floor
+                                                            grid(grid.Rows.Count - 1, 2) = If(floor = "1F", 0D, 3.5D)
+                                                        Next
+                                                        ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
+                                                    End Sub)
+        Click("_systemRibbonButton")
+        _program.DropFromToolBox(0, 300, 100)
+        ClickIsometricTab()
+
+        Dim floors = Find(Of ComboBox)(_program.Control(Of MainWindowIsometricViewToolBox)("_isometricToolBox"), "_floorComboBox")
+        Assert.Equal({"1F", "2F"}, floors.Items.OfType(Of Floor)().Select(Function(f) f.FloorName))
+        floors.SelectedItem = floors.Items.OfType(Of Floor)().First()
+        Assert.Equal("1F", _program.Control(Of IsometricDrawingPage)("_isometricPage").ActiveItem.Floor.FloorName)
     End Sub
 
     ''' <summary>
