@@ -1557,8 +1557,8 @@ Public Module GlobalModule
         SeparateDrawing = 17
         SpecifiedFloor
         NoFloor
-        Multiple
-        SingleFloor
+        Multiple = Building
+        SingleFloor = 21
         StoryPolicy
         MultiFloor
         SystemFloor = [Single]
@@ -2446,8 +2446,8 @@ Public Module GlobalModule
     End Enum
 
     Public Enum UnitTypeEnum
-        DX套件_3
-        DX套件_4
+        DX套件_3 = 3
+        DX套件_4 = 4
         TU套件
     End Enum
 
