@@ -43,7 +43,7 @@ Partial Public Class InstDiagSdoTool
             ' 元に戻す際に消せなかったコントローラを取得
             Dim ctrlShapes = MySdoPage.Shapes.
                 Where(Function(row) row.ShapeType = SdoShapeTypes.イメージ OrElse
-                        row.ShapeType = SdoShapeTypes.イメージ OrElse
+                        row.ShapeType = SdoShapeTypes.テキスト OrElse
                         row.ShapeType = SdoShapeTypes.グループ)
             If ctrlShapes.Any Then
 

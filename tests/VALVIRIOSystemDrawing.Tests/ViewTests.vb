@@ -334,6 +334,49 @@ Public Class ViewTests
     End Sub
 
     ''' <summary>
+    ''' Job 18: a system dragged onto the diagram, then a picture of the image templates, that drop undone by the
+    ''' editor's Undo button, then Save: the diagram keeps the system and its caption (an undo kept only the texts it
+    ''' found among the pictures and groups left on the page, so it dropped every text of the diagram).
+    ''' </summary>
+    <Fact>
+    Public Sub InstallationDiagramUndoKeepsTheTextsLeftOnThePage()
+        Dim doc = _program.NewDragAndDropProject()
+        Dim ts = doc.ActiveSystem
+        _program.DropFromToolBox(0, 300, 100)
+        _program.DropFromToolBox(1, 300, 350)
+        Dim picture = WriteImage("undo-" + Guid.NewGuid().ToString("N") + ".png", 40, 30)
+        Dim images = New List(Of Integer)
+        ProgramUnderTest.WhenShown(Of InstDiaglam)(
+            Sub(editor)
+                Find(Of CheckBox)(editor, "_showAllCheckBox").Checked = True
+                Dim tree = Find(Of TreeView)(editor, "_tree")
+                Dim node = tree.Nodes(0).Nodes.Cast(Of TreeNode)().First(Function(n) n.Text = "Refrigerant piping")
+                Dim diagram = CType(Find(Of TabControl)(editor, "_sdoTab").SelectedTab.Tag, InstrumentDiagram)
+                DragOnto(diagram, tree, node, New Point(200, 150),
+                         Sub() GetType(InstDiaglam).GetMethod("_tree_ItemDrag", Flags).Invoke(editor, {tree, New ItemDragEventArgs(MouseButtons.Left, node)}))
+                Find(Of TabControl)(editor, "_toolTab").SelectedTab = Find(Of TabPage)(editor, "_templateTabPage")
+                Dim viewer = Find(Of ImageTempViewer)(editor, "_imageTempViewer")
+                ChooseFile(picture)
+                Find(Of Button)(editor, "_addImageTempBtn").PerformClick()
+                images.Add(diagram.SdoPage.Shapes.OfType(Of SdoImageShape)().Count())
+                DragOnto(diagram, viewer, New Bitmap(40, 30), New Point(400, 300),
+                         Sub() ProgramUnderTest.Raise(viewer, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)))
+                images.Add(diagram.SdoPage.Shapes.OfType(Of SdoImageShape)().Count())
+                CType(GetType(InstDiaglam).GetProperty("_undoButton", Flags).GetValue(editor), ToolStripButton).PerformClick()
+                images.Add(diagram.SdoPage.Shapes.OfType(Of SdoImageShape)().Count())
+                CType(GetType(InstDiaglam).GetProperty("_saveButton", Flags).GetValue(editor), ToolStripButton).PerformClick()
+                Find(Of Button)(editor, "_closeBtn").PerformClick()
+            End Sub)
+        Click("_instDiagRbnBtn")
+        File.Delete(Path.Combine(doc.ImageManager.ImageTempDirectory, Path.GetFileName(picture)))
+
+        Assert.Equal({images(0), images(0) + 1, images(0)}, images)
+        Dim saved = doc.InstDiaglams(0)
+        Assert.Equal(1, saved.SysItems.Count)
+        Assert.Contains(saved.Texts, Function(t) t.Text = ts.SystemName)
+    End Sub
+
+    ''' <summary>
     ''' Opens the editor, ticks Show all systems, drags the first system's Refrigerant piping from the Diagrams tree onto
     ''' the page (the tree's drag start, the drop on the page while the drag runs, the drag ended) and closes the editor:
     ''' what the drag threw, how often it asked for a text, the page's texts and the diagram's systems.
