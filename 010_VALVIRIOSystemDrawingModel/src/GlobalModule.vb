@@ -1829,14 +1829,16 @@ Public Module GlobalModule
         U_D_U
         AB
         Pipe
-        ABWire
-        GasPipe
-        UhMain
+        ' The installation diagram's A,B and Piping boxes draw under these names; the drawn line's handler reads AB and Pipe.
+        ABWire = AB
+        GasPipe = Pipe
+        UhMain = 23
         UhBranch
         UvMain
         UvBranch
-        LightPipe
-        UvDeco
+        ' Deleting a pipe of the installation diagram reads this name; its pipes are tagged Pipe.
+        LightPipe = Pipe
+        UvDeco = 28
         AbDeco
         UhDeco
         UserDecoLine

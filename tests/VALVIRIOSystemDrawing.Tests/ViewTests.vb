@@ -377,6 +377,49 @@ Public Class ViewTests
     End Sub
 
     ''' <summary>
+    ''' Job 18: an A,B wire and a pipe drawn with the editor's Tools (box ticked, corners clicked, a right click
+    ''' ends the line) are the diagram's A,B wire, with its label, and pipe; the pipe selected and deleted with the
+    ''' Delete key leaves the diagram (the boxes drew under names the drawn line's handler did not read, so both
+    ''' stayed bare lines the diagram did not keep, and the delete looked for a pipe under a third name).
+    ''' </summary>
+    <Fact>
+    Public Sub InstallationDiagramDrawsABWireAndPipe()
+        _program.NewDragAndDropProject()
+        Dim counts As New List(Of Integer)
+        Dim labels As List(Of String) = Nothing
+        ProgramUnderTest.WhenShown(Of InstDiaglam)(
+            Sub(editor)
+                Dim diagram = CType(Find(Of TabControl)(editor, "_sdoTab").SelectedTab.Tag, InstrumentDiagram)
+                Dim client = diagram.SdoPage.WindowClient
+                Dim mouse = Sub(button As MouseButtons, x As Integer, y As Integer)
+                                ProgramUnderTest.Raise(client, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, x, y, 0))
+                                ProgramUnderTest.Raise(client, "OnMouseDown", New MouseEventArgs(button, 1, x, y, 0))
+                                ProgramUnderTest.Raise(client, "OnMouseUp", New MouseEventArgs(button, 1, x, y, 0))
+                            End Sub
+                For Each box In {"_abCheck", "_pipeCheck"}
+                    Find(Of CheckBox)(editor, box).Checked = True
+                    mouse(MouseButtons.Left, 100, 100)
+                    mouse(MouseButtons.Left, 300, 200)
+                    mouse(MouseButtons.Right, 300, 200)
+                Next
+                counts.Add(diagram.ABShapes.Count)
+                counts.Add(diagram.PipeShapes.Count)
+                labels = diagram.Texts.Select(Function(t) t.Text).ToList()
+                Find(Of CheckBox)(editor, "_pipeCheck").Checked = False
+                diagram.SdoPage.Selection.Clear()
+                diagram.PipeShapes.ForEach(Sub(pipe) pipe.Select())
+                ProgramUnderTest.Raise(client, "OnPreviewKeyDown", New PreviewKeyDownEventArgs(Keys.Delete))
+                counts.Add(diagram.PipeShapes.Count)
+                ProgramUnderTest.Answer("OK")
+                Find(Of Button)(editor, "_closeBtn").PerformClick()
+            End Sub)
+        Click("_instDiagRbnBtn")
+
+        Assert.Equal({1, 1, 0}, counts)
+        Assert.Contains("A,B", labels)
+    End Sub
+
+    ''' <summary>
     ''' Opens the editor, ticks Show all systems, drags the first system's Refrigerant piping from the Diagrams tree onto
     ''' the page (the tree's drag start, the drop on the page while the drag runs, the drag ended) and closes the editor:
     ''' what the drag threw, how often it asked for a text, the page's texts and the diagram's systems.
