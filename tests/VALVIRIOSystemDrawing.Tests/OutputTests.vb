@@ -199,6 +199,8 @@ Public Class OutputTests
         For Each unit In System.IndoorUnits.Cast(Of IndoorUnit)()
             Assert.Contains(CStr(unit.Master.ModelName), indoor)
         Next
+        ' The indoor unit list heads its columns (System Name among them).
+        Assert.Contains(Resource("D0004F0024"), indoor)
     End Sub
 
     ''' <summary>Drops a ventilator onto the Ventilators tab and goes back to the first system: the ventilator's model.</summary>
