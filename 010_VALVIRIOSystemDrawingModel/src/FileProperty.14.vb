@@ -317,6 +317,17 @@ Partial Public Class FileProperty
         ' Nothing is loaded unless the general tab is present. Both loading flags are still
         ' cleared at the end.
         If Me._propertyTab.TabPages.Contains(Me._generalTabPage) Then
+            ' The project fields are hidden here, but SaveData writes them back in this mode too.
+            With Me.CurrentDocument.Properties
+                Me._projectTitleTextBox.Text = .SubjectName
+                LoadCycle()
+                Me._50HzRadioBtn_CheckedChanged(Nothing, Nothing)
+                LoadRegion()
+                Me._refierenceNoTextBox.Text = .ReferenceNo
+                Me._refierenceTextBox.Text = .ReferenceText
+                Me._preparedTextBox.Text = .PreparedByText
+                Me._revisonTextBox.Text = .RevisionText
+            End With
             Dim aTubingSys As TubingSystem = Me._activeSystem
             Me._systemLoading = True
             ' An empty system name leaves the text box as it was.

@@ -282,10 +282,14 @@ Public Class ProjectTests
     <Fact>
     Public Sub SystemPropertiesRenameTheSystemTab()
         Dim doc = _program.NewDragAndDropProject()
+        doc.Properties.Cycle = CycleKeys.Hz60
+        Dim title = doc.Properties.SubjectName
         EnterText("_systemNameTextBox", "Ground floor")
         Click("_systemRibbonButton")
         Assert.Equal("Ground floor", doc.ActiveSystem.Text)
         Assert.Contains("Ground floor", SystemTabs())
+        ' The project's title and frequency, not shown in System Properties, stay as they were.
+        Assert.Equal(Of Object)({title, CycleKeys.Hz60}, {doc.Properties.SubjectName, doc.Properties.Cycle})
     End Sub
 
     <Fact>
