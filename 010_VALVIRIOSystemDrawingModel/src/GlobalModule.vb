@@ -570,7 +570,7 @@ Public Module GlobalModule
         備考 = 108
         情報シンボル内蔵記号 = 120
         文消しの四角 = 102
-        Riser = 10
+        Riser = 11
         Text = TubingLength
     End Enum
 

@@ -53,6 +53,51 @@ Public Class PipingTests
         Assert.True(System.SdoPage.Layers(ReservedLayerKeys.RefrigerantTubing).Visible)
     End Sub
 
+    ''' <summary>Clicks the floor's grid above the drawing, which makes that floor the one shown.</summary>
+    Private Sub ShowFloor(name As String)
+        Dim grid = _program.Control(Of Panel)("_floorPanel").Controls.OfType(Of C1.Win.C1FlexGrid.C1FlexGrid)().First(Function(g) TypeOf g.GetUserData(0, 0) Is Floor AndAlso CType(g.GetUserData(0, 0), Floor).FloorName = name)
+        ProgramUnderTest.Raise(grid, "OnGotFocus", EventArgs.Empty)
+        Assert.Equal(name, System.ActiveFloor.FloorName)
+    End Sub
+
+    ''' <summary>
+    ''' A system drawn per floor, the outdoor unit and an indoor unit on 1F, an indoor unit on 2F: Automatic Piping
+    ''' on each floor joins the pipes at the risers the floors got (they lay on the units' layer, where a pipe's end
+    ''' finds no riser), and 2F's power wiring view draws (it failed with "Sequence contains no elements").
+    ''' </summary>
+    <Fact>
+    Public Sub AutoPipingOnEachFloorJoinsThePipesAtTheRisers()
+        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog)
+                                                        ProgramUnderTest.Field(Of RadioButton)(dialog, "_separateDrawing").Checked = True
+                                                        ProgramUnderTest.Field(Of TabControl)(dialog, "_propertyTab").SelectedTab = ProgramUnderTest.Field(Of TabPage)(dialog, "_floorTabPage")
+                                                        Dim grid = ProgramUnderTest.Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(dialog, "_floorsGrid")
+                                                        For Each floor In {"1F", "2F"}
+                                                            ProgramUnderTest.Field(Of Button)(dialog, "_newFloorButton").PerformClick()
+                                                            grid(grid.Rows.Count - 1, 1) = floor
+                                                            grid(grid.Rows.Count - 1, 2) = If(floor = "1F", 0D, 3.5D)
+                                                        Next
+                                                        ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
+                                                    End Sub)
+        Click("_systemRibbonButton")
+        ShowFloor("1F")
+        _program.DropFromToolBox(0, 300, 100)
+        _program.DropFromToolBox(1, 150, 350)
+        ShowFloor("2F")
+        _program.DropFromToolBox(1, 450, 350)
+        For Each floor In {"1F", "2F"}
+            ShowFloor(floor)
+            ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
+            Click("_autoTubeRibbonButton")
+        Next
+
+        Assert.Equal(2, System.Risers.Count)
+        Assert.All(System.Risers.Cast(Of Riser)(), Sub(r) Assert.True(r.InItems.Count = 1 AndAlso r.OutItems.Count = 1))
+        Assert.All(System.Tubes.Cast(Of Tube)(), Sub(t) Assert.True(t.InItems.Count = 1 AndAlso t.OutItems.Count = 1))
+        Assert.All(System.IndoorUnits.Cast(Of IndoorUnit)(), Sub(iu) Assert.IsType(Of Tube)(Assert.Single(iu.InItems)))
+        Click("_powerWiringViewRibbonToggleButton")
+        Assert.True(System.SdoPage.Layers(System.ConvertToActiveFloorLayerKey(ReservedLayerKeys.PowerSupplyWiring)).Visible)
+    End Sub
+
     <Fact>
     Public Sub AutoPipingWarnsWithoutUnitsAndDrawsNothingOnCancel()
         Dim warned = False
