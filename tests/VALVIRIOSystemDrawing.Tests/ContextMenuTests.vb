@@ -96,19 +96,7 @@ Public Class ContextMenuTests
 
     <Fact>
     Public Sub RiserDroppedBetweenTwoFloorsIsDeletedFromItsContextMenu()
-        ' System properties: separate drawings per floor, two floors.
-        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog)
-                                                        ProgramUnderTest.Field(Of RadioButton)(dialog, "_separateDrawing").Checked = True
-                                                        ProgramUnderTest.Field(Of TabControl)(dialog, "_propertyTab").SelectedTab = ProgramUnderTest.Field(Of TabPage)(dialog, "_floorTabPage")
-                                                        Dim grid = ProgramUnderTest.Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(dialog, "_floorsGrid")
-                                                        For Each floor In {"1F", "2F"}
-                                                            ProgramUnderTest.Field(Of Button)(dialog, "_newFloorButton").PerformClick()
-                                                            grid(grid.Rows.Count - 1, 1) = floor
-                                                            grid(grid.Rows.Count - 1, 2) = If(floor = "1F", 0D, 3.5D)
-                                                        Next
-                                                        ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
-                                                    End Sub)
-        Ribbon("_systemRibbonButton")
+        _program.SeparateDrawingsForTwoFloors()
         Assert.Equal(2, System.Floors.Count)
         Drop(Of FixedOutdoorUnit)(200, 100)
         Dim before = System.Risers.Cast(Of Riser)().ToList()

@@ -268,6 +268,22 @@ Public Class ProgramUnderTest
         Return _mainWindow.ActiveDocument
     End Function
 
+    ''' <summary>System properties as a user draws the active system per floor: separate drawings, floors 1F (0 m) and 2F (3.5 m), OK.</summary>
+    Public Sub SeparateDrawingsForTwoFloors()
+        WhenShown(Of FileProperty)(Sub(dialog)
+                                       Field(Of RadioButton)(dialog, "_separateDrawing").Checked = True
+                                       Field(Of TabControl)(dialog, "_propertyTab").SelectedTab = Field(Of TabPage)(dialog, "_floorTabPage")
+                                       Dim grid = Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(dialog, "_floorsGrid")
+                                       For Each floor In {"1F", "2F"}
+                                           Field(Of Button)(dialog, "_newFloorButton").PerformClick()
+                                           grid(grid.Rows.Count - 1, 1) = floor
+                                           grid(grid.Rows.Count - 1, 2) = If(floor = "1F", 0D, 3.5D)
+                                       Next
+                                       Field(Of Button)(dialog, "_okButton").PerformClick()
+                                   End Sub)
+        Control(Of C1.Win.C1Ribbon.RibbonButton)("_systemRibbonButton").PerformClick()
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         For Each form As Form In Application.OpenForms.Cast(Of Form)().ToArray()
             form.Dispose()

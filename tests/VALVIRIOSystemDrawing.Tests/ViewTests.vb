@@ -275,18 +275,7 @@ Public Class ViewTests
     <Fact>
     Public Sub IsometricToolBoxListsTheFloorsOfASystemDrawnPerFloor()
         _program.NewDragAndDropProject()
-        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog)
-                                                        ProgramUnderTest.Field(Of RadioButton)(dialog, "_separateDrawing").Checked = True
-                                                        ProgramUnderTest.Field(Of TabControl)(dialog, "_propertyTab").SelectedTab = ProgramUnderTest.Field(Of TabPage)(dialog, "_floorTabPage")
-                                                        Dim grid = ProgramUnderTest.Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(dialog, "_floorsGrid")
-                                                        For Each floor In {"1F", "2F"}
-                                                            ProgramUnderTest.Field(Of Button)(dialog, "_newFloorButton").PerformClick()
-                                                            grid(grid.Rows.Count - 1, 1) = floor
-                                                            grid(grid.Rows.Count - 1, 2) = If(floor = "1F", 0D, 3.5D)
-                                                        Next
-                                                        ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
-                                                    End Sub)
-        Click("_systemRibbonButton")
+        _program.SeparateDrawingsForTwoFloors()
         _program.DropFromToolBox(0, 300, 100)
         ClickIsometricTab()
 
