@@ -423,8 +423,8 @@ Partial Public Class SPGDSSdoWrapper
             ' A central controller is placed as the central control's own shapes (central control layer).
             shapes = CentralControl.GetInstance(_activeSystem).ControllerImages.getControllerShape(baseObject)
         Else
-            ' Flow selectors and shutoff valves go on the accessory layer, where the tube split looks for them.
-            Dim layerKey As ReservedLayerKeys = If(objectType = ObjectTypeKeys.電磁弁 OrElse objectType = ObjectTypeKeys.シャットオフバルブ, ReservedLayerKeys.Accessories, ReservedLayerKeys.Unit)
+            ' Flow selectors and shutoff valves go on the accessory layer, risers on the riser layer, where the tube split looks for them.
+            Dim layerKey As ReservedLayerKeys = If(objectType = ObjectTypeKeys.立ち管, ReservedLayerKeys.Riser, If(objectType = ObjectTypeKeys.電磁弁 OrElse objectType = ObjectTypeKeys.シャットオフバルブ, ReservedLayerKeys.Accessories, ReservedLayerKeys.Unit))
             Dim shape As SdoImageShape = _activeSystem.SpgAddSdoImageShape(shapes, New SdoPoint(0, 0), imageName, objectType, layerKey, isFlexAirStand)
             shape.Tag = baseObject
             ' The drop copies the shape onto the page's active layer, so that is the shape's layer.
@@ -1012,7 +1012,7 @@ Partial Public Class SPGDSSdoWrapper
     ''' 付属品（ライザー）を指定階に追加する
     ''' </summary>
     Public Function AddShapeAccessory(ByVal page As SdoPage, ByVal accessory As GlobalModule.AccessoriesEnum, ByVal pin As SdoPoint, ByVal floorKey As Integer, ByVal undoBuffer As SdoUndoBuffer) As Riser
-        Dim imageShape As SdoImageShape = _activeSystem.SpgAddSdoImageShape(page.Shapes, pin, accessory.ToString, ObjectTypeKeys.立ち管)
+        Dim imageShape As SdoImageShape = _activeSystem.SpgAddSdoImageShape(page.Shapes, pin, accessory.ToString, ObjectTypeKeys.立ち管, ReservedLayerKeys.Riser)
         Dim newRiser As Riser = _activeSystem.Risers.Add()
         imageShape.Tag = newRiser
         imageShape.LayerKey = _activeSystem.ConvertToFloorLayerKey(imageShape.LayerKey, floorKey)

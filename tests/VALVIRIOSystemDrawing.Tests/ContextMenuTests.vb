@@ -105,9 +105,12 @@ Public Class ContextMenuTests
         ' A riser rising from this floor and its partner coming down on the floor above.
         Dim added = System.Risers.Cast(Of Riser)().Except(before).OrderBy(Function(r) r.Floor.Elevation).ToList()
         Assert.Equal(New RISER_TYPE_ENUM() {RISER_TYPE_ENUM.Rise, RISER_TYPE_ENUM.Descent}, added.Select(Function(r) r.Type).ToArray())
+        ' Both on their floor's riser layer, where Automatic Piping joins a pipe's end to a riser (they lay on the units' layer).
+        Assert.All(added, Sub(r) Assert.Equal(System.ConvertToFloorLayerKey(ReservedLayerKeys.Riser, r.FloorKey), r.Shape.LayerKey))
 
-        Assert.Contains("_deleteDownRiserToolStripMenuItem", _program.RightClick(added(0).Shape))
-        _program.MenuItem("_deleteDownRiserToolStripMenuItem")
+        ' The rising riser itself is clicked (not its partner from the floor above): it offers deleting the riser going up.
+        Assert.Contains("_deleteUpRiserToolStripMenuItem", _program.RightClick(added(0).Shape))
+        _program.MenuItem("_deleteUpRiserToolStripMenuItem")
         Assert.Equal(before, System.Risers.Cast(Of Riser)().ToList())
     End Sub
 
