@@ -1324,20 +1324,22 @@ Public Class DirectDXFforPage
 
     '特殊文字の除去
     Protected Function RemoveSpecialCharacter(multiTexts As String) As String
-        ' Joins the results of CheckSpecialCharacter for every character index.
+        ' Joins the results of CheckSpecialCharacter, which moves m past each code it reads.
         Dim result = ""
         For m As Integer = 0 To multiTexts.Length - 1
             result &= CheckSpecialCharacter(multiTexts, m)
+            ' A code with no closing ; (m set to -1) takes the rest of the text.
+            If m < 0 Then Exit For
         Next
         Return result
     End Function
 
     '文字列検証
-    Protected Function CheckSpecialCharacter(multiTexts As String, ByVal position As Integer) As String
-        ' Returns what replaces the single character at position; RemoveSpecialCharacter calls
-        ' this once per character index. Braces and carets give an empty string, and a
-        ' character with no rule comes back as it is. position is ByVal, so moving it here
-        ' only changes which character the fallback at the end returns.
+    Protected Function CheckSpecialCharacter(multiTexts As String, ByRef position As Integer) As String
+        ' Returns what replaces the character at position; RemoveSpecialCharacter calls this
+        ' from its loop, and position is moved past the rest of a code (the letter of \P, \\
+        ' or \{, up to the ; of \C...;), so those characters are not read again. Braces and
+        ' carets give an empty string, and a character with no rule comes back as it is.
         Dim canUse = False
         Dim replace = ""
         If multiTexts.Substring(position, 1) = "\" Then

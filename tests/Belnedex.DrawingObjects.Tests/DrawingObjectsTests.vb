@@ -230,6 +230,27 @@ Public Class DrawingObjectsTests
         End Using
     End Sub
 
+    ' An MTEXT's codes are read as the exporter writes them (ProcessesMultiText): \P is a line
+    ' break, \\ and \{ \} stand for the characters, \C...; is dropped; the letters after the
+    ' backslash are not shown. A code without its ; takes the rest of the text.
+    <Fact>
+    Public Sub DxfImport_MTextCodesBecomeTheirCharacters()
+        Dim file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".dxf")
+        IO.File.WriteAllText(file, String.Join(vbCrLf, {
+            "0", "SECTION", "2", "TABLES", "0", "TABLE", "2", "LAYER",
+            "0", "LAYER", "2", "WALL", "70", "0", "62", "1", "6", "CONTINUOUS",
+            "0", "ENDTAB", "0", "ENDSEC",
+            "0", "SECTION", "2", "ENTITIES",
+            "0", "MTEXT", "8", "WALL", "10", "0", "20", "0", "40", "10", "71", "1", "72", "1", "1", "A\\B\{x\}\PTwo \C1;red",
+            "0", "MTEXT", "8", "WALL", "10", "0", "20", "0", "40", "10", "71", "1", "72", "1", "1", "cut\H2",
+            "0", "ENDSEC", "0", "EOF", ""}))
+        Dim stream As New DirectDXFStream()
+        Assert.True(stream.LoadFile(file, Nothing))
+        Dim page As New SdoPage(New SdoRoot())
+        Assert.Equal(2, New DirectDXFforPage().Load(page, Nothing, "", -1, stream, False, 0.0, 0.0))
+        Assert.Equal({"A\B{x}" & vbCrLf & "Two red", "cut"}, page.Shapes.Cast(Of SdoTextShape).Select(Function(t) t.Text))
+    End Sub
+
     ' A file cut off after a group code is not a DXF: the load fails with the reader's message
     ' and keeps no file name.
     <Fact>
