@@ -410,11 +410,23 @@ Public Class ToolsTests
     Public Sub UnitPriceEditsPersistAcrossARestart()
         Dim shown As Decimal = -1
         Dim model As String = Nothing
+        Dim typed As New List(Of Object)
         WithUnitPricing(Sub(grid, dialog)
                             model = CStr(grid(1, 0))
-                            grid(1, 3) = 1234.5D
+                            ' Typed into the price cell: a price that is no number leaves the price as it was.
+                            For Each entry In {"12x", "1234.5"}
+                                grid.StartEditing(1, 3)
+                                grid.Editor.Text = entry
+                                Try
+                                    grid.FinishEditing()
+                                    typed.Add(grid(1, 3))
+                                Catch ex As Exception
+                                    typed.Add(ex.GetType().Name)
+                                End Try
+                            Next
                             Ctl(Of Button)(dialog, "_saveButton").PerformClick()
                         End Sub)
+        Assert.Equal(New Object() {0D, 1234.5D}, typed)
         ' The settings are written when the program ends and read when it starts again.
         Dim field = GetType(Root).GetField("_appConfig", Flags)
         CType(field.GetValue(_program), AppConfig).Dispose()
