@@ -117,6 +117,20 @@ Public Class UnitTests
         Assert.True(_program.Page.Shapes.Contains(IndoorUnit().Shape))
         Ribbon("_redoRibbonButton")
         Assert.Empty(System.IndoorUnits)
+
+        ' An outdoor unit comes back too (the page's adding handler took it out of what the undo adds).
+        Drop(Of FixedOutdoorUnit)(200, 100)
+        Dim ou = System.OutdoorUnits.Cast(Of OutdoorUnit)().Single()
+        _program.RightClick(ou.Shape)
+        _program.MenuItem("_deleteMenuItem")
+        Assert.Empty(System.OutdoorUnits)
+        Ribbon("_undoRibbonButton")
+        Dim back = System.OutdoorUnits.Cast(Of OutdoorUnit)().Single()
+        Assert.Equal(ou.Key, back.Key)
+        Assert.Same(ou.Master, back.Master)
+        Assert.True(_program.Page.Shapes.Contains(back.Shape))
+        Ribbon("_redoRibbonButton")
+        Assert.Empty(System.OutdoorUnits)
     End Sub
 
     <Fact>
