@@ -16,8 +16,9 @@ Partial Public Class SPGDSSdoWrapper
         ' only after it.
         Dim deleteShapeList As List(Of SdoShape) = New List(Of SdoShape)()
 
-        ' Outdoor units are stripped from the list unless the argument is "New" or an undo/redo brings them back. Each is removed
-        ' from the page and from the list, and a list left empty cancels the add.
+        ' Outdoor units are stripped from the list unless the argument is "New" or an undo/redo
+        ' brings them back. Each is removed from the page and from the list, and a list left empty
+        ' cancels the add.
         If (e.Argument IsNot Nothing AndAlso CStr(e.Argument) = "New") OrElse e.ActionType = ShapeEventActionTypes.UndoRedo Then
         Else
             '衝突した回路図CollectionからOutdoorUnitを全て削除
