@@ -1163,7 +1163,7 @@ Partial Public Class SPGDSSdoWrapper
                         Next
 
 
-                    Case SdoShapeTypes.線分, SdoShapeTypes.ポリライン
+                    Case SdoShapeTypes.線分, SdoShapeTypes.ポリライン, SdoShapeTypes.直角ポリライン
                         ' Objects connected to the line are detached first, before any
                         ' tube-specific cleanup.
                         _activeSystem.RemoveLineConnectedObject(CType(deletingShape, SdoShape))

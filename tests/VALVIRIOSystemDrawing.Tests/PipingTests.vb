@@ -139,6 +139,19 @@ Public Class PipingTests
         Assert.Equal(3, System.IndoorUnits.Count)
     End Sub
 
+    ' A pipe selected and deleted (the context menu's Delete) leaves the system's pipes (the pipes are right-angle polylines, which the
+    ' page's deleting handler did not take out of the system).
+    <Fact>
+    Public Sub DeletedPipeLeavesTheSystem()
+        PlaceUnitsAndPipe()
+        Dim pipe = System.Tubes.Cast(Of Tube)().Last(Function(t) t.OutItems.OfType(Of IndoorUnit)().Any())
+        _program.Page.Selection.Clear()
+        _program.Page.Selection.Add(pipe.Shape)
+        _program.MenuItem("_deleteMenuItem")
+        Assert.DoesNotContain(pipe, System.Tubes.Cast(Of Tube)())
+        Assert.All(System.Tubes.Cast(Of Tube)(), Sub(t) Assert.True(_program.Page.Shapes.Contains(t.Shape)))
+    End Sub
+
     <Fact>
     Public Sub ControlAndPowerWiringViewAutoAndClear()
         PlaceUnitsAndPipe()
