@@ -235,6 +235,26 @@ Public Class OutputTests
     End Sub
 
     ''' <summary>
+    ''' The address list: a smart manager dropped onto the system's thumbnail on the Central Controls tab gives
+    ''' Excel output a workbook of its own (named by the manager's model, from the template its master data names) with the system's units.
+    ''' </summary>
+    <PrinterFact>
+    Public Sub ExcelAddressListWritesTheManagersSystem()
+        Dim first = System
+        Dim tab = _program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemC1DockingTab")
+        tab.SelectedTab = tab.TabPages.Cast(Of C1.Win.C1Command.C1DockingTabPage)().First(Function(p) CType(p.Tag, TubingSystem).Text = "Central Controls")
+        Application.DoEvents()
+        Dim manager = _program.DropController(2, CentralControl.GetThumbnailImageGroup(first.Key.ToString).Items.Single(Function(t) t.SystemKey = first.Key.ToString).tagetObject)
+        tab.SelectedIndex = 0
+        Application.DoEvents()
+        ExcelReportTexts(ReportNo.Rpt19)
+        Dim texts = WorkbookTexts(Path.Combine(_program.UserFolder, manager.Master.ModelNumber & ".xlsx"))
+        ' Units of no address set yet share one row (the report lists an address once): the first indoor unit's.
+        Assert.Contains(CStr(System.OutdoorUnits.Cast(Of OutdoorUnit)().First().Master.ModelName), texts)
+        Assert.Contains(CStr(System.IndoorUnits.Cast(Of IndoorUnit)().First().Master.ModelName), texts)
+    End Sub
+
+    ''' <summary>
     ''' Makes a PDF through the PDF dialog with the reports <paramref name="pick"/> ticks, and returns the
     ''' pages the dialog counted, the pages the preview shows and the pages of the saved file.
     ''' </summary>
