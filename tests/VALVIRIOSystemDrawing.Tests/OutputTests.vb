@@ -201,6 +201,8 @@ Public Class OutputTests
         Next
         ' The indoor unit list heads its columns (System Name among them).
         Assert.Contains(Resource("D0004F0024"), indoor)
+        ' Under Air Flow (m³/h): the first unit's (IU-C028) high fan speed airflow, 780 m³/h.
+        Assert.Contains("780", indoor)
     End Sub
 
     ''' <summary>Drops a ventilator onto the Ventilators tab and goes back to the first system: the ventilator's model.</summary>
