@@ -203,7 +203,27 @@ Public Class OutputTests
         Assert.Contains(Resource("D0004F0024"), indoor)
         ' Under Air Flow (m³/h): the first unit's (IU-C028) high fan speed airflow, 780 m³/h.
         Assert.Contains("780", indoor)
+        ' The outdoor unit list's System Name heading stands above the system's name.
+        ExcelReportTexts(ReportNo.Rpt21)
+        Dim cells = TextCells(Path.Combine(_program.UserFolder, "report-21.xlsx"))
+        Dim heading = Regex.Match(cells.First(Function(c) c.Value = Resource("D0004F0024")).Key, "([A-Z]+)(\d+)")
+        Dim value = Regex.Match(cells.First(Function(c) c.Value = Me.System.Text).Key, "([A-Z]+)(\d+)")
+        Assert.Equal(heading.Groups(1).Value, value.Groups(1).Value)
+        Assert.True(CInt(heading.Groups(2).Value) < CInt(value.Groups(2).Value))
     End Sub
+
+    ''' <summary>The text cells of an .xlsx workbook's sheets: cell reference and text.</summary>
+    Private Shared Function TextCells(path As String) As List(Of KeyValuePair(Of String, String))
+        Using zip = ZipFile.OpenRead(path)
+            Dim read = Function(entry As ZipArchiveEntry)
+                           Using reader As New StreamReader(entry.Open())
+                               Return reader.ReadToEnd()
+                           End Using
+                       End Function
+            Dim strings = Regex.Matches(read(zip.GetEntry("xl/sharedStrings.xml")), "<si>([\s\S]*?)</si>").Cast(Of Match)().Select(Function(si) String.Concat(Regex.Matches(si.Value, "<t[^>]*>([^<]*)</t>").Cast(Of Match)().Select(Function(t) Net.WebUtility.HtmlDecode(t.Groups(1).Value)))).ToList()
+            Return zip.Entries.Where(Function(e) e.FullName.StartsWith("xl/worksheets/sheet")).SelectMany(Function(e) Regex.Matches(read(e), "<c r=""([A-Z]+\d+)""[^>]*t=""s""[^>]*><v>(\d+)</v>").Cast(Of Match)().Select(Function(m) New KeyValuePair(Of String, String)(m.Groups(1).Value, strings(CInt(m.Groups(2).Value))))).ToList()
+        End Using
+    End Function
 
     ''' <summary>Drops a ventilator onto the Ventilators tab and goes back to the first system: the ventilator's model.</summary>
     Private Function DropVentilator() As String
