@@ -882,8 +882,8 @@ Public Module GlobalModule
         Follwer
         Individual = 0
         Group = 4
-        Independent
-        Subordinate
+        Independent = 0
+        Subordinate = 6
         grp_Y
         MasterOfGroup
         GroupControl

@@ -274,6 +274,8 @@ Public Class OutputTests
         ' Units of no address set yet share one row (the report lists an address once): the first indoor unit's.
         Assert.Contains(CStr(System.OutdoorUnits.Cast(Of OutdoorUnit)().First().Master.ModelName), texts)
         Assert.Contains(CStr(System.IndoorUnits.Cast(Of IndoorUnit)().First().Master.ModelName), texts)
+        ' An individually controlled unit's group / indoor unit name has no group part ("group/").
+        Assert.DoesNotContain(texts, Function(t) t.StartsWith("/"))
     End Sub
 
     ''' <summary>
