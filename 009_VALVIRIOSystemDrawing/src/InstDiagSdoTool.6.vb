@@ -169,6 +169,66 @@ Partial Public Class InstDiagSdoTool
 
 
         ''' <summary>
+        ''' データとPAGEに残った図形のSYNC: records of shapes gone from the page are dropped (RemoveGhostCollection), and
+        ''' the shapes an undo or redo put back (new instances under their old keys, which no record holds) are recorded
+        ''' again as they were added: wires by their kind, drawn shapes, texts (a comment's text with its owner), pictures,
+        ''' systems and legends.
+        ''' </summary>
+        Public Sub NormalizationShapes()
+            RemoveGhostCollection()
+            Dim dia = MyInstrumentDiagram
+            If dia Is Nothing Then Return
+            Dim recorded As New HashSet(Of SdoShape)(dia.Rs485Shapes.Concat(dia.UhShapes).Concat(dia.UVShapes).Concat(dia.ABShapes).Concat(dia.PipeShapes).
+                Concat(dia.UVDecoShapes).Concat(dia.ABDecoShapes).Concat(dia.UHDecoShapes).Concat(dia.UserDecoShapes).Cast(Of SdoShape).
+                Concat(dia.Lines).Concat(dia.Curves).Concat(dia.Squares).Concat(dia.Circles).Concat(dia.Rounds).Concat(dia.Texts).Concat(dia.Images))
+            For Each shape In MySdoPage.Shapes.Where(Function(row) row.ParentShapeKey = -1 AndAlso Not recorded.Contains(row)).ToList
+                If TypeOf shape Is SdoPolylineShape AndAlso TypeOf shape.Tag Is GlobalModule.WireKinds Then
+                    Select Case CType(shape.Tag, GlobalModule.WireKinds)
+                        Case GlobalModule.WireKinds.RS485 : MyRs485Shapes.Add(CType(shape, SdoPolylineShape))
+                        Case GlobalModule.WireKinds.Uh, GlobalModule.WireKinds.UhU3U4, GlobalModule.WireKinds.U3U4, GlobalModule.WireKinds.UhMain, GlobalModule.WireKinds.UhBranch : MyUhShapes.Add(CType(shape, SdoPolylineShape))
+                        Case GlobalModule.WireKinds.Uv, GlobalModule.WireKinds.UvU1U2, GlobalModule.WireKinds.U1U2, GlobalModule.WireKinds.UvMain, GlobalModule.WireKinds.UvBranch : MyUVShapes.Add(CType(shape, SdoPolylineShape))
+                        Case GlobalModule.WireKinds.AB : MyABShapes.Add(CType(shape, SdoPolylineShape))
+                        Case GlobalModule.WireKinds.Pipe : MyPipeShapes.Add(CType(shape, SdoPolylineShape))
+                        Case GlobalModule.WireKinds.UvDeco : MyUvDecoShapes.Add(CType(shape, SdoPolylineShape))
+                        Case GlobalModule.WireKinds.AbDeco : MyABDecoShapes.Add(CType(shape, SdoPolylineShape))
+                        Case GlobalModule.WireKinds.UhDeco : MyUhDecoShapes.Add(CType(shape, SdoPolylineShape))
+                        Case GlobalModule.WireKinds.UserDecoLine : dia.UserDecoShapes.Add(CType(shape, SdoPolylineShape))
+                    End Select
+                ElseIf TypeOf shape Is SdoTextShape Then
+                    MyTexts.Add(CType(shape, SdoTextShape))
+                    Dim ownerKey = MyInstDiagSdoTool.GetImgKeyFromTxShpTag(shape)
+                    Dim owner = If(ownerKey > -1 AndAlso MySdoPage.Shapes.Contains(ownerKey), MySdoPage.Shapes(ownerKey), Nothing)
+                    If owner IsNot Nothing Then
+                        shape.Tag = owner
+                        Dim comment = MyCtrlComments.FirstOrDefault(Function(row) row.OwnerShape.Key = owner.Key)
+                        If comment Is Nothing Then
+                            comment = New InstDiagComment With {.OwnerShape = owner, .CommentShapes = New List(Of SdoTextShape)}
+                            MyCtrlComments.Add(comment)
+                        End If
+                        comment.OwnerShape = owner
+                        comment.CommentShapes.Add(CType(shape, SdoTextShape))
+                    End If
+                ElseIf shape.LayerKey = InstDiagramConst.LayerKeys.UserShape Then
+                    MyInstDiagSdoTool.AddUniqueCollection(MyLineShapes, shape)
+                    MyInstDiagSdoTool.AddUniqueCollection(dia.Curves, shape)
+                    MyInstDiagSdoTool.AddUniqueCollection(dia.Squares, shape)
+                    MyInstDiagSdoTool.AddUniqueCollection(dia.Circles, shape)
+                    MyInstDiagSdoTool.AddUniqueCollection(dia.Rounds, shape)
+                ElseIf shape.LayerKey = InstDiagramConst.LayerKeys.Image Then
+                    MyInstDiagSdoTool.AddUniqueCollection(dia.Images, shape)
+                ElseIf TypeOf shape.Tag Is SysItem AndAlso Not MySysItems.Any(Function(row) row.GroupShapeKey = shape.Key) Then
+                    CType(shape.Tag, SysItem).GroupShapeKey = shape.Key
+                    MySysItems.Add(CType(shape.Tag, SysItem))
+                ElseIf TypeOf shape.Tag Is LegendItem AndAlso TypeOf shape Is SdoGroupShape Then
+                    Dim legend = CType(shape.Tag, LegendItem)
+                    legend.GroupShape = CType(shape, SdoGroupShape)
+                    legend.Shapes = MySdoPage.Shapes.Where(Function(row) row.ParentShapeKey = shape.Key).ToList
+                    If Not MyLegends.Contains(legend) Then MyLegends.Add(legend)
+                End If
+            Next
+        End Sub
+
+        ''' <summary>
         ''' undoバッファを記録
         ''' </summary>
         ''' <param name="e"></param>
@@ -272,7 +332,7 @@ Partial Public Class InstDiagSdoTool
                 End Try
 
                 'データとPAGEに残った図形のSYNC
-                RemoveGhostCollection()
+                NormalizationShapes()
 
             Finally
                 ' 選択クリア
@@ -320,7 +380,7 @@ Partial Public Class InstDiagSdoTool
                     Me.MyUndoBuffers.Clear()
                 End Try
 
-                RemoveGhostCollection()
+                NormalizationShapes()
                 ' Unlike undo, drawing here happens only on the normal path.
                 Me.MySdoPage.Draw()
             Finally

@@ -630,4 +630,34 @@ Public Class ViewTests
         Assert.StartsWith(doc.InstDiaglams.ImageTemporary.FullPath, shown)
         Assert.True(width > 0)
     End Sub
+    ''' <summary>
+    ''' Job 18: an A,B wire drawn, undone and redone with the editor's buttons, then Save: the diagram keeps the wire
+    ''' and its label (the redo put them back on the page as new shapes that no record of the diagram held, so the
+    ''' save dropped them).
+    ''' </summary>
+    <Fact>
+    Public Sub InstallationDiagramRedoKeepsTheRedoneWireInTheDiagram()
+        Dim doc = _program.NewDragAndDropProject()
+        ProgramUnderTest.WhenShown(Of InstDiaglam)(
+            Sub(editor)
+                Dim client = CType(Find(Of TabControl)(editor, "_sdoTab").SelectedTab.Tag, InstrumentDiagram).SdoPage.WindowClient
+                Find(Of CheckBox)(editor, "_abCheck").Checked = True
+                For Each pt In {New Point(100, 100), New Point(300, 200)}
+                    ProgramUnderTest.Raise(client, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, pt.X, pt.Y, 0))
+                    ProgramUnderTest.Raise(client, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, pt.X, pt.Y, 0))
+                    ProgramUnderTest.Raise(client, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, pt.X, pt.Y, 0))
+                Next
+                ProgramUnderTest.Raise(client, "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, 300, 200, 0))
+                ProgramUnderTest.Raise(client, "OnMouseUp", New MouseEventArgs(MouseButtons.Right, 1, 300, 200, 0))
+                Find(Of CheckBox)(editor, "_abCheck").Checked = False
+                For Each button In {"_undoButton", "_redoButton", "_saveButton"}
+                    CType(GetType(InstDiaglam).GetProperty(button, Flags).GetValue(editor), ToolStripButton).PerformClick()
+                Next
+                Find(Of Button)(editor, "_closeBtn").PerformClick()
+            End Sub)
+        Click("_instDiagRbnBtn")
+
+        Assert.Equal(1, doc.InstDiaglams(0).ABShapes.Count)
+        Assert.Contains(doc.InstDiaglams(0).Texts, Function(t) t.Text = "A,B")
+    End Sub
 End Class
