@@ -326,7 +326,7 @@ Partial Public Class InstDiagSdoTool
                     ' wire kind.
                     shape.Tag = GlobalModule.WireKinds.Line
                     Me.AddUniqueCollection(_instDiaglam.ActiveInstrumentDiagram.Lines, shape)
-                Case SdoShapeTypes.スプライン
+                Case SdoShapeTypes.円弧
                         Me.AddUniqueCollection(_instDiaglam.ActiveInstrumentDiagram.Curves, shape)
                     Case SdoShapeTypes.長方形
                         Me.AddUniqueCollection(_instDiaglam.ActiveInstrumentDiagram.Squares, shape)

@@ -191,7 +191,7 @@ Partial Public Class InstDiagSdoTool
                         Select Case shpDel.ShapeType
                             Case SdoShapeTypes.線分
                                 SafelyRemoveCollection(instDiagram.Lines, shpDel)
-                            Case SdoShapeTypes.スプライン
+                            Case SdoShapeTypes.円弧
                                 SafelyRemoveCollection(instDiagram.Curves, shpDel)
                             Case SdoShapeTypes.長方形
                                 SafelyRemoveCollection(instDiagram.Squares, shpDel)

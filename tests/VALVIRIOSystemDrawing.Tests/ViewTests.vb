@@ -432,10 +432,11 @@ Public Class ViewTests
     End Sub
 
     ''' <summary>
-    ''' Job 18: an A,B wire and a pipe drawn with the editor's Tools (box ticked, corners clicked, a right click
-    ''' ends the line) are the diagram's A,B wire, with its label, and pipe; the pipe selected and deleted with the
-    ''' Delete key leaves the diagram (the boxes drew under names the drawn line's handler did not read, so both
-    ''' stayed bare lines the diagram did not keep, and the delete looked for a pipe under a third name).
+    ''' Job 18: an A,B wire, a pipe and a curve drawn with the editor's Tools (box ticked, points clicked, a right
+    ''' click ends the line) are the diagram's A,B wire, with its label, pipe and curve; the pipe selected and deleted
+    ''' with the Delete key leaves the diagram (the boxes drew under names the drawn line's handler did not read, so both
+    ''' stayed bare lines the diagram did not keep, and the delete looked for a pipe under a third name; the curve box
+    ''' drew a spline, which the diagram's curves, kept as arcs, never took).
     ''' </summary>
     <Fact>
     Public Sub InstallationDiagramDrawsABWireAndPipe()
@@ -451,14 +452,17 @@ Public Class ViewTests
                                 ProgramUnderTest.Raise(client, "OnMouseDown", New MouseEventArgs(button, 1, x, y, 0))
                                 ProgramUnderTest.Raise(client, "OnMouseUp", New MouseEventArgs(button, 1, x, y, 0))
                             End Sub
-                For Each box In {"_abCheck", "_pipeCheck"}
+                For Each box In {"_abCheck", "_pipeCheck", "_curveCheck"}
                     Find(Of CheckBox)(editor, box).Checked = True
                     mouse(MouseButtons.Left, 100, 100)
                     mouse(MouseButtons.Left, 300, 200)
-                    mouse(MouseButtons.Right, 300, 200)
+                    mouse(MouseButtons.Left, 200, 250)
+                    mouse(MouseButtons.Right, 200, 250)
                 Next
+                Find(Of CheckBox)(editor, "_curveCheck").Checked = False
                 counts.Add(diagram.ABShapes.Count)
                 counts.Add(diagram.PipeShapes.Count)
+                counts.Add(diagram.Curves.Count)
                 labels = diagram.Texts.Select(Function(t) t.Text).ToList()
                 Find(Of CheckBox)(editor, "_pipeCheck").Checked = False
                 diagram.SdoPage.Selection.Clear()
@@ -470,7 +474,7 @@ Public Class ViewTests
             End Sub)
         Click("_instDiagRbnBtn")
 
-        Assert.Equal({1, 1, 0}, counts)
+        Assert.Equal({1, 1, 1, 0}, counts)
         Assert.Contains("A,B", labels)
     End Sub
 

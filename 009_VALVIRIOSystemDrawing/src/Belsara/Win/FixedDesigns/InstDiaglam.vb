@@ -162,7 +162,7 @@ Imports VALVIRIO.SystemDrawing.Model.GlobalModule
             
             'Tag設定
             Me._lineCheck.Tag = SdoActionModes.単線
-            Me._curveCheck.Tag = SdoActionModes.スプライン
+            Me._curveCheck.Tag = SdoActionModes.円弧
             Me._squareCheck.Tag = SdoActionModes.長方形
             Me._circleCheck.Tag = SdoActionModes.円
             Me._roundCheck.Tag = SdoActionModes.楕円
