@@ -432,10 +432,11 @@ Public Class ViewTests
     End Sub
 
     ''' <summary>
-    ''' Job 18: an A,B wire and a pipe drawn with the editor's Tools (box ticked, corners clicked, a right click
-    ''' ends the line) are the diagram's A,B wire, with its label, and pipe; the pipe selected and deleted with the
-    ''' Delete key leaves the diagram (the boxes drew under names the drawn line's handler did not read, so both
-    ''' stayed bare lines the diagram did not keep, and the delete looked for a pipe under a third name).
+    ''' Job 18: an A,B wire, a pipe and a curve drawn with the editor's Tools (box ticked, points clicked, a right
+    ''' click ends the line) are the diagram's A,B wire, with its label, pipe and curve; the pipe selected and deleted
+    ''' with the Delete key leaves the diagram (the boxes drew under names the drawn line's handler did not read, so both
+    ''' stayed bare lines the diagram did not keep, and the delete looked for a pipe under a third name; the curve box
+    ''' drew a spline, which the diagram's curves, kept as arcs, never took).
     ''' </summary>
     <Fact>
     Public Sub InstallationDiagramDrawsABWireAndPipe()
@@ -451,14 +452,17 @@ Public Class ViewTests
                                 ProgramUnderTest.Raise(client, "OnMouseDown", New MouseEventArgs(button, 1, x, y, 0))
                                 ProgramUnderTest.Raise(client, "OnMouseUp", New MouseEventArgs(button, 1, x, y, 0))
                             End Sub
-                For Each box In {"_abCheck", "_pipeCheck"}
+                For Each box In {"_abCheck", "_pipeCheck", "_curveCheck"}
                     Find(Of CheckBox)(editor, box).Checked = True
                     mouse(MouseButtons.Left, 100, 100)
                     mouse(MouseButtons.Left, 300, 200)
-                    mouse(MouseButtons.Right, 300, 200)
+                    mouse(MouseButtons.Left, 200, 250)
+                    mouse(MouseButtons.Right, 200, 250)
                 Next
+                Find(Of CheckBox)(editor, "_curveCheck").Checked = False
                 counts.Add(diagram.ABShapes.Count)
                 counts.Add(diagram.PipeShapes.Count)
+                counts.Add(diagram.Curves.Count)
                 labels = diagram.Texts.Select(Function(t) t.Text).ToList()
                 Find(Of CheckBox)(editor, "_pipeCheck").Checked = False
                 diagram.SdoPage.Selection.Clear()
@@ -470,7 +474,7 @@ Public Class ViewTests
             End Sub)
         Click("_instDiagRbnBtn")
 
-        Assert.Equal({1, 1, 0}, counts)
+        Assert.Equal({1, 1, 1, 0}, counts)
         Assert.Contains("A,B", labels)
     End Sub
 
@@ -629,5 +633,35 @@ Public Class ViewTests
 
         Assert.StartsWith(doc.InstDiaglams.ImageTemporary.FullPath, shown)
         Assert.True(width > 0)
+    End Sub
+    ''' <summary>
+    ''' Job 18: an A,B wire drawn, undone and redone with the editor's buttons, then Save: the diagram keeps the wire
+    ''' and its label (the redo put them back on the page as new shapes that no record of the diagram held, so the
+    ''' save dropped them).
+    ''' </summary>
+    <Fact>
+    Public Sub InstallationDiagramRedoKeepsTheRedoneWireInTheDiagram()
+        Dim doc = _program.NewDragAndDropProject()
+        ProgramUnderTest.WhenShown(Of InstDiaglam)(
+            Sub(editor)
+                Dim client = CType(Find(Of TabControl)(editor, "_sdoTab").SelectedTab.Tag, InstrumentDiagram).SdoPage.WindowClient
+                Find(Of CheckBox)(editor, "_abCheck").Checked = True
+                For Each pt In {New Point(100, 100), New Point(300, 200)}
+                    ProgramUnderTest.Raise(client, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, pt.X, pt.Y, 0))
+                    ProgramUnderTest.Raise(client, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, pt.X, pt.Y, 0))
+                    ProgramUnderTest.Raise(client, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, pt.X, pt.Y, 0))
+                Next
+                ProgramUnderTest.Raise(client, "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, 300, 200, 0))
+                ProgramUnderTest.Raise(client, "OnMouseUp", New MouseEventArgs(MouseButtons.Right, 1, 300, 200, 0))
+                Find(Of CheckBox)(editor, "_abCheck").Checked = False
+                For Each button In {"_undoButton", "_redoButton", "_saveButton"}
+                    CType(GetType(InstDiaglam).GetProperty(button, Flags).GetValue(editor), ToolStripButton).PerformClick()
+                Next
+                Find(Of Button)(editor, "_closeBtn").PerformClick()
+            End Sub)
+        Click("_instDiagRbnBtn")
+
+        Assert.Equal(1, doc.InstDiaglams(0).ABShapes.Count)
+        Assert.Contains(doc.InstDiaglams(0).Texts, Function(t) t.Text = "A,B")
     End Sub
 End Class
