@@ -398,4 +398,35 @@ Public Class SelectionTests
         Assert.Equal(GlobalModule.AutoSizeOptionKey.V208_230, _program.Window.ActiveDocument.ActiveSystem.AutosizeOptionKey)
     End Sub
 
+    ''' <summary>
+    ''' A discount (negative markup) given in the quotation is kept: opened again, the dialog shows it and prices
+    ''' each line with it.
+    ''' </summary>
+    <Fact>
+    Public Sub ProjectQuotationKeepsItsDiscount()
+        NewQuotationProject(3)
+        Dim markups As New List(Of Decimal)
+        Dim total As String = Nothing
+        For Each pass In {1, 2}
+            ClickRibbon(Of ProjectQuotationDialog)("_projectQuotationRibbonButton",
+                                                   Sub(dialog)
+                                                       Dim box = ProgramUnderTest.Field(Of NumericUpDown)(dialog, "_markupNumericUpDown")
+                                                       If pass = 1 Then
+                                                           Dim grid = ProgramUnderTest.Field(Of C1FlexGrid)(dialog, "_componentsGrid")
+                                                           Dim row = Enumerable.Range(grid.Rows.Fixed, grid.Rows.Count - grid.Rows.Fixed).Last(Function(r) Not grid.Rows(r).IsNode AndAlso grid.GetUserData(r, 2) IsNot Nothing)
+                                                           grid.StartEditing(row, 4)
+                                                           grid.Editor.Text = "1000"
+                                                           grid.FinishEditing()
+                                                           box.Value = -15
+                                                       Else
+                                                           total = ProgramUnderTest.Field(Of TextBox)(dialog, "_totalTextBox").Text
+                                                       End If
+                                                       markups.Add(box.Value)
+                                                       ProgramUnderTest.Field(Of Button)(dialog, "_closeButton").PerformClick()
+                                                   End Sub)
+        Next
+        Assert.Equal({-15D, -15D}, markups)
+        Assert.Equal(850D, Decimal.Parse(total, Globalization.NumberStyles.Any))
+    End Sub
+
 End Class

@@ -273,7 +273,7 @@ Partial Public Class ProjectQuotationDialog
         '小数点の桁数を更新する
         Dim markUpLen As Integer = CheckDecimalLength(_quotationData.MarkUp.ToString)
         _markupNumericUpDown.DecimalPlaces = markUpLen
-        Me._markupNumericUpDown.Text = _quotationData.MarkUp.ToString
+        TextTools.SetNumValue(Me._markupNumericUpDown, _quotationData.MarkUp)
 
         Me._revisionTextBox.Text = _quotationData.Revision.ToString
         Me._notesTextBox.Text = _quotationData.Notes
