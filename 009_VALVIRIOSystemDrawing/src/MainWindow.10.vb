@@ -211,9 +211,9 @@ Partial Public Class MainWindow
                 ' Set last, after the page is refreshed for this system.
                 _activeSystem.OperationMode = OperationModeKeys.DragAndDropMode
             Next
-            Me.RefreshSystemTabAndSdoPages(False)
             selectd.Activate()
             _activeSystem = selectd
+            Me.RefreshSystemTabAndSdoPages(False)
             _sdoActivePage = _activeSystem.SdoPage
             _sdoWrapper.ActiveSystem = _activeSystem
             RefreshListViewItem()

@@ -291,6 +291,8 @@ Public Class SelectionTests
         Dim systems = _program.Window.ActiveDocument.TubingSystems.Cast(Of TubingSystem)().Where(Function(t) t.IsEditable).ToList()
         Assert.Equal({2, 3}, systems.Select(Function(t) t.IndoorUnits.Count))
         Assert.All(systems, Sub(t) Assert.Equal(1, t.OutdoorUnits.Count))
+        ' The page shown is the active system's, the one the ribbon's commands work on.
+        Assert.Same(_program.Window.ActiveDocument.ActiveSystem.TabPage, _program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemC1DockingTab").SelectedTab)
     End Sub
 
     ''' <summary>The quotation's indoor unit dialog shows its capacity totals in the capacity unit.</summary>
