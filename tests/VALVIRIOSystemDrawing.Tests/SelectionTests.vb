@@ -291,6 +291,8 @@ Public Class SelectionTests
         Dim systems = _program.Window.ActiveDocument.TubingSystems.Cast(Of TubingSystem)().Where(Function(t) t.IsEditable).ToList()
         Assert.Equal({2, 3}, systems.Select(Function(t) t.IndoorUnits.Count))
         Assert.All(systems, Sub(t) Assert.Equal(1, t.OutdoorUnits.Count))
+        ' The page shown is the active system's, the one the ribbon's commands work on.
+        Assert.Same(_program.Window.ActiveDocument.ActiveSystem.TabPage, _program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemC1DockingTab").SelectedTab)
     End Sub
 
     ''' <summary>The quotation's indoor unit dialog shows its capacity totals in the capacity unit.</summary>
@@ -396,6 +398,37 @@ Public Class SelectionTests
         Assert.Equal({"OU-V120", "OU-V200"}, offered)
         Assert.Equal("OU-V200", _program.Window.ActiveDocument.ActiveSystem.GetSystemOuMaster.ModelName)
         Assert.Equal(GlobalModule.AutoSizeOptionKey.V208_230, _program.Window.ActiveDocument.ActiveSystem.AutosizeOptionKey)
+    End Sub
+
+    ''' <summary>
+    ''' A discount (negative markup) given in the quotation is kept: opened again, the dialog shows it and prices
+    ''' each line with it.
+    ''' </summary>
+    <Fact>
+    Public Sub ProjectQuotationKeepsItsDiscount()
+        NewQuotationProject(3)
+        Dim markups As New List(Of Decimal)
+        Dim total As String = Nothing
+        For Each pass In {1, 2}
+            ClickRibbon(Of ProjectQuotationDialog)("_projectQuotationRibbonButton",
+                                                   Sub(dialog)
+                                                       Dim box = ProgramUnderTest.Field(Of NumericUpDown)(dialog, "_markupNumericUpDown")
+                                                       If pass = 1 Then
+                                                           Dim grid = ProgramUnderTest.Field(Of C1FlexGrid)(dialog, "_componentsGrid")
+                                                           Dim row = Enumerable.Range(grid.Rows.Fixed, grid.Rows.Count - grid.Rows.Fixed).Last(Function(r) Not grid.Rows(r).IsNode AndAlso grid.GetUserData(r, 2) IsNot Nothing)
+                                                           grid.StartEditing(row, 4)
+                                                           grid.Editor.Text = "1000"
+                                                           grid.FinishEditing()
+                                                           box.Value = -15
+                                                       Else
+                                                           total = ProgramUnderTest.Field(Of TextBox)(dialog, "_totalTextBox").Text
+                                                       End If
+                                                       markups.Add(box.Value)
+                                                       ProgramUnderTest.Field(Of Button)(dialog, "_closeButton").PerformClick()
+                                                   End Sub)
+        Next
+        Assert.Equal({-15D, -15D}, markups)
+        Assert.Equal(850D, Decimal.Parse(total, Globalization.NumberStyles.Any))
     End Sub
 
 End Class
