@@ -10,17 +10,33 @@ Imports VALVIRIO.SystemDrawing.Model
 Public Class CentralControlImage
 
     ''' <summary>
-    ''' Redraws the thumbnail of ts, or of every system when ts is Nothing or the Central Controls
-    ''' system itself (as its tab passes it), from that system's page (in the latter two cases a
-    ''' ventilator's thumbnail takes the ventilator's image), and takes the controller images again
-    ''' from the image manager. Nothing happens while the central control groups belong to another
-    ''' document.
+    ''' Gives each system and each ventilator of the Ventilators tab that has no thumbnail yet one
+    ''' on the Central Controls page, then redraws the thumbnail of ts, or of every system when ts
+    ''' is Nothing or the Central Controls system itself (as its tab passes it), from that system's
+    ''' page (in the latter two cases a ventilator's thumbnail takes the ventilator's image), and
+    ''' takes the controller images again from the image manager. Nothing happens while the central
+    ''' control groups belong to another document.
     ''' </summary>
     Public Shared Sub RefreshImage(ByVal document As Model.Document, Optional ByVal ts As TubingSystem = Nothing)
         Dim groups As ThumbnailImageGroups = CentralControl.GetThumbnailGroups()
         If groups Is Nothing OrElse groups.TubingSystem Is Nothing OrElse groups.TubingSystem.Document IsNot document Then
             Return
         End If
+
+        ' A system without a thumbnail gets one right of the others, 600 apart as the groups are laid out;
+        ' so does each ventilator of the Ventilators tab (key "HE" & its key).
+        Dim central As TubingSystem = groups.TubingSystem
+        Dim ventilators = document.TubingSystems.ItemOfText("Ventilators").Ventilators.Cast(Of Ventilator).Select(Function(v) CentralControl._thumbnailHeatExchangerTagKey & v.Key.ToString)
+        For Each key As String In document.TubingSystems.Where(Function(s) Not s.IsFixedTab AndAlso Not s.IsTempTubingSystem).Select(Function(s) s.Key.ToString).Concat(ventilators).Where(Function(k) CentralControl.GetThumbnailImageGroup(k) Is Nothing).ToList
+            Dim thumbnail As SdoImageShape = central.SdoPage.Shapes.AddImage(New SdoPoint(0, 0), New SdoSize(520, 520), New Bitmap(260, 260), central.ConvertToActiveFloorLayerKey(ReservedLayerKeys.CentralControls))
+            thumbnail.PinType = SdoShapePinTypes.CenterMiddle
+            Dim right As Double = groups.GetGetMinMaxX()(1)
+            thumbnail.Pin = New SdoPoint(If(right > 0, right + 80 + 260, 300), 260)
+            ' A moved shape's rectangle follows only on Refresh: the next new thumbnail's place is taken from it.
+            thumbnail.Refresh()
+            thumbnail.Tag = key
+            CentralControl.GetInstance(central).AddThumbnailGroup(thumbnail)
+        Next
 
         For Each group As ThumbnailImageGroup In groups
             For Each thumb As ThumbnailImage In group.Items

@@ -225,23 +225,9 @@ Partial Class MainWindow
     Private Sub drawTabImage(ts As TubingSystem)
         Dim tmpTabPageSDO As SdoPage
         Dim tmpTabPageTubingKey As SdoPage
-        tmpTabPageTubingKey = _activeSystem.Document.TubingSystems.ItemOfText("Central Controls").SdoPage
-
-        ' A system without a thumbnail gets one right of the others, 600 apart as the groups are laid out;
-        ' so does each ventilator of the Ventilators tab (key "HE" & its key).
-        Dim central As CentralControl = CentralControl.GetInstance(ts)
-        Dim ventilators = _activeSystem.Document.TubingSystems.ItemOfText("Ventilators").Ventilators.Cast(Of Ventilator).Select(Function(v) CentralControl._thumbnailHeatExchangerTagKey & v.Key.ToString)
-        For Each key As String In _activeSystem.Document.TubingSystems.Where(Function(s) Not s.IsFixedTab AndAlso Not s.IsTempTubingSystem).Select(Function(s) s.Key.ToString).Concat(ventilators).Where(Function(k) CentralControl.GetThumbnailImageGroup(k) Is Nothing).ToList
-            Dim thumbnail As SdoImageShape = tmpTabPageTubingKey.Shapes.AddImage(New SdoPoint(0, 0), New SdoSize(520, 520), New Bitmap(260, 260), ts.ConvertToActiveFloorLayerKey(ReservedLayerKeys.CentralControls))
-            thumbnail.PinType = SdoShapePinTypes.CenterMiddle
-            Dim right As Double = CentralControl.GetThumbnailGroups().GetGetMinMaxX()(1)
-            thumbnail.Pin = New SdoPoint(If(right > 0, right + 80 + 260, 300), 260)
-            ' A moved shape's rectangle follows only on Refresh: the next new thumbnail's place is taken from it.
-            thumbnail.Refresh()
-            thumbnail.Tag = key
-            central.AddThumbnailGroup(thumbnail)
-        Next
         CentralControlImage.RefreshImage(_activeSystem.Document, ts)
+
+        tmpTabPageTubingKey = _activeSystem.Document.TubingSystems.ItemOfText("Central Controls").SdoPage
 
         tmpTabPageSDO = Nothing
     End Sub

@@ -424,6 +424,37 @@ Public Class OutputTests
         Assert.Contains(page.Shapes.Cast(Of SdoShape)(), Function(s) s.ShapeType = SdoShapeTypes.線分)
     End Sub
 
+    ''' <summary>
+    ''' The whole project's AutoCAD export, with the Central Controls tab never shown: the Ventilators
+    ''' drawing lists the ventilator (its thumbnail, which gives the drawing its ventilators, is made
+    ''' on the export's image refresh).
+    ''' </summary>
+    <Fact>
+    Public Sub AutoCadExportOfTheProjectDrawsTheVentilators()
+        Dim model = DropVentilator()
+        Dim folder = Path.Combine(_program.UserFolder, "cad-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        Run("_cadOutButton", Function(f)
+                                 If TypeOf f Is AutoCADExport Then
+                                     Find(Of TextBox)(f, Function(t) t.Name = "_saveFolderTextBox").Text = folder
+                                     Find(Of ComboBox)(f, Function(c) c.Name = "_cadExportFileTypeComboBox").SelectedIndex = CInt(Belnedex.CadDrawing.CadPageData.FileFormats.Dxf)
+                                     Find(Of RadioButton)(f, Function(r) r.Name = "_entireProjectRadioButton").Checked = True
+                                     Click(f, "_exportButton")
+                                     f.Close()
+                                     Return True
+                                 End If
+                                 If f.GetType().Name = "MessageBoxForm" AndAlso MessageText(f) = Resource("D0002M0001") Then
+                                     Click(f, "OK")
+                                     Return True
+                                 End If
+                                 Return False
+                             End Function)
+
+        Dim dxf = Assert.Single(Directory.GetFiles(folder, "*_Ventilators_*.dxf"))
+        Dim page = UnitDxfConverter.CreateDxfShapePage(dxf, New SdoRoot())
+        Assert.Contains(model, page.Shapes.OfType(Of SdoTextShape)().Select(Function(t) t.Text))
+    End Sub
+
     ''' <summary>The mail profile the Outlook stand-in reads: one account, mails written into the outbox folder.</summary>
     Private Function MailProfile() As String
         Dim userData = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "Contoso Climate", "SelectionTool", "UserDatas")
