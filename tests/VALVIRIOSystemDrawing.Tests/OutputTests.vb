@@ -435,6 +435,9 @@ Public Class OutputTests
 
     <Fact>
     Public Sub AutoCadExportReadsBackWithTheSystemsUnits()
+        ' A ventilator too, with the Central Controls tab never shown: its thumbnail, which gives the
+        ' whole project's Ventilators drawing its ventilators, is made on the export's image refresh.
+        Dim model = DropVentilator()
         ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
         _program.Control(Of Object)("_autoTubeRibbonButton").PerformClick()
         Dim folder = Path.Combine(_program.UserFolder, "cad")
@@ -446,42 +449,6 @@ Public Class OutputTests
                                      ' The refrigerant piping schematic too, with the Dx kit details shown.
                                      Tick(f, "_schematicCheckBox")
                                      Tick(f, "_showDxDretailCheck")
-                                     Click(f, "_exportButton")
-                                     f.Close()
-                                     Return True
-                                 End If
-                                 If f.GetType().Name = "MessageBoxForm" AndAlso MessageText(f) = Resource("D0002M0001") Then
-                                     Click(f, "OK")
-                                     Return True
-                                 End If
-                                 Return False
-                             End Function)
-
-        Assert.Contains(Resource("D0002M0004"), _messages)
-        Assert.Single(Directory.GetFiles(folder, "*_Drawing.dxf"))
-        Dim dxf = Assert.Single(Directory.GetFiles(folder, "*_1.dxf"))
-        Dim page = UnitDxfConverter.CreateDxfShapePage(dxf, New SdoRoot())
-        Dim texts = page.Shapes.OfType(Of SdoTextShape)().Select(Function(t) t.Text).ToList()
-        For Each unit In UnitModels()
-            Assert.Contains(unit, texts)
-        Next
-        Assert.Contains(page.Shapes.Cast(Of SdoShape)(), Function(s) s.ShapeType = SdoShapeTypes.線分)
-    End Sub
-
-    ''' <summary>
-    ''' The whole project's AutoCAD export, with the Central Controls tab never shown: the Ventilators
-    ''' drawing lists the ventilator (its thumbnail, which gives the drawing its ventilators, is made
-    ''' on the export's image refresh).
-    ''' </summary>
-    <Fact>
-    Public Sub AutoCadExportOfTheProjectDrawsTheVentilators()
-        Dim model = DropVentilator()
-        Dim folder = Path.Combine(_program.UserFolder, "cad-" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(folder)
-        Run("_cadOutButton", Function(f)
-                                 If TypeOf f Is AutoCADExport Then
-                                     Find(Of TextBox)(f, Function(t) t.Name = "_saveFolderTextBox").Text = folder
-                                     Find(Of ComboBox)(f, Function(c) c.Name = "_cadExportFileTypeComboBox").SelectedIndex = CInt(Belnedex.CadDrawing.CadPageData.FileFormats.Dxf)
                                      Find(Of RadioButton)(f, Function(r) r.Name = "_entireProjectRadioButton").Checked = True
                                      Click(f, "_exportButton")
                                      f.Close()
@@ -494,9 +461,17 @@ Public Class OutputTests
                                  Return False
                              End Function)
 
-        Dim dxf = Assert.Single(Directory.GetFiles(folder, "*_Ventilators_*.dxf"))
+        Assert.Contains(Resource("D0002M0004"), _messages)
+        Assert.Single(Directory.GetFiles(folder, "*_Drawing.dxf"), Function(f) Not f.Contains("_Ventilators_"))
+        Dim dxf = Assert.Single(Directory.GetFiles(folder, "*_1.dxf").Where(Function(f) Not f.Contains("_Ventilators_")))
         Dim page = UnitDxfConverter.CreateDxfShapePage(dxf, New SdoRoot())
-        Assert.Contains(model, page.Shapes.OfType(Of SdoTextShape)().Select(Function(t) t.Text))
+        Dim texts = page.Shapes.OfType(Of SdoTextShape)().Select(Function(t) t.Text).ToList()
+        For Each unit In UnitModels()
+            Assert.Contains(unit, texts)
+        Next
+        Assert.Contains(page.Shapes.Cast(Of SdoShape)(), Function(s) s.ShapeType = SdoShapeTypes.線分)
+        Dim ventilators = UnitDxfConverter.CreateDxfShapePage(Assert.Single(Directory.GetFiles(folder, "*_Ventilators_*_1.dxf")), New SdoRoot()).Shapes.OfType(Of SdoTextShape)()
+        Assert.Contains(model, ventilators.Select(Function(t) t.Text))
     End Sub
 
     ''' <summary>The mail profile the Outlook stand-in reads: one account, mails written into the outbox folder.</summary>
