@@ -210,6 +210,13 @@ Public Class OutputTests
         Dim value = Regex.Match(cells.First(Function(c) c.Value = Me.System.Text).Key, "([A-Z]+)(\d+)")
         Assert.Equal(heading.Groups(1).Value, value.Groups(1).Value)
         Assert.True(CInt(heading.Groups(2).Value) < CInt(value.Groups(2).Value))
+        ' The project and the system equipment lists' Model heading stands right above the first indoor unit's model.
+        For Each no In {ReportNo.Rpt05, ReportNo.Rpt07}
+            ExcelReportTexts(no)
+            cells = TextCells(Path.Combine(_program.UserFolder, "report-" & CInt(no) & ".xlsx"))
+            value = Regex.Match(cells.First(Function(c) c.Value = CStr(System.IndoorUnits.Cast(Of IndoorUnit)().First().Master.ModelName)).Key, "([A-Z]+)(\d+)")
+            Assert.Contains(New KeyValuePair(Of String, String)(value.Groups(1).Value & (CInt(value.Groups(2).Value) - 1), Resource("D0001F0219")), cells)
+        Next
     End Sub
 
     ''' <summary>The text cells of an .xlsx workbook's sheets: cell reference and text.</summary>
