@@ -254,6 +254,10 @@ Public Class OutputTests
         Dim texts = ExcelReportTexts(ReportNo.Rpt28)
         Assert.Contains("DXC-01", texts)
         Assert.Contains("DXV-056", texts)
+        ' The Controller label stands right beside the kit's controller.
+        Dim cells = TextCells(Path.Combine(_program.UserFolder, "report-28.xlsx"))
+        Dim controller = Regex.Match(cells.First(Function(c) c.Value = "DXC-01").Key, "([A-Z]+)(\d+)")
+        Assert.Contains(New KeyValuePair(Of String, String)(ChrW(AscW(controller.Groups(1).Value.Last()) - 1) & controller.Groups(2).Value, Resource("D0087F0001")), cells)
 
         Dim model = DropVentilator()
         Assert.Contains(model, ExcelReportTexts(ReportNo.Rpt26))
