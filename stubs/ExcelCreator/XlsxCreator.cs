@@ -213,7 +213,12 @@ namespace ExcelCreator6
 
         public void RowDelete(int row, int count)
         {
-            CurrentSheet.DeleteRow(row + 1, count);
+            // One row at a time: EPPlus 4.5.3.3 deleting several rows at once moves some columns'
+            // cells by fewer rows than it deletes.
+            for (int i = 0; i < count; i++)
+            {
+                CurrentSheet.DeleteRow(row + 1, 1);
+            }
         }
 
         public void ColumnInsert(int col, int count)

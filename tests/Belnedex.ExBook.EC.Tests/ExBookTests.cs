@@ -152,6 +152,13 @@ namespace Belnedex.ExBook.EC.Tests
             s.DeleteColumn(0, 1);
             Assert.Equal("r0", s.GetValueByAddress(0, 1));
             book.Close();
+            // Several rows at once: every column's cells below move up by all of them.
+            book = OpenBook(ws => { ws.Cells["B19"].Value = "x"; ws.Cells["B32"].Value = "b"; ws.Cells["C32"].Value = "c"; });
+            s = book.Sheets["S"];
+            s.DeleteRow(12, 7);
+            Assert.Equal("b", s.GetValueByAddress(24, 1));
+            Assert.Equal("c", s.GetValueByAddress(24, 2));
+            book.Close();
         }
 
         [Fact]
