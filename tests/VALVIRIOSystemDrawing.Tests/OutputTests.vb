@@ -217,6 +217,11 @@ Public Class OutputTests
             value = Regex.Match(cells.First(Function(c) c.Value = CStr(System.IndoorUnits.Cast(Of IndoorUnit)().First().Master.ModelName)).Key, "([A-Z]+)(\d+)")
             Assert.Contains(New KeyValuePair(Of String, String)(value.Groups(1).Value & (CInt(value.Groups(2).Value) - 1), Resource("D0001F0219")), cells)
         Next
+        ' The part load table's temperature unit heading stands right above the first row's outdoor temperature.
+        ExcelReportTexts(ReportNo.PartLoadTable)
+        cells = TextCells(Path.Combine(_program.UserFolder, "report-" & CInt(ReportNo.PartLoadTable) & ".xlsx"))
+        heading = Regex.Match(cells.First(Function(c) c.Value = "(°C)").Key, "([A-Z]+)(\d+)")
+        Assert.Contains(cells, Function(c) c.Key = heading.Groups(1).Value & (CInt(heading.Groups(2).Value) + 1) AndAlso IsNumeric(c.Value))
     End Sub
 
     ''' <summary>The text cells of an .xlsx workbook's sheets: cell reference and text.</summary>
