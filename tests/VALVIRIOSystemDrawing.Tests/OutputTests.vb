@@ -222,6 +222,10 @@ Public Class OutputTests
         cells = TextCells(Path.Combine(_program.UserFolder, "report-" & CInt(ReportNo.PartLoadTable) & ".xlsx"))
         heading = Regex.Match(cells.First(Function(c) c.Value = "(°C)").Key, "([A-Z]+)(\d+)")
         Assert.Contains(cells, Function(c) c.Key = heading.Groups(1).Value & (CInt(heading.Groups(2).Value) + 1) AndAlso IsNumeric(c.Value))
+        ' The SEER/SCOP sheet's model name heading stands right above the system's name.
+        ExcelReportTexts(ReportNo.Rpt39)
+        cells = TextCells(Path.Combine(_program.UserFolder, "report-39.xlsx"))
+        Assert.Contains(cells, Function(c) c.Value = Resource("D0037F0033") AndAlso cells.Contains(New KeyValuePair(Of String, String)(Regex.Replace(c.Key, "\d+", Function(m) CStr(CInt(m.Value) + 1)), Me.System.Text)))
     End Sub
 
     ''' <summary>The text cells of an .xlsx workbook's sheets: cell reference and text.</summary>
