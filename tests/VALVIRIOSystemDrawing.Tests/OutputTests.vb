@@ -210,6 +210,22 @@ Public Class OutputTests
         Dim value = Regex.Match(cells.First(Function(c) c.Value = Me.System.Text).Key, "([A-Z]+)(\d+)")
         Assert.Equal(heading.Groups(1).Value, value.Groups(1).Value)
         Assert.True(CInt(heading.Groups(2).Value) < CInt(value.Groups(2).Value))
+        ' The project and the system equipment lists' Model heading stands right above the first indoor unit's model.
+        For Each no In {ReportNo.Rpt05, ReportNo.Rpt07}
+            ExcelReportTexts(no)
+            cells = TextCells(Path.Combine(_program.UserFolder, "report-" & CInt(no) & ".xlsx"))
+            value = Regex.Match(cells.First(Function(c) c.Value = CStr(System.IndoorUnits.Cast(Of IndoorUnit)().First().Master.ModelName)).Key, "([A-Z]+)(\d+)")
+            Assert.Contains(New KeyValuePair(Of String, String)(value.Groups(1).Value & (CInt(value.Groups(2).Value) - 1), Resource("D0001F0219")), cells)
+        Next
+        ' The part load table's temperature unit heading stands right above the first row's outdoor temperature.
+        ExcelReportTexts(ReportNo.PartLoadTable)
+        cells = TextCells(Path.Combine(_program.UserFolder, "report-" & CInt(ReportNo.PartLoadTable) & ".xlsx"))
+        heading = Regex.Match(cells.First(Function(c) c.Value = "(°C)").Key, "([A-Z]+)(\d+)")
+        Assert.Contains(cells, Function(c) c.Key = heading.Groups(1).Value & (CInt(heading.Groups(2).Value) + 1) AndAlso IsNumeric(c.Value))
+        ' The SEER/SCOP sheet's model name heading stands right above the system's name.
+        ExcelReportTexts(ReportNo.Rpt39)
+        cells = TextCells(Path.Combine(_program.UserFolder, "report-39.xlsx"))
+        Assert.Contains(cells, Function(c) c.Value = Resource("D0037F0033") AndAlso cells.Contains(New KeyValuePair(Of String, String)(Regex.Replace(c.Key, "\d+", Function(m) CStr(CInt(m.Value) + 1)), Me.System.Text)))
     End Sub
 
     ''' <summary>The text cells of an .xlsx workbook's sheets: cell reference and text.</summary>
@@ -247,6 +263,10 @@ Public Class OutputTests
         Dim texts = ExcelReportTexts(ReportNo.Rpt28)
         Assert.Contains("DXC-01", texts)
         Assert.Contains("DXV-056", texts)
+        ' The Controller label stands right beside the kit's controller.
+        Dim cells = TextCells(Path.Combine(_program.UserFolder, "report-28.xlsx"))
+        Dim controller = Regex.Match(cells.First(Function(c) c.Value = "DXC-01").Key, "([A-Z]+)(\d+)")
+        Assert.Contains(New KeyValuePair(Of String, String)(ChrW(AscW(controller.Groups(1).Value.Last()) - 1) & controller.Groups(2).Value, Resource("D0087F0001")), cells)
 
         Dim model = DropVentilator()
         Assert.Contains(model, ExcelReportTexts(ReportNo.Rpt26))
