@@ -226,6 +226,11 @@ Public Class OutputTests
         ExcelReportTexts(ReportNo.Rpt39)
         cells = TextCells(Path.Combine(_program.UserFolder, "report-39.xlsx"))
         Assert.Contains(cells, Function(c) c.Value = Resource("D0037F0033") AndAlso cells.Contains(New KeyValuePair(Of String, String)(Regex.Replace(c.Key, "\d+", Function(m) CStr(CInt(m.Value) + 1)), Me.System.Text)))
+        ' The system details sheet's indoor unit Model Name heading stands above the first unit's model (the heading rows name a unit's two rows).
+        ExcelReportTexts(ReportNo.Rpt08)
+        cells = TextCells(Path.Combine(_program.UserFolder, "report-8.xlsx"))
+        value = Regex.Match(cells.First(Function(c) c.Value = CStr(System.IndoorUnits.Cast(Of IndoorUnit)().First().Master.ModelName)).Key, "([A-Z]+)(\d+)")
+        Assert.Contains(New KeyValuePair(Of String, String)(value.Groups(1).Value & (CInt(value.Groups(2).Value) - 2), Resource("D0067F0007")), cells)
     End Sub
 
     ''' <summary>The text cells of an .xlsx workbook's sheets: cell reference and text.</summary>
