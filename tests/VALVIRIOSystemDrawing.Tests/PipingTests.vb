@@ -123,9 +123,12 @@ Public Class PipingTests
         System.ErrorCheck()
         Dim rowsWithinLimits = grid.Rows.Count
         Assert.DoesNotContain(System.ErrorLists, Function(e) e.ErrorMessage = MultiLanguageUtility.ResourceUtility.GetInstance.GetString("D0063M0112"))
+        Assert.DoesNotContain(System.ErrorLists, Function(e) e.ErrorMessage = MultiLanguageUtility.ResourceUtility.GetInstance.GetString("D0063M0108"))
         System.MainTube.Length = 300D
         System.ErrorCheck()
         Assert.Contains(System.ErrorLists, Function(e) e.ErrorMessage = MultiLanguageUtility.ResourceUtility.GetInstance.GetString("D0063M0112"))
+        ' 340 m of pipe in all: the total length limit (300 m, the master data's band for every outdoor unit size) is crossed too.
+        Assert.Contains(System.ErrorLists, Function(e) e.ErrorMessage = MultiLanguageUtility.ResourceUtility.GetInstance.GetString("D0063M0108"))
         Assert.True(grid.Rows.Count > rowsWithinLimits)
     End Sub
 
