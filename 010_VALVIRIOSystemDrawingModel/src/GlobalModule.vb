@@ -1856,8 +1856,9 @@ Public Module GlobalModule
         Average
         Warm
         Cold
-        Cool
-        Standard
+        ' The ESEER/SCOP dialog sets and reads the colder climate (the C columns) as Cool, the reports read it as Cold.
+        Cool = Cold
+        Standard = 4
         Control
         WARMBOOST
         Non

@@ -253,10 +253,16 @@ Public Class SelectionTests
                                End Sub)
         Assert.True(GlobalModule.IsSeerRegion(False))
         Dim texts As String()() = Nothing
+        Dim climates As New Dictionary(Of SEERModes, String())
         ClickRibbon(Of SeerScopDialog)("_essrScopRibbonButton",
                                        Sub(dialog)
                                            Dim pages = ProgramUnderTest.Field(Of C1.Win.C1Command.C1DockingTab)(dialog, "_systemDockingTab").TabPages
                                            texts = pages.Cast(Of Control)().Select(Function(page) AllControls(page).Select(Function(c) c.Text).ToArray()).ToArray()
+                                           Dim climate = AllControls(pages(0)).OfType(Of ComboBox)().Single()
+                                           For Each mode In {SEERModes.Cold, SEERModes.Warm}
+                                               climate.SelectedItem = mode
+                                               climates(mode) = AllControls(pages(0)).Select(Function(c) c.Text).ToArray()
+                                           Next
                                        End Sub)
         Assert.Equal({"OU-V080", "OU-R080"}, _program.Window.ActiveDocument.TubingSystems.Cast(Of TubingSystem)().Where(Function(t) t.IsEditable).Select(Function(t) t.GetSystemOuMaster.ModelName))
         ' OU-V080 and OU-R080 with 4-way cassettes (indoor group 1): SEER 6.6, SCOP 4.1 in the SEER/SCOP data.
@@ -265,6 +271,11 @@ Public Class SelectionTests
                               Assert.Contains("6.60", t)
                               Assert.Contains("4.10", t)
                           End Sub)
+        ' The colder climate as the reports read it (Cold) shows the C columns, SEER 7.1 and SCOP 3.3; the warmer one SEER_H 6.1 and SCOP_W 5.1.
+        Assert.Contains("7.10", climates(SEERModes.Cold))
+        Assert.Contains("3.30", climates(SEERModes.Cold))
+        Assert.Contains("6.10", climates(SEERModes.Warm))
+        Assert.Contains("5.10", climates(SEERModes.Warm))
     End Sub
 
     <Fact>
