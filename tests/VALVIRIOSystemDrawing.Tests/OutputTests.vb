@@ -217,11 +217,13 @@ Public Class OutputTests
             value = Regex.Match(cells.First(Function(c) c.Value = CStr(System.IndoorUnits.Cast(Of IndoorUnit)().First().Master.ModelName)).Key, "([A-Z]+)(\d+)")
             Assert.Contains(New KeyValuePair(Of String, String)(value.Groups(1).Value & (CInt(value.Groups(2).Value) - 1), Resource("D0001F0219")), cells)
         Next
-        ' The part load table's temperature unit heading stands right above the first row's outdoor temperature.
+        ' The part load table: the cooling table's temperature unit heading (above the heating title) stands right above the cooling row's outdoor temperature (35 °C), the heating table's (under the heating title) right above the heating row's outdoor dry bulb (7 °C).
         ExcelReportTexts(ReportNo.PartLoadTable)
         cells = TextCells(Path.Combine(_program.UserFolder, "report-" & CInt(ReportNo.PartLoadTable) & ".xlsx"))
-        heading = Regex.Match(cells.First(Function(c) c.Value = "(°C)").Key, "([A-Z]+)(\d+)")
-        Assert.Contains(cells, Function(c) c.Key = heading.Groups(1).Value & (CInt(heading.Groups(2).Value) + 1) AndAlso IsNumeric(c.Value))
+        Dim heatingTitle = CInt(Regex.Match(cells.First(Function(c) c.Value = Resource("D0122F0005")).Key, "\d+").Value)
+        Dim units = cells.Where(Function(c) c.Value = "(°C)" AndAlso Regex.IsMatch(c.Key, "^A\d+$")).Select(Function(c) CInt(c.Key.Substring(1))).ToList()
+        Assert.Contains(New KeyValuePair(Of String, String)("A" & (units.First(Function(r) r < heatingTitle) + 1), "35.0 °C"), cells)
+        Assert.Contains(New KeyValuePair(Of String, String)("A" & (units.First(Function(r) r > heatingTitle) + 1), "7.00"), cells)
         ' The SEER/SCOP sheet's model name heading stands right above the system's name.
         ExcelReportTexts(ReportNo.Rpt39)
         cells = TextCells(Path.Combine(_program.UserFolder, "report-39.xlsx"))
