@@ -228,6 +228,14 @@ Public Class OutputTests
         ExcelReportTexts(ReportNo.Rpt39)
         cells = TextCells(Path.Combine(_program.UserFolder, "report-39.xlsx"))
         Assert.Contains(cells, Function(c) c.Value = Resource("D0037F0033") AndAlso cells.Contains(New KeyValuePair(Of String, String)(Regex.Replace(c.Key, "\d+", Function(m) CStr(CInt(m.Value) + 1)), Me.System.Text)))
+        ' The project quotation's client name heading stands right above the client's name.
+        Dim properties = _program.Window.ActiveDocument.Properties
+        Dim customer = properties.CustomerName
+        properties.CustomerName = "Client Ltd"
+        ExcelReportTexts(ReportNo.Rpt02)
+        properties.CustomerName = customer
+        cells = TextCells(Path.Combine(_program.UserFolder, "report-2.xlsx"))
+        Assert.Contains(cells, Function(c) c.Value = Resource("D0092F0001") AndAlso cells.Contains(New KeyValuePair(Of String, String)(Regex.Replace(c.Key, "\d+", Function(m) CStr(CInt(m.Value) + 1)), "Client Ltd")))
     End Sub
 
     ''' <summary>The text cells of an .xlsx workbook's sheets: cell reference and text.</summary>
