@@ -233,9 +233,13 @@ Public Class OutputTests
         Dim customer = properties.CustomerName
         properties.CustomerName = "Client Ltd"
         ExcelReportTexts(ReportNo.Rpt02)
+        ExcelReportTexts(ReportNo.Rpt01)
         properties.CustomerName = customer
         cells = TextCells(Path.Combine(_program.UserFolder, "report-2.xlsx"))
         Assert.Contains(cells, Function(c) c.Value = Resource("D0092F0001") AndAlso cells.Contains(New KeyValuePair(Of String, String)(Regex.Replace(c.Key, "\d+", Function(m) CStr(CInt(m.Value) + 1)), "Client Ltd")))
+        ' The cover page's client name heading stands right left of the client's name.
+        cells = TextCells(Path.Combine(_program.UserFolder, "report-1.xlsx"))
+        Assert.Contains(cells, Function(c) c.Value = Resource("D0092F0012") AndAlso cells.Contains(New KeyValuePair(Of String, String)(Regex.Replace(c.Key, "^[A-Z]", Function(m) ChrW(AscW(m.Value) + 1)), "Client Ltd")))
     End Sub
 
     ''' <summary>The text cells of an .xlsx workbook's sheets: cell reference and text.</summary>
