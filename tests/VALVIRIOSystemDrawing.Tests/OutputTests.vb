@@ -240,6 +240,14 @@ Public Class OutputTests
         ' The cover page's client name heading stands right left of the client's name.
         cells = TextCells(Path.Combine(_program.UserFolder, "report-1.xlsx"))
         Assert.Contains(cells, Function(c) c.Value = Resource("D0092F0012") AndAlso cells.Contains(New KeyValuePair(Of String, String)(Regex.Replace(c.Key, "^[A-Z]", Function(m) ChrW(AscW(m.Value) + 1)), "Client Ltd")))
+        ' The project compliance's verdict heading stands right above the first rule's mark (✔ or ✖).
+        ExcelReportTexts(ReportNo.Rpt06)
+        cells = TextCells(Path.Combine(_program.UserFolder, "report-6.xlsx"))
+        Assert.Contains(cells, Function(c) c.Value = Resource("D0095F0003") AndAlso cells.Any(Function(v) v.Key = Regex.Replace(c.Key, "\d+", Function(m) CStr(CInt(m.Value) + 1)) AndAlso (v.Value = "✔" OrElse v.Value = "✖")))
+        ' The outdoor unit details' electrical information heading stands right above the outdoor unit's electrical caption.
+        ExcelReportTexts(ReportNo.Rpt10)
+        cells = TextCells(Path.Combine(_program.UserFolder, "report-10.xlsx"))
+        Assert.Contains(cells, Function(c) c.Value = Resource("D0019F0047") AndAlso cells.Contains(New KeyValuePair(Of String, String)(Regex.Replace(c.Key, "\d+", Function(m) CStr(CInt(m.Value) + 1)), CStr(System.OutdoorUnits.Cast(Of OutdoorUnit)().First().Master.ErectricalCaptionOU))))
     End Sub
 
     ''' <summary>The text cells of an .xlsx workbook's sheets: cell reference and text.</summary>
