@@ -240,6 +240,10 @@ Public Class OutputTests
         ' The cover page's client name heading stands right left of the client's name.
         cells = TextCells(Path.Combine(_program.UserFolder, "report-1.xlsx"))
         Assert.Contains(cells, Function(c) c.Value = Resource("D0092F0012") AndAlso cells.Contains(New KeyValuePair(Of String, String)(Regex.Replace(c.Key, "^[A-Z]", Function(m) ChrW(AscW(m.Value) + 1)), "Client Ltd")))
+        ' The project note's project name heading stands right left of the project's name.
+        ExcelReportTexts(ReportNo.Rpt04)
+        cells = TextCells(Path.Combine(_program.UserFolder, "report-4.xlsx"))
+        Assert.Contains(cells, Function(c) c.Value = Resource("D0093F0001") AndAlso cells.Contains(New KeyValuePair(Of String, String)(Regex.Replace(c.Key, "^[A-Z]", Function(m) ChrW(AscW(m.Value) + 1)), properties.SubjectName.Trim())))
         ' The project compliance's verdict heading stands right above the first rule's mark (✔ or ✖).
         ExcelReportTexts(ReportNo.Rpt06)
         cells = TextCells(Path.Combine(_program.UserFolder, "report-6.xlsx"))
