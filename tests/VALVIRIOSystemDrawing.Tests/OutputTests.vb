@@ -217,11 +217,13 @@ Public Class OutputTests
             value = Regex.Match(cells.First(Function(c) c.Value = CStr(System.IndoorUnits.Cast(Of IndoorUnit)().First().Master.ModelName)).Key, "([A-Z]+)(\d+)")
             Assert.Contains(New KeyValuePair(Of String, String)(value.Groups(1).Value & (CInt(value.Groups(2).Value) - 1), Resource("D0001F0219")), cells)
         Next
-        ' The part load table's temperature unit heading stands right above the first row's outdoor temperature.
+        ' The part load table: the cooling table's temperature unit heading (above the heating title) stands right above the cooling row's outdoor temperature (35 °C), the heating table's (under the heating title) right above the heating row's outdoor dry bulb (7 °C).
         ExcelReportTexts(ReportNo.PartLoadTable)
         cells = TextCells(Path.Combine(_program.UserFolder, "report-" & CInt(ReportNo.PartLoadTable) & ".xlsx"))
-        heading = Regex.Match(cells.First(Function(c) c.Value = "(°C)").Key, "([A-Z]+)(\d+)")
-        Assert.Contains(cells, Function(c) c.Key = heading.Groups(1).Value & (CInt(heading.Groups(2).Value) + 1) AndAlso IsNumeric(c.Value))
+        Dim heatingTitle = CInt(Regex.Match(cells.First(Function(c) c.Value = Resource("D0122F0005")).Key, "\d+").Value)
+        Dim units = cells.Where(Function(c) c.Value = "(°C)" AndAlso Regex.IsMatch(c.Key, "^A\d+$")).Select(Function(c) CInt(c.Key.Substring(1))).ToList()
+        Assert.Contains(New KeyValuePair(Of String, String)("A" & (units.First(Function(r) r < heatingTitle) + 1), "35.0 °C"), cells)
+        Assert.Contains(New KeyValuePair(Of String, String)("A" & (units.First(Function(r) r > heatingTitle) + 1), "7.00"), cells)
         ' The SEER/SCOP sheet's model name heading stands right above the system's name.
         ExcelReportTexts(ReportNo.Rpt39)
         cells = TextCells(Path.Combine(_program.UserFolder, "report-39.xlsx"))
@@ -231,6 +233,30 @@ Public Class OutputTests
         cells = TextCells(Path.Combine(_program.UserFolder, "report-8.xlsx"))
         value = Regex.Match(cells.First(Function(c) c.Value = CStr(System.IndoorUnits.Cast(Of IndoorUnit)().First().Master.ModelName)).Key, "([A-Z]+)(\d+)")
         Assert.Contains(New KeyValuePair(Of String, String)(value.Groups(1).Value & (CInt(value.Groups(2).Value) - 2), Resource("D0067F0007")), cells)
+        ' The project quotation's client name heading stands right above the client's name.
+        Dim properties = _program.Window.ActiveDocument.Properties
+        Dim customer = properties.CustomerName
+        properties.CustomerName = "Client Ltd"
+        ExcelReportTexts(ReportNo.Rpt02)
+        ExcelReportTexts(ReportNo.Rpt01)
+        properties.CustomerName = customer
+        cells = TextCells(Path.Combine(_program.UserFolder, "report-2.xlsx"))
+        Assert.Contains(cells, Function(c) c.Value = Resource("D0092F0001") AndAlso cells.Contains(New KeyValuePair(Of String, String)(Regex.Replace(c.Key, "\d+", Function(m) CStr(CInt(m.Value) + 1)), "Client Ltd")))
+        ' The cover page's client name heading stands right left of the client's name.
+        cells = TextCells(Path.Combine(_program.UserFolder, "report-1.xlsx"))
+        Assert.Contains(cells, Function(c) c.Value = Resource("D0092F0012") AndAlso cells.Contains(New KeyValuePair(Of String, String)(Regex.Replace(c.Key, "^[A-Z]", Function(m) ChrW(AscW(m.Value) + 1)), "Client Ltd")))
+        ' The project note's project name heading stands right left of the project's name.
+        ExcelReportTexts(ReportNo.Rpt04)
+        cells = TextCells(Path.Combine(_program.UserFolder, "report-4.xlsx"))
+        Assert.Contains(cells, Function(c) c.Value = Resource("D0093F0001") AndAlso cells.Contains(New KeyValuePair(Of String, String)(Regex.Replace(c.Key, "^[A-Z]", Function(m) ChrW(AscW(m.Value) + 1)), properties.SubjectName.Trim())))
+        ' The project compliance's verdict heading stands right above the first rule's mark (✔ or ✖).
+        ExcelReportTexts(ReportNo.Rpt06)
+        cells = TextCells(Path.Combine(_program.UserFolder, "report-6.xlsx"))
+        Assert.Contains(cells, Function(c) c.Value = Resource("D0095F0003") AndAlso cells.Any(Function(v) v.Key = Regex.Replace(c.Key, "\d+", Function(m) CStr(CInt(m.Value) + 1)) AndAlso (v.Value = "✔" OrElse v.Value = "✖")))
+        ' The outdoor unit details' electrical information heading stands right above the outdoor unit's electrical caption.
+        ExcelReportTexts(ReportNo.Rpt10)
+        cells = TextCells(Path.Combine(_program.UserFolder, "report-10.xlsx"))
+        Assert.Contains(cells, Function(c) c.Value = Resource("D0019F0047") AndAlso cells.Contains(New KeyValuePair(Of String, String)(Regex.Replace(c.Key, "\d+", Function(m) CStr(CInt(m.Value) + 1)), CStr(System.OutdoorUnits.Cast(Of OutdoorUnit)().First().Master.ErectricalCaptionOU))))
     End Sub
 
     ''' <summary>The text cells of an .xlsx workbook's sheets: cell reference and text.</summary>
