@@ -102,11 +102,13 @@ Public Class SelectionTests
     <Fact>
     Public Sub BackInTheSelectIndoorUnitDialogReturnsToTheNewProjectDialog()
         Dim propertyDialogs As Integer = 0
+        Dim caption As String = Nothing
         ProgramUnderTest.WhenShown(Of FileProperty)(
             Sub(dialog)
                 propertyDialogs += 1
                 ProgramUnderTest.WhenShown(Of SelectIndoorUnitDialog)(
                     Sub(selectDialog)
+                        caption = selectDialog.Text
                         ProgramUnderTest.WhenShown(Of FileProperty)(Sub(again)
                                                                         propertyDialogs += 1
                                                                         ProgramUnderTest.Field(Of Button)(again, "_cancelButton").PerformClick()
@@ -119,6 +121,8 @@ Public Class SelectionTests
         ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0)))
         Assert.Equal(2, propertyDialogs)
         Assert.Null(_program.Window.ActiveDocument)
+        ' The caption (text D0029F0000, shared with the LC dialog) is no form's name.
+        Assert.Equal("Select Indoor Units", caption)
     End Sub
 
     <Fact>
