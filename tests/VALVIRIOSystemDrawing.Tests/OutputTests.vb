@@ -122,15 +122,7 @@ Public Class OutputTests
 
     ''' <summary>The text cells of each sheet of an .xlsx workbook.</summary>
     Private Shared Function SheetTexts(path As String) As List(Of List(Of String))
-        Using zip = ZipFile.OpenRead(path)
-            Dim read = Function(entry As ZipArchiveEntry)
-                           Using reader As New StreamReader(entry.Open())
-                               Return reader.ReadToEnd()
-                           End Using
-                       End Function
-            Dim strings = Regex.Matches(read(zip.GetEntry("xl/sharedStrings.xml")), "<si>([\s\S]*?)</si>").Cast(Of Match)().Select(Function(si) String.Concat(Regex.Matches(si.Value, "<t[^>]*>([^<]*)</t>").Cast(Of Match)().Select(Function(t) Net.WebUtility.HtmlDecode(t.Groups(1).Value)))).ToList()
-            Return zip.Entries.Where(Function(e) e.FullName.StartsWith("xl/worksheets/sheet")).Select(Function(e) Regex.Matches(read(e), "t=""s""[^>]*><v>(\d+)</v>").Cast(Of Match)().Select(Function(m) strings(CInt(m.Groups(1).Value))).ToList()).ToList()
-        End Using
+        Return SheetCells(path).Select(Function(sheet) sheet.Select(Function(c) c.Value).ToList()).ToList()
     End Function
 
     Private Function UnitModels() As IEnumerable(Of String)
@@ -261,6 +253,11 @@ Public Class OutputTests
 
     ''' <summary>The text cells of an .xlsx workbook's sheets: cell reference and text.</summary>
     Private Shared Function TextCells(path As String) As List(Of KeyValuePair(Of String, String))
+        Return SheetCells(path).SelectMany(Function(sheet) sheet).ToList()
+    End Function
+
+    ''' <summary>The text cells of each sheet of an .xlsx workbook: cell reference and text.</summary>
+    Private Shared Function SheetCells(path As String) As List(Of List(Of KeyValuePair(Of String, String)))
         Using zip = ZipFile.OpenRead(path)
             Dim read = Function(entry As ZipArchiveEntry)
                            Using reader As New StreamReader(entry.Open())
@@ -268,7 +265,7 @@ Public Class OutputTests
                            End Using
                        End Function
             Dim strings = Regex.Matches(read(zip.GetEntry("xl/sharedStrings.xml")), "<si>([\s\S]*?)</si>").Cast(Of Match)().Select(Function(si) String.Concat(Regex.Matches(si.Value, "<t[^>]*>([^<]*)</t>").Cast(Of Match)().Select(Function(t) Net.WebUtility.HtmlDecode(t.Groups(1).Value)))).ToList()
-            Return zip.Entries.Where(Function(e) e.FullName.StartsWith("xl/worksheets/sheet")).SelectMany(Function(e) Regex.Matches(read(e), "<c r=""([A-Z]+\d+)""[^>]*t=""s""[^>]*><v>(\d+)</v>").Cast(Of Match)().Select(Function(m) New KeyValuePair(Of String, String)(m.Groups(1).Value, strings(CInt(m.Groups(2).Value))))).ToList()
+            Return zip.Entries.Where(Function(e) e.FullName.StartsWith("xl/worksheets/sheet")).Select(Function(e) Regex.Matches(read(e), "<c r=""([A-Z]+\d+)""[^>]*t=""s""[^>]*><v>(\d+)</v>").Cast(Of Match)().Select(Function(m) New KeyValuePair(Of String, String)(m.Groups(1).Value, strings(CInt(m.Groups(2).Value)))).ToList()).ToList()
         End Using
     End Function
 
