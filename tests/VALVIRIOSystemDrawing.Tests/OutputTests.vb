@@ -206,8 +206,8 @@ Public Class OutputTests
         For Each no In {ReportNo.Rpt05, ReportNo.Rpt07}
             ExcelReportTexts(no)
             cells = TextCells(Path.Combine(_program.UserFolder, "report-" & CInt(no) & ".xlsx"))
-            value = Regex.Match(cells.First(Function(c) c.Value = CStr(System.IndoorUnits.Cast(Of IndoorUnit)().First().Master.ModelName)).Key, "([A-Z]+)(\d+)")
-            Assert.Contains(New KeyValuePair(Of String, String)(value.Groups(1).Value & (CInt(value.Groups(2).Value) - 1), Resource("D0001F0219")), cells)
+            Dim model = cells.First(Function(c) c.Value = CStr(System.IndoorUnits.Cast(Of IndoorUnit)().First().Master.ModelName)).Key
+            Assert.Contains(New KeyValuePair(Of String, String)(Offset(model, -1), Resource("D0001F0219")), cells)
         Next
         ' The part load table: the cooling table's temperature unit heading (above the heating title) stands right above the cooling row's outdoor temperature (35 °C), the heating table's (under the heating title) right above the heating row's outdoor dry bulb (7 °C).
         ExcelReportTexts(ReportNo.PartLoadTable)
@@ -219,12 +219,12 @@ Public Class OutputTests
         ' The SEER/SCOP sheet's model name heading stands right above the system's name.
         ExcelReportTexts(ReportNo.Rpt39)
         cells = TextCells(Path.Combine(_program.UserFolder, "report-39.xlsx"))
-        Assert.Contains(cells, Function(c) c.Value = Resource("D0037F0033") AndAlso cells.Contains(New KeyValuePair(Of String, String)(Regex.Replace(c.Key, "\d+", Function(m) CStr(CInt(m.Value) + 1)), Me.System.Text)))
+        Assert.Contains(cells, Function(c) c.Value = Resource("D0037F0033") AndAlso cells.Contains(New KeyValuePair(Of String, String)(Offset(c.Key, 1), Me.System.Text)))
         ' The system details sheet's indoor unit Model Name heading stands above the first unit's model (the heading rows name a unit's two rows).
         ExcelReportTexts(ReportNo.Rpt08)
         cells = TextCells(Path.Combine(_program.UserFolder, "report-8.xlsx"))
-        value = Regex.Match(cells.First(Function(c) c.Value = CStr(System.IndoorUnits.Cast(Of IndoorUnit)().First().Master.ModelName)).Key, "([A-Z]+)(\d+)")
-        Assert.Contains(New KeyValuePair(Of String, String)(value.Groups(1).Value & (CInt(value.Groups(2).Value) - 2), Resource("D0067F0007")), cells)
+        Dim firstModel = cells.First(Function(c) c.Value = CStr(System.IndoorUnits.Cast(Of IndoorUnit)().First().Master.ModelName)).Key
+        Assert.Contains(New KeyValuePair(Of String, String)(Offset(firstModel, -2), Resource("D0067F0007")), cells)
         ' The project quotation's client name heading stands right above the client's name.
         Dim properties = _program.Window.ActiveDocument.Properties
         Dim customer = properties.CustomerName
@@ -233,22 +233,22 @@ Public Class OutputTests
         ExcelReportTexts(ReportNo.Rpt01)
         properties.CustomerName = customer
         cells = TextCells(Path.Combine(_program.UserFolder, "report-2.xlsx"))
-        Assert.Contains(cells, Function(c) c.Value = Resource("D0092F0001") AndAlso cells.Contains(New KeyValuePair(Of String, String)(Regex.Replace(c.Key, "\d+", Function(m) CStr(CInt(m.Value) + 1)), "Client Ltd")))
+        Assert.Contains(cells, Function(c) c.Value = Resource("D0092F0001") AndAlso cells.Contains(New KeyValuePair(Of String, String)(Offset(c.Key, 1), "Client Ltd")))
         ' The cover page's client name heading stands right left of the client's name.
         cells = TextCells(Path.Combine(_program.UserFolder, "report-1.xlsx"))
-        Assert.Contains(cells, Function(c) c.Value = Resource("D0092F0012") AndAlso cells.Contains(New KeyValuePair(Of String, String)(Regex.Replace(c.Key, "^[A-Z]", Function(m) ChrW(AscW(m.Value) + 1)), "Client Ltd")))
+        Assert.Contains(cells, Function(c) c.Value = Resource("D0092F0012") AndAlso cells.Contains(New KeyValuePair(Of String, String)(Offset(c.Key, 0, 1), "Client Ltd")))
         ' The project note's project name heading stands right left of the project's name.
         ExcelReportTexts(ReportNo.Rpt04)
         cells = TextCells(Path.Combine(_program.UserFolder, "report-4.xlsx"))
-        Assert.Contains(cells, Function(c) c.Value = Resource("D0093F0001") AndAlso cells.Contains(New KeyValuePair(Of String, String)(Regex.Replace(c.Key, "^[A-Z]", Function(m) ChrW(AscW(m.Value) + 1)), properties.SubjectName.Trim())))
+        Assert.Contains(cells, Function(c) c.Value = Resource("D0093F0001") AndAlso cells.Contains(New KeyValuePair(Of String, String)(Offset(c.Key, 0, 1), properties.SubjectName.Trim())))
         ' The project compliance's verdict heading stands right above the first rule's mark (✔ or ✖).
         ExcelReportTexts(ReportNo.Rpt06)
         cells = TextCells(Path.Combine(_program.UserFolder, "report-6.xlsx"))
-        Assert.Contains(cells, Function(c) c.Value = Resource("D0095F0003") AndAlso cells.Any(Function(v) v.Key = Regex.Replace(c.Key, "\d+", Function(m) CStr(CInt(m.Value) + 1)) AndAlso (v.Value = "✔" OrElse v.Value = "✖")))
+        Assert.Contains(cells, Function(c) c.Value = Resource("D0095F0003") AndAlso cells.Any(Function(v) v.Key = Offset(c.Key, 1) AndAlso (v.Value = "✔" OrElse v.Value = "✖")))
         ' The outdoor unit details' electrical information heading stands right above the outdoor unit's electrical caption.
         ExcelReportTexts(ReportNo.Rpt10)
         cells = TextCells(Path.Combine(_program.UserFolder, "report-10.xlsx"))
-        Assert.Contains(cells, Function(c) c.Value = Resource("D0019F0047") AndAlso cells.Contains(New KeyValuePair(Of String, String)(Regex.Replace(c.Key, "\d+", Function(m) CStr(CInt(m.Value) + 1)), CStr(System.OutdoorUnits.Cast(Of OutdoorUnit)().First().Master.ErectricalCaptionOU))))
+        Assert.Contains(cells, Function(c) c.Value = Resource("D0019F0047") AndAlso cells.Contains(New KeyValuePair(Of String, String)(Offset(c.Key, 1), CStr(System.OutdoorUnits.Cast(Of OutdoorUnit)().First().Master.ErectricalCaptionOU))))
     End Sub
 
     ''' <summary>The text cells of an .xlsx workbook's sheets: cell reference and text.</summary>
@@ -267,6 +267,18 @@ Public Class OutputTests
             Dim strings = Regex.Matches(read(zip.GetEntry("xl/sharedStrings.xml")), "<si>([\s\S]*?)</si>").Cast(Of Match)().Select(Function(si) String.Concat(Regex.Matches(si.Value, "<t[^>]*>([^<]*)</t>").Cast(Of Match)().Select(Function(t) Net.WebUtility.HtmlDecode(t.Groups(1).Value)))).ToList()
             Return zip.Entries.Where(Function(e) e.FullName.StartsWith("xl/worksheets/sheet")).Select(Function(e) Regex.Matches(read(e), "<c r=""([A-Z]+\d+)""[^>]*t=""s""[^>]*><v>(\d+)</v>").Cast(Of Match)().Select(Function(m) New KeyValuePair(Of String, String)(m.Groups(1).Value, strings(CInt(m.Groups(2).Value)))).ToList()).ToList()
         End Using
+    End Function
+
+    ''' <summary>The reference of the cell <paramref name="rows"/> below and <paramref name="columns"/> right of <paramref name="cell"/> (negative: above, left).</summary>
+    Private Shared Function Offset(cell As String, rows As Integer, Optional columns As Integer = 0) As String
+        Dim parts = Regex.Match(cell, "^([A-Z]+)(\d+)$")
+        Dim column = parts.Groups(1).Value.Aggregate(0, Function(n, c) n * 26 + AscW(c) - 64) + columns
+        Dim letters = ""
+        While column > 0
+            letters = ChrW(65 + (column - 1) Mod 26) & letters
+            column = (column - 1) \ 26
+        End While
+        Return letters & (CInt(parts.Groups(2).Value) + rows)
     End Function
 
     ''' <summary>Drops a ventilator onto the Ventilators tab and goes back to the first system: the ventilator's model.</summary>
@@ -293,8 +305,8 @@ Public Class OutputTests
         Assert.Contains("DXV-056", texts)
         ' The Controller label stands right beside the kit's controller.
         Dim cells = TextCells(Path.Combine(_program.UserFolder, "report-28.xlsx"))
-        Dim controller = Regex.Match(cells.First(Function(c) c.Value = "DXC-01").Key, "([A-Z]+)(\d+)")
-        Assert.Contains(New KeyValuePair(Of String, String)(ChrW(AscW(controller.Groups(1).Value.Last()) - 1) & controller.Groups(2).Value, Resource("D0087F0001")), cells)
+        Dim controller = cells.First(Function(c) c.Value = "DXC-01").Key
+        Assert.Contains(New KeyValuePair(Of String, String)(Offset(controller, 0, -1), Resource("D0087F0001")), cells)
 
         Dim model = DropVentilator()
         Assert.Contains(model, ExcelReportTexts(ReportNo.Rpt26))
