@@ -338,9 +338,9 @@ Partial Public Class SPGDSSdoWrapper
         Next
     End Sub
 
-    ''' <summary>After a paste by a click on the page: labels, results and error list are refreshed as after a move</summary>
+    ''' <summary>After a paste by a click on the page or a shape drawn (a pipe or wire): connections, labels, results and error list are refreshed as after a move</summary>
     Private Sub _sdoActivePage_ShapeAdded(ByVal sender As Object, ByVal e As SdoShapesEventArgs) Handles _sdoActivePage.ShapeAdded
-        If e.ActionType <> ShapeEventActionTypes.Paste Then Exit Sub
+        If e.ActionType <> ShapeEventActionTypes.Paste AndAlso e.ActionType <> ShapeEventActionTypes.Input Then Exit Sub
         SetRefreshFlg_All(True)
         AfterEditProcedure(True)
         SetUndoRedoEnabled()
@@ -416,6 +416,9 @@ Partial Public Class SPGDSSdoWrapper
         ElseIf TypeOf baseObject Is FixedERVKit Then
             imageName = getERVKitImageName(CType(baseObject, FixedERVKit))
             objectType = ObjectTypeKeys.ERVKit
+        ElseIf TypeOf baseObject Is FixedHeaderBranch Then
+            ' A header kit faces down with its kit's branch count of outlets, as a pasted header's image (tc_header4_d: 50 wide, 4 outlets).
+            imageName = "tc_header" & CType(baseObject, FixedHeaderBranch).BranchCount & "_d"
         End If
 
         Dim shapes As New SdoShapeCollection(_sdoActivePage)
@@ -423,8 +426,9 @@ Partial Public Class SPGDSSdoWrapper
             ' A central controller is placed as the central control's own shapes (central control layer).
             shapes = CentralControl.GetInstance(_activeSystem).ControllerImages.getControllerShape(baseObject)
         Else
-            ' Flow selectors and shutoff valves go on the accessory layer, risers on the riser layer, where the tube split looks for them.
-            Dim layerKey As ReservedLayerKeys = If(objectType = ObjectTypeKeys.立ち管, ReservedLayerKeys.Riser, If(objectType = ObjectTypeKeys.電磁弁 OrElse objectType = ObjectTypeKeys.シャットオフバルブ, ReservedLayerKeys.Accessories, ReservedLayerKeys.Unit))
+            ' Flow selectors and shutoff valves go on the accessory layer, risers on the riser layer, where the tube split looks for them;
+            ' header kits on the accessory layer too, where the pipes' connection tracing and the end cap drop look for them.
+            Dim layerKey As ReservedLayerKeys = If(objectType = ObjectTypeKeys.立ち管, ReservedLayerKeys.Riser, If(objectType = ObjectTypeKeys.電磁弁 OrElse objectType = ObjectTypeKeys.シャットオフバルブ OrElse objectType = ObjectTypeKeys.ヘッダー, ReservedLayerKeys.Accessories, ReservedLayerKeys.Unit))
             Dim shape As SdoImageShape = _activeSystem.SpgAddSdoImageShape(shapes, New SdoPoint(0, 0), imageName, objectType, layerKey, isFlexAirStand)
             shape.Tag = baseObject
             ' The drop copies the shape onto the page's active layer, so that is the shape's layer.

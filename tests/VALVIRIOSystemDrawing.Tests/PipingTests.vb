@@ -53,6 +53,35 @@ Public Class PipingTests
         Assert.True(System.SdoPage.Layers(ReservedLayerKeys.RefrigerantTubing).Visible)
     End Sub
 
+    ''' <summary>
+    ''' A 4-branch header kit dropped from the Accessories tool box, Auto Tubing for Header Branch with the indoor units
+    ''' selected, and a pipe drawn from the outdoor unit to the header's inlet: the header is fed and feeds every unit,
+    ''' as the 4-branch kit (it lay on the units' layer, where the pipes' tracing finds no header, had 8 outlets, a drawn
+    ''' pipe was traced only at the next edit, and the data let no header follow the outdoor unit).
+    ''' </summary>
+    <Fact>
+    Public Sub HeaderKitFedByADrawnPipeFeedsItsIndoorUnits()
+        _program.DropFromToolBox(0, 300, 100)
+        For Each x In {150, 250, 350}
+            _program.DropFromToolBox(1, x, 450)
+        Next
+        _program.Drop(300, 280, "_accessoryListView", Function(tag) TypeOf tag Is FixedHeaderBranch)
+        Dim hj = System.HeaderJoints.Cast(Of HeaderJoint)().Single()
+        For Each shape In System.IndoorUnits.Cast(Of IndoorUnit)().Select(Function(iu) CType(iu.Shape, SdoShape)).Concat({hj.Shape})
+            _program.Page.Selection.Add(shape)
+        Next
+        _program.MenuItem("_autoTubingForHeaderBranchMenuItem")
+        Dim inlet = hj.Shape.FunctionPoints(0).Location, ou = System.OutdoorUnits.First.Shape.Pin
+        Click("_pmodeBtn")
+        For Each pt In {ou, New SdoPoint(ou.X, inlet.Y), inlet}
+            _program.ClickPage(_program.Page.ScreenDevice.GetDevicePoint(pt.X, pt.Y))
+        Next
+        _program.ClickPage(_program.Page.ScreenDevice.GetDevicePoint(inlet.X, inlet.Y), MouseButtons.Right)
+        Assert.Same(System.OutdoorUnits.First, Assert.Single(Assert.IsType(Of Tube)(Assert.Single(hj.InItems)).InItems))
+        Assert.Equal(3, hj.OutItems.Count)
+        Assert.Equal("HJ-4", hj.ModelName)
+    End Sub
+
     ''' <summary>Clicks the floor's grid above the drawing, which makes that floor the one shown.</summary>
     Private Sub ShowFloor(name As String)
         Dim grid = _program.Control(Of Panel)("_floorPanel").Controls.OfType(Of C1.Win.C1FlexGrid.C1FlexGrid)().First(Function(g) TypeOf g.GetUserData(0, 0) Is Floor AndAlso CType(g.GetUserData(0, 0), Floor).FloorName = name)
