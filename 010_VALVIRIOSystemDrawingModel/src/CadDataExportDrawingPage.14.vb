@@ -164,15 +164,15 @@ Partial Public Class CadDataExportDrawingPage
     End Function
 
     ''' <summary>
-    ''' Unlike IsIndoorUnitDxKitMultiValve, TU kits are excluded here. Units whose OutItems(False)
-    ''' item is already flagged ValveMove or ValveMoveCross are skipped too.
+    ''' Unlike IsIndoorUnitDxKitMultiValve, TU kits are excluded here. Units whose master
+    ''' is already flagged ValveMove or ValveMoveCross are skipped too.
     ''' </summary>
     Private Function IsValveSizeMoveDxKitIU(iu As IndoorUnit) As Boolean
         If iu.MasterDivision Is Nothing OrElse
            (iu.MasterDivision.TypeEnum <> GlobalModule.UnitTypeEnum.DX套件_3 AndAlso
             iu.MasterDivision.TypeEnum <> GlobalModule.UnitTypeEnum.DX套件_4) Then Return False
-        If iu.OutItems(False) Is Nothing OrElse iu.OutItems(False).SpecialActionKey = GlobalModule.SpecialActionKey.ValveMove OrElse
-           iu.OutItems(False).SpecialActionKey = GlobalModule.SpecialActionKey.ValveMoveCross Then Return False
+        If iu.Master(False) Is Nothing OrElse iu.Master(False).SpecialActionKey = GlobalModule.SpecialActionKey.ValveMove OrElse
+           iu.Master(False).SpecialActionKey = GlobalModule.SpecialActionKey.ValveMoveCross Then Return False
         If iu.GetDxValveCount <= 1 Then Return False
         Return True
     End Function

@@ -1087,7 +1087,6 @@ Public Module GlobalModule
         TCTC6_Br2_to_Br3_Gas
         TCTC6_Br1_to_Br4_Gas
         TCTC6_Br2_to_Br5_Gas
-        suction1
         TCC2_AhuToBranch
         TCC4_GasBranchDownToAhu2
         TCC3_BranchToAhu1
@@ -1128,7 +1127,6 @@ Public Module GlobalModule
         TCTC5_Dx4_to_AHU4_Liq
         TCTC6_Dx4_to_AHU4_Liq
         TCTC6_Dx5_to_AHU5_Liq
-        discharge1
         TCTC4_Br1_to_Br2
         TCTC4_Br1_to_Br3
         TCTC4_Br2_to_Dx1_Liq
@@ -1137,7 +1135,6 @@ Public Module GlobalModule
         TCTC4_Br3_to_Dx4_Liq
         V4TCTC_Br2_to_Dx2
         V4TCTC_Br3_to_DX3
-        connection1
         Pt1_AhuToKit
         Pt2_AhuToBranch
         Pt2_GasToKit1
@@ -1268,6 +1265,11 @@ Public Module GlobalModule
         TCC3_DxLiqToBranchLiq1
         TCC3_DxGasToBranchGas2
         TCC3_DxLiqToBranchLiq2
+        ' The CAD schematic's Dx kit details read a multi-valve kit's pipes by these names, kit by kit
+        ' (suction1 + i, discharge1 + i, connection1 + i): the pipes SetDxTube2way / SetDxTube3way keep.
+        suction1 = Connect_Kit1
+        discharge1 = BranchToFS1
+        connection1 = BranchToBranch1
     End Enum
 
     Public Enum InputModeTypes
@@ -2569,8 +2571,8 @@ Public Module GlobalModule
     End Enum
 
     Public Enum SpecialActionKey
-        ValveMove
-        ValveMoveCross
+        ValveMove = 904
+        ValveMoveCross = 905
     End Enum
 
     ' Document.Softing2Level holds the safety level, 1 to 3; these mark a document in the middle

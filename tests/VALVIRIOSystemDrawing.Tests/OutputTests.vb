@@ -498,6 +498,8 @@ Public Class OutputTests
         ' A ventilator too, with the Central Controls tab never shown: its thumbnail, which gives the
         ' whole project's Ventilators drawing its ventilators, is made on the export's image refresh.
         Dim model = DropVentilator()
+        ' A DX kit too (tool box item 3): the schematic's Dx kit details draw each of its two valve kits.
+        _program.DropFromToolBox(3, 600, 350)
         ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
         _program.Control(Of Object)("_autoTubeRibbonButton").PerformClick()
         Dim folder = Path.Combine(_program.UserFolder, "cad")
@@ -522,7 +524,8 @@ Public Class OutputTests
                              End Function)
 
         Assert.Contains(Resource("D0002M0004"), _messages)
-        Assert.Single(Directory.GetFiles(folder, "*_Drawing.dxf"), Function(f) Not f.Contains("_Ventilators_"))
+        Dim schematic = UnitDxfConverter.CreateDxfShapePage(Assert.Single(Directory.GetFiles(folder, "*_Drawing.dxf"), Function(f) Not f.Contains("_Ventilators_")), New SdoRoot())
+        Assert.Equal(2, schematic.Shapes.OfType(Of SdoTextShape)().Count(Function(t) t.Text = "DXV-056"))
         Dim dxf = Assert.Single(Directory.GetFiles(folder, "*_1.dxf").Where(Function(f) Not f.Contains("_Ventilators_")))
         Dim page = UnitDxfConverter.CreateDxfShapePage(dxf, New SdoRoot())
         Dim texts = page.Shapes.OfType(Of SdoTextShape)().Select(Function(t) t.Text).ToList()
