@@ -498,6 +498,8 @@ namespace Teigha.DatabaseServices
                     * new Matrix3d(new double[] { s.X, 0, 0, 0, 0, s.Y, 0, 0, 0, 0, s.Z, 0, 0, 0, 0, 1 });
             }
         }
+        /// <summary>The plane of the reference's own coordinate system (its position and normal), where Rotation turns its X axis.</summary>
+        public override Plane GetPlane() => new Plane(Position, Normal);
         internal IEnumerable<Entity> BlockEntities => (BlockTableRecord.Target as BlockTableRecord)?.Entities.Where(e => !e.IsErased) ?? Enumerable.Empty<Entity>();
         internal override IEnumerable<Point3d[]> Outline()
         {

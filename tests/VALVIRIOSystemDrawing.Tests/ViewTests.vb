@@ -238,6 +238,8 @@ Public Class ViewTests
             For Each label In labels
                 Dim unit = blocks.Single(Function(b) b.AttributeCollection.Cast(Of Teigha.DatabaseServices.ObjectId)().Any(Function(a) CType(read(a), Teigha.DatabaseServices.AttributeReference).Tag = label.Name))
                 Assert.True(Math.Abs(label.Position.X - unit.Position.X) < 200 AndAlso Math.Abs(label.Position.Y - unit.Position.Y) < 200, $"{label.Name} at {label.Position}, unit at {unit.Position}")
+                ' It reads level, facing the camera: its X axis is horizontal (it was turned in its plane).
+                Assert.True(Math.Abs(Teigha.Geometry.Vector3d.XAxis.TransformBy(label.BlockTransform).GetNormal().Z) < 0.001, $"{label.Name} turned")
             Next
         End Using
 
