@@ -7,7 +7,7 @@ namespace Belnedex.Win.Drawing
 	public partial class DrawingPage
 	{
 		/// <summary>
-		/// Fits the view to the extents of the viewport's drawing; extentsCoef scales the field, so 1.1 leaves a 5% margin on each side.
+		/// Fits the view to the extents of the viewport's drawing; the drawing takes extentsCoef of the view, so 0.7 leaves a 15% margin on each side.
 		/// </summary>
 		void ZoomExtents(Teigha.GraphicsSystem.View pView, DBObject pVpObj, double extentsCoef)
 		{
@@ -29,7 +29,7 @@ namespace Belnedex.Win.Drawing
 				Vector3d center = (min.GetAsVector() + max.GetAsVector()) / 2.0;
 				pView.Dolly(new Vector3d(center.X, center.Y, 0));
 				pView.SetView(pView.Position, pView.Target, pView.UpVector,
-					System.Math.Max((max.X - min.X) * extentsCoef, 1e-6), System.Math.Max((max.Y - min.Y) * extentsCoef, 1e-6),
+					System.Math.Max((max.X - min.X) / extentsCoef, 1e-6), System.Math.Max((max.Y - min.Y) / extentsCoef, 1e-6),
 					pView.IsPerspective ? Projection.Perspective : Projection.Parallel);
 			}
 		}

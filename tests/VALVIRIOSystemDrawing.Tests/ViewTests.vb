@@ -228,9 +228,13 @@ Public Class ViewTests
         doc.UnitSetting.UnitSettingDict(PhysicalUnitType.Diameter) = PhysicalUnit.inch
         ClickIsometricTab()
 
-        ' Each unit's label stands over its unit (a unit's tag-only attribute adds nothing to its extents).
+        ' Each unit's label stands over its unit (a unit's tag-only attribute adds nothing to its extents), and the view,
+        ' fitted to the drawing with a margin, shows each unit.
         Dim isometric = _program.Control(Of IsometricDrawingPage)("_isometricPage").DrawingPage.Database
-        Using tr = isometric.TransactionManager.StartTransaction()
+        Using tr = isometric.TransactionManager.StartTransaction(), view = _program.Control(Of IsometricDrawingPage)("_isometricPage").DrawingPage.HelperDevice.ActiveView
+            Dim toEye = (view.Position - view.Target).GetNormal()
+            Dim across = view.UpVector.CrossProduct(toEye).GetNormal()
+            Dim up = toEye.CrossProduct(across)
             Dim read = Function(id As Teigha.DatabaseServices.ObjectId) tr.GetObject(id, Teigha.DatabaseServices.OpenMode.ForRead)
             Dim blocks = CType(read(isometric.CurrentSpaceId), Teigha.DatabaseServices.BlockTableRecord).Cast(Of Teigha.DatabaseServices.ObjectId)().Select(read).OfType(Of Teigha.DatabaseServices.BlockReference)().ToList()
             Dim labels = blocks.Where(Function(b) b.Layer = "OuIuTextLayer").ToList()
@@ -238,6 +242,8 @@ Public Class ViewTests
             For Each label In labels
                 Dim unit = blocks.Single(Function(b) b.AttributeCollection.Cast(Of Teigha.DatabaseServices.ObjectId)().Any(Function(a) CType(read(a), Teigha.DatabaseServices.AttributeReference).Tag = label.Name))
                 Assert.True(Math.Abs(label.Position.X - unit.Position.X) < 200 AndAlso Math.Abs(label.Position.Y - unit.Position.Y) < 200, $"{label.Name} at {label.Position}, unit at {unit.Position}")
+                Dim fromTarget = unit.Position - view.Target
+                Assert.True(Math.Abs(fromTarget.DotProduct(across)) < view.FieldWidth / 2 AndAlso Math.Abs(fromTarget.DotProduct(up)) < view.FieldHeight / 2, $"{label.Name}'s unit out of view")
                 ' It reads level, facing the camera: its X axis is horizontal (it was turned in its plane).
                 Assert.True(Math.Abs(Teigha.Geometry.Vector3d.XAxis.TransformBy(label.BlockTransform).GetNormal().Z) < 0.001, $"{label.Name} turned")
             Next
