@@ -38,7 +38,7 @@ namespace Teigha.DatabaseServices
             w.P(0, "SECTION").P(2, "TABLES");
             var vp = db.ActiveViewport;
             w.P(0, "TABLE").P(2, "VPORT").P(0, "VPORT").P(2, vp.Name).P(70, 0).P(12, vp.CenterPoint.X).P(22, vp.CenterPoint.Y)
-             .P(16, vp.ViewDirection.X).P(26, vp.ViewDirection.Y).P(36, vp.ViewDirection.Z).P(40, vp.Height).P(41, vp.Height > 0 ? vp.Width / vp.Height : 1).P(0, "ENDTAB");
+             .P(16, vp.ViewDirection.X).P(26, vp.ViewDirection.Y).P(36, vp.ViewDirection.Z).Pt(17, vp.Target).P(40, vp.Height).P(41, vp.Height > 0 ? vp.Width / vp.Height : 1).P(0, "ENDTAB");
             w.P(0, "TABLE").P(2, "LTYPE");
             foreach (LinetypeTableRecord lt in db.Linetypes.Records.Where(r => !r.IsErased))
             {
@@ -218,7 +218,7 @@ namespace Teigha.DatabaseServices
             {
                 case "VPORT":
                     if (!string.Equals(name, "*Active", StringComparison.OrdinalIgnoreCase)) return;
-                    var vp = db.ActiveViewport; vp.CenterPoint = new Point2d(r.D(12), r.D(22)); vp.Height = r.D(40); vp.Width = r.D(40) * r.D(41, 1); vp.ViewDirection = r.V(16, Vector3d.ZAxis);
+                    var vp = db.ActiveViewport; vp.CenterPoint = new Point2d(r.D(12), r.D(22)); vp.Height = r.D(40); vp.Width = r.D(40) * r.D(41, 1); vp.ViewDirection = r.V(16, Vector3d.ZAxis); vp.Target = r.P(17);
                     break;
                 case "LTYPE":
                     var lt = db.Linetypes.Find(name) as LinetypeTableRecord;

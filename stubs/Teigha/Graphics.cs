@@ -204,7 +204,11 @@ namespace Teigha.GraphicsSystem
             ActiveView = new View(this);
             var vp = _db.ActiveViewport;
             if (vp.Width > 0 && vp.Height > 0)
-                ActiveView.SetView(new Point3d(vp.CenterPoint.X, vp.CenterPoint.Y, 0) + vp.ViewDirection, new Point3d(vp.CenterPoint.X, vp.CenterPoint.Y, 0), Vector3d.YAxis, vp.Width, vp.Height, Projection.Parallel);
+            {
+                // The centre is in display coordinates: the view direction's plane axes (arbitrary axis), origin at the target.
+                var dcs = Matrix3d.PlaneToWorld(vp.ViewDirection); var target = vp.Target + new Vector3d(vp.CenterPoint.X, vp.CenterPoint.Y, 0).TransformBy(dcs);
+                ActiveView.SetView(target + vp.ViewDirection, target, Vector3d.YAxis.TransformBy(dcs), vp.Width, vp.Height, Projection.Parallel);
+            }
             else
             {
                 var e = _db.Model.Bounds ?? new Extents3d(new Point3d(0, 0, 0), new Point3d(100, 100, 0));
@@ -418,7 +422,7 @@ namespace Teigha.DatabaseServices
         public void SetView(GraphicsSystem.View view)
         {
             if (_vp == null) return;
-            _vp.CenterPoint = new Point2d(view.Target.X, view.Target.Y); _vp.Target = view.Target;
+            _vp.CenterPoint = new Point2d(0, 0); _vp.Target = view.Target;
             _vp.ViewDirection = view.Position - view.Target; _vp.Width = view.FieldWidth; _vp.Height = view.FieldHeight;
         }
     }

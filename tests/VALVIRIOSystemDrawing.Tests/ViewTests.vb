@@ -270,6 +270,9 @@ Public Class ViewTests
             Next
         End Using
         Assert.True(entities > 0)
+        ' It opens in the view it was written with, the system standing (world Z up on the screen).
+        Dim gs = CType(Teigha.Runtime.SystemObjects.DynamicLinker.LoadModule("WinOpenGL.txv", False, True), Teigha.GraphicsSystem.GsModule)
+        Assert.True(Teigha.GraphicsSystem.LayoutHelperDevice.SetupActiveLayoutViews(gs.CreateBitmapDevice(), New Teigha.GraphicsInterface.ContextForDbDatabase(db)).ActiveView.UpVector.Z > 0.5)
         ' The legend gives each pipe's diameters with one inch mark each.
         Dim written = IO.File.ReadAllText(file)
         Assert.Matches("\d"" \d", written)
