@@ -416,7 +416,9 @@ namespace Teigha.DatabaseServices
         public double Height { get; set; }
         public double Rotation { get; set; }
         public Vector3d Direction { get; set; } = Vector3d.XAxis;
-        public Vector3d Normal { get; set; } = Vector3d.ZAxis;
+        /// <summary>The plane's unit normal: a longer vector set here is normalised, as by the SDK.</summary>
+        public Vector3d Normal { get => _normal; set => _normal = value.GetNormal(); }
+        private Vector3d _normal = Vector3d.ZAxis;
         public AttachmentPoint Attachment { get; set; } = AttachmentPoint.TopLeft;
         public ObjectId TextStyleId { get; set; }
         private string[] Lines => Text.Split('\n');
@@ -485,7 +487,8 @@ namespace Teigha.DatabaseServices
         public Point3d Position { get; set; }
         public double Rotation { get; set; }
         public Scale3d ScaleFactors { get; set; } = new Scale3d(1);
-        public Vector3d Normal { get; set; } = Vector3d.ZAxis;
+        public Vector3d Normal { get => _normal; set => _normal = value.GetNormal(); }
+        private Vector3d _normal = Vector3d.ZAxis;
         public ObjectId BlockTableRecord { get; set; }
         public string Name => (BlockTableRecord.Target as BlockTableRecord)?.Name ?? "";
         public AttributeCollection AttributeCollection { get; }

@@ -53,13 +53,6 @@ Public Class PipingTests
         Assert.True(System.SdoPage.Layers(ReservedLayerKeys.RefrigerantTubing).Visible)
     End Sub
 
-    ''' <summary>Clicks the floor's grid above the drawing, which makes that floor the one shown.</summary>
-    Private Sub ShowFloor(name As String)
-        Dim grid = _program.Control(Of Panel)("_floorPanel").Controls.OfType(Of C1.Win.C1FlexGrid.C1FlexGrid)().First(Function(g) TypeOf g.GetUserData(0, 0) Is Floor AndAlso CType(g.GetUserData(0, 0), Floor).FloorName = name)
-        ProgramUnderTest.Raise(grid, "OnGotFocus", EventArgs.Empty)
-        Assert.Equal(name, System.ActiveFloor.FloorName)
-    End Sub
-
     ''' <summary>
     ''' A system drawn per floor, the outdoor unit and an indoor unit on 1F, an indoor unit on 2F: Automatic Piping
     ''' on each floor joins the pipes at the risers the floors got (they lay on the units' layer, where a pipe's end
@@ -68,13 +61,13 @@ Public Class PipingTests
     <Fact>
     Public Sub AutoPipingOnEachFloorJoinsThePipesAtTheRisers()
         _program.SeparateDrawingsForTwoFloors()
-        ShowFloor("1F")
+        _program.ShowFloor("1F")
         _program.DropFromToolBox(0, 300, 100)
         _program.DropFromToolBox(1, 150, 350)
-        ShowFloor("2F")
+        _program.ShowFloor("2F")
         _program.DropFromToolBox(1, 450, 350)
         For Each floor In {"1F", "2F"}
-            ShowFloor(floor)
+            _program.ShowFloor(floor)
             ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
             Click("_autoTubeRibbonButton")
         Next

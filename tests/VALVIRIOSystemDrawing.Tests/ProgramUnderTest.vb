@@ -284,6 +284,13 @@ Public Class ProgramUnderTest
         Control(Of C1.Win.C1Ribbon.RibbonButton)("_systemRibbonButton").PerformClick()
     End Sub
 
+    ''' <summary>Clicks the floor's grid above the drawing, which makes that floor the one shown.</summary>
+    Public Sub ShowFloor(name As String)
+        Dim grid = Control(Of Panel)("_floorPanel").Controls.OfType(Of C1.Win.C1FlexGrid.C1FlexGrid)().First(Function(g) TypeOf g.GetUserData(0, 0) Is Floor AndAlso CType(g.GetUserData(0, 0), Floor).FloorName = name)
+        Raise(grid, "OnGotFocus", EventArgs.Empty)
+        Assert.Equal(name, Control(Of TubingSystem)("_activeSystem").ActiveFloor.FloorName)
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         For Each form As Form In Application.OpenForms.Cast(Of Form)().ToArray()
             form.Dispose()

@@ -254,14 +254,7 @@ Public Class ViewTests
         Assert.Same(doc.ActiveSystem, Find(Of ComboBox)(toolBox, "_systemComboBox").SelectedItem)
 
         Dim file = Path.Combine(_folder, "iso.dxf")
-        ChooseFile(file, "Save")
-        ProgramUnderTest.WhenShown(Of AutoCad3DExportDialog)(Sub(dialog) Find(Of Button)(dialog, "_okButton").PerformClick())
-        Using ProgramUnderTest.Answer("OK")
-            Find(Of Button)(toolBox, "_AutoCadDXFExportButton").PerformClick()
-        End Using
-
-        Dim db As New Teigha.DatabaseServices.Database(False, True)
-        db.DxfIn(file, Nothing)
+        Dim db = Export3D(toolBox, file)
         Dim entities = 0
         Using tr = db.TransactionManager.StartTransaction()
             Dim model = CType(tr.GetObject(db.CurrentSpaceId, Teigha.DatabaseServices.OpenMode.ForRead), Teigha.DatabaseServices.BlockTableRecord)
@@ -279,21 +272,54 @@ Public Class ViewTests
         Assert.DoesNotContain("""""", written)
     End Sub
 
+    ''' <summary>The tool box's AutoCAD export, through the file and option dialogs; the written file read back.</summary>
+    Private Function Export3D(toolBox As MainWindowIsometricViewToolBox, file As String) As Teigha.DatabaseServices.Database
+        ChooseFile(file, "Save")
+        ProgramUnderTest.WhenShown(Of AutoCad3DExportDialog)(Sub(dialog) Find(Of Button)(dialog, "_okButton").PerformClick())
+        Using ProgramUnderTest.Answer("OK")
+            Find(Of Button)(toolBox, "_AutoCadDXFExportButton").PerformClick()
+        End Using
+        Dim db As New Teigha.DatabaseServices.Database(False, True)
+        db.DxfIn(file, Nothing)
+        Return db
+    End Function
+
     ''' <summary>
-    ''' A system drawn per floor (system properties: separate drawings, floors 1F and 2F): the 3D
-    ''' tool box lists its floors, and choosing 1F (where the outdoor unit stands) shows that floor's isometric page.
+    ''' A system drawn per floor (system properties: separate drawings, floors 1F and 2F), an indoor unit on each
+    ''' floor, each floor piped: the 3D tool box lists its floors, and choosing 1F (where the outdoor unit stands)
+    ''' shows that floor's isometric page; the whole system's export gives the pipe rising to 2F its length.
     ''' </summary>
     <Fact>
     Public Sub IsometricToolBoxListsTheFloorsOfASystemDrawnPerFloor()
         _program.NewDragAndDropProject()
         _program.SeparateDrawingsForTwoFloors()
         _program.DropFromToolBox(0, 300, 100)
+        _program.DropFromToolBox(1, 150, 350)
+        _program.ShowFloor("2F")
+        _program.DropFromToolBox(1, 450, 350)
+        For Each floor In {"1F", "2F"}
+            _program.ShowFloor(floor)
+            ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
+            Click("_autoTubeRibbonButton")
+        Next
         ClickIsometricTab()
 
-        Dim floors = Find(Of ComboBox)(_program.Control(Of MainWindowIsometricViewToolBox)("_isometricToolBox"), "_floorComboBox")
+        Dim toolBox = _program.Control(Of MainWindowIsometricViewToolBox)("_isometricToolBox")
+        Dim floors = Find(Of ComboBox)(toolBox, "_floorComboBox")
         Assert.Equal({"1F", "2F"}, floors.Items.OfType(Of Floor)().Select(Function(f) f.FloorName))
         floors.SelectedItem = floors.Items.OfType(Of Floor)().First()
         Assert.Equal("1F", _program.Control(Of IsometricDrawingPage)("_isometricPage").ActiveItem.Floor.FloorName)
+
+        ' The rising pipe's length (2F stands 3.5 m up) is written at its point, text high (a text set facing the camera
+        ' spread hundreds of times its height along the camera's vertical).
+        floors.SelectedIndex = 0
+        Dim db = Export3D(toolBox, Path.Combine(_folder, "floors.dxf"))
+        Using tr = db.TransactionManager.StartTransaction()
+            Dim model = CType(tr.GetObject(db.CurrentSpaceId, Teigha.DatabaseServices.OpenMode.ForRead), Teigha.DatabaseServices.BlockTableRecord)
+            Dim length = model.Cast(Of Teigha.DatabaseServices.ObjectId)().Select(Function(id) tr.GetObject(id, Teigha.DatabaseServices.OpenMode.ForRead)).OfType(Of Teigha.DatabaseServices.MText)().Single(Function(t) t.Text = "3.50 m")
+            Dim box = length.Bounds.Value
+            Assert.True((box.MaxPoint - box.MinPoint).Length < 10 * length.TextHeight, $"{box.MinPoint} {box.MaxPoint} for {length.Location}")
+        End Using
     End Sub
 
     ''' <summary>
