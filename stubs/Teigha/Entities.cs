@@ -416,7 +416,9 @@ namespace Teigha.DatabaseServices
         public double Height { get; set; }
         public double Rotation { get; set; }
         public Vector3d Direction { get; set; } = Vector3d.XAxis;
-        public Vector3d Normal { get; set; } = Vector3d.ZAxis;
+        /// <summary>The plane's unit normal: a longer vector set here is normalised, as by the SDK.</summary>
+        public Vector3d Normal { get => _normal; set => _normal = value.GetNormal(); }
+        private Vector3d _normal = Vector3d.ZAxis;
         public AttachmentPoint Attachment { get; set; } = AttachmentPoint.TopLeft;
         public ObjectId TextStyleId { get; set; }
         private string[] Lines => Text.Split('\n');
@@ -485,7 +487,8 @@ namespace Teigha.DatabaseServices
         public Point3d Position { get; set; }
         public double Rotation { get; set; }
         public Scale3d ScaleFactors { get; set; } = new Scale3d(1);
-        public Vector3d Normal { get; set; } = Vector3d.ZAxis;
+        public Vector3d Normal { get => _normal; set => _normal = value.GetNormal(); }
+        private Vector3d _normal = Vector3d.ZAxis;
         public ObjectId BlockTableRecord { get; set; }
         public string Name => (BlockTableRecord.Target as BlockTableRecord)?.Name ?? "";
         public AttributeCollection AttributeCollection { get; }
@@ -498,6 +501,8 @@ namespace Teigha.DatabaseServices
                     * new Matrix3d(new double[] { s.X, 0, 0, 0, 0, s.Y, 0, 0, 0, 0, s.Z, 0, 0, 0, 0, 1 });
             }
         }
+        /// <summary>The plane of the reference's own coordinate system (its position and normal), where Rotation turns its X axis.</summary>
+        public override Plane GetPlane() => new Plane(Position, Normal);
         internal IEnumerable<Entity> BlockEntities => (BlockTableRecord.Target as BlockTableRecord)?.Entities.Where(e => !e.IsErased) ?? Enumerable.Empty<Entity>();
         internal override IEnumerable<Point3d[]> Outline()
         {
