@@ -194,6 +194,11 @@ Public Class ChartDialogTests
         Assert.Equal(3, figures.Length)
         Assert.True(figures(0) > 0 AndAlso figures(1) > 0)
         Assert.InRange(figures(2) - figures(0) - figures(1), -0.01D, 0.01D)
+        ' The table sheet and the chart sheet each give the System Name heading right left of the system's name.
+        Dim heading = MultiLanguageUtility.ResourceUtility.GetInstance().GetString("D0004F0024")
+        Dim named = OutputTests.SheetCells(target).Where(Function(s) s.Any(Function(c) c.Value = heading)).ToList()
+        Assert.Equal(2, named.Count)
+        Assert.All(named, Sub(s) Assert.Contains(New KeyValuePair(Of String, String)(OutputTests.Offset(s.First(Function(c) c.Value = heading).Key, 0, 1), System.SystemName), s))
     End Sub
 
     ''' <summary>

@@ -249,6 +249,14 @@ Public Class OutputTests
         ExcelReportTexts(ReportNo.Rpt10)
         cells = TextCells(Path.Combine(_program.UserFolder, "report-10.xlsx"))
         Assert.Contains(cells, Function(c) c.Value = Resource("D0019F0047") AndAlso cells.Contains(New KeyValuePair(Of String, String)(Offset(c.Key, 1), CStr(System.OutdoorUnits.Cast(Of OutdoorUnit)().First().Master.ErectricalCaptionOU))))
+        ' The refrigerant piping diagram's legend (under this wide drawing) gives the capacity ratio right left of its value.
+        ExcelReportTexts(ReportNo.Rpt09)
+        cells = TextCells(Path.Combine(_program.UserFolder, "report-9.xlsx"))
+        Assert.Contains(cells, Function(c) c.Value = Resource("D0001F0568") AndAlso cells.Any(Function(v) v.Key = Offset(c.Key, 0, 1) AndAlso v.Value.EndsWith("%")))
+        ' The indoor / outdoor unit list's outdoor unit Name heading stands right above the outdoor unit's model.
+        ExcelReportTexts(ReportNo.Rpt41)
+        cells = TextCells(Path.Combine(_program.UserFolder, "report-41.xlsx"))
+        Assert.Contains(New KeyValuePair(Of String, String)(Offset(cells.First(Function(c) c.Value = CStr(System.OutdoorUnits.Cast(Of OutdoorUnit)().First().Master.ModelName)).Key, -1), Resource("D0104F0035")), cells)
     End Sub
 
     ''' <summary>The text cells of an .xlsx workbook's sheets: cell reference and text.</summary>
@@ -257,7 +265,7 @@ Public Class OutputTests
     End Function
 
     ''' <summary>The text cells of each sheet of an .xlsx workbook: cell reference and text.</summary>
-    Private Shared Function SheetCells(path As String) As List(Of List(Of KeyValuePair(Of String, String)))
+    Friend Shared Function SheetCells(path As String) As List(Of List(Of KeyValuePair(Of String, String)))
         Using zip = ZipFile.OpenRead(path)
             Dim read = Function(entry As ZipArchiveEntry)
                            Using reader As New StreamReader(entry.Open())
@@ -270,7 +278,7 @@ Public Class OutputTests
     End Function
 
     ''' <summary>The reference of the cell <paramref name="rows"/> below and <paramref name="columns"/> right of <paramref name="cell"/> (negative: above, left).</summary>
-    Private Shared Function Offset(cell As String, rows As Integer, Optional columns As Integer = 0) As String
+    Friend Shared Function Offset(cell As String, rows As Integer, Optional columns As Integer = 0) As String
         Dim parts = Regex.Match(cell, "^([A-Z]+)(\d+)$")
         Dim column = parts.Groups(1).Value.Aggregate(0, Function(n, c) n * 26 + AscW(c) - 64) + columns
         Dim letters = ""
