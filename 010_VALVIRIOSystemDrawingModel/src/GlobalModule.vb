@@ -2679,7 +2679,7 @@ Public Module GlobalModule
     End Enum
 
     Public Enum SystemDivisionSubCategoryKeys
-        SC
+        SC = SystemSubCategoryKeys.AllFreshAir
     End Enum
 
     Public Enum SpecialAction
