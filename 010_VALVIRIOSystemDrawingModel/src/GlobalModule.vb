@@ -1523,17 +1523,17 @@ Public Module GlobalModule
         TeveCooling
         OutDoorWBCooling
         OutDoorDBHeating
-        FreshAirTemperatureCelsiusDBHeatingMax
         AirVolume
         StaticPressure
-        OUTemperatureCelsiusCoolingMax
-        OUTemperatureCelsiusWBHeatingMax
-        FreshAirTemperatureCelsiusDBCoolingMax
-        IndoorTemperatureCelsiusCooling
-        IndoorTemperatureCelsiusWBCooling
-        IndoorHum
-        IndoorTemperatureCelsiusHeating
         IntakeAirWBHeating
+        FreshAirTemperatureCelsiusDBHeatingMax = IntakeAirDBHeating
+        OUTemperatureCelsiusCoolingMax = OutDoorDBCooling
+        OUTemperatureCelsiusWBHeatingMax = OutDoorWBHeating
+        FreshAirTemperatureCelsiusDBCoolingMax = IntakeAirWBCooling
+        IndoorTemperatureCelsiusCooling = IndoorDBCooling
+        IndoorTemperatureCelsiusWBCooling = IndoorWBCooling
+        IndoorHum = IndoorRHCooling
+        IndoorTemperatureCelsiusHeating = IndoorDBHeating
     End Enum
 
     Public Enum FloorStructureKey

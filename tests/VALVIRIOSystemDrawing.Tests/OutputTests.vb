@@ -245,8 +245,9 @@ Public Class OutputTests
         ExcelReportTexts(ReportNo.Rpt06)
         cells = TextCells(Path.Combine(_program.UserFolder, "report-6.xlsx"))
         Assert.Contains(cells, Function(c) c.Value = Resource("D0095F0003") AndAlso cells.Any(Function(v) v.Key = Offset(c.Key, 1) AndAlso (v.Value = "✔" OrElse v.Value = "✖")))
-        ' A standard (not fresh air) system's design conditions list its indoor rows (Indoor Cooling DB among them).
+        ' A standard (not fresh air) system's design conditions list its indoor rows (Indoor Cooling DB among them), each right left of its limits (outdoor cooling DB: -5 to 46 °C in the master data).
         Assert.Contains(cells, Function(c) c.Value = Resource("D0059F0007"))
+        Assert.Contains(cells, Function(c) c.Value = Resource("D0059F0011") AndAlso cells.Contains(New KeyValuePair(Of String, String)(Offset(c.Key, 0, 1), "-5.0°C - 46.0°C")))
         ' The outdoor unit details' electrical information heading stands right above the outdoor unit's electrical caption.
         ExcelReportTexts(ReportNo.Rpt10)
         cells = TextCells(Path.Combine(_program.UserFolder, "report-10.xlsx"))
