@@ -1525,17 +1525,17 @@ Public Module GlobalModule
         TeveCooling
         OutDoorWBCooling
         OutDoorDBHeating
-        FreshAirTemperatureCelsiusDBHeatingMax
         AirVolume
         StaticPressure
-        OUTemperatureCelsiusCoolingMax
-        OUTemperatureCelsiusWBHeatingMax
-        FreshAirTemperatureCelsiusDBCoolingMax
-        IndoorTemperatureCelsiusCooling
-        IndoorTemperatureCelsiusWBCooling
-        IndoorHum
-        IndoorTemperatureCelsiusHeating
         IntakeAirWBHeating
+        FreshAirTemperatureCelsiusDBHeatingMax = IntakeAirDBHeating
+        OUTemperatureCelsiusCoolingMax = OutDoorDBCooling
+        OUTemperatureCelsiusWBHeatingMax = OutDoorWBHeating
+        FreshAirTemperatureCelsiusDBCoolingMax = IntakeAirWBCooling
+        IndoorTemperatureCelsiusCooling = IndoorDBCooling
+        IndoorTemperatureCelsiusWBCooling = IndoorWBCooling
+        IndoorHum = IndoorRHCooling
+        IndoorTemperatureCelsiusHeating = IndoorDBHeating
     End Enum
 
     Public Enum FloorStructureKey
@@ -2681,7 +2681,7 @@ Public Module GlobalModule
     End Enum
 
     Public Enum SystemDivisionSubCategoryKeys
-        SC
+        SC = SystemSubCategoryKeys.AllFreshAir
     End Enum
 
     Public Enum SpecialAction
