@@ -145,6 +145,12 @@ Public Class OutputTests
         Dim legends = SheetTexts(Path.Combine(_program.UserFolder, "report.xlsx")).Where(Function(sheet) sheet.Contains(Resource("D0113F0000"))).ToList()
         Assert.NotEmpty(legends)
         Assert.All(legends, Sub(sheet) Assert.Contains("A,B", sheet))
+        ' The piping and wiring diagram gives its system's name right under its title; the wiring-only and piping-only diagrams their page counter on the page's last row (42), under the drawing.
+        Dim sheets = SheetCells(Path.Combine(_program.UserFolder, "report.xlsx"))
+        Assert.Contains(sheets.SelectMany(Function(sheet) sheet), Function(c) c.Value = Resource("D0053F0015") AndAlso sheets.Any(Function(sheet) sheet.Contains(c) AndAlso sheet.Contains(New KeyValuePair(Of String, String)(Offset(c.Key, 1), System.SystemName))))
+        Dim counter = String.Format(Resource("D0059F0021"), 1, 1)
+        Assert.NotEmpty(sheets.Where(Function(sheet) sheet.Any(Function(c) c.Value = counter)))
+        Assert.All(sheets.Where(Function(sheet) sheet.Any(Function(c) c.Value = counter)), Sub(sheet) Assert.Contains(New KeyValuePair(Of String, String)("M42", counter), sheet))
     End Sub
 
     ''' <summary>Excel output for every system of the reports <paramref name="pick"/> ticks, saved as <paramref name="name"/>: the workbook's texts.</summary>
@@ -187,6 +193,9 @@ Public Class OutputTests
         For Each unit In UnitModels()
             Assert.Contains(unit, totals)
         Next
+        ' The total equipment list's Model heading stands right above the outdoor unit's model.
+        Dim cells = TextCells(Path.Combine(_program.UserFolder, "report-20.xlsx"))
+        Assert.Contains(New KeyValuePair(Of String, String)(Offset(cells.First(Function(c) c.Value = UnitModels().First()).Key, -1), Resource("D0097F0002")), cells)
         Dim indoor = ExcelReportTexts(ReportNo.Rpt22)
         For Each unit In System.IndoorUnits.Cast(Of IndoorUnit)()
             Assert.Contains(CStr(unit.Master.ModelName), indoor)
@@ -197,7 +206,7 @@ Public Class OutputTests
         Assert.Contains("780", indoor)
         ' The outdoor unit list's System Name heading stands above the system's name.
         ExcelReportTexts(ReportNo.Rpt21)
-        Dim cells = TextCells(Path.Combine(_program.UserFolder, "report-21.xlsx"))
+        cells = TextCells(Path.Combine(_program.UserFolder, "report-21.xlsx"))
         Dim heading = Regex.Match(cells.First(Function(c) c.Value = Resource("D0004F0024")).Key, "([A-Z]+)(\d+)")
         Dim value = Regex.Match(cells.First(Function(c) c.Value = Me.System.Text).Key, "([A-Z]+)(\d+)")
         Assert.Equal(heading.Groups(1).Value, value.Groups(1).Value)
