@@ -114,7 +114,7 @@ Public Class PipingTests
     End Sub
 
     <Fact>
-    Public Sub OverLongPipePutsAnErrorInTheErrorList()
+    Public Sub OverLongPipeOrHeightPutsAnErrorInTheErrorList()
         PlaceUnitsAndPipe()
         Dim grid = _program.Control(Of C1.Win.C1FlexGrid.C1FlexGrid)("_errorListC1FlexGrid")
         For Each t As Tube In System.Tubes
@@ -130,6 +130,14 @@ Public Class PipingTests
         ' 340 m of pipe in all: the total length limit (300 m, the master data's band for every outdoor unit size) is crossed too.
         Assert.Contains(System.ErrorLists, Function(e) e.ErrorMessage = MultiLanguageUtility.ResourceUtility.GetInstance.GetString("D0063M0108"))
         Assert.True(grid.Rows.Count > rowsWithinLimits)
+        ' An indoor unit 51 m above, then 51 m below the outdoor unit: this outdoor unit type checks the height
+        ' difference by items 1032 / 1033 (limit 50 m, as the data's OU-IU row), which the master data lacked.
+        Dim iu = System.IndoorUnits.Cast(Of IndoorUnit)().First()
+        For Each elevation In {51D, -51D}
+            iu.Elevation = elevation
+            System.ErrorCheck()
+            Assert.Contains(System.ErrorLists, Function(e) e.ErrorMessage.EndsWith(If(elevation > 0, "(outdoor unit below)", "(outdoor unit above)")))
+        Next
     End Sub
 
     <Fact>
