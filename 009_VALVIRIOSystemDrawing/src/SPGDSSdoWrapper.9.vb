@@ -412,7 +412,7 @@ Partial Public Class SPGDSSdoWrapper
                     Dim tagType = GlobalModule.GetObjectType(shape.Tag)
 
                     Select Case tagType
-                        Case ObjectTypeKeys.配管, ObjectTypeKeys.LeakDetectorIF, ObjectTypeKeys.操作配線
+                        Case ObjectTypeKeys.配管, ObjectTypeKeys.LeakDetectorIF
                             tmpShapeRemove.Add(shape)
                         Case ObjectTypeKeys.電源開閉器
                             If TypeOf shape.Tag Is TubingSystem.U1U2TextData Then

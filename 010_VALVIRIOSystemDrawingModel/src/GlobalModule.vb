@@ -1311,8 +1311,10 @@ Public Module GlobalModule
         Normal = 冷媒配管
         Move = 31
         LargePacRiser
-        CCM
-        Airflow
+        ' The page's delete handler reads the wiring views' modes under these names (the decorations, wires and texts
+        ' each view deletes leave the system's lists there): CCM the wiring view's, Airflow the power wiring view's.
+        CCM = Wiring
+        Airflow = [Select]
         ' The drawing wrapper's mode for power wires (drawn, pasted, undone) is the power wiring view's mode.
         PowerSupplyWire = [Select]
         Symbol = 36

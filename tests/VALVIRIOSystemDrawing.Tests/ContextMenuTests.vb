@@ -68,6 +68,18 @@ Public Class ContextMenuTests
         _program.MenuItem("_addDecorationMenuItem")
         Assert.True(System.DecorationLineDataList.Count > before)
         Assert.All(System.DecorationLineDataList.Skip(before), Sub(d) Assert.True(_program.Page.Shapes.Contains(d.Shape)))
+        ' Undo takes the decorations out of the system's list too, redo puts them back once.
+        Dim added = System.DecorationLineDataList.Count
+        _program.ClickPage(New Point(700, 600))
+        Ribbon("_undoRibbonButton")
+        Assert.Equal(before, System.DecorationLineDataList.Count)
+        Ribbon("_redoRibbonButton")
+        Assert.Equal(added, System.DecorationLineDataList.Count)
+        ' A deleted wire leaves the page with the system.
+        _program.Page.Selection.Add(wire.Shape)
+        _program.MenuItem("_deleteMenuItem")
+        Assert.False(_program.Page.Shapes.Contains(wire.Shape))
+        Assert.DoesNotContain(wire, System.ControlWires.Cast(Of ControlWire)())
     End Sub
 
     <Fact>
@@ -92,6 +104,11 @@ Public Class ContextMenuTests
         ' The decoration on the other wire stays.
         Assert.NotEmpty(System.PowerDecorationLineDataList)
         Assert.All(System.PowerDecorationLineDataList, Sub(d) Assert.True(_program.Page.Shapes.Contains(d.Shape)))
+        ' Undo takes the breaker out of the system's list and joins the wire again.
+        _program.ClickPage(New Point(700, 600))
+        Ribbon("_undoRibbonButton")
+        Assert.Equal(breakers, System.CircuitBreakerDataList)
+        Assert.Equal(count, System.PowerWires.Count)
     End Sub
 
     <Fact>
