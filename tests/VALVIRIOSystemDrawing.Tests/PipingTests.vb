@@ -328,6 +328,27 @@ Public Class PipingTests
         Assert.Same(drawnPower, drawnPower.Shape.Tag)
     End Sub
 
+    ''' <summary>A pipe drawn on straight from the end of another joins the system: pipes meeting end to end do not overlap.</summary>
+    <Fact>
+    Public Sub PipeDrawnOnFromTheEndOfAnotherJoinsTheSystem()
+        _program.DropFromToolBox(0, 300, 100)
+        _program.DropFromToolBox(1, 150, 400)
+        Dim warned = False
+        ProgramUnderTest.Answer("OK", Sub(box) warned = True)
+        Dim draw = Sub(a As Point, b As Point)
+                       _program.Control(Of Button)("_pmodeBtn").PerformClick()
+                       _program.ClickPage(a)
+                       _program.ClickPage(b)
+                       _program.ClickPage(b, MouseButtons.Right)
+                   End Sub
+        draw(New Point(200, 250), New Point(400, 250))
+        Dim vertexes = CType(System.Tubes.Cast(Of Tube)().Single().Shape, SdoShape).Vertexes
+        Dim [end] = _program.Page.ScreenDevice.GetDevicePoint(vertexes.Item(vertexes.Count - 1).X, vertexes.Item(vertexes.Count - 1).Y)
+        draw([end], New Point([end].X + 200, [end].Y))
+        Assert.False(warned)
+        Assert.Equal(2, System.Tubes.Count)
+    End Sub
+
     ''' <summary>
     ''' The power wires stay shown after a tab change (to the 3D View and back) in the power wiring view and in the
     ''' wiring view with its Power Wiring box checked: the tab change hid them but in a mode no view set and showed
