@@ -376,7 +376,9 @@ Public Class PipingTests
         Dim [end] = _program.Page.ScreenDevice.GetDevicePoint(vertexes.Item(vertexes.Count - 1).X, vertexes.Item(vertexes.Count - 1).Y)
         draw([end], New Point([end].X + 200, [end].Y))
         Assert.False(warned)
-        Assert.Equal(2, System.Tubes.Count)
+        ' The two pipes are one now, and it reaches the drawn end.
+        Dim far = System.Tubes.Cast(Of Tube)().Select(Function(t) CType(t.Shape, SdoShape).Vertexes).SelectMany(Function(v) Enumerable.Range(0, v.Count).Select(Function(i) v.Item(i).X)).Max()
+        Assert.InRange(_program.Page.ScreenDevice.GetDevicePoint(far, 0).X, [end].X + 190, [end].X + 210)
     End Sub
 
     ''' <summary>
