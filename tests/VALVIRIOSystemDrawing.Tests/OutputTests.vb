@@ -330,6 +330,9 @@ Public Class OutputTests
 
         Dim model = DropVentilator()
         Assert.Contains(model, ExcelReportTexts(ReportNo.Rpt26))
+        ' The system diagram's Model heading stands above the ventilator's model (the heading rows name a unit's two rows).
+        cells = TextCells(Path.Combine(_program.UserFolder, "report-26.xlsx"))
+        Assert.Contains(New KeyValuePair(Of String, String)(Offset(cells.First(Function(c) c.Value = model).Key, -2), Resource("D0097F0002")), cells)
         Dim unitList = ExcelReportTexts(ReportNo.Rpt27)
         Assert.Contains(model, unitList)
         ' The unit list heads its columns (Total MOCP among them).
