@@ -123,7 +123,8 @@ Public Class DialogBaseBase : Inherits MultiLanguageUtility.BaseForm
         Dim dVal As Decimal = 0D
         If System.Decimal.TryParse(nud.Text, dVal) = True Then
             If dVal <> nud.Value Then
-                nud.Value = CDec(nud.Text)
+                ' Reading Value takes typed text into the box's range on Windows, not on Mono.
+                nud.Value = Math.Min(Math.Max(dVal, nud.Minimum), nud.Maximum)
             End If
         Else
             nud.Text = CStr(nud.Value)

@@ -310,6 +310,20 @@ Public Class SelectionTests
         Assert.Same(_program.Window.ActiveDocument.ActiveSystem.TabPage, _program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemC1DockingTab").SelectedTab)
     End Sub
 
+    ''' <summary>A main pipe length typed above the box's range is taken as its maximum when the box is left (it threw, and the program exited).</summary>
+    <Fact>
+    Public Sub ManualMainPipeLengthAboveItsRangeIsTakenAsItsMaximum()
+        Dim thrown As Exception = Nothing
+        NewQuotationProject(3, Sub(dialog)
+                                   ProgramUnderTest.Field(Of RadioButton)(dialog, "_pipeLengthManualRadioButton").Checked = True
+                                   Dim box = ProgramUnderTest.Field(Of NumericUpDown)(dialog, "_manualMainNumericUpDown")
+                                   box.Text = "130"
+                                   thrown = Record.Exception(Sub() ProgramUnderTest.Raise(box, "OnLeave", EventArgs.Empty))
+                               End Sub)
+        Assert.Null(thrown)
+        Assert.Equal(100D, _program.Window.ActiveDocument.ActiveSystem.ManualMainPipeLength)
+    End Sub
+
     ''' <summary>The quotation's indoor unit dialog shows its capacity totals in the capacity unit.</summary>
     <Fact>
     Public Sub QuotationGridShowsCapacitiesInTheCapacityUnit()
