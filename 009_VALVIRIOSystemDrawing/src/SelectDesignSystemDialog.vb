@@ -1897,6 +1897,7 @@ Public Class SelectDesignSystemDialog
         SetAntiCorrosionEnabled(True)
 
         'Place Refrigerant Saving Control
+        PipeSizeDownVisibleControl()
         If PipeSizeDownVisible_Utype() Then
             _pipeSizeDownCheckBox.Checked = _prjRegionInfo.Ts.PipeSizedownSMMSu
         ElseIf GlobalModule.AllowPipeSizeDown_R32JP(GetSystemDivision()) Then

@@ -297,15 +297,21 @@ Public Class SelectionTests
 
     <Fact>
     Public Sub AddSystemInTheSelectIndoorUnitDialogKeepsEachSystemsUnits()
+        Dim sizeDownShown As Boolean = True
         NewQuotationProject(3, Sub(dialog)
                                    EnterCount(dialog, 2)
-                                   ProgramUnderTest.WhenShown(Of SelectDesignSystemDialog)(Sub(d) ProgramUnderTest.Raise(ProgramUnderTest.Field(Of Button)(d, "_okButton"), "OnClick", EventArgs.Empty))
+                                   ProgramUnderTest.WhenShown(Of SelectDesignSystemDialog)(Sub(d)
+                                                                                               sizeDownShown = ProgramUnderTest.Field(Of CheckBox)(d, "_pipeSizeDownCheckBox").Visible
+                                                                                               ProgramUnderTest.Raise(ProgramUnderTest.Field(Of Button)(d, "_okButton"), "OnClick", EventArgs.Empty)
+                                                                                           End Sub)
                                    ProgramUnderTest.Field(Of ToolStripItem)(dialog, "_addSystemButton").PerformClick()
                                    Assert.Equal(2, ProgramUnderTest.Field(Of ToolStripComboBox)(dialog, "_systemComboBox").Items.Count)
                                End Sub)
         Dim systems = _program.Window.ActiveDocument.TubingSystems.Cast(Of TubingSystem)().Where(Function(t) t.IsEditable).ToList()
         Assert.Equal({2, 3}, systems.Select(Function(t) t.IndoorUnits.Count))
         Assert.All(systems, Sub(t) Assert.Equal(1, t.OutdoorUnits.Count))
+        ' Piping size-down, which the dialog does not take outside the refrigerant saving region, is not offered there.
+        Assert.False(sizeDownShown)
         ' The page shown is the active system's, the one the ribbon's commands work on.
         Assert.Same(_program.Window.ActiveDocument.ActiveSystem.TabPage, _program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemC1DockingTab").SelectedTab)
     End Sub
