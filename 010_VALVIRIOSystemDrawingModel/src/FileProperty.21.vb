@@ -517,15 +517,13 @@ Partial Public Class FileProperty
 
         If _propertyTab.TabPages.Contains(_generalTabPage) Then
             If CurrentDocument.Properties IsNot Nothing Then
-                ' Design mode matches neither case, so project title, cycle, region and
-                ' reference fields are not written in that mode. Quotation skips only the
-                ' reference fields.
+                ' Quotation skips only the reference fields.
                 Dim beSaveQuotation As Boolean = False
                 Dim beSaveDesign As Boolean = False
                 Select Case _mode
                     Case PropertyMode.Quotation
                         beSaveQuotation = True
-                    Case PropertyMode.Project, PropertyMode.System, PropertyMode.DragDrop
+                    Case PropertyMode.Project, PropertyMode.System, PropertyMode.DragDrop, PropertyMode.Design
                         beSaveDesign = True
                 End Select
 

@@ -107,15 +107,16 @@ Public Class ProjectTests
 
     <Fact>
     Public Sub NewDesignProjectOpensTheDesignDialogAndClosingItLeavesNoProject()
-        Dim designShown As Boolean = False
-        OkOnFileProperty()
+        Dim designedTitle As String = Nothing
+        EnterText("_projectTitleTextBox", "Designed")
         ProgramUnderTest.WhenShown(Of DesignDialog)(Sub(design)
-                                                        designShown = True
+                                                        designedTitle = ProgramUnderTest.Field(Of Document)(design, "_documentCopy").Properties.SubjectName
                                                         design.Close()
                                                     End Sub)
         ClickLink("_startDesignModeLinkLabel")
 
-        Assert.True(designShown)
+        ' The design dialog works on the project as its New Project dialog named it.
+        Assert.Equal("Designed", designedTitle)
         Assert.Null(Window.ActiveDocument)
     End Sub
 
