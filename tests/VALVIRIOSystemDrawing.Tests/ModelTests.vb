@@ -139,6 +139,8 @@ Public Class ModelTests
         Dim accessories = _program.Control(Of C1FlexGrid)("_accessoriesFlexGrid")
         Assert.Equal(1D, CDec(Cell(accessories, 2, chosen.ModelNumber, 1)))
         Assert.Equal(chosen.Name, Cell(accessories, 2, chosen.ModelNumber, 3))
+        ' Its section heading is a text, not the IDs it is made of.
+        Assert.DoesNotMatch("D\d{4}F\d{4}", CStr(accessories(accessories.Rows.Fixed, 1)))
     End Sub
 
     ''' <summary>Sets prices by model number in the price list the quotation's Edit opens, and saves it.</summary>

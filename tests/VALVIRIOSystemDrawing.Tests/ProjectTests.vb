@@ -323,6 +323,7 @@ Public Class ProjectTests
     <Fact>
     Public Sub SystemPropertiesKeepTheNamedNewRoomAndDropTheBlankOne()
         Dim doc = _program.NewDragAndDropProject()
+        Dim shown As New List(Of String)
         OkOnFileProperty(Sub(dialog)
                              Dim grid = ProgramUnderTest.Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(dialog, "_roomsGrid")
                              ' The Rooms tab, New, then the name typed into the row's name cell; a second New row stays unnamed.
@@ -332,9 +333,14 @@ Public Class ProjectTests
                              grid.Editor.Text = "Hall"
                              grid.FinishEditing()
                              Press(dialog, "_newRoomButton")
+                             Dim column = Function(caption As String) grid.Cols.Cast(Of C1.Win.C1FlexGrid.Column)().First(Function(c) CStr(grid(grid.Rows.Fixed - 1, c.Index)) = caption).Index
+                             shown.Add(CStr(grid(grid.Rows.Fixed - 2, column("Room Location"))))
+                             shown.Add(CStr(grid(grid.Rows.Count - 1, column("Movement of People"))))
                          End Sub)
         Click("_systemRibbonButton")
         Assert.Equal({"Hall"}, doc.ActiveSystem.Rooms.Cast(Of Room)().Select(Function(r) r.RoomName).ToArray())
+        ' The heading over the room's location and a new room's movement cell show texts, not IDs.
+        Assert.Equal({"For VRF calculation", "Restricted"}, shown)
     End Sub
 
     ''' <summary>A new project left at the Dx kit (DDC) mode Standard is not taken for High Ambient.</summary>

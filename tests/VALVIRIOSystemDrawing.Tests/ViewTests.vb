@@ -87,6 +87,7 @@ Public Class ViewTests
         Dim doc = _program.NewDragAndDropProject()
         Dim ts = doc.ActiveSystem
         Dim image = WriteImage("plan.png", 200, 100)
+        Dim tools As List(Of String) = Nothing
         ProgramUnderTest.WhenShown(Of BackGroundDialog)(
             Sub(dialog)
                 ChooseFile(image)
@@ -94,9 +95,12 @@ Public Class ViewTests
                 Find(Of NumericUpDown)(dialog, "_horizontalMagnificationRatioNumericUpDown").Value = 2
                 Find(Of NumericUpDown)(dialog, "_vertivalMagnificationRatioNumericUpDown").Value = 2
                 Find(Of Button)(dialog, "_setButton").PerformClick()
+                tools = Find(Of ToolStrip)(dialog, "_mainToolStrip").Items.Cast(Of ToolStripItem)().Select(Function(i) i.Text).ToList()
                 Find(Of Button)(dialog, "_okButton").PerformClick()
             End Sub)
         Click("_backgroundImageRibbonButton")
+        ' The dialog's tool buttons are named by their texts, not by their designer placeholders.
+        Assert.DoesNotContain(tools, Function(t) t.StartsWith("ToolStripButton"))
 
         Dim bg = doc.BackGroundCollection.Cast(Of BackGroundObject)().Single(Function(b) b.SystemKey = ts.Key)
         Assert.NotNull(bg.Shape)
