@@ -333,14 +333,15 @@ Public Class ProjectTests
                              grid.Editor.Text = "Hall"
                              grid.FinishEditing()
                              Press(dialog, "_newRoomButton")
-                             Dim column = Function(caption As String) grid.Cols.Cast(Of C1.Win.C1FlexGrid.Column)().First(Function(c) CStr(grid(grid.Rows.Fixed - 1, c.Index)) = caption).Index
-                             shown.Add(CStr(grid(grid.Rows.Fixed - 2, column("Room Location"))))
-                             shown.Add(CStr(grid(grid.Rows.Count - 1, column("Movement of People"))))
+                             Dim columns = Function(caption As String) grid.Cols.Cast(Of C1.Win.C1FlexGrid.Column)().Where(Function(c) (CStr(grid(grid.Rows.Fixed - 1, c.Index)) & "").StartsWith(caption)).Select(Function(c) c.Index)
+                             shown.Add(CStr(grid(grid.Rows.Fixed - 2, columns("Room Location").First())))
+                             shown.Add(CStr(grid(grid.Rows.Count - 1, columns("Movement of People").First())))
+                             shown.Add(CStr(grid(grid.Rows.Count - 1, columns("Ventilation").First())))
                          End Sub)
         Click("_systemRibbonButton")
         Assert.Equal({"Hall"}, doc.ActiveSystem.Rooms.Cast(Of Room)().Select(Function(r) r.RoomName).ToArray())
-        ' The heading over the room's location and a new room's movement cell show texts, not IDs.
-        Assert.Equal({"For VRF calculation", "Restricted"}, shown)
+        ' The heading over the room's location and a new room's movement and ventilation cells show texts, not IDs.
+        Assert.Equal({"For VRF calculation", "Restricted", "Mechanical"}, shown)
     End Sub
 
     ''' <summary>A new project left at the Dx kit (DDC) mode Standard is not taken for High Ambient.</summary>
