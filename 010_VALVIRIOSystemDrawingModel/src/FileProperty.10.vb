@@ -100,7 +100,7 @@ Partial Public Class FileProperty
                         room.AFACWB = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, oldRoomCoolingTempMin)
                         oldRoomCoolingTempMin = 0
                         Decimal.TryParse(.Item(i, RoomCols.AFARH), oldRoomCoolingTempMin)
-                        room.AFARH = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, oldRoomCoolingTempMin)
+                        room.AFARH = oldRoomCoolingTempMin
                         oldRoomCoolingTempMin = 0
                         Decimal.TryParse(.Item(i, RoomCols.AFADB_H), oldRoomCoolingTempMin)
                         room.AFAHDB = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, oldRoomCoolingTempMin)

@@ -272,7 +272,7 @@ Partial Public Class FileProperty
 
                 temp = 0
                 Decimal.TryParse(CStr(.Item(i, 10)), temp)
-                room.AFARH = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, temp)             '室内相対湿度
+                room.AFARH = temp                                                                               '室内相対湿度
 
                 temp = 0
                 Decimal.TryParse(CStr(.Item(i, 11)), temp)

@@ -323,7 +323,9 @@ Public Class ProjectTests
     <Fact>
     Public Sub SystemPropertiesKeepTheNamedNewRoomAndDropTheBlankOne()
         Dim doc = _program.NewDragAndDropProject()
+        doc.UnitSetting.UnitSettingDict(PhysicalUnitType.Temperature) = PhysicalUnit.FahrenHeit
         Dim shown As New List(Of String)
+        Dim freshAirRH As Decimal
         OkOnFileProperty(Sub(dialog)
                              Dim grid = ProgramUnderTest.Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(dialog, "_roomsGrid")
                              ' The Rooms tab, New, then the name typed into the row's name cell; a second New row stays unnamed.
@@ -334,12 +336,15 @@ Public Class ProjectTests
                              grid.FinishEditing()
                              Press(dialog, "_newRoomButton")
                              Dim columns = Function(caption As String) grid.Cols.Cast(Of C1.Win.C1FlexGrid.Column)().Where(Function(c) (CStr(grid(grid.Rows.Fixed - 1, c.Index)) & "").StartsWith(caption)).Select(Function(c) c.Index)
+                             freshAirRH = CDec(grid(grid.Rows.Count - 2, columns("RH").Last()))
                              shown.Add(CStr(grid(grid.Rows.Fixed - 2, columns("Room Location").First())))
                              shown.Add(CStr(grid(grid.Rows.Count - 1, columns("Movement of People").First())))
                              shown.Add(CStr(grid(grid.Rows.Count - 1, columns("Ventilation").First())))
                          End Sub)
         Click("_systemRibbonButton")
         Assert.Equal({"Hall"}, doc.ActiveSystem.Rooms.Cast(Of Room)().Select(Function(r) r.RoomName).ToArray())
+        ' Its fresh air humidity is kept as shown, in %, also in Fahrenheit (it was taken for a temperature).
+        Assert.Equal(freshAirRH, doc.ActiveSystem.Rooms.Cast(Of Room)().Single().AFARH)
         ' The heading over the room's location and a new room's movement and ventilation cells show texts, not IDs.
         Assert.Equal({"For VRF calculation", "Restricted", "Mechanical"}, shown)
     End Sub
