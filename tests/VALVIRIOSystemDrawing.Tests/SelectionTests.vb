@@ -297,17 +297,37 @@ Public Class SelectionTests
 
     <Fact>
     Public Sub AddSystemInTheSelectIndoorUnitDialogKeepsEachSystemsUnits()
+        Dim sizeDownShown As Boolean = True
         NewQuotationProject(3, Sub(dialog)
                                    EnterCount(dialog, 2)
-                                   ProgramUnderTest.WhenShown(Of SelectDesignSystemDialog)(Sub(d) ProgramUnderTest.Raise(ProgramUnderTest.Field(Of Button)(d, "_okButton"), "OnClick", EventArgs.Empty))
+                                   ProgramUnderTest.WhenShown(Of SelectDesignSystemDialog)(Sub(d)
+                                                                                               sizeDownShown = ProgramUnderTest.Field(Of CheckBox)(d, "_pipeSizeDownCheckBox").Visible
+                                                                                               ProgramUnderTest.Raise(ProgramUnderTest.Field(Of Button)(d, "_okButton"), "OnClick", EventArgs.Empty)
+                                                                                           End Sub)
                                    ProgramUnderTest.Field(Of ToolStripItem)(dialog, "_addSystemButton").PerformClick()
                                    Assert.Equal(2, ProgramUnderTest.Field(Of ToolStripComboBox)(dialog, "_systemComboBox").Items.Count)
                                End Sub)
         Dim systems = _program.Window.ActiveDocument.TubingSystems.Cast(Of TubingSystem)().Where(Function(t) t.IsEditable).ToList()
         Assert.Equal({2, 3}, systems.Select(Function(t) t.IndoorUnits.Count))
         Assert.All(systems, Sub(t) Assert.Equal(1, t.OutdoorUnits.Count))
+        ' Piping size-down, which the dialog does not take outside the refrigerant saving region, is not offered there.
+        Assert.False(sizeDownShown)
         ' The page shown is the active system's, the one the ribbon's commands work on.
         Assert.Same(_program.Window.ActiveDocument.ActiveSystem.TabPage, _program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemC1DockingTab").SelectedTab)
+    End Sub
+
+    ''' <summary>A main pipe length typed above the box's range is taken as its maximum when the box is left (it threw, and the program exited).</summary>
+    <Fact>
+    Public Sub ManualMainPipeLengthAboveItsRangeIsTakenAsItsMaximum()
+        Dim thrown As Exception = Nothing
+        NewQuotationProject(3, Sub(dialog)
+                                   ProgramUnderTest.Field(Of RadioButton)(dialog, "_pipeLengthManualRadioButton").Checked = True
+                                   Dim box = ProgramUnderTest.Field(Of NumericUpDown)(dialog, "_manualMainNumericUpDown")
+                                   box.Text = "130"
+                                   thrown = Record.Exception(Sub() ProgramUnderTest.Raise(box, "OnLeave", EventArgs.Empty))
+                               End Sub)
+        Assert.Null(thrown)
+        Assert.Equal(100D, _program.Window.ActiveDocument.ActiveSystem.ManualMainPipeLength)
     End Sub
 
     ''' <summary>The quotation's indoor unit dialog shows its capacity totals in the capacity unit.</summary>
