@@ -741,8 +741,8 @@ Public Class DirectDXFforPage
 
                 ' The segment ending at vertex i starts at the previous vertex and uses that
                 ' vertex's bulge and widths.
-                For i = 1 To vertexes.Count - 1
-                    Dim bottomVertex = vertexes(i)
+                For i = 1 To vertexes.Count - If(closed, 0, 1)
+                    Dim bottomVertex = vertexes(i Mod vertexes.Count)
                     If topVertex.Bulge = 0 Then
                         'ライン
                         Dim lineShape = shapes.AddLine(topVertex.X, topVertex.Y, bottomVertex.X, bottomVertex.Y, layerObj.Key)

@@ -548,6 +548,12 @@ Public Class SdoDivideImage
 						If srcRect.Y + srcRect.Height > result.Height Then
 							srcRect.Height += result.Height - (srcRect.Y + srcRect.Height)
 						End If
+						' libgdiplus draws the whole tile, squeezed, when the viewport spans it in one direction
+						' only (a picture one tile wide or high): such a tile is cut to its viewport.
+						If (srcRect.Width = dstViewport.Width) Xor (srcRect.Height = dstViewport.Height) Then
+							srcRect = New Rectangle(x, y, realityDivideImageWidth, realityDivideImageHeight)
+							dstViewport.Location = Point.Empty
+						End If
 						Dim dstImage As Bitmap = workBitmap.Clone(srcRect, workBitmap.PixelFormat)
 						result.Items.Add(New SdoDivideImageItem(x, y, New SdoImageInfo(dstImage, Nothing), dstViewport))
 					Next

@@ -1176,7 +1176,6 @@ Public Class SdoTextShape
         If Me.Width = 0 OrElse Me.Height = 0 OrElse Me.TextNonAutoSize = False Then
             Dim b As New Bitmap(1, 1)
             Dim g As Graphics = Graphics.FromImage(b)
-            g.PageUnit = GraphicsUnit.Millimeter
             Dim sf As New StringFormat
             sf.FormatFlags = sf.FormatFlags Or StringFormatFlags.NoWrap
             If Me.TextOrientation = SdoTextOrientationTypes.Vertical Then
@@ -1186,6 +1185,8 @@ Public Class SdoTextShape
             ' Empty text is measured as one space so the box still gets a line height. The font
             ' height is at least 1 mm, so a zero height cannot produce a zero-size font.
             Dim sz As SizeF = g.MeasureString(If(Me.Text.Length = 0, " ", Me.Text), font, New PointF(0, 0), sf)
+            ' Measured in pixels (Mono's MeasureString ignores PageUnit) and turned into millimetres.
+            sz = New SizeF(sz.Width * 25.4! / g.DpiX, sz.Height * 25.4! / g.DpiY)
             ' The auto size is the measured text size plus the margins. For example, a 40 x 5 mm
             ' string with 2 mm margins all round gives a 44 x 9 box.
             Me.Width = sz.Width + Me.TextMarginLeft + Me.TextMarginRight

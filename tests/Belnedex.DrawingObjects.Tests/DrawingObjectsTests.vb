@@ -357,4 +357,41 @@ Public Class DrawingObjectsTests
         End Using
     End Sub
 
+    ' A closed LWPOLYLINE with a bulge is cut into lines and arcs; its closing side is one of them.
+    ' A TEXT's box is as high as its font (20 units), so its right-top alignment point is its corner.
+    <Fact>
+    Public Sub DxfImport_ClosedBulgedLwPolylineAndAlignedText()
+        Dim file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".dxf")
+        IO.File.WriteAllText(file, String.Join(vbCrLf, {
+            "0", "SECTION", "2", "TABLES", "0", "TABLE", "2", "LAYER",
+            "0", "LAYER", "2", "WALL", "70", "0", "62", "1", "6", "CONTINUOUS",
+            "0", "ENDTAB", "0", "ENDSEC",
+            "0", "SECTION", "2", "ENTITIES",
+            "0", "LWPOLYLINE", "8", "WALL", "90", "4", "70", "1", "10", "0", "20", "0", "10", "100", "20", "0", "42", "1",
+            "10", "100", "20", "100", "10", "0", "20", "100",
+            "0", "TEXT", "8", "WALL", "10", "600", "20", "800", "11", "600", "21", "800", "40", "20", "1", "RightTop", "72", "2", "73", "3",
+            "0", "ENDSEC", "0", "EOF", ""}))
+        Dim stream As New DirectDXFStream()
+        stream.LoadFile(file, Nothing)
+        Dim page As New SdoPage(New SdoRoot())
+        Assert.Equal(5, New DirectDXFforPage().Load(page, Nothing, "", -1, stream, False, 0.0, 0.0))
+        Dim closing = page.Shapes.Cast(Of SdoShape).ElementAt(3)
+        Assert.Equal({0.0, 100.0, 0.0, 0.0}, {closing.Vertexes.Item(0).X, closing.Vertexes.Item(0).Y, closing.Vertexes.Item(1).X, closing.Vertexes.Item(1).Y})
+        Dim box = page.Shapes.OfType(Of SdoTextShape).Single().RectRegion
+        Assert.Equal({600.0, 800.0}, {box.X2, box.Y2})
+        Assert.InRange(box.Y2 - box.Y1, 20.0, 30.0)
+    End Sub
+
+    ' A picture one tile wide (3 x 1100 pixels) comes back whole from its tiles.
+    <Fact>
+    Public Sub DivideImage_OneTileWidePictureJoinsUnsqueezed()
+        Dim source As New Bitmap(3, 1100)
+        For y = 0 To 1099
+            source.SetPixel(1, y, Color.FromArgb(255, y Mod 256, y \ 256, 0))
+        Next
+        Using whole = DirectCast(SdoDivideImage.FromImage(source).ToOneImage(), Bitmap)
+            Assert.All(Enumerable.Range(0, 1100), Sub(y) Assert.Equal(source.GetPixel(1, y), whole.GetPixel(1, y)))
+        End Using
+    End Sub
+
 End Class
