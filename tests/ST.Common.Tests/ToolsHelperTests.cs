@@ -23,6 +23,8 @@ namespace ST.Common.Tests
         {
             string plain = TempFile("air conditioning project data");
             string secret = plain + ".enc", back = plain + ".dec";
+            // Longer files already stand where the output goes; they are replaced, not overwritten in part.
+            File.WriteAllText(secret, new string('x', 4096)); File.WriteAllText(back, new string('x', 4096));
             FileSecretHelper.EncryptFile(plain, secret, "pw");
             Assert.NotEqual(File.ReadAllBytes(plain), File.ReadAllBytes(secret));
             FileSecretHelper.DecryptFile(secret, back, "pw");
@@ -70,7 +72,7 @@ namespace ST.Common.Tests
         [Fact]
         public void EncryptedDownloadDecryptsToTheData()
         {
-            string dest = TempFile("") + ".enc";
+            string dest = TempFile(new string('x', 4096)); // an earlier, longer download
             var helper = new DownLoadFileHelper<int>("http://localhost:18640/data", dest) { Isencrypt = true };
             Assert.Null(Download(helper, "downloaded master data"));
             Assert.DoesNotContain("master", File.ReadAllText(dest));

@@ -104,7 +104,7 @@ namespace ST.Common.ToolsHelper
             string password = "PASSWORD_PLACEHOLDER")
         {
             using (FileStream fin = File.OpenRead(inFile),
-            fout = File.OpenWrite(outFile))
+            fout = File.Create(outFile))
             {
                 long lSize = fin.Length; // 输入字节
                 int size = (int)lSize;
@@ -169,7 +169,7 @@ namespace ST.Common.ToolsHelper
         public static void EncryptFileBybt(MemoryStream inFile, string outFile, string password = "PASSWORD_PLACEHOLDER")
         {
             lock (LockObject)
-                using (FileStream fout = new FileStream(outFile, FileMode.OpenOrCreate))
+                using (FileStream fout = new FileStream(outFile, FileMode.Create))
                 {
 
                     long lSize = inFile.Length; // 输入字节
@@ -259,7 +259,7 @@ namespace ST.Common.ToolsHelper
         public static void DecryptFile(string inFile, string outFile, string password = "PASSWORD_PLACEHOLDER")
         {
             using (FileStream fin = File.OpenRead(inFile),
-            fout = File.OpenWrite(outFile))
+            fout = File.Create(outFile))
             {
                 int size = (int)fin.Length;
                 byte[] bytes = new byte[2048];
