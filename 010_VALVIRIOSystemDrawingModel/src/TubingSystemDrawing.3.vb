@@ -261,12 +261,12 @@ Partial Public Class TubingSystemDrawing
 		offsetX += 0
 		If capaCommentCool Is Nothing Then
 			imageShape = _tubingSystem.SdoPage.Shapes.AddImage(New SdoPoint(textPin.X + offsetX, textPin.Y), unitCommentImg, layerKey)
-			imageShape.PinType = SdoShapePinTypes.LeftBottom
+			imageShape.PinType = SdoShapePinTypes.LeftTop
 			imageShape.Height = 10
 			imageShape.Width = 10
 
 			textShape = _tubingSystem.SdoPage.Shapes.AddText(textPin.X + offsetX + imageShape.Width, textPin.Y, itemValue, layerKey)
-			CType(textShape, SdoShape).PinType = SdoShapePinTypes.LeftBottom
+			CType(textShape, SdoShape).PinType = SdoShapePinTypes.LeftTop
 			textShape.TextFontName = "Arial"
 			textShape.TextFontHeight = 10
 			textShape.TextFontStyle = System.Drawing.FontStyle.Regular
@@ -313,7 +313,7 @@ Partial Public Class TubingSystemDrawing
 
 			If capaCommentHeat Is Nothing Then
 				textShape = _tubingSystem.SdoPage.Shapes.AddText(textPin.X + offsetX, textPin.Y, itemValue, layerKey)
-				CType(textShape, SdoShape).PinType = SdoShapePinTypes.LeftBottom
+				CType(textShape, SdoShape).PinType = SdoShapePinTypes.LeftTop
 				textShape.TextFontName = "Arial"
 				textShape.TextFontHeight = 10
 				textShape.TextFontStyle = System.Drawing.FontStyle.Regular
@@ -351,7 +351,7 @@ Partial Public Class TubingSystemDrawing
 
 		If capaCommentKw Is Nothing Then
 			textShape = _tubingSystem.SdoPage.Shapes.AddText(textPin.X + offsetX, textPin.Y, itemValue, layerKey)
-			CType(textShape, SdoShape).PinType = SdoShapePinTypes.LeftBottom
+			CType(textShape, SdoShape).PinType = SdoShapePinTypes.LeftTop
 			textShape.TextFontName = "Arial"
 			textShape.TextFontHeight = 10
 			textShape.TextFontStyle = System.Drawing.FontStyle.Regular

@@ -138,12 +138,12 @@ Partial Public Class TubingSystemDrawing
             offsetX += 0
             If coolComment Is Nothing Then
                 titleImageShape = Me._tubingSystem.SdoPage.Shapes.AddImage(New SdoPoint(textPin.X + offsetX, textPin.Y), titleImage, floorLayerKey)
-                titleImageShape.PinType = SdoShapePinTypes.LeftBottom
+                titleImageShape.PinType = SdoShapePinTypes.LeftTop
                 titleImageShape.Height = 10
                 titleImageShape.Width = 10
 
                 textShape = Me._tubingSystem.SdoPage.Shapes.AddText(textPin.X + offsetX + titleImageShape.Width, textPin.Y, unitText, floorLayerKey)
-                textShape.PinType = SdoShapePinTypes.LeftBottom
+                textShape.PinType = SdoShapePinTypes.LeftTop
                 textShape.TextFontName = "Arial"
                 textShape.TextFontHeight = 10
                 textShape.TextFontStyle = System.Drawing.FontStyle.Regular
@@ -165,7 +165,7 @@ Partial Public Class TubingSystemDrawing
                     titleImageShape = coolComment.ImageShape
                 Else
                     titleImageShape = Me._tubingSystem.SdoPage.Shapes.AddImage(New SdoPoint(textPin.X + offsetX, textPin.Y), titleImage, floorLayerKey)
-                    titleImageShape.PinType = SdoShapePinTypes.LeftBottom
+                    titleImageShape.PinType = SdoShapePinTypes.LeftTop
                     titleImageShape.Height = 10
                     titleImageShape.Width = 10
 
@@ -195,7 +195,7 @@ Partial Public Class TubingSystemDrawing
                 offsetX += textShape.Width + titleImageShape.Width
                 If sensibleComment Is Nothing Then
                     textShape = Me._tubingSystem.SdoPage.Shapes.AddText(textPin.X + offsetX + titleImageShape.Width, textPin.Y, unitText, floorLayerKey)
-                    textShape.PinType = SdoShapePinTypes.LeftBottom
+                    textShape.PinType = SdoShapePinTypes.LeftTop
                     textShape.TextFontName = "Arial"
                     textShape.TextFontHeight = 10
                     textShape.TextFontStyle = System.Drawing.FontStyle.Regular
@@ -240,7 +240,7 @@ Partial Public Class TubingSystemDrawing
                 offsetX += textShape.Width
                 If heatComment Is Nothing Then
                     textShape = Me._tubingSystem.SdoPage.Shapes.AddText(textPin.X + offsetX, textPin.Y, unitText, floorLayerKey)
-                    textShape.PinType = SdoShapePinTypes.LeftBottom
+                    textShape.PinType = SdoShapePinTypes.LeftTop
                     textShape.TextFontName = "Arial"
                     textShape.TextFontHeight = 10
                     textShape.TextFontStyle = System.Drawing.FontStyle.Regular
@@ -270,7 +270,7 @@ Partial Public Class TubingSystemDrawing
             offsetX += textShape.Width
             If powerComment Is Nothing Then
                 textShape = Me._tubingSystem.SdoPage.Shapes.AddText(textPin.X + offsetX, textPin.Y, powerText, floorLayerKey)
-                textShape.PinType = SdoShapePinTypes.LeftBottom
+                textShape.PinType = SdoShapePinTypes.LeftTop
                 textShape.TextFontName = "Arial"
                 textShape.TextFontHeight = 10
                 textShape.TextFontStyle = System.Drawing.FontStyle.Regular
@@ -332,7 +332,7 @@ Partial Public Class TubingSystemDrawing
 
             If comment Is Nothing Then
                 textShape = Me._tubingSystem.SdoPage.Shapes.AddText(textPin.X, textPin.Y, comText, floorKey)
-                textShape.PinType = SdoShapePinTypes.LeftBottom
+                textShape.PinType = SdoShapePinTypes.LeftTop
                 textShape.TextFontName = "Arial"
                 textShape.TextFontHeight = 10
                 textShape.TextFontStyle = System.Drawing.FontStyle.Regular
@@ -515,7 +515,7 @@ Partial Public Class TubingSystemDrawing
                 textShape.PinType = SdoShapePinTypes.CenterMiddle
             Else
                 textShape.Pin = New SdoPoint(pt.X, minOutdoorRect.Top)
-                textShape.PinType = SdoShapePinTypes.LeftBottom
+                textShape.PinType = SdoShapePinTypes.LeftTop
             End If
         Else
             ' The boxes overlap in Y. Only a horizontal line with equal bottoms gets a new

@@ -74,6 +74,10 @@ Public Class UnitTests
         Assert.NotEqual(ou.Shape.Pin.Y, iu.Shape.Pin.Y)
         Assert.All({CType(ou.Shape, SdoShape), iu.Shape}, Sub(s) Assert.Equal(CInt(ReservedLayerKeys.Unit), s.LayerKey))
         Assert.Same(iu, iu.Shape.Tag)
+        ' Each unit's first capacity line stands under its model line, not over it.
+        Dim box = Function(owner As Object, status As CommentStatusKeys) System.Comments.Cast(Of Comment)().Single(Function(c) c.OwnerObject Is owner AndAlso c.Status = status).Shape.RectRegion
+        Assert.InRange(box(ou, CommentStatusKeys.OU_CorrectedCooling).Y2, Double.MinValue, box(ou, CommentStatusKeys.OU_ModelNumber).Y1 + 0.001)
+        Assert.InRange(box(iu, CommentStatusKeys.IU_CorrectedCooling).Y2, Double.MinValue, box(iu, CommentStatusKeys.IU_ModelNumber).Y1 + 0.001)
         Assert.True(_program.Page.CanUndo)
     End Sub
 
