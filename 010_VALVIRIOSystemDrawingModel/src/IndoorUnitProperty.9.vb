@@ -161,7 +161,7 @@ Partial Public Class IndoorUnitProperty
                                         Dim selBlock As Integer, iuBlock As Integer
                                         '選択されたグループが属するシステム依存で発見エラー
                                         '22201対策(ハイドロモジュールユニット対応)
-                                        If _activeSystem.ErrorCheckClass.IsHWMTargetRegion Then
+                                        If _activeSystem?.ErrorCheckClass.IsHWMTargetRegion Then
                                             selBlock = _indoorUnit.Master(False).DivisionKey
                                             iuBlock = iu.Master(False).DivisionKey
                                             If iu.MasterDivision.TypeEnum = GlobalModule.IndoorUnitCoolingControl.送風 AndAlso selBlock = iuBlock Then
@@ -189,7 +189,7 @@ Partial Public Class IndoorUnitProperty
 
                         ' In FlexAir systems, a group headed by a FlexAirUnit is listed as
                         ' well.
-                        Select Case _activeSystem.SystemDivisionKey
+                        Select Case _activeSystem?.SystemDivisionKey
                             Case GlobalModule.SystemDivisionKeys.FLEXAIR_GHP, GlobalModule.SystemDivisionKeys.FLEXAIR_XHP, GlobalModule.SystemDivisionKeys.FLEXAIR_XHP_R410Hq
                                 Dim fiu As IndoorUnit.FlexAirUnit = TryCast(headerUnit, IndoorUnit.FlexAirUnit)
 
