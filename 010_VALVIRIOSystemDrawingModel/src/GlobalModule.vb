@@ -894,21 +894,21 @@ Public Module GlobalModule
         親機
         子機
         Undefined
-        Start
         FollowedDevice
         ControlDevice
         ONOFFANDFAN
         FAN
         SingleMode
         Disconnect
-        ControlTarget
         SingleOrMaster
         Grouping
         AllUnits
-        Leader
         grFree
         Normal
         Follower = Follwer
+        Start = Header
+        Leader = Header
+        ControlTarget = Follwer
     End Enum
 
     Public Enum SystemTypeKeys

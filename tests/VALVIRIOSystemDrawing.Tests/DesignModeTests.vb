@@ -95,6 +95,57 @@ Public Class DesignModeTests
         Dim shapes = ts.SdoPage.Shapes.Cast(Of Belnedex.DrawingObjects.SdoShape)()
         Assert.Equal({1, 1, 1}, {GetType(OutdoorUnit), GetType(IndoorUnit), GetType(Tube)}.Select(Function(t) shapes.Count(Function(s) t.IsInstanceOfType(s.Tag))))
     End Sub
+
+    ''' <summary>
+    ''' A header and its follower made in the design dialog while neither is in a system: the follower lists the
+    ''' header's group, the unit list shows each one's group setting, and both keep their group through the
+    ''' Combination tab and Piping Schematic.
+    ''' </summary>
+    <Fact>
+    Public Sub HeaderAndFollowerMadeInTheDesignDialogKeepTheirGroupThroughPiping()
+        Dim settings As String() = Nothing
+        Dim thrown As Exception = Nothing
+        Dim grouped As Action(Of DesignDialog, String, Action(Of DesignDialog)) =
+            Sub(design, radio, [then])
+                ProgramUnderTest.WhenShown(Of IndoorUnitProperty)(
+                    Sub(iu)
+                        ProgramUnderTest.Field(Of ComboBox)(iu, "_typeComboBox").SelectedIndex = 0
+                        Try
+                            ProgramUnderTest.Field(Of RadioButton)(iu, radio).Checked = True
+                        Catch ex As Exception
+                            thrown = ex
+                        End Try
+                        If radio = "_ctlHeaderRadioButton" Then ProgramUnderTest.Field(Of ComboBox)(iu, "_groupComboBox").Text = "G1"
+                        ProgramUnderTest.Field(Of Button)(iu, "_okButton").PerformClick()
+                        WhenOnTop(design, [then])
+                    End Sub)
+                ProgramUnderTest.Field(Of TabControl)(design, "_mainTabControl").SelectedIndex = 0
+                ProgramUnderTest.Field(Of Button)(design, "_newButton").PerformClick()
+            End Sub
+        NewDesignProject(
+            Sub(design)
+                grouped(design, "_ctlHeaderRadioButton", Sub(d0) grouped(design, "_ctlFollowerRadioButton",
+                    Sub(d1)
+                        Dim units = ProgramUnderTest.Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(design, "_iuGrid")
+                        settings = {CStr(units(units.Rows.Fixed, 11)), CStr(units(units.Rows.Fixed + 1, 11))}
+                        NewSystem(design, "_okButton",
+                            Sub(d2)
+                                ProgramUnderTest.Field(Of TreeView)(design, "_comboTree").SelectedNode = SystemNodes(design)(0)
+                                Dim grid = ProgramUnderTest.Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(design, "_comboIuGrid")
+                                grid.Select(grid.Rows.Fixed, 1, grid.Rows.Fixed + 1, 1)
+                                ProgramUnderTest.Field(Of Button)(design, "_addButton").PerformClick()
+                                ProgramUnderTest.Field(Of Button)(design, "_pipingButton").PerformClick()
+                            End Sub)
+                    End Sub))
+            End Sub)
+
+        Assert.Null(thrown)
+        Dim res = MultiLanguageUtility.ResourceUtility.GetInstance
+        Assert.Equal({res.GetString("D0020F0053"), res.GetString("D0020F0054")}, settings)
+        Dim ius = _program.Window.ActiveDocument.ActiveSystem.IndoorUnits.Cast(Of IndoorUnit)().OrderBy(Function(u) u.GroupControl)
+        Assert.Equal({"G1", "G1"}, ius.Select(Function(u) u.GroupName))
+        Assert.Equal({CInt(GroupControlStats.Header), CInt(GroupControlStats.Follwer)}, ius.Select(Function(u) CInt(u.GroupControl)))
+    End Sub
     <Fact>
     Public Sub CombinationTabWaitsForAnIndoorUnit()
         Dim message As String = Nothing
