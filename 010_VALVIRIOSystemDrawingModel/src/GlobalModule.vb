@@ -2066,7 +2066,7 @@ Public Module GlobalModule
         Tubing = PropertyMode.DragDrop
         DESIGN = PropertyMode.Design
         Added = 11
-        AutoMode = DESIGN
+        AutoMode
         Cooling = Quotation
         DragDrop = PropertyMode.DragDrop
         Normal = Quotation

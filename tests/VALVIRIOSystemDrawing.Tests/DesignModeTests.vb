@@ -94,6 +94,21 @@ Public Class DesignModeTests
         Assert.Same(tube, Assert.Single(Assert.Single(ts.IndoorUnits.Cast(Of IndoorUnit)()).InItems))
         Dim shapes = ts.SdoPage.Shapes.Cast(Of Belnedex.DrawingObjects.SdoShape)()
         Assert.Equal({1, 1, 1}, {GetType(OutdoorUnit), GetType(IndoorUnit), GetType(Tube)}.Select(Function(t) shapes.Count(Function(s) t.IsInstanceOfType(s.Tag))))
+
+        ' Saved and opened again, the piped project opens on its drawing, not in the design dialog.
+        Dim target = IO.Path.Combine(_program.UserFolder, "design" & Document.DefaultFileExtension)
+        ProgramUnderTest.ChooseFile(target)
+        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_appMenu_SaveAs").PerformClick()
+        _program.CloseProject()
+        Dim designShown = False
+        ProgramUnderTest.WhenShown(Of DesignDialog)(Sub(d)
+                                                       designShown = True
+                                                       d.Close()
+                                                   End Sub)
+        ProgramUnderTest.ChooseFile(target)
+        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_appMenu_Open").PerformClick()
+        Assert.False(designShown)
+        Assert.Equal("System 1", _program.Window.ActiveDocument.ActiveSystem.Text)
     End Sub
 
     ''' <summary>
