@@ -7,7 +7,7 @@ Imports VALVIRIO.Common
 Public Class LocationData
   Inherits DialogBaseBase
   Private _userLocale As UserLocale = Nothing
-  Private _defaultCountry As Integer = 231
+  Private _defaultCountry As Integer = 232
   ''' <summary>
   ''' コンストラクタ
   ''' </summary>
@@ -57,7 +57,7 @@ Public Class LocationData
     _countryComboBox.DataSource = dataSource
     _countryComboBox.DisplayMember = "Key"
     _countryComboBox.ValueMember = "Value"
-    ' The list must hold more than 231 entries; setting an index past its end throws, so this
+    ' The list must hold more than 232 entries; setting an index past its end throws, so this
     ' default only works with the full country collection.
     _countryComboBox.SelectedIndex = _defaultCountry
     ' Widest country name plus 20 pixels, e.g. a 180 pixel name gives a 200 pixel drop-down. With

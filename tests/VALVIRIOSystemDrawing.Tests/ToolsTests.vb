@@ -322,6 +322,12 @@ Public Class ToolsTests
                                                               Ctl(Of ToolStripButton)(dialog, "_newToolStripButton").PerformClick()
                                                               Ctl(Of TextBox)(dialog, "_companyNameTextBox").Text = "Tools Test Ltd"
                                                               Ctl(Of TextBox)(dialog, "_townCityTextBox").Text = "Leeds"
+                                                              ' Locations/Sites... gives a new site, which starts in the client's country.
+                                                              ProgramUnderTest.WhenShown(Of LocationData)(Sub(site)
+                                                                                                             Ctl(Of TextBox)(site, "_descriptionTextBox").Text = "Plant"
+                                                                                                             Ctl(Of Button)(site, "_okButton").PerformClick()
+                                                                                                         End Sub)
+                                                              ProgramUnderTest.Raise(Ctl(Of ComboBox)(dialog, "_locateComboBox"), "OnSelectionChangeCommitted", EventArgs.Empty)
                                                               Ctl(Of ToolStripButton)(dialog, "_saveToolStripButton").PerformClick()
                                                               Ctl(Of Button)(dialog, "_closeButton").PerformClick()
                                                           End Sub)
@@ -329,6 +335,7 @@ Public Class ToolsTests
             Dim saved = clients.Keys.Single(Function(c) c.CompanyName = "Tools Test Ltd")
             Assert.Equal("Leeds", saved.TownCity)
             Assert.Equal("United Kingdom", saved.Country)
+            Assert.Equal("United Kingdom", saved.UserLocales.UserLocaleDict.Keys.Single().Country)
         Finally
             For Each c In clients.Keys.Where(Function(k) k.CompanyName = "Tools Test Ltd").ToList()
                 clients.Remove(c)
