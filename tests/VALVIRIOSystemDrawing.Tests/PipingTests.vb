@@ -90,16 +90,7 @@ Public Class PipingTests
     <Fact>
     Public Sub AutoPipingOnEachFloorJoinsThePipesAtTheRisers()
         _program.SeparateDrawingsForTwoFloors()
-        _program.ShowFloor("1F")
-        _program.DropFromToolBox(0, 300, 100)
-        _program.DropFromToolBox(1, 150, 350)
-        _program.ShowFloor("2F")
-        _program.DropFromToolBox(1, 450, 350)
-        For Each floor In {"1F", "2F"}
-            _program.ShowFloor(floor)
-            ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
-            Click("_autoTubeRibbonButton")
-        Next
+        _program.PipeTwoFloors()
 
         Assert.Equal(2, System.Risers.Count)
         Assert.All(System.Risers.Cast(Of Riser)(), Sub(r) Assert.True(r.InItems.Count = 1 AndAlso r.OutItems.Count = 1))

@@ -291,6 +291,20 @@ Public Class ProgramUnderTest
         Assert.Equal(name, Control(Of TubingSystem)("_activeSystem").ActiveFloor.FloorName)
     End Sub
 
+    ''' <summary>On a system drawn per floor: the outdoor unit and an indoor unit on 1F, an indoor unit on 2F, Automatic Piping on each floor.</summary>
+    Public Sub PipeTwoFloors()
+        ShowFloor("1F")
+        DropFromToolBox(0, 300, 100)
+        DropFromToolBox(1, 150, 350)
+        ShowFloor("2F")
+        DropFromToolBox(1, 450, 350)
+        For Each floor In {"1F", "2F"}
+            ShowFloor(floor)
+            WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
+            Control(Of Object)("_autoTubeRibbonButton").PerformClick()
+        Next
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         For Each form As Form In Application.OpenForms.Cast(Of Form)().ToArray()
             form.Dispose()

@@ -297,15 +297,7 @@ Public Class ViewTests
     Public Sub IsometricToolBoxListsTheFloorsOfASystemDrawnPerFloor()
         _program.NewDragAndDropProject()
         _program.SeparateDrawingsForTwoFloors()
-        _program.DropFromToolBox(0, 300, 100)
-        _program.DropFromToolBox(1, 150, 350)
-        _program.ShowFloor("2F")
-        _program.DropFromToolBox(1, 450, 350)
-        For Each floor In {"1F", "2F"}
-            _program.ShowFloor(floor)
-            ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
-            Click("_autoTubeRibbonButton")
-        Next
+        _program.PipeTwoFloors()
         ClickIsometricTab()
 
         Dim toolBox = _program.Control(Of MainWindowIsometricViewToolBox)("_isometricToolBox")
