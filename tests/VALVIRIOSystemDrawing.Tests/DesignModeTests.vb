@@ -30,10 +30,11 @@ Public Class DesignModeTests
         ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0), MouseButtons.Left))
     End Sub
 
-    ''' <summary>New on the indoor unit tab: the first type (it brings its first model), OK; then runs on the dialog.</summary>
-    Private Sub NewIndoorUnit(design As DesignDialog, [then] As Action(Of DesignDialog))
+    ''' <summary>New on the indoor unit tab: the first type (it brings its first model), set up, OK; then runs on the dialog.</summary>
+    Private Sub NewIndoorUnit(design As DesignDialog, [then] As Action(Of DesignDialog), Optional setUp As Action(Of IndoorUnitProperty) = Nothing)
         ProgramUnderTest.WhenShown(Of IndoorUnitProperty)(Sub(iu)
                                                               ProgramUnderTest.Field(Of ComboBox)(iu, "_typeComboBox").SelectedIndex = 0
+                                                              setUp?.Invoke(iu)
                                                               ProgramUnderTest.Field(Of Button)(iu, "_okButton").PerformClick()
                                                               WhenOnTop(design, [then])
                                                           End Sub)
@@ -122,20 +123,15 @@ Public Class DesignModeTests
         Dim thrown As Exception = Nothing
         Dim grouped As Action(Of DesignDialog, String, Action(Of DesignDialog)) =
             Sub(design, radio, [then])
-                ProgramUnderTest.WhenShown(Of IndoorUnitProperty)(
+                NewIndoorUnit(design, [then],
                     Sub(iu)
-                        ProgramUnderTest.Field(Of ComboBox)(iu, "_typeComboBox").SelectedIndex = 0
                         Try
                             ProgramUnderTest.Field(Of RadioButton)(iu, radio).Checked = True
                         Catch ex As Exception
                             thrown = ex
                         End Try
                         If radio = "_ctlHeaderRadioButton" Then ProgramUnderTest.Field(Of ComboBox)(iu, "_groupComboBox").Text = "G1"
-                        ProgramUnderTest.Field(Of Button)(iu, "_okButton").PerformClick()
-                        WhenOnTop(design, [then])
                     End Sub)
-                ProgramUnderTest.Field(Of TabControl)(design, "_mainTabControl").SelectedIndex = 0
-                ProgramUnderTest.Field(Of Button)(design, "_newButton").PerformClick()
             End Sub
         NewDesignProject(
             Sub(design)
