@@ -591,6 +591,8 @@ Public Class ViewTests
                                   ProgramUnderTest.Raise(client, "OnDragOver", e)
                                   If e.Effect <> DragDropEffects.None Then ProgramUnderTest.Raise(client, "OnDragDrop", e)
                                   AddHandler source.QueryContinueDrag, Sub(o, q) q.Action = DragAction.Cancel
+                                  ' Mono's drag loop asks QueryContinueDrag on the next pointer motion: the pointer moves a pixel.
+                                  Cursor.Position = New Point(Cursor.Position.X + 1, Cursor.Position.Y)
                               End Sub
         drop.Start()
         startDrag()
