@@ -235,7 +235,8 @@ Public Class ViewTests
         ' Each unit's label stands over its unit (a unit's tag-only attribute adds nothing to its extents), and the view,
         ' fitted to the drawing with a margin, shows each unit.
         Dim isometric = _program.Control(Of IsometricDrawingPage)("_isometricPage").DrawingPage.Database
-        Using tr = isometric.TransactionManager.StartTransaction(), view = _program.Control(Of IsometricDrawingPage)("_isometricPage").DrawingPage.HelperDevice.ActiveView
+        Dim view = _program.Control(Of IsometricDrawingPage)("_isometricPage").DrawingPage.HelperDevice.ActiveView
+        Using tr = isometric.TransactionManager.StartTransaction()
             Dim toEye = (view.Position - view.Target).GetNormal()
             Dim across = view.UpVector.CrossProduct(toEye).GetNormal()
             Dim up = toEye.CrossProduct(across)
