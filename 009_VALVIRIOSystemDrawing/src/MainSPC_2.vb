@@ -28,6 +28,12 @@ Public Class MainSPC_2
         Dim data As DataSPC = _adoc.SeasonalPowerConsumption.DataSPC
         Dim key As Integer = _system.Key
         Me.Text = Me.Text & " - " & _system.SystemName
+        ' The thermo-off values are stored in the base unit (CalSPC compares them with the weather data) and entered in the
+        ' project's temperature unit.
+        For Each box As NumericUpDown In {_heatingThermoOffNumericUpDown, _coolingThermoOffNumericUpDown}
+            box.Maximum = InProjectUnit(box.Maximum)
+            box.Minimum = InProjectUnit(box.Minimum)
+        Next
 
         ' One row per day (DataSPC.Weekly: Monday first), one check box column per hour.
         For Each grid As DataGridView In {_heatingRunTimeDataGridView, _coolingRunTimeDataGridView}
@@ -46,8 +52,8 @@ Public Class MainSPC_2
         If data.SystemKeyList.Contains(key) Then
             _countryComboBox.SelectedItem = data.CountryList(key)
             _cityComboBox.SelectedItem = data.CityList(key)
-            _heatingThermoOffNumericUpDown.Value = data.HeatingThermoOffValues(key)
-            _coolingThermoOffNumericUpDown.Value = data.CoolingThermoOffValues(key)
+            _heatingThermoOffNumericUpDown.Value = InProjectUnit(data.HeatingThermoOffValues(key))
+            _coolingThermoOffNumericUpDown.Value = InProjectUnit(data.CoolingThermoOffValues(key))
             ShowPeriod(data.FirstHeatingPeriod(key), _firstHeatingStartPicker, _firstHeatingEndPicker)
             ShowPeriod(data.SecondHeatingPeriod(key), _secondHeatingStartPicker, _secondHeatingEndPicker)
             ShowPeriod(data.CoolingPeriod(key), _coolingStartPicker, _coolingEndPicker)
@@ -65,8 +71,8 @@ Public Class MainSPC_2
             ' period's place; every hour of every day.
             Dim year As Integer = Date.Today.Year
             If _countryComboBox.Items.Count > 0 Then _countryComboBox.SelectedIndex = 0
-            _heatingThermoOffNumericUpDown.Value = _system.InnerDesignCondition.DB.Heating
-            _coolingThermoOffNumericUpDown.Value = _system.InnerDesignCondition.DB.Cooling
+            _heatingThermoOffNumericUpDown.Value = InProjectUnit(_system.InnerDesignCondition.DB.Heating)
+            _coolingThermoOffNumericUpDown.Value = InProjectUnit(_system.InnerDesignCondition.DB.Cooling)
             ShowPeriod(New DataSPC.Period With {.StartDate = New Date(year, 1, 1), .EndDate = New Date(year, 4, 1)}, _firstHeatingStartPicker, _firstHeatingEndPicker)
             ShowPeriod(New DataSPC.Period With {.StartDate = New Date(year, 10, 1), .EndDate = New Date(year, 12, 31)}, _secondHeatingStartPicker, _secondHeatingEndPicker)
             ShowPeriod(New DataSPC.Period With {.StartDate = New Date(year, 6, 1), .EndDate = New Date(year, 9, 1)}, _coolingStartPicker, _coolingEndPicker)
@@ -107,6 +113,10 @@ Public Class MainSPC_2
         _graphDialog.Show()
         _tabControl.SelectedTab = _chartTabPage
     End Sub
+
+    Private Function InProjectUnit(ByVal temperature As Decimal) As Decimal
+        Return _adoc.UnitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Temperature, temperature)
+    End Function
 
     Private Shared Sub ShowPeriod(ByVal period As DataSPC.Period, ByVal startPicker As DateTimePicker, ByVal endPicker As DateTimePicker)
         startPicker.Value = period.StartDate
@@ -157,8 +167,8 @@ Public Class MainSPC_2
         If Not data.SystemKeyList.Contains(key) Then data.SystemKeyList.Add(key)
         data.CountryList(key) = CStr(_countryComboBox.SelectedItem)
         data.CityList(key) = CStr(_cityComboBox.SelectedItem)
-        data.HeatingThermoOffValues(key) = _heatingThermoOffNumericUpDown.Value
-        data.CoolingThermoOffValues(key) = _coolingThermoOffNumericUpDown.Value
+        data.HeatingThermoOffValues(key) = _adoc.UnitSetting.UnitToBaseUnit(GlobalModule.PhysicalUnitType.Temperature, _heatingThermoOffNumericUpDown.Value)
+        data.CoolingThermoOffValues(key) = _adoc.UnitSetting.UnitToBaseUnit(GlobalModule.PhysicalUnitType.Temperature, _coolingThermoOffNumericUpDown.Value)
         data.FirstHeatingPeriod(key) = EnteredPeriod(_firstHeatingStartPicker, _firstHeatingEndPicker)
         data.SecondHeatingPeriod(key) = EnteredPeriod(_secondHeatingStartPicker, _secondHeatingEndPicker)
         data.CoolingPeriod(key) = EnteredPeriod(_coolingStartPicker, _coolingEndPicker)

@@ -225,6 +225,7 @@ Partial Class ProjectQuotationDialog
     End Sub
 
     Private Sub AddPipeItemList(ByVal gasDiameter As Decimal, ByVal liquidDiameter As Decimal, ByVal dischargeDiameter As Decimal, length As Decimal)
+        length = _document.UnitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Length, length) ' in the unit the columns name
 
         ' Gas, liquid and discharge sizes share one dictionary. If a tube's gas and liquid
         ' diameters are equal, one entry takes both lengths, in separate totals.

@@ -110,7 +110,7 @@ Partial Public Class ProjectQuotationDialog
     refrigerant.System = systemName
     refrigerant.Type = type
     refrigerant.description = description
-    refrigerant.Amount = amount
+    refrigerant.Amount = _document.UnitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Weight, amount) ' in the unit its column names
     refrigerant.Item = GetPriceItem(_quotationData.UnitPricingDatas, objectKey, key.ToString, description, systemKey)
     refrigerant.Price = refrigerant.Item.price
 

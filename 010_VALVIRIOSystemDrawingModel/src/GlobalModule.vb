@@ -1856,16 +1856,18 @@ Public Module GlobalModule
         User_Deco
     End Enum
 
+    ' Three climates, each one set of SEER/SCOP data columns (A, C, H/W): the ESEER/SCOP dialog names them Average / Cool /
+    ' Warm, the reports Average / Cold / Warm, ReportSheetOf_21 Standard / Control / WARMBOOST. 0 is none (Non):
+    ' the SEER/SCOP sheet's season symbol reads 0 as the system's own climate.
     Public Enum SEERModes
+        Non
         Average
         Warm
         Cold
-        ' The ESEER/SCOP dialog sets and reads the colder climate (the C columns) as Cool, the reports read it as Cold.
         Cool = Cold
-        Standard = 4
-        Control
-        WARMBOOST
-        Non
+        Standard = Average
+        Control = Cold
+        WARMBOOST = Warm
     End Enum
 
     Public Enum ControlWireTypeKeys
@@ -2397,9 +2399,12 @@ Public Module GlobalModule
         電源配線3線式
     End Enum
 
+    ' The division types the indoor unit dialog keeps apart in group control: each groups only with its own type, every
+    ' other division (an ordinary indoor unit 0, a Dx kit 3 / 4) with the others. 送風 is the hot water module's type
+    ' (IsHotWaterModule), whose floor and wall divisions the follower list keeps apart in the HWM region.
     Public Enum IndoorUnitCoolingControl
-        送風
-        空調
+        送風 = FixedIndoorUnitDivision.Types.温水
+        空調 = 1
     End Enum
 
     Public Enum AutomaticBranchDirectionKeys

@@ -439,7 +439,7 @@ Public Class SeerScopDialog
             _seerModeCbx.DropDownStyle = ComboBoxStyle.DropDownList
             ' Values are listed in enum order. Non is left out so the user cannot pick it; a
             ' system whose mode is Non starts with no item selected.
-            For Each _mode As GlobalModule.SEERModes In [Enum].GetValues(GetType(GlobalModule.SEERModes))
+            For Each _mode As GlobalModule.SEERModes In [Enum].GetValues(GetType(GlobalModule.SEERModes)).Cast(Of GlobalModule.SEERModes)().Distinct()
                 If _mode = GlobalModule.SEERModes.Non Then
                     Continue For
                 End If

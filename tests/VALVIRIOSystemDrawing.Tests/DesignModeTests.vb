@@ -113,7 +113,7 @@ Public Class DesignModeTests
     End Sub
 
     ''' <summary>
-    ''' A header and its follower made in the design dialog while neither is in a system: the follower lists the
+    ''' A header and its follower (a Dx kit) made in the design dialog while neither is in a system: the follower lists the
     ''' header's group, the unit list shows each one's group setting, and both keep their group through the
     ''' Combination tab and Piping Schematic.
     ''' </summary>
@@ -125,6 +125,8 @@ Public Class DesignModeTests
             Sub(design, radio, [then])
                 NewIndoorUnit(design, [then],
                     Sub(iu)
+                        ' The follower is a Dx kit: it may follow an ordinary indoor unit's group.
+                        If radio = "_ctlFollowerRadioButton" Then ProgramUnderTest.Field(Of ComboBox)(iu, "_typeComboBox").SelectedItem = "DX kit"
                         Try
                             ProgramUnderTest.Field(Of RadioButton)(iu, radio).Checked = True
                         Catch ex As Exception

@@ -226,9 +226,12 @@ Public Class OutputTests
         Assert.Contains(New KeyValuePair(Of String, String)("A" & (units.First(Function(r) r < heatingTitle) + 1), "35.0 °C"), cells)
         Assert.Contains(New KeyValuePair(Of String, String)("A" & (units.First(Function(r) r > heatingTitle) + 1), "7.00"), cells)
         ' The SEER/SCOP sheet's model name heading stands right above the system's name.
+        ' Its Etasc caption of the average climate names the average climate, whatever the system's climate.
+        Me.System.SEERMode = SEERModes.Cold
         ExcelReportTexts(ReportNo.Rpt39)
         cells = TextCells(Path.Combine(_program.UserFolder, "report-39.xlsx"))
         Assert.Contains(cells, Function(c) c.Value = Resource("D0037F0033") AndAlso cells.Contains(New KeyValuePair(Of String, String)(Offset(c.Key, 1), Me.System.Text)))
+        Assert.Contains(cells, Function(c) c.Value = Resource("D0037F0055") & " " & Resource("D0037F0041"))
         ' The system details sheet's indoor unit Model Name heading stands above the first unit's model (the heading rows name a unit's two rows).
         ExcelReportTexts(ReportNo.Rpt08)
         cells = TextCells(Path.Combine(_program.UserFolder, "report-8.xlsx"))

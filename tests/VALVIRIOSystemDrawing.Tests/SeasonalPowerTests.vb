@@ -133,10 +133,12 @@ Public Class SeasonalPowerTests
     <Fact>
     Public Sub SettingsEnteredInTheDialogForANewSystemAreStoredAndCalculated()
         NewQuotationProject()
+        ' In a project in °F the thermo-off values are entered in °F: 35.6 °F is 2 °C, 71.6 °F is 22 °C.
+        _program.Window.ActiveDocument.UnitSetting.UnitSettingDict(PhysicalUnitType.Temperature) = PhysicalUnit.FahrenHeit
         Dim shown = ShownOperationDays(
             Sub(dialog)
-                ProgramUnderTest.Field(Of NumericUpDown)(dialog, "_heatingThermoOffNumericUpDown").Value = 2D
-                ProgramUnderTest.Field(Of NumericUpDown)(dialog, "_coolingThermoOffNumericUpDown").Value = 22D
+                ProgramUnderTest.Field(Of NumericUpDown)(dialog, "_heatingThermoOffNumericUpDown").Value = 35.6D
+                ProgramUnderTest.Field(Of NumericUpDown)(dialog, "_coolingThermoOffNumericUpDown").Value = 71.6D
                 For Each period In New Dictionary(Of String, Date) From {{"_firstHeatingStartPicker", #1/1/2021#}, {"_firstHeatingEndPicker", #2/1/2021#},
                     {"_secondHeatingStartPicker", #11/1/2021#}, {"_secondHeatingEndPicker", #12/1/2021#}, {"_coolingStartPicker", #6/1/2021#}, {"_coolingEndPicker", #7/1/2021#}}
                     ProgramUnderTest.Field(Of DateTimePicker)(dialog, period.Key).Value = period.Value

@@ -201,15 +201,21 @@ Public Class SelectionTests
     ''' <summary>
     ''' An R454B system's refrigerant lines are priced too (its refrigerant type has its region model row), their
     ''' amounts headed by the weight unit; the pipe grid gives its lengths and price per length in the project's
-    ''' length unit (metre).
+    ''' length unit (metre); in a project in feet and pounds, lengths in feet and amounts in pounds.
     ''' </summary>
     <Fact>
     Public Sub ProjectQuotationListsTheRefrigerantOfAnR454BSystemAndThePipeLengthUnit()
         NewQuotationProject(3, refrigerant:=RefrigerantTypeKeys.R454B)
+        ' Each pipe 10 m long, as its length is entered on the drawing.
+        For Each pipe As Tube In _program.Window.ActiveDocument.ActiveSystem.Tubes
+            pipe.Length = 10D
+        Next
         Dim descriptions As String() = Nothing
         Dim amountCaption As String = Nothing
         Dim caption As String = Nothing
         Dim lengthFormat As String = Nothing
+        Dim metres As Decimal
+        Dim kilograms As Decimal
         ClickRibbon(Of ProjectQuotationDialog)("_projectQuotationRibbonButton",
                                                Sub(dialog)
                                                    Dim grid = ProgramUnderTest.Field(Of C1FlexGrid)(dialog, "_refrigerantGrid")
@@ -218,12 +224,38 @@ Public Class SelectionTests
                                                    Dim pipes = ProgramUnderTest.Field(Of C1FlexGrid)(dialog, "_pipeGrid")
                                                    caption = pipes.Cols(5).Caption
                                                    lengthFormat = pipes.Cols(4).Format
+                                                   metres = PipeLength(pipes)
+                                                   kilograms = Amount(grid)
                                                End Sub)
         Assert.Contains(_program.Window.ActiveDocument.ActiveSystem.GetSystemOuMaster.Division.DivisionName, descriptions)
         Assert.EndsWith("(" & UnitSetting.PhysicalUnitText(PhysicalUnit.kg) & ")", amountCaption)
         Assert.Equal("Price / m", caption)
         Assert.Equal("#,0.00m", lengthFormat)
+        ' In a project in feet and pounds the same pipes are given in feet, the refrigerant in pounds.
+        Dim units = _program.Window.ActiveDocument.UnitSetting.UnitSettingDict
+        units(PhysicalUnitType.Length) = PhysicalUnit.feet
+        units(PhysicalUnitType.Weight) = PhysicalUnit.lbs
+        Dim feet As Decimal
+        Dim pounds As Decimal
+        ClickRibbon(Of ProjectQuotationDialog)("_projectQuotationRibbonButton",
+                                               Sub(dialog)
+                                                   feet = PipeLength(ProgramUnderTest.Field(Of C1FlexGrid)(dialog, "_pipeGrid"))
+                                                   pounds = Amount(ProgramUnderTest.Field(Of C1FlexGrid)(dialog, "_refrigerantGrid"))
+                                               End Sub)
+        Assert.True(metres > 0 AndAlso kilograms > 0)
+        Assert.Equal(Math.Round(metres / 0.3048D, 2), Math.Round(feet, 2))
+        Assert.Equal(Math.Round(kilograms / 0.453592D, 2), Math.Round(pounds, 2))
     End Sub
+
+    ''' <summary>The refrigerant grid's first amount.</summary>
+    Private Shared Function Amount(grid As C1FlexGrid) As Decimal
+        Return CDec(grid(Enumerable.Range(grid.Rows.Fixed, grid.Rows.Count - grid.Rows.Fixed).First(Function(r) Not grid.Rows(r).IsNode AndAlso grid(r, 3) IsNot Nothing), 3))
+    End Function
+
+    ''' <summary>The pipe grid's longest diameter total.</summary>
+    Private Shared Function PipeLength(pipes As C1FlexGrid) As Decimal
+        Return Enumerable.Range(pipes.Rows.Fixed, pipes.Rows.Count - pipes.Rows.Fixed).Where(Function(r) Not pipes.Rows(r).IsNode).Max(Function(r) CDec(pipes(r, 4)))
+    End Function
 
     <Fact>
     Public Sub ElectricCurrentInformationIsKeptWithTheSystem()
@@ -258,11 +290,13 @@ Public Class SelectionTests
         Assert.True(GlobalModule.IsSeerRegion(False))
         Dim texts As String()() = Nothing
         Dim climates As New Dictionary(Of SEERModes, String())
+        Dim listed As SEERModes() = Nothing
         ClickRibbon(Of SeerScopDialog)("_essrScopRibbonButton",
                                        Sub(dialog)
                                            Dim pages = ProgramUnderTest.Field(Of C1.Win.C1Command.C1DockingTab)(dialog, "_systemDockingTab").TabPages
                                            texts = pages.Cast(Of Control)().Select(Function(page) AllControls(page).Select(Function(c) c.Text).ToArray()).ToArray()
                                            Dim climate = AllControls(pages(0)).OfType(Of ComboBox)().Single()
+                                           listed = climate.Items.Cast(Of SEERModes)().ToArray()
                                            For Each mode In {SEERModes.Cold, SEERModes.Warm}
                                                climate.SelectedItem = mode
                                                climates(mode) = AllControls(pages(0)).Select(Function(c) c.Text).ToArray()
@@ -280,6 +314,8 @@ Public Class SelectionTests
         Assert.Contains("3.30", climates(SEERModes.Cold))
         Assert.Contains("6.10", climates(SEERModes.Warm))
         Assert.Contains("5.10", climates(SEERModes.Warm))
+        ' Each climate is listed once, whichever of its names a reader uses.
+        Assert.Equal({SEERModes.Average, SEERModes.Warm, SEERModes.Cold}, listed)
     End Sub
 
     <Fact>
