@@ -1383,16 +1383,17 @@ Public Module GlobalModule
         VRV
         LanewayDMS
         MultiDMS
-        SplitPLFY
-        [Nothing]
+        ' The tool box lists LC units under Cooling and SplitPLFY, the LC and SingleSplit the dialogs store.
+        SplitPLFY = SingleSplit
+        [Nothing] = 112
         PAC
         HomePAC
         スーパーエコキュート
         マルチタイプ
         ACP
         FreshAir
-        Cooling
-        MULTI
+        Cooling = LC
+        MULTI = 120
         RELAY
         Simple
         GMF

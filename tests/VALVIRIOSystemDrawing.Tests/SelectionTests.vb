@@ -466,4 +466,22 @@ Public Class SelectionTests
         Assert.Equal(850D, Decimal.Parse(total, Globalization.NumberStyles.Any))
     End Sub
 
+    ''' <summary>
+    ''' LC chosen in the Drag &amp; Drop New Project dialog: the tool box lists the LC outdoor unit and the
+    ''' indoor unit of its LC details, and the dropped outdoor unit is the system's.
+    ''' </summary>
+    <Fact>
+    Public Sub ToolBoxOfAnLcSystemListsItsLcUnits()
+        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog)
+                                                        ProgramUnderTest.Field(Of ComboBox)(dialog, "_productComboBox").SelectedItem = ProductEnum.LC
+                                                        ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
+                                                    End Sub)
+        Dim link = _program.Control(Of LinkLabel)("_startDragAndDropModeLinkLabel")
+        ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0)))
+        Dim tags = _program.Control(Of ListView)("_unitListView").Items.Cast(Of ListViewItem)().Select(Function(i) i.Tag).ToList()
+        Assert.Equal({"OU-L050", "IU-LC050"}, tags.Select(Function(t) If(TypeOf t Is FixedOutdoorUnit, CType(t, FixedOutdoorUnit).ModelName, CType(t, FixedIndoorUnit).ModelName)))
+        _program.Drop(200, 100, "_unitListView", Function(tag) TypeOf tag Is FixedOutdoorUnit)
+        Assert.Equal("OU-L050", _program.Window.ActiveDocument.ActiveSystem.OutdoorUnits.Typical.Master.ModelName)
+    End Sub
+
 End Class
