@@ -913,8 +913,10 @@ Partial Public Class SPGDSSdoWrapper
             Exit Sub
         End If
         Dim length As Decimal
-        If Decimal.TryParse(InputBox("", Application.ProductName, tubeItem.Length.ToString), length) AndAlso length >= 0 AndAlso length <> tubeItem.Length Then
-            tubeItem.Length = length
+        ' Shown and entered in the project's length unit, kept in the base unit.
+        Dim shown As Decimal = Math.Round(_activeSystem.Document.UnitSetting.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Length, tubeItem.Length), 2)
+        If Decimal.TryParse(InputBox("", Application.ProductName, shown.ToString), length) AndAlso length >= 0 AndAlso length <> shown Then
+            tubeItem.Length = _activeSystem.Document.UnitSetting.UnitToBaseUnit(GlobalModule.PhysicalUnitType.Length, length)
             _refreshResult = True
             _refreshErrorList = True
             AfterEditProcedure(False)

@@ -176,6 +176,28 @@ Public Class PipingTests
         Assert.All(System.Tubes.Cast(Of Tube)(), Sub(t) Assert.True(_program.Page.Shapes.Contains(t.Shape)))
     End Sub
 
+    ' A pipe's length entered by a double click on it (with the piping rule check on) in a project in feet: shown
+    ' and taken in feet (it was shown and taken as metres).
+    <Fact>
+    Public Sub PipeLengthEnteredByDoubleClickIsInTheProjectsUnit()
+        PlaceUnitsAndPipe()
+        _program.Window.ActiveDocument.IsPipingRuleChecked = True
+        _program.Window.ActiveDocument.UnitSetting.UnitSettingDict(PhysicalUnitType.Length) = PhysicalUnit.feet
+        System.MainTube.Length = 10D
+        _program.Page.Selection.Clear()
+        _program.Page.Selection.Add(System.MainTube.Shape)
+        Dim shown As String = Nothing
+        ProgramUnderTest.WhenShown(Function(f) f.Controls.OfType(Of TextBox)().Any(), Sub(box)
+                                                                                      Dim entry = box.Controls.OfType(Of TextBox)().Single()
+                                                                                      shown = entry.Text
+                                                                                      entry.Text = "100"
+                                                                                      box.AcceptButton.PerformClick()
+                                                                                  End Sub)
+        _program.Page._windowPictureBox_MouseDoubleClick(Nothing, New MouseEventArgs(MouseButtons.Left, 2, 0, 0, 0))
+        Assert.Equal("32.81", shown)
+        Assert.Equal(30.48D, Math.Round(System.MainTube.Length, 2))
+    End Sub
+
     <Fact>
     Public Sub ControlAndPowerWiringViewAutoAndClear()
         PlaceUnitsAndPipe()
