@@ -763,12 +763,13 @@ Public Class UnitSetting
             Dim unitType As GlobalModule.PhysicalUnitType = ConvertValue.ToInt(XmlTools.GetElementInnerText(node, "PhisicalUnitType"))
             Dim unit As GlobalModule.PhysicalUnit = ConvertValue.ToInt(XmlTools.GetElementInnerText(node, "PhisicalUnit"))
             Dim XUnitDecimal As Integer = ConvertValue.ToInt(XmlTools.GetElementInnerText(node, "UnitDecimal"))
-            ' The currency entry only sets the currency fields and never enters either
-            ' dictionary. LimitDensityUnit is not in this format, so IsDensityMetric keeps
-            ' what Initialize set.
+            ' The currency and density entries only set their unit texts and never enter either
+            ' dictionary. A file without a density entry keeps what Initialize set.
             If unitType = GlobalModule.PhysicalUnitType.Currency Then
                 _currencyUnitText = XmlTools.GetElementInnerText(node, "PhisicalUnitText")
                 _currencyDecimal = XUnitDecimal
+            ElseIf unitType = GlobalModule.PhysicalUnitType.Dencity Then
+                _limitDensityUnit = XmlTools.GetElementInnerText(node, "PhisicalUnitText")
             Else
                 If Not Me._unitSettingDict.ContainsKey(unitType) Then
                     Me._unitSettingDict.Add(unitType, unit)
@@ -818,6 +819,9 @@ Public Class UnitSetting
         XmlTools.AppendElement(currency, "PhisicalUnitType", CInt(GlobalModule.PhysicalUnitType.Currency).ToString)
         XmlTools.AppendElement(currency, "PhisicalUnitText", _currencyUnitText)
         XmlTools.AppendElement(currency, "UnitDecimal", _currencyDecimal.ToString)
+        Dim density As System.Xml.XmlElement = XmlTools.AppendElement(parent, "PhisicalUnitTypes")
+        XmlTools.AppendElement(density, "PhisicalUnitType", CInt(GlobalModule.PhysicalUnitType.Dencity).ToString)
+        XmlTools.AppendElement(density, "PhisicalUnitText", _limitDensityUnit)
     End Sub
 #End Region
 

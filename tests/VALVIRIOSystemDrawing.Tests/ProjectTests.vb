@@ -280,6 +280,24 @@ Public Class ProjectTests
         Assert.Equal("Renamed", doc.Properties.SubjectName)
     End Sub
 
+    ''' <summary>The refrigerant limit density unit (Ld) chosen in Project Properties is kept through Save As and Open.</summary>
+    <Fact>
+    Public Sub ProjectPropertiesLimitDensityUnitIsSavedWithTheProject()
+        _program.NewDragAndDropProject()
+        OkOnFileProperty(Sub(dialog)
+                             Dim units = ProgramUnderTest.Field(Of Object)(dialog, "_unitSettiongControl1")
+                             ProgramUnderTest.Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(units, "grid")(ProgramUnderTest.Field(Of Integer)(units, "DensityRow"), 1) = "lbs/feet³"
+                         End Sub)
+        Click("_ribbonButton_Project")
+        Dim target = TempProjectPath()
+        ProgramUnderTest.ChooseFile(target)
+        Click("_appMenu_SaveAs")
+        _program.CloseProject()
+        ProgramUnderTest.ChooseFile(target)
+        Click("_appMenu_Open")
+        Assert.Equal("lbs/feet³", Window.ActiveDocument.UnitSetting.LimitDensityUnit)
+    End Sub
+
     <Fact>
     Public Sub SystemPropertiesRenameTheSystemTab()
         Dim doc = _program.NewDragAndDropProject()
