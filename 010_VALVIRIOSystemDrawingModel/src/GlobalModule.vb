@@ -1607,18 +1607,11 @@ Public Module GlobalModule
         Singleport_UVseries
         Singleport_Useries
         Singleport_4series
-        AMulti
-        PW
-        C
-        A
-        B
         ContainsSeries1
         ContainsSeries2
         ContainsSeries3
         ContainsSingleModule
         ContainsSPfanExtended
-        DUC
-        PWC
         Auto
         Indoor
         Outdoor
@@ -1627,6 +1620,14 @@ Public Module GlobalModule
         FSNotSaleInCE
         FSNotSaleInMiddleEast
         FSNotSaleInOthers
+        ' The design dialog's names of the same choices (SelectDesignSystemDialog)
+        AMulti = Multiport
+        PW = Singleport_Useries
+        C = Singleport_UVseries
+        A = Singleport_3series
+        B = Singleport_4series
+        DUC = Multiport_UVseries
+        PWC = Multiport_Useries
     End Enum
 
     Public Enum HeaderJointDirectionKeys

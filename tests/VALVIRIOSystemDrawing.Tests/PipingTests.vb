@@ -143,6 +143,10 @@ Public Class PipingTests
         ' 340 m of pipe in all: the total length limit (300 m, the master data's band for every outdoor unit size) is crossed too.
         Assert.Contains(System.ErrorLists, Function(e) e.ErrorMessage = MultiLanguageUtility.ResourceUtility.GetInstance.GetString("D0063M0108"))
         Assert.True(grid.Rows.Count > rowsWithinLimits)
+        ' A 70 m indoor unit pipe: the farthest equivalent length after the first branch (item 1018, limit 65 m) is crossed.
+        System.Tubes.Cast(Of Tube)().First(Function(t) TypeOf t.OutItems(0) Is IndoorUnit).Length = 70D
+        System.ErrorCheck()
+        Assert.Contains(System.ErrorLists, Function(e) e.ErrorMessage = MultiLanguageUtility.ResourceUtility.GetInstance.GetString("D0063M0116"))
         ' An indoor unit 51 m above, then 51 m below the outdoor unit: this outdoor unit type checks the height
         ' difference by items 1032 / 1033 (limit 50 m, as the data's OU-IU row), which the master data lacked.
         Dim iu = System.IndoorUnits.Cast(Of IndoorUnit)().First()
