@@ -280,6 +280,16 @@ Public Class ProjectTests
         Assert.Equal("Renamed", doc.Properties.SubjectName)
     End Sub
 
+    ''' <summary>Save As into a new file, close the project and open the file again.</summary>
+    Private Sub SaveAsAndReopen()
+        Dim target = TempProjectPath()
+        ProgramUnderTest.ChooseFile(target)
+        Click("_appMenu_SaveAs")
+        _program.CloseProject()
+        ProgramUnderTest.ChooseFile(target)
+        Click("_appMenu_Open")
+    End Sub
+
     ''' <summary>The refrigerant limit density unit (Ld) chosen in Project Properties is kept through Save As and Open.</summary>
     <Fact>
     Public Sub ProjectPropertiesLimitDensityUnitIsSavedWithTheProject()
@@ -289,12 +299,7 @@ Public Class ProjectTests
                              ProgramUnderTest.Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(units, "grid")(ProgramUnderTest.Field(Of Integer)(units, "DensityRow"), 1) = "lbs/feet³"
                          End Sub)
         Click("_ribbonButton_Project")
-        Dim target = TempProjectPath()
-        ProgramUnderTest.ChooseFile(target)
-        Click("_appMenu_SaveAs")
-        _program.CloseProject()
-        ProgramUnderTest.ChooseFile(target)
-        Click("_appMenu_Open")
+        SaveAsAndReopen()
         Assert.Equal("lbs/feet³", Window.ActiveDocument.UnitSetting.LimitDensityUnit)
     End Sub
 
@@ -470,12 +475,7 @@ Public Class ProjectTests
         Dim tabs = _program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemC1DockingTab")
         tabs.SelectedIndex = tabs.TabPages.IndexOf(tabs.TabPages.Cast(Of C1.Win.C1Command.C1DockingTabPage)().First(Function(p) p.Text = "Ventilators"))
         _program.Drop(300, 200, "_heatExchangerListView", Function(tag) True)
-        Dim target = TempProjectPath()
-        ProgramUnderTest.ChooseFile(target)
-        Click("_appMenu_SaveAs")
-        _program.CloseProject()
-        ProgramUnderTest.ChooseFile(target)
-        Click("_appMenu_Open")
+        SaveAsAndReopen()
 
         Dim shown As New List(Of Document)
         For Each name In {"Ventilators", Window.ActiveDocument.TubingSystems.Cast(Of TubingSystem)().First().Text}
