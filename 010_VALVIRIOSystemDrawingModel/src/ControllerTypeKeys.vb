@@ -1,5 +1,7 @@
 ''' <summary>
-''' The numbers have gaps: 1 to 3, 10 to 18, 50 to 52 and 101 to 131. None is -1.
+''' The numbers have gaps: 1 to 3, 10 to 18, 50 to 52 and 101 to 127. None is -1. The address setting
+''' dialog reads the controller type GetAddressType gives by the names after リモートセンサー; those
+''' at the end name the types the code ties them to (a manager of TextID 50204, a touch screen).
 ''' </summary>
 Public Enum ControllerTypeKeys
 
@@ -23,14 +25,11 @@ Public Enum ControllerTypeKeys
     ワイヤレスリモコン = 102
     リモートセンサー = 103
     ExControllerA
-    MasterCC
     MultiPurposeController
     MultiPurposeControllerLite
     ExControllerB
     CentralRemoteController
     Router
-    TouchScreenController
-    TCC_LINK_C
     PACKAGE_AIR_CONDITIONER
     SHP_V
     AHP_V
@@ -38,7 +37,6 @@ Public Enum ControllerTypeKeys
     SHP_H
     HHP_H
     AHP_H
-    CentralController
     DMS501B51
     DMS502B51
     K_Manager
@@ -50,5 +48,13 @@ Public Enum ControllerTypeKeys
     DTC_002A
     UTC_001
     UTC_002
+    ''' <summary>Column layout with relay I/F, TCC line and tenant columns (a manager).</summary>
+    MasterCC = Web対応集中コントローラー
+    ''' <summary>Lists every unit, followers too, as the layout's parent number column reads.</summary>
+    TCC_LINK_C = Web対応集中コントローラー
+    ''' <summary>Fills the layout's outdoor unit name and model columns.</summary>
+    CentralController = Web対応集中コントローラー
+    ''' <summary>GetAddressType's type of a touch screen; no row member is tied to it, so it lists no rows.</summary>
+    TouchScreenController = 空調管理コントローラー
 
 End Enum

@@ -67,18 +67,22 @@ Public Class CentralControlTests
         Return (From x In Enumerable.Range(0, bmp.Width) From y In Enumerable.Range(0, bmp.Height) Let c = bmp.GetPixel(x, y) Where c.A > 0 AndAlso c.ToArgb() <> Color.White.ToArgb()).Any()
     End Function
 
-    ''' <summary>Sets the cell of column (a ColumnKeys name) in the first row whose address item matches.</summary>
+    ''' <summary>Sets the cell of column (a ColumnKeys name) in each row whose address item matches (none if no row does).</summary>
     Private Shared Sub SetCell(dialog As AddressSettingDialog, column As String, row As Func(Of ControllerAddressItem, Boolean), value As String)
         Dim grid = ProgramUnderTest.Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(dialog, "_mainGrid")
         Dim col = ProgramUnderTest.Field(Of IDictionary)(dialog, "_cols").Keys.Cast(Of Object)().Select(Function(k) k.ToString()).ToList().IndexOf(column)
-        grid(Enumerable.Range(1, grid.Rows.Count - 1).First(Function(r) row(CType(grid.GetUserData(r, 0), ControllerAddressItem))), col) = value
+        For Each r In Enumerable.Range(1, grid.Rows.Count - 1).Where(Function(i) row(CType(grid.GetUserData(i, 0), ControllerAddressItem)))
+            grid(r, col) = value
+        Next
     End Sub
 
-    ''' <summary>Clicks a context menu item whose dialog edit then confirms.</summary>
+    ''' <summary>Clicks a context menu item whose dialog edit then confirms (cancels where OK is disabled).</summary>
     Private Sub MenuItem(Of T As Form)(name As String, edit As Action(Of T))
         ProgramUnderTest.WhenShown(Of T)(Sub(dialog)
                                              edit(dialog)
-                                             ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
+                                             Dim ok = ProgramUnderTest.Field(Of Button)(dialog, "_okButton")
+                                             If Not ok.Enabled Then ok = ProgramUnderTest.Field(Of Button)(dialog, "_cancelButton")
+                                             ok.PerformClick()
                                          End Sub)
         _program.MenuItem(name)
     End Sub
@@ -172,7 +176,10 @@ Public Class CentralControlTests
         Assert.True(_program.Page.Shapes.Cast(Of SdoShape)().Count(Function(s) TypeOf s.Tag Is ControlWire) > wires)
     End Sub
 
-    ''' <summary>Address setting from a thumbnail's context menu sets the system address of its outdoor unit.</summary>
+    ''' <summary>
+    ''' Address setting from a thumbnail's context menu sets the system address of its outdoor unit;
+    ''' that of the manager on it lists the system's indoor unit and sets its central address.
+    ''' </summary>
     <Fact>
     Public Sub AddressSettingOnAThumbnailSetsItsSystemAddress()
         Dim system = _program.Control(Of TubingSystem)("_activeSystem")
@@ -180,6 +187,13 @@ Public Class CentralControlTests
         Assert.Contains("_addressSettingMenuItem", _program.RightClick(ThumbnailOf(system)))
         MenuItem(Of AddressSettingDialog)("_addressSettingMenuItem", Sub(dialog) SetCell(dialog, "系統アドレス", Function(a) a.LinkedObjectType = ObjectTypeKeys.室外機, "5"))
         Assert.Equal("5", system.OutdoorUnits.First.Address.SystemAddress)
+
+        Dim manager = _program.DropController(2, ThumbnailOf(system))
+        Assert.Contains("_addressSettingMenuItem", _program.RightClick(manager.ImageShape))
+        Dim unit = system.IndoorUnits.First
+        MenuItem(Of AddressSettingDialog)("_addressSettingMenuItem", Sub(dialog) SetCell(dialog, "集中アドレス", Function(a) a.LinkedObject Is unit, "3"))
+        Dim items = ProgramUnderTest.Field(Of List(Of ControllerAddressItems))(Central, "_controllerAddress")(manager.AddressKey)
+        Assert.Equal("3", items.Single(Function(a) a.LinkedObject Is unit).CentralizationAddress)
     End Sub
 
     ''' <summary>The relay interface's context menu names it and sets its address.</summary>
