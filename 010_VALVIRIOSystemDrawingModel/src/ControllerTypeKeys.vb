@@ -1,7 +1,7 @@
 ''' <summary>
-''' The numbers have gaps: 1 to 3, 10 to 18, 50 to 52 and 101 to 127. None is -1. The address setting
+''' The numbers have gaps: 1 to 3, 10 to 18, 50 to 52 and 101 to 128. None is -1. The address setting
 ''' dialog reads the controller type GetAddressType gives by the names after リモートセンサー; those
-''' at the end name the types the code ties them to (a manager of TextID 50204, a touch screen).
+''' at the end name the types the code ties them to (a manager of TextID 50204).
 ''' </summary>
 Public Enum ControllerTypeKeys
 
@@ -30,6 +30,7 @@ Public Enum ControllerTypeKeys
     ExControllerB
     CentralRemoteController
     Router
+    TouchScreenController
     PACKAGE_AIR_CONDITIONER
     SHP_V
     AHP_V
@@ -54,7 +55,5 @@ Public Enum ControllerTypeKeys
     TCC_LINK_C = Web対応集中コントローラー
     ''' <summary>Fills the layout's outdoor unit name and model columns.</summary>
     CentralController = Web対応集中コントローラー
-    ''' <summary>GetAddressType's type of a touch screen; no row member is tied to it, so it lists no rows.</summary>
-    TouchScreenController = 空調管理コントローラー
 
 End Enum
