@@ -804,7 +804,9 @@ Public Module GlobalModule
         ParamDataSheet = 163
     End Enum
 
-    ''' <summary>The class-name keys the quotation writes share the values of the master-table keys the unit pricing list writes.</summary>
+    ''' <summary>The class-name keys the quotation writes share the values of the master-table keys the unit pricing list writes.
+    ''' noneCustom and UnableToGetObjectType are 0: the project quotation writes custom items and ball valves / end caps
+    ''' with object key 0, which its custom tab and the equipment list (ReportSheetOf_05) read under those names.</summary>
     Public Enum UnitPriceObjectKeys
         None = 0
         InnerOption
@@ -840,7 +842,7 @@ Public Module GlobalModule
         FixedOutdoorUnit_Option = Outdoorunit_Options
         LargePAC = 32
         ou
-        noneCustom
+        noneCustom = None
         FixedDXKit_Detail = DXKit_Details
         FixedHeaderBranch = HeaderBranches
         FixedFlowSelector = FlowSelectors
@@ -853,7 +855,7 @@ Public Module GlobalModule
         iu
         hj
         mfs
-        UnableToGetObjectType
+        UnableToGetObjectType = None
         FixedLCDetail_JP = LCDetail_JP
         FixedLargePACDetail = LargePACDetail
         FixedOutdoorUnit = OutdoorUnit

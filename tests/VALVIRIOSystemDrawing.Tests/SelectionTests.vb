@@ -170,7 +170,7 @@ Public Class SelectionTests
         Assert.Equal(expected * 1.15D, Decimal.Parse(markedUp, Globalization.NumberStyles.Any))
     End Sub
 
-    ''' <summary>Close with a quote number that is no whole number warns and keeps the dialog open; corrected, Close keeps the quotation.</summary>
+    ''' <summary>Close with a quote number that is no whole number warns and keeps the dialog open; corrected, Close keeps the quotation and its custom item.</summary>
     <Fact>
     Public Sub ProjectQuotationStaysOpenOnABadQuoteNumberAndKeepsTheCorrectedOne()
         NewQuotationProject(3)
@@ -187,6 +187,7 @@ Public Class SelectionTests
                 corrected = ProgramUnderTest.WhenShown(Function(f) f Is dialog AndAlso answered,
                                                         Sub(f)
                                                             number.Text = "77"
+                                                            CustomItem(dialog, "Crane")
                                                             close.PerformClick()
                                                         End Sub)
                 close.PerformClick()
@@ -196,6 +197,9 @@ Public Class SelectionTests
         corrected.Dispose()
         Assert.True(warned)
         Assert.Equal(77, _program.Window.ActiveDocument.Properties.QuotationData.QuoteNumber)
+        Dim custom As Object = Nothing
+        ClickRibbon(Of ProjectQuotationDialog)("_projectQuotationRibbonButton", Sub(dialog) custom = CustomItem(dialog))
+        Assert.Equal("Crane", custom)
     End Sub
 
     ''' <summary>
@@ -246,6 +250,14 @@ Public Class SelectionTests
         Assert.Equal(Math.Round(metres / 0.3048D, 2), Math.Round(feet, 2))
         Assert.Equal(Math.Round(kilograms / 0.453592D, 2), Math.Round(pounds, 2))
     End Sub
+
+    ''' <summary>The custom item grid's first item description, set first when a value is given.</summary>
+    Private Shared Function CustomItem(dialog As ProjectQuotationDialog, Optional value As String = Nothing) As Object
+        Dim grid = ProgramUnderTest.Field(Of C1FlexGrid)(dialog, "_customGrid")
+        Dim row = Enumerable.Range(grid.Rows.Fixed, grid.Rows.Count - grid.Rows.Fixed).First(Function(r) Not grid.Rows(r).IsNode)
+        If value IsNot Nothing Then grid(row, 0) = value
+        Return grid(row, 0)
+    End Function
 
     ''' <summary>The refrigerant grid's first amount.</summary>
     Private Shared Function Amount(grid As C1FlexGrid) As Decimal
