@@ -631,9 +631,10 @@ Public Module GlobalModule
         DBT_RH
         DBT_WBT
         WBT_RH
-        Temperature
-        PowerConsumption
-        AirFlowRateHour
+        ' The SEER/SCOP sheet's (ReportSheetOf_39) temperature, kW and m3/h unit texts.
+        Temperature = Celsius
+        PowerConsumption = kW
+        AirFlowRateHour = m3_h
         Meter = metre
     End Enum
 

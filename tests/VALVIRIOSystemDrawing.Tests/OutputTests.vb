@@ -232,6 +232,8 @@ Public Class OutputTests
         cells = TextCells(Path.Combine(_program.UserFolder, "report-39.xlsx"))
         Assert.Contains(cells, Function(c) c.Value = Resource("D0037F0033") AndAlso cells.Contains(New KeyValuePair(Of String, String)(Offset(c.Key, 1), Me.System.Text)))
         Assert.Contains(cells, Function(c) c.Value = Resource("D0037F0055") & " " & Resource("D0037F0041"))
+        ' Its Tj captions carry the temperature unit (Tj = + 35 °C).
+        Assert.Contains(cells, Function(c) c.Value.EndsWith("+ 35 " & UnitSetting.PhysicalUnitText(PhysicalUnit.Celsius)))
         ' The system details sheet's indoor unit Model Name heading stands above the first unit's model (the heading rows name a unit's two rows).
         ExcelReportTexts(ReportNo.Rpt08)
         cells = TextCells(Path.Combine(_program.UserFolder, "report-8.xlsx"))
