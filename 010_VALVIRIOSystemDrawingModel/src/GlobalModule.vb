@@ -807,26 +807,29 @@ Public Module GlobalModule
 
     ''' <summary>The class-name keys the quotation writes share the values of the master-table keys the unit pricing list writes.
     ''' noneCustom and UnableToGetObjectType are 0: the project quotation writes custom items and ball valves / end caps
-    ''' with object key 0, which its custom tab and the equipment list (ReportSheetOf_05) read under those names.</summary>
+    ''' with object key 0, which its custom tab and the equipment list (ReportSheetOf_05) read under those names.
+    ''' The equipment lists (ReportSheetOf_05 / _07) look up the quotation's prices of a unit, option, controller, branch,
+    ''' header, flow selector, DX kit part, valve, pipe or central controller under names of their own: aliases of the keys
+    ''' the quotation writes them under.</summary>
     Public Enum UnitPriceObjectKeys
         None = 0
-        InnerOption
-        iu_opt
-        FixedRemoteController
-        RemoteController
-        iu_rcd
-        FixedIndoorUnit_Option
+        InnerOption = FixedIndoorUnit_Option
+        iu_opt = FixedIndoorUnit_Option
+        FixedRemoteController = 3
+        RemoteController = FixedRemoteController
+        iu_rcd = FixedRemoteController
+        FixedIndoorUnit_Option = 6
         OutdoorUnit
         LCDetail_JP
         LargePACDetail
-        Piping
-        tube
-        Piping_Diameters
+        Piping = Piping_Diameters
+        tube = Piping_Diameters
+        Piping_Diameters = 12
         Ventilator
         FixedBranch
-        Branch
-        bc
-        Indoorunit
+        Branch = FixedBranch
+        bc = FixedBranch
+        Indoorunit = 17
         DXKit_Details
         ERVKits
         LargePAC_ModelName
@@ -842,20 +845,20 @@ Public Module GlobalModule
         LeakDetectorIF
         FixedOutdoorUnit_Option = Outdoorunit_Options
         LargePAC = 32
-        ou
+        ou = OutdoorUnit
         noneCustom = None
         FixedDXKit_Detail = DXKit_Details
         FixedHeaderBranch = HeaderBranches
         FixedFlowSelector = FlowSelectors
-        OutdoorOption = 38
-        SubCooling
-        YJoint
-        InnerFlowSelector
-        ou_opt1
-        dc
-        iu
-        hj
-        mfs
+        OutdoorOption = Outdoorunit_Options
+        SubCooling = DXKit_Details
+        YJoint = HeaderBranches
+        InnerFlowSelector = FlowSelectors
+        ou_opt1 = Outdoorunit_Options
+        dc = DXKit_Details
+        iu = Indoorunit
+        hj = HeaderBranches
+        mfs = FlowSelectors
         UnableToGetObjectType = None
         FixedLCDetail_JP = LCDetail_JP
         FixedLargePACDetail = LargePACDetail
@@ -867,15 +870,15 @@ Public Module GlobalModule
         FixedPMVKit = PMVKits
         FixedShutoffValve = ShutoffValves
         FixedCentralController = CentralControllers
-        ERV = 58
-        PMV
-        Valve
-        ou_largePac
-        vent
-        ervkit
-        sv
-        cc
-        IndoorUnitOption
+        ERV = ERVKits
+        PMV = PMVKits
+        Valve = ShutoffValves
+        ou_largePac = 61
+        vent = Ventilator
+        ervkit = ERVKits
+        sv = ShutoffValves
+        cc = CentralControllers
+        IndoorUnitOption = 66
         LCUnitJP
     End Enum
 

@@ -173,8 +173,8 @@ Public Class OutputTests
         Return WorkbookTexts(target)
     End Function
 
-    ''' <summary>Excel output of one report for every system of the piped project: the workbook's texts.</summary>
-    Private Function ExcelReportTexts(no As ReportNo) As List(Of String)
+    ''' <summary>Excel output of one report for every system of the piped project (its first option ticked if <paramref name="ticked"/>): the workbook's texts.</summary>
+    Private Function ExcelReportTexts(no As ReportNo, Optional ticked As Boolean = False) As List(Of String)
         ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
         _program.Control(Of Object)("_autoTubeRibbonButton").PerformClick()
         Return ExcelTexts("report-" & CInt(no) & ".xlsx", Sub(f)
@@ -182,6 +182,7 @@ Public Class OutputTests
                                                               For i = 0 To list.Items.Count - 1
                                                                   Dim report = TryCast(list.Items(i), PrintDialog.ReportObject)
                                                                   If report IsNot Nothing AndAlso report.No = no Then list.SetItemChecked(i, True)
+                                                                  If ticked AndAlso report IsNot Nothing AndAlso report.No = no Then report.Options(0).Checked = True
                                                               Next
                                                           End Sub)
     End Function
@@ -211,12 +212,17 @@ Public Class OutputTests
         Dim value = Regex.Match(cells.First(Function(c) c.Value = Me.System.Text).Key, "([A-Z]+)(\d+)")
         Assert.Equal(heading.Groups(1).Value, value.Groups(1).Value)
         Assert.True(CInt(heading.Groups(2).Value) < CInt(value.Groups(2).Value))
-        ' The project and the system equipment lists' Model heading stands right above the first indoor unit's model.
+        ' The project and the system equipment lists' Model heading stands right above the first indoor unit's model;
+        ' with prices shown, its units are priced at the unit price the project quotation keeps for that model (4321 each).
+        Dim first = System.IndoorUnits.Cast(Of IndoorUnit)().First()
+        _program.Window.ActiveDocument.Properties.QuotationData.UnitPricingDatas.Add(New UnitPricingData With {.objectKey = UnitPriceObjectKeys.FixedIndoorUnit, .masterDataKey = CStr(first.Master.Key), .price = 4321D})
+        Dim price = _program.Window.ActiveDocument.UnitSetting.CurrenyToUnitWithUnitText(4321D * System.IndoorUnits.Cast(Of IndoorUnit)().Count(Function(u) u.Master Is first.Master))
         For Each no In {ReportNo.Rpt05, ReportNo.Rpt07}
-            ExcelReportTexts(no)
+            ExcelReportTexts(no, ticked:=True)
             cells = TextCells(Path.Combine(_program.UserFolder, "report-" & CInt(no) & ".xlsx"))
-            Dim model = cells.First(Function(c) c.Value = CStr(System.IndoorUnits.Cast(Of IndoorUnit)().First().Master.ModelName)).Key
+            Dim model = cells.First(Function(c) c.Value = CStr(first.Master.ModelName)).Key
             Assert.Contains(New KeyValuePair(Of String, String)(Offset(model, -1), Resource("D0001F0219")), cells)
+            Assert.Contains(price, cells.Select(Function(c) c.Value))
         Next
         ' The part load table: the cooling table's temperature unit heading (above the heating title) stands right above the cooling row's outdoor temperature (35 °C), the heating table's (under the heating title) right above the heating row's outdoor dry bulb (7 °C).
         ExcelReportTexts(ReportNo.PartLoadTable)
