@@ -2426,17 +2426,20 @@ Public Module GlobalModule
         RACDDC
     End Enum
 
+    ' The background dialog stores its report area choice (combo index 0-3) under the first names; the printed sheet
+    ' (ReportSheet.GetShapesRect) reads the same choices under the ReportBGDrawType names: the units' extent, the
+    ' whole page, the background image (layer 500), the user's rectangle, image and units together.
     Public Enum ReportBGDrawType
         背景図全体
         機器設置範囲
         ブロック全体
         手動設定
         全表示物が映る範囲
-        ReportBGDrawTypeOff
-        ReportBGDrawTypeAllTS
-        ReportBGDrawTypeSameImage
-        ReportBGDrawTypeUserDraw
-        ReportBGDrawTypeSameImage_Around50pixel
+        ReportBGDrawTypeOff = 機器設置範囲
+        ReportBGDrawTypeAllTS = ブロック全体
+        ReportBGDrawTypeSameImage = 背景図全体
+        ReportBGDrawTypeUserDraw = 手動設定
+        ReportBGDrawTypeSameImage_Around50pixel = 全表示物が映る範囲
     End Enum
 
     Public Enum PacCategories

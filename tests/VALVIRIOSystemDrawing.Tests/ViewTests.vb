@@ -95,6 +95,8 @@ Public Class ViewTests
                 Find(Of NumericUpDown)(dialog, "_horizontalMagnificationRatioNumericUpDown").Value = 2
                 Find(Of NumericUpDown)(dialog, "_vertivalMagnificationRatioNumericUpDown").Value = 2
                 Find(Of Button)(dialog, "_setButton").PerformClick()
+                ' Report area on: the dialog's first choice is the whole block (page).
+                Find(Of CheckBox)(dialog, "_reportAreaSettingCheck").Checked = True
                 tools = Find(Of ToolStrip)(dialog, "_mainToolStrip").Items.Cast(Of ToolStripItem)().Select(Function(i) i.Text).ToList()
                 Find(Of Button)(dialog, "_okButton").PerformClick()
             End Sub)
@@ -109,6 +111,9 @@ Public Class ViewTests
         Dim width = bg.Shape.Width
         Dim height = bg.Shape.Height
         Assert.Equal(2.0, width / height, 2)
+        ' The printed system diagram (report 11, as the print dialog builds it) covers the whole page and its 10 margin.
+        Dim printed = New ReportSheetOf_11(doc, ts, New Belnedex.ExBook.EC.PageNumber("", Nothing)).GetShapesRect(ts.SdoPage.Shapes)
+        Assert.Equal(CDbl(ts.SdoPage.PaperOriginalSize.Width) + 10, CDbl(printed.X2))
 
         Dim adjust = _program.Control(Of C1.Win.C1Ribbon.RibbonCheckBox)("_adjustBgRibbonCheckBox")
         Assert.True(adjust.Visible)
