@@ -2675,9 +2675,11 @@ Public Module GlobalModule
         RegionORDataNothing = 1
     End Enum
 
+    ' Division kinds the kit list leaves out of its indoor units; no division of this program's data has them (0 is an
+    ' ordinary indoor unit, 3 a Dx kit).
     Public Enum DivisionEnum
-        Terminal
-        Unknown
+        Terminal = -1
+        Unknown = -2
     End Enum
 
     Public Enum AgeNumberKey

@@ -95,6 +95,10 @@ Public Class ModelTests
         For Each kit In System.Branches.Cast(Of Branch)().GroupBy(Function(b) b.Master.Model)
             Assert.Equal(CDec(kit.Count()), CDec(Cell(grid, 3, kit.Key, 2)))
         Next
+        ' The indoor units are listed by model too.
+        For Each units In System.IndoorUnits.Cast(Of IndoorUnit)().GroupBy(Function(iu) iu.Master(False).ModelName)
+            Assert.Equal(CDec(units.Count()), CDec(Cell(grid, 3, units.Key, 2)))
+        Next
         ' Gas and liquid line of every 10 m tube, summed per diameter.
         Dim tubes = System.Tubes.Cast(Of Tube)().ToList()
         For Each d In tubes.SelectMany(Function(t) {t.BasePipes.Gaz, t.BasePipes.Liquid}).Distinct()
