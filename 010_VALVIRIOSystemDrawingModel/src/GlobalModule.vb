@@ -2340,10 +2340,12 @@ Public Module GlobalModule
         Text
     End Enum
 
+    ' The project's rooms grid offers a room's measure as 0 (individual measures: none forced, the piping decides) and
+    ' 1 (pump down), reads the cell back as this enum and shows the measure the R32 check returns by the same keys.
     Public Enum R32SafetyMeasurements
         None = 0
-        Individual
-        PumpDown
+        PumpDown = 1
+        Individual = 2
         SizeTwo
     End Enum
 

@@ -238,6 +238,40 @@ Public Class ModelTests
         Assert.Equal(densityError(small), Assert.Single(found).ErrorMessage)
     End Sub
 
+    ''' <summary>
+    ''' A heat recovery R32 system: the small room's unit sits behind a flow selector, so its safety measure is
+    ''' chosen in the project's rooms grid; Pump down chosen stays shown and becomes the room's measure.
+    ''' </summary>
+    <Fact>
+    Public Sub RoomSafetyMeasureChosenInTheRoomsGridIsKept()
+        ProgramUnderTest.WhenShown(Of FileProperty)(
+            Sub(dialog)
+                Dim type = ProgramUnderTest.Field(Of ComboBox)(dialog, "_typeComboBox")
+                type.SelectedItem = type.Items.Cast(Of FixedSystemDivision)().First(Function(d) d.Is3way)
+                ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
+            End Sub)
+        Dim link = _program.Control(Of LinkLabel)("_startDragAndDropModeLinkLabel")
+        ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0)))
+        _program.DropFromToolBox(0, 300, 100)
+        _program.DropFromToolBox(1, 150, 350)
+        ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
+        _program.Control(Of Object)("_autoTubeRibbonButton").PerformClick()
+        Dim room = RoomOf("Small", 10D, 25D, System.IndoorUnits.Cast(Of IndoorUnit)().Single())
+        Dim shown As Object = Nothing
+        ProgramUnderTest.WhenShown(Of FileProperty)(
+            Sub(dialog)
+                Dim grid = ProgramUnderTest.Field(Of C1FlexGrid)(dialog, "_roomsGrid")
+                Dim row = Enumerable.Range(grid.Rows.Fixed, grid.Rows.Count - grid.Rows.Fixed).Single(Function(r) CStr(grid(r, 2)) = "Small")
+                grid(row, 28) = 1
+                shown = grid(row, 28)
+                ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
+            End Sub)
+        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_systemRibbonButton").PerformClick()
+
+        Assert.Equal(1, CInt(shown))
+        Assert.Equal(R32SafetyMeasurements.PumpDown, room.R32Safety)
+    End Sub
+
     <Fact>
     Public Sub R454BChargeFollowsTheChosenStandard()
         PlaceUnitsAndPipe(RefrigerantTypeKeys.R454B)
