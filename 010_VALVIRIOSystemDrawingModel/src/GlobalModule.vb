@@ -2346,10 +2346,12 @@ Public Module GlobalModule
         Text
     End Enum
 
+    ' The project's rooms grid offers a room's measure as 0 (individual measures: none forced, the piping decides) and
+    ' 1 (pump down), reads the cell back as this enum and shows the measure the R32 check returns by the same keys.
     Public Enum R32SafetyMeasurements
         None = 0
-        Individual
-        PumpDown
+        PumpDown = 1
+        Individual = 2
         SizeTwo
     End Enum
 
@@ -2432,17 +2434,20 @@ Public Module GlobalModule
         RACDDC
     End Enum
 
+    ' The background dialog stores its report area choice (combo index 0-3) under the first names; the printed sheet
+    ' (ReportSheet.GetShapesRect) reads the same choices under the ReportBGDrawType names: the units' extent, the
+    ' whole page, the background image (layer 500), the user's rectangle, image and units together.
     Public Enum ReportBGDrawType
         背景図全体
         機器設置範囲
         ブロック全体
         手動設定
         全表示物が映る範囲
-        ReportBGDrawTypeOff
-        ReportBGDrawTypeAllTS
-        ReportBGDrawTypeSameImage
-        ReportBGDrawTypeUserDraw
-        ReportBGDrawTypeSameImage_Around50pixel
+        ReportBGDrawTypeOff = 機器設置範囲
+        ReportBGDrawTypeAllTS = ブロック全体
+        ReportBGDrawTypeSameImage = 背景図全体
+        ReportBGDrawTypeUserDraw = 手動設定
+        ReportBGDrawTypeSameImage_Around50pixel = 全表示物が映る範囲
     End Enum
 
     Public Enum PacCategories
@@ -2678,9 +2683,11 @@ Public Module GlobalModule
         RegionORDataNothing = 1
     End Enum
 
+    ' Division kinds the kit list leaves out of its indoor units; no division of this program's data has them (0 is an
+    ' ordinary indoor unit, 3 a Dx kit).
     Public Enum DivisionEnum
-        Terminal
-        Unknown
+        Terminal = -1
+        Unknown = -2
     End Enum
 
     Public Enum AgeNumberKey
