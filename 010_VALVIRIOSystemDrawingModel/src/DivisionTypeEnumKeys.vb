@@ -6,9 +6,9 @@ Public Enum DivisionModels
 End Enum
 
 Public Enum 六分岐出目金具
-    FS06YA
+    FS06YA = -1 ' not set by this program's data: 0 is every ordinary division's
 End Enum
 
 Public Enum IndoorUnitGroupTypes
-    Watercirculator
+    Watercirculator = -1 ' not set by this program's data: 0 is every ordinary division's
 End Enum

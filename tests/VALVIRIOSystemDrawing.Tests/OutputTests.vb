@@ -539,6 +539,8 @@ Public Class OutputTests
                                      ' The refrigerant piping schematic too, with the Dx kit details shown.
                                      Tick(f, "_schematicCheckBox")
                                      Tick(f, "_showDxDretailCheck")
+                                     ' The wiring diagram too: its indoor units, the DX kit among them, share one power line.
+                                     Tick(f, "_wiringCheckBox")
                                      Find(Of RadioButton)(f, Function(r) r.Name = "_entireProjectRadioButton").Checked = True
                                      Click(f, "_exportButton")
                                      f.Close()
@@ -554,14 +556,17 @@ Public Class OutputTests
         Assert.Contains(Resource("D0002M0004"), _messages)
         Dim schematic = UnitDxfConverter.CreateDxfShapePage(Assert.Single(Directory.GetFiles(folder, "*_Drawing.dxf"), Function(f) Not f.Contains("_Ventilators_")), New SdoRoot())
         Assert.Equal(2, schematic.Shapes.OfType(Of SdoTextShape)().Count(Function(t) t.Text = "DXV-056"))
-        Dim dxf = Assert.Single(Directory.GetFiles(folder, "*_1.dxf").Where(Function(f) Not f.Contains("_Ventilators_")))
+        Dim wiring = UnitDxfConverter.CreateDxfShapePage(Assert.Single(Directory.GetFiles(folder, "*_" & System.Text & "_Wiring_1.dxf")), New SdoRoot())
+        ' Two breakers: the outdoor unit's and the one of the indoor units' shared power line.
+        Assert.Equal(2, wiring.Shapes.OfType(Of SdoTextShape)().Count(Function(t) t.Text = "B"))
+        Dim dxf = Assert.Single(Directory.GetFiles(folder, "*_Piping_1.dxf"), Function(f) Not f.Contains("_Ventilators_"))
         Dim page = UnitDxfConverter.CreateDxfShapePage(dxf, New SdoRoot())
         Dim texts = page.Shapes.OfType(Of SdoTextShape)().Select(Function(t) t.Text).ToList()
         For Each unit In UnitModels()
             Assert.Contains(unit, texts)
         Next
         Assert.Contains(page.Shapes.Cast(Of SdoShape)(), Function(s) s.ShapeType = SdoShapeTypes.線分)
-        Dim ventilators = UnitDxfConverter.CreateDxfShapePage(Assert.Single(Directory.GetFiles(folder, "*_Ventilators_*_1.dxf")), New SdoRoot()).Shapes.OfType(Of SdoTextShape)()
+        Dim ventilators = UnitDxfConverter.CreateDxfShapePage(Assert.Single(Directory.GetFiles(folder, "*_Ventilators_Piping_1.dxf")), New SdoRoot()).Shapes.OfType(Of SdoTextShape)()
         Assert.Contains(model, ventilators.Select(Function(t) t.Text))
     End Sub
 
