@@ -735,7 +735,7 @@ Public Class ReportSheetOf_08
             For Each ouListValue As OuListValue In _values.OuList.Values
                 exSheet.SetValue(Ckey.OutdoorUnitModelName, offsets(ctr), 0, ouListValue.ModelName)
                 exSheet.SetValue(Ckey.OutdoorUnitCoolingRated, offsets(ctr), 0, ouListValue.CoolingRated)
-                If TubingSystem.UnitType <> UnitTypeKeys.None AndAlso
+                If TubingSystem.UnitType <> UnitTypeKeys.CoolOnly AndAlso
                    TubingSystem.UnitType <> UnitTypeKeys.HeatPump_HeatOnly Then
                     exSheet.SetValue(Ckey.OutdoorUnitHeatingRated, offsets(ctr), 0, ouListValue.HeatingRated)
                 Else
@@ -746,7 +746,7 @@ Public Class ReportSheetOf_08
 
                 If _document.IsOutputCorrectionValue Then
                     exSheet.SetValue(Ckey.OutdoorUnitCoolingCorrected, offsets(ctr), 0, ouListValue.CoolingCorrected)
-                    If TubingSystem.UnitType <> UnitTypeKeys.None AndAlso
+                    If TubingSystem.UnitType <> UnitTypeKeys.CoolOnly AndAlso
                        TubingSystem.UnitType <> UnitTypeKeys.HeatPump_HeatOnly Then
                         exSheet.SetValue(Ckey.OutdoorUnitHeatingCorrected, offsets(ctr), 0, ouListValue.HeatingCorrected)
                     Else
@@ -809,7 +809,7 @@ Public Class ReportSheetOf_08
                                                            _values.IuList.Count, 1, 3, Ckey.IndoorUnitsModelName, 2)
         If Mode = Modes.Output Then
             Dim isCoolingOnlyDisplay As Boolean = False
-            If TubingSystem.UnitType = UnitTypeKeys.None OrElse
+            If TubingSystem.UnitType = UnitTypeKeys.CoolOnly OrElse
                TubingSystem.UnitType = UnitTypeKeys.HeatPump_HeatOnly Then
                 isCoolingOnlyDisplay = True
             End If

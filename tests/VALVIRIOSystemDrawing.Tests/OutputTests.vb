@@ -234,6 +234,8 @@ Public Class OutputTests
         cells = TextCells(Path.Combine(_program.UserFolder, "report-8.xlsx"))
         Dim firstModel = cells.First(Function(c) c.Value = CStr(System.IndoorUnits.Cast(Of IndoorUnit)().First().Master.ModelName)).Key
         Assert.Contains(New KeyValuePair(Of String, String)(Offset(firstModel, -2), Resource("D0067F0007")), cells)
+        ' A heat pump system shows its units' heating capacities, not "n/a".
+        Assert.DoesNotContain("n/a", cells.Select(Function(c) c.Value))
         ' Its Capacity / Code heading pair stands right above the first unit's capacity code.
         Assert.Contains(cells, Function(c) c.Value = Resource("D0097F0016") AndAlso cells.Contains(New KeyValuePair(Of String, String)(Offset(c.Key, -1), Resource("D0097F0013"))) AndAlso cells.Any(Function(v) v.Key = Offset(c.Key, 1) AndAlso v.Value <> ""))
         ' The project quotation's client name heading stands right above the client's name.

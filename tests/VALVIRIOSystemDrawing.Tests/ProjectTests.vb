@@ -334,8 +334,13 @@ Public Class ProjectTests
                              grid.StartEditing(grid.Rows.Count - 1, 2, "H"c)
                              grid.Editor.Text = "Hall"
                              grid.FinishEditing()
-                             Press(dialog, "_newRoomButton")
                              Dim columns = Function(caption As String) grid.Cols.Cast(Of C1.Win.C1FlexGrid.Column)().Where(Function(c) (CStr(grid(grid.Rows.Fixed - 1, c.Index)) & "").StartsWith(caption)).Select(Function(c) c.Index)
+                             ' Its cooling load typed as 4.5, the first key opening the editor.
+                             grid.ShowCell(grid.Rows.Count - 1, columns("Cooling").First())
+                             grid.StartEditing(grid.Rows.Count - 1, columns("Cooling").First(), "4"c)
+                             Find(Of TextBox)(grid.Editor, Function(t) True).SelectedText = ".5"
+                             grid.FinishEditing()
+                             Press(dialog, "_newRoomButton")
                              freshAirRH = CDec(grid(grid.Rows.Count - 2, columns("RH").Last()))
                              shown.Add(CStr(grid(grid.Rows.Fixed - 2, columns("Room Location").First())))
                              shown.Add(CStr(grid(grid.Rows.Count - 1, columns("Movement of People").First())))
@@ -343,6 +348,7 @@ Public Class ProjectTests
                          End Sub)
         Click("_systemRibbonButton")
         Assert.Equal({"Hall"}, doc.ActiveSystem.Rooms.Cast(Of Room)().Select(Function(r) r.RoomName).ToArray())
+        Assert.Equal(4.5D, doc.ActiveSystem.Rooms.Cast(Of Room)().Single().LoadCooling)
         ' Its fresh air humidity is kept as shown, in %, also in Fahrenheit (it was taken for a temperature).
         Assert.Equal(freshAirRH, doc.ActiveSystem.Rooms.Cast(Of Room)().Single().AFARH)
         ' The heading over the room's location and a new room's movement and ventilation cells show texts, not IDs.

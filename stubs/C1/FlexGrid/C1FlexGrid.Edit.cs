@@ -91,8 +91,8 @@ namespace C1.Win.C1FlexGrid
             {
                 if (key != '\0' || text != null) tb.SelectionStart = tb.TextLength; else tb.SelectAll();
             }
-            else if (ed is UpDownBase ud && (key != '\0' || text != null)) ud.Select(ud.Text.Length, 0);   // typing goes on after the first key
             OnSetupEditor(new RowColEventArgs(row, col));
+            if (ed is UpDownBase ud && (key != '\0' || text != null)) { ud.Text = text ?? key.ToString(); ud.Select(ud.Text.Length, 0); }   // the typed key goes in after SetupEditor, and typing goes on after it
             Invalidate();
             return true;
         }
@@ -108,8 +108,7 @@ namespace C1.Win.C1FlexGrid
             {
                 case NumericUpDown nud:
                     decimal v = 0;
-                    if (key != '\0' || text != null) decimal.TryParse(display, NumberStyles.Any, CultureInfo.CurrentCulture, out v);
-                    else if (data != null) { try { v = Convert.ToDecimal(data, CultureInfo.CurrentCulture); } catch (Exception) { } }
+                    if (data != null) { try { v = Convert.ToDecimal(data, CultureInfo.CurrentCulture); } catch (Exception) { } }
                     nud.Value = Math.Max(nud.Minimum, Math.Min(nud.Maximum, v));
                     nud.Text = display;   // an unchanged Value leaves the last cell's typed text, which ReadEditor would commit
                     break;
