@@ -384,7 +384,7 @@ Public Class ReportSheetOf_08
 #Region " Constructor "
     ''' <summary>
     ''' The sheet name joins the trimmed system name and a resource suffix with "_". The index name
-    ''' uses a space instead. The sheet is placed after sheet 1.
+    ''' uses a space instead. Like the other per-system sheets it is anchored at sheet 14, so it keeps its place in page order.
     ''' </summary>
     Public Sub New(ByVal document As Document,
                    ByVal ts As TubingSystem,
@@ -394,7 +394,7 @@ Public Class ReportSheetOf_08
 
         _tsList.Add(ts)
         BaseSheetName = GetSheetName(49)
-        InsertAfterSheetName = GetSheetName(1)
+        InsertAfterSheetName = GetSheetName(14)
         IndexName = TubingSystem.SystemName.Trim
         SubIndexName = TubingSystem.SystemName.Trim & " " & GetString("D0059F0001").Trim
         _sheetName = TubingSystem.SystemName.Trim & "_" & GetString("D0059F0001").Trim

@@ -151,6 +151,12 @@ Public Class OutputTests
         Dim counter = String.Format(Resource("D0059F0021"), 1, 1)
         Assert.NotEmpty(sheets.Where(Function(sheet) sheet.Any(Function(c) c.Value = counter)))
         Assert.All(sheets.Where(Function(sheet) sheet.Any(Function(c) c.Value = counter)), Sub(sheet) Assert.Contains(New KeyValuePair(Of String, String)("M42", counter), sheet))
+        ' The system details sheet stands right after the sheet numbered one page before it.
+        Using zip = ZipFile.OpenRead(Path.Combine(_program.UserFolder, "report.xlsx")), reader As New StreamReader(zip.GetEntry("xl/workbook.xml").Open())
+            Dim names = Regex.Matches(reader.ReadToEnd(), "<sheet [^>]*name=""([^""]*)""").Cast(Of Match)().Select(Function(m) m.Groups(1).Value).ToList()
+            Dim details = names.FindIndex(Function(n) n.EndsWith("_" & System.SystemName & "_" & Resource("D0059F0001").Trim()))
+            Assert.StartsWith(CInt(names(details).Split("_"c)(0)) - 1 & "_", names(Math.Max(details - 1, 0)))
+        End Using
     End Sub
 
     ''' <summary>Excel output for every system of the reports <paramref name="pick"/> ticks, saved as <paramref name="name"/>: the workbook's texts.</summary>
