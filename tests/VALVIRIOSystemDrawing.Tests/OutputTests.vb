@@ -151,11 +151,12 @@ Public Class OutputTests
         Dim counter = String.Format(Resource("D0059F0021"), 1, 1)
         Assert.NotEmpty(sheets.Where(Function(sheet) sheet.Any(Function(c) c.Value = counter)))
         Assert.All(sheets.Where(Function(sheet) sheet.Any(Function(c) c.Value = counter)), Sub(sheet) Assert.Contains(New KeyValuePair(Of String, String)("M42", counter), sheet))
-        ' The system details sheet stands right after the sheet numbered one page before it.
+        ' Every numbered sheet, the system details sheet among them, stands in page order.
         Using zip = ZipFile.OpenRead(Path.Combine(_program.UserFolder, "report.xlsx")), reader As New StreamReader(zip.GetEntry("xl/workbook.xml").Open())
             Dim names = Regex.Matches(reader.ReadToEnd(), "<sheet [^>]*name=""([^""]*)""").Cast(Of Match)().Select(Function(m) m.Groups(1).Value).ToList()
-            Dim details = names.FindIndex(Function(n) n.EndsWith("_" & System.SystemName & "_" & Resource("D0059F0001").Trim()))
-            Assert.StartsWith(CInt(names(details).Split("_"c)(0)) - 1 & "_", names(Math.Max(details - 1, 0)))
+            Assert.Contains(names, Function(n) n.EndsWith("_" & System.SystemName & "_" & Resource("D0059F0001").Trim()))
+            Dim pages = names.Where(Function(n) Char.IsDigit(n(0))).Select(Function(n) CInt(n.Split("_"c)(0))).ToList()
+            Assert.Equal(pages.OrderBy(Function(p) p), pages)
         End Using
     End Sub
 
