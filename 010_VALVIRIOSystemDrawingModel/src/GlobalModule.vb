@@ -1559,8 +1559,9 @@ Public Module GlobalModule
         MultiUnit
         Stack
         CommonDrawing = [Single]
-        SeparateDrawing = 17
-        SpecifiedFloor
+        ' The system dialog's Separate Drawing choice, which the system properties dialog stores as Building.
+        SeparateDrawing = Building
+        SpecifiedFloor = 18
         NoFloor
         Multiple = Building
         SingleFloor = 21

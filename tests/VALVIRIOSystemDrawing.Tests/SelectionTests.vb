@@ -350,6 +350,11 @@ Public Class SelectionTests
         Assert.False(sizeDownShown)
         ' The page shown is the active system's, the one the ribbon's commands work on.
         Assert.Same(_program.Window.ActiveDocument.ActiveSystem.TabPage, _program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemC1DockingTab").SelectedTab)
+        ' The added system is drawn per floor as the dialog's one drawing choice says (its System properties read it as a single drawing).
+        _program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemC1DockingTab").SelectedTab = systems(1).TabPage
+        Dim separate As Boolean = False
+        ClickRibbon(Of FileProperty)("_systemRibbonButton", Sub(d) separate = ProgramUnderTest.Field(Of RadioButton)(d, "_separateDrawing").Checked)
+        Assert.True(separate)
     End Sub
 
     ''' <summary>A main pipe length typed above the box's range is taken as its maximum when the box is left (it threw, and the program exited).</summary>
