@@ -18,14 +18,7 @@ Public Class ChartDialogTests
 
     Public Sub New(program As ProgramUnderTest)
         _program = program
-        ProgramUnderTest.WhenShown(Of FileProperty)(
-            Sub(dialog)
-                Dim type = ProgramUnderTest.Field(Of ComboBox)(dialog, "_typeComboBox")
-                type.SelectedItem = type.Items.Cast(Of FixedSystemDivision)().First(Function(d) d.RefrigerantType = RefrigerantTypeKeys.R32)
-                ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
-            End Sub)
-        Dim link = _program.Control(Of LinkLabel)("_startDragAndDropModeLinkLabel")
-        ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0)))
+        _program.NewDragAndDropProject(Function(d) d.RefrigerantType = RefrigerantTypeKeys.R32)
         _program.DropFromToolBox(0, 300, 100)
         _program.DropFromToolBox(1, 150, 350)
         _program.DropFromToolBox(2, 450, 350)

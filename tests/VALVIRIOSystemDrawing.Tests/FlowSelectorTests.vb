@@ -28,14 +28,7 @@ Public Class FlowSelectorTests
     ''' </summary>
     <Fact>
     Public Sub AutoPipingJoinsFlowSelectorsToTheirPipesAndFsSwitchTurnsTheirSeries()
-        ProgramUnderTest.WhenShown(Of FileProperty)(
-            Sub(dialog)
-                Dim type = ProgramUnderTest.Field(Of ComboBox)(dialog, "_typeComboBox")
-                type.SelectedItem = type.Items.Cast(Of FixedSystemDivision)().First(Function(d) d.Is3way)
-                ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
-            End Sub)
-        Dim link = _program.Control(Of LinkLabel)("_startDragAndDropModeLinkLabel")
-        ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0)))
+        _program.NewDragAndDropProject(Function(d) d.Is3way)
         Assert.True(System.SystemDivision.Is3way)
         _program.Drop(300, 100, "_unitListView", Function(tag) TypeOf tag Is FixedOutdoorUnit)
         _program.Drop(150, 400, "_unitListView", Function(tag) TypeOf tag Is FixedIndoorUnit)

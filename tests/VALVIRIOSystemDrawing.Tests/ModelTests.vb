@@ -32,14 +32,7 @@ Public Class ModelTests
     ''' Automatic Piping.
     ''' </summary>
     Private Sub PlaceUnitsAndPipe(Optional refrigerant As RefrigerantTypeKeys = RefrigerantTypeKeys.R32)
-        ProgramUnderTest.WhenShown(Of FileProperty)(
-            Sub(dialog)
-                Dim type = ProgramUnderTest.Field(Of ComboBox)(dialog, "_typeComboBox")
-                type.SelectedItem = type.Items.Cast(Of FixedSystemDivision)().First(Function(d) d.RefrigerantType = refrigerant)
-                ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
-            End Sub)
-        Dim link = _program.Control(Of LinkLabel)("_startDragAndDropModeLinkLabel")
-        ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0)))
+        _program.NewDragAndDropProject(Function(d) d.RefrigerantType = refrigerant)
         _program.DropFromToolBox(0, 300, 100)
         _program.DropFromToolBox(1, 150, 350)
         _program.DropFromToolBox(2, 450, 350)
@@ -244,14 +237,7 @@ Public Class ModelTests
     ''' </summary>
     <Fact>
     Public Sub RoomSafetyMeasureChosenInTheRoomsGridIsKept()
-        ProgramUnderTest.WhenShown(Of FileProperty)(
-            Sub(dialog)
-                Dim type = ProgramUnderTest.Field(Of ComboBox)(dialog, "_typeComboBox")
-                type.SelectedItem = type.Items.Cast(Of FixedSystemDivision)().First(Function(d) d.Is3way)
-                ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
-            End Sub)
-        Dim link = _program.Control(Of LinkLabel)("_startDragAndDropModeLinkLabel")
-        ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0)))
+        _program.NewDragAndDropProject(Function(d) d.Is3way)
         _program.DropFromToolBox(0, 300, 100)
         _program.DropFromToolBox(1, 150, 350)
         ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)

@@ -260,9 +260,18 @@ Public Class ProgramUnderTest
         Application.DoEvents()
     End Sub
 
-    ''' <summary>A new project: the start page's Drag &amp; Drop Mode link, OK in the New Project dialog.</summary>
-    Public Function NewDragAndDropProject() As Document
-        WhenShown(Of FileProperty)(Sub(dialog) Field(Of Button)(dialog, "_okButton").PerformClick())
+    ''' <summary>
+    ''' A new project: the start page's Drag &amp; Drop Mode link, OK in the New Project dialog (the first system type that
+    ''' <paramref name="division"/> accepts chosen first, where given).
+    ''' </summary>
+    Public Function NewDragAndDropProject(Optional division As Func(Of FixedSystemDivision, Boolean) = Nothing) As Document
+        WhenShown(Of FileProperty)(Sub(dialog)
+                                       If division IsNot Nothing Then
+                                           Dim type = Field(Of ComboBox)(dialog, "_typeComboBox")
+                                           type.SelectedItem = type.Items.Cast(Of FixedSystemDivision)().First(division)
+                                       End If
+                                       Field(Of Button)(dialog, "_okButton").PerformClick()
+                                   End Sub)
         Dim link = Control(Of LinkLabel)("_startDragAndDropModeLinkLabel")
         Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0), MouseButtons.Left))
         Return _mainWindow.ActiveDocument
