@@ -1302,11 +1302,13 @@ Public Module GlobalModule
         PowerWiring
         InputPowerWiring
         CentralPipe
-        PowerDrawing
-        LayerEdit
+        ' The floor grid's focus sets these three again, so the floors' layers follow the floor shown: the power
+        ' wiring, piping and wiring views' modes.
+        PowerDrawing = [Select]
+        LayerEdit = 20
         instUnit
-        SingleDrawing_Easy
-        SingleDrawing_Normal
+        SingleDrawing_Easy = 冷媒配管
+        SingleDrawing_Normal = Wiring
         ' The view a system is duplicated in (and the error list's power wire row) reads the power wiring view's mode.
         PowerWire = [Select]
         Component = 25

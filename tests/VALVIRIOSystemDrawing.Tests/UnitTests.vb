@@ -395,4 +395,21 @@ Public Class UnitTests
         Assert.Empty(System.IndoorUnits)
     End Sub
 
+    ''' <summary>
+    ''' A system drawn per floor, piped (the outdoor unit and an indoor unit on 1F, an indoor unit on 2F): with 1F
+    ''' shown, a rubber band around 2F's indoor unit takes nothing (it took the unit and its label, which Delete removed).
+    ''' </summary>
+    <Fact>
+    Public Sub RubberBandTakesNothingOfTheFloorNotShown()
+        _program.SeparateDrawingsForTwoFloors()
+        _program.PipeTwoFloors()
+        _program.ShowFloor("1F")
+        Dim m = _program.Middle(System.IndoorUnits.Cast(Of IndoorUnit)().Single(Function(iu) iu.Shape.LayerKey \ 1000 = 2).Shape)
+        Mouse("OnMouseDown", MouseButtons.Left, m - New Size(60, 60))
+        Mouse("OnMouseMove", MouseButtons.Left, m)
+        Mouse("OnMouseMove", MouseButtons.Left, m + New Size(60, 60))
+        Mouse("OnMouseUp", MouseButtons.Left, m + New Size(60, 60))
+        Assert.Empty(_program.Page.Selection)
+    End Sub
+
 End Class
