@@ -42,14 +42,15 @@ Public Class DesignModeTests
         ProgramUnderTest.Field(Of Button)(design, "_newButton").PerformClick()
     End Sub
 
-    ''' <summary>New on the combination tab: the first system type, OK, then OK or Cancel in the outdoor unit dialog; then runs on the dialog.</summary>
-    Private Sub NewSystem(design As DesignDialog, outdoorUnitButton As String, [then] As Action(Of DesignDialog))
+    ''' <summary>New on the combination tab: the first system type (or the one set up), OK, then OK or Cancel in the outdoor unit dialog; then runs on the dialog.</summary>
+    Private Sub NewSystem(design As DesignDialog, outdoorUnitButton As String, [then] As Action(Of DesignDialog), Optional setUp As Action(Of SelectDesignSystemDialog) = Nothing)
         ProgramUnderTest.WhenShown(Of SelectDesignSystemDialog)(
             Sub(sys)
                 ProgramUnderTest.WhenShown(Of OutdoorUnitProperty)(Sub(ou)
                                                                        ProgramUnderTest.Field(Of Button)(ou, outdoorUnitButton).PerformClick()
                                                                        WhenOnTop(design, [then])
                                                                    End Sub)
+                setUp?.Invoke(sys)
                 ProgramUnderTest.Field(Of Button)(sys, "_okButton").PerformClick()
             End Sub)
         ProgramUnderTest.Field(Of TabControl)(design, "_mainTabControl").SelectedIndex = 1
@@ -110,6 +111,38 @@ Public Class DesignModeTests
         _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_appMenu_Open").PerformClick()
         Assert.False(designShown)
         Assert.Equal("System 1", _program.Window.ActiveDocument.ActiveSystem.Text)
+    End Sub
+
+    ''' <summary>
+    ''' Three indoor units and a system of the 3-way division (its first flow selector choice, single-port series 3),
+    ''' Piping Schematic: each unit gets a flow selector and both joints a 3-way kit (the dialog's choice had a value the
+    ''' piping did not know: no flow selector, and the second joint, 2-way, got no kit).
+    ''' </summary>
+    <Fact>
+    Public Sub HeatRecoverySystemGetsFlowSelectorsAndAKitOnEachJoint()
+        NewDesignProject(
+            Sub(design)
+                NewIndoorUnit(design, Sub(d1) NewIndoorUnit(design, Sub(d2) NewIndoorUnit(design, Sub(d3) NewSystem(design, "_okButton",
+                    Sub(d4)
+                        ProgramUnderTest.Field(Of TreeView)(design, "_comboTree").SelectedNode = SystemNodes(design)(0)
+                        Dim grid = ProgramUnderTest.Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(design, "_comboIuGrid")
+                        For i = 1 To 3
+                            grid.Select(grid.Rows.Fixed, 1)
+                            ProgramUnderTest.Field(Of Button)(design, "_addButton").PerformClick()
+                        Next
+                        ProgramUnderTest.Field(Of Button)(design, "_pipingButton").PerformClick()
+                    End Sub,
+                    Sub(sys)
+                        Dim type = ProgramUnderTest.Field(Of ComboBox)(sys, "_typeComboBox")
+                        type.SelectedItem = type.Items.Cast(Of FixedSystemDivision)().First(Function(d) d.Is3way)
+                    End Sub))))
+            End Sub)
+
+        Dim ts = _program.Window.ActiveDocument.ActiveSystem
+        Assert.True(ts.SystemDivision.Is3way)
+        Assert.Equal(3, ts.FlowSelectors.Count)
+        Assert.Equal(2, ts.Branches.Count)
+        Assert.All(ts.Branches.Cast(Of Branch)(), Sub(b) Assert.True(b.Master.Is3way))
     End Sub
 
     ''' <summary>
