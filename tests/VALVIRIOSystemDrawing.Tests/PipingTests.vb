@@ -155,6 +155,12 @@ Public Class PipingTests
             System.ErrorCheck()
             Assert.Contains(System.ErrorLists, Function(e) e.ErrorMessage.EndsWith(If(elevation > 0, "(outdoor unit below)", "(outdoor unit above)")))
         Next
+        ' One indoor unit 20 m above and one 11 m below the outdoor unit: 31 m between indoor units crosses the
+        ' IU-IU limit (item 1035, 30 m) also with the outdoor unit between them (the row had no limit for that case).
+        iu.Elevation = 20D
+        System.IndoorUnits.Cast(Of IndoorUnit)().Last().Elevation = -11D
+        System.ErrorCheck()
+        Assert.Contains(System.ErrorLists, Function(e) e.ErrorMessage = MultiLanguageUtility.ResourceUtility.GetInstance.GetString("D0063M0150"))
     End Sub
 
     <Fact>
