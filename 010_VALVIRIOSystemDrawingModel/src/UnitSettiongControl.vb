@@ -256,7 +256,7 @@ Public Class UnitSettiongControl
             Me.grid(iRow, Cols.UnitName) = UnitSetting.PhysicalUnitLongText(document.UnitSetting.UnitSettingDict(GlobalModule.PhysicalUnitType.Pressure))
             cellRangeRO = Me.grid.GetCellRange(iRow, Cols.DecimalLength)
             cellRangeRO.Style = unitStyles(NoEdit)
-            cellRangeRO.Data = 0
+            cellRangeRO.Data = document.UnitSetting.UnitDecimalDict(GlobalModule.PhysicalUnitType.Pressure)
 
             iRow += 1
             Me.grid.Rows.Add()
@@ -405,7 +405,7 @@ Public Class UnitSettiongControl
             Me.grid(iRow, Cols.UnitName) = UnitSetting.PhysicalUnitLongText(appConfig.UnitSetting.UnitSettingDict(GlobalModule.PhysicalUnitType.Pressure))
             cellRangeRO = Me.grid.GetCellRange(iRow, Cols.DecimalLength)
             cellRangeRO.Style = unitStyles(NoEdit)
-            cellRangeRO.Data = 0
+            cellRangeRO.Data = appConfig.UnitSetting.UnitDecimalDict(GlobalModule.PhysicalUnitType.Pressure)
 
             iRow += 1
             Me.grid.Rows.Add()

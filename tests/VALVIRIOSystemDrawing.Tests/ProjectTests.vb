@@ -290,10 +290,16 @@ Public Class ProjectTests
         Click("_appMenu_Open")
     End Sub
 
-    ''' <summary>The refrigerant limit density unit (Ld) chosen in Project Properties is kept through Save As and Open.</summary>
+    ''' <summary>
+    ''' The refrigerant limit density unit (Ld) chosen in Project Properties is kept through Save As and Open, and so are
+    ''' the decimals of a static pressure in in.wg. (as a North American project has them).
+    ''' </summary>
     <Fact>
     Public Sub ProjectPropertiesLimitDensityUnitIsSavedWithTheProject()
-        _program.NewDragAndDropProject()
+        With _program.NewDragAndDropProject().UnitSetting
+            .UnitSettingDict(PhysicalUnitType.Pressure) = PhysicalUnit.In_WG
+            .UnitDecimalDict(PhysicalUnitType.Pressure) = 2
+        End With
         OkOnFileProperty(Sub(dialog)
                              Dim units = ProgramUnderTest.Field(Of Object)(dialog, "_unitSettiongControl1")
                              ProgramUnderTest.Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(units, "grid")(ProgramUnderTest.Field(Of Integer)(units, "DensityRow"), 1) = "lbs/feet³"
@@ -301,6 +307,7 @@ Public Class ProjectTests
         Click("_ribbonButton_Project")
         SaveAsAndReopen()
         Assert.Equal("lbs/feet³", Window.ActiveDocument.UnitSetting.LimitDensityUnit)
+        Assert.Equal(2, Window.ActiveDocument.UnitSetting.UnitDecimalDict(PhysicalUnitType.Pressure))
     End Sub
 
     <Fact>

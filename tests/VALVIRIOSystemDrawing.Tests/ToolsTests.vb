@@ -236,8 +236,9 @@ Public Class ToolsTests
     End Sub
 
     ''' <summary>
-    ''' The default region, frequency, system type, remote controller and temperature unit are
-    ''' written when the program ends and shown again when it starts.
+    ''' The default region, frequency, system type, remote controller, temperature unit and
+    ''' static pressure unit with its decimals are written when the program ends and shown again
+    ''' when it starts.
     ''' </summary>
     <Fact>
     Public Sub ApplicationSettingsAreShownAgainAfterARestart()
@@ -246,7 +247,8 @@ Public Class ToolsTests
         Dim chosen As New List(Of String)
         Dim shown As New List(Of String)
         Dim names = {"_region2ndComboBox", "_systemTypeComboBox", "_remoteComboBox"}
-        Dim saved = {was.SecondRegion, CType(was.DefaultSystem, Object), was.DefaultRemoconKey, was.DefaultFrequency, was.UnitSetting.UnitSettingDict(GlobalModule.PhysicalUnitType.Temperature)}
+        Dim saved = {was.SecondRegion, CType(was.DefaultSystem, Object), was.DefaultRemoconKey, was.DefaultFrequency, was.UnitSetting.UnitSettingDict(GlobalModule.PhysicalUnitType.Temperature),
+                     was.UnitSetting.UnitSettingDict(GlobalModule.PhysicalUnitType.Pressure), was.UnitSetting.UnitDecimalDict(GlobalModule.PhysicalUnitType.Pressure)}
         ProgramUnderTest.WhenShown(Of Application_Option)(Sub(dialog)
                                                               ' The last of each list; the frequency before the system type, whose list it rebuilds.
                                                               For Each name In names
@@ -256,7 +258,10 @@ Public Class ToolsTests
                                                               Next
                                                               Dim grid = Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(Ctl(Of Object)(dialog, "_unitSettiongControl1"), "grid")
                                                               grid(1, 1) = "°F"
-                                                              chosen.AddRange(names.Select(Function(n) Ctl(Of ComboBox)(dialog, n).Text).Concat({"°F"}))
+                                                              ' The static pressure unit brings its decimals.
+                                                              grid(8, 1) = "in.wg."
+                                                              ProgramUnderTest.Raise(grid, "OnAfterEdit", New C1.Win.C1FlexGrid.RowColEventArgs(8, 1))
+                                                              chosen.AddRange(names.Select(Function(n) Ctl(Of ComboBox)(dialog, n).Text).Concat({"°F", "in.wg. 2"}))
                                                               Ctl(Of Button)(dialog, "_okButton").PerformClick()
                                                           End Sub)
         Ribbon("_appSettingButton").PerformClick()
@@ -265,7 +270,8 @@ Public Class ToolsTests
             field.SetValue(_program, New AppConfig(New ST.Common.AppDeclare(ST.Common.AppDeclare.Applications.Tubing)))
             ProgramUnderTest.WhenShown(Of Application_Option)(Sub(dialog)
                                                                   shown.AddRange(names.Select(Function(n) Ctl(Of ComboBox)(dialog, n).Text))
-                                                                  shown.Add(CStr(Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(Ctl(Of Object)(dialog, "_unitSettiongControl1"), "grid")(1, 1)))
+                                                                  Dim grid = Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(Ctl(Of Object)(dialog, "_unitSettiongControl1"), "grid")
+                                                                  shown.AddRange({CStr(grid(1, 1)), grid(8, 1) & " " & grid(8, 2)})
                                                                   Ctl(Of Button)(dialog, "_cancelButton").PerformClick()
                                                               End Sub)
             Ribbon("_appSettingButton").PerformClick()
@@ -277,6 +283,8 @@ Public Class ToolsTests
                 .DefaultRemoconKey = CInt(saved(2))
                 .DefaultFrequency = CType(saved(3), GlobalModule.FrequencyKeys)
                 .UnitSetting.UnitSettingDict(GlobalModule.PhysicalUnitType.Temperature) = CType(saved(4), GlobalModule.PhysicalUnit)
+                .UnitSetting.UnitSettingDict(GlobalModule.PhysicalUnitType.Pressure) = CType(saved(5), GlobalModule.PhysicalUnit)
+                .UnitSetting.UnitDecimalDict(GlobalModule.PhysicalUnitType.Pressure) = CInt(saved(6))
             End With
         End Try
         Assert.Equal(chosen, shown)
