@@ -2077,13 +2077,13 @@ Public Module GlobalModule
         Custom
         Singles
         All
-        OperationModeTypeAllRefrigeration
+        OperationModeTypeAllRefrigeration = DESIGN
         QuotationMode = PropertyMode.Quotation
         DragAndDropMode = PropertyMode.DragDrop
         Tubing = PropertyMode.DragDrop
         DESIGN = PropertyMode.Design
         Added = 11
-        AutoMode
+        AutoMode = DragDrop
         Cooling = Quotation
         DragDrop = PropertyMode.DragDrop
         Normal = Quotation

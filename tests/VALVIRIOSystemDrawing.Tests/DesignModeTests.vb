@@ -97,6 +97,24 @@ Public Class DesignModeTests
         Dim shapes = ts.SdoPage.Shapes.Cast(Of Belnedex.DrawingObjects.SdoShape)()
         Assert.Equal({1, 1, 1}, {GetType(OutdoorUnit), GetType(IndoorUnit), GetType(Tube)}.Select(Function(t) shapes.Count(Function(s) t.IsInstanceOfType(s.Tag))))
 
+        ' Design again with a second indoor unit put into the piped system: Piping Schematic places it on the page, and
+        ' Automatic Piping then pipes both units (the system is in the mode the dialog gives its piped systems).
+        ProgramUnderTest.WhenShown(Of DesignDialog)(
+            Sub(design) NewIndoorUnit(design, Sub(d)
+                                                  ProgramUnderTest.Field(Of TabControl)(design, "_mainTabControl").SelectedIndex = 1
+                                                  ProgramUnderTest.Field(Of TreeView)(design, "_comboTree").SelectedNode = SystemNodes(design)(0)
+                                                  Dim grid = ProgramUnderTest.Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(design, "_comboIuGrid")
+                                                  grid.Select(grid.Rows.Fixed, 1)
+                                                  ProgramUnderTest.Field(Of Button)(design, "_addButton").PerformClick()
+                                                  ProgramUnderTest.Field(Of Button)(design, "_pipingButton").PerformClick()
+                                              End Sub))
+        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_designRibbonButton").PerformClick()
+        Assert.All(ts.IndoorUnits.Cast(Of IndoorUnit)(), Sub(u) Assert.Contains(u.Shape, ts.SdoPage.Shapes.Cast(Of Object)()))
+        ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
+        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_autoTubeRibbonButton").PerformClick()
+        Assert.Equal(2, ts.IndoorUnits.Count)
+        Assert.All(ts.IndoorUnits.Cast(Of IndoorUnit)(), Sub(u) Assert.IsType(Of Tube)(Assert.Single(u.InItems)))
+
         ' Saved and opened again, the piped project opens on its drawing, not in the design dialog.
         Dim target = IO.Path.Combine(_program.UserFolder, "design" & Document.DefaultFileExtension)
         ProgramUnderTest.ChooseFile(target)
