@@ -866,10 +866,10 @@ Partial Public Class SPGDSSdoWrapper
     End Sub
 
     ''' <summary>
-    ''' 貼り付けた室内機はコピー元のリモコングループに入らない
+    ''' 貼り付けた室内機はコピー元のリモコングループ（ヘッダー・フォロワー）に入らない。Undo/Redoで戻る室内機はそのまま
     ''' </summary>
     Private Sub CheckPasteGroupRMC(ByVal copiedIndoorUnit As IndoorUnit, ByVal newIndoorUnit As IndoorUnit)
-        If copiedIndoorUnit.GroupControl = GroupControlStats.Group OrElse copiedIndoorUnit.GroupControl = GroupControlStats.Subordinate Then
+        If Not _activeSystem.AfterEditEventCancel AndAlso (copiedIndoorUnit.GroupControl = GroupControlStats.Header OrElse copiedIndoorUnit.GroupControl = GroupControlStats.Follwer) Then
             newIndoorUnit.GroupControl = GroupControlStats.None
             newIndoorUnit.GroupName = ""
         End If

@@ -275,7 +275,7 @@ Public Class UnitTests
         Assert.All(System.IndoorUnits.Cast(Of IndoorUnit)(), Sub(u) Assert.IsType(Of Tube)(Assert.Single(u.InItems)))
     End Sub
 
-    ''' <summary>Group control set on two units selected in the wiring view; Release Group Control on the header alone releases the follower too.</summary>
+    ''' <summary>Group control set on two units selected in the wiring view (a copy of the header, pasted, stays out of the group); Release Group Control on the header alone releases the follower too.</summary>
     <Fact>
     Public Sub GroupControlIsSetOnIndoorUnitsSelectedInTheWiringViewAndReleasedThroughItsHeader()
         Drop(Of FixedOutdoorUnit)(200, 100)
@@ -302,6 +302,16 @@ Public Class UnitTests
         Assert.Single(units, Function(u) u.GroupControl = GroupControlStats.Follwer)
         Assert.Single(units.Select(Function(u) u.GroupName).Distinct())
         Dim header = units.Single(Function(u) u.GroupControl = GroupControlStats.Header)
+        Dim view = Sub(name As String) _program.Control(Of C1.Win.C1Ribbon.RibbonToggleButton)(name).PerformClick()
+        view("_pipeViewRibbonToggleButton")
+        _program.ClickPage(_program.Middle(header.Shape))
+        Ribbon("_copyRibbonButton")
+        Ribbon("_pasteRibbonButton")
+        _program.ClickPage(New Point(450, 450))
+        Escape()
+        Dim copy = System.IndoorUnits.Cast(Of IndoorUnit)().Single(Function(u) Not units.Contains(u))
+        Assert.Equal(Of Object)({GroupControlStats.Individual, ""}, {copy.GroupControl, copy.GroupName})
+        view("_wireViewRibbonToggleButton")
         Assert.Contains("_releaseGroupControlMenuItem", _program.RightClick(header.Shape))
         _program.MenuItem("_releaseGroupControlMenuItem")
         Assert.All(units, Sub(u) Assert.Equal(GroupControlStats.Individual, u.GroupControl))
