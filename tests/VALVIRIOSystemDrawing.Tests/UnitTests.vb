@@ -149,6 +149,8 @@ Public Class UnitTests
         Assert.Equal(2, System.IndoorUnits.Count)
         Dim copy = System.IndoorUnits.Cast(Of IndoorUnit)().Single(Function(u) u IsNot original)
         Assert.NotEqual(original.Key, copy.Key)
+        ' The copy is the system's second unit (its unit number in address lists), not a second first.
+        Assert.Equal({1, 2}, {original.Order, copy.Order})
         Assert.Same(original.Master(False), copy.Master(False))
         Assert.Same(copy, copy.Shape.Tag)
         Assert.NotEqual(original.Shape.Pin.X, copy.Shape.Pin.X)

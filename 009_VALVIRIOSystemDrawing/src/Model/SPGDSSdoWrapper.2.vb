@@ -2949,8 +2949,10 @@ Partial Public Class SPGDSSdoWrapper
                     Dim copyedIndoorUnit As IndoorUnit = indoorUnitList(1)
                     Dim newIndoorUnit As IndoorUnit = indoorUnitList(0)
                     ' True as the third argument marks an Import into a unit that received a new
-                    ' key.
+                    ' key. The unit keeps the Order the loop gave it (last), not the copied unit's.
+                    Dim newOrder As Integer = newIndoorUnit.Order
                     newIndoorUnit.Import(copyedIndoorUnit, False, True)
+                    newIndoorUnit.Order = newOrder
 
 
                     ' Repeated after Import, because the elevation step in the loop ran on this
