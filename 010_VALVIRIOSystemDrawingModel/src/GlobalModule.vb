@@ -1555,8 +1555,9 @@ Public Module GlobalModule
         [Single] = None
         Floor = 3
         Vertical_VRF = Building
-        Elevation_along_Floor = 5
-        Underfloor
+        ' The wrapper's drop and paste give a unit its floor's elevation in a system drawn per floor.
+        Elevation_along_Floor = Building
+        Underfloor = 6
         Large
         Separate
         Selected

@@ -416,7 +416,10 @@ Public Class UnitTests
         _program.SeparateDrawingsForTwoFloors()
         _program.PipeTwoFloors()
         _program.ShowFloor("1F")
-        Dim m = _program.Middle(System.IndoorUnits.Cast(Of IndoorUnit)().Single(Function(iu) iu.Shape.LayerKey \ 1000 = 2).Shape)
+        Dim upstairs = System.IndoorUnits.Cast(Of IndoorUnit)().Single(Function(iu) iu.Shape.LayerKey \ 1000 = 2)
+        ' Dropped on 2F, the unit stands at 2F's elevation.
+        Assert.Equal(3.5D, upstairs.Elevation)
+        Dim m = _program.Middle(upstairs.Shape)
         Mouse("OnMouseDown", MouseButtons.Left, m - New Size(60, 60))
         Mouse("OnMouseMove", MouseButtons.Left, m)
         Mouse("OnMouseMove", MouseButtons.Left, m + New Size(60, 60))
