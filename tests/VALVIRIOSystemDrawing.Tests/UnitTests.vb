@@ -149,6 +149,8 @@ Public Class UnitTests
         Assert.Equal(2, System.IndoorUnits.Count)
         Dim copy = System.IndoorUnits.Cast(Of IndoorUnit)().Single(Function(u) u IsNot original)
         Assert.NotEqual(original.Key, copy.Key)
+        ' The copy is the system's second unit (its unit number in address lists), not a second first.
+        Assert.Equal({1, 2}, {original.Order, copy.Order})
         Assert.Same(original.Master(False), copy.Master(False))
         Assert.Same(copy, copy.Shape.Tag)
         Assert.NotEqual(original.Shape.Pin.X, copy.Shape.Pin.X)
@@ -275,7 +277,7 @@ Public Class UnitTests
         Assert.All(System.IndoorUnits.Cast(Of IndoorUnit)(), Sub(u) Assert.IsType(Of Tube)(Assert.Single(u.InItems)))
     End Sub
 
-    ''' <summary>Group control set on two units selected in the wiring view; Release Group Control on the header alone releases the follower too.</summary>
+    ''' <summary>Group control set on two units selected in the wiring view (a copy of the header, pasted, stays out of the group); Release Group Control on the header alone releases the follower too.</summary>
     <Fact>
     Public Sub GroupControlIsSetOnIndoorUnitsSelectedInTheWiringViewAndReleasedThroughItsHeader()
         Drop(Of FixedOutdoorUnit)(200, 100)
@@ -302,6 +304,16 @@ Public Class UnitTests
         Assert.Single(units, Function(u) u.GroupControl = GroupControlStats.Follwer)
         Assert.Single(units.Select(Function(u) u.GroupName).Distinct())
         Dim header = units.Single(Function(u) u.GroupControl = GroupControlStats.Header)
+        Dim view = Sub(name As String) _program.Control(Of C1.Win.C1Ribbon.RibbonToggleButton)(name).PerformClick()
+        view("_pipeViewRibbonToggleButton")
+        _program.ClickPage(_program.Middle(header.Shape))
+        Ribbon("_copyRibbonButton")
+        Ribbon("_pasteRibbonButton")
+        _program.ClickPage(New Point(450, 450))
+        Escape()
+        Dim copy = System.IndoorUnits.Cast(Of IndoorUnit)().Single(Function(u) Not units.Contains(u))
+        Assert.Equal(Of Object)({GroupControlStats.Individual, ""}, {copy.GroupControl, copy.GroupName})
+        view("_wireViewRibbonToggleButton")
         Assert.Contains("_releaseGroupControlMenuItem", _program.RightClick(header.Shape))
         _program.MenuItem("_releaseGroupControlMenuItem")
         Assert.All(units, Sub(u) Assert.Equal(GroupControlStats.Individual, u.GroupControl))
@@ -404,7 +416,10 @@ Public Class UnitTests
         _program.SeparateDrawingsForTwoFloors()
         _program.PipeTwoFloors()
         _program.ShowFloor("1F")
-        Dim m = _program.Middle(System.IndoorUnits.Cast(Of IndoorUnit)().Single(Function(iu) iu.Shape.LayerKey \ 1000 = 2).Shape)
+        Dim upstairs = System.IndoorUnits.Cast(Of IndoorUnit)().Single(Function(iu) iu.Shape.LayerKey \ 1000 = 2)
+        ' Dropped on 2F, the unit stands at 2F's elevation.
+        Assert.Equal(3.5D, upstairs.Elevation)
+        Dim m = _program.Middle(upstairs.Shape)
         Mouse("OnMouseDown", MouseButtons.Left, m - New Size(60, 60))
         Mouse("OnMouseMove", MouseButtons.Left, m)
         Mouse("OnMouseMove", MouseButtons.Left, m + New Size(60, 60))
