@@ -337,13 +337,16 @@ Partial Public Class InstDiagSdoTool
                     Case SdoShapeTypes.テキスト
                         Dim txtShape As SdoTextShape = TryCast(shape, SdoTextShape)
                         If txtShape IsNot Nothing Then
-                            ' These defaults are set before the dialog opens on the shape.
-                            txtShape.PinType = SdoShapePinTypes.LeftTop
-                            txtShape.TextHAligin = SdoTextHAlignTypes.左揃え
-                            txtShape.TextFontName = "Arial"
-                            txtShape.TextFontHeight = 10
-                            txtShape.TextColor = Color.Black
-                            txtShape.TextFontStyle = FontStyle.Regular
+                            ' A drawn text gets these defaults before the dialog opens on it; a dropped text
+                            ' template keeps the font, height, colour and alignment it was written with.
+                            If txtShape.LayerKey <> InstDiagramConst.LayerKeys.TextTemp Then
+                                txtShape.PinType = SdoShapePinTypes.LeftTop
+                                txtShape.TextHAligin = SdoTextHAlignTypes.左揃え
+                                txtShape.TextFontName = "Arial"
+                                txtShape.TextFontHeight = 10
+                                txtShape.TextColor = Color.Black
+                                txtShape.TextFontStyle = FontStyle.Regular
+                            End If
 
                             Dim retVal As DialogResult
                             Dim dialog As New InstDiagEditTextDialog(txtShape)

@@ -326,9 +326,9 @@ Public Class ViewTests
 
     ''' <summary>
     ''' Job 18: Installation Diagram on the ribbon opens the editor; a second diagram added, a text on
-    ''' it edited by double-click, a background picture loaded onto it, a text template written, a
-    ''' picture added to the image viewer, Save then Close: the document keeps both diagrams, the
-    ''' template and the diagram's background.
+    ''' it edited by double-click, a background picture loaded onto it, a text template written and
+    ''' dragged onto it, a picture added to the image viewer, Save then Close: the document keeps both
+    ''' diagrams, the template, the dropped template's height and alignment and the diagram's background.
     ''' </summary>
     <Fact>
     Public Sub InstallationDiagramEditorSavesDiagramsBackgroundAndTextTemplate()
@@ -369,11 +369,25 @@ Public Class ViewTests
                 ProgramUnderTest.WhenShown(Of TextTemplateDialog)(
                     Sub(dialog)
                         Find(Of TextBox)(dialog, "_editTextBox").Text = "Outdoor units on the roof"
+                        Find(Of NumericUpDown)(dialog, "_fontHeightNum").Value = 20
+                        Find(Of RadioButton)(dialog, "_alignCenterRadio").Checked = True
                         Find(Of Button)(dialog, "_saveBtn").PerformClick()
                         Find(Of Button)(dialog, "_okButton").PerformClick()
                     End Sub)
                 Dim templates = Find(Of ComboBox)(editor, "_textCombo")
                 templates.SelectedIndex = templates.Items.Count - 1
+                ' The template dragged onto the page by its Text button, its text confirmed.
+                templates.SelectedItem = templates.Items.OfType(Of TextTempInfo)().Single(Function(t) t.Caption = "Outdoor units on the roof")
+                Find(Of TabControl)(editor, "_toolTab").SelectedTab = Find(Of TabPage)(editor, "_toolTabPage")
+                Dim textButton = Find(Of Button)(editor, "_textBtn")
+                Using ProgramUnderTest.WhenShown(Of InstDiagEditTextDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
+                    DragOnto(CType(tabControl.SelectedTab.Tag, InstrumentDiagram), textButton, templates.SelectedItem, New Point(200, 150),
+                             Sub()
+                                 For Each handler In {"_textBtn_MouseDown", "_textBtn_MouseMove"}
+                                     GetType(InstDiaglam).GetMethod(handler, Flags).Invoke(editor, {textButton, New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)})
+                                 Next
+                             End Sub)
+                End Using
 
                 Find(Of TabControl)(editor, "_toolTab").SelectedTab = Find(Of TabPage)(editor, "_templateTabPage")
                 Dim viewer = Find(Of ImageTempViewer)(editor, "_imageTempViewer")
@@ -395,6 +409,10 @@ Public Class ViewTests
         Assert.Equal(2, doc.InstDiaglams.Count)
         Assert.Contains(doc.InstDiaglams.TextTemps, Function(t) t.Caption = "Outdoor units on the roof")
         Dim second = doc.InstDiaglams(1)
+        ' The dropped template keeps its height and alignment (the drawn text's defaults took them: 10, left).
+        Dim dropped = second.Texts.OfType(Of SdoTextShape)().Single(Function(t) t.Text = "Outdoor units on the roof")
+        Assert.Equal(20.0F, dropped.TextFontHeight)
+        Assert.Equal(SdoTextHAlignTypes.中央揃え, dropped.TextHAligin)
         Dim bg = doc.BackGroundCollection.Cast(Of BackGroundObject)().Single(Function(b) b.ToolMode = ToolMode.InstrumentationDiagram)
         Assert.Equal(second.Key, bg.SystemKey)
         Assert.NotEqual("", bg.OriginImageFileName)
