@@ -499,7 +499,7 @@ Partial Public Class InstDiaglam
     Private Function InitializeBackground(ByVal data As InstrumentDiagram) As Boolean
         ' Only the first background record for the owner is used. The method returns False when
         ' there is none or its file is missing.
-        Dim backObjs = From sd In _doc.BackGroundCollection Where sd.SystemKey = data.Key
+        Dim backObjs = From sd In _doc.BackGroundCollection Where sd.SystemKey = data.Key AndAlso sd.ToolMode = GlobalModule.ToolMode.InstrumentDiag
 
         If backObjs.Any = False Then
             Return False

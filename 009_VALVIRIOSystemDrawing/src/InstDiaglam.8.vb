@@ -24,7 +24,7 @@ Partial Public Class InstDiaglam
             instKey = ActiveInstrumentDiagram.Key
         End If
 
-        Dim backGroundObjects As IEnumerable(Of BackGroundObject) = _doc.BackGroundCollection.Where(Function(itm) itm.SystemKey = instKey)
+        Dim backGroundObjects As IEnumerable(Of BackGroundObject) = _doc.BackGroundCollection.Where(Function(itm) itm.SystemKey = instKey AndAlso itm.ToolMode = GlobalModule.ToolMode.InstrumentDiag)
 
         ' Only the first object with the key is used. Nothing is returned when it has no shape or
         ' its original image file is no longer in the temporary folder.

@@ -80,7 +80,7 @@ Public Class ViewTests
     ''' <summary>
     ''' Job 11: Background Image on the ribbon, Load background image, magnification 2 set, OK: the
     ''' image lands on the system's background layer at twice its size; the ribbon's adjust buttons
-    ''' then scale and move it, and Export writes it out.
+    ''' then scale and move it, and Export writes it out; a second installation diagram does not take it.
     ''' </summary>
     <Fact>
     Public Sub BackgroundImageLoadsScalesMovesAndExports()
@@ -132,6 +132,19 @@ Public Class ViewTests
             Click("_backGroundImageExportButton")
         End Using
         Assert.Equal(File.ReadAllBytes(image), File.ReadAllBytes(Path.Combine(exportFolder, bg.GetExportFileName())))
+
+        ' A second installation diagram, keyed as the system is, gets no background from the system's image.
+        ProgramUnderTest.WhenShown(Of InstDiaglam)(
+            Sub(editor)
+                CType(GetType(InstDiaglam).GetProperty("_addButton", Flags).GetValue(editor), ToolStripButton).PerformClick()
+                CType(GetType(InstDiaglam).GetProperty("_saveButton", Flags).GetValue(editor), ToolStripButton).PerformClick()
+                Find(Of Button)(editor, "_closeBtn").PerformClick()
+            End Sub)
+        Click("_instDiagRbnBtn")
+        Assert.Equal(ts.Key, doc.InstDiaglams(1).Key)
+        Using again As New InstDiaglam(_program)
+            Assert.Empty(CType(Find(Of TabControl)(again, "_sdoTab").TabPages(1).Tag, InstrumentDiagram).SdoPage.Shapes.OfType(Of SdoImageShape)())
+        End Using
     End Sub
 
     ''' <summary>
