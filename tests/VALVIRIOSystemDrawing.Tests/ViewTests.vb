@@ -80,7 +80,7 @@ Public Class ViewTests
     ''' <summary>
     ''' Job 11: Background Image on the ribbon, Load background image, magnification 2 set, OK: the
     ''' image lands on the system's background layer at twice its size; the ribbon's adjust buttons
-    ''' then scale and move it, and Export writes it out.
+    ''' then scale and move it, and Export writes it out; a second installation diagram does not take it.
     ''' </summary>
     <Fact>
     Public Sub BackgroundImageLoadsScalesMovesAndExports()
@@ -132,6 +132,19 @@ Public Class ViewTests
             Click("_backGroundImageExportButton")
         End Using
         Assert.Equal(File.ReadAllBytes(image), File.ReadAllBytes(Path.Combine(exportFolder, bg.GetExportFileName())))
+
+        ' A second installation diagram, keyed as the system is, gets no background from the system's image.
+        ProgramUnderTest.WhenShown(Of InstDiaglam)(
+            Sub(editor)
+                CType(GetType(InstDiaglam).GetProperty("_addButton", Flags).GetValue(editor), ToolStripButton).PerformClick()
+                CType(GetType(InstDiaglam).GetProperty("_saveButton", Flags).GetValue(editor), ToolStripButton).PerformClick()
+                Find(Of Button)(editor, "_closeBtn").PerformClick()
+            End Sub)
+        Click("_instDiagRbnBtn")
+        Assert.Equal(ts.Key, doc.InstDiaglams(1).Key)
+        Using again As New InstDiaglam(_program)
+            Assert.Empty(CType(Find(Of TabControl)(again, "_sdoTab").TabPages(1).Tag, InstrumentDiagram).SdoPage.Shapes.OfType(Of SdoImageShape)())
+        End Using
     End Sub
 
     ''' <summary>
@@ -326,9 +339,9 @@ Public Class ViewTests
 
     ''' <summary>
     ''' Job 18: Installation Diagram on the ribbon opens the editor; a second diagram added, a text on
-    ''' it edited by double-click, a background picture loaded onto it, a text template written, a
-    ''' picture added to the image viewer, Save then Close: the document keeps both diagrams, the
-    ''' template and the diagram's background.
+    ''' it edited by double-click, a background picture loaded onto it, a text template written and
+    ''' dragged onto it, a picture added to the image viewer, Save then Close: the document keeps both
+    ''' diagrams, the template, the dropped template's height and alignment and the diagram's background.
     ''' </summary>
     <Fact>
     Public Sub InstallationDiagramEditorSavesDiagramsBackgroundAndTextTemplate()
@@ -369,11 +382,25 @@ Public Class ViewTests
                 ProgramUnderTest.WhenShown(Of TextTemplateDialog)(
                     Sub(dialog)
                         Find(Of TextBox)(dialog, "_editTextBox").Text = "Outdoor units on the roof"
+                        Find(Of NumericUpDown)(dialog, "_fontHeightNum").Value = 20
+                        Find(Of RadioButton)(dialog, "_alignCenterRadio").Checked = True
                         Find(Of Button)(dialog, "_saveBtn").PerformClick()
                         Find(Of Button)(dialog, "_okButton").PerformClick()
                     End Sub)
                 Dim templates = Find(Of ComboBox)(editor, "_textCombo")
                 templates.SelectedIndex = templates.Items.Count - 1
+                ' The template dragged onto the page by its Text button, its text confirmed.
+                templates.SelectedItem = templates.Items.OfType(Of TextTempInfo)().Single(Function(t) t.Caption = "Outdoor units on the roof")
+                Find(Of TabControl)(editor, "_toolTab").SelectedTab = Find(Of TabPage)(editor, "_toolTabPage")
+                Dim textButton = Find(Of Button)(editor, "_textBtn")
+                Using ProgramUnderTest.WhenShown(Of InstDiagEditTextDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
+                    DragOnto(CType(tabControl.SelectedTab.Tag, InstrumentDiagram), textButton, templates.SelectedItem, New Point(200, 150),
+                             Sub()
+                                 For Each handler In {"_textBtn_MouseDown", "_textBtn_MouseMove"}
+                                     GetType(InstDiaglam).GetMethod(handler, Flags).Invoke(editor, {textButton, New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)})
+                                 Next
+                             End Sub)
+                End Using
 
                 Find(Of TabControl)(editor, "_toolTab").SelectedTab = Find(Of TabPage)(editor, "_templateTabPage")
                 Dim viewer = Find(Of ImageTempViewer)(editor, "_imageTempViewer")
@@ -395,6 +422,10 @@ Public Class ViewTests
         Assert.Equal(2, doc.InstDiaglams.Count)
         Assert.Contains(doc.InstDiaglams.TextTemps, Function(t) t.Caption = "Outdoor units on the roof")
         Dim second = doc.InstDiaglams(1)
+        ' The dropped template keeps its height and alignment (the drawn text's defaults took them: 10, left).
+        Dim dropped = second.Texts.OfType(Of SdoTextShape)().Single(Function(t) t.Text = "Outdoor units on the roof")
+        Assert.Equal(20.0F, dropped.TextFontHeight)
+        Assert.Equal(SdoTextHAlignTypes.中央揃え, dropped.TextHAligin)
         Dim bg = doc.BackGroundCollection.Cast(Of BackGroundObject)().Single(Function(b) b.ToolMode = ToolMode.InstrumentationDiagram)
         Assert.Equal(second.Key, bg.SystemKey)
         Assert.NotEqual("", bg.OriginImageFileName)
