@@ -363,6 +363,11 @@ Public Class ProjectTests
                              grid.StartEditing(grid.Rows.Count - 1, columns("Cooling").First(), "4"c)
                              Find(Of TextBox)(grid.Editor, Function(t) True).SelectedText = ".5"
                              grid.FinishEditing()
+                             ' Its volume typed as 75 (the first key put in as typed, not reformatted to 7.00).
+                             grid.ShowCell(grid.Rows.Count - 1, columns("Volume").First())
+                             grid.StartEditing(grid.Rows.Count - 1, columns("Volume").First(), "7"c)
+                             Find(Of TextBox)(grid.Editor, Function(t) True).SelectedText = "5"
+                             grid.FinishEditing()
                              Press(dialog, "_newRoomButton")
                              freshAirRH = CDec(grid(grid.Rows.Count - 2, columns("RH").Last()))
                              shown.Add(CStr(grid(grid.Rows.Fixed - 2, columns("Room Location").First())))
@@ -372,6 +377,7 @@ Public Class ProjectTests
         Click("_systemRibbonButton")
         Assert.Equal({"Hall"}, doc.ActiveSystem.Rooms.Cast(Of Room)().Select(Function(r) r.RoomName).ToArray())
         Assert.Equal(4.5D, doc.ActiveSystem.Rooms.Cast(Of Room)().Single().LoadCooling)
+        Assert.Equal(75D, doc.ActiveSystem.Rooms.Cast(Of Room)().Single().Volume)
         ' Its fresh air humidity is kept as shown, in %, also in Fahrenheit (it was taken for a temperature).
         Assert.Equal(freshAirRH, doc.ActiveSystem.Rooms.Cast(Of Room)().Single().AFARH)
         ' The heading over the room's location and a new room's movement and ventilation cells show texts, not IDs.

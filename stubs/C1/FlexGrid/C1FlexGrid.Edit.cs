@@ -92,7 +92,7 @@ namespace C1.Win.C1FlexGrid
                 if (key != '\0' || text != null) tb.SelectionStart = tb.TextLength; else tb.SelectAll();
             }
             OnSetupEditor(new RowColEventArgs(row, col));
-            if (ed is UpDownBase ud && (key != '\0' || text != null)) { ud.Text = text ?? key.ToString(); ud.Select(ud.Text.Length, 0); }   // the typed key goes in after SetupEditor, and typing goes on after it
+            if (ed is UpDownBase ud && (key != '\0' || text != null)) { var box = ud.Controls.OfType<TextBox>().First(); box.Text = text ?? key.ToString(); box.Select(box.TextLength, 0); }   // the typed key goes in after SetupEditor, into the text box (Mono's UpDownBase.Text formats it: 7 became 7.00), and typing goes on after it
             Invalidate();
             return true;
         }
