@@ -18,8 +18,11 @@ Public Class GroupInformationDialog
         If doc Is Nothing Then doc = _adoc
         If groupControl = GlobalModule.GroupControlStats.Individual OrElse doc Is Nothing OrElse doc.IndoorUnitGroups Is Nothing Then Exit Sub
 
+        ' The indoor unit dialog's working copy of a system (tsKey) stands in the document beside the system it was made of, under the same name: that one is left out.
+        Dim own As TubingSystem = doc.TubingSystems.FirstOrDefault(Function(s) s.Key = tsKey)
         For Each u As IndoorUnit In doc.IndoorUnitGroups.GetIndoorUnitList(groupName, -1)
             If u.Key = unitKey AndAlso u.TubingSystem IsNot Nothing AndAlso u.TubingSystem.Key = tsKey Then Continue For
+            If own IsNot Nothing AndAlso u.TubingSystem IsNot Nothing AndAlso u.TubingSystem IsNot own AndAlso u.TubingSystem.Text = own.Text Then Continue For
             _memberListBox.Items.Add(u.UnitName)
         Next
         For Each v As Ventilator In doc.IndoorUnitGroups.GetVentilatorList(groupName, -1)

@@ -302,6 +302,21 @@ Public Class UnitTests
         Assert.Single(units, Function(u) u.GroupControl = GroupControlStats.Follwer)
         Assert.Single(units.Select(Function(u) u.GroupName).Distinct())
         Dim header = units.Single(Function(u) u.GroupControl = GroupControlStats.Header)
+        ' The header's Group Info (property dialog) lists each unit of the group once, not again from the dialog's copy of the system.
+        _program.Control(Of C1.Win.C1Ribbon.RibbonToggleButton)("_pipeViewRibbonToggleButton").PerformClick()
+        Dim members = 0
+        _program.RightClick(header.Shape)
+        OnDialog(Sub(dialog)
+                     ProgramUnderTest.WhenShown(Of GroupInformationDialog)(Sub(info)
+                                                                               members = ProgramUnderTest.Field(Of ListBox)(info, "_memberListBox").Items.Count
+                                                                               info.Close()
+                                                                           End Sub)
+                     ProgramUnderTest.Field(Of Button)(dialog, "_groupInfoButton").PerformClick()
+                     ProgramUnderTest.Field(Of Button)(dialog, "_cancelButton").PerformClick()
+                 End Sub)
+        _program.MenuItem("_propertyMenuItem")
+        Assert.Equal(2, members)
+        _program.Control(Of C1.Win.C1Ribbon.RibbonToggleButton)("_wireViewRibbonToggleButton").PerformClick()
         Assert.Contains("_releaseGroupControlMenuItem", _program.RightClick(header.Shape))
         _program.MenuItem("_releaseGroupControlMenuItem")
         Assert.All(units, Sub(u) Assert.Equal(GroupControlStats.Individual, u.GroupControl))
