@@ -313,6 +313,19 @@ Public Class UnitTests
         Escape()
         Dim copy = System.IndoorUnits.Cast(Of IndoorUnit)().Single(Function(u) Not units.Contains(u))
         Assert.Equal(Of Object)({GroupControlStats.Individual, ""}, {copy.GroupControl, copy.GroupName})
+        ' The header's Group Info (property dialog) lists each unit of the group once, not again from the dialog's copy of the system.
+        Dim members = 0
+        _program.RightClick(header.Shape)
+        OnDialog(Sub(dialog)
+                     ProgramUnderTest.WhenShown(Of GroupInformationDialog)(Sub(info)
+                                                                               members = ProgramUnderTest.Field(Of ListBox)(info, "_memberListBox").Items.Count
+                                                                               info.Close()
+                                                                           End Sub)
+                     ProgramUnderTest.Field(Of Button)(dialog, "_groupInfoButton").PerformClick()
+                     ProgramUnderTest.Field(Of Button)(dialog, "_cancelButton").PerformClick()
+                 End Sub)
+        _program.MenuItem("_propertyMenuItem")
+        Assert.Equal(2, members)
         view("_wireViewRibbonToggleButton")
         Assert.Contains("_releaseGroupControlMenuItem", _program.RightClick(header.Shape))
         _program.MenuItem("_releaseGroupControlMenuItem")
