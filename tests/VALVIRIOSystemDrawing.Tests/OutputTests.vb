@@ -180,10 +180,15 @@ Public Class OutputTests
         Return WorkbookTexts(target)
     End Function
 
-    ''' <summary>Excel output of one report for every system of the piped project (its first option ticked if <paramref name="ticked"/>): the workbook's texts.</summary>
-    Private Function ExcelReportTexts(no As ReportNo, Optional ticked As Boolean = False) As List(Of String)
+    ''' <summary>Excel output of one report for every system of the piped project (its first option ticked if <paramref name="ticked"/>, each pipe's length given by <paramref name="length"/>): the workbook's texts.</summary>
+    Private Function ExcelReportTexts(no As ReportNo, Optional ticked As Boolean = False, Optional length As Func(Of Tube, Decimal) = Nothing) As List(Of String)
         ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
         _program.Control(Of Object)("_autoTubeRibbonButton").PerformClick()
+        If length IsNot Nothing Then
+            For Each t As Tube In System.Tubes
+                t.Length = length(t)
+            Next
+        End If
         Return ExcelTexts("report-" & CInt(no) & ".xlsx", Sub(f)
                                                               Dim list = Find(Of CheckedListBox)(f, Function(c) c.Name = "printItemSelectList")
                                                               For i = 0 To list.Items.Count - 1
@@ -204,10 +209,13 @@ Public Class OutputTests
         ' The total equipment list's Model heading stands right above the outdoor unit's model.
         Dim cells = TextCells(Path.Combine(_program.UserFolder, "report-20.xlsx"))
         Assert.Contains(New KeyValuePair(Of String, String)(Offset(cells.First(Function(c) c.Value = UnitModels().First()).Key, -1), Resource("D0097F0002")), cells)
-        Dim indoor = ExcelReportTexts(ReportNo.Rpt22)
+        Dim indoor = ExcelReportTexts(ReportNo.Rpt22, length:=Function(t) If(TypeOf t.OutItems(0) Is IndoorUnit, 7D, 5D))
         For Each unit In System.IndoorUnits.Cast(Of IndoorUnit)()
             Assert.Contains(CStr(unit.Master.ModelName), indoor)
         Next
+        ' Each unit's pipe from its last branch (7 m; 5 m more to the outdoor unit) stands under a heading that names the last branch.
+        cells = TextCells(Path.Combine(_program.UserFolder, "report-22.xlsx"))
+        Assert.Contains(cells, Function(c) c.Value = "7.00" AndAlso cells.Contains(New KeyValuePair(Of String, String)(Offset(c.Key, -1), "Real Pipe Length from Last Branch")))
         ' The indoor unit list heads its columns (System Name among them).
         Assert.Contains(Resource("D0004F0024"), indoor)
         ' Under Air Flow (m³/h): the first unit's (IU-C028) high fan speed airflow, 780 m³/h.
