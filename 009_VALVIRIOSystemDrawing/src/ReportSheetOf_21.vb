@@ -709,6 +709,7 @@ Public Class ReportSheetOf_21
     Public Overrides Function GetPageCnt(exSheet As ExSheet, Optional isReacquire As Boolean = False) As Integer
         ' The sheet is always reported as one page, however many rows are written.
         Me.PrePageCnt = 1
+        Me.PageCnt = 1
         Return Me.PrePageCnt
     End Function
 

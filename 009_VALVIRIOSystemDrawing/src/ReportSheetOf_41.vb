@@ -1345,6 +1345,7 @@ Public Class ReportSheetOf_41
     Public Overrides Function GetPageCnt(ByVal exSheet As Belnedex.ExBook.EC.ExSheet,
                                           Optional ByVal isReacquire As Boolean = False) As Integer
         MyBase.PrePageCnt = 1
+        MyBase.PageCnt = 1
 
         Return MyBase.PrePageCnt
     End Function

@@ -431,15 +431,24 @@ Public Class OutputTests
 
     <PrinterFact>
     Public Sub PdfOutputHasOnePagePerSelectedSheet()
-        ' The project summary is ticked already; the cover, the index and the outdoor unit list are one page each too.
+        ' The project summary is ticked already; the cover, the index, the outdoor unit list, the system details, the refrigerant piping diagram and the indoor unit list are one page each too.
         Dim pages = OutputPdf(Sub(f)
+                                  Tick(f, "selectAllSystemCheck")
                                   Dim list = Find(Of CheckedListBox)(f, Function(c) c.Name = "printItemSelectList")
                                   For i = 0 To list.Items.Count - 1
                                       Dim report = TryCast(list.Items(i), PrintDialog.ReportObject)
-                                      If report IsNot Nothing AndAlso {ReportNo.Cover, ReportNo.Index, ReportNo.OutdoorUnitList}.Contains(report.No) Then list.SetItemChecked(i, True)
+                                      If report IsNot Nothing AndAlso {ReportNo.Cover, ReportNo.Index, ReportNo.OutdoorUnitList, ReportNo.Rpt08, ReportNo.Rpt09, ReportNo.Rpt41}.Contains(report.No) Then list.SetItemChecked(i, True)
                                   Next
                               End Sub)
-        Assert.Equal({4, 4, 4}, pages)
+        Assert.Equal({7, 7, 7}, pages)
+        ' The diagram's drawing (an upright page) takes its own page, the sixth, not the system details' page before it
+        ' (the workbook's page of the diagram lies landscape); every page after the cover, the indoor unit list's last
+        ' one too, carries the footer's stamps (as many contents as the index page).
+        Dim pdf = Text.Encoding.GetEncoding(28591).GetString(File.ReadAllBytes(Path.Combine(_program.UserFolder, "report.pdf")))
+        Dim dictionaries = Regex.Matches(Regex.Match(pdf, "/Type/Pages/Count \d+/Kids\[([^\]]*)\]").Groups(1).Value, "(\d+) 0 R").Cast(Of Match)().Select(Function(k) Regex.Match(pdf, "\n" & k.Groups(1).Value & " 0 obj\s*<<[^\n]*").Value).ToList()
+        Assert.True(dictionaries.Select(Function(d) Regex.Match(d, "/MediaBox\[([\d.]+) ([\d.]+) ([\d.]+) ([\d.]+)\]").Groups).All(Function(b) Val(b(4).Value) - Val(b(2).Value) > Val(b(3).Value) - Val(b(1).Value)))
+        Dim contents = dictionaries.Select(Function(d) Regex.Matches(Regex.Match(d, "/Contents\[[^\]]*\]").Value, " R").Count).ToList()
+        Assert.Equal(Enumerable.Repeat(contents(1), 6), contents.Skip(1))
     End Sub
 
     <PrinterFact>
