@@ -17,6 +17,12 @@ Public Class DesignModeTests
         ProgramUnderTest.WhenShown(Function(f) f Is form AndAlso Not Application.OpenForms.Cast(Of Form)().Any(Function(o) o.Visible AndAlso o.Owner Is form), Sub(f) action(form))
     End Sub
 
+    ''' <summary>Closes the design dialog of a new project, answering No to its save question.</summary>
+    Private Shared Sub CloseUnsaved(design As DesignDialog)
+        ProgramUnderTest.Answer("No")
+        design.Close()
+    End Sub
+
     ''' <summary>Closes the project the test made, without saving.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
         _program.CloseProject()
@@ -204,7 +210,7 @@ Public Class DesignModeTests
                         box.Controls.OfType(Of Button)().First().PerformClick()
                         WhenOnTop(design, Sub(d)
                                               tabAfter = ProgramUnderTest.Field(Of TabControl)(design, "_mainTabControl").SelectedIndex
-                                              design.Close()
+                                              CloseUnsaved(design)
                                           End Sub)
                     End Sub)
                 ProgramUnderTest.Field(Of TabControl)(design, "_mainTabControl").SelectedIndex = 1
@@ -221,7 +227,7 @@ Public Class DesignModeTests
                 NewIndoorUnit(design, Sub(d0) NewSystem(design, "_okButton", Sub(d1) NewSystem(design, "_cancelButton",
                     Sub(d2)
                         systems = SystemNodes(design).Cast(Of TreeNode)().Select(Function(n) n.Text).ToArray()
-                        design.Close()
+                        CloseUnsaved(design)
                     End Sub)))
             End Sub)
         ' The first New fills the project's empty System 1; the second makes a new system, gone again on Cancel.
@@ -252,7 +258,7 @@ Public Class DesignModeTests
                                        given.Add(ProgramUnderTest.Field(Of ComboBox)(ou, "_typeCombobox").Items.Cast(Of String)().Select(Function(m) FixedDatas.OutdoorUnits.Cast(Of FixedOutdoorUnit)().First(Function(u) u.ModelName = m).DivisionKey).Distinct().ToArray())
                                    Finally
                                        ProgramUnderTest.Field(Of Button)(ou, "_cancelButton").PerformClick()
-                                       WhenOnTop(design, Sub(d) If i + 1 < vrf.Length Then pick(design, i + 1) Else design.Close())
+                                       WhenOnTop(design, Sub(d) If i + 1 < vrf.Length Then pick(design, i + 1) Else CloseUnsaved(design))
                                    End Try
                                End Sub)
                            ProgramUnderTest.Field(Of Button)(sys, "_okButton").PerformClick()
@@ -293,7 +299,7 @@ Public Class DesignModeTests
                                         ProgramUnderTest.Field(Of Button)(rooms, "_cancelButton").PerformClick()
                                         WhenOnTop(iu, Sub(f)
                                                           ProgramUnderTest.Field(Of Button)(iu, "_cancelButton").PerformClick()
-                                                          WhenOnTop(design, Sub(d) design.Close())
+                                                          WhenOnTop(design, Sub(d) CloseUnsaved(design))
                                                       End Sub)
                                     End Sub)
                                 ProgramUnderTest.Field(Of Button)(iu, "_locatRoomsButton").PerformClick()

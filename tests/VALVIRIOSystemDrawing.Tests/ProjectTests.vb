@@ -108,15 +108,19 @@ Public Class ProjectTests
     <Fact>
     Public Sub NewDesignProjectOpensTheDesignDialogAndClosingItLeavesNoProject()
         Dim designedTitle As String = Nothing
+        Dim asked As Boolean = False
         EnterText("_projectTitleTextBox", "Designed")
         ProgramUnderTest.WhenShown(Of DesignDialog)(Sub(design)
                                                         designedTitle = ProgramUnderTest.Field(Of Document)(design, "_documentCopy").Properties.SubjectName
+                                                        ProgramUnderTest.Answer("No", Sub() asked = True)
                                                         design.Close()
                                                     End Sub)
         ClickLink("_startDesignModeLinkLabel")
 
-        ' The design dialog works on the project as its New Project dialog named it.
+        ' The design dialog works on the project as its New Project dialog named it, and asks
+        ' before its unsaved project is closed.
         Assert.Equal("Designed", designedTitle)
+        Assert.True(asked)
         Assert.Null(Window.ActiveDocument)
     End Sub
 

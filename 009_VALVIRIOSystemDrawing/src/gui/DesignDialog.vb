@@ -248,7 +248,7 @@ Partial Public Class DesignDialog
 
     End Sub
 
-    Private Sub me_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    Private Sub me_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
 
         ' While piping is being edited, closing is never blocked. In create mode a failed
         ' DocumentCloseValidation keeps the dialog open. Otherwise a saved state asks for
