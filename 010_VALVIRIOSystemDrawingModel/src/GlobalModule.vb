@@ -2077,13 +2077,13 @@ Public Module GlobalModule
         Custom
         Singles
         All
-        OperationModeTypeAllRefrigeration
+        OperationModeTypeAllRefrigeration = PropertyMode.Design
         QuotationMode = PropertyMode.Quotation
         DragAndDropMode = PropertyMode.DragDrop
         Tubing = PropertyMode.DragDrop
         DESIGN = PropertyMode.Design
-        Added = 11
-        AutoMode
+        Added = PropertyMode.Design
+        AutoMode = 12
         Cooling = Quotation
         DragDrop = PropertyMode.DragDrop
         Normal = Quotation

@@ -119,6 +119,33 @@ Public Class DesignModeTests
         Assert.Equal("System 1", _program.Window.ActiveDocument.ActiveSystem.Text)
     End Sub
 
+    ''' <summary>A new design saved with the design dialog's Save opens again in the design dialog, and its Piping Schematic draws it.</summary>
+    <Fact>
+    Public Sub DesignSavedFromTheDesignDialogOpensInItAgain()
+        Dim target = IO.Path.Combine(_program.UserFolder, "unpiped" & Document.DefaultFileExtension)
+        NewDesignProject(Sub(design) NewIndoorUnit(design, Sub(d1) NewSystem(design, "_okButton",
+                             Sub(d2)
+                                 ProgramUnderTest.Field(Of TreeView)(design, "_comboTree").SelectedNode = SystemNodes(design)(0)
+                                 Dim grid = ProgramUnderTest.Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(design, "_comboIuGrid")
+                                 grid.Select(grid.Rows.Fixed, 1)
+                                 ProgramUnderTest.Field(Of Button)(design, "_addButton").PerformClick()
+                                 ProgramUnderTest.ChooseFile(target)
+                                 ProgramUnderTest.Field(Of Button)(design, "_saveBotton").PerformClick()
+                                 CloseUnsaved(design)
+                             End Sub)))
+        _program.CloseProject()
+        Dim systems As String() = Nothing
+        ProgramUnderTest.WhenShown(Of DesignDialog)(Sub(d)
+                                                       systems = SystemNodes(d).Cast(Of TreeNode)().Select(Function(n) n.Text).ToArray()
+                                                       ProgramUnderTest.Field(Of TabControl)(d, "_mainTabControl").SelectedIndex = 1
+                                                       ProgramUnderTest.Field(Of Button)(d, "_pipingButton").PerformClick()
+                                                   End Sub)
+        ProgramUnderTest.ChooseFile(target)
+        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_appMenu_Open").PerformClick()
+        Assert.Equal({"System 1 - OU-V080"}, systems)
+        Assert.NotNull(Assert.Single(_program.Window.ActiveDocument.ActiveSystem.IndoorUnits.Cast(Of IndoorUnit)()).Shape)
+    End Sub
+
     ''' <summary>
     ''' Three indoor units and a system of the 3-way division (its first flow selector choice, single-port series 3),
     ''' Piping Schematic: each unit gets a flow selector and both joints a 3-way kit (the dialog's choice had a value the
