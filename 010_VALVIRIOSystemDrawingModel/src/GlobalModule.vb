@@ -2083,7 +2083,7 @@ Public Module GlobalModule
         DragAndDropMode = PropertyMode.DragDrop
         Tubing = PropertyMode.DragDrop
         DESIGN = PropertyMode.Design
-        Added = 11
+        Added = DESIGN
         AutoMode = DragDrop
         Cooling = Quotation
         DragDrop = PropertyMode.DragDrop

@@ -17,6 +17,12 @@ Public Class DesignModeTests
         ProgramUnderTest.WhenShown(Function(f) f Is form AndAlso Not Application.OpenForms.Cast(Of Form)().Any(Function(o) o.Visible AndAlso o.Owner Is form), Sub(f) action(form))
     End Sub
 
+    ''' <summary>Closes the design dialog of a new project, answering No to its save question.</summary>
+    Private Shared Sub CloseUnsaved(design As DesignDialog)
+        ProgramUnderTest.Answer("No")
+        design.Close()
+    End Sub
+
     ''' <summary>Closes the project the test made, without saving.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
         _program.CloseProject()
@@ -131,6 +137,33 @@ Public Class DesignModeTests
         Assert.Equal("System 1", _program.Window.ActiveDocument.ActiveSystem.Text)
     End Sub
 
+    ''' <summary>A new design saved with the design dialog's Save opens again in the design dialog, and its Piping Schematic draws it.</summary>
+    <Fact>
+    Public Sub DesignSavedFromTheDesignDialogOpensInItAgain()
+        Dim target = IO.Path.Combine(_program.UserFolder, "unpiped" & Document.DefaultFileExtension)
+        NewDesignProject(Sub(design) NewIndoorUnit(design, Sub(d1) NewSystem(design, "_okButton",
+                             Sub(d2)
+                                 ProgramUnderTest.Field(Of TreeView)(design, "_comboTree").SelectedNode = SystemNodes(design)(0)
+                                 Dim grid = ProgramUnderTest.Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(design, "_comboIuGrid")
+                                 grid.Select(grid.Rows.Fixed, 1)
+                                 ProgramUnderTest.Field(Of Button)(design, "_addButton").PerformClick()
+                                 ProgramUnderTest.ChooseFile(target)
+                                 ProgramUnderTest.Field(Of Button)(design, "_saveBotton").PerformClick()
+                                 CloseUnsaved(design)
+                             End Sub)))
+        _program.CloseProject()
+        Dim systems As String() = Nothing
+        ProgramUnderTest.WhenShown(Of DesignDialog)(Sub(d)
+                                                       systems = SystemNodes(d).Cast(Of TreeNode)().Select(Function(n) n.Text).ToArray()
+                                                       ProgramUnderTest.Field(Of TabControl)(d, "_mainTabControl").SelectedIndex = 1
+                                                       ProgramUnderTest.Field(Of Button)(d, "_pipingButton").PerformClick()
+                                                   End Sub)
+        ProgramUnderTest.ChooseFile(target)
+        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_appMenu_Open").PerformClick()
+        Assert.Equal({"System 1 - OU-V080"}, systems)
+        Assert.NotNull(Assert.Single(_program.Window.ActiveDocument.ActiveSystem.IndoorUnits.Cast(Of IndoorUnit)()).Shape)
+    End Sub
+
     ''' <summary>
     ''' Three indoor units and a system of the 3-way division (its first flow selector choice, single-port series 3),
     ''' Piping Schematic: each unit gets a flow selector and both joints a 3-way kit (the dialog's choice had a value the
@@ -222,7 +255,7 @@ Public Class DesignModeTests
                         box.Controls.OfType(Of Button)().First().PerformClick()
                         WhenOnTop(design, Sub(d)
                                               tabAfter = ProgramUnderTest.Field(Of TabControl)(design, "_mainTabControl").SelectedIndex
-                                              design.Close()
+                                              CloseUnsaved(design)
                                           End Sub)
                     End Sub)
                 ProgramUnderTest.Field(Of TabControl)(design, "_mainTabControl").SelectedIndex = 1
@@ -239,7 +272,7 @@ Public Class DesignModeTests
                 NewIndoorUnit(design, Sub(d0) NewSystem(design, "_okButton", Sub(d1) NewSystem(design, "_cancelButton",
                     Sub(d2)
                         systems = SystemNodes(design).Cast(Of TreeNode)().Select(Function(n) n.Text).ToArray()
-                        design.Close()
+                        CloseUnsaved(design)
                     End Sub)))
             End Sub)
         ' The first New fills the project's empty System 1; the second makes a new system, gone again on Cancel.
@@ -270,7 +303,7 @@ Public Class DesignModeTests
                                        given.Add(ProgramUnderTest.Field(Of ComboBox)(ou, "_typeCombobox").Items.Cast(Of String)().Select(Function(m) FixedDatas.OutdoorUnits.Cast(Of FixedOutdoorUnit)().First(Function(u) u.ModelName = m).DivisionKey).Distinct().ToArray())
                                    Finally
                                        ProgramUnderTest.Field(Of Button)(ou, "_cancelButton").PerformClick()
-                                       WhenOnTop(design, Sub(d) If i + 1 < vrf.Length Then pick(design, i + 1) Else design.Close())
+                                       WhenOnTop(design, Sub(d) If i + 1 < vrf.Length Then pick(design, i + 1) Else CloseUnsaved(design))
                                    End Try
                                End Sub)
                            ProgramUnderTest.Field(Of Button)(sys, "_okButton").PerformClick()
@@ -311,7 +344,7 @@ Public Class DesignModeTests
                                         ProgramUnderTest.Field(Of Button)(rooms, "_cancelButton").PerformClick()
                                         WhenOnTop(iu, Sub(f)
                                                           ProgramUnderTest.Field(Of Button)(iu, "_cancelButton").PerformClick()
-                                                          WhenOnTop(design, Sub(d) design.Close())
+                                                          WhenOnTop(design, Sub(d) CloseUnsaved(design))
                                                       End Sub)
                                     End Sub)
                                 ProgramUnderTest.Field(Of Button)(iu, "_locatRoomsButton").PerformClick()
