@@ -299,6 +299,13 @@ Public Class OutputTests
         ExcelReportTexts(ReportNo.Rpt41)
         cells = TextCells(Path.Combine(_program.UserFolder, "report-41.xlsx"))
         Assert.Contains(New KeyValuePair(Of String, String)(Offset(cells.First(Function(c) c.Value = CStr(System.OutdoorUnits.Cast(Of OutdoorUnit)().First().Master.ModelName)).Key, -1), Resource("D0104F0035")), cells)
+        ' A heat recovery project's system (OU-R080 and an indoor unit, piped through its flow selector) gets its part load table too.
+        _program.CloseProject()
+        _program.NewDragAndDropProject(Function(d) d.Is3way)
+        _program.DropFromToolBox(0, 300, 100)
+        _program.DropFromToolBox(1, 150, 350)
+        File.Delete(Path.Combine(_program.UserFolder, "report-" & CInt(ReportNo.PartLoadTable) & ".xlsx"))
+        Assert.Contains(ExcelReportTexts(ReportNo.PartLoadTable), Function(t) t.StartsWith("OU-R080 "))
     End Sub
 
     ''' <summary>The text cells of an .xlsx workbook's sheets: cell reference and text.</summary>
