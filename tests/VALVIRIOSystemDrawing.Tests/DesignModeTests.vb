@@ -67,6 +67,14 @@ Public Class DesignModeTests
         Return ProgramUnderTest.Field(Of TreeView)(design, "_comboTree").Nodes(0).Nodes
     End Function
 
+    ''' <summary>On the combination tab: the first system selected, the first <paramref name="count"/> units of its unit list put into it (Add).</summary>
+    Private Shared Sub AddToFirstSystem(design As DesignDialog, Optional count As Integer = 1)
+        ProgramUnderTest.Field(Of TreeView)(design, "_comboTree").SelectedNode = SystemNodes(design)(0)
+        Dim grid = ProgramUnderTest.Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(design, "_comboIuGrid")
+        grid.Select(grid.Rows.Fixed, 1, grid.Rows.Fixed + count - 1, 1)
+        ProgramUnderTest.Field(Of Button)(design, "_addButton").PerformClick()
+    End Sub
+
     <Fact>
     Public Sub NewDesignProjectBuildsASystemWithItsUnitsOnThePage()
         Dim tree As String() = Nothing
@@ -75,10 +83,7 @@ Public Class DesignModeTests
                 NewIndoorUnit(design, Sub(d1) NewSystem(design, "_okButton",
                     Sub(d2)
                         ' The unit, still in no system, goes into the new system, and Piping Schematic ends the dialog.
-                        ProgramUnderTest.Field(Of TreeView)(design, "_comboTree").SelectedNode = SystemNodes(design)(0)
-                        Dim grid = ProgramUnderTest.Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(design, "_comboIuGrid")
-                        grid.Select(grid.Rows.Fixed, 1)
-                        ProgramUnderTest.Field(Of Button)(design, "_addButton").PerformClick()
+                        AddToFirstSystem(design)
                         tree = SystemNodes(design).Cast(Of TreeNode)().Select(Function(n) n.Text & ":" & String.Join(",", n.Nodes.Cast(Of TreeNode)().Select(Function(c) c.Text.Trim()))).ToArray()
                         ProgramUnderTest.Field(Of Button)(design, "_pipingButton").PerformClick()
                     End Sub))
@@ -108,10 +113,7 @@ Public Class DesignModeTests
         ProgramUnderTest.WhenShown(Of DesignDialog)(
             Sub(design) NewIndoorUnit(design, Sub(d)
                                                   ProgramUnderTest.Field(Of TabControl)(design, "_mainTabControl").SelectedIndex = 1
-                                                  ProgramUnderTest.Field(Of TreeView)(design, "_comboTree").SelectedNode = SystemNodes(design)(0)
-                                                  Dim grid = ProgramUnderTest.Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(design, "_comboIuGrid")
-                                                  grid.Select(grid.Rows.Fixed, 1)
-                                                  ProgramUnderTest.Field(Of Button)(design, "_addButton").PerformClick()
+                                                  AddToFirstSystem(design)
                                                   ProgramUnderTest.Field(Of Button)(design, "_pipingButton").PerformClick()
                                               End Sub))
         _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_designRibbonButton").PerformClick()
@@ -143,10 +145,7 @@ Public Class DesignModeTests
         Dim target = IO.Path.Combine(_program.UserFolder, "unpiped" & Document.DefaultFileExtension)
         NewDesignProject(Sub(design) NewIndoorUnit(design, Sub(d1) NewSystem(design, "_okButton",
                              Sub(d2)
-                                 ProgramUnderTest.Field(Of TreeView)(design, "_comboTree").SelectedNode = SystemNodes(design)(0)
-                                 Dim grid = ProgramUnderTest.Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(design, "_comboIuGrid")
-                                 grid.Select(grid.Rows.Fixed, 1)
-                                 ProgramUnderTest.Field(Of Button)(design, "_addButton").PerformClick()
+                                 AddToFirstSystem(design)
                                  ProgramUnderTest.ChooseFile(target)
                                  ProgramUnderTest.Field(Of Button)(design, "_saveBotton").PerformClick()
                                  CloseUnsaved(design)
@@ -175,11 +174,8 @@ Public Class DesignModeTests
             Sub(design)
                 NewIndoorUnit(design, Sub(d1) NewIndoorUnit(design, Sub(d2) NewIndoorUnit(design, Sub(d3) NewSystem(design, "_okButton",
                     Sub(d4)
-                        ProgramUnderTest.Field(Of TreeView)(design, "_comboTree").SelectedNode = SystemNodes(design)(0)
-                        Dim grid = ProgramUnderTest.Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(design, "_comboIuGrid")
                         For i = 1 To 3
-                            grid.Select(grid.Rows.Fixed, 1)
-                            ProgramUnderTest.Field(Of Button)(design, "_addButton").PerformClick()
+                            AddToFirstSystem(design)
                         Next
                         ProgramUnderTest.Field(Of Button)(design, "_pipingButton").PerformClick()
                     End Sub,
@@ -227,10 +223,7 @@ Public Class DesignModeTests
                         settings = {CStr(units(units.Rows.Fixed, 11)), CStr(units(units.Rows.Fixed + 1, 11))}
                         NewSystem(design, "_okButton",
                             Sub(d2)
-                                ProgramUnderTest.Field(Of TreeView)(design, "_comboTree").SelectedNode = SystemNodes(design)(0)
-                                Dim grid = ProgramUnderTest.Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(design, "_comboIuGrid")
-                                grid.Select(grid.Rows.Fixed, 1, grid.Rows.Fixed + 1, 1)
-                                ProgramUnderTest.Field(Of Button)(design, "_addButton").PerformClick()
+                                AddToFirstSystem(design, 2)
                                 ProgramUnderTest.Field(Of Button)(design, "_pipingButton").PerformClick()
                             End Sub)
                     End Sub))
@@ -328,11 +321,7 @@ Public Class DesignModeTests
             Sub(design)
                 NewIndoorUnit(design, Sub(d1) NewSystem(design, "_okButton",
                     Sub(d2)
-                        Dim tree = ProgramUnderTest.Field(Of TreeView)(design, "_comboTree")
-                        tree.SelectedNode = SystemNodes(design)(0)
-                        Dim grid = ProgramUnderTest.Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(design, "_comboIuGrid")
-                        grid.Select(grid.Rows.Fixed, 1)
-                        ProgramUnderTest.Field(Of Button)(design, "_addButton").PerformClick()
+                        AddToFirstSystem(design)
                         ProgramUnderTest.WhenShown(Of IndoorUnitProperty)(
                             Sub(iu)
                                 ProgramUnderTest.WhenShown(Of FileProperty)(
@@ -349,6 +338,7 @@ Public Class DesignModeTests
                                     End Sub)
                                 ProgramUnderTest.Field(Of Button)(iu, "_locatRoomsButton").PerformClick()
                             End Sub)
+                        Dim tree = ProgramUnderTest.Field(Of TreeView)(design, "_comboTree")
                         tree.SelectedNode = SystemNodes(design)(0).Nodes(0)
                         ProgramUnderTest.Raise(tree, "OnDoubleClick", EventArgs.Empty)
                     End Sub))

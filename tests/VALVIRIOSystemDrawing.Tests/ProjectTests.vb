@@ -369,16 +369,16 @@ Public Class ProjectTests
                              grid.Editor.Text = "Hall"
                              grid.FinishEditing()
                              Dim columns = Function(caption As String) grid.Cols.Cast(Of C1.Win.C1FlexGrid.Column)().Where(Function(c) (CStr(grid(grid.Rows.Fixed - 1, c.Index)) & "").StartsWith(caption)).Select(Function(c) c.Index)
-                             ' Its cooling load typed as 4.5, the first key opening the editor.
-                             grid.ShowCell(grid.Rows.Count - 1, columns("Cooling").First())
-                             grid.StartEditing(grid.Rows.Count - 1, columns("Cooling").First(), "4"c)
-                             Find(Of TextBox)(grid.Editor, Function(t) True).SelectedText = ".5"
-                             grid.FinishEditing()
-                             ' Its volume typed as 75 (the first key put in as typed, not reformatted to 7.00).
-                             grid.ShowCell(grid.Rows.Count - 1, columns("Volume").First())
-                             grid.StartEditing(grid.Rows.Count - 1, columns("Volume").First(), "7"c)
-                             Find(Of TextBox)(grid.Editor, Function(t) True).SelectedText = "5"
-                             grid.FinishEditing()
+                             ' A cell of the row typed: its first key opening the editor, the rest typed after it.
+                             Dim type = Sub(caption As String, first As Char, rest As String)
+                                            grid.ShowCell(grid.Rows.Count - 1, columns(caption).First())
+                                            grid.StartEditing(grid.Rows.Count - 1, columns(caption).First(), first)
+                                            Find(Of TextBox)(grid.Editor, Function(t) True).SelectedText = rest
+                                            grid.FinishEditing()
+                                        End Sub
+                             ' Its cooling load typed as 4.5, its volume as 75 (the first key put in as typed, not reformatted to 7.00).
+                             type("Cooling", "4"c, ".5")
+                             type("Volume", "7"c, "5")
                              Press(dialog, "_newRoomButton")
                              freshAirRH = CDec(grid(grid.Rows.Count - 2, columns("RH").Last()))
                              shown.Add(CStr(grid(grid.Rows.Fixed - 2, columns("Room Location").First())))
