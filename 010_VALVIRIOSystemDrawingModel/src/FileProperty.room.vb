@@ -126,7 +126,7 @@ Partial Public Class FileProperty
                     Dim rh As Decimal = Me._calcTemp.CalcRH(room.AFACDB, room.AFACWB, CalcTemperature.RHKind.Cool, CalcTemperature.RHType.Internal, False)
                     .Item(r, 10) = rh
                 Else
-                    .Item(r, 10) = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, room.AFARH)         '室内相対湿度
+                    .Item(r, 10) = room.AFARH         '室内相対湿度
                 End If
 
                 .Item(r, 11) = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, room.AFAHDB)          '入口乾球[DB]

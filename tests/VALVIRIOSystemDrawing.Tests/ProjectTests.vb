@@ -379,6 +379,8 @@ Public Class ProjectTests
                              ' Its cooling load typed as 4.5, its volume as 75 (the first key put in as typed, not reformatted to 7.00).
                              type("Cooling", "4"c, ".5")
                              type("Volume", "7"c, "5")
+                             ' A fresh air heating DB set (the grid then shows the stored fresh air humidity).
+                             grid(grid.Rows.Count - 1, columns("DB").Last()) = 20D
                              Press(dialog, "_newRoomButton")
                              freshAirRH = CDec(grid(grid.Rows.Count - 2, columns("RH").Last()))
                              shown.Add(CStr(grid(grid.Rows.Fixed - 2, columns("Room Location").First())))
@@ -390,6 +392,10 @@ Public Class ProjectTests
         Assert.Equal(4.5D, doc.ActiveSystem.Rooms.Cast(Of Room)().Single().LoadCooling)
         Assert.Equal(75D, doc.ActiveSystem.Rooms.Cast(Of Room)().Single().Volume)
         ' Its fresh air humidity is kept as shown, in %, also in Fahrenheit (it was taken for a temperature).
+        Assert.Equal(freshAirRH, doc.ActiveSystem.Rooms.Cast(Of Room)().Single().AFARH)
+        ' Reopened and OK'd, it stays (the grid showed it turned into degrees and kept that).
+        OkOnFileProperty()
+        Click("_systemRibbonButton")
         Assert.Equal(freshAirRH, doc.ActiveSystem.Rooms.Cast(Of Room)().Single().AFARH)
         ' The heading over the room's location and a new room's movement and ventilation cells show texts, not IDs.
         Assert.Equal({"For VRF calculation", "Restricted", "Mechanical"}, shown)
