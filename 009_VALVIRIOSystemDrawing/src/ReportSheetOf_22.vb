@@ -547,7 +547,7 @@ Public Class ReportSheetOf_22
                         .SetValue(CInt(Ckey.CoolingWB), sheetIndex, 0, _document.UnitSetting.BaseUnitToUnitText(PhysicalUnitType.c, iu.Room.CoolWB, False, False))
 
                         'CoolingRH
-                        .SetValue(CInt(Ckey.CoolingRH), sheetIndex, 0, _document.UnitSetting.BaseUnitToUnitText(PhysicalUnitType.c, iu.Room.CoolRH, False, False))
+                        .SetValue(CInt(Ckey.CoolingRH), sheetIndex, 0, _document.UnitSetting.BaseUnitToUnitText(PhysicalUnitType.c, iu.Room.CoolRH, False, True))
 
                         '冷房専用
                         If cool_only = True OrElse iu.IsCoolingOnly Then
@@ -577,7 +577,7 @@ Public Class ReportSheetOf_22
                         .SetValue(CInt(Ckey.CoolingWB), sheetIndex, 0, _document.UnitSetting.BaseUnitToUnitText(PhysicalUnitType.c, iu.Temperature.WB.Cooling, False, False))
 
                         'CoolingRH
-                        .SetValue(CInt(Ckey.CoolingRH), sheetIndex, 0, _document.UnitSetting.BaseUnitToUnitText(PhysicalUnitType.c, iu.Temperature.RH.Cooling, False, False))
+                        .SetValue(CInt(Ckey.CoolingRH), sheetIndex, 0, _document.UnitSetting.BaseUnitToUnitText(PhysicalUnitType.c, iu.Temperature.RH.Cooling, False, True))
 
                         '冷房専用
                         If cool_only = True OrElse iu.IsCoolingOnly Then

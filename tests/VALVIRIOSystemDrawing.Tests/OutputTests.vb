@@ -131,8 +131,9 @@ Public Class OutputTests
 
     <PrinterFact>
     Public Sub ExcelOutputHoldsTheProjectsUnits()
-        ' The project set to pounds, as its units tab does.
+        ' The project set to pounds and Fahrenheit, as its units tab does.
         _program.Window.ActiveDocument.UnitSetting.UnitSettingDict(PhysicalUnitType.Weight) = PhysicalUnit.lbs
+        _program.Window.ActiveDocument.UnitSetting.UnitSettingDict(PhysicalUnitType.Temperature) = PhysicalUnit.FahrenHeit
         Dim texts = ExcelTexts("report.xlsx", Sub(f) Tick(f, "selectAllCheck"))
 
         Assert.Contains(Resource("D0053M0003"), _messages)
@@ -148,6 +149,9 @@ Public Class OutputTests
         ' The piping and wiring diagram gives its system's name right under its title; the wiring-only and piping-only diagrams their page counter on the page's last row (42), under the drawing.
         Dim sheets = SheetCells(Path.Combine(_program.UserFolder, "report.xlsx"))
         Assert.Contains(sheets.SelectMany(Function(sheet) sheet), Function(c) c.Value = Resource("D0053F0015") AndAlso sheets.Any(Function(sheet) sheet.Contains(c) AndAlso sheet.Contains(New KeyValuePair(Of String, String)(Offset(c.Key, 1), System.SystemName))))
+        ' The indoor unit list gives the first unit's cooling RH in % (47.0), not turned into degrees.
+        Dim rh = sheets.SelectMany(Function(sheet) sheet).First(Function(c) c.Value = Resource("D0104F0018")).Key
+        Assert.Contains(sheets.SelectMany(Function(sheet) sheet), Function(c) c.Key = Offset(rh, 1) AndAlso c.Value = System.IndoorUnits.Cast(Of IndoorUnit)().First().Temperature.RH.Cooling.ToString("0.0"))
         Dim counter = String.Format(Resource("D0059F0021"), 1, 1)
         Assert.NotEmpty(sheets.Where(Function(sheet) sheet.Any(Function(c) c.Value = counter)))
         Assert.All(sheets.Where(Function(sheet) sheet.Any(Function(c) c.Value = counter)), Sub(sheet) Assert.Contains(New KeyValuePair(Of String, String)("M42", counter), sheet))
