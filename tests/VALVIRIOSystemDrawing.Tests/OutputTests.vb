@@ -146,6 +146,8 @@ Public Class OutputTests
         Dim legends = SheetTexts(Path.Combine(_program.UserFolder, "report.xlsx")).Where(Function(sheet) sheet.Contains(Resource("D0113F0000"))).ToList()
         Assert.NotEmpty(legends)
         Assert.All(legends, Sub(sheet) Assert.Contains("A,B", sheet))
+        ' The project wiring diagram gives the control wires' size (1.25 mm²) as each system's diagram does.
+        Assert.All(legends, Sub(sheet) Assert.Contains(String.Format(Resource("D0113F0007"), "1.25", "1000", "2.0", "2000"), sheet))
         ' The piping and wiring diagram gives its system's name right under its title; the wiring-only and piping-only diagrams their page counter on the page's last row (42), under the drawing.
         Dim sheets = SheetCells(Path.Combine(_program.UserFolder, "report.xlsx"))
         Assert.Contains(sheets.SelectMany(Function(sheet) sheet), Function(c) c.Value = Resource("D0053F0015") AndAlso sheets.Any(Function(sheet) sheet.Contains(c) AndAlso sheet.Contains(New KeyValuePair(Of String, String)(Offset(c.Key, 1), System.SystemName))))

@@ -730,7 +730,7 @@ Public Class ReportSheetOf_14 : Inherits ReportSheet
         _SizeLegendSize.Title = GetString("D0113F0006")
         _SizeLegendSize.Details = New List(Of String)()
 
-        Dim sp = String.Format(GetString("D0113F0007"), GetDecStr(0.125D, 2), GetDecStr(1000), GetDecStr(2, 1), GetDecStr(2000))
+        Dim sp = String.Format(GetString("D0113F0007"), GetDecStr(1.25D, 2), GetDecStr(1000), GetDecStr(2, 1), GetDecStr(2000))
 
         Dim ductType As String = GetString("D0002F0065") & GetString("D0002F0066")
         If ctrlLineState(0) = AgeNumber.State_1 Then
@@ -751,7 +751,7 @@ Public Class ReportSheetOf_14 : Inherits ReportSheet
         Else
             ' sp is overwritten here after the first two rows may have used it, so this branch
             ' must stay after them.
-            sp = String.Format(GetString("D0113F0009"), GetDecStr(0.125D, 2), GetDecStr(2, 1), GetDecStr(100))
+            sp = String.Format(GetString("D0113F0009"), GetDecStr(1.25D, 2), GetDecStr(2, 1), GetDecStr(100))
             _SizeLegendSize.Details.Add(sp)
         End If
         _SizeLegendSize.Details.Add(String.Format(GetString("D0113F0010"), GetDecStr(0.5D, 1), GetDecStr(2, 1), GetDecStr(500)))
