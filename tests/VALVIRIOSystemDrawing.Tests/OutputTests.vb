@@ -157,6 +157,11 @@ Public Class OutputTests
         Dim counter = String.Format(Resource("D0059F0021"), 1, 1)
         Assert.NotEmpty(sheets.Where(Function(sheet) sheet.Any(Function(c) c.Value = counter)))
         Assert.All(sheets.Where(Function(sheet) sheet.Any(Function(c) c.Value = counter)), Sub(sheet) Assert.Contains(New KeyValuePair(Of String, String)("M42", counter), sheet))
+        ' The table of contents joins each entry's two rows, its last entry's too (they were joined down to the page's end).
+        Using zip = ZipFile.OpenRead(Path.Combine(_program.UserFolder, "report.xlsx"))
+            Dim spans = zip.Entries.Where(Function(e) e.FullName.StartsWith("xl/worksheets/sheet")).SelectMany(Function(e) Regex.Matches(New StreamReader(e.Open()).ReadToEnd(), "<mergeCell ref=""[A-Z]+(\d+):[A-Z]+(\d+)""").Cast(Of Match)()).ToList()
+            Assert.All(spans, Sub(m) Assert.True(CInt(m.Groups(2).Value) - CInt(m.Groups(1).Value) <= 1, m.Value))
+        End Using
         ' Every numbered sheet, the system details sheet among them, stands in page order.
         Using zip = ZipFile.OpenRead(Path.Combine(_program.UserFolder, "report.xlsx")), reader As New StreamReader(zip.GetEntry("xl/workbook.xml").Open())
             Dim names = Regex.Matches(reader.ReadToEnd(), "<sheet [^>]*name=""([^""]*)""").Cast(Of Match)().Select(Function(m) m.Groups(1).Value).ToList()
