@@ -72,10 +72,11 @@ namespace Aspose.Pdf.Text
             return new XFont(TextState.Font != null ? TextState.Font.FontName : "Arial", TextState.FontSize);
         }
 
-        internal void Draw(Page page, XGraphics g)
+        internal void Draw(Page page)
         {
             if (_text.Length == 0) return;
-            g.DrawString(_text, XFont(), XBrushes.Black, page.ToPage(Position.XIndent, Position.YIndent), XStringFormats.BaseLineLeft);
+            using (XGraphics g = page.Graphics())
+                g.DrawString(_text, XFont(), XBrushes.Black, page.ToPage(Position.XIndent, Position.YIndent), XStringFormats.BaseLineLeft);
         }
     }
 
@@ -90,10 +91,7 @@ namespace Aspose.Pdf.Text
 
         public void AppendText(TextFragment textFragment)
         {
-            using (XGraphics g = _page.Graphics())
-            {
-                textFragment.Draw(_page, g);
-            }
+            textFragment.Draw(_page);
         }
     }
 }
