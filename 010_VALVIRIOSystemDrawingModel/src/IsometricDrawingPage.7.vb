@@ -100,7 +100,7 @@ Partial Public Class IsometricDrawingPage
                                         ' new line, and only then is the status checked for a
                                         ' capacity mark. So the first comment never gets a mark,
                                         ' and a status on a joined comment is ignored.
-                                        If previousY <> shape.Pin.Y Then
+                                        If previousY <> CDec(shape.Pin.Y) Then
                                             mText.Contents &= Environment.NewLine & text
                                             lineCount += 1
                                             If commentItem.Status = CommentStatusKeys.OU_CoolCapacity OrElse

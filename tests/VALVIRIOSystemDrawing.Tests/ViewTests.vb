@@ -293,6 +293,8 @@ Public Class ViewTests
         Dim written = IO.File.ReadAllText(file)
         Assert.Matches("\d"" \d", written)
         Assert.DoesNotContain("""""", written)
+        ' A unit's capacities, one row on the drawing, stay one line of its label (each went onto a line of its own).
+        Assert.DoesNotMatch("\\P\\C\d+;kW", written)
     End Sub
 
     ''' <summary>The tool box's AutoCAD export, through the file and option dialogs; the written file read back.</summary>
