@@ -29,7 +29,7 @@ Partial Public Class MainWindow
 
             If shape.ShapeType = SdoShapeTypes.イメージ Then
                 Obj = shape.Tag
-            ElseIf shape.ShapeType = SdoShapeTypes.イメージ Then
+            ElseIf shape.ShapeType = SdoShapeTypes.テキスト Then
                 Dim heat As Comment = CType(shape.Tag, Comment)
 
                 If heat IsNot Nothing AndAlso heat.OwnerObject IsNot Nothing Then

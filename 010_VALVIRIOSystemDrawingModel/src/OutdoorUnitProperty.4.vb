@@ -466,7 +466,7 @@ Partial Public Class OutdoorUnitProperty
             ' The typical unit and unit type are restored before unit names and slots.
             ts.SetTypicalFixedOutdoorUnit(Me._tubingSystemCopy.GetTypicalFixedOutdoorUnit)
             ts.UnitType = CType(Me._tubingSystemCopy.GetTypicalFixedOutdoorUnit.TypeEnum, UnitTypeKeys)
-            ts.OutdoorUnits.Typical.DrawingNumber = Me._outdoornameTextbox.Text
+            ts.OutdoorUnits.Typical.DrawingNumber = Me._tubingSystemCopy.OutdoorUnits.Typical.DrawingNumber
 
             For i = 0 To ts.OutdoorUnits.Count - 1
                 Dim unit As OutdoorUnit = ts.OutdoorUnits.ItemAt(i)

@@ -221,6 +221,14 @@ Public Class UnitTests
                  End Sub)
         _program.MenuItem("_propertyMenuItem")
         Assert.Equal("Roof", ou.DrawingNumber)
+        ' A name typed and cancelled is not kept.
+        _program.RightClick(ou.Shape)
+        OnDialog(Sub(dialog)
+                     ProgramUnderTest.Field(Of TextBox)(dialog, "_outdoornameTextbox").Text = "Basement"
+                     ProgramUnderTest.Field(Of Button)(dialog, "_cancelButton").PerformClick()
+                 End Sub)
+        _program.MenuItem("_propertyMenuItem")
+        Assert.Equal("Roof", ou.DrawingNumber)
     End Sub
 
     ''' <summary>

@@ -106,6 +106,16 @@ Public Class ValveTests
                                                              End Sub)
         _program.MenuItem("_fssvACCMenu")
         Assert.Equal("LDIF-K1", Assert.Single(sv.LeakDetectors).ModelNumber)
+        ' The valve's text selected alone offers the same item, which opens the dialog for the valve.
+        Dim text = System.Comments.Cast(Of Comment)().First(Function(c) c.OwnerObject Is sv AndAlso c.Shape.LayerKey Mod 1000 = 120)
+        Assert.Contains("_resetMenuItem", _program.RightClick(CType(text.Shape, SdoShape)))
+        Dim opened As Object = Nothing
+        ProgramUnderTest.WhenShown(Of UnitAccessorieDialog)(Sub(dialog)
+                                                                 opened = dialog
+                                                                 dialog.Close()
+                                                             End Sub)
+        _program.MenuItem("_fssvACCMenu")
+        Assert.NotNull(opened)
 
         ' Safety Device Location: one tab per room below the valve, with the pipe length limit
         ' worked out over the floor area (a 2.5 m high room) up to the valve's cap of 500 m.
