@@ -1647,8 +1647,10 @@ Public Module GlobalModule
         Right
         down
         Up
-        Top
-        Bottom
+        ' The header's context menu turns it to its default 0 degrees (Top: outlets down, as a new
+        ' header) or to 180 degrees (Bottom).
+        Top = down
+        Bottom = Up
     End Enum
 
     Public Enum UnitDirectionKeys

@@ -145,6 +145,21 @@ Public Class ContextMenuTests
         Assert.False(_program.Page.Shapes.Contains(ld.Shape))
     End Sub
 
+    ''' <summary>A header kit turned to 180 and back to 0 degrees from its context menu keeps its inlet and outlets (both turns took them all away).</summary>
+    <Fact>
+    Public Sub HeaderKitTurnedFromItsContextMenuKeepsItsConnectionPoints()
+        Drop(Of FixedOutdoorUnit)(300, 100)
+        DropAccessory(Of FixedHeaderBranch)(300, 280)
+        Dim hj = System.HeaderJoints.Cast(Of HeaderJoint)().Single()
+        Dim points = hj.Shape.FunctionPoints.Count
+        For Each turn In {("_headerBranch180DegreeToolStripMenuItem", HeaderJointDirectionKeys.Up), ("_headerBranchDefault0DegreeToolStripMenuItem", HeaderJointDirectionKeys.down)}
+            Assert.Contains("_rotatedHeaderBranchMenuItem", _program.RightClick(hj.Shape))
+            _program.MenuItem(turn.Item1)
+            Assert.Equal(turn.Item2, hj.Direction)
+            Assert.Equal(points, hj.Shape.FunctionPoints.Count)
+        Next
+    End Sub
+
     ' Temperatures shown in Celsius are checked against the limits in Celsius: the project's own design
     ' conditions are within them.
     <Fact>
