@@ -237,6 +237,23 @@ Public Class ProjectTests
             field("_commandLineArgs").SetValue(Window, New String() {})
             field("_bootLoadStatus").SetValue(Window, 0)
         End Try
+
+        ' A file named with /TempFile opens untitled and is deleted; the recent list keeps its entries.
+        _program.CloseProject()
+        Dim temp = TempProjectPath()
+        File.Copy(target, temp)
+        field("_commandLineArgs").SetValue(Window, New String() {temp, "/TempFile"})
+        field("_initializeActivated").SetValue(Window, True)
+        Try
+            ProgramUnderTest.Raise(Window, "OnActivated", EventArgs.Empty)
+            ProgramUnderTest.Raise(Window, "OnShown", EventArgs.Empty)
+            Assert.Equal("", Window.ActiveDocument.FilePath)
+            Assert.False(File.Exists(temp))
+            Assert.Equal(target, Window.FileAccessHistries.First())
+        Finally
+            field("_commandLineArgs").SetValue(Window, New String() {})
+            field("_bootLoadStatus").SetValue(Window, 0)
+        End Try
     End Sub
 
     <Fact>

@@ -349,8 +349,8 @@ Partial Public Class MainWindow
                     End If
 
                     _activeDocument = newDocument
-                    ' This records FilePath, which is empty for a temp file.
-                    AddFileAccessHistry(_activeDocument.FilePath)
+                    ' A temp file, opened untitled (no FilePath), is not recorded.
+                    If Not isTempFile Then AddFileAccessHistry(_activeDocument.FilePath)
                     RefreshDocumentFileAccessHistries()
                     If _activeDocument.TubingSystems.Count > 0 Then
                         '系統を所有している場合
