@@ -610,6 +610,8 @@ Partial Public Class MainWindow
                 ' result of zero or less is rejected by the timer.
                 Me._autoSaveTimer.Interval = Me._root.AppConfig.AutoSaveMinutes * 60 * 1000
                 Me._autoSaveTimer.Enabled = True
+            Else
+                Me._autoSaveTimer.Enabled = False
             End If
 
             If Me._activeSystem IsNot Nothing Then

@@ -150,6 +150,15 @@ Public Class ToolsTests
             Assert.Equal(7, config.AutoSaveMinutes)
             Assert.True(timer.Enabled)
             Assert.Equal(7 * 60 * 1000, timer.Interval)
+
+            ' Turned off again, no more backups are made.
+            ProgramUnderTest.WhenShown(Of Application_Option)(Sub(dialog)
+                                                                  Ctl(Of CheckBox)(dialog, "_autoSaveingCheckBox").Checked = False
+                                                                  Ctl(Of Button)(dialog, "_okButton").PerformClick()
+                                                              End Sub)
+            Ribbon("_appSettingButton").PerformClick()
+            Assert.False(config.AutoSave)
+            Assert.False(timer.Enabled)
         Finally
             config.AutoSave = wasOn
             config.AutoSaveMinutes = wasMinutes
