@@ -640,7 +640,7 @@ Public Class Document
             'Make TemporaryFile
             openTemporaryFile = CopyTemporaryFile(filePath)
             If openTemporaryFile Is Nothing Then
-                conclusion = OpenErrorType.TemporaryCopyError
+                conclusion = If(File.Exists(filePath), OpenErrorType.TemporaryCopyError, OpenErrorType.NonFileError)
             End If
 
             If conclusion = OpenErrorType.Success Then

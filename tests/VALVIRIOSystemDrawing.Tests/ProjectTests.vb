@@ -196,6 +196,13 @@ Public Class ProjectTests
         ClickLink("_removeRecentAllLinkLabel")
         Assert.Empty(Window.FileAccessHistries)
         Assert.Null(RecentLink(other))
+
+        ' An entry whose file has gone says so and offers to drop the entry.
+        Dim gone = SavedProject()
+        File.Delete(gone)
+        ProgramUnderTest.Answer("OK", Sub(box) ProgramUnderTest.Answer("Yes"))
+        ClickLink(RecentLink(gone))
+        Assert.Empty(Window.FileAccessHistries)
     End Sub
 
     ''' <summary>
