@@ -196,6 +196,13 @@ Public Class ProjectTests
         ClickLink("_removeRecentAllLinkLabel")
         Assert.Empty(Window.FileAccessHistries)
         Assert.Null(RecentLink(other))
+
+        ' An entry whose file has gone says so and offers to drop the entry.
+        Dim gone = SavedProject()
+        File.Delete(gone)
+        ProgramUnderTest.Answer("OK", Sub(box) ProgramUnderTest.Answer("Yes"))
+        ClickLink(RecentLink(gone))
+        Assert.Empty(Window.FileAccessHistries)
     End Sub
 
     ''' <summary>
@@ -233,6 +240,23 @@ Public Class ProjectTests
             ProgramUnderTest.Raise(Window, "OnActivated", EventArgs.Empty)
             ProgramUnderTest.Raise(Window, "OnShown", EventArgs.Empty)
             Assert.Equal("100%", _program.Control(Of C1.Win.C1Ribbon.RibbonLabel)("_zoomLabel").Text)
+        Finally
+            field("_commandLineArgs").SetValue(Window, New String() {})
+            field("_bootLoadStatus").SetValue(Window, 0)
+        End Try
+
+        ' A file named with /TempFile opens untitled and is deleted; the recent list keeps its entries.
+        _program.CloseProject()
+        Dim temp = TempProjectPath()
+        File.Copy(target, temp)
+        field("_commandLineArgs").SetValue(Window, New String() {temp, "/TempFile"})
+        field("_initializeActivated").SetValue(Window, True)
+        Try
+            ProgramUnderTest.Raise(Window, "OnActivated", EventArgs.Empty)
+            ProgramUnderTest.Raise(Window, "OnShown", EventArgs.Empty)
+            Assert.Equal("", Window.ActiveDocument.FilePath)
+            Assert.False(File.Exists(temp))
+            Assert.Equal(target, Window.FileAccessHistries.First())
         Finally
             field("_commandLineArgs").SetValue(Window, New String() {})
             field("_bootLoadStatus").SetValue(Window, 0)
