@@ -706,7 +706,7 @@ Partial Public Class SPGDSSdoWrapper
     ''' <summary>検索する図形の種類（ユニット）</summary>
     Private Const ArcType As SdoShapeTypes = SdoShapeTypes.イメージ
     ''' <summary>検索する図形の種類（配管）</summary>
-    Private Const LineType As SdoShapeTypes = SdoShapeTypes.線分
+    Private Const LineType As SdoShapeTypes = SdoShapeTypes.None
 
     ''' <summary>
     ''' ユニット図形の位置チェック：移動・追加先で他のユニット図形と重なる場合はFalse

@@ -1,7 +1,9 @@
 ''' <summary>
 ''' Members without a value count up from the one before. 室外機 is 1, 室内機 is 2, 全熱交換ユニット is pinned
 ''' at 3, and 氷蓄熱ユニット follows as 4. Every later member has an implicit number, so inserting or
-''' removing one renumbers all members after it.
+''' removing one renumbers all members after it. The drop guide's names PageBreakS, HeaderJointLine,
+''' HeaderJointTubeChange and CompIn3 are the placed kinds (PageBreak, エンドキャップ, ボールバルブ, シャットオフバルブ)
+''' whose drop it checks; the member after each keeps its number.
 ''' </summary>
 Public Enum ObjectTypeKeys
 
@@ -217,8 +219,8 @@ Public Enum ObjectTypeKeys
     CenterHole
     CenterLine
     CheckComment
-    CompIn3
-    ContinueLine
+    CompIn3 = シャットオフバルブ
+    ContinueLine = 60
     ControlModule
     Controller
     Damper
@@ -233,9 +235,9 @@ Public Enum ObjectTypeKeys
     FillArea
     FlowSensor
     GasHorizontalHeader
-    HeaderJointLine
-    HeaderJointTubeChange
-    HeatSourceIDU
+    HeaderJointLine = エンドキャップ
+    HeaderJointTubeChange = ボールバルブ
+    HeatSourceIDU = 77
     Hole
     HotWaterBax
     HotWaterIDU
@@ -248,8 +250,8 @@ Public Enum ObjectTypeKeys
     ObverseCoord
     OriginSheet
     PMV
-    PageBreakS
-    Refrigerant
+    PageBreakS = PageBreak
+    Refrigerant = 91
     RefrigeratingPipe
     RegistanceTable
     RemoteController

@@ -398,14 +398,42 @@ Public Class UnitTests
         Dim items = list.Items.Cast(Of ListViewItem)().Where(Function(i) TypeOf i.Tag Is AccessoriesEnum).ToList()
         Assert.NotEmpty(items)
         For Each item In items
-            list.SelectedItems.Clear()
-            item.Selected = True
-            GetType(MainWindow).GetMethod("_unitListView_Click", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(_program.Window, {list, EventArgs.Empty})
-            Dim e As New DragEventArgs(New DataObject(item), 0, pt.X, pt.Y, DragDropEffects.All, DragDropEffects.None)
-            ProgramUnderTest.Raise(_program.Page.WindowClient, "OnDragOver", e)
-            _program.Control(Of SPGDSSdoWrapper)("_sdoWrapper").EndDragDropMode()
-            Assert.Equal(DragDropEffects.None, e.Effect)
+            Assert.Equal(DragDropEffects.None, DragOver(item, pt))
         Next
+    End Sub
+
+    ''' <summary>What the drop guide lets the accessory tool box item do when it is dragged over screen point pt.</summary>
+    Private Function DragOver(item As ListViewItem, pt As Point) As DragDropEffects
+        Dim list = _program.Control(Of ListView)("_accessoryListView")
+        list.SelectedItems.Clear()
+        item.Selected = True
+        GetType(MainWindow).GetMethod("_unitListView_Click", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(_program.Window, {list, EventArgs.Empty})
+        Dim e As New DragEventArgs(New DataObject(item), 0, pt.X, pt.Y, DragDropEffects.All, DragDropEffects.None)
+        ProgramUnderTest.Raise(_program.Page.WindowClient, "OnDragOver", e)
+        _program.Control(Of SPGDSSdoWrapper)("_sdoWrapper").EndDragDropMode()
+        Return e.Effect
+    End Function
+
+    ' The guide finds the pipes (right-angle polylines) under the point: a ball valve or shut-off valve goes on a
+    ' pipe, a page break only on the pipe from the outdoor unit to a branch, and none of them beside the pipes.
+    <Fact>
+    Public Sub PipeAccessoriesAreGuidedOntoThePipes()
+        Drop(Of FixedOutdoorUnit)(300, 100)
+        Drop(Of FixedIndoorUnit)(150, 400)
+        Drop(Of FixedIndoorUnit)(450, 400)
+        ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
+        Ribbon("_autoTubeRibbonButton")
+        Dim onPipe = Function(fromOutdoorUnit As Boolean)
+                         Dim tube = System.Tubes.Cast(Of Tube)().First(Function(t) TypeOf t.InItems(0) Is OutdoorUnit = fromOutdoorUnit)
+                         Dim line = tube.Shape.Vertexes.ToLineList(False).OrderByDescending(Function(l) l.Length).First()
+                         Return _program.Page.WindowClient.PointToScreen(_program.Page.ScreenDevice.GetDevicePoint((line.P1.X + line.P2.X) / 2, (line.P1.Y + line.P2.Y) / 2))
+                     End Function
+        Dim beside = _program.Page.WindowClient.PointToScreen(New Point(600, 600))
+        Dim item = Function(text As String) _program.Control(Of ListView)("_accessoryListView").Items.Cast(Of ListViewItem)().First(Function(i) i.Text.StartsWith(text))
+        For Each valve In {"Ball Valve", "Shut-off valve"}
+            Assert.Equal({DragDropEffects.Move, DragDropEffects.None}, {DragOver(item(valve), onPipe(False)), DragOver(item(valve), beside)})
+        Next
+        Assert.Equal({DragDropEffects.Move, DragDropEffects.None, DragDropEffects.None}, {DragOver(item("Page Break"), onPipe(True)), DragOver(item("Page Break"), onPipe(False)), DragOver(item("Page Break"), beside)})
     End Sub
 
     ' The Delete key is the shortcut of the ribbon's hidden delete button.
