@@ -276,13 +276,15 @@ Public Class DesignModeTests
     ''' <summary>
     ''' A new system's Type list names each VRF division of the master data, and the one picked is the
     ''' division whose outdoor units the outdoor unit dialog then offers (the heat recovery division
-    ''' was missing: no indoor unit listed its outdoor unit).
+    ''' was missing: no indoor unit listed its outdoor unit), each with its three-phase power supply as its
+    ''' electrical summary (the master data gave none: the summary stayed empty).
     ''' </summary>
     <Fact>
     Public Sub NewSystemTypeListGivesEachVrfDivision()
         Dim vrf = FixedDatas.SystemDivisions.Cast(Of FixedSystemDivision)().Where(Function(d) d.SystemModelKey = GlobalModule.ProductEnum.VRF AndAlso Not d.HideFlag).OrderBy(Function(d) d.Key).ToArray()
         Dim listed As String() = Nothing
         Dim given As New List(Of Integer())
+        Dim summaries As New List(Of String)
         Dim pick As Action(Of DesignDialog, Integer) = Nothing
         pick = Sub(design, i)
                    ProgramUnderTest.WhenShown(Of SelectDesignSystemDialog)(
@@ -293,6 +295,7 @@ Public Class DesignModeTests
                            ProgramUnderTest.WhenShown(Of OutdoorUnitProperty)(
                                Sub(ou)
                                    Try
+                                       summaries.Add(ProgramUnderTest.Field(Of Label)(ou, "_sammary").Text)
                                        given.Add(ProgramUnderTest.Field(Of ComboBox)(ou, "_typeCombobox").Items.Cast(Of String)().Select(Function(m) FixedDatas.OutdoorUnits.Cast(Of FixedOutdoorUnit)().First(Function(u) u.ModelName = m).DivisionKey).Distinct().ToArray())
                                    Finally
                                        ProgramUnderTest.Field(Of Button)(ou, "_cancelButton").PerformClick()
@@ -307,6 +310,7 @@ Public Class DesignModeTests
         NewDesignProject(Sub(design) NewIndoorUnit(design, Sub(d) pick(design, 0)))
         Assert.Equal(vrf.Select(Function(d) d.DivisionName).OrderBy(Function(n) n), listed.OrderBy(Function(n) n))
         Assert.Equal(vrf.Select(Function(d) {d.Key}), given)
+        Assert.All(summaries, Sub(s) Assert.Equal("3N AC 380-400-415V 50Hz", s))
     End Sub
     ''' <summary>
     ''' Rooms... in the properties of a unit of the new system (a double click on it in the Combination
