@@ -1367,9 +1367,11 @@ Public Module GlobalModule
         LowPlus = 4
         Low = 5
         High = 6
-        MEDIUM1
+        ' The design import brings a sheet's speed within a model's speeds: one-speed models to MEDIUM1 and three-speed
+        ' ones from High to MEDIUM3, both High, the top speed each model has (Document.GetProjectDefaultFanSpeed).
+        MEDIUM1 = High
         MEDIUM2
-        MEDIUM3
+        MEDIUM3 = High
         LowMedium
         SpeedHI = High
         SpeedMediumPlus = MediumPlus

@@ -352,4 +352,33 @@ Public Class DesignModeTests
         Assert.True(columns > 2)
     End Sub
 
+    ''' <summary>
+    ''' The indoor unit list exported from the design dialog and imported into it again keeps the fan speed of a
+    ''' three-speed unit at High (it came back as a speed of no name, shown as "----").
+    ''' </summary>
+    <Fact>
+    Public Sub ExportedIndoorUnitListImportsBackWithItsFanSpeed()
+        Dim target = IO.Path.Combine(_program.UserFolder, "units.xlsx")
+        ' As ProgramUnderTest.ChooseFile, for the file dialogs titled Export and Import.
+        Dim all As Func(Of Control, IEnumerable(Of Control)) = Nothing
+        all = Function(c) {c}.Concat(c.Controls.Cast(Of Control)().SelectMany(Function(x) all(x)))
+        Dim chooseFile = Sub(title As String) ProgramUnderTest.WhenShown(Function(f) f.Text = MultiLanguageUtility.ResourceUtility.GetInstance().GetString(title),
+                                                                          Sub(f)
+                                                                              all(f).OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown AndAlso c.GetType() Is GetType(ComboBox)).Text = target
+                                                                              all(f).OfType(Of Button)().First(Function(c) {"Save", "Open"}.Contains(c.Text.Replace("&", ""))).PerformClick()
+                                                                          End Sub)
+        Dim speeds As FanSpeeds() = Nothing
+        NewDesignProject(Sub(design) NewIndoorUnit(design, Sub(d)
+                                                               chooseFile("D0033F0007")
+                                                               ProgramUnderTest.Answer("No")
+                                                               ProgramUnderTest.Field(Of Button)(design, "_exportButton").PerformClick()
+                                                               ' No: the imported units are added to the list.
+                                                               ProgramUnderTest.Answer("No", Sub(box) chooseFile("D0033F0006"))
+                                                               ProgramUnderTest.Field(Of Button)(design, "_importButton").PerformClick()
+                                                               speeds = ProgramUnderTest.Field(Of List(Of IndoorUnit))(design, "_iuList").Select(Function(u) u.FanSpeed).ToArray()
+                                                               CloseUnsaved(design)
+                                                           End Sub, Sub(iu) ProgramUnderTest.Field(Of ComboBox)(iu, "_typeComboBox").SelectedIndex = 1))
+        Assert.Equal({FanSpeeds.High, FanSpeeds.High}, speeds)
+    End Sub
+
 End Class
