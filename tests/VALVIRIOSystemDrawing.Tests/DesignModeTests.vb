@@ -359,14 +359,7 @@ Public Class DesignModeTests
     <Fact>
     Public Sub ExportedIndoorUnitListImportsBackWithItsFanSpeed()
         Dim target = IO.Path.Combine(_program.UserFolder, "units.xlsx")
-        ' As ProgramUnderTest.ChooseFile, for the file dialogs titled Export and Import.
-        Dim all As Func(Of Control, IEnumerable(Of Control)) = Nothing
-        all = Function(c) {c}.Concat(c.Controls.Cast(Of Control)().SelectMany(Function(x) all(x)))
-        Dim chooseFile = Sub(title As String) ProgramUnderTest.WhenShown(Function(f) f.Text = MultiLanguageUtility.ResourceUtility.GetInstance().GetString(title),
-                                                                          Sub(f)
-                                                                              all(f).OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown AndAlso c.GetType() Is GetType(ComboBox)).Text = target
-                                                                              all(f).OfType(Of Button)().First(Function(c) {"Save", "Open"}.Contains(c.Text.Replace("&", ""))).PerformClick()
-                                                                          End Sub)
+        Dim chooseFile = Sub(title As String) ProgramUnderTest.ChooseFile(target, MultiLanguageUtility.ResourceUtility.GetInstance().GetString(title))
         Dim speeds As FanSpeeds() = Nothing
         NewDesignProject(Sub(design) NewIndoorUnit(design, Sub(d)
                                                                chooseFile("D0033F0007")

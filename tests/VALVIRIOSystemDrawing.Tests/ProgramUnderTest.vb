@@ -148,9 +148,9 @@ Public Class ProgramUnderTest
         Throw New MissingMemberException(target.GetType().Name, name)
     End Function
 
-    ''' <summary>Enters a path into the next open or save file dialog and confirms it.</summary>
-    Public Shared Sub ChooseFile(filePath As String)
-        WhenShown(Function(f) f.Text = "Save As" OrElse f.Text = "Open",
+    ''' <summary>Enters a path into the next open or save file dialog (or the one of the given title) and confirms it.</summary>
+    Public Shared Sub ChooseFile(filePath As String, Optional title As String = Nothing)
+        WhenShown(Function(f) If(title Is Nothing, f.Text = "Save As" OrElse f.Text = "Open", f.Text = title),
                   Sub(f)
                       Dim all = Descendants(f).ToList()
                       all.OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown AndAlso c.GetType() Is GetType(ComboBox)).Text = filePath
