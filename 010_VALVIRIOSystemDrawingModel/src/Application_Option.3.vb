@@ -513,10 +513,11 @@ Partial Public Class Application_Option
 		targetData.Outdoor.DB.Cooling = GetCellData(sheet.GetValueByAddress(rowIndex, 6))
 		targetData.Outdoor.WB.Heating = GetCellData(sheet.GetValueByAddress(rowIndex, 7))
 
-		' Only these eight cells are imported. FreshAir DB cooling and fresh-air RH have no column
-		' in the template.
+		' Fresh-air RH is recalculated from the fresh-air DB and WB, as the internal RH is.
 		targetData.FreshAir.WB.Cooling = GetCellData(sheet.GetValueByAddress(rowIndex, 8))
 		targetData.FreshAir.DB.Heating = GetCellData(sheet.GetValueByAddress(rowIndex, 9))
+		targetData.FreshAir.DB.Cooling = GetCellData(sheet.GetValueByAddress(rowIndex, 10))
+		targetData.FreshAir.RH.Cooling = Me._calcSub.CalcRH(targetData.isImperial, targetData.FreshAir.DB.Cooling, targetData.FreshAir.WB.Cooling, CalcTemperature.RHKind.Cool, CalcTemperature.RHType.Internal)
 	End Sub
 
 	''' <summary>
@@ -712,6 +713,7 @@ Partial Public Class Application_Option
 			sheet.SetValueByAddress(rowNo, 7, data.Outdoor.WB.Heating)
 			sheet.SetValueByAddress(rowNo, 8, data.FreshAir.WB.Cooling)
 			sheet.SetValueByAddress(rowNo, 9, data.FreshAir.DB.Heating)
+			sheet.SetValueByAddress(rowNo, 10, data.FreshAir.DB.Cooling)
 			row += 1
 		Next
 

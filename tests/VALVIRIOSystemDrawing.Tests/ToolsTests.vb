@@ -295,8 +295,13 @@ Public Class ToolsTests
         Dim book = Path.Combine(_program.UserFolder, "profiles.xlsx")
         Dim before As List(Of String) = Nothing
         Dim after As List(Of String) = Nothing
+        Dim office As DesignCondition = Nothing
         Dim profiles = _program.AppConfig.DesignConditions
-        profiles.Add().Name = "Office summer"
+        With profiles.Add()
+            .Name = "Office summer"
+            .FreshAir.DB.Cooling = 33D
+            .FreshAir.WB.Cooling = 26D
+        End With
         profiles.Add().Name = "Shop winter"
         ProgramUnderTest.WhenShown(Of Application_Option)(Sub(dialog)
                                                               Dim tabs = Ctl(Of TabControl)(dialog, "_mainTabControl")
@@ -308,6 +313,7 @@ Public Class ToolsTests
                                                               WhenPathAsked(book)
                                                               AnsweringMessages(DialogResult.OK, Sub() Ctl(Of Button)(dialog, "_importButton").PerformClick())
                                                               after = list.Items.Cast(Of Object).Select(Function(i) CStr(i)).ToList()
+                                                              office = Ctl(Of DesignConditions)(dialog, "_activeDesignConditions").Cast(Of DesignCondition)().First(Function(d) d.Name = "Office summer")
                                                               Ctl(Of Button)(dialog, "_cancelButton").PerformClick()
                                                           End Sub)
         Try
@@ -318,6 +324,9 @@ Public Class ToolsTests
         Assert.True(File.Exists(book))
         Assert.Equal({"Office summer", "Shop winter"}, before)
         Assert.Equal(before, after)
+        ' The fresh air's cooling DB comes back too, and its RH follows its DB and WB.
+        Assert.Equal(33D, office.FreshAir.DB.Cooling)
+        Assert.InRange(office.FreshAir.RH.Cooling, 50D, 70D)
     End Sub
 #End Region
 
