@@ -88,9 +88,10 @@ Partial Public Class FileProperty
 
             ' The limits are fetched in the base unit and converted to the display unit
             ' because aDec is compared exactly as typed. Only after it passes is the value
-            ' converted back to the base unit for storage.
-            temp_min = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, temp_min)
-            temp_max = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, temp_max)
+            ' converted back to the base unit for storage. Unbounded limits (Area, Volume, Load, Floor)
+            ' stay unbounded: in Fahrenheit their conversion overflows.
+            If temp_min <> Decimal.MinValue Then temp_min = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, temp_min)
+            If temp_max <> Decimal.MaxValue Then temp_max = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, temp_max)
 
             If aDec < temp_min OrElse aDec > temp_max Then
                 aIsRangeEntered = False

@@ -395,6 +395,47 @@ Public Class ProjectTests
         Assert.Equal({"For VRF calculation", "Restricted", "Mechanical"}, shown)
     End Sub
 
+    ''' <summary>
+    ''' System Properties ▸ Rooms of a project in °F: a room exported to a Floors and Rooms workbook imports back
+    ''' (its area, volume and load cells were checked against limits overflowing in °F).
+    ''' </summary>
+    <Fact>
+    Public Sub RoomsExportedToExcelImportBackInFahrenheit()
+        ' An R454B system: an R32 system's rooms are not exported.
+        _program.NewDragAndDropProject(Function(d) d.RefrigerantType <> RefrigerantTypeKeys.R32).UnitSetting.UnitSettingDict(PhysicalUnitType.Temperature) = PhysicalUnit.FahrenHeit
+        Dim book = Path.Combine(_program.UserFolder, "rooms.xlsx")
+        Dim messages As New List(Of String)
+        Dim rooms = 0
+        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog)
+                                                        Dim grid = ProgramUnderTest.Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(dialog, "_roomsGrid")
+                                                        ProgramUnderTest.Field(Of TabControl)(dialog, "_propertyTab").SelectedTab = ProgramUnderTest.Field(Of TabPage)(dialog, "_roomTabPage")
+                                                        Press(dialog, "_newRoomButton")
+                                                        grid.StartEditing(grid.Rows.Count - 1, 2, "H"c)
+                                                        grid.Editor.Text = "Hall"
+                                                        grid.FinishEditing()
+                                                        Press(dialog, "_exportButton")
+                                                        Press(dialog, "_importButton")
+                                                        rooms = grid.Rows.Count - grid.Rows.Fixed
+                                                        Press(dialog, "_cancelButton")
+                                                    End Sub)
+        ' The file dialogs get the workbook's path; Export's offer to open it is answered No.
+        Using ProgramUnderTest.Answering(Function(f)
+                                             If f.GetType().Name = "DialogForm" Then
+                                                 Dim fileDialog = ProgramUnderTest.Field(Of CommonDialog)(f, "owner")
+                                                 ProgramUnderTest.Field(Of ComboBox)(fileDialog, "fileNameComboBox").Text = book
+                                                 ProgramUnderTest.Field(Of Button)(fileDialog, "openSaveButton").PerformClick()
+                                             ElseIf ProgramUnderTest.IsMessageBox(f) Then
+                                                 messages.Add(ProgramUnderTest.Field(Of String)(f, "msgbox_text"))
+                                                 f.DialogResult = DialogResult.No
+                                             End If
+                                             Return True
+                                         End Function)
+            Click("_systemRibbonButton")
+        End Using
+        Assert.Equal({MultiLanguageUtility.ResourceUtility.GetInstance.GetString("D0053M0003")}, messages)
+        Assert.Equal(2, rooms)
+    End Sub
+
     ''' <summary>A new project left at the Dx kit (DDC) mode Standard is not taken for High Ambient.</summary>
     <Fact>
     Public Sub NewProjectLeftAtDxKitModeStandardIsNotHighAmbient()
