@@ -1577,7 +1577,8 @@ Public Module GlobalModule
         Multiple = Building
         SingleFloor = 21
         StoryPolicy
-        MultiFloor
+        ' The main window's background adjustment takes the active floor's image in a system drawn per floor.
+        MultiFloor = Building
         SystemFloor = [Single]
         FloorSystem = 25
         Basement = Building

@@ -148,6 +148,37 @@ Public Class ViewTests
     End Sub
 
     ''' <summary>
+    ''' Job 11 on a system drawn per floor: an image loaded on 1F, another on 2F; on 2F the ribbon's Adjust BG
+    ''' shows and its scale-up enlarges 2F's image alone (both images matched, so Adjust BG was hidden and
+    ''' scale-up threw NullReferenceException).
+    ''' </summary>
+    <Fact>
+    Public Sub BackgroundAdjustScalesTheActiveFloorsImage()
+        Dim doc = _program.NewDragAndDropProject()
+        _program.SeparateDrawingsForTwoFloors()
+        For Each floor In {"1F", "2F"}
+            _program.ShowFloor(floor)
+            Dim image = WriteImage(floor & ".png", 200, 100)
+            ProgramUnderTest.WhenShown(Of BackGroundDialog)(
+                Sub(dialog)
+                    ChooseFile(image)
+                    Find(Of Button)(dialog, "_insertImageButton").PerformClick()
+                    Find(Of Button)(dialog, "_okButton").PerformClick()
+                End Sub)
+            Click("_backgroundImageRibbonButton")
+        Next
+        Dim images = doc.BackGroundCollection.Cast(Of BackGroundObject)().OrderBy(Function(b) b.FloorKey = doc.ActiveSystem.ActiveFloorKey).ToList()
+        Dim widths = images.Select(Function(b) b.Shape.Width).ToList()
+
+        Dim adjust = _program.Control(Of C1.Win.C1Ribbon.RibbonCheckBox)("_adjustBgRibbonCheckBox")
+        Assert.True(adjust.Visible)
+        adjust.Checked = True
+        Click("_bgScaleUpButton")
+        Assert.Equal(widths(0), images(0).Shape.Width)
+        Assert.Equal(widths(1) + 50, images(1).Shape.Width, 3)
+    End Sub
+
+    ''' <summary>
     ''' Job 10: a project zoomed in and saved with a display option ticked, closed and opened again by File ▸ Open:
     ''' the option comes back ticked, and the zoom label beside the slider shows the opened page's zoom (the open
     ''' set the page's zoom, already 100, to 100, so nothing told the label).
