@@ -293,9 +293,9 @@ Partial Public Class SPGDSSdoWrapper
                             newEndLine = headerJointObj.Shape.FunctionPoints(i).Location
                             Select Case headerJointObj.Direction
                                 Case HeaderJointDirectionKeys.Up
-                                    newEndLine.Y -= 20 '書き込む箇所は1mm単位のため
+                                    newEndLine.Y += 20 '書き込む箇所は1mm単位のため
                                 Case HeaderJointDirectionKeys.Down
-                                    newEndLine.Y += 20
+                                    newEndLine.Y -= 20
                                 Case HeaderJointDirectionKeys.Left
                                     newEndLine.X -= 20
                                 Case HeaderJointDirectionKeys.Right

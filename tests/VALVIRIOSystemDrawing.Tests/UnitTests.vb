@@ -423,7 +423,8 @@ Public Class UnitTests
     End Function
 
     ' The guide finds the pipes (right-angle polylines) under the point: a ball valve or shut-off valve goes on a
-    ' pipe, a page break only on the pipe from the outdoor unit to a branch, and none of them beside the pipes.
+    ' pipe, a page break only on the pipe from the outdoor unit to a branch, and none of them beside the pipes. An end
+    ' cap goes on a new header kit's free outlet and closes a pipe 20 below it (it was refused, and dropped inside the kit).
     <Fact>
     Public Sub PipeAccessoriesAreGuidedOntoThePipes()
         Drop(Of FixedOutdoorUnit)(300, 100)
@@ -442,6 +443,12 @@ Public Class UnitTests
             Assert.Equal({DragDropEffects.Move, DragDropEffects.None}, {DragOver(item(valve), onPipe(False)), DragOver(item(valve), beside)})
         Next
         Assert.Equal({DragDropEffects.Move, DragDropEffects.None, DragDropEffects.None}, {DragOver(item("Page Break"), onPipe(True)), DragOver(item("Page Break"), onPipe(False)), DragOver(item("Page Break"), beside)})
+        _program.Drop(600, 250, "_accessoryListView", Function(tag) TypeOf tag Is FixedHeaderBranch)
+        Dim outlet = System.HeaderJoints.Cast(Of HeaderJoint)().Single().Shape.FunctionPoints(2).Location
+        Dim atOutlet = _program.Page.ScreenDevice.GetDevicePoint(outlet.X, outlet.Y)
+        Assert.Equal(DragDropEffects.Move, DragOver(item("End Cap"), _program.Page.WindowClient.PointToScreen(atOutlet)))
+        _program.Drop(atOutlet.X, atOutlet.Y, "_accessoryListView", Function(tag) GetObjectType(tag) = ObjectTypeKeys.エンドキャップ)
+        Assert.Equal(outlet.Y - 20, System.EndCaps.Cast(Of EndCap)().Single().Shape.Pin.Y)
     End Sub
 
     ' The Delete key is the shortcut of the ribbon's hidden delete button.

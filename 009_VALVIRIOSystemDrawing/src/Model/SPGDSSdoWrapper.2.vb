@@ -1585,28 +1585,28 @@ Partial Public Class SPGDSSdoWrapper
                                                     newEndCap.Direction = GlobalModule.EndCapDirectionKeys.Down
                                                     endCapImage = _activeSystem.Document.ImageManager.GetImage("endcap")
 
-                                                    endCapPin.Y -= 20
+                                                    endCapPin.Y += 20
 
                                                     newTubeShape.Vertexes.Add(endCapPin)
                                                 Case GlobalModule.HeaderJointDirectionKeys.Right
                                                     newEndCap.Direction = GlobalModule.EndCapDirectionKeys.Left
                                                     endCapImage = _activeSystem.Document.ImageManager.GetImage("endcap_right")
 
-                                                    endCapPin.X -= 20
+                                                    endCapPin.X += 20
 
                                                     newTubeShape.Vertexes.Add(endCapPin)
                                                 Case GlobalModule.HeaderJointDirectionKeys.Left
                                                     newEndCap.Direction = GlobalModule.EndCapDirectionKeys.Right
                                                     endCapImage = _activeSystem.Document.ImageManager.GetImage("endcap_left")
 
-                                                    endCapPin.X += 20
+                                                    endCapPin.X -= 20
 
                                                     newTubeShape.Vertexes.Add(endCapPin)
                                                 Case GlobalModule.HeaderJointDirectionKeys.Down
                                                     newEndCap.Direction = GlobalModule.EndCapDirectionKeys.Up
                                                     endCapImage = _activeSystem.Document.ImageManager.GetImage("endcap_down")
 
-                                                    endCapPin.Y += 20
+                                                    endCapPin.Y -= 20
 
                                                     newTubeShape.Vertexes.Add(endCapPin)
                                             End Select
