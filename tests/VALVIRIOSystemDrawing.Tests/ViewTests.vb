@@ -147,6 +147,16 @@ Public Class ViewTests
         End Using
     End Sub
 
+    ''' <summary>Answers the next background dialog: the image inserted, OK.</summary>
+    Private Sub InsertBackground(image As String)
+        ProgramUnderTest.WhenShown(Of BackGroundDialog)(
+            Sub(dialog)
+                ChooseFile(image)
+                Find(Of Button)(dialog, "_insertImageButton").PerformClick()
+                Find(Of Button)(dialog, "_okButton").PerformClick()
+            End Sub)
+    End Sub
+
     ''' <summary>
     ''' Job 11 on a system drawn per floor: an image loaded on 1F, another on 2F; on 2F the ribbon's Adjust BG
     ''' shows and its scale-up enlarges 2F's image alone (both images matched, so Adjust BG was hidden and
@@ -159,12 +169,7 @@ Public Class ViewTests
         For Each floor In {"1F", "2F"}
             _program.ShowFloor(floor)
             Dim image = WriteImage(floor & ".png", 200, 100)
-            ProgramUnderTest.WhenShown(Of BackGroundDialog)(
-                Sub(dialog)
-                    ChooseFile(image)
-                    Find(Of Button)(dialog, "_insertImageButton").PerformClick()
-                    Find(Of Button)(dialog, "_okButton").PerformClick()
-                End Sub)
+            InsertBackground(image)
             Click("_backgroundImageRibbonButton")
         Next
         Dim images = doc.BackGroundCollection.Cast(Of BackGroundObject)().OrderBy(Function(b) b.FloorKey = doc.ActiveSystem.ActiveFloorKey).ToList()
@@ -404,12 +409,7 @@ Public Class ViewTests
                 diagramPage._windowPictureBox_MouseDoubleClick(Nothing, New MouseEventArgs(MouseButtons.Left, 2, 10, 10, 0))
                 editedText = label.Text
 
-                ProgramUnderTest.WhenShown(Of BackGroundDialog)(
-                    Sub(dialog)
-                        ChooseFile(image)
-                        Find(Of Button)(dialog, "_insertImageButton").PerformClick()
-                        Find(Of Button)(dialog, "_okButton").PerformClick()
-                    End Sub)
+                InsertBackground(image)
                 Find(Of Button)(editor, "Button_LoadBGImage").PerformClick()
 
                 ProgramUnderTest.WhenShown(Of TextTemplateDialog)(
