@@ -1555,7 +1555,8 @@ Public Module GlobalModule
         None = 0
         Building
         [Single] = None
-        Floor = 3
+        ' The print item dialog lists a floor node per floor of a system drawn per floor; its details read that system as Building.
+        Floor = Building
         Vertical_VRF = Building
         ' The wrapper's drop and paste give a unit its floor's elevation in a system drawn per floor.
         Elevation_along_Floor = Building

@@ -573,6 +573,58 @@ Public Class OutputTests
         Assert.Contains(printed.Shapes.Cast(Of SdoShape)(), Function(s) s.LayerKey = ReservedLayerKeys.RefrigerantTubing)
     End Sub
 
+    ''' <summary>
+    ''' A system drawn per floor in a print item: the item dialog lists each floor's piping and wiring, and the
+    ''' floor's refrigerant piping pasted into a new item brings that floor's units and pipes onto its page.
+    ''' </summary>
+    <PrinterFact>
+    Public Sub PrintItemTakesOneFloorOfASystemDrawnPerFloor()
+        _program.CloseProject()
+        _program.NewDragAndDropProject()
+        _program.SeparateDrawingsForTwoFloors()
+        _program.PipeTwoFloors()
+        ' The dialog lists a system whose units and risers stand on their block centres, where a move puts them.
+        For Each shape In System.SdoPage.Shapes.Cast(Of SdoShape)().Where(Function(s) TypeOf s.Tag Is OutdoorUnit OrElse TypeOf s.Tag Is IndoorUnit OrElse TypeOf s.Tag Is Riser).ToList()
+            shape.Pin = GlobalModule.GetBlockCenter(shape.Pin)
+        Next
+        Dim floors As New List(Of String)
+        Run("_excelOutButton", Function(f)
+                                   If TypeOf f Is PrintDialog Then
+                                       Click(f, "_editSystemsButton")
+                                       f.Close()
+                                       Return True
+                                   End If
+                                   If TypeOf f Is printItemEditDialog Then
+                                       ClickTool(f, "newItemToolStripButton")
+                                       Dim tree = Find(Of TreeView)(f, Function(t) t.Name = "systemTreeView")
+                                       floors.AddRange(tree.Nodes(0).Nodes.Cast(Of TreeNode)().Where(Function(n) TypeOf n.Tag Is Floor).Select(Function(n) n.Text))
+                                       If floors.Any() Then
+                                           tree.SelectedNode = tree.Nodes(0).Nodes(0).Nodes(0)
+                                           ProgramUnderTest.Raise(tree, "OnNodeMouseClick", New TreeNodeMouseClickEventArgs(tree.SelectedNode, MouseButtons.Left, 1, 0, 0))
+                                           Dim page = ProgramUnderTest.Field(Of SdoPage)(f, "_sdoPage")
+                                           For Each m In {"OnMouseMove", "OnMouseDown", "OnMouseUp"}
+                                               ProgramUnderTest.Raise(page.WindowClient, m, New MouseEventArgs(If(m = "OnMouseMove", MouseButtons.None, MouseButtons.Left), 1, 50, 50, 0))
+                                           Next
+                                       End If
+                                       f.Close()
+                                       Return True
+                                   End If
+                                   If TypeOf f Is PrintItemProperty Then
+                                       Click(f, "OK")
+                                       Return True
+                                   End If
+                                   Return False
+                               End Function)
+        Assert.Equal({"1F", "2F"}, floors)
+        Dim item = Assert.Single(_program.Window.ActiveDocument.SystemDiagramPrintItems.Cast(Of SystemDiaglamPrintItem)())
+        Assert.Equal("1F", Assert.Single(item.Details).Floor.FloorName)
+        Dim printed As New SdoPage(New SdoRoot())
+        item.InitShapes(printed.Shapes)
+        ' 1F holds the outdoor unit and one indoor unit.
+        Assert.Equal(2, printed.Shapes.Cast(Of SdoShape)().Count(Function(s) TypeOf s.Tag Is OutdoorUnit OrElse TypeOf s.Tag Is IndoorUnit))
+        Assert.Contains(printed.Shapes.Cast(Of SdoShape)(), Function(s) s.LayerKey = ReservedLayerKeys.RefrigerantTubing)
+    End Sub
+
     <Fact>
     Public Sub AutoCadExportReadsBackWithTheSystemsUnits()
         ' A ventilator too, with the Central Controls tab never shown: its thumbnail, which gives the
