@@ -533,14 +533,7 @@ Public Class OutputTests
                                        ClickTool(f, "newItemToolStripButton")
                                        ' The ventilators' control wiring pasted onto the new item's page.
                                        Dim tree = Find(Of TreeView)(f, Function(t) t.Name = "systemTreeView")
-                                       tree.SelectedNode = tree.Nodes(0).Nodes(0)
-                                       ProgramUnderTest.Raise(tree, "OnNodeMouseClick", New TreeNodeMouseClickEventArgs(tree.SelectedNode, MouseButtons.Left, 1, 0, 0))
-                                       Dim page = ProgramUnderTest.Field(Of SdoPage)(f, "_sdoPage")
-                                       Dim before = page.Shapes.Count
-                                       For Each m In {"OnMouseMove", "OnMouseDown", "OnMouseUp"}
-                                           ProgramUnderTest.Raise(page.WindowClient, m, New MouseEventArgs(If(m = "OnMouseMove", MouseButtons.None, MouseButtons.Left), 1, 50, 50, 0))
-                                       Next
-                                       pasted = page.Shapes.Count - before
+                                       pasted = PasteTreeNode(f, tree.Nodes(0).Nodes(0))
                                        f.Close()
                                        Return True
                                    End If
@@ -573,6 +566,18 @@ Public Class OutputTests
         Assert.Contains(printed.Shapes.Cast(Of SdoShape)(), Function(s) s.LayerKey = ReservedLayerKeys.RefrigerantTubing)
     End Sub
 
+    ''' <summary>In the print item dialog: the tree node clicked, then pasted on the item's page at (50, 50); gives the count of shapes pasted.</summary>
+    Private Shared Function PasteTreeNode(dialog As Form, node As TreeNode) As Integer
+        node.TreeView.SelectedNode = node
+        ProgramUnderTest.Raise(node.TreeView, "OnNodeMouseClick", New TreeNodeMouseClickEventArgs(node, MouseButtons.Left, 1, 0, 0))
+        Dim page = ProgramUnderTest.Field(Of SdoPage)(dialog, "_sdoPage")
+        Dim before = page.Shapes.Count
+        For Each m In {"OnMouseMove", "OnMouseDown", "OnMouseUp"}
+            ProgramUnderTest.Raise(page.WindowClient, m, New MouseEventArgs(If(m = "OnMouseMove", MouseButtons.None, MouseButtons.Left), 1, 50, 50, 0))
+        Next
+        Return page.Shapes.Count - before
+    End Function
+
     ''' <summary>
     ''' A system drawn per floor in a print item: the item dialog lists each floor's piping and wiring, and the
     ''' floor's refrigerant piping pasted into a new item brings that floor's units and pipes onto its page.
@@ -599,12 +604,7 @@ Public Class OutputTests
                                        Dim tree = Find(Of TreeView)(f, Function(t) t.Name = "systemTreeView")
                                        floors.AddRange(tree.Nodes(0).Nodes.Cast(Of TreeNode)().Where(Function(n) TypeOf n.Tag Is Floor).Select(Function(n) n.Text))
                                        If floors.Any() Then
-                                           tree.SelectedNode = tree.Nodes(0).Nodes(0).Nodes(0)
-                                           ProgramUnderTest.Raise(tree, "OnNodeMouseClick", New TreeNodeMouseClickEventArgs(tree.SelectedNode, MouseButtons.Left, 1, 0, 0))
-                                           Dim page = ProgramUnderTest.Field(Of SdoPage)(f, "_sdoPage")
-                                           For Each m In {"OnMouseMove", "OnMouseDown", "OnMouseUp"}
-                                               ProgramUnderTest.Raise(page.WindowClient, m, New MouseEventArgs(If(m = "OnMouseMove", MouseButtons.None, MouseButtons.Left), 1, 50, 50, 0))
-                                           Next
+                                           PasteTreeNode(f, tree.Nodes(0).Nodes(0).Nodes(0))
                                        End If
                                        f.Close()
                                        Return True
