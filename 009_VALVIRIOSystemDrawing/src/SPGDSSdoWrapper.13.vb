@@ -427,8 +427,9 @@ Partial Public Class SPGDSSdoWrapper
             shapes = CentralControl.GetInstance(_activeSystem).ControllerImages.getControllerShape(baseObject)
         Else
             ' Flow selectors and shutoff valves go on the accessory layer, risers on the riser layer, where the tube split looks for them;
-            ' header kits on the accessory layer too, where the pipes' connection tracing and the end cap drop look for them.
-            Dim layerKey As ReservedLayerKeys = If(objectType = ObjectTypeKeys.立ち管, ReservedLayerKeys.Riser, If(objectType = ObjectTypeKeys.電磁弁 OrElse objectType = ObjectTypeKeys.シャットオフバルブ OrElse objectType = ObjectTypeKeys.ヘッダー, ReservedLayerKeys.Accessories, ReservedLayerKeys.Unit))
+            ' header kits on the accessory layer too, where the pipes' connection tracing and the end cap drop look for them,
+            ' and end caps, where a pipe's open end looks for its cap (on the unit layer the dropped cap closed the end it was for).
+            Dim layerKey As ReservedLayerKeys = If(objectType = ObjectTypeKeys.立ち管, ReservedLayerKeys.Riser, If(objectType = ObjectTypeKeys.電磁弁 OrElse objectType = ObjectTypeKeys.シャットオフバルブ OrElse objectType = ObjectTypeKeys.ヘッダー OrElse objectType = ObjectTypeKeys.エンドキャップ, ReservedLayerKeys.Accessories, ReservedLayerKeys.Unit))
             Dim shape As SdoImageShape = _activeSystem.SpgAddSdoImageShape(shapes, New SdoPoint(0, 0), imageName, objectType, layerKey, isFlexAirStand)
             shape.Tag = baseObject
             ' The drop copies the shape onto the page's active layer, so that is the shape's layer.

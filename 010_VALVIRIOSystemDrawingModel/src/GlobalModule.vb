@@ -2230,9 +2230,9 @@ Public Module GlobalModule
         Left
         Top
         Bottom
-        Up
-        Down
-        All
+        Up = Top
+        Down = Bottom
+        All = 6
     End Enum
 
     Public Enum R32GraphAreas

@@ -424,7 +424,8 @@ Public Class UnitTests
 
     ' The guide finds the pipes (right-angle polylines) under the point: a ball valve or shut-off valve goes on a
     ' pipe, a page break only on the pipe from the outdoor unit to a branch, and none of them beside the pipes. An end
-    ' cap goes on a new header kit's free outlet and closes a pipe 20 below it (it was refused, and dropped inside the kit).
+    ' cap goes on a new header kit's free outlet and closes a pipe 20 below it (it was refused, and dropped inside the kit),
+    ' and on the open lower end of a deleted indoor unit's pipe with its image (it was dropped without image, or nowhere).
     <Fact>
     Public Sub PipeAccessoriesAreGuidedOntoThePipes()
         Drop(Of FixedOutdoorUnit)(300, 100)
@@ -449,6 +450,12 @@ Public Class UnitTests
         Assert.Equal(DragDropEffects.Move, DragOver(item("End Cap"), _program.Page.WindowClient.PointToScreen(atOutlet)))
         _program.Drop(atOutlet.X, atOutlet.Y, "_accessoryListView", Function(tag) GetObjectType(tag) = ObjectTypeKeys.エンドキャップ)
         Assert.Equal(outlet.Y - 20, System.EndCaps.Cast(Of EndCap)().Single().Shape.Pin.Y)
+        _program.RightClick(System.IndoorUnits.Cast(Of IndoorUnit)().First().Shape)
+        _program.MenuItem("_deleteMenuItem")
+        Dim openEnd = System.Tubes.Cast(Of Tube)().Single(Function(t) t.InItems.Count > 0 AndAlso t.OutItems.Count = 0).GetNoConnectPoint()
+        Dim atEnd = _program.Page.ScreenDevice.GetDevicePoint(openEnd.X, openEnd.Y)
+        _program.Drop(atEnd.X, atEnd.Y, "_accessoryListView", Function(tag) GetObjectType(tag) = ObjectTypeKeys.エンドキャップ)
+        Assert.NotNull(System.EndCaps.Cast(Of EndCap)().Single(Function(c) c.Shape.Pin.Equals(openEnd)).Shape.Image)
     End Sub
 
     ' The Delete key is the shortcut of the ribbon's hidden delete button.
