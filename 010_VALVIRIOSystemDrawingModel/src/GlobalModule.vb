@@ -2231,9 +2231,9 @@ Public Module GlobalModule
         Left
         Top
         Bottom
-        Up
-        Down
-        All
+        Up = Top
+        Down = Bottom
+        All = 6
     End Enum
 
     Public Enum R32GraphAreas
