@@ -79,6 +79,7 @@ Partial Public Class SPGDSSdoWrapper
         End If
 
         SetRefreshFlg_All(False)
+        SetUndoRedoEnabled()
     End Sub
 
     ''' <summary>コピー、切り取りボタンの有効／無効を選択状態に合わせる</summary>

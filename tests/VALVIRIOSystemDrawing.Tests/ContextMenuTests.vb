@@ -125,10 +125,15 @@ Public Class ContextMenuTests
         ' Both on their floor's riser layer, where Automatic Piping joins a pipe's end to a riser (they lay on the units' layer).
         Assert.All(added, Sub(r) Assert.Equal(System.ConvertToFloorLayerKey(ReservedLayerKeys.Riser, r.FloorKey), r.Shape.LayerKey))
 
+        ' Showing the floor empties the undo history; the deletion alone is then undone.
+        _program.ShowFloor("1F")
         ' The rising riser itself is clicked (not its partner from the floor above): it offers deleting the riser going up.
         Assert.Contains("_deleteUpRiserToolStripMenuItem", _program.RightClick(added(0).Shape))
         _program.MenuItem("_deleteUpRiserToolStripMenuItem")
         Assert.Equal(before, System.Risers.Cast(Of Riser)().ToList())
+        ' Undo, enabled by the deletion, brings both back.
+        Ribbon("_undoRibbonButton")
+        Assert.Equal(before.Count + 2, System.Risers.Count)
     End Sub
 
     <Fact>
