@@ -537,4 +537,43 @@ Public Class SelectionTests
         Assert.Equal("OU-L050", _program.Window.ActiveDocument.ActiveSystem.OutdoorUnits.Typical.Master.ModelName)
     End Sub
 
+    ''' <summary>
+    ''' A quotation-only user's Save As in the select indoor unit dialog keeps the counts typed there: the
+    ''' project opened again shows them (it was saved without them).
+    ''' </summary>
+    <Fact>
+    Public Sub QuotationOnlySaveAsKeepsTheTypedCounts()
+        Dim target = IO.Path.Combine(_program.UserFolder, "quote" & Document.DefaultFileExtensionForQuatationOnly)
+        Dim extension = Document.DefaultFileExtension
+        Dim reopened As Object = Nothing
+        RootConstants.IsQuotationOnlyUser = True
+        Document.DefaultFileExtension = Document.DefaultFileExtensionForQuatationOnly
+        Try
+            ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog) ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick())
+            ProgramUnderTest.WhenShown(Of SelectIndoorUnitDialog)(
+                Sub(dialog)
+                    EnterCount(dialog, 4)
+                    ProgramUnderTest.ChooseFile(target)
+                    ProgramUnderTest.Field(Of ToolStripItem)(dialog, "_saveAsButton").PerformClick()
+                    ProgramUnderTest.Answer("No")
+                    ProgramUnderTest.Field(Of Button)(dialog, "_closeButton").PerformClick()
+                End Sub)
+            Dim link = _program.Control(Of LinkLabel)("_startQuotationModeLinkLabel")
+            ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0)))
+            ProgramUnderTest.WhenShown(Of SelectIndoorUnitDialog)(
+                Sub(dialog)
+                    Dim grid = ProgramUnderTest.Field(Of C1FlexGrid)(dialog, "_indoorunitsC1FlexGrid")
+                    reopened = grid(grid.Rows.Fixed + 3, Enumerable.Range(5, grid.Cols.Count - 5).First(Function(c) TypeOf grid.GetCellRange(grid.Rows.Fixed, c).UserData Is FixedIndoorUnit))
+                    ProgramUnderTest.Answer("No")
+                    ProgramUnderTest.Field(Of Button)(dialog, "_closeButton").PerformClick()
+                End Sub)
+            ProgramUnderTest.ChooseFile(target)
+            _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_appMenu_Open").PerformClick()
+        Finally
+            RootConstants.IsQuotationOnlyUser = False
+            Document.DefaultFileExtension = extension
+        End Try
+        Assert.Equal(4, CInt(reopened))
+    End Sub
+
 End Class

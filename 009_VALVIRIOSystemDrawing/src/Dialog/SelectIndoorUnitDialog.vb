@@ -148,6 +148,7 @@ Partial Public Class SelectIndoorUnitDialog
         ' the typed value is included.
         If grid IsNot Nothing Then
             grid.FinishEditing()
+            SaveData(Model.GlobalModule.PipingPattern.None)
             _document.Save()
         End If
     End Sub
@@ -156,6 +157,7 @@ Partial Public Class SelectIndoorUnitDialog
         Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = getActiveGrid()
         If grid IsNot Nothing Then
             grid.FinishEditing()
+            SaveData(Model.GlobalModule.PipingPattern.None)
             _document.SaveAs()
         End If
     End Sub
