@@ -2251,8 +2251,8 @@ Public Module GlobalModule
     Public Enum PipingPattern
         None = 0
         Branch
-        Above
-        Straight
+        Above = None
+        Straight = 3
         normal
         [Not]
         Periferal

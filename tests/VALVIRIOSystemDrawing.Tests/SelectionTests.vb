@@ -576,4 +576,34 @@ Public Class SelectionTests
         Assert.Equal(4, CInt(reopened))
     End Sub
 
+    ''' <summary>
+    ''' A quotation-only user's output from the select indoor unit dialog pipes the system with the farthest length
+    ''' given there split over its pipes (main, branches, unit pipes), as the quotation length split reads its pattern
+    ''' (the main pipe took all of it, every other pipe 0 m).
+    ''' </summary>
+    <PrinterFact>
+    Public Sub QuotationOnlyOutputSplitsTheFarthestLengthOverThePipes()
+        Dim lengths As Decimal() = Nothing
+        RootConstants.IsQuotationOnlyUser = True
+        Try
+            ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog) ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick())
+            ProgramUnderTest.WhenShown(Of SelectIndoorUnitDialog)(
+                Sub(dialog)
+                    EnterCount(dialog, 3)
+                    ProgramUnderTest.Field(Of NumericUpDown)(dialog, "_autoFarthestNumericUpDown").Value = 50
+                    ProgramUnderTest.WhenShown(Of PrintDialog)(Sub(output) output.Close())
+                    ProgramUnderTest.Field(Of ToolStripMenuItem)(dialog, "_excelOutMenuItem").PerformClick()
+                    lengths = _program.Window.ActiveDocument.ActiveSystem.Tubes.Cast(Of Tube)().Select(Function(t) t.Length).ToArray()
+                    ProgramUnderTest.Answer("No")
+                    ProgramUnderTest.Field(Of Button)(dialog, "_closeButton").PerformClick()
+                End Sub)
+            Dim link = _program.Control(Of LinkLabel)("_startQuotationModeLinkLabel")
+            ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0)))
+        Finally
+            RootConstants.IsQuotationOnlyUser = False
+        End Try
+        ' 40 % main pipe, 5 % to each unit, the rest between the branches: 50 m to the farthest unit.
+        Assert.Equal({20D, 2.5D, 27.5D, 2.5D, 2.5D}, lengths)
+    End Sub
+
 End Class
