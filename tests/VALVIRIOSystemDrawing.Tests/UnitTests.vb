@@ -464,6 +464,20 @@ Public Class UnitTests
     End Sub
 
     ''' <summary>
+    ''' An outdoor unit dropped on 2F (3.5 m) of a system drawn per floor: OK to the question moves every floor down so
+    ''' that 2F stands at 0 m, and the floor grids above the drawing show the new heights (they kept 3.50 and 0.00).
+    ''' </summary>
+    <Fact>
+    Public Sub OutdoorUnitDroppedOnAnUpperFloorShowsTheFloorsNewHeights()
+        _program.SeparateDrawingsForTwoFloors()
+        _program.ShowFloor("2F")
+        ProgramUnderTest.Answer("OK")
+        _program.DropFromToolBox(0, 300, 100)
+        Dim shown = _program.Control(Of Panel)("_floorPanel").Controls.OfType(Of C1.Win.C1FlexGrid.C1FlexGrid)().Where(Function(g) TypeOf g.GetUserData(0, 0) Is Floor)
+        Assert.Equal({"0.00", "-3.50"}, shown.OrderBy(Function(g) CType(g.GetUserData(0, 0), Floor).FloorName = "1F").Select(Function(g) CStr(g(1, 1))))
+    End Sub
+
+    ''' <summary>
     ''' A system drawn per floor, piped (the outdoor unit and an indoor unit on 1F, an indoor unit on 2F): with 1F
     ''' shown, a rubber band around 2F's indoor unit takes nothing (it took the unit and its label, which Delete removed).
     ''' </summary>

@@ -856,6 +856,7 @@ Partial Public Class SPGDSSdoWrapper
                                                     Next
 
                                                     _root.MainWindow.FloorGrid_GotFocus(Nothing, Nothing)
+                                                    _root.MainWindow.CreateFloors()
                                                 Else
                                                     e.Cancel = True
                                                     Exit Sub
@@ -1815,6 +1816,7 @@ Partial Public Class SPGDSSdoWrapper
                                                 Next
 
                                                 _root.MainWindow.FloorGrid_GotFocus(Nothing, Nothing)
+                                                _root.MainWindow.CreateFloors()
                                             Else
                                                 e.Cancel = True
                                                 Exit Sub
