@@ -538,23 +538,30 @@ Public Class SelectionTests
     End Sub
 
     ''' <summary>
-    ''' A quotation-only user's Save As in the select indoor unit dialog keeps the counts typed there: the
-    ''' project opened again shows them (it was saved without them).
+    ''' A quotation-only user's select indoor unit dialog: its Save As keeps the counts typed there, shown when the
+    ''' project is opened again (it was saved without them), and its output pipes the system with the farthest length
+    ''' given there split over its pipes (main, branches, unit pipes), as the quotation length split reads its pattern
+    ''' (the main pipe took all of it, every other pipe 0 m).
     ''' </summary>
-    <Fact>
-    Public Sub QuotationOnlySaveAsKeepsTheTypedCounts()
+    <PrinterFact>
+    Public Sub QuotationOnlySaveAsAndOutputKeepTheSelectDialogsInput()
         Dim target = IO.Path.Combine(_program.UserFolder, "quote" & Document.DefaultFileExtensionForQuatationOnly)
         Dim extension = Document.DefaultFileExtension
         Dim reopened As Object = Nothing
+        Dim lengths As Decimal() = Nothing
         RootConstants.IsQuotationOnlyUser = True
         Document.DefaultFileExtension = Document.DefaultFileExtensionForQuatationOnly
         Try
             ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog) ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick())
             ProgramUnderTest.WhenShown(Of SelectIndoorUnitDialog)(
                 Sub(dialog)
-                    EnterCount(dialog, 4)
+                    EnterCount(dialog, 3)
                     ProgramUnderTest.ChooseFile(target)
                     ProgramUnderTest.Field(Of ToolStripItem)(dialog, "_saveAsButton").PerformClick()
+                    ProgramUnderTest.Field(Of NumericUpDown)(dialog, "_autoFarthestNumericUpDown").Value = 50
+                    ProgramUnderTest.WhenShown(Of PrintDialog)(Sub(output) output.Close())
+                    ProgramUnderTest.Field(Of ToolStripMenuItem)(dialog, "_excelOutMenuItem").PerformClick()
+                    lengths = _program.Window.ActiveDocument.ActiveSystem.Tubes.Cast(Of Tube)().Select(Function(t) t.Length).ToArray()
                     ProgramUnderTest.Answer("No")
                     ProgramUnderTest.Field(Of Button)(dialog, "_closeButton").PerformClick()
                 End Sub)
@@ -573,35 +580,7 @@ Public Class SelectionTests
             RootConstants.IsQuotationOnlyUser = False
             Document.DefaultFileExtension = extension
         End Try
-        Assert.Equal(4, CInt(reopened))
-    End Sub
-
-    ''' <summary>
-    ''' A quotation-only user's output from the select indoor unit dialog pipes the system with the farthest length
-    ''' given there split over its pipes (main, branches, unit pipes), as the quotation length split reads its pattern
-    ''' (the main pipe took all of it, every other pipe 0 m).
-    ''' </summary>
-    <PrinterFact>
-    Public Sub QuotationOnlyOutputSplitsTheFarthestLengthOverThePipes()
-        Dim lengths As Decimal() = Nothing
-        RootConstants.IsQuotationOnlyUser = True
-        Try
-            ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog) ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick())
-            ProgramUnderTest.WhenShown(Of SelectIndoorUnitDialog)(
-                Sub(dialog)
-                    EnterCount(dialog, 3)
-                    ProgramUnderTest.Field(Of NumericUpDown)(dialog, "_autoFarthestNumericUpDown").Value = 50
-                    ProgramUnderTest.WhenShown(Of PrintDialog)(Sub(output) output.Close())
-                    ProgramUnderTest.Field(Of ToolStripMenuItem)(dialog, "_excelOutMenuItem").PerformClick()
-                    lengths = _program.Window.ActiveDocument.ActiveSystem.Tubes.Cast(Of Tube)().Select(Function(t) t.Length).ToArray()
-                    ProgramUnderTest.Answer("No")
-                    ProgramUnderTest.Field(Of Button)(dialog, "_closeButton").PerformClick()
-                End Sub)
-            Dim link = _program.Control(Of LinkLabel)("_startQuotationModeLinkLabel")
-            ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0)))
-        Finally
-            RootConstants.IsQuotationOnlyUser = False
-        End Try
+        Assert.Equal(3, CInt(reopened))
         ' 40 % main pipe, 5 % to each unit, the rest between the branches: 50 m to the farthest unit.
         Assert.Equal({20D, 2.5D, 27.5D, 2.5D, 2.5D}, lengths)
     End Sub
