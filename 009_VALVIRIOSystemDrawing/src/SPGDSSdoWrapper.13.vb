@@ -892,10 +892,16 @@ Partial Public Class SPGDSSdoWrapper
     Private Sub deleteUnitHaveShape(ByVal unitShape As SdoShape)
         For Each commentItem As Comment In _activeSystem.Comments.Where(Function(c As Comment) c.OwnerObject Is unitShape.Tag).ToList
             If commentItem.Shape IsNot Nothing Then
+                If commentItem.Shape.ParentShape IsNot Nothing Then
+                    _activeSystem.SdoPage.Shapes.Remove(commentItem.Shape.ParentShape, True)
+                End If
                 _activeSystem.SdoPage.Shapes.Remove(commentItem.Shape, True)
                 If commentItem.ImageShape IsNot Nothing Then
                     _activeSystem.SdoPage.Shapes.Remove(commentItem.ImageShape, True)
                 End If
+            End If
+            If commentItem.LeadLine IsNot Nothing Then
+                _activeSystem.SdoPage.Shapes.Remove(commentItem.LeadLine, True)
             End If
             _activeSystem.Comments.Remove(commentItem)
         Next

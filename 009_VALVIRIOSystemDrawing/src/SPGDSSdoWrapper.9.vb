@@ -1048,7 +1048,7 @@ Partial Public Class SPGDSSdoWrapper
                                 Select Case commentItem.Status
                                     Case CommentStatusKeys.TS_Name
                                         _activeSystem.NameComment = Nothing
-                                    Case CommentStatusKeys.OU_DrawingNo
+                                    Case CommentStatusKeys.OU_ModelNumber
                                         ' If the owning outdoor unit is deleted in the same
                                         ' action, the pull box is dropped from the list and no
                                         ' further children are handled. The cast assumes this
@@ -1062,7 +1062,7 @@ Partial Public Class SPGDSSdoWrapper
                                                 _sdoActivePage.Shapes.Remove(CType(commentItem.LeadLine, SdoShape).Key, True)
                                             End If
                                         End If
-                                    Case CommentStatusKeys.IU_DrawingNo
+                                    Case CommentStatusKeys.IU_ModelNumber
                                         ' If the indoor unit itself is being deleted, the pull box
                                         ' stays on the page and the loop over its children stops.
                                         ' Otherwise only the comment's lead line is removed from

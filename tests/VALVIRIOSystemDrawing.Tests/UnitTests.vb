@@ -371,6 +371,27 @@ Public Class UnitTests
         Assert.Equal(moved + offset, label().Pin.X)
     End Sub
 
+    ''' <summary>A label dragged away from its unit gets a lead line; Reset the position, and deleting the unit, take the line off the page.</summary>
+    <Fact>
+    Public Sub LabelLeadLineGoesWithResetAndWithItsUnit()
+        Drop(Of FixedIndoorUnit)(200, 300)
+        Dim iu = IndoorUnit()
+        Dim lines = Function() _program.Page.Shapes.Cast(Of SdoShape)().Count(Function(s) s.LayerKey = ReservedLayerKeys.LeadLine)
+        For Each menuItem In {"_resetMenuItem", "_deleteMenuItem"}
+            Dim group = CType(System.Comments.Cast(Of Comment)().Single(Function(c) c.OwnerObject Is iu AndAlso c.Status = CommentStatusKeys.IU_ModelNumber).Shape.ParentShape, SdoShape)
+            Dim start = _program.Middle(group)
+            _program.ClickPage(start)
+            Mouse("OnMouseDown", MouseButtons.Left, start)
+            Mouse("OnMouseMove", MouseButtons.Left, New Point(start.X + 75, start.Y + 50))
+            Mouse("OnMouseUp", MouseButtons.Left, New Point(start.X + 150, start.Y + 100))
+            Assert.Equal(1, lines())
+            _program.RightClick(If(menuItem = "_resetMenuItem", group, iu.Shape))
+            _program.MenuItem(menuItem)
+            Assert.Equal(0, lines())
+        Next
+        Assert.DoesNotContain(_program.Page.Shapes.Cast(Of SdoShape)(), Function(s) TypeOf s.Tag Is Comment AndAlso CType(s.Tag, Comment).OwnerObject Is iu)
+    End Sub
+
     ''' <summary>A unit pasted by a click on the page gets its labels.</summary>
     <Fact>
     Public Sub UnitPastedByAClickGetsItsLabels()
