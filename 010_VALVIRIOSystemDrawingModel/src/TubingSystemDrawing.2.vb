@@ -2681,7 +2681,7 @@ Conti:
                End If
            Next
            'パッケージコメント
-           If _tubingSystem.Text.Equals("Central Controls") Then
+           If _tubingSystem.Text.Equals("Central Controls") AndAlso Not _tubingSystem.Document.IsImporting Then
                For Each cc As CentralControllerImage In CentralControl.GetInstance(_tubingSystem).ControllerImages
                    '再描画
                    If Not cc.ImageShape Is Nothing And Not cc.Master Is Nothing Then

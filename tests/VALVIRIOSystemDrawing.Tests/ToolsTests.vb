@@ -666,7 +666,12 @@ Public Class ToolsTests
             WhenPathAsked(file)
             AnsweringMessages(DialogResult.OK, Sub() _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_appMenu_SaveAs").PerformClick())
             Assert.True(IO.File.Exists(file))
-            doc.TubingSystems.Cast(Of TubingSystem)().First().SystemName = "Here"
+            Dim here = doc.TubingSystems.Cast(Of TubingSystem)().First()
+            here.SystemName = "Here"
+            ' A central controller on its thumbnail stays in the project (the file opened for the import left it alone).
+            Dim central = doc.TubingSystems.ItemOfText("Central Controls")
+            _program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemC1DockingTab").SelectedTab = central.TabPage
+            Dim manager = _program.DropController(2, CentralControl.GetThumbnailImageGroup(here.Key.ToString).Items.Single().tagetObject)
 
             Dim listed As New List(Of String)
             WhenPathAsked(file)
@@ -685,6 +690,7 @@ Public Class ToolsTests
             Assert.True(Assert.Single(imported.IndoorUnits.Cast(Of IndoorUnit)()).IsDxKit)
             Assert.Single(imported.OutdoorUnits.Cast(Of OutdoorUnit)())
             Assert.Contains("Here", doc.TubingSystems.Cast(Of TubingSystem)().Select(Function(t) t.SystemName))
+            Assert.Contains(manager, CentralControl.GetInstance(central).ControllerImages)
         Finally
             _program.CloseProject()
         End Try
