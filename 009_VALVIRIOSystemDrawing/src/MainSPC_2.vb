@@ -62,7 +62,9 @@ Public Class MainSPC_2
             _useSecondCoolingCheckBox.Checked = data.UseSecondCoolingPeriod(key)
             ShowRunTimes(data.HeatingRunTimes(key), _heatingRunTimeDataGridView)
             ShowRunTimes(data.CoolingRunTimes(key), _coolingRunTimeDataGridView)
-            ShowCharts()
+            ' A city the weather data no longer holds (its import reset, or a project from another computer) has no charts;
+            ' its settings show, and Calculate takes the city chosen.
+            If Equals(_countryComboBox.SelectedItem, data.CountryList(key)) AndAlso Equals(_cityComboBox.SelectedItem, data.CityList(key)) Then ShowCharts()
         Else
             ' A system without settings: the first city of the weather data; no heating (cooling)
             ' load once the outdoor temperature reaches the system's indoor design temperature;

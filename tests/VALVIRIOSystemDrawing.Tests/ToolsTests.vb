@@ -125,9 +125,29 @@ Public Class ToolsTests
             Dim back = FixedDatas.WeatherData.GetWeatherData("Testland", "Testcity")
             Assert.Equal(original(1)(1)(0), back(1)(1)(0))
             Assert.Equal(original.Sum(Function(m) m.Value.Sum(Function(d) d.Value.Count)), back.Sum(Function(m) m.Value.Sum(Function(d) d.Value.Count)))
+
+            ' A system's seasonal settings take the imported city; once the import is gone, its seasonal power dialog still opens.
+            _program.NewDragAndDropProject()
+            _program.DropFromToolBox(0, 300, 100)
+            ProgramUnderTest.WhenShown(Of MainSPC_2)(Sub(dialog)
+                                                         Ctl(Of ComboBox)(dialog, "_countryComboBox").SelectedItem = "Testland"
+                                                         Ctl(Of Button)(dialog, "_calculateButton").PerformClick()
+                                                         dialog.Close()
+                                                     End Sub)
+            Ribbon("_spcRibbonButton").PerformClick()
+            File.Delete(imported)
+            FixedDatas.WeatherData = New FixedWeatherData()
+            Dim shown = False
+            ProgramUnderTest.WhenShown(Of MainSPC_2)(Sub(dialog)
+                                                         shown = True
+                                                         dialog.Close()
+                                                     End Sub)
+            Ribbon("_spcRibbonButton").PerformClick()
+            Assert.True(shown)
         Finally
             File.Delete(imported)
             FixedDatas.WeatherData = New FixedWeatherData()
+            _program.CloseProject()
         End Try
     End Sub
 #End Region
