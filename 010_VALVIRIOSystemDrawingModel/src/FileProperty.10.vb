@@ -546,7 +546,7 @@ Partial Public Class FileProperty
                 StrVolume IsNot Nothing Then
                 ' A row whose divisor comes out as 0 keeps a density of 0 and does not count
                 ' as valid. The column stays visible only if at least one row is valid.
-                Dim wBase = CalcR32RefrigerantInfo.GetRoomDensityCalcVolume(StrArea, StrVolume)
+                Dim wBase = CalcR32RefrigerantInfo.GetRoomDensityCalcVolume(GetBaseArea(StrArea), GetBaseVolume(StrVolume))
                 '密度範囲の判定出来ない場合　grid表示は未表示
                 If Not wBase = 0 Then
                     validValue = True

@@ -466,6 +466,33 @@ Public Class ProjectTests
         Assert.Equal(2, rooms)
     End Sub
 
+    ''' <summary>System Properties ▸ Rooms of an R32 system in a project in feet: a room's refrigerant density shows in lbs/ft³ as the density in kg/m³ of the same room in metres, converted.</summary>
+    <Fact>
+    Public Sub RoomDensityInAFeetProjectIsTheMetricDensityConverted()
+        Dim doc = _program.NewDragAndDropProject(Function(d) d.RefrigerantType = RefrigerantTypeKeys.R32)
+        _program.DropFromToolBox(0, 300, 100)
+        With doc.ActiveSystem.Rooms.Add()
+            .RoomName = "Hall"
+            .Area = 20D
+            .Volume = 50D
+        End With
+        Dim shown = Function()
+                        Dim density As Decimal
+                        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog)
+                                                                        Dim grid = ProgramUnderTest.Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(dialog, "_roomsGrid")
+                                                                        Dim col = Enumerable.Range(0, grid.Cols.Count).First(Function(c) CStr(grid(grid.Rows.Fixed - 1, c)) = "Allowable Refrigerant Density")
+                                                                        density = CDec(grid(grid.Rows.Fixed, col))
+                                                                        Press(dialog, "_cancelButton")
+                                                                    End Sub)
+                        Click("_systemRibbonButton")
+                        Return density
+                    End Function
+        Dim metric = shown()
+        doc.UnitSetting.UnitSettingDict(PhysicalUnitType.Length) = PhysicalUnit.feet
+        doc.UnitSetting.LimitDensityUnit = "lbs/feet³"
+        Assert.Equal(ConvertValue.DensityKgmeter_to_LbFeet(metric), shown())
+    End Sub
+
     ''' <summary>A new project left at the Dx kit (DDC) mode Standard is not taken for High Ambient.</summary>
     <Fact>
     Public Sub NewProjectLeftAtDxKitModeStandardIsNotHighAmbient()
