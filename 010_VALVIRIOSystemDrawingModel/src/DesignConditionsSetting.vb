@@ -363,23 +363,25 @@ Public Class DesignConditionsSetting
         ' Add returns the new entry already placed in the collection. It starts with the
         ' application defaults and the unit flag given to the constructor.
         Me._activeDesignCondition = Me._activeDesignConditions.Add()
+        ' The settings hold temperatures in the region's base unit, a profile in its own (°F when imperial).
+        Dim inProfileUnit = Function(value As Decimal) ConvertValue.BaseUnitToUnit(Me._appConfig.FirstRegiron, value, If(Me._isImpertal, PhysicalUnit.FahrenHeit, PhysicalUnit.Celsius))
         With Me._activeDesignCondition
             ' Uses the _isImpertal flag passed to the constructor, not the radio button currently
             ' checked.
             .isImperial = Me._isImpertal
 
-            .Internal.DB.Cooling = Me._appConfig.Internal.DB.Cooling
-            .Internal.WB.Cooling = Me._appConfig.Internal.WB.Cooling
+            .Internal.DB.Cooling = inProfileUnit(Me._appConfig.Internal.DB.Cooling)
+            .Internal.WB.Cooling = inProfileUnit(Me._appConfig.Internal.WB.Cooling)
             .Internal.RH.Cooling = Me._appConfig.Internal.RH.Cooling
-            .Internal.DB.Heating = Me._appConfig.Internal.DB.Heating
+            .Internal.DB.Heating = inProfileUnit(Me._appConfig.Internal.DB.Heating)
 
-            .Outdoor.DB.Cooling = Me._appConfig.Outdoor.DB.Cooling
-            .Outdoor.WB.Heating = Me._appConfig.Outdoor.WB.Heating
+            .Outdoor.DB.Cooling = inProfileUnit(Me._appConfig.Outdoor.DB.Cooling)
+            .Outdoor.WB.Heating = inProfileUnit(Me._appConfig.Outdoor.WB.Heating)
 
-            .FreshAir.WB.Cooling = Me._appConfig.FreshAir.WB.Cooling
-            .FreshAir.DB.Heating = Me._appConfig.FreshAir.DB.Heating
+            .FreshAir.WB.Cooling = inProfileUnit(Me._appConfig.FreshAir.WB.Cooling)
+            .FreshAir.DB.Heating = inProfileUnit(Me._appConfig.FreshAir.DB.Heating)
 
-            .FreshAir.DB.Cooling = Me._appConfig.FreshAir.DB.Cooling
+            .FreshAir.DB.Cooling = inProfileUnit(Me._appConfig.FreshAir.DB.Cooling)
             .FreshAir.RH.Cooling = Me._appConfig.FreshAir.RH.Cooling
 
         End With

@@ -325,6 +325,7 @@ Public Class ToolsTests
         Dim before As List(Of String) = Nothing
         Dim after As List(Of String) = Nothing
         Dim office As DesignCondition = Nothing
+        Dim newCoolingDB As Decimal
         Dim profiles = _program.AppConfig.DesignConditions
         With profiles.Add()
             .Name = "Office summer"
@@ -343,6 +344,15 @@ Public Class ToolsTests
                                                               AnsweringMessages(DialogResult.OK, Sub() Ctl(Of Button)(dialog, "_importButton").PerformClick())
                                                               after = list.Items.Cast(Of Object).Select(Function(i) CStr(i)).ToList()
                                                               office = Ctl(Of DesignConditions)(dialog, "_activeDesignConditions").Cast(Of DesignCondition)().First(Function(d) d.Name = "Office summer")
+                                                              ' With Imperial chosen, Edit Profile ▸ New starts at the settings' temperatures in °F.
+                                                              Ctl(Of RadioButton)(dialog, "_unitImperialRadioButton").Checked = True
+                                                              ProgramUnderTest.WhenShown(Of DesignConditionsSetting)(Sub(edit)
+                                                                                                                         Ctl(Of ToolStripButton)(edit, "_newStripButton").PerformClick()
+                                                                                                                         newCoolingDB = Ctl(Of NumericUpDown)(edit, "_intCoolDBNum").Value
+                                                                                                                         Ctl(Of ToolStripButton)(edit, "_cancelStripButton").PerformClick()
+                                                                                                                         Ctl(Of Button)(edit, "_closeButton").PerformClick()
+                                                                                                                     End Sub)
+                                                              Ctl(Of Button)(dialog, "_editProfileButton").PerformClick()
                                                               Ctl(Of Button)(dialog, "_cancelButton").PerformClick()
                                                           End Sub)
         Try
@@ -356,6 +366,7 @@ Public Class ToolsTests
         ' The fresh air's cooling DB comes back too, and its RH follows its DB and WB.
         Assert.Equal(33D, office.FreshAir.DB.Cooling)
         Assert.InRange(office.FreshAir.RH.Cooling, 50D, 70D)
+        Assert.Equal(_program.AppConfig.Internal.DB.Cooling * 9 / 5 + 32, newCoolingDB)
     End Sub
 #End Region
 
