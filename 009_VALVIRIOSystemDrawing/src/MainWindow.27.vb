@@ -500,6 +500,12 @@ Partial Public Class MainWindow
                 Dim dialog As New CopyWithTubingSystemsDialog(_activeDocument, tempDoc)
                 If dialog.ShowDialog(Me) = DialogResult.OK Then
                     RefreshSystemTabAndSdoPages(False)
+                    ' The refresh leaves the page in piping mode; the view the ribbon shows is taken again, as after New System.
+                    If _wireViewRibbonToggleButton.Pressed Then
+                        WireViewRibbonButtonClickProc(sender, e)
+                    ElseIf _powerWiringViewRibbonToggleButton.Pressed Then
+                        PowerWireViewRibbonButtonClickProc(sender, e)
+                    End If
                     ' Only the active system is checked for errors again after the import. The
                     ' information panel and error list are then refreshed from that check.
                     _activeSystem.ErrorCheck(False)

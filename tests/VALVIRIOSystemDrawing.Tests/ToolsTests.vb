@@ -701,8 +701,12 @@ Public Class ToolsTests
             here.SystemName = "Here"
             ' A central controller on its thumbnail stays in the project (the file opened for the import left it alone).
             Dim central = doc.TubingSystems.ItemOfText("Central Controls")
-            _program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemC1DockingTab").SelectedTab = central.TabPage
+            Dim tabs = _program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemC1DockingTab")
+            tabs.SelectedTab = central.TabPage
             Dim manager = _program.DropController(2, CentralControl.GetThumbnailImageGroup(here.Key.ToString).Items.Single().tagetObject)
+            ' Imported in the wiring view, the page stays in it.
+            tabs.SelectedTab = here.TabPage
+            _program.Control(Of C1.Win.C1Ribbon.RibbonToggleButton)("_wireViewRibbonToggleButton").PerformClick()
 
             Dim listed As New List(Of String)
             WhenPathAsked(file)
@@ -722,6 +726,7 @@ Public Class ToolsTests
             Assert.Single(imported.OutdoorUnits.Cast(Of OutdoorUnit)())
             Assert.Contains("Here", doc.TubingSystems.Cast(Of TubingSystem)().Select(Function(t) t.SystemName))
             Assert.Contains(manager, CentralControl.GetInstance(central).ControllerImages)
+            Assert.Equal(InputModeTypes.Wiring, _program.Control(Of SPGDSSdoWrapper)("_sdoWrapper").InputMode)
         Finally
             _program.CloseProject()
         End Try
