@@ -715,20 +715,12 @@ Partial Public Class SPGDSSdoWrapper
     ''' </summary>
     Private Function UnitShapePositionCheck(ByVal e As SdoCancelShapesEventArgs) As Boolean
         Dim isUnitTag = Function(tag As Object) TypeOf tag Is OutdoorUnit OrElse TypeOf tag Is IndoorUnit OrElse TypeOf tag Is Ventilator OrElse TypeOf tag Is ERVKit
-        Dim offset As New SdoPoint(0, 0)
-        If TypeOf e Is SdoOffsetCancelShapesEventArgs Then
-            offset = CType(e, SdoOffsetCancelShapesEventArgs).Offset
-        End If
+        ' A move has already offset the shapes when the page asks (SdoPage.MoveShapesMoing).
         For Each shape As SdoShape In e.ShapeList
             If Not isUnitTag(shape.Tag) Then Continue For
-            Dim rect As New SdoRectRegion(shape.RectRegion)
-            rect.X1 += offset.X
-            rect.X2 += offset.X
-            rect.Y1 += offset.Y
-            rect.Y2 += offset.Y
             For Each other As SdoShape In _sdoActivePage.Shapes
                 If other IsNot shape AndAlso other.Tag IsNot shape.Tag AndAlso Not e.ShapeList.Contains(other) AndAlso other.LayerKey = shape.LayerKey _
-                    AndAlso isUnitTag(other.Tag) AndAlso SdoTools.RectInRect(rect, other.RectRegion) Then
+                    AndAlso isUnitTag(other.Tag) AndAlso SdoTools.RectInRect(shape.RectRegion, other.RectRegion) Then
                     Return False
                 End If
             Next
@@ -765,9 +757,6 @@ Partial Public Class SPGDSSdoWrapper
             If TypeOf shape Is SdoPolylineShape AndAlso TypeOf shape.Tag Is Tube AndAlso shape.Vertexes.Count >= 2 Then
                 Dim points As New SdoPointCollection
                 points.Import(shape.Vertexes)
-                If offsetEvent IsNot Nothing Then
-                    points.Offset(offsetEvent.Offset.X, offsetEvent.Offset.Y)
-                End If
                 If Not SdoPointCollectionPositionCheckByShape(points, offsetEvent Is Nothing) Then
                     Return False
                 End If

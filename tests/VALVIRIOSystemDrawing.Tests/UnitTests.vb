@@ -525,4 +525,36 @@ Public Class UnitTests
         Assert.Empty(_program.Page.Selection)
     End Sub
 
+    ''' <summary>
+    ''' An indoor unit dragged onto another stays where it was (it landed on it), and a piped system taken whole by a
+    ''' rubber band is dragged with its pipes (the move was refused): the position checks offset the shapes the page
+    ''' had already moved once more.
+    ''' </summary>
+    <Fact>
+    Public Sub UnitIsNotDraggedOntoAnotherAndABandedPipedSystemMovesWhole()
+        Dim drag = Sub(from As Point, [to] As Point)
+                       Mouse("OnMouseDown", MouseButtons.Left, from)
+                       Mouse("OnMouseMove", MouseButtons.Left, New Point((from.X + [to].X) \ 2, (from.Y + [to].Y) \ 2))
+                       Mouse("OnMouseMove", MouseButtons.Left, [to])
+                       Mouse("OnMouseUp", MouseButtons.Left, [to])
+                   End Sub
+        Drop(Of FixedOutdoorUnit)(200, 100)
+        Drop(Of FixedIndoorUnit)(150, 350)
+        Drop(Of FixedIndoorUnit)(350, 350)
+        Dim ius = System.IndoorUnits.Cast(Of IndoorUnit)().ToList()
+        Dim pin = ius(0).Shape.Pin.X
+        _program.ClickPage(_program.Middle(ius(0).Shape))
+        drag(_program.Middle(ius(0).Shape), _program.Middle(ius(1).Shape))
+        Assert.Equal(pin, ius(0).Shape.Pin.X)
+
+        ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
+        Ribbon("_autoTubeRibbonButton")
+        Dim ou = System.OutdoorUnits.Cast(Of OutdoorUnit)().Single()
+        pin = ou.Shape.Pin.X
+        drag(New Point(20, 20), New Point(600, 500))
+        drag(_program.Middle(ius(0).Shape), _program.Middle(ius(0).Shape) + New Size(100, 100))
+        Assert.NotEqual(pin, ou.Shape.Pin.X)
+        Assert.Contains(System.Tubes.Cast(Of Tube)(), Function(t) CType(t.Shape, SdoShape).Vertexes.Item(0).Identical(ou.Shape.Pin))
+    End Sub
+
 End Class
