@@ -301,6 +301,31 @@ Public Class ProjectTests
     End Sub
 
     <Fact>
+    Public Sub DesignFileClosedInItsDesignDialogLeavesTheOpenProjectWorking()
+        Dim designed = _program.NewDragAndDropProject()
+        designed.ActiveSystem.OperationMode = OperationModeKeys.DESIGN
+        Dim target = TempProjectPath()
+        ProgramUnderTest.ChooseFile(target)
+        Click("_appMenu_SaveAs")
+        _program.CloseProject()
+
+        Dim doc = _program.NewDragAndDropProject()
+        Dim systems = doc.TubingSystems.Count
+        ProgramUnderTest.Answer("No")
+        ProgramUnderTest.WhenShown(Of DesignDialog)(Sub(design)
+                                                        ProgramUnderTest.Answer("No")
+                                                        design.Close()
+                                                    End Sub)
+        ProgramUnderTest.ChooseFile(target)
+        Click("_appMenu_Open")
+        Assert.Same(doc, Window.ActiveDocument)
+        ' The project still shown takes a new system.
+        OkOnFileProperty()
+        Click("_systemAddRibbonButton")
+        Assert.Equal(systems + 1, doc.TubingSystems.Count)
+    End Sub
+
+    <Fact>
     Public Sub ProjectPropertiesChangeTheProject()
         Dim doc = _program.NewDragAndDropProject()
         EnterText("_projectTitleTextBox", "Renamed")

@@ -368,7 +368,8 @@ Partial Public Class MainWindow
                     result = True
 
                 Else
-                    _activeSystem = Nothing
+                    ' The refused file leaves the open project shown, so its own system stays active.
+                    _activeSystem = If(_activeDocument Is Nothing, Nothing, _activeDocument.ActiveSystem)
                 End If
 
                 Me.Cursor = Cursors.Default
