@@ -710,6 +710,8 @@ Public Class OutputTests
         Dim outbox = MailProfile()
         Dim project = Path.Combine(_program.UserFolder, "mailed.tcst")
         Mail(project, "ann@example.com")
+        ' The project saved for the mail is shown with its path.
+        Assert.Contains(project, _program.Control(Of C1.Win.C1Ribbon.RibbonLabel)("_filePathLabel").Text)
 
         Dim eml = File.ReadAllText(Assert.Single(Directory.GetFiles(outbox, "*.eml")))
         Assert.Contains("From: me@example.com", eml)

@@ -125,6 +125,7 @@ Imports VALVIRIO.Win
             Dim filePath As String = ""
             ' The document is saved first so the mail is built from the path it was just saved to.
             _activeDocument.SaveAs()
+            RefreshAppMenu()
             filePath = _activeDocument.FilePath
 
             Dim mailClient As New MapiMailClient.MapiClient(_root, "", filePath)
