@@ -942,6 +942,7 @@ Public Class ReportSheetOf_05
         Dim acAccom As Boolean = False
         Dim isR410a As Boolean = False
         Dim isR32 As Boolean = False
+        Dim isR454b As Boolean = False
         ' Only systems that pass IsOutputTS set the flags, the same filter getValues uses.
         For Each ts As TubingSystem In _document.TubingSystems
             If IsOutputTS(ts) Then
@@ -950,6 +951,8 @@ Public Class ReportSheetOf_05
                         isR410a = True
                     Case RefrigerantTypeKeys.r32
                         isR32 = True
+                    Case RefrigerantTypeKeys.R454B
+                        isR454b = True
                 End Select
                 If ts.isLargePAC Then
                     isLargePAC = True
@@ -1033,6 +1036,8 @@ Public Class ReportSheetOf_05
             ' formatted with an empty string.
             If isR410a Then
                 titleNamePipe2 = "R410A"
+            ElseIf isR454b Then
+                titleNamePipe2 = "R454B"
             ElseIf isR32 Then
                 titleNamePipe2 = "R32"
             End If

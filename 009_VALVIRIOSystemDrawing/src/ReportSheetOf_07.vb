@@ -972,6 +972,8 @@ Public Class ReportSheetOf_07
                     reftype = "R410A"
                 Case Model.RefrigerantTypeKeys.R32
                     reftype = "R32"
+                Case Model.RefrigerantTypeKeys.R454B
+                    reftype = "R454B"
             End Select
             .SetValue(TitleCkey.Title092, String.Format(Me.GetString("D0094F0009"), reftype))
             .SetValue(TitleCkey.Title093, Me.GetString("D0096F0013"))

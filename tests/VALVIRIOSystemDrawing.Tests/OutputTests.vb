@@ -317,6 +317,19 @@ Public Class OutputTests
         _program.DropFromToolBox(1, 150, 350)
         File.Delete(Path.Combine(_program.UserFolder, "report-" & CInt(ReportNo.PartLoadTable) & ".xlsx"))
         Assert.Contains(ExcelReportTexts(ReportNo.PartLoadTable), Function(t) t.StartsWith("OU-R080 "))
+        ' With an R454B system beside it, the project and the system equipment lists name R454B over its charge (it read R32, and blank).
+        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog)
+                                                       Dim type = ProgramUnderTest.Field(Of ComboBox)(dialog, "_typeComboBox")
+                                                       type.SelectedItem = type.Items.Cast(Of FixedSystemDivision)().First(Function(d) d.RefrigerantType = RefrigerantTypeKeys.R454B)
+                                                       ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
+                                                   End Sub)
+        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_systemAddRibbonButton").PerformClick()
+        _program.DropFromToolBox(0, 300, 100)
+        _program.DropFromToolBox(1, 150, 350)
+        For Each no In {ReportNo.Rpt05, ReportNo.Rpt07}
+            File.Delete(Path.Combine(_program.UserFolder, "report-" & CInt(no) & ".xlsx"))
+            Assert.Contains(String.Format(Resource("D0094F0009"), "R454B"), ExcelReportTexts(no))
+        Next
     End Sub
 
     ''' <summary>The text cells of an .xlsx workbook's sheets: cell reference and text.</summary>
