@@ -191,10 +191,12 @@ Public Class OutputTests
         Return WorkbookTexts(target)
     End Function
 
-    ''' <summary>Excel output of one report for every system of the piped project (its first option ticked if <paramref name="ticked"/>, each pipe's length given by <paramref name="length"/>): the workbook's texts.</summary>
-    Private Function ExcelReportTexts(no As ReportNo, Optional ticked As Boolean = False, Optional length As Func(Of Tube, Decimal) = Nothing) As List(Of String)
-        ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
-        _program.Control(Of Object)("_autoTubeRibbonButton").PerformClick()
+    ''' <summary>Excel output of one report for every system of the project, piped first unless <paramref name="pipe"/> is False (its first option ticked if <paramref name="ticked"/>, each pipe's length given by <paramref name="length"/>): the workbook's texts.</summary>
+    Private Function ExcelReportTexts(no As ReportNo, Optional ticked As Boolean = False, Optional length As Func(Of Tube, Decimal) = Nothing, Optional pipe As Boolean = True) As List(Of String)
+        If pipe Then
+            ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
+            _program.Control(Of Object)("_autoTubeRibbonButton").PerformClick()
+        End If
         If length IsNot Nothing Then
             For Each t As Tube In System.Tubes
                 t.Length = length(t)
@@ -636,6 +638,11 @@ Public Class OutputTests
         ' 1F holds the outdoor unit and one indoor unit.
         Assert.Equal(2, printed.Shapes.Cast(Of SdoShape)().Count(Function(s) TypeOf s.Tag Is OutdoorUnit OrElse TypeOf s.Tag Is IndoorUnit))
         Assert.Contains(printed.Shapes.Cast(Of SdoShape)(), Function(s) s.LayerKey = ReservedLayerKeys.RefrigerantTubing)
+        ' The refrigerant piping diagram's total piping length counts the riser between the floors (3.5 m), as the check sheet does (it read 0.00 m).
+        File.Delete(Path.Combine(_program.UserFolder, "report-9.xlsx"))
+        ExcelReportTexts(ReportNo.Rpt09, pipe:=False)
+        Dim cells = TextCells(Path.Combine(_program.UserFolder, "report-9.xlsx"))
+        Assert.Contains(cells, Function(c) c.Value = Resource("D0001F0189") AndAlso cells.Contains(New KeyValuePair(Of String, String)(Offset(c.Key, 0, 1), "3.50 m")))
     End Sub
 
     <Fact>

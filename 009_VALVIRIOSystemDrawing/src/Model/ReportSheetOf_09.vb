@@ -1810,13 +1810,16 @@ Public Class ReportSheetOf_09 : Inherits ReportSheet
         End If
         ruRate = rate.ToString("#0.0") & "%"
         _SystemInfos.Add(GetString("D0001F0568"), ruRate)
-        ' Total length adds system tubes, outdoor connection tubes and, unless psi is defined,
-        ' every large PAC outdoor tube.
+        ' Total length adds system tubes, outdoor connection tubes, vertical (riser) tubes and,
+        ' unless psi is defined, every large PAC outdoor tube.
         Dim totalLength As Decimal = 0
         For Each t As Tube In TubingSystem.Tubes
             totalLength += t.Length
         Next
         For Each t As Tube In TubingSystem.OuConnectTubes
+            totalLength += t.Length
+        Next
+        For Each t As Tube In TubingSystem.VerticalTubes
             totalLength += t.Length
         Next
 #If Not psi Then
