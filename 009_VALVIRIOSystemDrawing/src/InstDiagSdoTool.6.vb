@@ -216,6 +216,8 @@ Partial Public Class InstDiagSdoTool
                     MyInstDiagSdoTool.AddUniqueCollection(dia.Rounds, shape)
                 ElseIf shape.LayerKey = InstDiagramConst.LayerKeys.Image Then
                     MyInstDiagSdoTool.AddUniqueCollection(dia.Images, shape)
+                    ' A picture of the diagram's storage joins its image item again, as its paste did.
+                    If TypeOf shape.Tag Is String AndAlso CStr(shape.Tag).Contains(MyInstDiagSdoTool.doc.InstDiaglams.ImageTemporary.FullPath) Then dia.AddImageItem(shape, IO.Path.GetFileName(CStr(shape.Tag)))
                 ElseIf TypeOf shape.Tag Is SysItem AndAlso Not MySysItems.Any(Function(row) row.GroupShapeKey = shape.Key) Then
                     CType(shape.Tag, SysItem).GroupShapeKey = shape.Key
                     MySysItems.Add(CType(shape.Tag, SysItem))

@@ -769,4 +769,49 @@ Public Class ViewTests
         Assert.Equal(1, doc.InstDiaglams(0).ABShapes.Count)
         Assert.Contains(doc.InstDiaglams(0).Texts, Function(t) t.Text = "A,B")
     End Sub
+    ''' <summary>
+    ''' Job 18: a picture dropped on the first diagram, copied, pasted onto a second diagram (Copy, Paste, a click), the paste
+    ''' undone and redone, Save, Close: the second diagram keeps the picture on the picture layer and the editor opens again
+    ''' with it (the paste matched the layers by their texts, all empty, and put the picture on the grid layer, where the
+    ''' redo's record missed it; recorded, the redone picture shared the image its deleted copy's item disposed).
+    ''' </summary>
+    <Fact>
+    Public Sub InstallationDiagramPastedPictureOutlivesUndoAndRedo()
+        Dim doc = _program.NewDragAndDropProject()
+        Dim picture = WriteImage("paste-" + Guid.NewGuid().ToString("N") + ".png", 40, 30)
+        Dim button = Function(editor As InstDiaglam, name As String) CType(GetType(InstDiaglam).GetProperty(name, Flags).GetValue(editor), ToolStripButton)
+        ProgramUnderTest.WhenShown(Of InstDiaglam)(
+            Sub(editor)
+                button(editor, "_addButton").PerformClick()
+                Dim tabs = Find(Of TabControl)(editor, "_sdoTab")
+                Dim first = CType(tabs.SelectedTab.Tag, InstrumentDiagram)
+                Find(Of TabControl)(editor, "_toolTab").SelectedTab = Find(Of TabPage)(editor, "_templateTabPage")
+                Dim viewer = Find(Of ImageTempViewer)(editor, "_imageTempViewer")
+                ChooseFile(picture)
+                Find(Of Button)(editor, "_addImageTempBtn").PerformClick()
+                Dim cols = ProgramUnderTest.Field(Of Integer)(viewer, "cols"), last = viewer.ImagesCount - 1
+                DragOnto(first, viewer, New Bitmap(40, 30), New Point(200, 150),
+                         Sub() ProgramUnderTest.Raise(viewer, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5 + 56 * (last Mod cols), 5 + 56 * (last \ cols), 0)))
+                first.SdoPage.Selection.Clear()
+                first.Images.Single().Select()
+                button(editor, "_clipBCopyBtn").PerformClick()
+                tabs.SelectedIndex = 1
+                button(editor, "_clipBPasteBtn").PerformClick()
+                Dim client = CType(tabs.SelectedTab.Tag, InstrumentDiagram).SdoPage.WindowClient
+                For Each m In {"OnMouseMove", "OnMouseDown", "OnMouseUp"}
+                    ProgramUnderTest.Raise(client, m, New MouseEventArgs(If(m = "OnMouseMove", MouseButtons.None, MouseButtons.Left), 1, 250, 200, 0))
+                Next
+                For Each name In {"_undoButton", "_redoButton", "_saveButton"}
+                    button(editor, name).PerformClick()
+                Next
+                Find(Of Button)(editor, "_closeBtn").PerformClick()
+            End Sub)
+        Click("_instDiagRbnBtn")
+
+        Assert.Equal(CInt(InstDiagramConst.LayerKeys.Image), Assert.Single(doc.InstDiaglams(1).Images).LayerKey)
+        Using again As New InstDiaglam(_program)
+            Assert.Single(CType(Find(Of TabControl)(again, "_sdoTab").TabPages(1).Tag, InstrumentDiagram).SdoPage.Shapes.OfType(Of SdoImageShape)())
+        End Using
+        File.Delete(Path.Combine(doc.ImageManager.ImageTempDirectory, Path.GetFileName(picture)))
+    End Sub
 End Class

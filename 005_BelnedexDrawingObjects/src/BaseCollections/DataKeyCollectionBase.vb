@@ -86,6 +86,11 @@ Namespace BaseCollections
             MyBase.New(startKey)
         End Sub
 
+        ''' <summary>An item added by its key alone is named by its key: a paste finds the layer of that key on another page by its name.</summary>
+        Public Overrides Function Add(key As Integer) As TItem
+            Add = MyBase.Add(key)
+            Add.Text = key.ToString()
+        End Function
         Public Overridable Overloads Function Add(text As String) As TItem
             Return Add(_newKey, text)
         End Function
