@@ -331,11 +331,7 @@ Partial Public Class SPGDSSdoWrapper
     Private Sub _sdoActivePage_ShapeRestoring(ByVal sender As Object, ByVal e As SdoShapesEventArgs) Handles _sdoActivePage.ShapeRestoring
         Dim owners = (From s As SdoShape In e.ShapeList Where {ObjectTypeKeys.室外機, ObjectTypeKeys.室内機, ObjectTypeKeys.全熱交換ユニット, ObjectTypeKeys.ERVKit, ObjectTypeKeys.Damper}.Contains(GetObjectType(s.Tag)) Select s.Tag).ToList()
         For Each cmt As Comment In (From c As Comment In _activeSystem.Comments Where owners.Contains(c.OwnerObject) AndAlso Not e.ShapeList.Contains(c.Shape)).ToList()
-            If cmt.Shape.ParentShape IsNot Nothing Then _sdoActivePage.Shapes.Remove(cmt.Shape.ParentShape, True)
-            If cmt.LeadLine IsNot Nothing Then _sdoActivePage.Shapes.Remove(CType(cmt.LeadLine, SdoShape).Key, True)
-            _sdoActivePage.Shapes.Remove(cmt.Shape, True)
-            If cmt.ImageShape IsNot Nothing Then _sdoActivePage.Shapes.Remove(cmt.ImageShape, True)
-            _activeSystem.Comments.Remove(cmt)
+            RemoveComment(_sdoActivePage, cmt)
         Next
     End Sub
 
@@ -880,20 +876,19 @@ Partial Public Class SPGDSSdoWrapper
     ''' </summary>
     Private Sub deleteUnitHaveShape(ByVal unitShape As SdoShape)
         For Each commentItem As Comment In _activeSystem.Comments.Where(Function(c As Comment) c.OwnerObject Is unitShape.Tag).ToList
-            If commentItem.Shape IsNot Nothing Then
-                If commentItem.Shape.ParentShape IsNot Nothing Then
-                    _activeSystem.SdoPage.Shapes.Remove(commentItem.Shape.ParentShape, True)
-                End If
-                _activeSystem.SdoPage.Shapes.Remove(commentItem.Shape, True)
-                If commentItem.ImageShape IsNot Nothing Then
-                    _activeSystem.SdoPage.Shapes.Remove(commentItem.ImageShape, True)
-                End If
-            End If
-            If commentItem.LeadLine IsNot Nothing Then
-                _activeSystem.SdoPage.Shapes.Remove(commentItem.LeadLine, True)
-            End If
-            _activeSystem.Comments.Remove(commentItem)
+            RemoveComment(_activeSystem.SdoPage, commentItem)
         Next
+    End Sub
+
+    ''' <summary>A unit's label off the page and the system: its group, text, image and lead line</summary>
+    Private Sub RemoveComment(ByVal page As SdoPage, ByVal cmt As Comment)
+        If cmt.Shape IsNot Nothing Then
+            If cmt.Shape.ParentShape IsNot Nothing Then page.Shapes.Remove(cmt.Shape.ParentShape, True)
+            page.Shapes.Remove(cmt.Shape, True)
+            If cmt.ImageShape IsNot Nothing Then page.Shapes.Remove(cmt.ImageShape, True)
+        End If
+        If cmt.LeadLine IsNot Nothing Then page.Shapes.Remove(CType(cmt.LeadLine, SdoShape).Key, True)
+        _activeSystem.Comments.Remove(cmt)
     End Sub
 
 #End Region
