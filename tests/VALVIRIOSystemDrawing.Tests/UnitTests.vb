@@ -135,6 +135,24 @@ Public Class UnitTests
         Assert.True(_program.Page.Shapes.Contains(back.Shape))
         Ribbon("_redoRibbonButton")
         Assert.Empty(System.OutdoorUnits)
+
+        ' A rubber band around a unit and its labels: Redo deletes them again and the history stays (the label
+        ' group, left on the page by the delete and so in its undo step, was dropped when Undo brought it back,
+        ' and Redo stopped at its key).
+        Drop(Of FixedIndoorUnit)(200, 300)
+        Dim m = _program.Middle(IndoorUnit().Shape)
+        Mouse("OnMouseDown", MouseButtons.Left, m + New Size(200, 120))
+        For Each pt In {m, m - New Size(80, 140)}
+            Mouse("OnMouseMove", MouseButtons.Left, pt)
+        Next
+        Mouse("OnMouseUp", MouseButtons.Left, m - New Size(80, 140))
+        Assert.Contains(_program.Page.Selection.Cast(Of SdoShape)(), Function(s) s.ShapeType = SdoShapeTypes.グループ AndAlso TypeOf s.Tag Is Comment)
+        Ribbon("_deleteRibbonButton")
+        Ribbon("_undoRibbonButton")
+        Assert.Single(System.IndoorUnits)
+        Ribbon("_redoRibbonButton")
+        Assert.Empty(System.IndoorUnits)
+        Assert.True(_program.Page.CanUndo)
     End Sub
 
     <Fact>
