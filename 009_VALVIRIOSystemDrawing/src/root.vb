@@ -191,9 +191,9 @@ Public Class Root
                 userRegist(Me)
                 '' 期限が無制限の時、OKボタンだけしか押せないようにする
                 If LicenseManager.IsUseExpiration = False Then
-                    If (MessageBox.Show(MultiLanguageUtility.ResourceUtility.GetInstance.GetString("E0001M0012") & "(Code:002)", Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Hand) = Windows.Forms.DialogResult.OK) Then
-                        End
-                    End If
+                    ' The start ends however the box is closed (under Mono its title bar X answers Cancel).
+                    MessageBox.Show(MultiLanguageUtility.ResourceUtility.GetInstance.GetString("E0001M0012") & "(Code:002)", Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Hand)
+                    End
                 End If
                 If (LicenseManager.IsUnSentDataFlg) Then
                     isFlashed = True

@@ -39,15 +39,16 @@ Public Class UnregisteredStartTests
         DirectCast(form.Controls.Find(name, True)(0), Button).PerformClick()
     End Sub
 
-    ''' <summary>Writes the text of a message box to the report and presses its OK.</summary>
-    Private Shared Sub ReportAndConfirm(box As Form, report As String)
+    ''' <summary>Writes the text of a message box to the report and presses its OK (or closes it, as its title bar X does).</summary>
+    Private Shared Sub ReportAndConfirm(box As Form, report As String, Optional close As Boolean = False)
         File.AppendAllText(report, CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(box)) & vbLf)
-        box.Controls.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
+        If close Then box.Close() Else box.Controls.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
     End Sub
 
     ''' <summary>
     ''' The agreement, then the registration, which the licence server refuses; back to the
-    ''' agreement, No, and the program says why and ends before any main window.
+    ''' agreement, No, and the program says why and ends before any main window, also when that
+    ''' message is closed with its title bar X.
     ''' </summary>
     <Fact>
     Public Sub UnregisteredUserIsRefusedAndTheStartEnds()
@@ -81,6 +82,7 @@ Public Class UnregisteredStartTests
 
     ''' <summary>In the child process: the program's start, each dialog answered as above.</summary>
     Private Shared Sub StartAndAnswer(report As String)
+        ProgramUnderTest.WhenShown(Of MainWindow)(Sub(window) window.Close())
         ProgramUnderTest.WhenShown(Of UserRegistrationScalable)(
             Sub(agreement)
                 ProgramUnderTest.WhenShown(Of UserRegistration)(
@@ -92,7 +94,7 @@ Public Class UnregisteredStartTests
                             Sub(refusal)
                                 ProgramUnderTest.WhenShown(Of UserRegistrationScalable)(
                                     Sub(again)
-                                        ProgramUnderTest.WhenShown(AddressOf ProgramUnderTest.IsMessageBox, Sub(ending) ReportAndConfirm(ending, report))
+                                        ProgramUnderTest.WhenShown(AddressOf ProgramUnderTest.IsMessageBox, Sub(ending) ReportAndConfirm(ending, report, True))
                                         Press(again, "cancel_Button")
                                     End Sub)
                                 ReportAndConfirm(refusal, report)
