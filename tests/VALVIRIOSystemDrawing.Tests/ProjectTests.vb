@@ -377,6 +377,24 @@ Public Class ProjectTests
     End Sub
 
     <Fact>
+    Public Sub SystemPropertiesCopyFloorDialogNamesItsBoxes()
+        _program.NewDragAndDropProject()
+        Dim labels As New List(Of String)
+        OkOnFileProperty(Sub(dialog)
+                             ProgramUnderTest.Field(Of RadioButton)(dialog, "_separateDrawing").Checked = True
+                             ProgramUnderTest.Field(Of TabControl)(dialog, "_propertyTab").SelectedTab = ProgramUnderTest.Field(Of TabPage)(dialog, "_floorTabPage")
+                             Press(dialog, "_newFloorButton")
+                             ProgramUnderTest.WhenShown(Of CopyFloor)(Sub(copy)
+                                                                          labels.AddRange({"_floorLabel", "_nameLabel", "_elevationLabel"}.Select(Function(n) ProgramUnderTest.Field(Of Label)(copy, n).Text))
+                                                                          Press(copy, "_cancelButton")
+                                                                      End Sub)
+                             Press(dialog, "_copyFloorButton")
+                         End Sub)
+        Click("_systemRibbonButton")
+        Assert.Equal({"Floor to copy :", "New floor name :", "New floor elevation :"}, labels)
+    End Sub
+
+    <Fact>
     Public Sub NewDuplicateAndDeleteSystemChangeTheSystemTabs()
         Dim doc = _program.NewDragAndDropProject()
         Dim first = doc.ActiveSystem.Text
