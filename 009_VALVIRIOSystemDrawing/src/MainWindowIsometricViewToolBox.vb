@@ -733,8 +733,8 @@ Public Class MainWindowIsometricViewToolBox
         ' Initialize Position of the legend combo-box
         _positionDic = New Dictionary(Of String, IsometricDrawingPage.PositionKeys)
         _positionDic.Add(getString("D0076F0020"), 0) 'Top Left
-        _positionDic.Add(getString("D0076F0021"), 1) 'Top Right
-        _positionDic.Add(getString("D0076F0022"), 2) 'Bottom Left
+        _positionDic.Add(getString("D0076F0021"), 1) 'Bottom Left
+        _positionDic.Add(getString("D0076F0022"), 2) 'Top Right
         _positionDic.Add(getString("D0076F0023"), 3) 'Bottom Right
 
         'Set legend comboBox

@@ -311,6 +311,9 @@ Public Class ViewTests
         Dim toolBox = _program.Control(Of MainWindowIsometricViewToolBox)("_isometricToolBox")
         Assert.True(toolBox.Visible)
         Assert.Same(doc.ActiveSystem, Find(Of ComboBox)(toolBox, "_systemComboBox").SelectedItem)
+        ' The legend's Bottom Left entry puts the legend in the bottom left corner (it went top right).
+        Find(Of ComboBox)(toolBox, "_legendComboBox").SelectedItem = "Bottom Left"
+        Assert.Equal(IsometricDrawingPage.PositionKeys.BottomLeft, _program.Control(Of IsometricDrawingPage)("_isometricPage").ActiveItem.LegendPosition)
 
         Dim file = Path.Combine(_folder, "iso.dxf")
         Dim db = Export3D(toolBox, file)
