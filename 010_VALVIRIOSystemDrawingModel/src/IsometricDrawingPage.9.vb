@@ -215,7 +215,7 @@ Partial Public Class IsometricDrawingPage
 
         ' On screen marks are always used. Model names replace marks in output when the
         ' legend option is FullModelNumbers.
-        If (_isOutput = False OrElse ActiveItem.ModelNumberLegendOptions = LegendOptionKeys.FullModelNumbers) Then
+        If (_isOutput = False OrElse ActiveItem.ModelNumberLegendOptions = LegendOptionKeys.LegendTable) Then
             '名称を表示する場合
             Select Case type
                 Case ObjectTypeKeys.分岐菅, ObjectTypeKeys.ヘッダー

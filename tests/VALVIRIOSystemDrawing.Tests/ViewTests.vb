@@ -332,6 +332,8 @@ Public Class ViewTests
         Dim written = IO.File.ReadAllText(file)
         Assert.Matches("\d"" \d", written)
         Assert.DoesNotContain("""""", written)
+        ' With the legend table (the dialog's default) the branch carries the letter the table explains (it carried its model name).
+        Assert.Contains("Brancha", written)
         ' A unit's capacities, one row on the drawing, stay one line of its label (each went onto a line of its own).
         Assert.DoesNotMatch("\\P\\C\d+;kW", written)
     End Sub
