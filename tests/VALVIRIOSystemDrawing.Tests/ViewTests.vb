@@ -311,6 +311,9 @@ Public Class ViewTests
         Dim toolBox = _program.Control(Of MainWindowIsometricViewToolBox)("_isometricToolBox")
         Assert.True(toolBox.Visible)
         Assert.Same(doc.ActiveSystem, Find(Of ComboBox)(toolBox, "_systemComboBox").SelectedItem)
+        ' The legend's Bottom Left entry puts the legend in the bottom left corner (it went top right).
+        Find(Of ComboBox)(toolBox, "_legendComboBox").SelectedItem = "Bottom Left"
+        Assert.Equal(IsometricDrawingPage.PositionKeys.BottomLeft, _program.Control(Of IsometricDrawingPage)("_isometricPage").ActiveItem.LegendPosition)
 
         Dim file = Path.Combine(_folder, "iso.dxf")
         Dim db = Export3D(toolBox, file)
@@ -329,6 +332,8 @@ Public Class ViewTests
         Dim written = IO.File.ReadAllText(file)
         Assert.Matches("\d"" \d", written)
         Assert.DoesNotContain("""""", written)
+        ' With the legend table (the dialog's default) the branch carries the letter the table explains (it carried its model name).
+        Assert.Contains("Brancha", written)
         ' A unit's capacities, one row on the drawing, stay one line of its label (each went onto a line of its own).
         Assert.DoesNotMatch("\\P\\C\d+;kW", written)
     End Sub
