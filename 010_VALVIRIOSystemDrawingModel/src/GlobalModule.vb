@@ -1561,10 +1561,11 @@ Public Module GlobalModule
         ' The wrapper's drop and paste give a unit its floor's elevation in a system drawn per floor.
         Elevation_along_Floor = Building
         Underfloor = 6
-        Large
-        Separate
-        Selected
-        Room_Floor
+        ' The wiring views' Clear and automatic wiring take only the shown floor of a system drawn per floor (with floors).
+        Large = Building
+        Separate = 8
+        Selected = Building
+        Room_Floor = 10
         CeilingSuspended
         MultiLevel
         TwoOrMoreFloorStructure

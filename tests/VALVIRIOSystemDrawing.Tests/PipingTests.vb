@@ -98,6 +98,18 @@ Public Class PipingTests
         Assert.All(System.IndoorUnits.Cast(Of IndoorUnit)(), Sub(iu) Assert.IsType(Of Tube)(Assert.Single(iu.InItems)))
         Click("_powerWiringViewRibbonToggleButton")
         Assert.True(System.SdoPage.Layers(System.ConvertToActiveFloorLayerKey(ReservedLayerKeys.PowerSupplyWiring)).Visible)
+        ' 1F's outdoor unit wires (drawn as 1F's power wiring view opens) stay when Automatic Power Wiring redraws 2F's (all floors' went).
+        _program.ShowFloor("1F")
+        Click("_pipeViewRibbonToggleButton")
+        Click("_powerWiringViewRibbonToggleButton")
+        Dim firstFloor = System.ActiveFloorKey
+        Dim wires = System.PowerWires.Cast(Of PowerWire)().Where(Function(w) w.FloorKey = firstFloor).ToList()
+        Assert.NotEmpty(wires)
+        _program.ShowFloor("2F")
+        Click("_autoPowerWiringRibbonToggleButton")
+        ProgramUnderTest.Answer("Yes")
+        Click("_autoPowerWiringRibbonToggleButton")
+        Assert.Equal(wires, System.PowerWires.Cast(Of PowerWire)().Where(Function(w) w.FloorKey = firstFloor).ToList())
     End Sub
 
     <Fact>
