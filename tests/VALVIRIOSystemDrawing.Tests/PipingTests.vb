@@ -393,6 +393,25 @@ Public Class PipingTests
         Assert.Same(drawnPower, drawnPower.Shape.Tag)
     End Sub
 
+    ' A control wire drawn by hand after Clear from the outdoor unit to an indoor unit is joined to both ends at once, so
+    ' the error list does not call it unconnected (it did until the project was opened again).
+    <Fact>
+    Public Sub WireDrawnFromTheOutdoorUnitToAnIndoorUnitIsConnected()
+        PlaceUnitsAndPipe()
+        Click("_wireViewRibbonToggleButton")
+        ProgramUnderTest.Answer("Yes")
+        Click("_clearWireRibbonButton")
+        Dim ou = _program.Middle(System.OutdoorUnits.Cast(Of OutdoorUnit)().First().Shape)
+        Dim iu = _program.Middle(System.IndoorUnits.Cast(Of IndoorUnit)().OrderBy(Function(u) u.Shape.Pin.X).First().Shape)
+        _program.Control(Of Button)("_pmodeBtn").PerformClick()
+        For Each pt In {ou, New Point(ou.X, iu.Y), iu}
+            _program.ClickPage(pt)
+        Next
+        _program.ClickPage(iu, MouseButtons.Right)
+        Assert.NotEmpty(System.ControlWires)
+        Assert.All(System.ControlWires.Cast(Of ControlWire)(), Sub(w) Assert.True(w.InItems.Count = 1 AndAlso w.OutItems.Count = 1))
+    End Sub
+
     ''' <summary>A pipe drawn on straight from the end of another joins the system: pipes meeting end to end do not overlap.</summary>
     <Fact>
     Public Sub PipeDrawnOnFromTheEndOfAnotherJoinsTheSystem()
