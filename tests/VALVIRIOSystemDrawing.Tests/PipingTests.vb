@@ -98,6 +98,18 @@ Public Class PipingTests
         Assert.All(System.IndoorUnits.Cast(Of IndoorUnit)(), Sub(iu) Assert.IsType(Of Tube)(Assert.Single(iu.InItems)))
         Click("_powerWiringViewRibbonToggleButton")
         Assert.True(System.SdoPage.Layers(System.ConvertToActiveFloorLayerKey(ReservedLayerKeys.PowerSupplyWiring)).Visible)
+        ' 1F's outdoor unit wires (drawn as 1F's power wiring view opens) stay when Automatic Power Wiring redraws 2F's (all floors' went).
+        _program.ShowFloor("1F")
+        Click("_pipeViewRibbonToggleButton")
+        Click("_powerWiringViewRibbonToggleButton")
+        Dim firstFloor = System.ActiveFloorKey
+        Dim wires = System.PowerWires.Cast(Of PowerWire)().Where(Function(w) w.FloorKey = firstFloor).ToList()
+        Assert.NotEmpty(wires)
+        _program.ShowFloor("2F")
+        Click("_autoPowerWiringRibbonToggleButton")
+        ProgramUnderTest.Answer("Yes")
+        Click("_autoPowerWiringRibbonToggleButton")
+        Assert.Equal(wires, System.PowerWires.Cast(Of PowerWire)().Where(Function(w) w.FloorKey = firstFloor).ToList())
     End Sub
 
     <Fact>
@@ -379,6 +391,25 @@ Public Class PipingTests
         draw()
         Dim drawnPower = Assert.Single(System.PowerWires.Cast(Of PowerWire)().Except(powerWires))
         Assert.Same(drawnPower, drawnPower.Shape.Tag)
+    End Sub
+
+    ' A control wire drawn by hand after Clear from the outdoor unit to an indoor unit is joined to both ends at once, so
+    ' the error list does not call it unconnected (it did until the project was opened again).
+    <Fact>
+    Public Sub WireDrawnFromTheOutdoorUnitToAnIndoorUnitIsConnected()
+        PlaceUnitsAndPipe()
+        Click("_wireViewRibbonToggleButton")
+        ProgramUnderTest.Answer("Yes")
+        Click("_clearWireRibbonButton")
+        Dim ou = _program.Middle(System.OutdoorUnits.Cast(Of OutdoorUnit)().First().Shape)
+        Dim iu = _program.Middle(System.IndoorUnits.Cast(Of IndoorUnit)().OrderBy(Function(u) u.Shape.Pin.X).First().Shape)
+        _program.Control(Of Button)("_pmodeBtn").PerformClick()
+        For Each pt In {ou, New Point(ou.X, iu.Y), iu}
+            _program.ClickPage(pt)
+        Next
+        _program.ClickPage(iu, MouseButtons.Right)
+        Assert.NotEmpty(System.ControlWires)
+        Assert.All(System.ControlWires.Cast(Of ControlWire)(), Sub(w) Assert.True(w.InItems.Count = 1 AndAlso w.OutItems.Count = 1))
     End Sub
 
     ''' <summary>A pipe drawn on straight from the end of another joins the system: pipes meeting end to end do not overlap.</summary>
