@@ -536,6 +536,12 @@ Partial Public Class SPGDSSdoWrapper
             Exit Sub
         End If
 
+        ' A unit lands where the drop guide (DrawDropGuide) shows it: on the centre of its block, with Ctrl (not LC / RAC) at the drop point.
+        Dim dropType As ObjectTypeKeys = GlobalModule.GetObjectType(_activeDragShapes(0).Tag)
+        If (dropType = ObjectTypeKeys.室外機 OrElse dropType = ObjectTypeKeys.室内機) AndAlso ((Control.ModifierKeys And Keys.Control) <> Keys.Control OrElse _activeSystem.IsLC OrElse _activeSystem.IsRAC) Then
+            worldPt = GlobalModule.GetBlockCenter(worldPt)
+        End If
+
         Dim sourceShapeList As New SdoShapeList
         For Each sp As SdoShape In _activeDragShapes
             sourceShapeList.Add(sp)

@@ -382,7 +382,7 @@ Public Class OutputTests
     ''' </summary>
     <PrinterFact>
     Public Sub ExcelDxKitAndVentilatorReportsHoldTheirUnits()
-        _program.DropFromToolBox(3, 600, 350)
+        _program.DropFromToolBox(3, 650, 350)
         Dim texts = ExcelReportTexts(ReportNo.Rpt28)
         Assert.Contains("DXC-01", texts)
         Assert.Contains("DXV-056", texts)
@@ -651,7 +651,7 @@ Public Class OutputTests
         ' whole project's Ventilators drawing its ventilators, is made on the export's image refresh.
         Dim model = DropVentilator()
         ' A DX kit too (tool box item 3): the schematic's Dx kit details draw each of its two valve kits.
-        _program.DropFromToolBox(3, 600, 350)
+        _program.DropFromToolBox(3, 650, 350)
         ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
         _program.Control(Of Object)("_autoTubeRibbonButton").PerformClick()
         Dim folder = Path.Combine(_program.UserFolder, "cad")

@@ -62,10 +62,10 @@ Public Class PipingTests
     <Fact>
     Public Sub HeaderKitFedByADrawnPipeFeedsItsIndoorUnits()
         _program.DropFromToolBox(0, 300, 100)
-        For Each x In {150, 250, 350}
+        For Each x In {150, 350, 550}
             _program.DropFromToolBox(1, x, 450)
         Next
-        _program.Drop(300, 280, "_accessoryListView", Function(tag) TypeOf tag Is FixedHeaderBranch)
+        _program.Drop(350, 280, "_accessoryListView", Function(tag) TypeOf tag Is FixedHeaderBranch)
         Dim hj = System.HeaderJoints.Cast(Of HeaderJoint)().Single()
         For Each shape In System.IndoorUnits.Cast(Of IndoorUnit)().Select(Function(iu) CType(iu.Shape, SdoShape)).Concat({hj.Shape})
             _program.Page.Selection.Add(shape)

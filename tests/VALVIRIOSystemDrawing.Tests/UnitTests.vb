@@ -67,10 +67,9 @@ Public Class UnitTests
         Dim ou As OutdoorUnit = System.OutdoorUnits.Cast(Of OutdoorUnit)().Single()
         Dim iu = IndoorUnit()
         Assert.Single(System.IndoorUnits)
-        ' Each unit stands on the unit layer at the middle of the grid cell it was dropped on.
-        Dim dropped = _program.Page.ScreenDevice.GetWorldPoint(450, 300)
-        Assert.Equal((CLng(dropped.X) \ 100) * 100 + 50, iu.Shape.Pin.X)
-        Assert.Equal((CLng(dropped.Y) \ 100) * 100 + 50, iu.Shape.Pin.Y)
+        ' Each unit stands on the unit layer where the drop guide shows it: the centre of the block it was dropped on.
+        Dim guide = GlobalModule.GetBlockCenter(_program.Page.ScreenDevice.GetWorldPoint(450, 300))
+        Assert.Equal({guide.X, guide.Y}, {iu.Shape.Pin.X, iu.Shape.Pin.Y})
         Assert.NotEqual(ou.Shape.Pin.Y, iu.Shape.Pin.Y)
         Assert.All({CType(ou.Shape, SdoShape), iu.Shape}, Sub(s) Assert.Equal(CInt(ReservedLayerKeys.Unit), s.LayerKey))
         Assert.Same(iu, iu.Shape.Tag)
@@ -552,7 +551,7 @@ Public Class UnitTests
         Dim ou = System.OutdoorUnits.Cast(Of OutdoorUnit)().Single()
         pin = ou.Shape.Pin.X
         drag(New Point(20, 20), New Point(600, 500))
-        drag(_program.Middle(ius(0).Shape), _program.Middle(ius(0).Shape) + New Size(100, 100))
+        drag(_program.Middle(ius(0).Shape), _program.Middle(ius(0).Shape) + New Size(300, 300))
         Assert.NotEqual(pin, ou.Shape.Pin.X)
         Assert.Contains(System.Tubes.Cast(Of Tube)(), Function(t) CType(t.Shape, SdoShape).Vertexes.Item(0).Identical(ou.Shape.Pin))
     End Sub

@@ -109,6 +109,9 @@ Public Class ValveTests
         ' The valve's text selected alone offers the same item, which opens the dialog for the valve.
         Dim text = System.Comments.Cast(Of Comment)().First(Function(c) c.OwnerObject Is sv AndAlso c.Shape.LayerKey Mod 1000 = 120)
         Assert.Contains("_resetMenuItem", _program.RightClick(CType(text.Shape, SdoShape)))
+        ' The valve stands 40 above its unit, where the pipe's length text covers the middle of its own text.
+        _program.Page.Selection.Clear()
+        _program.Page.Selection.Add(text.Shape)
         Dim opened As Object = Nothing
         ProgramUnderTest.WhenShown(Of UnitAccessorieDialog)(Sub(dialog)
                                                                  opened = dialog

@@ -129,7 +129,7 @@ Partial Public Class SPGDSSdoWrapper
         ' Paste-only refusals: a flow selector into a system that is not 3-way, an outdoor unit
         ' from another division, outside the document's second region or missing from FixedDatas,
         ' and any DX kit indoor unit.
-        If e.ActionType = ShapeEventActionTypes.Paste Then
+        If e.ActionType = ShapeEventActionTypes.Paste AndAlso CType(sender, SdoPage).OperationModeCustomShapeUniqueName <> ToolBoxDropMode Then
             '統合空調により追加*****
             If e.ShapeList.Where(Function(item As SdoShape) TypeOf item.Tag Is FlowSelector).Any _
                 AndAlso _activeSystem IsNot Nothing AndAlso _activeSystem.SystemDivision IsNot Nothing _
