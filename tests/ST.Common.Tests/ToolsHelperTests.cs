@@ -30,10 +30,11 @@ namespace ST.Common.Tests
             FileSecretHelper.DecryptFile(secret, back, "pw");
             Assert.Equal("air conditioning project data", File.ReadAllText(back));
             Assert.ThrowsAny<Exception>(() => FileSecretHelper.DecryptFile(secret, back + "2", "other"));
-            // The keyless pair (DES under the helper's own key) round-trips as well.
+            // The keyless pair (DES under the helper's own key) round-trips as well, byte for byte (a BOM, bytes no text holds).
+            File.WriteAllBytes(plain, new byte[] { 0xEF, 0xBB, 0xBF, 0x41, 0x80, 0xFF, 0x00 });
             FileSecretHelper.EncryptFile(plain, secret + "2");
             FileSecretHelper.DecryptFile(secret + "2", back + "3");
-            Assert.Equal("air conditioning project data", File.ReadAllText(back + "3"));
+            Assert.Equal(File.ReadAllBytes(plain), File.ReadAllBytes(back + "3"));
         }
 
         [Theory]

@@ -86,8 +86,8 @@ namespace ST.Common.ToolsHelper
             desdecrypt,
             CryptoStreamMode.Read);
             //Write the contents of the decrypted file.
-            StreamWriter fsDecrypted = new StreamWriter(sOutputFilename);
-            fsDecrypted.Write(new StreamReader(cryptostreamDecr).ReadToEnd());
+            FileStream fsDecrypted = File.Create(sOutputFilename);
+            cryptostreamDecr.CopyTo(fsDecrypted);
             fsDecrypted.Flush();
             fsDecrypted.Close();
         }
