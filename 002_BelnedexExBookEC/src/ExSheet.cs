@@ -487,7 +487,7 @@ namespace Belnedex.ExBook.EC
                 double upRow = xlBook.Pos(0, insertRowIndex - 1).RowHeight;
                 // The inserted rows take their height from the row above. Inserting at row 0 keeps
                 // the library default height.
-                xlBook.Pos(0, insertRowIndex, 0, insertRowIndex + insertRowCount).RowHeight = upRow;
+                xlBook.Pos(0, insertRowIndex, 0, insertRowIndex + insertRowCount - 1).RowHeight = upRow;
             }
         }
 

@@ -140,6 +140,8 @@ namespace Belnedex.ExBook.EC.Tests
             Assert.Equal("", s.GetValueByAddress(1, 0));
             Assert.Equal("r1", s.GetValueByAddress(2, 0));
             Assert.Equal(25, s.Cell(1, 0).RowHeight);
+            // The row pushed down keeps its own height.
+            Assert.Equal(15, s.Cell(2, 0).RowHeight);
             s.DeleteRow(1, 1);
             Assert.Equal("r1", s.GetValueByAddress(1, 0));
             // The source above the target: rows are inserted at the target and the source pasted there.
