@@ -177,6 +177,11 @@ namespace Belnedex.ExBook.EC.Tests
             book.Sheets.RemoveAt(0);
             Assert.Equal(1, book.XlBook.SheetCount);
             Assert.Equal("S2", book.Sheets[0].Text);
+            using (var p = SaveAndRead(book))
+            {
+                // The copy keeps the joined range.
+                Assert.Equal(new[] { "A1:B2" }, p.Workbook.Worksheets["S2"].MergedCells);
+            }
             book.Close();
         }
 
