@@ -108,8 +108,16 @@ namespace ExcelCreator6
             }
             int rows = source.End.Row - source.Start.Row;
             int cols = source.End.Column - source.Start.Column;
+            // EPPlus copies no merge that a row deletion has moved: each one lying within the source is made here if missing.
+            ExcelAddressBase[] merges = source.Worksheet.MergedCells.Where(m => m != null).Select(m => new ExcelAddressBase(m))
+                .Where(a => a.Start.Row >= source.Start.Row && a.End.Row <= source.End.Row && a.Start.Column >= source.Start.Column && a.End.Column <= source.End.Column).ToArray();
             Unmerge(_sheet, _row1, _col1, _row1 + rows, _col1 + cols);
             source.Copy(_sheet.Cells[_row1, _col1]);
+            foreach (ExcelAddressBase a in merges)
+            {
+                ExcelRange target = _sheet.Cells[a.Start.Row - source.Start.Row + _row1, a.Start.Column - source.Start.Column + _col1, a.End.Row - source.Start.Row + _row1, a.End.Column - source.Start.Column + _col1];
+                if (!_sheet.MergedCells.Contains(target.Address)) target.Merge = true;
+            }
         }
 
         /// <summary>Clears the values of the range.</summary>

@@ -157,10 +157,16 @@ namespace Belnedex.ExBook.EC.Tests
             // Several rows at once: every column's cells below move up by all of them.
             book = OpenBook(ws => { ws.Cells["B19"].Value = "x"; ws.Cells["B32"].Value = "b"; ws.Cells["C32"].Value = "c"; });
             s = book.Sheets["S"];
+            s.JointCell(1, 32, 2, 32);
             s.DeleteRow(12, 7);
             Assert.Equal("b", s.GetValueByAddress(24, 1));
             Assert.Equal("c", s.GetValueByAddress(24, 2));
-            book.Close();
+            // A row whose joined cells the deletion moved up is copied with them.
+            s.CopyRow(25, 1, 26, true);
+            using (var p = SaveAndRead(book))
+            {
+                Assert.Contains("B27:C27", p.Workbook.Worksheets["S"].MergedCells);
+            }
         }
 
         [Fact]
