@@ -161,6 +161,9 @@ Public Class OutputTests
         Using zip = ZipFile.OpenRead(Path.Combine(_program.UserFolder, "report.xlsx"))
             Dim spans = zip.Entries.Where(Function(e) e.FullName.StartsWith("xl/worksheets/sheet")).SelectMany(Function(e) Regex.Matches(New StreamReader(e.Open()).ReadToEnd(), "<mergeCell ref=""[A-Z]+(\d+):[A-Z]+(\d+)""").Cast(Of Match)()).ToList()
             Assert.All(spans, Sub(m) Assert.True(CInt(m.Groups(2).Value) - CInt(m.Groups(1).Value) <= 1, m.Value))
+            ' The system details join each indoor unit's required capacity (T:U) as they join its rated one (J:L), the second unit's too.
+            Dim refs = spans.Select(Function(m) m.Value.Split(""""c)(1)).ToList()
+            Assert.All(refs.Where(Function(r) Regex.IsMatch(r, "^J\d+:L\d+$")), Sub(r) Assert.Contains(r.Replace("J", "T").Replace("L", "U"), refs))
         End Using
         ' Every numbered sheet, the system details sheet among them, stands in page order.
         Using zip = ZipFile.OpenRead(Path.Combine(_program.UserFolder, "report.xlsx")), reader As New StreamReader(zip.GetEntry("xl/workbook.xml").Open())
