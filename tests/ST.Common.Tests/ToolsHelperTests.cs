@@ -35,6 +35,8 @@ namespace ST.Common.Tests
             FileSecretHelper.EncryptFile(plain, secret + "2");
             FileSecretHelper.DecryptFile(secret + "2", back + "3");
             Assert.Equal(File.ReadAllBytes(plain), File.ReadAllBytes(back + "3"));
+            // It lets go of the encrypted file: that can be written again at once.
+            FileSecretHelper.EncryptFile(plain, secret + "2");
         }
 
         [Theory]

@@ -90,6 +90,7 @@ namespace ST.Common.ToolsHelper
             cryptostreamDecr.CopyTo(fsDecrypted);
             fsDecrypted.Flush();
             fsDecrypted.Close();
+            cryptostreamDecr.Close();
         }
 
         private static readonly object LockObject = new object();
