@@ -79,6 +79,8 @@ namespace ST.Common.Tests
             var helper = new DownLoadFileHelper<int>("http://localhost:18640/data", dest) { Isencrypt = true };
             Assert.Null(Download(helper, "downloaded master data"));
             Assert.DoesNotContain("master", File.ReadAllText(dest));
+            // Also while the file is open for reading elsewhere.
+            using (File.OpenRead(dest))
             using (var reader = new StreamReader(FileSecretHelper.DecryptFile0(dest, "CRYPTO_KEY_PLACEHOLDER")))
             {
                 Assert.Equal("downloaded master data", reader.ReadToEnd());

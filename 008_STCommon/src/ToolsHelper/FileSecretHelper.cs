@@ -338,7 +338,7 @@ namespace ST.Common.ToolsHelper
         public static Stream DecryptFile0(string inFile, string password = "PASSWORD_PLACEHOLDER")
         {
             MemoryStream msMsg = new MemoryStream();
-            using (FileStream fin = new FileStream(inFile, FileMode.Open))
+            using (FileStream fin = new FileStream(inFile, FileMode.Open, FileAccess.Read))
             {
                 int size = (int)fin.Length;
                 byte[] bytes = new byte[2048];
