@@ -140,6 +140,8 @@ namespace Belnedex.ExBook.EC.Tests
             Assert.Equal("", s.GetValueByAddress(1, 0));
             Assert.Equal("r1", s.GetValueByAddress(2, 0));
             Assert.Equal(25, s.Cell(1, 0).RowHeight);
+            // The row pushed down keeps its own height.
+            Assert.Equal(15, s.Cell(2, 0).RowHeight);
             s.DeleteRow(1, 1);
             Assert.Equal("r1", s.GetValueByAddress(1, 0));
             // The source above the target: rows are inserted at the target and the source pasted there.
@@ -155,10 +157,16 @@ namespace Belnedex.ExBook.EC.Tests
             // Several rows at once: every column's cells below move up by all of them.
             book = OpenBook(ws => { ws.Cells["B19"].Value = "x"; ws.Cells["B32"].Value = "b"; ws.Cells["C32"].Value = "c"; });
             s = book.Sheets["S"];
+            s.JointCell(1, 32, 2, 32);
             s.DeleteRow(12, 7);
             Assert.Equal("b", s.GetValueByAddress(24, 1));
             Assert.Equal("c", s.GetValueByAddress(24, 2));
-            book.Close();
+            // A row whose joined cells the deletion moved up is copied with them.
+            s.CopyRow(25, 1, 26, true);
+            using (var p = SaveAndRead(book))
+            {
+                Assert.Contains("B27:C27", p.Workbook.Worksheets["S"].MergedCells);
+            }
         }
 
         [Fact]
@@ -175,6 +183,11 @@ namespace Belnedex.ExBook.EC.Tests
             book.Sheets.RemoveAt(0);
             Assert.Equal(1, book.XlBook.SheetCount);
             Assert.Equal("S2", book.Sheets[0].Text);
+            using (var p = SaveAndRead(book))
+            {
+                // The copy keeps the joined range.
+                Assert.Equal(new[] { "A1:B2" }, p.Workbook.Worksheets["S2"].MergedCells);
+            }
             book.Close();
         }
 

@@ -30,10 +30,13 @@ namespace ST.Common.Tests
             FileSecretHelper.DecryptFile(secret, back, "pw");
             Assert.Equal("air conditioning project data", File.ReadAllText(back));
             Assert.ThrowsAny<Exception>(() => FileSecretHelper.DecryptFile(secret, back + "2", "other"));
-            // The keyless pair (DES under the helper's own key) round-trips as well.
+            // The keyless pair (DES under the helper's own key) round-trips as well, byte for byte (a BOM, bytes no text holds).
+            File.WriteAllBytes(plain, new byte[] { 0xEF, 0xBB, 0xBF, 0x41, 0x80, 0xFF, 0x00 });
             FileSecretHelper.EncryptFile(plain, secret + "2");
             FileSecretHelper.DecryptFile(secret + "2", back + "3");
-            Assert.Equal("air conditioning project data", File.ReadAllText(back + "3"));
+            Assert.Equal(File.ReadAllBytes(plain), File.ReadAllBytes(back + "3"));
+            // It lets go of the encrypted file: that can be written again at once.
+            FileSecretHelper.EncryptFile(plain, secret + "2");
         }
 
         [Theory]
@@ -76,6 +79,8 @@ namespace ST.Common.Tests
             var helper = new DownLoadFileHelper<int>("http://localhost:18640/data", dest) { Isencrypt = true };
             Assert.Null(Download(helper, "downloaded master data"));
             Assert.DoesNotContain("master", File.ReadAllText(dest));
+            // Also while the file is open for reading elsewhere.
+            using (File.OpenRead(dest))
             using (var reader = new StreamReader(FileSecretHelper.DecryptFile0(dest, "CRYPTO_KEY_PLACEHOLDER")))
             {
                 Assert.Equal("downloaded master data", reader.ReadToEnd());

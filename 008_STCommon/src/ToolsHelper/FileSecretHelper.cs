@@ -86,10 +86,11 @@ namespace ST.Common.ToolsHelper
             desdecrypt,
             CryptoStreamMode.Read);
             //Write the contents of the decrypted file.
-            StreamWriter fsDecrypted = new StreamWriter(sOutputFilename);
-            fsDecrypted.Write(new StreamReader(cryptostreamDecr).ReadToEnd());
+            FileStream fsDecrypted = File.Create(sOutputFilename);
+            cryptostreamDecr.CopyTo(fsDecrypted);
             fsDecrypted.Flush();
             fsDecrypted.Close();
+            cryptostreamDecr.Close();
         }
 
         private static readonly object LockObject = new object();
@@ -337,7 +338,7 @@ namespace ST.Common.ToolsHelper
         public static Stream DecryptFile0(string inFile, string password = "PASSWORD_PLACEHOLDER")
         {
             MemoryStream msMsg = new MemoryStream();
-            using (FileStream fin = new FileStream(inFile, FileMode.Open))
+            using (FileStream fin = new FileStream(inFile, FileMode.Open, FileAccess.Read))
             {
                 int size = (int)fin.Length;
                 byte[] bytes = new byte[2048];
