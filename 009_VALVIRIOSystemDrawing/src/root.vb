@@ -161,9 +161,9 @@ Public Class Root
                             If Date.Now.Date > maxDate Then
                                 Dim msg As String = MultiLanguageUtility.ResourceUtility.GetInstance.GetString("E0001M0012") & "(Code:001)"
                                 closeSplash()
-                                If (MessageBox.Show(msg, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Stop) = Windows.Forms.DialogResult.OK) Then
-                                    End
-                                End If
+                                ' The start ends however the box is closed (under Mono its title bar X answers Cancel).
+                                MessageBox.Show(msg, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Stop)
+                                End
                             End If
                         End If
                     End If
