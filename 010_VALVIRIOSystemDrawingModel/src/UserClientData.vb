@@ -730,6 +730,8 @@ Public Class UserClientData
         If _isSaved OrElse MsgBox(getString("D0025M0000"), MsgBoxStyle.YesNo, Me.Name) <> MsgBoxResult.No Then
             RemoveHandlerControl()
             clearContols()
+            ' The new client starts without the sites of the client shown before.
+            _userLocales = Nothing
             _isNew = True
             AddHandlerControl()
         End If

@@ -374,17 +374,25 @@ Public Class ToolsTests
     <Fact>
     Public Sub ClientDataSavesANewClient()
         Dim clients = _program.AppConfig.UserClientData.UserClientDict
+        ' The dialog opens on a client with a site; New leaves that site to it.
+        Dim shown As New ClientData With {.CompanyName = "Tools Test Ltd Shown"}
+        shown.UserLocales.UserLocaleDict.Add(New UserLocale With {.Description = "Depot"}, 1)
+        clients.Add(shown, clients.Count + 1)
         Try
             ProgramUnderTest.WhenShown(Of UserClientData)(Sub(dialog)
                                                               Ctl(Of ToolStripButton)(dialog, "_newToolStripButton").PerformClick()
                                                               Ctl(Of TextBox)(dialog, "_companyNameTextBox").Text = "Tools Test Ltd"
                                                               Ctl(Of TextBox)(dialog, "_townCityTextBox").Text = "Leeds"
-                                                              ' Locations/Sites... gives a new site, which starts in the client's country.
+                                                              ' Locations/Sites... ▸ Edit gives the new client, which has none, a new site in its country.
                                                               ProgramUnderTest.WhenShown(Of LocationData)(Sub(site)
                                                                                                              Ctl(Of TextBox)(site, "_descriptionTextBox").Text = "Plant"
                                                                                                              Ctl(Of Button)(site, "_okButton").PerformClick()
                                                                                                          End Sub)
-                                                              ProgramUnderTest.Raise(Ctl(Of ComboBox)(dialog, "_locateComboBox"), "OnSelectionChangeCommitted", EventArgs.Empty)
+                                                              Dim locate = Ctl(Of ComboBox)(dialog, "_locateComboBox")
+                                                              ProgramUnderTest.Raise(locate, "OnDropDown", EventArgs.Empty)
+                                                              locate.SelectedIndex = 0
+                                                              ProgramUnderTest.Raise(locate, "OnSelectionChangeCommitted", EventArgs.Empty)
+                                                              ProgramUnderTest.Raise(locate, "OnDropDownClosed", EventArgs.Empty)
                                                               Ctl(Of ToolStripButton)(dialog, "_saveToolStripButton").PerformClick()
                                                               Ctl(Of Button)(dialog, "_closeButton").PerformClick()
                                                           End Sub)
@@ -393,8 +401,9 @@ Public Class ToolsTests
             Assert.Equal("Leeds", saved.TownCity)
             Assert.Equal("United Kingdom", saved.Country)
             Assert.Equal("United Kingdom", saved.UserLocales.UserLocaleDict.Keys.Single().Country)
+            Assert.Equal("Depot", shown.UserLocales.UserLocaleDict.Keys.Single().Description)
         Finally
-            For Each c In clients.Keys.Where(Function(k) k.CompanyName = "Tools Test Ltd").ToList()
+            For Each c In clients.Keys.Where(Function(k) k.CompanyName.StartsWith("Tools Test Ltd")).ToList()
                 clients.Remove(c)
             Next
         End Try
