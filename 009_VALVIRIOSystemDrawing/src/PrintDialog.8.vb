@@ -504,7 +504,7 @@ Partial Public Class PrintDialog
 
         ' Subfolders are searched too. A file matches only if its name starts with the model
         ' followed by an underscore.
-        Dim matchFiles = Directory.EnumerateFiles(dataPath, model & "_*.PDF", SearchOption.AllDirectories)
+        Dim matchFiles = Directory.EnumerateFiles(dataPath, model & "_*.pdf", SearchOption.AllDirectories)
 
         Dim fileId As Integer = -1
         Dim maxFilePath As String = ""
