@@ -374,17 +374,25 @@ Public Class ToolsTests
     <Fact>
     Public Sub ClientDataSavesANewClient()
         Dim clients = _program.AppConfig.UserClientData.UserClientDict
+        ' The dialog opens on a client with a site; New leaves that site to it.
+        Dim shown As New ClientData With {.CompanyName = "Tools Test Ltd Shown"}
+        shown.UserLocales.UserLocaleDict.Add(New UserLocale With {.Description = "Depot"}, 1)
+        clients.Add(shown, clients.Count + 1)
         Try
             ProgramUnderTest.WhenShown(Of UserClientData)(Sub(dialog)
                                                               Ctl(Of ToolStripButton)(dialog, "_newToolStripButton").PerformClick()
                                                               Ctl(Of TextBox)(dialog, "_companyNameTextBox").Text = "Tools Test Ltd"
                                                               Ctl(Of TextBox)(dialog, "_townCityTextBox").Text = "Leeds"
-                                                              ' Locations/Sites... gives a new site, which starts in the client's country.
+                                                              ' Locations/Sites... ▸ Edit gives the new client, which has none, a new site in its country.
                                                               ProgramUnderTest.WhenShown(Of LocationData)(Sub(site)
                                                                                                              Ctl(Of TextBox)(site, "_descriptionTextBox").Text = "Plant"
                                                                                                              Ctl(Of Button)(site, "_okButton").PerformClick()
                                                                                                          End Sub)
-                                                              ProgramUnderTest.Raise(Ctl(Of ComboBox)(dialog, "_locateComboBox"), "OnSelectionChangeCommitted", EventArgs.Empty)
+                                                              Dim locate = Ctl(Of ComboBox)(dialog, "_locateComboBox")
+                                                              ProgramUnderTest.Raise(locate, "OnDropDown", EventArgs.Empty)
+                                                              locate.SelectedIndex = 0
+                                                              ProgramUnderTest.Raise(locate, "OnSelectionChangeCommitted", EventArgs.Empty)
+                                                              ProgramUnderTest.Raise(locate, "OnDropDownClosed", EventArgs.Empty)
                                                               Ctl(Of ToolStripButton)(dialog, "_saveToolStripButton").PerformClick()
                                                               Ctl(Of Button)(dialog, "_closeButton").PerformClick()
                                                           End Sub)
@@ -393,8 +401,9 @@ Public Class ToolsTests
             Assert.Equal("Leeds", saved.TownCity)
             Assert.Equal("United Kingdom", saved.Country)
             Assert.Equal("United Kingdom", saved.UserLocales.UserLocaleDict.Keys.Single().Country)
+            Assert.Equal("Depot", shown.UserLocales.UserLocaleDict.Keys.Single().Description)
         Finally
-            For Each c In clients.Keys.Where(Function(k) k.CompanyName = "Tools Test Ltd").ToList()
+            For Each c In clients.Keys.Where(Function(k) k.CompanyName.StartsWith("Tools Test Ltd")).ToList()
                 clients.Remove(c)
             Next
         End Try
@@ -681,6 +690,35 @@ Public Class ToolsTests
         Finally
             File.Delete(stored)
         End Try
+    End Sub
+
+    ''' <summary>A project's PDF output lists on its Submittal Data tab the sheet imported for its indoor unit's model.</summary>
+    <PrinterFact>
+    Public Sub SubmittalImportedForAUnitOfTheProjectIsListedForItsOutput()
+        _program.NewDragAndDropProject()
+        _program.DropFromToolBox(0, 300, 100)
+        _program.DropFromToolBox(1, 150, 350)
+        Dim model = _program.Window.ActiveDocument.ActiveSystem.IndoorUnits.GetIndoorUnits().First().Master(False).ModelName
+        Dim source = Path.Combine(_program.UserFolder, "submittals-project")
+        Directory.CreateDirectory(source)
+        File.WriteAllText(Path.Combine(source, model & "_02.pdf"), "%PDF-1.4")
+        Dim stored = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "SubmittalData", model & "_02.pdf")
+        Dim listed As New List(Of String)
+        Try
+            RunSubmittal(True, source)
+            ProgramUnderTest.WhenShown(Of PrintDialog)(Sub(dialog)
+                                                           ProgramUnderTest.Raise(Ctl(Of CheckBox)(dialog, "selectAllSystemCheck"), "OnClick", EventArgs.Empty)
+                                                           Dim items = Ctl(Of CheckedListBox)(dialog, "printItemSelectList")
+                                                           items.SetItemChecked(Enumerable.Range(0, items.Items.Count).First(Function(i) TypeOf items.Items(i) Is PrintDialog.ReportObject AndAlso CType(items.Items(i), PrintDialog.ReportObject).No = GlobalModule.ReportNo.Submittal), True)
+                                                           listed.AddRange(Ctl(Of ListBox)(dialog, "submittalDataList").Items.Cast(Of String)())
+                                                           dialog.Close()
+                                                       End Sub)
+            Ribbon("_pdfOutButton").PerformClick()
+        Finally
+            File.Delete(stored)
+            _program.CloseProject()
+        End Try
+        Assert.Equal({stored}, listed)
     End Sub
 #End Region
 
