@@ -43,29 +43,13 @@ Imports System.Drawing
         Return _Controllers.Any(Function(wr) wr.TryGetTarget(target) AndAlso target Is controller)
     End Function
 
-    ''' <summary>Connection type of the group's first live controller, or -1 without one.</summary>
-    Public ReadOnly Property DeviceKey As GlobalModule.ControlWireTypeKeys
-        Get
-            Dim first As CentralControllerImage = FirstController()
-            Return If(first Is Nothing, CType(-1, GlobalModule.ControlWireTypeKeys), first.ParentConnectWireType)
-        End Get
-    End Property
-
-    ''' <summary>Master category of the group's first live controller, or -1 without one.</summary>
-    Public ReadOnly Property Lineup As Integer
-        Get
-            Dim first As CentralControllerImage = FirstController()
-            Return If(first Is Nothing OrElse first.Master Is Nothing, -1, first.Master.Category)
-        End Get
-    End Property
-
-    Private Function FirstController() As CentralControllerImage
-        For Each controllerRef In Me.Controllers
-            Dim controller As CentralControllerImage = Nothing
-            If controllerRef.TryGetTarget(controller) Then Return controller
-        Next
-        Return Nothing
-    End Function
+    ''' <summary>
+    ''' The group's own connection type and lineup, which the line limit check compares to add TCC-LINK controllers
+    ''' without a location: nothing gives a group either, so they stay -1 and match no controller (a controller
+    ''' heading another line is not counted on this one).
+    ''' </summary>
+    Public ReadOnly Property DeviceKey As GlobalModule.ControlWireTypeKeys = CType(-1, GlobalModule.ControlWireTypeKeys)
+    Public ReadOnly Property Lineup As Integer = -1
 
     Public ReadOnly Property MinX As Integer
         Get

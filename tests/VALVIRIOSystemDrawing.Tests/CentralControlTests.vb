@@ -196,6 +196,22 @@ Public Class CentralControlTests
         Assert.Equal("3", items.Single(Function(a) a.LinkedObject Is unit).CentralizationAddress)
     End Sub
 
+    ''' <summary>
+    ''' Smart managers on two systems' thumbnails head a line each: no line limit error, and the second one's
+    ''' context menu offers Address Setting.
+    ''' </summary>
+    <Fact>
+    Public Sub ManagersOfTwoSystemsHeadALineEach()
+        Dim first = _program.Control(Of TubingSystem)("_activeSystem")
+        Dim second = NewSystem()
+        ShowTab("Central Controls")
+        _program.DropController(2, ThumbnailOf(first))
+        Dim manager = _program.DropController(2, ThumbnailOf(second))
+        Dim lineLimit = MultiLanguageUtility.ResourceUtility.GetInstance.GetString("D0063M0016")
+        Assert.DoesNotContain(Doc.TubingSystems.ItemOfText("Central Controls").ErrorLists, Function(e) e.ErrorMessage = lineLimit)
+        Assert.Contains("_addressSettingMenuItem", _program.RightClick(manager.ImageShape))
+    End Sub
+
     ''' <summary>The relay interface's context menu names it and sets its address.</summary>
     <Fact>
     Public Sub RelayInterfaceAddressIsSetFromItsContextMenu()
