@@ -344,7 +344,7 @@ Public Class PipingTests
         Next
         _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_copyRibbonButton").PerformClick()
         _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_pasteRibbonButton").PerformClick()
-        _program.ClickPage(New Point(500, 200))
+        _program.ClickPage(New Point(500, 500))
         Assert.Equal(4, System.IndoorUnits.Count)
         Assert.True(System.Tubes.Count > tubes)
         Assert.All(_program.Page.Shapes.Cast(Of Belnedex.DrawingObjects.SdoShape)().Select(Function(s) TryCast(s.Tag, Tube)).Where(Function(t) t IsNot Nothing), Sub(t) Assert.Contains(t, System.Tubes.Cast(Of Tube)()))

@@ -161,6 +161,8 @@ Public Class UnitTests
         _program.ClickPage(_program.Middle(original.Shape))
         Ribbon("_copyRibbonButton")
         Ribbon("_pasteRibbonButton")
+        _program.ClickPage(_program.Middle(original.Shape))
+        Assert.Single(System.IndoorUnits)
         _program.ClickPage(New Point(450, 300))
         Escape()
         Assert.Equal(2, System.IndoorUnits.Count)

@@ -42,9 +42,9 @@ Partial Public Class SPGDSSdoWrapper
             End If
         End If
 
-        ' Validation is skipped for drag-drop. Inside this block only AddDrawFixedSize takes the
-        ' empty branches below that also test for drag-drop.
-        If e.ActionType <> ShapeEventActionTypes.Paste Then
+        ' Validation is skipped for a tool box drop. Inside this block only Add takes the empty
+        ' branches below.
+        If e.ActionType <> ShapeEventActionTypes.Paste OrElse CType(sender, SdoPage).OperationModeCustomShapeUniqueName <> ToolBoxDropMode Then
 
             If _activeSystem.Text = "Central Controls" Then
                 ' Control.ModifierKeys is the keyboard state when the event runs, not when the
@@ -81,7 +81,7 @@ Partial Public Class SPGDSSdoWrapper
 
             ' The unit position check runs only for VRF and Flex Air systems.
             If (_activeSystem.IsVRF = True OrElse _activeSystem.isFlexAir = True) Then
-                If e.ActionType = ShapeEventActionTypes.Paste OrElse e.ActionType = ShapeEventActionTypes.Add Then
+                If e.ActionType = ShapeEventActionTypes.Add Then
                 Else
                     If UnitShapePositionCheck(e) = False Then
                         e.Cancel = True
@@ -96,7 +96,7 @@ Partial Public Class SPGDSSdoWrapper
                 Exit Sub
             End If
             '#2869回路図CopyにてCheck
-            If (e.ActionType = ShapeEventActionTypes.Paste) OrElse (e.ActionType = ShapeEventActionTypes.Add) Then
+            If e.ActionType = ShapeEventActionTypes.Add Then
             Else
                 If LineShapePositionCheckByShape(e, True) = False Then
                     ' A failed shape-based line check is tolerated while drawing control wires or
