@@ -111,8 +111,8 @@ Public Class ViewTests
         Dim width = bg.Shape.Width
         Dim height = bg.Shape.Height
         Assert.Equal(2.0, width / height, 2)
-        ' The printed system diagram (report 11, as the print dialog builds it) covers the whole page and its 10 margin.
-        Dim printed = New ReportSheetOf_11(doc, ts, New Belnedex.ExBook.EC.PageNumber("", Nothing)).GetShapesRect(ts.SdoPage.Shapes)
+        ' The printed area of a page showing the background (report 9's refrigerant piping diagram) covers the whole page and its 10 margin.
+        Dim printed = New ReportSheetOf_09(doc, ts, New Belnedex.ExBook.EC.PageNumber("", Nothing)).GetShapesRect(ts.SdoPage.Shapes)
         Assert.Equal(CDbl(ts.SdoPage.PaperOriginalSize.Width) + 10, CDbl(printed.X2))
 
         Dim adjust = _program.Control(Of C1.Win.C1Ribbon.RibbonCheckBox)("_adjustBgRibbonCheckBox")
