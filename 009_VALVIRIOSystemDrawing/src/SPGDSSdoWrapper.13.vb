@@ -719,12 +719,19 @@ Partial Public Class SPGDSSdoWrapper
     ''' </summary>
     Private Function UnitShapePositionCheck(ByVal e As SdoCancelShapesEventArgs) As Boolean
         Dim isUnitTag = Function(tag As Object) TypeOf tag Is OutdoorUnit OrElse TypeOf tag Is IndoorUnit OrElse TypeOf tag Is Ventilator OrElse TypeOf tag Is ERVKit
-        ' A move has already offset the shapes when the page asks (SdoPage.MoveShapesMoing).
+        ' A move has already offset the shapes when the page asks (SdoPage.MoveShapesMoing); ShapeMoving then shifts them all so that the first unit
+        ' in the list (without Ctrl; a ventilator or ERV kit always) stands on its 200-unit block centre. They are checked where they will stand.
+        Dim lead As SdoShape = e.ShapeList.Cast(Of SdoShape)().FirstOrDefault(Function(s) s.ShapeType = SdoShapeTypes.イメージ AndAlso Not TypeOf s.Tag Is GlobalModule.ShapeTagItem AndAlso
+            ({ObjectTypeKeys.全熱交換ユニット, ObjectTypeKeys.ERVKit}.Contains(GetObjectType(s.Tag)) OrElse ((Control.ModifierKeys And Keys.Control) <> Keys.Control AndAlso {ObjectTypeKeys.室外機, ObjectTypeKeys.室内機, ObjectTypeKeys.ヘッダー}.Contains(GetObjectType(s.Tag)))))
+        Dim snap As New SdoPoint(0, 0)
+        If TypeOf e Is SdoOffsetCancelShapesEventArgs AndAlso lead IsNot Nothing Then snap = New SdoPoint((CLng(lead.Pin.X) \ 200) * 200 + 100 - lead.Pin.X, (CLng(lead.Pin.Y) \ 200) * 200 + 100 - lead.Pin.Y)
         For Each shape As SdoShape In e.ShapeList
             If Not isUnitTag(shape.Tag) Then Continue For
+            Dim rect As New SdoRectRegion(shape.RectRegion)
+            rect.Offset(snap)
             For Each other As SdoShape In _sdoActivePage.Shapes
                 If other IsNot shape AndAlso other.Tag IsNot shape.Tag AndAlso Not e.ShapeList.Contains(other) AndAlso other.LayerKey = shape.LayerKey _
-                    AndAlso isUnitTag(other.Tag) AndAlso SdoTools.RectInRect(shape.RectRegion, other.RectRegion) Then
+                    AndAlso isUnitTag(other.Tag) AndAlso SdoTools.RectInRect(rect, other.RectRegion) Then
                     Return False
                 End If
             Next

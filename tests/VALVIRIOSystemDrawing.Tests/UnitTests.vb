@@ -543,9 +543,10 @@ Public Class UnitTests
     End Sub
 
     ''' <summary>
-    ''' An indoor unit dragged onto another stays where it was (it landed on it), and a piped system taken whole by a
-    ''' rubber band is dragged with its pipes (the move was refused): the position checks offset the shapes the page
-    ''' had already moved once more.
+    ''' An indoor unit dragged onto another, or short of it into its block (ShapeMoving then puts it on the block
+    ''' centre), stays where it was, and a piped system taken whole by a rubber band is dragged one block with its
+    ''' pipes (the move was refused): the position checks offset the shapes the page had already moved once more,
+    ''' and read a unit where the drag left it, not on the block centre it then stands on.
     ''' </summary>
     <Fact>
     Public Sub UnitIsNotDraggedOntoAnotherAndABandedPipedSystemMovesWhole()
@@ -563,13 +564,16 @@ Public Class UnitTests
         _program.ClickPage(_program.Middle(ius(0).Shape))
         drag(_program.Middle(ius(0).Shape), _program.Middle(ius(1).Shape))
         Assert.Equal(pin, ius(0).Shape.Pin.X)
+        ' Let go short of the other unit but in its block, the unit would stand on it at the block centre.
+        drag(_program.Middle(ius(0).Shape), _program.Middle(ius(1).Shape) - New Size(80, 0))
+        Assert.Equal(pin, ius(0).Shape.Pin.X)
 
         ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
         Ribbon("_autoTubeRibbonButton")
         Dim ou = System.OutdoorUnits.Cast(Of OutdoorUnit)().Single()
         pin = ou.Shape.Pin.X
         drag(New Point(20, 20), New Point(600, 500))
-        drag(_program.Middle(ius(0).Shape), _program.Middle(ius(0).Shape) + New Size(300, 300))
+        drag(_program.Middle(ius(0).Shape), _program.Middle(ius(0).Shape) + New Size(200, 200))
         Assert.NotEqual(pin, ou.Shape.Pin.X)
         Assert.Contains(System.Tubes.Cast(Of Tube)(), Function(t) CType(t.Shape, SdoShape).Vertexes.Item(0).Identical(ou.Shape.Pin))
     End Sub
