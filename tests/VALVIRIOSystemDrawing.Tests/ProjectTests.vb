@@ -419,6 +419,12 @@ Public Class ProjectTests
         Assert.Equal(tabs + 1, SystemTabs().Count)
         Assert.Contains(first, SystemTabs())
         Assert.Contains("Added", SystemTabs())
+
+        ' The first tab deleted, the system taking its place is the one worked on and stays first (Central Controls did).
+        _program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemC1DockingTab").SelectedIndex = 0
+        ProgramUnderTest.Answer("Yes")
+        _program.Control(Of ToolStripMenuItem)("_deleteSystemMenuItem").PerformClick()
+        Assert.Equal({"Added", "Added"}, {_program.Control(Of TubingSystem)("_activeSystem").Text, doc.TubingSystems.ItemAt(0).Text})
     End Sub
 
     <Fact>
