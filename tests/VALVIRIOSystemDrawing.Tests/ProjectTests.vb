@@ -380,7 +380,7 @@ Public Class ProjectTests
     Public Sub SystemPropertiesCopyFloorDialogNamesItsBoxes()
         _program.NewDragAndDropProject()
         Dim labels As New List(Of String)
-        OkOnFileProperty(Sub(dialog)
+        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog)
                              ProgramUnderTest.Field(Of RadioButton)(dialog, "_separateDrawing").Checked = True
                              ProgramUnderTest.Field(Of TabControl)(dialog, "_propertyTab").SelectedTab = ProgramUnderTest.Field(Of TabPage)(dialog, "_floorTabPage")
                              Press(dialog, "_newFloorButton")
@@ -389,9 +389,18 @@ Public Class ProjectTests
                                                                           Press(copy, "_cancelButton")
                                                                       End Sub)
                              Press(dialog, "_copyFloorButton")
+                             ' A second floor at the first one's elevation: OK refuses them, saying why.
+                             Dim grid = ProgramUnderTest.Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(dialog, "_floorsGrid")
+                             Press(dialog, "_newFloorButton")
+                             grid(1, 1) = "1F" : grid(2, 1) = "2F"
+                             ProgramUnderTest.Answer("OK", Sub(box) labels.Add(ProgramUnderTest.Field(Of String)(box, "msgbox_text")))
+                             Press(dialog, "_okButton")
+                             grid(2, 2) = 3.5D
+                             ' OK again after the refused close has passed (the dialog closes on a click's result after the click).
+                             OkOnFileProperty()
                          End Sub)
         Click("_systemRibbonButton")
-        Assert.Equal({"Floor to copy :", "New floor name :", "New floor elevation :"}, labels)
+        Assert.Equal({"Floor to copy :", "New floor name :", "New floor elevation :", "Two floors have the same elevation. Give each floor an elevation of its own."}, labels)
     End Sub
 
     <Fact>
