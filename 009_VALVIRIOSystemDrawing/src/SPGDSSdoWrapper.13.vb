@@ -59,6 +59,8 @@ Partial Public Class SPGDSSdoWrapper
         End If
         If _refreshModelName Then
             _activeSystem.RefreshModelNumbers()
+            ' Lengths a quotation dialog left on the system (farthest or manual); applied once, then cleared
+            _activeSystem.Connection.SetQuotationPipeLength()
         End If
         If _refreshPipingAccessories Then
             _activeSystem.RefreshPipingAccessories()

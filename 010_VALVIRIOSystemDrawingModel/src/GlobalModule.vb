@@ -2255,8 +2255,8 @@ Public Module GlobalModule
         Branch
         Above = None
         Straight = 3
-        normal
-        [Not]
+        normal = Above
+        [Not] = 5
         Periferal
     End Enum
 

@@ -369,7 +369,7 @@ Public Class SelectionTests
         Assert.True(separate)
     End Sub
 
-    ''' <summary>A main pipe length typed above the box's range is taken as its maximum when the box is left (it threw, and the program exited).</summary>
+    ''' <summary>A main pipe length typed above the box's range is taken as its maximum when the box is left (it threw, and the program exited), and Next gives it to the main pipe (it stayed 0 m).</summary>
     <Fact>
     Public Sub ManualMainPipeLengthAboveItsRangeIsTakenAsItsMaximum()
         Dim thrown As Exception = Nothing
@@ -380,7 +380,21 @@ Public Class SelectionTests
                                    thrown = Record.Exception(Sub() ProgramUnderTest.Raise(box, "OnLeave", EventArgs.Empty))
                                End Sub)
         Assert.Null(thrown)
-        Assert.Equal(100D, _program.Window.ActiveDocument.ActiveSystem.ManualMainPipeLength)
+        Assert.Equal(100D, _program.Window.ActiveDocument.ActiveSystem.MainTube.Length)
+    End Sub
+
+    ''' <summary>
+    ''' Next pipes the system with the farthest length typed in the select dialog split over its pipes, as the
+    ''' quotation-only output does (every pipe stayed 0 m): 40 % main, 5 % to each unit, the rest between the
+    ''' branches; the additional charge is 0.8 x (20 m x 0.105 + 27.5 m x 0.055 + 7.5 m x 0.025 kg/m) of the
+    ''' liquid pipes, 12.7, 9.5 and 6.4 mm.
+    ''' </summary>
+    <Fact>
+    Public Sub NextSplitsTheFarthestLengthOverThePipes()
+        NewQuotationProject(3, Sub(dialog) ProgramUnderTest.Field(Of NumericUpDown)(dialog, "_autoFarthestNumericUpDown").Value = 50)
+        Dim ts = _program.Window.ActiveDocument.ActiveSystem
+        Assert.Equal({20D, 2.5D, 27.5D, 2.5D, 2.5D}, ts.Tubes.Cast(Of Tube)().Select(Function(t) t.Length))
+        Assert.Equal(3.04, ts.AdditionalChargeAmount(), 3)
     End Sub
 
     ''' <summary>The quotation's indoor unit dialog shows its capacity totals in the capacity unit.</summary>
