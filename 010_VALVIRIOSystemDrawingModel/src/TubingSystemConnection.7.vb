@@ -182,7 +182,7 @@ Partial Public Class TubingSystemConnection
                                 End If
                                 ' The remainder is split over that depth minus one. Example:
                                 ' remainder 20 and depth 5 give 5.00 per branch or valve tube.
-                                Dim topBranchLen As Decimal = Math.Round(remianLen / (topBranchCount - 1), 2, MidpointRounding.AwayFromZero)
+                                Dim topBranchLen As Decimal = Math.Round(remianLen / Math.Max(topBranchCount - 1, 1), 2, MidpointRounding.AwayFromZero)
                                 For Each tb As Tube In _tubingSystem.Tubes
                                     If tb.IsMainTube Then
                                         tb.Length = mainPipeLen
@@ -246,7 +246,7 @@ Partial Public Class TubingSystemConnection
                                 End If
                                 ' Here the depth is reduced by two, not one. Example:
                                 ' remainder 26 and depth 6 give 6.50 per branch tube.
-                                tmp = Math.Round(remianLen / (findBranchCount - 2), 2, MidpointRounding.AwayFromZero)
+                                tmp = Math.Round(remianLen / Math.Max(findBranchCount - 2, 1), 2, MidpointRounding.AwayFromZero)
                                 For Each tb As Tube In _tubingSystem.Tubes
                                     If tb.IsMainTube Then
                                         tb.Length = mainPipeLen
@@ -300,7 +300,7 @@ Partial Public Class TubingSystemConnection
                             End If
                             ' Example: remainder 27.5 and depth 6 give 5.50 per branch tube.
                             ' Valve tubes get the accessory share.
-                            Dim topBranchLen As Decimal = Math.Round(remianLen / (findBranchCount - 1), 2, MidpointRounding.AwayFromZero)
+                            Dim topBranchLen As Decimal = Math.Round(remianLen / Math.Max(findBranchCount - 1, 1), 2, MidpointRounding.AwayFromZero)
                             For Each tb As Tube In _tubingSystem.Tubes
                                 If tb.IsMainTube Then
                                     tb.Length = mainPipeLen

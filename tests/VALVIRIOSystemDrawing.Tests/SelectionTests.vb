@@ -43,9 +43,9 @@ Public Class SelectionTests
     ''' <summary>
     ''' A new quotation project as a user makes it from the start page: the New Project dialog
     ''' confirmed, the count of the first indoor unit entered in the select indoor unit dialog
-    ''' (inspect sees the dialog then), Next and the piping pattern confirmed.
+    ''' (inspect sees the dialog then), Next and the piping pattern (Normal, or vertical with branch) confirmed.
     ''' </summary>
-    Private Sub NewQuotationProject(count As Integer, Optional inspect As Action(Of SelectIndoorUnitDialog) = Nothing, Optional refrigerant As RefrigerantTypeKeys = RefrigerantTypeKeys.R32)
+    Private Sub NewQuotationProject(count As Integer, Optional inspect As Action(Of SelectIndoorUnitDialog) = Nothing, Optional refrigerant As RefrigerantTypeKeys = RefrigerantTypeKeys.R32, Optional branch As Boolean = False)
         ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog)
                                                         Dim type = ProgramUnderTest.Field(Of ComboBox)(dialog, "_typeComboBox")
                                                         type.SelectedItem = type.Items.Cast(Of FixedSystemDivision)().First(Function(d) d.RefrigerantType = refrigerant)
@@ -55,7 +55,10 @@ Public Class SelectionTests
             Sub(dialog)
                 If inspect IsNot Nothing Then inspect(dialog)
                 EnterCount(dialog, count)
-                ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(piping) ProgramUnderTest.Field(Of Button)(piping, "OK_Button").PerformClick())
+                ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(piping)
+                                                                             ProgramUnderTest.Field(Of RadioButton)(piping, "BranchButton").Checked = branch
+                                                                             ProgramUnderTest.Field(Of Button)(piping, "OK_Button").PerformClick()
+                                                                         End Sub)
                 ProgramUnderTest.Field(Of Button)(dialog, "_nextButton").PerformClick()
             End Sub)
         Dim link = _program.Control(Of LinkLabel)("_startQuotationModeLinkLabel")
@@ -395,6 +398,18 @@ Public Class SelectionTests
         Dim ts = _program.Window.ActiveDocument.ActiveSystem
         Assert.Equal({20D, 2.5D, 27.5D, 2.5D, 2.5D}, ts.Tubes.Cast(Of Tube)().Select(Function(t) t.Length))
         Assert.Equal(3.04, ts.AdditionalChargeAmount(), 3)
+    End Sub
+
+    ''' <summary>
+    ''' Next with vertical (with branch) piping of two units, which leaves no pipe between branches: 5 % to each unit
+    ''' pipe, the rest of the farthest length on the main pipe (the split divided by the count of pipes between
+    ''' branches on the farthest route, 0, and Next threw).
+    ''' </summary>
+    <Fact>
+    Public Sub NextSplitsTheFarthestLengthOfTwoUnitsPipedWithBranch()
+        NewQuotationProject(2, Sub(dialog) ProgramUnderTest.Field(Of NumericUpDown)(dialog, "_autoFarthestNumericUpDown").Value = 50, branch:=True)
+        Dim ts = _program.Window.ActiveDocument.ActiveSystem
+        Assert.Equal({2.5D, 2.5D, 47.5D}, ts.Tubes.Cast(Of Tube)().Select(Function(t) t.Length).OrderBy(Function(l) l))
     End Sub
 
     ''' <summary>The quotation's indoor unit dialog shows its capacity totals in the capacity unit.</summary>
