@@ -1609,8 +1609,8 @@ Public MustInherit Class ReportSheet
             text += "Above Outdoor Unit" & " "
         End If
         Dim mark As String = UnitSetting.PhysicalUnitLongText(Me._document.UnitSetting.GetUnitType(PhysicalUnitType.LengthUnit))
-        ' Elevation is shown with two decimals, 3.5 as 3.50, followed by the length unit name.
-        Return text & floor.Elevation.ToString("0.00") & mark
+        ' Elevation is shown in the project's length unit with two decimals, 3.5 m as 3.50, followed by the length unit name.
+        Return text & Me._document.UnitSetting.BaseUnitToUnit(PhysicalUnitType.LengthUnit, floor.Elevation).ToString("0.00") & mark
     End Function
 
     ''' <summary>

@@ -646,6 +646,10 @@ Public Class OutputTests
         ExcelReportTexts(ReportNo.Rpt09, pipe:=False)
         Dim cells = TextCells(Path.Combine(_program.UserFolder, "report-9.xlsx"))
         Assert.Contains(cells, Function(c) c.Value = Resource("D0001F0189") AndAlso cells.Contains(New KeyValuePair(Of String, String)(Offset(c.Key, 0, 1), "3.50 m")))
+        ' In a project in feet, 2F's elevation above the outdoor unit (3.5 m) is given in feet (it read 3.50feet).
+        _program.Window.ActiveDocument.UnitSetting.UnitSettingDict(PhysicalUnitType.Length) = PhysicalUnit.feet
+        File.Delete(Path.Combine(_program.UserFolder, "report-9.xlsx"))
+        Assert.Contains(ExcelReportTexts(ReportNo.Rpt09, pipe:=False), Function(t) t.EndsWith(" 11.48feet"))
     End Sub
 
     <Fact>
