@@ -494,11 +494,12 @@ Public Class ReportSheetOf_22
                         'Room
                         .SetValue(CInt(Ckey.Room), sheetIndex, 0, iu.Room.RoomName)
 
+                        ' An area converts as a length squared, a volume as a length cubed (ft², ft³ in a project in feet).
                         'Area
-                        .SetValue(CInt(Ckey.Area), sheetIndex, 0, _document.UnitSetting.BaseUnitToUnitText(PhysicalUnitType.m, iu.Room.Area, False, False))
+                        .SetValue(CInt(Ckey.Area), sheetIndex, 0, _document.UnitSetting.BaseUnitToUnitText(PhysicalUnitType.m, _document.UnitSetting.BaseUnitToUnit(PhysicalUnitType.m, iu.Room.Area), False, False))
 
                         'Volume
-                        .SetValue(CInt(Ckey.Volume), sheetIndex, 0, _document.UnitSetting.BaseUnitToUnitText(PhysicalUnitType.m, iu.Room.Volume, False, False))
+                        .SetValue(CInt(Ckey.Volume), sheetIndex, 0, _document.UnitSetting.BaseUnitToUnitText(PhysicalUnitType.m, _document.UnitSetting.BaseUnitToUnit(PhysicalUnitType.m, _document.UnitSetting.BaseUnitToUnit(PhysicalUnitType.m, iu.Room.Volume)), False, False))
 
                         'RuleofThumbCooling
                         .SetValue(CInt(Ckey.RuleofThumbCooling), sheetIndex, 0, _document.UnitSetting.BaseUnitToUnitText(PhysicalUnitType.m2kW, iu.Room.ROTValue.Cooling, False, False))

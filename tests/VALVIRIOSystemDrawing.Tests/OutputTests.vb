@@ -215,6 +215,21 @@ Public Class OutputTests
                                                           End Sub)
     End Function
 
+    ' The indoor unit list of a project in feet gives a unit's room area and volume in ft² and ft³ (10 m², 30 m³ read 32.81, 98.43).
+    <PrinterFact>
+    Public Sub IndoorUnitListGivesTheRoomsAreaAndVolumeInFeet()
+        Dim room = System.Rooms.Add()
+        room.Area = 10D
+        room.Volume = 30D
+        _program.RightClick(System.IndoorUnits.Cast(Of IndoorUnit)().First().Shape)
+        _program.Control(Of ToolStripMenuItem)("_roomToolStripMenuItem").DropDownItems.Cast(Of ToolStripItem)().Single(Function(i) i.Tag Is room).PerformClick()
+        _program.Window.ActiveDocument.UnitSetting.UnitSettingDict(PhysicalUnitType.Length) = PhysicalUnit.feet
+        File.Delete(Path.Combine(_program.UserFolder, "report-22.xlsx"))
+        Dim texts = ExcelReportTexts(ReportNo.Rpt22)
+        Assert.Contains("107.64", texts)
+        Assert.Contains("1059.44", texts)
+    End Sub
+
     <PrinterFact>
     Public Sub ExcelListReportsHoldEveryUnitModel()
         ' Each list report alone: the total equipment list holds every unit, the indoor unit list every indoor unit.
