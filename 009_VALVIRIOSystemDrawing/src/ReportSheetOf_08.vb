@@ -1738,10 +1738,11 @@ Public Class ReportSheetOf_08
             For Each tsRoom As Room In TubingSystem.Rooms
                 Dim rpRiValue As New RiListValue
                 rpRiValue.RoomName = tsRoom.RoomName
+                ' An area converts as a length squared, a volume as a length cubed (ft², ft³ in a project in feet).
                 rpRiValue.Area = _document.UnitSetting.BaseUnitToUnitText(
-                                                    [GlobalModule].PhysicalUnitType.Length, tsRoom.Area, False, False)
+                                                    [GlobalModule].PhysicalUnitType.Length, _document.UnitSetting.BaseUnitToUnit([GlobalModule].PhysicalUnitType.Length, tsRoom.Area), False, False)
                 rpRiValue.Volume = _document.UnitSetting.BaseUnitToUnitText(
-                                                    [GlobalModule].PhysicalUnitType.Length, tsRoom.Volume, False, False)
+                                                    [GlobalModule].PhysicalUnitType.Length, _document.UnitSetting.BaseUnitToUnit([GlobalModule].PhysicalUnitType.Length, _document.UnitSetting.BaseUnitToUnit([GlobalModule].PhysicalUnitType.Length, tsRoom.Volume)), False, False)
 
                 Dim dencity As String = ""
                 Dim check As String = ""

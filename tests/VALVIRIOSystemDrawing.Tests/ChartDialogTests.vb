@@ -203,6 +203,8 @@ Public Class ChartDialogTests
     Public Sub PrintDialogOffersTheR32GraphReport()
         RoomOf("Office", 12D, 30D, System.IndoorUnits.Cast(Of IndoorUnit)().First())
         Dim target = Path.Combine(_program.UserFolder, "r32.xlsx")
+        ' In a project in feet (the room's 12 m² and 30 m³ in ft² and ft³ below; they read 39.37 and 98.43).
+        _program.Window.ActiveDocument.UnitSetting.UnitSettingDict(PhysicalUnitType.Length) = PhysicalUnit.feet
         Dim sheet As ReportSheetOf_08 = Nothing
         ExcelOutput(target, Function(report) report.No = ReportNo.Rpt08,
                     Sub(f)
@@ -213,6 +215,8 @@ Public Class ChartDialogTests
         Assert.True(sheet.ShowSafetyEquipment)
         Assert.False(sheet.ExcludeR32Graph)
         Assert.Contains("Office", WorkbookTexts(target))
+        Assert.Contains("129.17", WorkbookTexts(target))
+        Assert.Contains("1059.44", WorkbookTexts(target))
         ' Besides each page's header logo in column A, the system details sheet carries the room's R32 graph.
         Dim sheetName = "_" & System.SystemName.Trim & "_" & MultiLanguageUtility.ResourceUtility.GetInstance().GetString("D0059F0001").Trim
         Using zip = ZipFile.OpenRead(target)
