@@ -727,6 +727,10 @@ Partial Public Class SPGDSSdoWrapper
             ({ObjectTypeKeys.全熱交換ユニット, ObjectTypeKeys.ERVKit}.Contains(GetObjectType(s.Tag)) OrElse ((Control.ModifierKeys And Keys.Control) <> Keys.Control AndAlso {ObjectTypeKeys.室外機, ObjectTypeKeys.室内機, ObjectTypeKeys.ヘッダー}.Contains(GetObjectType(s.Tag)))))
         Dim snap As New SdoPoint(0, 0)
         If TypeOf e Is SdoOffsetCancelShapesEventArgs AndAlso lead IsNot Nothing Then snap = New SdoPoint((CLng(lead.Pin.X) \ 200) * 200 + 100 - lead.Pin.X, (CLng(lead.Pin.Y) \ 200) * 200 + 100 - lead.Pin.Y)
+        ' A paste by a click is shifted after this check (#3346 in ShapeAdding) so that its first unit stands on its 100-unit cell centre.
+        Dim pasted As SdoShape = If(e.ActionType <> ShapeEventActionTypes.Paste OrElse TypeOf e Is SdoOffsetCancelShapesEventArgs, Nothing, e.ShapeList.Cast(Of SdoShape)().FirstOrDefault(Function(s) s.ShapeType = SdoShapeTypes.イメージ AndAlso
+            ({ObjectTypeKeys.FanVibrationProofBase, ObjectTypeKeys.ERVKit, ObjectTypeKeys.IGBT}.Contains(GetObjectType(s.Tag)) OrElse ((Control.ModifierKeys And Keys.Control) <> Keys.Control AndAlso {ObjectTypeKeys.室外機, ObjectTypeKeys.室内機, ObjectTypeKeys.全熱交換ユニット}.Contains(GetObjectType(s.Tag))))))
+        If pasted IsNot Nothing Then snap = New SdoPoint((CLng(pasted.Pin.X) \ 100) * 100 + 50 - pasted.Pin.X, (CLng(pasted.Pin.Y) \ 100) * 100 + 50 - pasted.Pin.Y)
         For Each shape As SdoShape In e.ShapeList
             If Not isUnitTag(shape.Tag) Then Continue For
             Dim rect As New SdoRectRegion(shape.RectRegion)
