@@ -44,7 +44,8 @@ Partial Public Class SPGDSSdoWrapper
 
         ' Validation is skipped for a tool box drop. Inside this block only Add takes the empty
         ' branches below.
-        If e.ActionType <> ShapeEventActionTypes.Paste OrElse CType(sender, SdoPage).OperationModeCustomShapeUniqueName <> ToolBoxDropMode Then
+        Dim isToolBoxDrop As Boolean = e.ActionType = ShapeEventActionTypes.Paste AndAlso CType(sender, SdoPage).OperationModeCustomShapeUniqueName = ToolBoxDropMode
+        If Not isToolBoxDrop Then
 
             If _activeSystem.Text = "Central Controls" Then
                 ' Control.ModifierKeys is the keyboard state when the event runs, not when the
@@ -129,7 +130,7 @@ Partial Public Class SPGDSSdoWrapper
         ' Paste-only refusals: a flow selector into a system that is not 3-way, an outdoor unit
         ' from another division, outside the document's second region or missing from FixedDatas,
         ' and any DX kit indoor unit.
-        If e.ActionType = ShapeEventActionTypes.Paste AndAlso CType(sender, SdoPage).OperationModeCustomShapeUniqueName <> ToolBoxDropMode Then
+        If e.ActionType = ShapeEventActionTypes.Paste AndAlso Not isToolBoxDrop Then
             '統合空調により追加*****
             If e.ShapeList.Where(Function(item As SdoShape) TypeOf item.Tag Is FlowSelector).Any _
                 AndAlso _activeSystem IsNot Nothing AndAlso _activeSystem.SystemDivision IsNot Nothing _
