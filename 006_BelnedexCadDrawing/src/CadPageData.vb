@@ -314,7 +314,8 @@ Public Class CadPageData : Implements IDisposable, ISerializable
     ''' <summary>
     ''' Adds the page's shapes to the model space, each on a layer named after its page layer:
     ''' lines, arcs and circles as such, rectangles, ellipses, polylines, splines and regions as
-    ''' polylines through their work points, texts as multiline texts and images as raster images
+    ''' polylines through their work points (a shape's ConstantWidth is the polyline's, and a line
+    ''' with one is written as a polyline), texts as multiline texts and images as raster images
     ''' whose files are written into imagesFolderPath. Other shape types are not written.
     ''' </summary>
     Public Sub AddShapes(page As SdoPage, imagesFolderPath As String)
@@ -326,7 +327,7 @@ Public Class CadPageData : Implements IDisposable, ISerializable
                 Dim ent As Entity = Nothing
                 Select Case shape.ShapeType
                     Case SdoShapeTypes.線分
-                        ent = New Line(ToPoint3d(shape.WorkDatas.Item(0)), ToPoint3d(shape.WorkDatas.Item(1)))
+                        ent = If(shape.ConstantWidth > 0, ToPolyline(shape.WorkDatas, False), CType(New Line(ToPoint3d(shape.WorkDatas.Item(0)), ToPoint3d(shape.WorkDatas.Item(1))), Entity))
                     Case SdoShapeTypes.円弧
                         ent = New Arc(ToPoint3d(shape.Center), shape.Radius, CType(shape, SdoArcShape).StartAngle, CType(shape, SdoArcShape).EndAngle)
                     Case SdoShapeTypes.円
@@ -342,6 +343,7 @@ Public Class CadPageData : Implements IDisposable, ISerializable
                         ent = Me.ToRasterImage(CType(shape, SdoImageShape), imagesFolderPath, imageCount, ta)
                 End Select
                 If ent Is Nothing Then Continue For
+                If TypeOf ent Is Polyline Then DirectCast(ent, Polyline).ConstantWidth = shape.ConstantWidth
 
                 If Not layerNames.ContainsKey(shape.Layer) Then layerNames.Add(shape.Layer, Me.GetLayerName(shape.Layer.Text, ta))
                 ent.Layer = layerNames(shape.Layer)
