@@ -335,6 +335,10 @@ Partial Public Class SPGDSSdoWrapper
         For Each cmt As Comment In (From c As Comment In _activeSystem.Comments Where owners.Contains(c.OwnerObject) AndAlso Not e.ShapeList.Contains(c.Shape)).ToList()
             RemoveComment(_sdoActivePage, cmt)
         Next
+        ' Pipes too: ShapeMoving flags a moved pipe's size text for reset, and the refresh redraws it beside the pipe where it went back to.
+        For Each tubeItem As Tube In (From s As SdoShape In e.ShapeList Where TypeOf s.Tag Is Tube Select s.Tag)
+            tubeItem.SizeTextResetFlg = True
+        Next
     End Sub
 
     ''' <summary>After a paste by a click on the page or a shape drawn (a pipe or wire): connections, labels, results and error list are refreshed as after a move</summary>

@@ -577,10 +577,16 @@ Public Class UnitTests
         Ribbon("_autoTubeRibbonButton")
         Dim ou = System.OutdoorUnits.Cast(Of OutdoorUnit)().Single()
         pin = ou.Shape.Pin.X
+        Dim sizeTexts = Function() System.Tubes.Cast(Of Tube)().Select(Function(t) CType(t.SizeText.Shape, SdoShape).Pin.X & "," & CType(t.SizeText.Shape, SdoShape).Pin.Y).ToList()
+        Dim texts = sizeTexts()
         drag(New Point(20, 20), New Point(600, 500))
         drag(_program.Middle(ius(0).Shape), _program.Middle(ius(0).Shape) + New Size(200, 200))
         Assert.NotEqual(pin, ou.Shape.Pin.X)
         Assert.Contains(System.Tubes.Cast(Of Tube)(), Function(t) CType(t.Shape, SdoShape).Vertexes.Item(0).Identical(ou.Shape.Pin))
+        ' Undo puts the pipes back with their size texts beside them (the texts stayed where the move had put them).
+        Ribbon("_undoRibbonButton")
+        Assert.Equal(pin, ou.Shape.Pin.X)
+        Assert.Equal(texts, sizeTexts())
     End Sub
 
 End Class
