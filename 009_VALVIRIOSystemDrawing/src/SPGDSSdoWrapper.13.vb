@@ -329,11 +329,20 @@ Partial Public Class SPGDSSdoWrapper
         _sdoActivePage.Draw()
     End Sub
 
-    ''' <summary>Undo/Redoで位置の戻ったユニット：ShapeMovingと同じくコメントを外し、ボタンのAfterEditProcedureが戻った位置で描き直す</summary>
+    ''' <summary>Undo/Redoで位置の戻ったユニット、分岐、ヘッダー、フローセレクタ、シャットオフバルブ：ShapeMovingと同じくコメントを外し、ボタンのAfterEditProcedureが戻った位置で描き直す</summary>
     Private Sub _sdoActivePage_ShapeRestoring(ByVal sender As Object, ByVal e As SdoShapesEventArgs) Handles _sdoActivePage.ShapeRestoring
-        Dim owners = (From s As SdoShape In e.ShapeList Where {ObjectTypeKeys.室外機, ObjectTypeKeys.室内機, ObjectTypeKeys.全熱交換ユニット, ObjectTypeKeys.ERVKit, ObjectTypeKeys.Damper}.Contains(GetObjectType(s.Tag)) Select s.Tag).ToList()
+        Dim owners = (From s As SdoShape In e.ShapeList Where {ObjectTypeKeys.室外機, ObjectTypeKeys.室内機, ObjectTypeKeys.全熱交換ユニット, ObjectTypeKeys.分岐菅, ObjectTypeKeys.ヘッダー, ObjectTypeKeys.電磁弁, ObjectTypeKeys.ERVKit, ObjectTypeKeys.シャットオフバルブ, ObjectTypeKeys.Damper}.Contains(GetObjectType(s.Tag)) Select s.Tag).ToList()
         For Each cmt As Comment In (From c As Comment In _activeSystem.Comments Where owners.Contains(c.OwnerObject) AndAlso Not e.ShapeList.Contains(c.Shape)).ToList()
             RemoveComment(_sdoActivePage, cmt)
+            ' A branch, header, flow selector or shutoff valve lets go of its name (or room name) label, as ShapeMoving has it, so the refresh draws a new one.
+            Select Case True
+                Case TypeOf cmt.OwnerObject Is Branch : CType(cmt.OwnerObject, Branch).NameText = Nothing
+                Case TypeOf cmt.OwnerObject Is HeaderJoint : CType(cmt.OwnerObject, HeaderJoint).NameText = Nothing
+                Case TypeOf cmt.OwnerObject Is FlowSelector AndAlso CType(cmt.OwnerObject, FlowSelector).RoomNameShapeKey = cmt.Key : CType(cmt.OwnerObject, FlowSelector).RoomNameText = Nothing
+                Case TypeOf cmt.OwnerObject Is FlowSelector : CType(cmt.OwnerObject, FlowSelector).NameText = Nothing
+                Case TypeOf cmt.OwnerObject Is ShutoffValve AndAlso CType(cmt.OwnerObject, ShutoffValve).RoomNameShapeKey = cmt.Key : CType(cmt.OwnerObject, ShutoffValve).RoomNameText = Nothing
+                Case TypeOf cmt.OwnerObject Is ShutoffValve : CType(cmt.OwnerObject, ShutoffValve).NameText = Nothing
+            End Select
         Next
         ' Pipes too: ShapeMoving flags a moved pipe's size text for reset, and the refresh redraws it beside the pipe where it went back to.
         For Each tubeItem As Tube In (From s As SdoShape In e.ShapeList Where TypeOf s.Tag Is Tube Select s.Tag)

@@ -54,5 +54,17 @@ Public Class FlowSelectorTests
         Assert.Contains("_switchFsSeriesToolStripMenuItem", _program.RightClick(fs.Shape))
         _program.MenuItem("_switchFsSeriesToolStripMenuItem")
         Assert.Equal(3, fs.Master.SeriesKey)
+
+        ' Dragged along its pipe and the drag undone, its label stands beside it again (it stayed where the drag had put it).
+        Dim label = Function() CType(fs.NameText.Shape, Belnedex.DrawingObjects.SdoShape).Pin.X & "," & CType(fs.NameText.Shape, Belnedex.DrawingObjects.SdoShape).Pin.Y
+        Dim before = label()
+        Dim start = _program.Middle(fs.Shape)
+        _program.ClickPage(start)
+        For Each m In {"OnMouseDown", "OnMouseMove", "OnMouseUp"}
+            ProgramUnderTest.Raise(_program.Page.WindowClient, m, New MouseEventArgs(MouseButtons.Left, 1, start.X, start.Y + If(m = "OnMouseDown", 0, 30), 0))
+        Next
+        Assert.NotEqual(before, label())
+        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_undoRibbonButton").PerformClick()
+        Assert.Equal(before, label())
     End Sub
 End Class
