@@ -195,7 +195,7 @@ Public Class ModelTests
     Public Sub RoomR32LimitsAndDensityCheckFollowTheRoomSizeAgainstTheSystemCharge()
         PlaceUnitsAndPipe()
         Dim units = System.IndoorUnits.Cast(Of IndoorUnit)().ToArray()
-        Dim small = RoomOf("Small", 10D, 25D, units(0))
+        Dim small = RoomOf("Small", 10D, 22D, units(0))
         Dim large = RoomOf("Large", 100D, 250D, units(1), units(2))
         Dim charge = CDec(System.AdditionalChargeAmount(True))
         Dim cells As New Dictionary(Of String, String())
@@ -218,8 +218,10 @@ Public Class ModelTests
             Assert.Equal("<=" & lineA.ToString("0.00") & "kg", cells(room.RoomName)(0))
             Assert.Equal("<=" & lineB.ToString("0.00") & "kg", cells(room.RoomName)(1))
         Next
+        ' The small room, no higher than the units' 2.2 m installation height, gives the IEC term with that height on both lines (2.5 x 0.307^1.25 x 2.2 x sqrt(10)).
+        Assert.Equal({"<=3.97kg", "<=3.97kg"}, cells("Small").Take(2))
         ' The small room's limits are below the charge: zone (c), pump-down; the large room takes it all.
-        Assert.True(charge > RoomLimit(10D, 25D, units(0).MasterDivision, 0.5D))
+        Assert.True(charge > RoomLimit(10D, 22D, units(0).MasterDivision, 0.5D))
         Assert.Equal({"(c)", Text("D0005F0216"), Text("D0005F0209")}, cells("Small").Skip(3))
         Assert.True(charge <= RoomLimit(100D, 250D, units(1).MasterDivision, 0.25D))
         Assert.Equal({"(a)", "n/a", "n/a"}, cells("Large").Skip(3))

@@ -146,13 +146,14 @@ Public Class ValveTests
 
     ''' <summary>
     ''' The R32 limit of the pipe length below a shutoff valve grows with the floor area of the
-    ''' room it serves: a small room's limit is 0 (every length exceeds it), a large room's is not.
+    ''' room it serves: 100 m below the valve exceed a 10 m² room's limit (2.5 x 0.307^1.25 x 2.2 m x sqrt(10) less
+    ''' 0.2 per HP, over 0.054 kg/m: 69 m), not a 100 m² room's.
     ''' </summary>
     <Fact>
     Public Sub ShutoffValveDownLengthLimitIsExceededInASmallRoomOnly()
         PlaceUnitsAndPipe()
         Dim iu = System.IndoorUnits.Cast(Of IndoorUnit)().OrderBy(Function(u) u.Shape.Pin.X).First()
-        DropValveOnPipeTo(iu)
+        DropValveOnPipeTo(iu).OutItems.Cast(Of Tube)().Single().Length = 100D
         Dim room = System.Rooms.Add()
         room.RoomName = "Office"
         iu.Room = room
@@ -160,7 +161,7 @@ Public Class ValveTests
         room.Area = 10
         System.ErrorCheck()
         Assert.True(room.FsSvLengthError)
-        Assert.Equal(0D, room.R32Information.LimitLength)
+        Assert.Equal(69D, room.R32Information.LimitLength)
 
         room.Area = 100
         System.ErrorCheck()
