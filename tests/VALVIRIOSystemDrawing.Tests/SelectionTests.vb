@@ -336,6 +336,8 @@ Public Class SelectionTests
     <Fact>
     Public Sub ActualCapacityListsTheSystemsIndoorUnits()
         NewQuotationProject(3)
+        Dim first = _program.Window.ActiveDocument.TubingSystems.ActiveSystem.IndoorUnits.Cast(Of IndoorUnit)().First()
+        first.Temperature.DB.Cooling = 29D
         Dim cells As String() = Nothing
         ClickRibbon(Of actualCapacity_Dialog)("_actualCalcRibbonButton",
                                               Sub(dialog)
@@ -344,6 +346,8 @@ Public Class SelectionTests
                                                            Select CStr(If(grid(r, c), ""))).ToArray()
                                               End Sub)
         Assert.Equal(3, cells.Count(Function(t) t = "IU-C028"))
+        ' The first unit, cooled at 29 °C DB, keeps its sensible capacity corrected for that temperature (2.10 kW x SHC 1.034) through to its final value.
+        Assert.Equal(3, cells.Count(Function(t) t = "2.17154 kW"))
     End Sub
 
     <Fact>
