@@ -522,6 +522,10 @@ Public Class ProjectTests
         End Using
         Assert.Equal({MultiLanguageUtility.ResourceUtility.GetInstance.GetString("D0053M0003")}, messages)
         Assert.Equal(2, rooms)
+        ' The workbook heads each column it fills: the rooms' loads and RoT mark (N-Q, the rooms grid's Load columns) and the unit texts in S2-S4.
+        Dim cells = OutputTests.SheetCells(book).Single()
+        Assert.Equal({"Cooling load", "Sensible load", "Heating load", "RoT"}, {"N2", "O2", "P2", "Q2"}.Select(Function(k) cells.SingleOrDefault(Function(c) c.Key = k).Value))
+        Assert.Equal({"Temperature", "Capacity", "Length"}, cells.Where(Function(c) c.Key.StartsWith("S")).Select(Function(c) cells.SingleOrDefault(Function(h) h.Key = "R" & c.Key.Substring(1)).Value))
     End Sub
 
     ''' <summary>System Properties ▸ Rooms of an R32 system in a project in feet: a room's refrigerant density shows in lbs/ft³ as the density in kg/m³ of the same room in metres, converted.</summary>
