@@ -370,8 +370,16 @@ Public Class DesignModeTests
                                                                ProgramUnderTest.Field(Of Button)(design, "_importButton").PerformClick()
                                                                speeds = ProgramUnderTest.Field(Of List(Of IndoorUnit))(design, "_iuList").Select(Function(u) u.FanSpeed).ToArray()
                                                                CloseUnsaved(design)
-                                                           End Sub, Sub(iu) ProgramUnderTest.Field(Of ComboBox)(iu, "_typeComboBox").SelectedIndex = 1))
+                                                           End Sub, Sub(iu)
+                                                                        ProgramUnderTest.Field(Of ComboBox)(iu, "_typeComboBox").SelectedIndex = 1
+                                                                        Dim models = ProgramUnderTest.Field(Of ComboBox)(iu, "_modelComboBox")
+                                                                        models.SelectedItem = models.Items.Cast(Of Object)().Single(Function(m) CStr(m).StartsWith("IU-D056 "))
+                                                                        ProgramUnderTest.Field(Of NumericUpDown)(iu, "_airVolumeNum").Value = 700
+                                                                    End Sub))
         Assert.Equal({FanSpeeds.High, FanSpeeds.High}, speeds)
+        ' The ducted unit's air volume and static pressure, exported in columns U and V, stand under headings.
+        Dim cells = OutputTests.SheetCells(target)(0)
+        Assert.Equal({"Air volume", "Static pressure"}, {"U1", "V1"}.Select(Function(k) cells.SingleOrDefault(Function(c) c.Key = k).Value))
     End Sub
 
 End Class
