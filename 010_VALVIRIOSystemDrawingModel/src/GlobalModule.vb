@@ -1949,15 +1949,17 @@ Public Module GlobalModule
         SMMS_Nu
     End Enum
 
+    ' The unit tip totals the horsepower below a branch or flow selector as Coll (shown with "HP") and the safety device
+    ' location dialog as Code (its totalHP, the capacity code the error check totals as ByHorsePower for the same valve).
     Public Enum CapacityKinds
         None = 0
         ByHorsePower
         BykW
         ByMaxkW
         Load_Cooling
-        Coll
-        Code
-        BySizeRank
+        Coll = ByHorsePower
+        Code = ByHorsePower
+        BySizeRank = 7
     End Enum
 
     Public Enum AddChargePipePosition

@@ -141,6 +141,9 @@ Public Class ValveTests
         Assert.Equal({"Office"}, tabs)
         Dim limit = Function(area As Integer) limits.Rows.Cast(Of DataRow)().Where(Function(r) CInt(r("Area")) = area).Select(Function(r) CDec(r("Limit"))).Single()
         Assert.InRange(limit(100), 1D, 499D)
+        ' The error check's limit for the room, worked out over the same units' horsepower.
+        System.ErrorCheck()
+        Assert.Equal(room.R32Information.LimitLength, limit(100))
         Assert.Equal(500D, limits.Rows.Cast(Of DataRow)().Max(Function(r) CDec(r("Limit"))))
     End Sub
 

@@ -97,6 +97,17 @@ Public Class WrapperTests
     End Sub
 
     <Fact>
+    Public Sub HoveringABranchShowsTheHorsepowerOfTheUnitsBelowIt()
+        Dim piped = PipedRenewalSystem()
+        ' Above right of its pin, clear of the branch's label and its pipes.
+        Dim pin = piped.Branches.Cast(Of Branch)().First().Shape.Pin
+        Dim at = piped.SdoPage.ScreenDevice.GetDevicePoint(pin.X + 7, pin.Y - 7)
+        ProgramUnderTest.Raise(piped.SdoPage.WindowClient, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, at.X, at.Y, 0))
+        Dim hp = piped.IndoorUnits.Cast(Of IndoorUnit)().Sum(Function(u) CDbl(u.Master.CapacityCode))
+        Assert.Contains("Capacity:" & hp.ToString("0.0#") & "HP", WrapperField(Of String)("_toolTipText"))
+    End Sub
+
+    <Fact>
     Public Sub ScrollBarScrollsThePageAndClosesTheTip()
         _program.DropFromToolBox(0, 300, 100)
         Dim outdoor As SdoShape = CType(System.OutdoorUnits.Cast(Of OutdoorUnit)().Single().Shape, SdoShape)
