@@ -2361,11 +2361,12 @@ Public Module GlobalModule
 
     ' The project's rooms grid offers a room's measure as 0 (individual measures: none forced, the piping decides) and
     ' 1 (pump down), reads the cell back as this enum and shows the measure the R32 check returns by the same keys.
+    ' SizeTwo is the pump down the safety device location dialog reads (isPD), as the error check reads PumpDown.
     Public Enum R32SafetyMeasurements
         None = 0
         PumpDown = 1
         Individual = 2
-        SizeTwo
+        SizeTwo = PumpDown
     End Enum
 
     Public Enum FlexAirUnitPos

@@ -130,14 +130,17 @@ Public Class ValveTests
         Assert.Contains("_fssv_GraphMenu", RightClick(sv.Shape))
         Dim tabs As String() = Nothing
         Dim limits As DataTable = Nothing
-        ProgramUnderTest.WhenShown(Of FS_SV_PipeLimitDialog)(Sub(dialog)
-                                                                  Dim tabControl = ProgramUnderTest.Field(Of TabControl)(dialog, "_mainTabControl")
-                                                                  tabs = tabControl.TabPages.Cast(Of TabPage)().Select(Function(t) t.Text).ToArray()
-                                                                  Dim chart = tabControl.TabPages(0).Controls(0)
-                                                                  limits = CType(chart.GetType().GetProperty("DataSource").GetValue(chart), DataSet).Tables(0)
-                                                                  dialog.Close()
-                                                              End Sub)
-        _program.MenuItem("_fssv_GraphMenu")
+        Dim openLimits = Sub()
+                             ProgramUnderTest.WhenShown(Of FS_SV_PipeLimitDialog)(Sub(dialog)
+                                                                                      Dim tabControl = ProgramUnderTest.Field(Of TabControl)(dialog, "_mainTabControl")
+                                                                                      tabs = tabControl.TabPages.Cast(Of TabPage)().Select(Function(t) t.Text).ToArray()
+                                                                                      Dim chart = tabControl.TabPages(0).Controls(0)
+                                                                                      limits = CType(chart.GetType().GetProperty("DataSource").GetValue(chart), DataSet).Tables(0)
+                                                                                      dialog.Close()
+                                                                                  End Sub)
+                             _program.MenuItem("_fssv_GraphMenu")
+                         End Sub
+        openLimits()
         Assert.Equal({"Office"}, tabs)
         Dim limit = Function(area As Integer) limits.Rows.Cast(Of DataRow)().Where(Function(r) CInt(r("Area")) = area).Select(Function(r) CDec(r("Limit"))).Single()
         Assert.InRange(limit(100), 1D, 499D)
@@ -145,6 +148,13 @@ Public Class ValveTests
         System.ErrorCheck()
         Assert.Equal(room.R32Information.LimitLength, limit(100))
         Assert.Equal(500D, limits.Rows.Cast(Of DataRow)().Max(Function(r) CDec(r("Limit"))))
+        ' A small room with pump down chosen (the rooms grid's 1): the units' refrigerant goes back to the outdoor
+        ' unit, in the dialog as in the check.
+        room.Area = 10
+        room.R32Safety = R32SafetyMeasurements.PumpDown
+        System.ErrorCheck()
+        openLimits()
+        Assert.Equal(room.R32Information.LimitLength, limit(10))
     End Sub
 
     ''' <summary>
