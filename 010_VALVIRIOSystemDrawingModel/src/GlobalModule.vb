@@ -2831,6 +2831,8 @@ Public Module GlobalModule
         kW
     End Enum
 
+    ' A header's function points 0 and 1 carry its main pipe and the rest are its outlets (MainWindow.RotatedHeaderBranch);
+    ' the drawn pipe checks read points 0 and 1 as ConnectionIn / ConnectionOut and In / Out.
     Public Enum HeaderJointFunctionPointKeys
         in1 = 0
         out1 = 1
@@ -2841,10 +2843,10 @@ Public Module GlobalModule
         out6 = 6
         out7 = 7
         out8 = 8
-        ConnectionIn
-        ConnectionOut
-        [In]
-        Out
+        ConnectionIn = 0
+        ConnectionOut = 1
+        [In] = 0
+        Out = 1
     End Enum
 
     Public Enum LargePACTypes

@@ -80,6 +80,13 @@ Public Class PipingTests
         Assert.Same(System.OutdoorUnits.First, Assert.Single(Assert.IsType(Of Tube)(Assert.Single(hj.InItems)).InItems))
         Assert.Equal(3, hj.OutItems.Count)
         Assert.Equal("HJ-4", hj.ModelName)
+        ' The header is fed: a pipe drawn to the other end of its main pipe is refused.
+        Dim tubes = System.Tubes.Count, other = hj.Shape.FunctionPoints(1).Location
+        For Each pt In {New SdoPoint(other.X + 60, other.Y), other}
+            _program.ClickPage(_program.Page.ScreenDevice.GetDevicePoint(pt.X, pt.Y))
+        Next
+        _program.ClickPage(_program.Page.ScreenDevice.GetDevicePoint(other.X, other.Y), MouseButtons.Right)
+        Assert.Equal(tubes, System.Tubes.Count)
     End Sub
 
     ''' <summary>
