@@ -1949,15 +1949,17 @@ Public Module GlobalModule
         SMMS_Nu
     End Enum
 
+    ' The unit tip totals the horsepower below a branch or flow selector as Coll (shown with "HP") and the safety device
+    ' location dialog as Code (its totalHP, the capacity code the error check totals as ByHorsePower for the same valve).
     Public Enum CapacityKinds
         None = 0
         ByHorsePower
         BykW
         ByMaxkW
         Load_Cooling
-        Coll
-        Code
-        BySizeRank
+        Coll = ByHorsePower
+        Code = ByHorsePower
+        BySizeRank = 7
     End Enum
 
     Public Enum AddChargePipePosition
@@ -2359,11 +2361,12 @@ Public Module GlobalModule
 
     ' The project's rooms grid offers a room's measure as 0 (individual measures: none forced, the piping decides) and
     ' 1 (pump down), reads the cell back as this enum and shows the measure the R32 check returns by the same keys.
+    ' SizeTwo is the pump down the safety device location dialog reads (isPD), as the error check reads PumpDown.
     Public Enum R32SafetyMeasurements
         None = 0
         PumpDown = 1
         Individual = 2
-        SizeTwo
+        SizeTwo = PumpDown
     End Enum
 
     Public Enum FlexAirUnitPos
@@ -2828,6 +2831,8 @@ Public Module GlobalModule
         kW
     End Enum
 
+    ' A header's function points 0 and 1 carry its main pipe and the rest are its outlets (MainWindow.RotatedHeaderBranch);
+    ' the drawn pipe checks read points 0 and 1 as ConnectionIn / ConnectionOut and In / Out.
     Public Enum HeaderJointFunctionPointKeys
         in1 = 0
         out1 = 1
@@ -2838,10 +2843,10 @@ Public Module GlobalModule
         out6 = 6
         out7 = 7
         out8 = 8
-        ConnectionIn
-        ConnectionOut
-        [In]
-        Out
+        ConnectionIn = 0
+        ConnectionOut = 1
+        [In] = 0
+        Out = 1
     End Enum
 
     Public Enum LargePACTypes
