@@ -55,4 +55,14 @@ Public Class FlowSelectorTests
         _program.MenuItem("_switchFsSeriesToolStripMenuItem")
         Assert.Equal(3, fs.Master.SeriesKey)
     End Sub
+    ''' <summary>A flow selector of one branch dropped off any pipe is refused with a message that says why (it was empty).</summary>
+    <Fact>
+    Public Sub SingleBranchFlowSelectorDroppedOffAPipeIsRefusedWithItsReason()
+        _program.NewDragAndDropProject(Function(d) d.Is3way)
+        Dim text As String = Nothing
+        ProgramUnderTest.Answer("OK", Sub(box) text = ProgramUnderTest.Field(Of String)(box, "msgbox_text"))
+        _program.Drop(450, 500, "_accessoryListView", Function(tag) TypeOf tag Is FixedFlowSelector AndAlso CType(tag, FixedFlowSelector).BranchCount = 1)
+        Assert.Empty(System.FlowSelectors)
+        Assert.False(String.IsNullOrEmpty(text))
+    End Sub
 End Class
