@@ -167,4 +167,13 @@ Public Class ValveTests
         Assert.False(room.FsSvLengthError)
         Assert.True(room.R32Information.LimitLength > 0D)
     End Sub
+    ''' <summary>A ball valve dropped off any pipe is refused with a message that says why (it was empty).</summary>
+    <Fact>
+    Public Sub BallValveDroppedOffAPipeIsRefusedWithItsReason()
+        Dim text As String = Nothing
+        ProgramUnderTest.Answer("OK", Sub(box) text = ProgramUnderTest.Field(Of String)(box, "msgbox_text"))
+        _program.Drop(450, 500, "_accessoryListView", Function(tag) Equals(tag, AccessoriesEnum.BallValve))
+        Assert.Empty(System.BallValves)
+        Assert.False(String.IsNullOrEmpty(text))
+    End Sub
 End Class
