@@ -182,6 +182,22 @@ Public Class UnitTests
         Assert.Equal(2, System.IndoorUnits.Count)
     End Sub
 
+    ''' <summary>A copied header branch kit pasted onto an indoor unit is refused with a message that says why (it was empty).</summary>
+    <Fact>
+    Public Sub HeaderBranchKitPastedOntoAUnitIsRefusedWithItsReason()
+        Drop(Of FixedIndoorUnit)(450, 500)
+        _program.Drop(150, 300, "_accessoryListView", Function(tag) TypeOf tag Is FixedHeaderBranch)
+        _program.ClickPage(_program.Middle(System.HeaderJoints.Cast(Of HeaderJoint)().First().Shape))
+        Ribbon("_copyRibbonButton")
+        Ribbon("_pasteRibbonButton")
+        Dim text As String = Nothing
+        ProgramUnderTest.Answer("OK", Sub(box) text = ProgramUnderTest.Field(Of String)(box, "msgbox_text"))
+        _program.ClickPage(_program.Middle(IndoorUnit().Shape))
+        Escape()
+        Assert.Single(System.HeaderJoints)
+        Assert.False(String.IsNullOrEmpty(text))
+    End Sub
+
     <Fact>
     Public Sub CutUnitCanBePastedBack()
         Drop(Of FixedIndoorUnit)(200, 300)
