@@ -272,6 +272,11 @@ namespace ST.Common
                 errorMessage = RefusalMessage(ex);
                 return null;
             }
+            catch (UriFormatException ex)
+            {
+                errorMessage = ex.Message;
+                return null;
+            }
             JObject answer = JObject.Parse(text);
             if ((string)answer["result"] == "OK")
             {

@@ -561,6 +561,44 @@ Public Class ToolsTests
             manager.SetProxyOptArgsFile(New ST.Common.ProductManageArgs.ProxyOptionAgrs())
         End Try
     End Sub
+
+    ''' <summary>
+    ''' A proxy set by hand without its address ("http://:8080") makes a registration fail with the reason shown and the
+    ''' form kept open (the call threw UriFormatException out of the Register button).
+    ''' </summary>
+    <Fact>
+    Public Sub RegistrationThroughAProxyWithoutAddressFailsWithItsReason()
+        Dim messages As New List(Of String)
+        Dim thrown As Exception = Nothing
+        Try
+            ProgramUnderTest.WhenShown(Of ProxyOptionDialog)(Sub(dialog)
+                                                                 Ctl(Of RadioButton)(dialog, "_hasProxy").Checked = True
+                                                                 Ctl(Of RadioButton)(dialog, "_setupMyself").Checked = True
+                                                                 Ctl(Of TextBox)(dialog, "_proxyAddress").Text = ""
+                                                                 Ctl(Of Button)(dialog, "_ok").PerformClick()
+                                                             End Sub)
+            Ribbon("_proxyButton").PerformClick()
+            ProgramUnderTest.WhenShown(Of UserRegistrationScalable)(Sub(agreement) Ctl(Of Button)(agreement, "ok_Button").PerformClick())
+            ProgramUnderTest.WhenShown(Of UserRegistration)(Sub(dialog)
+                                                                For Each entry In {"_firstNameTextBox", "_lastNameTextBox", "_companyTextBox", "_mailTextBox"}
+                                                                    Ctl(Of TextBox)(dialog, entry).Text = "x@y.z"
+                                                                Next
+                                                                WhenMessage(DialogResult.OK, messages)
+                                                                Try
+                                                                    Ctl(Of Button)(dialog, "_registButton").PerformClick()
+                                                                Catch ex As Exception
+                                                                    thrown = ex
+                                                                End Try
+                                                                Ctl(Of Button)(dialog, "_cancelButton").PerformClick()
+                                                            End Sub)
+            Ribbon("_userRegist1RibbonButton").PerformClick()
+        Finally
+            Root.LicenseManager.SetProxyOptArgsFile(New ST.Common.ProductManageArgs.ProxyOptionAgrs())
+        End Try
+        Assert.Null(thrown)
+        Assert.NotEmpty(Assert.Single(messages))
+        Assert.False(Root.LicenseManager.IsRegist)
+    End Sub
 #End Region
 
 #Region "Help"
