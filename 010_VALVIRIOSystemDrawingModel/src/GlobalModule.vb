@@ -1570,7 +1570,8 @@ Public Module GlobalModule
         MultiLevel
         TwoOrMoreFloorStructure
         MultiUnit
-        Stack
+        ' The error list's double click shows the floor of a shape of a system drawn per floor (its layer key's thousands).
+        Stack = Building
         CommonDrawing = [Single]
         ' The system dialog's Separate Drawing choice, which the system properties dialog stores as Building.
         SeparateDrawing = Building

@@ -112,6 +112,27 @@ Public Class PipingTests
         Assert.Equal(wires, System.PowerWires.Cast(Of PowerWire)().Where(Function(w) w.FloorKey = firstFloor).ToList())
     End Sub
 
+    ''' <summary>
+    ''' A system drawn per floor, piped on 1F and 2F, a pipe of 2F at 0 m: a double click on the error list's zero
+    ''' length row while 1F is shown shows 2F with that pipe selected (the floor stayed at 1F).
+    ''' </summary>
+    <Fact>
+    Public Sub ErrorListDoubleClickShowsTheFloorOfThePipe()
+        _program.SeparateDrawingsForTwoFloors()
+        _program.PipeTwoFloors()
+        Dim pipe = System.Tubes.Cast(Of Tube)().First(Function(t) t.FloorKey = System.ActiveFloorKey)
+        For Each t As Tube In System.Tubes
+            t.Length = If(t Is pipe, 0D, 10D)
+        Next
+        System.ErrorCheck()
+        _program.ShowFloor("1F")
+        Dim grid = _program.Control(Of C1.Win.C1FlexGrid.C1FlexGrid)("_errorListC1FlexGrid")
+        Dim cell = grid.GetCellRect(Enumerable.Range(0, grid.Rows.Count).First(Function(r) TypeOf grid.GetUserData(r, 0) Is ErrorListItem AndAlso CType(grid.GetUserData(r, 0), ErrorListItem).RelatedObject Is pipe), 0)
+        ProgramUnderTest.Raise(grid, "OnMouseDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, cell.X + 2, cell.Y + 2, 0))
+        Assert.Equal("2F", System.ActiveFloor.FloorName)
+        Assert.Same(pipe.Shape, Assert.Single(System.SdoPage.Selection))
+    End Sub
+
     <Fact>
     Public Sub AutoPipingWarnsWithoutUnitsAndDrawsNothingOnCancel()
         Dim warned = False
