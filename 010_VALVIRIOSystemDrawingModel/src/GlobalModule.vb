@@ -1294,14 +1294,16 @@ Public Module GlobalModule
         FloorEdit = 9
         Piping = 冷媒配管
         Wiring = 11
-        InputWiring
+        ' The wiring views' modes: the wiring view's Power Wiring box redraws the power wires in the first, and
+        ' both lock the units' shapes for hand wiring.
+        InputWiring = Wiring
         ' The drawing wrapper's mode for refrigerant pipes (drawn, pasted, undone) is the piping view's mode.
         Tube = 冷媒配管
         冷媒配管_斜め = 14
         [Select]
         PowerWiring
-        InputPowerWiring
-        CentralPipe
+        InputPowerWiring = [Select]
+        CentralPipe = 18
         ' The floor grid's focus sets these three again, so the floors' layers follow the floor shown: the power
         ' wiring, piping and wiring views' modes.
         PowerDrawing = [Select]

@@ -473,6 +473,9 @@ Public Class PipingTests
                    End Sub
         Click("_wireViewRibbonToggleButton")
         _program.Control(Of RibbonCheckBox)("_wireVisCheck").Checked = True
+        ' The box draws the power wires (there were none before the power wiring view opened); units stay put for hand wiring.
+        Assert.NotEmpty(ts.PowerWires)
+        Assert.True(ts.IndoorUnits.Cast(Of IndoorUnit)().First().Shape.MoveLocked)
         away()
         Assert.True(power.Visible)
         Assert.True(ts.SdoPage.Layers(ts.ConvertToActiveFloorLayerKey(ReservedLayerKeys.ControlWiring)).Visible)
