@@ -1301,7 +1301,8 @@ Public Module GlobalModule
         Tube = 冷媒配管
         冷媒配管_斜め = 14
         [Select]
-        PowerWiring
+        ' The power wiring view's mode, in which a right click beside the drawing offers power wire input.
+        PowerWiring = [Select]
         InputPowerWiring = [Select]
         CentralPipe = 18
         ' The floor grid's focus sets these three again, so the floors' layers follow the floor shown: the power

@@ -87,6 +87,11 @@ Public Class ContextMenuTests
         PlaceUnitsAndPipe()
         Ribbon("_powerWiringViewRibbonToggleButton")
         Ribbon("_autoPowerWiringRibbonToggleButton")
+        ' A right click beside the drawing offers the view's power wire input (it offered piping input).
+        _program.ClickPage(New Point(700, 600), MouseButtons.Right)
+        Assert.True(_program.Control(Of ToolStripMenuItem)("_enterPowerWiringModeMenuItem").Available)
+        Assert.False(_program.Control(Of ToolStripMenuItem)("_enterPipingModeMenuItem").Available)
+        _program.Control(Of ContextMenuStrip)("_editContextMenuStrip").Close()
         ' Indoor unit supply wires long enough for a breaker (two of them: each item on its own wire).
         Dim wires = System.PowerWires.Cast(Of PowerWire)().Where(Function(w) _program.RightClick(w.Shape).Contains("_addCircuitBreakerMenuItem")).Take(2).ToList()
         Assert.Contains("_addPowerDecorationMenuItem", _program.RightClick(wires(0).Shape))
