@@ -910,7 +910,8 @@ Public Module GlobalModule
         Grouping
         AllUnits
         grFree
-        Normal
+        ' The Central Controls thumbnail's units outside any group (with its headers) give the central control line's age.
+        Normal = None
         Follower = Follwer
         Start = Header
         Leader = Header

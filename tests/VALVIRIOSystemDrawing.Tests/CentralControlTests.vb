@@ -134,7 +134,8 @@ Public Class CentralControlTests
         ShowTab("Central Controls")
         _program.DropController(2, ThumbnailOf(system))
         ShowTab(system.Text)
-        Assert.Contains(system.SdoPage.Shapes.OfType(Of SdoTextShape)(), Function(t) t.Text.Contains("U3,U4"))
+        ' Its units and controller are all new: the line is U3,U4, not the mixed Uh(U3,U4).
+        Assert.Contains(system.SdoPage.Shapes.OfType(Of SdoTextShape)(), Function(t) t.Text.StartsWith("U3,U4"))
     End Sub
 
     ''' <summary>
