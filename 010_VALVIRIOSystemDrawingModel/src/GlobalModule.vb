@@ -910,7 +910,8 @@ Public Module GlobalModule
         Grouping
         AllUnits
         grFree
-        Normal
+        ' The Central Controls thumbnail's units outside any group (with its headers) give the central control line's age.
+        Normal = None
         Follower = Follwer
         Start = Header
         Leader = Header
@@ -1294,14 +1295,17 @@ Public Module GlobalModule
         FloorEdit = 9
         Piping = 冷媒配管
         Wiring = 11
-        InputWiring
+        ' The wiring views' modes: the wiring view's Power Wiring box redraws the power wires in the first, and
+        ' both lock the units' shapes for hand wiring.
+        InputWiring = Wiring
         ' The drawing wrapper's mode for refrigerant pipes (drawn, pasted, undone) is the piping view's mode.
         Tube = 冷媒配管
         冷媒配管_斜め = 14
         [Select]
-        PowerWiring
-        InputPowerWiring
-        CentralPipe
+        ' The power wiring view's mode, in which a right click beside the drawing offers power wire input.
+        PowerWiring = [Select]
+        InputPowerWiring = [Select]
+        CentralPipe = 18
         ' The floor grid's focus sets these three again, so the floors' layers follow the floor shown: the power
         ' wiring, piping and wiring views' modes.
         PowerDrawing = [Select]
@@ -1570,7 +1574,8 @@ Public Module GlobalModule
         MultiLevel
         TwoOrMoreFloorStructure
         MultiUnit
-        Stack
+        ' The error list's double click shows the floor of a shape of a system drawn per floor (its layer key's thousands).
+        Stack = Building
         CommonDrawing = [Single]
         ' The system dialog's Separate Drawing choice, which the system properties dialog stores as Building.
         SeparateDrawing = Building
