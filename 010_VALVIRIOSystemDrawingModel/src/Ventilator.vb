@@ -226,8 +226,12 @@ Public Class Ventilator
         End Set
     End Property
 
-    ''' <summary>実能力</summary>
-    Public Property ActCapa As Decimal ' not set by this program's data
+    ''' <summary>実能力: the master's largest air volume (0 without a master), so a placed ventilator keeps its group name (AutoWiring.RemoveNousedGroupNames)</summary>
+    Public ReadOnly Property ActCapa As Decimal
+        Get
+            Return If(Master Is Nothing, 0D, Master.AirVolumeMax)
+        End Get
+    End Property
 
     ''' <summary>フレックスエアの床置きか</summary>
     Public ReadOnly Property IsFlexAirStand As Boolean ' not set by this program's data

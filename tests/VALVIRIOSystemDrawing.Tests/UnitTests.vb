@@ -363,6 +363,41 @@ Public Class UnitTests
         Assert.All(units, Sub(u) Assert.Equal(String.Empty, u.GroupName))
     End Sub
 
+    ''' <summary>A ventilator heading a group keeps it past an indoor unit's property dialog: a second ventilator's Follower list offers it.</summary>
+    <Fact>
+    Public Sub VentilatorGroupOutlivesAnIndoorUnitPropertyDialog()
+        Drop(Of FixedOutdoorUnit)(200, 100)
+        Drop(Of FixedIndoorUnit)(200, 300)
+        Dim tabs = _program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemC1DockingTab")
+        Dim show = Sub(name As String) tabs.SelectedTab = tabs.TabPages.Cast(Of C1.Win.C1Command.C1DockingTabPage)().First(Function(p) CType(p.Tag, TubingSystem).Text = name)
+        Dim first = System.Text
+        show("Ventilators")
+        _program.Drop(300, 200, "_heatExchangerListView", Function(tag) True)
+        _program.Drop(500, 200, "_heatExchangerListView", Function(tag) True)
+        Dim vents = System.Ventilators.Cast(Of Ventilator)().ToList()
+        _program.RightClick(vents(0).Shape)
+        OnDialog(Sub(d)
+                     ProgramUnderTest.Field(Of RadioButton)(d, "_headerRadio").Checked = True
+                     ProgramUnderTest.Field(Of ComboBox)(d, "_groupComboBox").Text = "Group1"
+                     ProgramUnderTest.Field(Of Button)(d, "_okButton").PerformClick()
+                 End Sub)
+        _program.MenuItem("_propertyMenuItem")
+        show(first)
+        _program.RightClick(IndoorUnit().Shape)
+        OnDialog(Sub(d) ProgramUnderTest.Field(Of Button)(d, "_cancelButton").PerformClick())
+        _program.MenuItem("_propertyMenuItem")
+        show("Ventilators")
+        Dim offered As New List(Of Object)
+        _program.RightClick(vents(1).Shape)
+        OnDialog(Sub(d)
+                     ProgramUnderTest.Field(Of RadioButton)(d, "_followerRadio").Checked = True
+                     offered.AddRange(ProgramUnderTest.Field(Of ComboBox)(d, "_groupComboBox").Items.Cast(Of Object)())
+                     ProgramUnderTest.Field(Of Button)(d, "_cancelButton").PerformClick()
+                 End Sub)
+        _program.MenuItem("_propertyMenuItem")
+        Assert.Equal({"Group1"}, offered)
+    End Sub
+
     ''' <summary>A unit dragged with the mouse keeps its labels beside it, also when the ribbon's Undo and Redo move it back and forth.</summary>
     <Fact>
     Public Sub UnitDraggedWithTheMouseKeepsItsLabelsBesideIt()
