@@ -231,7 +231,17 @@ namespace Aspose.Cells
                     string merged = sheet.MergedCells[r, c];
                     if (merged == null)
                     {
-                        DrawCell(g, sheet.Cells[r, c], new XRect(x[c - c1], y[r - r1], x[c - c1 + 1] - x[c - c1], y[r - r1 + 1] - y[r - r1]));
+                        // A text runs on over the empty cells on the side(s) its alignment sends it to, as
+                        // Excel shows it, and is cut at the first cell that holds something.
+                        ExcelRange cell = sheet.Cells[r, c];
+                        ExcelHorizontalAlignment h = cell.Style.HorizontalAlignment;
+                        int from = c, to = c;
+                        if (cell.Value is string && !cell.Style.WrapText && !cell.Style.ShrinkToFit)
+                        {
+                            if (h != ExcelHorizontalAlignment.Right) while (to < c2 && IsEmpty(sheet, r, to + 1)) to++;
+                            if (h == ExcelHorizontalAlignment.Right || h == ExcelHorizontalAlignment.Center) while (from > c1 && IsEmpty(sheet, r, from - 1)) from--;
+                        }
+                        DrawCell(g, cell, new XRect(x[c - c1], y[r - r1], x[c - c1 + 1] - x[c - c1], y[r - r1 + 1] - y[r - r1]), x[from - c1], x[to - c1 + 1]);
                         continue;
                     }
                     // A merged area is drawn whole (the page clips it) from its first cell on this page.
@@ -239,12 +249,19 @@ namespace Aspose.Cells
                     if (r != Math.Max(m.Start.Row, rows[0]) || c != Math.Max(m.Start.Column, cols[0])) continue;
                     int left = Math.Max(m.Start.Column, c1) - c1, right = Math.Min(m.End.Column, c2) - c1 + 1;
                     int top = Math.Max(m.Start.Row, r1) - r1, bottom = Math.Min(m.End.Row, r2) - r1 + 1;
-                    DrawCell(g, sheet.Cells[m.Start.Row, m.Start.Column], new XRect(x[left], y[top], x[right] - x[left], y[bottom] - y[top]));
+                    DrawCell(g, sheet.Cells[m.Start.Row, m.Start.Column], new XRect(x[left], y[top], x[right] - x[left], y[bottom] - y[top]), x[left], x[right]);
                 }
             }
         }
 
-        private static void DrawCell(XGraphics g, ExcelRange cell, XRect rect)
+        private static bool IsEmpty(ExcelWorksheet sheet, int row, int col)
+        {
+            object value = sheet.Cells[row, col].Value;
+            return (value == null || value as string == "") && sheet.MergedCells[row, col] == null;
+        }
+
+        // The text is cut at textLeft and textRight: its cell's (or merged area's) edges, or those of the empty cells it runs on over.
+        private static void DrawCell(XGraphics g, ExcelRange cell, XRect rect, double textLeft, double textRight)
         {
             if (rect.Width <= 0 || rect.Height <= 0) return;
             ExcelStyle style = cell.Style;
@@ -270,11 +287,14 @@ namespace Aspose.Cells
                 bool right = style.HorizontalAlignment == ExcelHorizontalAlignment.Right || (style.HorizontalAlignment == ExcelHorizontalAlignment.General && number);
                 XStringFormat format = center ? XStringFormats.TopCenter : right ? XStringFormats.TopRight : XStringFormats.TopLeft;
                 double anchor = center ? rect.Left + rect.Width / 2 : right ? rect.Right - 2 : rect.Left + 2;
+                XGraphicsState state = g.Save();
+                g.IntersectClip(new XRect(textLeft, top, textRight - textLeft, textHeight));
                 foreach (string line in lines)
                 {
                     g.DrawString(line, font, brush, new XPoint(anchor, top), format);
                     top += lineHeight;
                 }
+                g.Restore(state);
             }
 
             DrawBorder(g, style.Border.Top, rect.TopLeft, rect.TopRight);
