@@ -442,11 +442,11 @@ Public Class OutputTests
         Assert.DoesNotContain(texts, Function(t) t.StartsWith("/"))
     End Sub
 
-    Private _firstPreviewPage As Drawing.Bitmap
+    Private ReadOnly _previewPages As New List(Of Drawing.Bitmap)
 
     ''' <summary>
     ''' Makes a PDF through the PDF dialog with the reports <paramref name="pick"/> ticks, and returns the
-    ''' pages the dialog counted, the pages the preview shows and the pages of the saved file; the preview's first page is kept.
+    ''' pages the dialog counted, the pages the preview shows and the pages of the saved file; each page the preview shows is kept.
     ''' </summary>
     Private Function OutputPdf(pick As Action(Of Form)) As Integer()
         Dim target = Path.Combine(_program.UserFolder, "report.pdf")
@@ -467,7 +467,10 @@ Public Class OutputTests
                                      If Not pages.Enabled Then Return False
                                      previewed = CInt(pages.Items.OfType(Of ToolStripItem)().First(Function(i) i.Name = "pageOfMaxLabel").Text.TrimStart("/"c, " "c))
                                      Dim images = CType(f.GetType().GetField("_pageImagePathDic", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(f), Dictionary(Of Integer, String))
-                                     _firstPreviewPage = New Drawing.Bitmap(New MemoryStream(File.ReadAllBytes(images(1))))
+                                     For i = 1 To previewed
+                                         If i > 1 Then ClickTool(f, "goNextButton")
+                                         _previewPages.Add(New Drawing.Bitmap(New MemoryStream(File.ReadAllBytes(images(i)))))
+                                     Next
                                      ClickTool(f, "pdfOutputButton")
                                      f.Close()
                                      Return True
@@ -498,9 +501,15 @@ Public Class OutputTests
         Assert.Equal({7, 7, 7}, pages)
         ' The cover's "Project name" label (cell A13, 48 pt wide) is cut at its cell's edge, as the project's name stands in
         ' the next cell (its text begins 2 pt in): nothing is drawn between them on the previewed page (it ran on under the name).
-        Dim dpi = _firstPreviewPage.Width / 595.2
-        Dim top = Enumerable.Range(0, _firstPreviewPage.Height).First(Function(y) Enumerable.Range(0, CInt(100 * dpi)).Any(Function(x) _firstPreviewPage.GetPixel(x, y).GetBrightness() < 0.5))
-        Assert.False(Enumerable.Range(CInt(48.5 * dpi), CInt(dpi)).Any(Function(x) Enumerable.Range(top, CInt(10 * dpi)).Any(Function(y) _firstPreviewPage.GetPixel(x, y).GetBrightness() < 0.5)))
+        Dim dpi = _previewPages(0).Width / 595.2
+        Dim top = Enumerable.Range(0, _previewPages(0).Height).First(Function(y) Enumerable.Range(0, CInt(100 * dpi)).Any(Function(x) _previewPages(0).GetPixel(x, y).GetBrightness() < 0.5))
+        Assert.False(Enumerable.Range(CInt(48.5 * dpi), CInt(dpi)).Any(Function(x) Enumerable.Range(top, CInt(10 * dpi)).Any(Function(y) _previewPages(0).GetPixel(x, y).GetBrightness() < 0.5)))
+        ' The system details (fifth page) shrink the outdoor unit's model, their fifth line in column A, to fit its cell, as the
+        ' report asks (it was cut at the cell's edge): nothing is drawn in the last pt before the edge.
+        Dim details = _previewPages(4)
+        Dim inkA = Function(y As Integer) Enumerable.Range(0, CInt(46 * dpi)).Any(Function(x) details.GetPixel(x, y).GetBrightness() < 0.5)
+        Dim model = Enumerable.Range(1, details.Height \ 4).Where(Function(y) inkA(y) AndAlso Not inkA(y - 1)).ElementAt(4)
+        Assert.False(Enumerable.Range(CInt(47 * dpi), CInt(dpi)).Any(Function(x) Enumerable.Range(model, CInt(10 * dpi)).Any(Function(y) details.GetPixel(x, y).GetBrightness() < 0.5)))
         ' The diagram's drawing (an upright page) takes its own page, the sixth, not the system details' page before it
         ' (the workbook's page of the diagram lies landscape); every page after the cover, the indoor unit list's last
         ' one too, carries the footer's stamps (as many contents as the index page).

@@ -277,6 +277,13 @@ namespace Aspose.Cells
                 XFont font = CellFont(cell);
                 XBrush brush = new XSolidBrush(ToColor(style.Font.Color.Rgb, XColors.Black));
                 List<string> lines = style.WrapText ? WrapLines(text, font, rect.Width - 4) : new List<string>(text.Replace("\r\n", "\n").Split('\n'));
+                if (style.ShrinkToFit && !style.WrapText)
+                {
+                    // Shrunk to fit: a font small enough for the widest line to fit the cell.
+                    double widest = 0;
+                    foreach (string line in lines) widest = Math.Max(widest, g.MeasureString(line, font).Width);
+                    if (widest > rect.Width - 4) font = CellFont(cell, (rect.Width - 4) / widest);
+                }
                 double lineHeight = font.GetHeight();
                 double textHeight = lines.Count * lineHeight;
                 double top = style.VerticalAlignment == ExcelVerticalAlignment.Top ? rect.Top + 1
