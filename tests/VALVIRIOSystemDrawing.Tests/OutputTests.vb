@@ -504,6 +504,10 @@ Public Class OutputTests
         Dim dpi = _previewPages(0).Width / 595.2
         Dim top = Enumerable.Range(0, _previewPages(0).Height).First(Function(y) Enumerable.Range(0, CInt(100 * dpi)).Any(Function(x) _previewPages(0).GetPixel(x, y).GetBrightness() < 0.5))
         Assert.False(Enumerable.Range(CInt(48.5 * dpi), CInt(dpi)).Any(Function(x) Enumerable.Range(top, CInt(10 * dpi)).Any(Function(y) _previewPages(0).GetPixel(x, y).GetBrightness() < 0.5)))
+        ' The index (second page) underlines an entry's joined title cells too (B:C, from 48 pt), as their lower row's cells
+        ' give it (a joined area's bottom border was taken from its upper row).
+        Dim index = _previewPages(1)
+        Assert.True(Enumerable.Range(0, index.Height \ 2).Any(Function(y) Enumerable.Range(CInt(55 * dpi), CInt(45 * dpi)).All(Function(x) index.GetPixel(x, y).GetBrightness() < 0.8)))
         ' The system details (fifth page) shrink the outdoor unit's model, their fifth line in column A, to fit its cell, as the
         ' report asks (it was cut at the cell's edge): nothing is drawn in the last pt before the edge.
         Dim details = _previewPages(4)

@@ -249,7 +249,7 @@ namespace Aspose.Cells
                     if (r != Math.Max(m.Start.Row, rows[0]) || c != Math.Max(m.Start.Column, cols[0])) continue;
                     int left = Math.Max(m.Start.Column, c1) - c1, right = Math.Min(m.End.Column, c2) - c1 + 1;
                     int top = Math.Max(m.Start.Row, r1) - r1, bottom = Math.Min(m.End.Row, r2) - r1 + 1;
-                    DrawCell(g, sheet.Cells[m.Start.Row, m.Start.Column], new XRect(x[left], y[top], x[right] - x[left], y[bottom] - y[top]), x[left], x[right]);
+                    DrawCell(g, sheet.Cells[m.Start.Row, m.Start.Column], new XRect(x[left], y[top], x[right] - x[left], y[bottom] - y[top]), x[left], x[right], sheet.Cells[m.End.Row, m.End.Column]);
                 }
             }
         }
@@ -261,7 +261,8 @@ namespace Aspose.Cells
         }
 
         // The text is cut at textLeft and textRight: its cell's (or merged area's) edges, or those of the empty cells it runs on over.
-        private static void DrawCell(XGraphics g, ExcelRange cell, XRect rect, double textLeft, double textRight)
+        // A merged area's bottom and right borders are those of its last cell.
+        private static void DrawCell(XGraphics g, ExcelRange cell, XRect rect, double textLeft, double textRight, ExcelRange last = null)
         {
             if (rect.Width <= 0 || rect.Height <= 0) return;
             ExcelStyle style = cell.Style;
@@ -304,10 +305,11 @@ namespace Aspose.Cells
                 g.Restore(state);
             }
 
+            ExcelStyle end = (last ?? cell).Style;
             DrawBorder(g, style.Border.Top, rect.TopLeft, rect.TopRight);
-            DrawBorder(g, style.Border.Bottom, rect.BottomLeft, rect.BottomRight);
+            DrawBorder(g, end.Border.Bottom, rect.BottomLeft, rect.BottomRight);
             DrawBorder(g, style.Border.Left, rect.TopLeft, rect.BottomLeft);
-            DrawBorder(g, style.Border.Right, rect.TopRight, rect.BottomRight);
+            DrawBorder(g, end.Border.Right, rect.TopRight, rect.BottomRight);
         }
 
         private static void DrawBorder(XGraphics g, ExcelBorderItem border, XPoint from, XPoint to)
