@@ -1,5 +1,5 @@
 // Part of the Aspose.Cells stand-in: the renderer behind Workbook.Save(pdf, PdfSaveOptions).
-// A plain one: each visible sheet's print area (or used range and pictures) is laid out with its
+// A plain one: each visible sheet's print area (or A1 to the last used cell and pictures) is laid out with its
 // column widths and row heights, cut into pages of the sheet's paper size, orientation and margins
 // (scaled down for fit-to-page; manual row and column breaks kept unless fitting; pages run down,
 // then across), and each page gets the cells' fills, borders, values (merged areas as one cell)
@@ -103,7 +103,10 @@ namespace Aspose.Cells
             int r1 = area.Start.Row, r2 = area.End.Row, c1 = area.Start.Column, c2 = area.End.Column;
             if (sheet.PrinterSettings.PrintArea == null)
             {
-                // Without a print area the pictures are printed too, wherever they lie.
+                // Without a print area the sheet prints from A1, as Excel prints it (the empty rows above its first
+                // used cell keep their place on the page), and the pictures are printed too, wherever they lie.
+                r1 = 1;
+                c1 = 1;
                 foreach (ExcelDrawing drawing in sheet.Drawings)
                 {
                     r2 = Math.Max(r2, drawing.To.Row + 1);
