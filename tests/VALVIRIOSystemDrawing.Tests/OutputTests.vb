@@ -499,25 +499,34 @@ Public Class OutputTests
                                   Next
                               End Sub)
         Assert.Equal({7, 7, 7}, pages)
-        ' The cover's "Project name" label (cell A13, 48 pt wide) is cut at its cell's edge, as the project's name stands in
-        ' the next cell (its text begins 2 pt in): nothing is drawn between them on the previewed page (it ran on under the name).
+        ' Each previewed page is measured from its first text (the text of a column's cells begins 2 pt in).
         Dim dpi = _previewPages(0).Width / 595.2
-        Dim top = Enumerable.Range(0, _previewPages(0).Height).First(Function(y) Enumerable.Range(0, CInt(100 * dpi)).Any(Function(x) _previewPages(0).GetPixel(x, y).GetBrightness() < 0.5))
-        ' The cover's label stands in row 13: the twelve empty rows above it (180 pt) keep their place, as the sheet prints from A1 (it stood at the page's top edge).
+        Dim ink = Function(page As Drawing.Bitmap, x As Integer, y As Integer) page.GetPixel(x, y).GetBrightness() < 0.5
+        Dim first = Function(page As Drawing.Bitmap) Enumerable.Range(0, page.Width).First(Function(x) Enumerable.Range(0, page.Height \ 2).Any(Function(y) ink(page, x, y)))
+        ' The cover's first text, the "Project name" label in A13, stands 0.7 inch in, Excel's margin for a sheet that sets
+        ' none (it stood at the paper's edge), and below the twelve empty rows (180 pt) above it, as the sheet prints from A1
+        ' (it stood at the page's top); it is cut at its cell's edge, as the project's name stands in the next cell: nothing
+        ' is drawn between them (it ran on under the name).
+        Dim cover = _previewPages(0)
+        Dim x0 = first(cover)
+        Dim top = Enumerable.Range(0, cover.Height).First(Function(y) ink(cover, x0, y) OrElse Enumerable.Range(x0, CInt(50 * dpi)).Any(Function(x) ink(cover, x, y)))
+        Assert.True(x0 > 50 * dpi, x0.ToString())
         Assert.True(top > 150 * dpi, top.ToString())
-        Assert.False(Enumerable.Range(CInt(48.5 * dpi), CInt(dpi)).Any(Function(x) Enumerable.Range(top, CInt(10 * dpi)).Any(Function(y) _previewPages(0).GetPixel(x, y).GetBrightness() < 0.5)))
-        ' The index (second page) underlines an entry's joined title cells too (B:C, from 48 pt), as their lower row's cells
-        ' give it (a joined area's bottom border was taken from its upper row).
+        Assert.False(Enumerable.Range(x0 + CInt(46.2 * dpi), CInt(dpi)).Any(Function(x) Enumerable.Range(top, CInt(10 * dpi)).Any(Function(y) ink(cover, x, y))))
+        ' The index (second page) underlines an entry's joined title cells too (B:C), as their lower row's cells give it (a
+        ' joined area's bottom border was taken from its upper row).
         Dim index = _previewPages(1)
-        Assert.True(Enumerable.Range(0, index.Height \ 2).Any(Function(y) Enumerable.Range(CInt(55 * dpi), CInt(45 * dpi)).All(Function(x) index.GetPixel(x, y).GetBrightness() < 0.8)))
+        Dim x1 = first(index)
+        Assert.True(Enumerable.Range(0, index.Height \ 2).Any(Function(y) Enumerable.Range(x1 + CInt(5 * dpi), CInt(35 * dpi)).All(Function(x) index.GetPixel(x, y).GetBrightness() < 0.8)))
         ' The system details (fifth page) shrink the outdoor unit's model, their fifth line in column A, to fit its cell, as the
         ' report asks (it was cut at the cell's edge): 2 pt on each side of the edge stay empty before the capacity beside it.
         Dim details = _previewPages(4)
-        Dim ink = Function(x As Integer, y As Integer) details.GetPixel(x, y).GetBrightness() < 0.5
-        Dim inkA = Function(y As Integer) Enumerable.Range(0, CInt(30 * dpi)).Any(Function(x) ink(x, y))
+        Dim x2 = first(details)
+        Dim inkA = Function(y As Integer) Enumerable.Range(x2, CInt(25 * dpi)).Any(Function(x) ink(details, x, y))
         Dim model = Enumerable.Range(1, details.Height \ 2).Where(Function(y) inkA(y) AndAlso Not inkA(y - 1)).ElementAt(4)
-        Dim inked = Enumerable.Range(0, CInt(60 * dpi)).Where(Function(x) Enumerable.Range(model, CInt(8 * dpi)).Any(Function(y) ink(x, y))).ToList()
-        Assert.True(inked.Zip(inked.Skip(1), Function(a, b) b - a).Max() > 3 * dpi)
+        Dim inked = Enumerable.Range(x2, CInt(55 * dpi)).Where(Function(x) Enumerable.Range(model, CInt(7 * dpi)).Any(Function(y) ink(details, x, y))).ToList()
+        Dim gap = inked.Zip(inked.Skip(1), Function(a, b) b - a).Max()
+        Assert.True(gap > 3 * dpi, gap.ToString())
         ' The diagram's drawing (an upright page) takes its own page, the sixth, not the system details' page before it
         ' (the workbook's page of the diagram lies landscape); every page after the cover, the indoor unit list's last
         ' one too, carries the footer's stamps (as many contents as the index page).

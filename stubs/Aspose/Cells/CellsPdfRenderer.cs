@@ -119,6 +119,12 @@ namespace Aspose.Cells
             if (Setting(() => ps.Orientation, eOrientation.Portrait) == eOrientation.Landscape) paper = new XSize(paper.Height, paper.Width);
             double left = (double)ps.LeftMargin * 72, right = (double)ps.RightMargin * 72;
             double top = (double)ps.TopMargin * 72, bottom = (double)ps.BottomMargin * 72;
+            if (sheet.WorksheetXml.GetElementsByTagName("pageMargins").Count == 0)
+            {
+                // A sheet that sets no margins has Excel's default ones (0.7 inch at the sides, 0.75 at the top and bottom).
+                left = right = 0.7 * 72;
+                top = bottom = 0.75 * 72;
+            }
             double printWidth = paper.Width - left - right, printHeight = paper.Height - top - bottom;
 
             double[] x = new double[c2 - c1 + 2];
