@@ -442,9 +442,11 @@ Public Class OutputTests
         Assert.DoesNotContain(texts, Function(t) t.StartsWith("/"))
     End Sub
 
+    Private ReadOnly _previewPages As New List(Of Drawing.Bitmap)
+
     ''' <summary>
     ''' Makes a PDF through the PDF dialog with the reports <paramref name="pick"/> ticks, and returns the
-    ''' pages the dialog counted, the pages the preview shows and the pages of the saved file.
+    ''' pages the dialog counted, the pages the preview shows and the pages of the saved file; each page the preview shows is kept.
     ''' </summary>
     Private Function OutputPdf(pick As Action(Of Form)) As Integer()
         Dim target = Path.Combine(_program.UserFolder, "report.pdf")
@@ -464,6 +466,11 @@ Public Class OutputTests
                                      Dim pages = Find(Of ToolStrip)(f, Function(t) t.Items.OfType(Of ToolStripItem)().Any(Function(i) i.Name = "pdfOutputButton"))
                                      If Not pages.Enabled Then Return False
                                      previewed = CInt(pages.Items.OfType(Of ToolStripItem)().First(Function(i) i.Name = "pageOfMaxLabel").Text.TrimStart("/"c, " "c))
+                                     Dim images = CType(f.GetType().GetField("_pageImagePathDic", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(f), Dictionary(Of Integer, String))
+                                     For i = 1 To previewed
+                                         If i > 1 Then ClickTool(f, "goNextButton")
+                                         _previewPages.Add(New Drawing.Bitmap(New MemoryStream(File.ReadAllBytes(images(i)))))
+                                     Next
                                      ClickTool(f, "pdfOutputButton")
                                      f.Close()
                                      Return True
@@ -492,6 +499,34 @@ Public Class OutputTests
                                   Next
                               End Sub)
         Assert.Equal({7, 7, 7}, pages)
+        ' Each previewed page is measured from its first text (the text of a column's cells begins 2 pt in).
+        Dim dpi = _previewPages(0).Width / 595.2
+        Dim ink = Function(page As Drawing.Bitmap, x As Integer, y As Integer) page.GetPixel(x, y).GetBrightness() < 0.5
+        Dim first = Function(page As Drawing.Bitmap) Enumerable.Range(0, page.Width).First(Function(x) Enumerable.Range(0, page.Height \ 2).Any(Function(y) ink(page, x, y)))
+        ' The cover's first text, the "Project name" label in A13, stands 0.7 inch in, Excel's margin for a sheet that sets
+        ' none (it stood at the paper's edge), and below the twelve empty rows (180 pt) above it, as the sheet prints from A1
+        ' (it stood at the page's top); it is cut at its cell's edge, as the project's name stands in the next cell: nothing
+        ' is drawn between them (it ran on under the name).
+        Dim cover = _previewPages(0)
+        Dim x0 = first(cover)
+        Dim top = Enumerable.Range(0, cover.Height).First(Function(y) ink(cover, x0, y) OrElse Enumerable.Range(x0, CInt(50 * dpi)).Any(Function(x) ink(cover, x, y)))
+        Assert.True(x0 > 50 * dpi, x0.ToString())
+        Assert.True(top > 150 * dpi, top.ToString())
+        Assert.False(Enumerable.Range(x0 + CInt(46.2 * dpi), CInt(dpi)).Any(Function(x) Enumerable.Range(top, CInt(10 * dpi)).Any(Function(y) ink(cover, x, y))))
+        ' The index (second page) underlines an entry's joined title cells too (B:C), as their lower row's cells give it (a
+        ' joined area's bottom border was taken from its upper row).
+        Dim index = _previewPages(1)
+        Dim x1 = first(index)
+        Assert.True(Enumerable.Range(0, index.Height \ 2).Any(Function(y) Enumerable.Range(x1 + CInt(5 * dpi), CInt(35 * dpi)).All(Function(x) index.GetPixel(x, y).GetBrightness() < 0.8)))
+        ' The system details (fifth page) shrink the outdoor unit's model, their fifth line in column A, to fit its cell, as the
+        ' report asks (it was cut at the cell's edge): 2 pt on each side of the edge stay empty before the capacity beside it.
+        Dim details = _previewPages(4)
+        Dim x2 = first(details)
+        Dim inkA = Function(y As Integer) Enumerable.Range(x2, CInt(25 * dpi)).Any(Function(x) ink(details, x, y))
+        Dim model = Enumerable.Range(1, details.Height \ 2).Where(Function(y) inkA(y) AndAlso Not inkA(y - 1)).ElementAt(4)
+        Dim inked = Enumerable.Range(x2, CInt(55 * dpi)).Where(Function(x) Enumerable.Range(model, CInt(7 * dpi)).Any(Function(y) ink(details, x, y))).ToList()
+        Dim gap = inked.Zip(inked.Skip(1), Function(a, b) b - a).Max()
+        Assert.True(gap > 3 * dpi, gap.ToString())
         ' The diagram's drawing (an upright page) takes its own page, the sixth, not the system details' page before it
         ' (the workbook's page of the diagram lies landscape); every page after the cover, the indoor unit list's last
         ' one too, carries the footer's stamps (as many contents as the index page).

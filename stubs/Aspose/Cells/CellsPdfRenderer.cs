@@ -1,5 +1,5 @@
 // Part of the Aspose.Cells stand-in: the renderer behind Workbook.Save(pdf, PdfSaveOptions).
-// A plain one: each visible sheet's print area (or used range and pictures) is laid out with its
+// A plain one: each visible sheet's print area (or A1 to the last used cell and pictures) is laid out with its
 // column widths and row heights, cut into pages of the sheet's paper size, orientation and margins
 // (scaled down for fit-to-page; manual row and column breaks kept unless fitting; pages run down,
 // then across), and each page gets the cells' fills, borders, values (merged areas as one cell)
@@ -103,7 +103,10 @@ namespace Aspose.Cells
             int r1 = area.Start.Row, r2 = area.End.Row, c1 = area.Start.Column, c2 = area.End.Column;
             if (sheet.PrinterSettings.PrintArea == null)
             {
-                // Without a print area the pictures are printed too, wherever they lie.
+                // Without a print area the sheet prints from A1, as Excel prints it (the empty rows above its first
+                // used cell keep their place on the page), and the pictures are printed too, wherever they lie.
+                r1 = 1;
+                c1 = 1;
                 foreach (ExcelDrawing drawing in sheet.Drawings)
                 {
                     r2 = Math.Max(r2, drawing.To.Row + 1);
@@ -116,6 +119,12 @@ namespace Aspose.Cells
             if (Setting(() => ps.Orientation, eOrientation.Portrait) == eOrientation.Landscape) paper = new XSize(paper.Height, paper.Width);
             double left = (double)ps.LeftMargin * 72, right = (double)ps.RightMargin * 72;
             double top = (double)ps.TopMargin * 72, bottom = (double)ps.BottomMargin * 72;
+            if (sheet.WorksheetXml.GetElementsByTagName("pageMargins").Count == 0)
+            {
+                // A sheet that sets no margins has Excel's default ones (0.7 inch at the sides, 0.75 at the top and bottom).
+                left = right = 0.7 * 72;
+                top = bottom = 0.75 * 72;
+            }
             double printWidth = paper.Width - left - right, printHeight = paper.Height - top - bottom;
 
             double[] x = new double[c2 - c1 + 2];
@@ -231,7 +240,17 @@ namespace Aspose.Cells
                     string merged = sheet.MergedCells[r, c];
                     if (merged == null)
                     {
-                        DrawCell(g, sheet.Cells[r, c], new XRect(x[c - c1], y[r - r1], x[c - c1 + 1] - x[c - c1], y[r - r1 + 1] - y[r - r1]));
+                        // A text runs on over the empty cells on the side(s) its alignment sends it to, as
+                        // Excel shows it, and is cut at the first cell that holds something.
+                        ExcelRange cell = sheet.Cells[r, c];
+                        ExcelHorizontalAlignment h = cell.Style.HorizontalAlignment;
+                        int from = c, to = c;
+                        if (cell.Value is string && !cell.Style.WrapText && !cell.Style.ShrinkToFit)
+                        {
+                            if (h != ExcelHorizontalAlignment.Right) while (to < c2 && IsEmpty(sheet, r, to + 1)) to++;
+                            if (h == ExcelHorizontalAlignment.Right || h == ExcelHorizontalAlignment.Center) while (from > c1 && IsEmpty(sheet, r, from - 1)) from--;
+                        }
+                        DrawCell(g, cell, new XRect(x[c - c1], y[r - r1], x[c - c1 + 1] - x[c - c1], y[r - r1 + 1] - y[r - r1]), x[from - c1], x[to - c1 + 1]);
                         continue;
                     }
                     // A merged area is drawn whole (the page clips it) from its first cell on this page.
@@ -239,12 +258,20 @@ namespace Aspose.Cells
                     if (r != Math.Max(m.Start.Row, rows[0]) || c != Math.Max(m.Start.Column, cols[0])) continue;
                     int left = Math.Max(m.Start.Column, c1) - c1, right = Math.Min(m.End.Column, c2) - c1 + 1;
                     int top = Math.Max(m.Start.Row, r1) - r1, bottom = Math.Min(m.End.Row, r2) - r1 + 1;
-                    DrawCell(g, sheet.Cells[m.Start.Row, m.Start.Column], new XRect(x[left], y[top], x[right] - x[left], y[bottom] - y[top]));
+                    DrawCell(g, sheet.Cells[m.Start.Row, m.Start.Column], new XRect(x[left], y[top], x[right] - x[left], y[bottom] - y[top]), x[left], x[right], sheet.Cells[m.End.Row, m.End.Column]);
                 }
             }
         }
 
-        private static void DrawCell(XGraphics g, ExcelRange cell, XRect rect)
+        private static bool IsEmpty(ExcelWorksheet sheet, int row, int col)
+        {
+            object value = sheet.Cells[row, col].Value;
+            return (value == null || value as string == "") && sheet.MergedCells[row, col] == null;
+        }
+
+        // The text is cut at textLeft and textRight: its cell's (or merged area's) edges, or those of the empty cells it runs on over.
+        // A merged area's bottom and right borders are those of its last cell.
+        private static void DrawCell(XGraphics g, ExcelRange cell, XRect rect, double textLeft, double textRight, ExcelRange last = null)
         {
             if (rect.Width <= 0 || rect.Height <= 0) return;
             ExcelStyle style = cell.Style;
@@ -260,6 +287,13 @@ namespace Aspose.Cells
                 XFont font = CellFont(cell);
                 XBrush brush = new XSolidBrush(ToColor(style.Font.Color.Rgb, XColors.Black));
                 List<string> lines = style.WrapText ? WrapLines(text, font, rect.Width - 4) : new List<string>(text.Replace("\r\n", "\n").Split('\n'));
+                if (style.ShrinkToFit && !style.WrapText)
+                {
+                    // Shrunk to fit: a font small enough for the widest line to fit the cell.
+                    double widest = 0;
+                    foreach (string line in lines) widest = Math.Max(widest, g.MeasureString(line, font).Width);
+                    if (widest > rect.Width - 4) font = CellFont(cell, (rect.Width - 4) / widest);
+                }
                 double lineHeight = font.GetHeight();
                 double textHeight = lines.Count * lineHeight;
                 double top = style.VerticalAlignment == ExcelVerticalAlignment.Top ? rect.Top + 1
@@ -270,17 +304,21 @@ namespace Aspose.Cells
                 bool right = style.HorizontalAlignment == ExcelHorizontalAlignment.Right || (style.HorizontalAlignment == ExcelHorizontalAlignment.General && number);
                 XStringFormat format = center ? XStringFormats.TopCenter : right ? XStringFormats.TopRight : XStringFormats.TopLeft;
                 double anchor = center ? rect.Left + rect.Width / 2 : right ? rect.Right - 2 : rect.Left + 2;
+                XGraphicsState state = g.Save();
+                g.IntersectClip(new XRect(textLeft, top, textRight - textLeft, textHeight));
                 foreach (string line in lines)
                 {
                     g.DrawString(line, font, brush, new XPoint(anchor, top), format);
                     top += lineHeight;
                 }
+                g.Restore(state);
             }
 
+            ExcelStyle end = (last ?? cell).Style;
             DrawBorder(g, style.Border.Top, rect.TopLeft, rect.TopRight);
-            DrawBorder(g, style.Border.Bottom, rect.BottomLeft, rect.BottomRight);
+            DrawBorder(g, end.Border.Bottom, rect.BottomLeft, rect.BottomRight);
             DrawBorder(g, style.Border.Left, rect.TopLeft, rect.BottomLeft);
-            DrawBorder(g, style.Border.Right, rect.TopRight, rect.BottomRight);
+            DrawBorder(g, end.Border.Right, rect.TopRight, rect.BottomRight);
         }
 
         private static void DrawBorder(XGraphics g, ExcelBorderItem border, XPoint from, XPoint to)
