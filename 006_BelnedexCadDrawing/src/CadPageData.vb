@@ -316,7 +316,9 @@ Public Class CadPageData : Implements IDisposable, ISerializable
     ''' lines, arcs and circles as such, rectangles, ellipses, polylines, splines and regions as
     ''' polylines through their work points (a shape's ConstantWidth is the polyline's, and a line
     ''' with one is written as a polyline), texts as multiline texts and images as raster images
-    ''' whose files are written into imagesFolderPath. Other shape types are not written.
+    ''' whose files are written into imagesFolderPath. Other shape types are not written. A page
+    ''' layer's colour is its CAD layer's, and the shapes on it take that colour (ByLayer), as the
+    ''' page draws them before their own.
     ''' </summary>
     Public Sub AddShapes(page As SdoPage, imagesFolderPath As String)
         Dim ta As CadPageTransaction = Me.CreateTransaction()
@@ -345,12 +347,13 @@ Public Class CadPageData : Implements IDisposable, ISerializable
                 If ent Is Nothing Then Continue For
                 If TypeOf ent Is Polyline Then DirectCast(ent, Polyline).ConstantWidth = shape.ConstantWidth
 
-                If Not layerNames.ContainsKey(shape.Layer) Then layerNames.Add(shape.Layer, Me.GetLayerName(shape.Layer.Text, ta))
+                If Not layerNames.ContainsKey(shape.Layer) Then layerNames.Add(shape.Layer, Me.GetLayerName(shape.Layer, ta))
                 ent.Layer = layerNames(shape.Layer)
                 If Not TypeOf ent Is MText Then
                     ent.Color = Teigha.Colors.Color.FromColorIndex(Teigha.Colors.ColorMethod.ByAci, CShort(CadColor.GetNearColorIndex(shape.LineColor)))
                     ent.Linetype = Me.GetLinetypeName(shape.LineStyle, ta)
                 End If
+                If Not SdoTools.IsColorEmpty(shape.Layer.DrawColor) Then ent.Color = Teigha.Colors.Color.FromColorIndex(Teigha.Colors.ColorMethod.ByLayer, 256)
                 modelSpace.AppendEntity(ent)
                 ta.Ta.AddNewlyCreatedDBObject(ent, True)
             Next
@@ -421,11 +424,15 @@ Public Class CadPageData : Implements IDisposable, ISerializable
     End Function
 
     ''' <summary>
-    ''' An empty page layer name goes to layer "0".
+    ''' An empty page layer name goes to layer "0". A new layer takes the page layer's colour.
     ''' </summary>
-    Private Function GetLayerName(name As String, ta As CadPageTransaction) As String
+    Private Function GetLayerName(layer As SdoLayer, ta As CadPageTransaction) As String
+        Dim name As String = layer.Text
         If String.IsNullOrEmpty(name) Then Return "0"
-        If _layerSelecter.NameOf(name) Is Nothing Then _layerSelecter.Items.Add(_layerSelecter.CreateItem(name, ta))
+        If _layerSelecter.NameOf(name) Is Nothing Then
+            _layerSelecter.Items.Add(_layerSelecter.CreateItem(name, ta))
+            _layerSelecter.NameOf(name).Color = layer.DrawColor
+        End If
         Return name
     End Function
 

@@ -748,7 +748,8 @@ Public Class OutputTests
         Next
         Assert.Contains(page.Shapes.Cast(Of SdoShape)(), Function(s) s.ShapeType = SdoShapeTypes.線分)
         ' The refrigerant pipes keep the constant width their export page gives them (3); they came out as hairlines.
-        Assert.Contains(page.Shapes.Cast(Of SdoShape)(), Function(s) s.Layer.Text = CadDataExportPage.RefrigerantPipeLayerName AndAlso s.LineWidth = 3)
+        ' They take their layer's colour (blue), as the page draws them; they came out black.
+        Assert.Contains(page.Shapes.Cast(Of SdoShape)(), Function(s) s.Layer.Text = CadDataExportPage.RefrigerantPipeLayerName AndAlso s.LineWidth = 3 AndAlso s.LineColor.ToArgb() = Drawing.Color.Blue.ToArgb())
         Dim ventilators = UnitDxfConverter.CreateDxfShapePage(Assert.Single(Directory.GetFiles(folder, "*_Ventilators_Piping_1.dxf")), New SdoRoot()).Shapes.OfType(Of SdoTextShape)()
         Assert.Contains(model, ventilators.Select(Function(t) t.Text))
     End Sub
