@@ -459,7 +459,7 @@ Partial Public Class SPGDSSdoWrapper
 
             ' Icon-layer copies of flow selectors and shutoff valves on the active floor, and
             ' IuAccIcon groups, are never deleted on their own. The flow selector and shutoff
-            ' valve branches below remove every page shape with the same Handle on that floor's
+            ' valve branches below remove every page shape of the same item on that floor's
             ' icon layer.
             Dim removeShapeList As New List(Of SdoShape)
             Dim layerKey As Integer = _activeSystem.ConvertToActiveFloorLayerKey(GlobalModule.ReservedLayerKeys.Icon)
@@ -630,7 +630,7 @@ Partial Public Class SPGDSSdoWrapper
                             ' ElementAtOrDefault call. Counting i down from the end means each
                             ' removal takes the last remaining match, so the index never points
                             ' past the shrinking result.
-                            Dim duplicatedShapes = From shapeRow In _sdoActivePage.Shapes Where shapeRow Is shutoffValveItem.Shape AndAlso shapeRow.LayerKey = layerKey2
+                            Dim duplicatedShapes = From shapeRow In _sdoActivePage.Shapes Where shapeRow.Tag Is shutoffValveItem AndAlso shapeRow.LayerKey = layerKey2
 
                             If duplicatedShapes.Any Then
                                 For i As Integer = duplicatedShapes.Count - 1 To 0 Step -1

@@ -166,7 +166,8 @@ Public Class ValveTests
     Public Sub ShutoffValveDownLengthLimitIsExceededInASmallRoomOnly()
         PlaceUnitsAndPipe()
         Dim iu = System.IndoorUnits.Cast(Of IndoorUnit)().OrderBy(Function(u) u.Shape.Pin.X).First()
-        DropValveOnPipeTo(iu).OutItems.Cast(Of Tube)().Single().Length = 100D
+        Dim sv = DropValveOnPipeTo(iu)
+        sv.OutItems.Cast(Of Tube)().Single().Length = 100D
         Dim room = System.Rooms.Add()
         room.RoomName = "Office"
         iu.Room = room
@@ -180,6 +181,9 @@ Public Class ValveTests
         System.ErrorCheck()
         Assert.False(room.FsSvLengthError)
         Assert.True(room.R32Information.LimitLength > 0D)
+        ' Undo of the drop takes the valve off the page with its leak detector icon (the icon stayed).
+        Ribbon("_undoRibbonButton")
+        Assert.DoesNotContain(_program.Page.Shapes.Cast(Of SdoShape)(), Function(s) s.Tag Is sv)
     End Sub
     ''' <summary>A ball valve dropped off any pipe is refused with a message that says why (it was empty).</summary>
     <Fact>
