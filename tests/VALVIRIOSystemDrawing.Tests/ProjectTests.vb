@@ -468,6 +468,7 @@ Public Class ProjectTests
                              shown.Add(CStr(grid(grid.Rows.Fixed - 2, columns("Room Location").First())))
                              shown.Add(CStr(grid(grid.Rows.Count - 1, columns("Movement of People").First())))
                              shown.Add(CStr(grid(grid.Rows.Count - 1, columns("Ventilation").First())))
+                             shown.Add(ProgramUnderTest.Field(Of GroupBox)(dialog, "_roomImpExpGroupBox").Text)
                          End Sub)
         Click("_systemRibbonButton")
         Assert.Equal({"Hall"}, doc.ActiveSystem.Rooms.Cast(Of Room)().Select(Function(r) r.RoomName).ToArray())
@@ -479,8 +480,9 @@ Public Class ProjectTests
         OkOnFileProperty()
         Click("_systemRibbonButton")
         Assert.Equal(freshAirRH, doc.ActiveSystem.Rooms.Cast(Of Room)().Single().AFARH)
-        ' The heading over the room's location and a new room's movement and ventilation cells show texts, not IDs.
-        Assert.Equal({"For VRF calculation", "Restricted", "Mechanical"}, shown)
+        ' The heading over the room's location and a new room's movement and ventilation cells show texts, not IDs;
+        ' the box of the Import / Export buttons (a Floors and Rooms workbook) is not headed by its designer name.
+        Assert.Equal({"For VRF calculation", "Restricted", "Mechanical", "Floors and Rooms"}, shown)
     End Sub
 
     ''' <summary>
