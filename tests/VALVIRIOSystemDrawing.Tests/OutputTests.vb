@@ -131,9 +131,10 @@ Public Class OutputTests
 
     <PrinterFact>
     Public Sub ExcelOutputHoldsTheProjectsUnits()
-        ' The project set to pounds and Fahrenheit, as its units tab does.
+        ' The project set to pounds, Fahrenheit and kBTU/h, as its units tab does.
         _program.Window.ActiveDocument.UnitSetting.UnitSettingDict(PhysicalUnitType.Weight) = PhysicalUnit.lbs
         _program.Window.ActiveDocument.UnitSetting.UnitSettingDict(PhysicalUnitType.Temperature) = PhysicalUnit.FahrenHeit
+        _program.Window.ActiveDocument.UnitSetting.UnitSettingDict(PhysicalUnitType.Capacity) = PhysicalUnit.kBTU_h
         Dim texts = ExcelTexts("report.xlsx", Sub(f) Tick(f, "selectAllCheck"))
 
         Assert.Contains(Resource("D0053M0003"), _messages)
@@ -142,6 +143,8 @@ Public Class OutputTests
         Next
         Assert.Contains(texts, Function(t) t.EndsWith(" lbs"))
         Assert.DoesNotContain(texts, Function(t) t.EndsWith(" kg"))
+        ' The outdoor unit list heads its power input columns with the unit it gives them in (they read kW).
+        Assert.Contains("Cooling Power Input (kBTU/h)", texts)
         ' The piping and wiring diagram's size legend keeps its label column (A,B of the control wires) beside its size column.
         Dim legends = SheetTexts(Path.Combine(_program.UserFolder, "report.xlsx")).Where(Function(sheet) sheet.Contains(Resource("D0113F0000"))).ToList()
         Assert.NotEmpty(legends)
