@@ -584,7 +584,7 @@ Partial Public Class SPGDSSdoWrapper
                             ' runs it again against the live Shapes collection. Walking i downward
                             ' keeps i on the last remaining match after each removal. For example,
                             ' three matches are removed at index 2, then 1, then 0.
-                            Dim duplicatedShapes = From shapeRow In _sdoActivePage.Shapes Where shapeRow Is flowSelectorItem.Shape AndAlso shapeRow.LayerKey = layerKey2
+                            Dim duplicatedShapes = From shapeRow In _sdoActivePage.Shapes Where shapeRow.Tag Is flowSelectorItem AndAlso shapeRow.LayerKey = layerKey2
                             If duplicatedShapes.Any Then
                                 For i As Integer = duplicatedShapes.Count - 1 To 0 Step -1
                                     _sdoActivePage.Shapes.Remove(duplicatedShapes.ElementAtOrDefault(i), True)
