@@ -13,9 +13,9 @@ for dll in tests/*/bin/Debug/*.Tests.dll; do
   # The runner runs from beside the tests, so Application.StartupPath is the folder the data was copied to.
   dir=$(dirname "$dll"); cp -u "$(dirname "$runner")"/* "$dir"/
   # libgdiplus now and then frees a font family twice (GdipDeleteFont, fontconfig): Mono aborts or hangs in its crash
-  # report, and the runner prints no summary. Such a run is stopped after 10 minutes and run once more.
+  # report, and the runner prints no summary. Such a run is stopped after 20 minutes and run once more.
   for try in 1 2; do
-    rc=0; out=$(cd "$dir" && timeout -s KILL 600 mono ./xunit.console.exe "$(basename "$dll")" -noshadow -parallel none 2>&1) || rc=1
+    rc=0; out=$(cd "$dir" && timeout -s KILL 1200 mono ./xunit.console.exe "$(basename "$dll")" -noshadow -parallel none 2>&1) || rc=1
     echo "$out"
     line=$(echo "$out" | grep -E 'Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+' | tail -1) || true
     [ -z "$line" ] && [ $try = 1 ] && echo "No summary from $dll (the runner crashed or hung): running it again." || break
