@@ -430,8 +430,9 @@ Public Class CadPageData : Implements IDisposable, ISerializable
         Dim name As String = layer.Text
         If String.IsNullOrEmpty(name) Then Return "0"
         If _layerSelecter.NameOf(name) Is Nothing Then
-            _layerSelecter.Items.Add(_layerSelecter.CreateItem(name, ta))
-            _layerSelecter.NameOf(name).Color = layer.DrawColor
+            Dim item As CadPageLayer = _layerSelecter.CreateItem(name, ta)
+            item.Color = layer.DrawColor
+            _layerSelecter.Items.Add(item)
         End If
         Return name
     End Function
