@@ -1,3 +1,4 @@
+// Stand-in for the LayoutPaper of 006 (which 007 does not reference): an empty paper extension.
 using Teigha.GraphicsSystem;
 
 namespace Belnedex.Win.Drawing {
