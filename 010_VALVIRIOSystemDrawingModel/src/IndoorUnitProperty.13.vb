@@ -282,9 +282,9 @@ Partial Public Class IndoorUnitProperty
                     If Not tempIu Is iu Then
                         If Not tempIu.Room Is Nothing Then
                             If tempIu.Room Is iu.Room Then
-                                requireCool = requireCool + tempIu.CorrectedCooling
-                                requireSensible = requireSensible + tempIu.CorrectedSensible
-                                requireHeat = requireHeat + tempIu.CorrectedHeating
+                                requireCool = requireCool + BtoDCapa(tempIu.CorrectedCooling)
+                                requireSensible = requireSensible + BtoDCapa(tempIu.CorrectedSensible)
+                                requireHeat = requireHeat + BtoDCapa(tempIu.CorrectedHeating)
                             End If
                         End If
                     End If

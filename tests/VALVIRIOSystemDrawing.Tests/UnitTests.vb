@@ -270,6 +270,35 @@ Public Class UnitTests
     End Sub
 
     ''' <summary>
+    ''' Two piped indoor units sharing a room in a project in kBTU/h: the property dialog adds the other unit's corrected
+    ''' capacities to its own in kBTU/h, so the room's load, which they cover, is shown as no shortfall (it added them in kW).
+    ''' </summary>
+    <Fact>
+    Public Sub PropertyDialogInKbtuCountsTheRoomsOtherUnitInKbtu()
+        Drop(Of FixedOutdoorUnit)(300, 100)
+        Drop(Of FixedIndoorUnit)(150, 350)
+        Drop(Of FixedIndoorUnit)(450, 350)
+        ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
+        Ribbon("_autoTubeRibbonButton")
+        Dim room = System.Rooms.Add()
+        room.RoomName = "Hall"
+        room.CoolDB = 27D : room.CoolWB = 19D : room.CoolRH = 47D : room.HeatDB = 20D
+        room.LoadCooling = 4.4D : room.LoadSensible = 3D : room.LoadHeating = 5D
+        For Each iu As IndoorUnit In System.IndoorUnits
+            iu.Room = room
+        Next
+        _program.Window.ActiveDocument.UnitSetting.UnitSettingDict(PhysicalUnitType.Capacity) = PhysicalUnit.kBTU_h
+        Dim shortfall As Boolean() = Nothing
+        _program.RightClick(IndoorUnit().Shape)
+        OnDialog(Sub(dialog)
+                     shortfall = {"_coolingErrLabel", "_sensibleErrLabel", "_heatingErrLabel"}.Select(Function(name) ProgramUnderTest.Field(Of Label)(dialog, name).Visible).ToArray()
+                     ProgramUnderTest.Field(Of Button)(dialog, "_cancelButton").PerformClick()
+                 End Sub)
+        _program.MenuItem("_propertyMenuItem")
+        Assert.Equal({False, False, False}, shortfall)
+    End Sub
+
+    ''' <summary>
     ''' The property dialog's remote controllers: the header and follower remotes picked in their combos are
     ''' the unit's after OK, and the dialog opened again shows them, so a second OK keeps them.
     ''' </summary>
