@@ -5,9 +5,8 @@ Imports Belnedex.DrawingObjects
 
 ''' <summary>
 ''' The ComponentOne control families as the program joins them, each through a job of the main
-''' window that rests on it (docking panels, the isometric item drop-down, the indoor unit dialog's
-''' remote controller combo, a wiring diagram's PDF page, the report preview; the ribbon, grids and
-''' docking tabs are in the other test files), the Central Controls thumbnails, and the licence
+''' window that rests on it (docking panels, the isometric item drop-down, a wiring diagram's PDF
+''' page, the report preview; the ribbon, grids, multi-column combos and docking tabs are in the other test files), the Central Controls thumbnails, and the licence
 ''' server's update check at start.
 ''' </summary>
 <Collection("program")>
@@ -239,42 +238,6 @@ Public Class ControlFamilyTests
         Assert.Equal(8.27, pageWidth, 2)
         Assert.Equal(0.5, zoom)
         Assert.True(ticked)
-    End Sub
-
-    ''' <summary>
-    ''' C1List: the indoor unit dialog lists the remote controllers the unit may have in its
-    ''' multi-column header combo (model, name, count); the one picked there is the unit's remote
-    ''' controller after OK.
-    ''' </summary>
-    <Fact>
-    Public Sub IndoorUnitDialogSetsTheRemoteControllerPickedInItsCombo()
-        Dim doc = _program.NewDragAndDropProject()
-        _program.DropFromToolBox(0, 300, 100)
-        _program.DropFromToolBox(1, 300, 350)
-        Dim iu = doc.ActiveSystem.IndoorUnits.Cast(Of IndoorUnit)().Single()
-        Dim offered As List(Of String) = Nothing
-        Dim page = doc.ActiveSystem.SdoPage
-        Dim r = iu.Shape.RectRegion
-        Dim pt = page.ScreenDevice.GetDevicePoint((r.X1 + r.X2) / 2, (r.Y1 + r.Y2) / 2)
-        For Each button In {MouseButtons.Left, MouseButtons.Right}
-            For Each m In {"OnMouseMove", "OnMouseDown", "OnMouseUp"}
-                ProgramUnderTest.Raise(page.WindowClient, m, New MouseEventArgs(If(m = "OnMouseMove", MouseButtons.None, button), 1, pt.X, pt.Y, 0))
-            Next
-            Application.DoEvents()
-        Next
-        _program.Control(Of ContextMenuStrip)("_editContextMenuStrip").Close()
-        Dialog(Of IndoorUnitProperty)(
-            Sub(dialog)
-                Dim combo = Find(Of C1.Win.C1List.C1Combo)(dialog, "_rmHeaderC1Combo")
-                offered = Enumerable.Range(0, combo.ListCount).Select(Function(i) CStr(combo.GetItemText(i, 0)) & "/" & CStr(combo.GetItemText(i, 1))).ToList()
-                ' The user opens the list and picks the wireless one.
-                combo.SelectedIndex = offered.IndexOf("RC-R1/Wireless remote controller")
-                ProgramUnderTest.Raise(combo, "OnSelectionChangeCommitted", EventArgs.Empty)
-                Find(Of Button)(dialog, "_okButton").PerformClick()
-            End Sub, Sub() _program.Control(Of ToolStripMenuItem)("_propertyMenuItem").PerformClick())
-
-        Assert.Contains("RC-W1/Wired remote controller", offered)
-        Assert.Equal("RC-R1", Assert.Single(iu.RemoteControllers).ModelNumber)
     End Sub
 
     ''' <summary>Pixels of the image that are not white.</summary>

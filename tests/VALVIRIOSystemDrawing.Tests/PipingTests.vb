@@ -267,6 +267,9 @@ Public Class PipingTests
         Click("_autoPowerWiringRibbonToggleButton")
         Dim wired = System.PowerWires.Count
         Assert.True(wired > 0)
+        ' A leak detector interface is drawn only at units that have one (every indoor unit got one: the interface layer key was the units' layer).
+        Assert.DoesNotContain(page.Shapes.Cast(Of SdoShape), Function(s) TypeOf s.Tag Is IuAccIcon AndAlso
+            CType(s.Tag, IuAccIcon).Type = IuAccType.Iu_LeacDetectorInterface AndAlso Not CType(s.Tag, IuAccIcon).OwnerIU.HasLeakDetectorInterface)
         ProgramUnderTest.Answer("Yes")
         Click("_clearPowerWireRibbonButton")
         Assert.True(System.PowerWires.Count < wired)
@@ -290,20 +293,6 @@ Public Class PipingTests
         Assert.All(System.ControlWires.Cast(Of ControlWire)(), Sub(cw) Assert.True(cw.InItems.Count > 0 AndAlso cw.OutItems.Count > 0))
         Assert.Contains(System.ControlWires.Cast(Of ControlWire)(), Function(cw) cw.InItems.Contains(System.OutdoorUnits.First))
         Assert.DoesNotContain(System.ErrorLists, Function(e) e.ErrorMessage = MultiLanguageUtility.ResourceUtility.GetInstance.GetString("D0063M0324"))
-    End Sub
-
-    ''' <summary>
-    ''' The power wiring view draws a leak detector interface only at units that have one (every
-    ''' indoor unit got one: the interface layer key was the units' layer).
-    ''' </summary>
-    <Fact>
-    Public Sub PowerWiringDrawsNoLeakDetectorInterfaceAtUnitsWithoutOne()
-        PlaceUnitsAndPipe()
-        Click("_powerWiringViewRibbonToggleButton")
-        Click("_autoPowerWiringRibbonToggleButton")
-        Assert.NotEmpty(System.PowerWires)
-        Assert.DoesNotContain(System.SdoPage.Shapes.Cast(Of SdoShape), Function(s) TypeOf s.Tag Is IuAccIcon AndAlso
-            CType(s.Tag, IuAccIcon).Type = IuAccType.Iu_LeacDetectorInterface AndAlso Not CType(s.Tag, IuAccIcon).OwnerIU.HasLeakDetectorInterface)
     End Sub
 
     <Fact>

@@ -127,11 +127,13 @@ Public Class ProjectTests
     <Fact>
     Public Sub NewQuotationProjectGoesBackFromTheIndoorUnitsToTheProjectDialog()
         Dim projectDialogs As Integer = 0
+        Dim caption As String = Nothing
         ProgramUnderTest.WhenShown(Of FileProperty)(
             Sub(dialog)
                 projectDialogs += 1
                 ProgramUnderTest.WhenShown(Of SelectIndoorUnitDialog)(
                     Sub(units)
+                        caption = units.Text
                         ProgramUnderTest.WhenShown(Of FileProperty)(Sub(again)
                                                                         projectDialogs += 1
                                                                         Press(again, "_cancelButton")
@@ -144,6 +146,8 @@ Public Class ProjectTests
 
         Assert.Equal(2, projectDialogs)
         Assert.Null(Window.ActiveDocument)
+        ' The caption (text D0029F0000, shared with the LC dialog) is no form's name.
+        Assert.Equal("Select Indoor Units", caption)
     End Sub
 
     <Fact>

@@ -103,32 +103,6 @@ Public Class SelectionTests
     End Sub
 
     <Fact>
-    Public Sub BackInTheSelectIndoorUnitDialogReturnsToTheNewProjectDialog()
-        Dim propertyDialogs As Integer = 0
-        Dim caption As String = Nothing
-        ProgramUnderTest.WhenShown(Of FileProperty)(
-            Sub(dialog)
-                propertyDialogs += 1
-                ProgramUnderTest.WhenShown(Of SelectIndoorUnitDialog)(
-                    Sub(selectDialog)
-                        caption = selectDialog.Text
-                        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(again)
-                                                                        propertyDialogs += 1
-                                                                        ProgramUnderTest.Field(Of Button)(again, "_cancelButton").PerformClick()
-                                                                    End Sub)
-                        ProgramUnderTest.Field(Of Button)(selectDialog, "_backButton").PerformClick()
-                    End Sub)
-                ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
-            End Sub)
-        Dim link = _program.Control(Of LinkLabel)("_startQuotationModeLinkLabel")
-        ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0)))
-        Assert.Equal(2, propertyDialogs)
-        Assert.Null(_program.Window.ActiveDocument)
-        ' The caption (text D0029F0000, shared with the LC dialog) is no form's name.
-        Assert.Equal("Select Indoor Units", caption)
-    End Sub
-
-    <Fact>
     Public Sub DesignDialogLeavesOutTheSeparateDrawingSystemOfAQuotationAndPipingKeepsIt()
         NewQuotationProject(3)
         Dim ts = _program.Window.ActiveDocument.ActiveSystem
@@ -414,23 +388,6 @@ Public Class SelectionTests
         NewQuotationProject(2, Sub(dialog) ProgramUnderTest.Field(Of NumericUpDown)(dialog, "_autoFarthestNumericUpDown").Value = 50, branch:=True)
         Dim ts = _program.Window.ActiveDocument.ActiveSystem
         Assert.Equal({2.5D, 2.5D, 47.5D}, ts.Tubes.Cast(Of Tube)().Select(Function(t) t.Length).OrderBy(Function(l) l))
-    End Sub
-
-    ''' <summary>The quotation's indoor unit dialog shows its capacity totals in the capacity unit.</summary>
-    <Fact>
-    Public Sub QuotationGridShowsCapacitiesInTheCapacityUnit()
-        Dim units As New List(Of Object)
-        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog) ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick())
-        ProgramUnderTest.WhenShown(Of SelectIndoorUnitDialog)(
-            Sub(dialog)
-                units.Add(ProgramUnderTest.Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(dialog, "_totalC1FlexGrid")(1, 2))
-                units.Add(ProgramUnderTest.Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(dialog, "_outdoorunitC1FlexGrid")(1, 2))
-                dialog.DialogResult = DialogResult.Cancel
-            End Sub)
-        Dim link = _program.Control(Of LinkLabel)("_startQuotationModeLinkLabel")
-        ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0)))
-        Dim kW = UnitSetting.PhysicalUnitText(PhysicalUnit.kW)
-        Assert.Equal({kW, kW}, units)
     End Sub
 
     ''' <summary>

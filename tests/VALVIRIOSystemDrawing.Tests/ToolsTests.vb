@@ -191,11 +191,15 @@ Public Class ToolsTests
         Dim doc = NewDocument()
         Try
             Dim system = doc.ActiveSystem
+            ' A new system is the active one: the first is rechecked only by the loop over every system.
+            ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog) Ctl(Of Button)(dialog, "_okButton").PerformClick())
+            Ribbon("_systemAddRibbonButton").PerformClick()
+            Dim active = doc.ActiveSystem
             system.ErrorLists.Clear()
             ProgramUnderTest.WhenShown(Of Application_Option)(Sub(dialog) Ctl(Of Button)(dialog, "_okButton").PerformClick())
             Ribbon("_appSettingButton").PerformClick()
-            Assert.Same(system, doc.ActiveSystem)
-            Assert.NotNull(system.ErrorCheckClass.Results)
+            Assert.Same(active, doc.ActiveSystem)
+            Assert.NotEmpty(system.ErrorLists)
         Finally
             _program.CloseProject()
         End Try

@@ -176,6 +176,8 @@ Public Class UnitTests
         Assert.Same(original.Master(False), copy.Master(False))
         Assert.Same(copy, copy.Shape.Tag)
         Assert.NotEqual(original.Shape.Pin.X, copy.Shape.Pin.X)
+        ' The copy gets its labels.
+        Assert.True(_program.Page.Shapes.Contains(System.Comments.Cast(Of Comment)().Single(Function(c) c.OwnerObject Is copy AndAlso c.Status = CommentStatusKeys.IU_ModelNumber).Shape))
         Ribbon("_undoRibbonButton")
         Assert.Same(original, Assert.Single(System.IndoorUnits))
         Ribbon("_redoRibbonButton")
@@ -288,14 +290,14 @@ Public Class UnitTests
                                  combo.SelectedIndex = Enumerable.Range(0, combo.ListCount).First(Function(i) CStr(combo.GetItemText(i, 0)) = If(name = "_rmHeaderC1Combo", "RC-W1", "RC-R1"))
                                  ProgramUnderTest.Raise(combo, "OnSelectionChangeCommitted", EventArgs.Empty)
                              Else
-                                 shown &= combo.Text & " "
+                                 shown &= combo.Text & "/" & CStr(combo.GetItemText(combo.SelectedIndex, 1)) & " "
                              End If
                          Next
                          ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
                      End Sub)
             _program.MenuItem("_propertyMenuItem")
         Next
-        Assert.Equal("RC-W1 RC-R1 ", shown)
+        Assert.Equal("RC-W1/Wired remote controller RC-R1/Wireless remote controller ", shown)
         Assert.Equal({"RC-W1", "RC-R1"}, iu.RemoteControllers.Select(Function(r) r.ModelNumber))
     End Sub
 
@@ -463,22 +465,6 @@ Public Class UnitTests
             Assert.Equal(0, lines())
         Next
         Assert.DoesNotContain(_program.Page.Shapes.Cast(Of SdoShape)(), Function(s) TypeOf s.Tag Is Comment AndAlso CType(s.Tag, Comment).OwnerObject Is iu)
-    End Sub
-
-    ''' <summary>A unit pasted by a click on the page gets its labels.</summary>
-    <Fact>
-    Public Sub UnitPastedByAClickGetsItsLabels()
-        Dim system = _program.Control(Of TubingSystem)("_activeSystem")
-        _program.Drop(200, 300, "_unitListView", Function(tag) TypeOf tag Is FixedIndoorUnit)
-        Dim original = system.IndoorUnits.Cast(Of IndoorUnit)().Single()
-        _program.ClickPage(_program.Middle(original.Shape))
-        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_copyRibbonButton").PerformClick()
-        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_pasteRibbonButton").PerformClick()
-        _program.ClickPage(New Point(450, 300))
-        ProgramUnderTest.Raise(_program.Page.WindowClient, "OnPreviewKeyDown", New PreviewKeyDownEventArgs(Keys.Escape))
-        Dim copy = system.IndoorUnits.Cast(Of IndoorUnit)().Single(Function(u) u IsNot original)
-        Dim label = system.Comments.Cast(Of Comment)().Single(Function(c) c.OwnerObject Is copy AndAlso c.Status = CommentStatusKeys.IU_ModelNumber)
-        Assert.True(_program.Page.Shapes.Contains(label.Shape))
     End Sub
 
     ' The drop refreshes the control wiring, which routes from the lowest row of the units left of the
