@@ -66,6 +66,8 @@ Partial Public Class SPGDSSdoWrapper
             _activeSystem.RefreshPipingAccessories()
         End If
         If allInputMode Then
+            ' Manual wires are linked to what their ends touch before the error check, as the project's check does (SystemCollection.ErrorCheck): a drawn wire, a duplicated system's wires.
+            If _activeSystem.SeparateFloorManualWiringFlag Then _activeSystem.Connection.RefreshControlWireInOuts()
             _activeSystem.Drawing.RefreshControlWiringDecoration()
             _activeSystem.Drawing.RefreshPowerSupplyWiringDecoration()
         End If
@@ -353,8 +355,6 @@ Partial Public Class SPGDSSdoWrapper
     ''' <summary>After a paste by a click on the page or a shape drawn (a pipe or wire): connections, labels, results and error list are refreshed as after a move</summary>
     Private Sub _sdoActivePage_ShapeAdded(ByVal sender As Object, ByVal e As SdoShapesEventArgs) Handles _sdoActivePage.ShapeAdded
         If e.ActionType <> ShapeEventActionTypes.Paste AndAlso e.ActionType <> ShapeEventActionTypes.Input Then Exit Sub
-        ' A wire drawn in manual wiring is linked to what its ends touch before the error check, as the project's check does (SystemCollection.ErrorCheck).
-        If _activeSystem.SeparateFloorManualWiringFlag Then _activeSystem.Connection.RefreshControlWireInOuts()
         SetRefreshFlg_All(True)
         AfterEditProcedure(True)
         SetUndoRedoEnabled()

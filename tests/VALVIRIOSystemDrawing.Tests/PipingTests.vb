@@ -290,6 +290,11 @@ Public Class PipingTests
         Assert.All(System.ControlWires.Cast(Of ControlWire)(), Sub(cw) Assert.True(cw.InItems.Count > 0 AndAlso cw.OutItems.Count > 0))
         Assert.Contains(System.ControlWires.Cast(Of ControlWire)(), Function(cw) cw.InItems.Contains(System.OutdoorUnits.First))
         Assert.DoesNotContain(System.ErrorLists, Function(e) e.ErrorMessage = MultiLanguageUtility.ResourceUtility.GetInstance.GetString("D0063M0324"))
+        ' Its copy (Duplicate) keeps the wires joined too (they were unlinked until the project was opened again).
+        ProgramUnderTest.Answer("OK")
+        Click("_systemCopyRibbonButton")
+        Assert.All(System.ControlWires.Cast(Of ControlWire)(), Sub(cw) Assert.True(cw.InItems.Count > 0 AndAlso cw.OutItems.Count > 0))
+        Assert.DoesNotContain(System.ErrorLists, Function(e) e.ErrorMessage = MultiLanguageUtility.ResourceUtility.GetInstance.GetString("D0063M0324"))
     End Sub
 
     ''' <summary>
