@@ -1122,7 +1122,7 @@ Public Class ReportSheetOf_07
                 For Each kv As KeyValuePair(Of Integer, Model.FixedOutdoorUnit_Option) In bl.OptionBords
                     '   一律1とする
                     '   最大のMOCPが影響を受ける
-                    Me.AddAcList(Model.GlobalModule.UnitPriceObjectKeys.OutdoorOption, kv.Key, kv.Value.ModelNumber, kv.Value.Name, 1)
+                    Me.AddAcList(Model.GlobalModule.UnitPriceObjectKeys.OutdoorOption, kv.Value.Key, kv.Value.ModelNumber, kv.Value.Name, 1)
                 Next
             Next
             For Each bl As Model.OutdoorUnit In ouList

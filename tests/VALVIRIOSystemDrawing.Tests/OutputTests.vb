@@ -266,12 +266,22 @@ Public Class OutputTests
         Dim first = System.IndoorUnits.Cast(Of IndoorUnit)().First()
         _program.Window.ActiveDocument.Properties.QuotationData.UnitPricingDatas.Add(New UnitPricingData With {.objectKey = UnitPriceObjectKeys.FixedIndoorUnit, .masterDataKey = CStr(first.Master.Key), .price = 4321D})
         Dim price = _program.Window.ActiveDocument.UnitSetting.CurrenyToUnitWithUnitText(4321D * System.IndoorUnits.Cast(Of IndoorUnit)().Count(Function(u) u.Master Is first.Master))
+        ' The outdoor unit's option chosen in its first slot (its properties) is priced at the price kept for that option (777; the system list looked it up by the slot's number).
+        Dim ou As OutdoorUnit = System.OutdoorUnits.Cast(Of OutdoorUnit)().Single()
+        _program.RightClick(ou.Shape)
+        ProgramUnderTest.WhenShown(Of OutdoorUnitProperty)(Sub(d)
+                                                              ProgramUnderTest.Field(Of ComboBox)(d, "_hdslot1Combo").SelectedIndex = 1
+                                                              ProgramUnderTest.Field(Of Button)(d, "_okButton").PerformClick()
+                                                          End Sub)
+        _program.MenuItem("_propertyMenuItem")
+        _program.Window.ActiveDocument.Properties.QuotationData.UnitPricingDatas.Add(New UnitPricingData With {.objectKey = UnitPriceObjectKeys.OutdoorOption, .masterDataKey = CStr(ou.OptionBords(0).Key), .price = 777D})
         For Each no In {ReportNo.Rpt05, ReportNo.Rpt07}
             ExcelReportTexts(no, ticked:=True)
             cells = TextCells(Path.Combine(_program.UserFolder, "report-" & CInt(no) & ".xlsx"))
             Dim model = cells.First(Function(c) c.Value = CStr(first.Master.ModelName)).Key
             Assert.Contains(New KeyValuePair(Of String, String)(Offset(model, -1), Resource("D0001F0219")), cells)
             Assert.Contains(price, cells.Select(Function(c) c.Value))
+            Assert.Contains(_program.Window.ActiveDocument.UnitSetting.CurrenyToUnitWithUnitText(777D), cells.Select(Function(c) c.Value))
         Next
         ' The part load table: the cooling table's temperature unit heading (above the heating title) stands right above the cooling row's outdoor temperature (35 °C), the heating table's (under the heating title) right above the heating row's outdoor dry bulb (7 °C).
         ExcelReportTexts(ReportNo.PartLoadTable)
