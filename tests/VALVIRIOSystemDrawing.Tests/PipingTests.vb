@@ -426,6 +426,8 @@ Public Class PipingTests
         Dim ou = _program.Middle(System.OutdoorUnits.Cast(Of OutdoorUnit)().First().Shape)
         Dim iu = _program.Middle(System.IndoorUnits.Cast(Of IndoorUnit)().OrderBy(Function(u) u.Shape.Pin.X).First().Shape)
         _program.Control(Of Button)("_pmodeBtn").PerformClick()
+        ' The real pointer goes onto the drawing, as a user's is: outside it the page's auto-scroll timer scrolls while the wire is drawn.
+        Cursor.Position = _program.Page.WindowClient.PointToScreen(New Point(_program.Page.WindowClient.Width \ 2, _program.Page.WindowClient.Height \ 2))
         For Each pt In {ou, New Point(ou.X, iu.Y), iu}
             _program.ClickPage(pt)
         Next
