@@ -392,12 +392,12 @@ Partial Public Class SelectIndoorUnitDialog
             _pipeLengthManualRadioButton.Checked = True
 
             'マニュアル入力が有った場合、オートの値は無視
-            TextTools.SetNumValue(_manualMainNumericUpDown, tubingSystem.ManualMainPipeLength)
-            TextTools.SetNumValue(_manualBranchingNumericUpDown, tubingSystem.ManualBranchngPipeLength)
-            TextTools.SetNumValue(_manualIndoorunitNumericUpDown, tubingSystem.ManualIndoorUnitConnectPipeLength)
+            TextTools.SetNumValue(_manualMainNumericUpDown, _unitSet.BaseUnitToUnit(PhysicalUnitType.Length, tubingSystem.ManualMainPipeLength))
+            TextTools.SetNumValue(_manualBranchingNumericUpDown, _unitSet.BaseUnitToUnit(PhysicalUnitType.Length, tubingSystem.ManualBranchngPipeLength))
+            TextTools.SetNumValue(_manualIndoorunitNumericUpDown, _unitSet.BaseUnitToUnit(PhysicalUnitType.Length, tubingSystem.ManualIndoorUnitConnectPipeLength))
         Else
             _pipeLengthAutoRadioButton.Checked = True
-            TextTools.SetNumValue(_autoFarthestNumericUpDown, tubingSystem.AutomaticFarthestPipeLength)
+            TextTools.SetNumValue(_autoFarthestNumericUpDown, _unitSet.BaseUnitToUnit(PhysicalUnitType.Length, tubingSystem.AutomaticFarthestPipeLength))
         End If
 
 

@@ -416,6 +416,40 @@ Public Class SelectionTests
         Assert.Equal({2.5D, 2.5D, 47.5D}, ts.Tubes.Cast(Of Tube)().Select(Function(t) t.Length).OrderBy(Function(l) l))
     End Sub
 
+    ''' <summary>
+    ''' With lengths in feet (application settings), a farthest length typed in the select dialog comes back there as typed
+    ''' after Back and OK in the New Project dialog (it came back as the metres it is kept in, 15.24), and Next splits it:
+    ''' 40 % of 50 ft (15.24 m) on the main pipe.
+    ''' </summary>
+    <Fact>
+    Public Sub FarthestLengthInFeetComesBackAsTypedAfterBack()
+        Dim units = _program.AppConfig.UnitSetting.UnitSettingDict
+        Dim shown As Decimal
+        units(PhysicalUnitType.Length) = PhysicalUnit.feet
+        Try
+            ProgramUnderTest.WhenShown(Of FileProperty)(Sub(d) ProgramUnderTest.Field(Of Button)(d, "_okButton").PerformClick())
+            ProgramUnderTest.WhenShown(Of SelectIndoorUnitDialog)(
+                Sub(dialog)
+                    EnterCount(dialog, 3)
+                    ProgramUnderTest.Field(Of NumericUpDown)(dialog, "_autoFarthestNumericUpDown").Value = 50
+                    ProgramUnderTest.WhenShown(Of FileProperty)(Sub(d) ProgramUnderTest.Field(Of Button)(d, "_okButton").PerformClick())
+                    ProgramUnderTest.WhenShown(Of SelectIndoorUnitDialog)(
+                        Sub(again)
+                            shown = ProgramUnderTest.Field(Of NumericUpDown)(again, "_autoFarthestNumericUpDown").Value
+                            ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(piping) ProgramUnderTest.Field(Of Button)(piping, "OK_Button").PerformClick())
+                            ProgramUnderTest.Field(Of Button)(again, "_nextButton").PerformClick()
+                        End Sub)
+                    ProgramUnderTest.Field(Of Button)(dialog, "_backButton").PerformClick()
+                End Sub)
+            Dim link = _program.Control(Of LinkLabel)("_startQuotationModeLinkLabel")
+            ProgramUnderTest.Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0)))
+        Finally
+            units(PhysicalUnitType.Length) = PhysicalUnit.metre
+        End Try
+        Assert.Equal(50D, shown)
+        Assert.Equal(6.1D, _program.Window.ActiveDocument.ActiveSystem.MainTube.Length)
+    End Sub
+
     ''' <summary>The quotation's indoor unit dialog shows its capacity totals in the capacity unit.</summary>
     <Fact>
     Public Sub QuotationGridShowsCapacitiesInTheCapacityUnit()
