@@ -462,7 +462,7 @@ Partial Public Class IndoorUnitProperty
                 i_Selecteditem.ShowBlowoff = _blowoffCheck.Checked
                 i_Selecteditem.Highsensible = _hiSensibleCheck.Checked
                 i_Selecteditem.RequireAirVolume = _unitSet.UnitToBaseUnit(PhysicalUnitType.AirFlow, TextTools.GetNumValue(_airVolumeNum, False))
-                i_Selecteditem.RequireStaticPressure = TextTools.GetNumValue(_staticPressureNum, False)
+                i_Selecteditem.RequireStaticPressure = _unitSet.UnitToBaseUnit(PhysicalUnitType.Pressure, TextTools.GetNumValue(_staticPressureNum, False))
                 i_Selecteditem.DuctResult = _indoorUnit.DuctResult
             Else
                 i_Selecteditem.Highsensible = False

@@ -132,6 +132,28 @@ Public Class ChartDialogTests
     End Sub
 
     ''' <summary>
+    ''' In a project giving pressures in in.WG, the static pressure typed in the ducted unit's properties is kept as that
+    ''' pressure (in Pa), as its duct calculation takes it (OK kept the typed number as Pa: 0.2 in.WG became 0.2 Pa).
+    ''' </summary>
+    <Fact>
+    Public Sub StaticPressureTypedInInchesOfWaterIsKeptAsThatPressure()
+        _program.Window.ActiveDocument.UnitSetting.UnitSettingDict(PhysicalUnitType.Pressure) = PhysicalUnit.In_WG
+        Dim iu = System.IndoorUnits.Cast(Of IndoorUnit)().First()
+        RightClick(iu)
+        ProgramUnderTest.WhenShown(Of IndoorUnitProperty)(
+            Sub(dialog)
+                ProgramUnderTest.Field(Of ComboBox)(dialog, "_typeComboBox").SelectedItem = "Ducted"
+                Dim models = ProgramUnderTest.Field(Of ComboBox)(dialog, "_modelComboBox")
+                models.SelectedItem = models.Items.Cast(Of Object)().Single(Function(m) CStr(m).StartsWith("IU-D056 "))
+                ProgramUnderTest.Field(Of NumericUpDown)(dialog, "_airVolumeNum").Value = 700
+                ProgramUnderTest.Field(Of NumericUpDown)(dialog, "_staticPressureNum").Value = 0.2D
+                ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
+            End Sub)
+        _program.Control(Of ToolStripMenuItem)("_propertyMenuItem").PerformClick()
+        Assert.Equal(Math.Round(0.2D / 0.00401865D, 2), Math.Round(iu.RequireStaticPressure, 2))
+    End Sub
+
+    ''' <summary>
     ''' Seasonal settings for the active system as a project file carries them (no dialog of the
     ''' program writes them): Berlin, heating in January and November, cooling in July, weekdays
     ''' 8:00-17:00.
