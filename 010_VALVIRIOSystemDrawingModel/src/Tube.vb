@@ -333,13 +333,10 @@ Public Class Tube
                     bendEqLength *= Me.BendCountNormal
                     bendLongEqLength *= Me.BendCountLong
 
-                    ' Only the bend allowances are converted to the document's unit; _length
-                    ' is added as stored. The dummy document is used when there is no owning
-                    ' document. With neither, the base-unit values are added as they are.
-                    If Me._ownerCollection IsNot Nothing AndAlso Me.Document IsNot Nothing Then
-                        bendEqLength = Me.Document.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Length, bendEqLength)
-                        bendLongEqLength = Me.Document.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Length, bendLongEqLength)
-                    ElseIf Me._dummyDoc IsNot Nothing Then
+                    ' A system's tube holds _length in the base unit, as the allowances are. A
+                    ' property dialog's tube (no owner, a dummy document) holds it in the
+                    ' document's unit, so only there are the allowances converted to that unit.
+                    If Me._ownerCollection Is Nothing AndAlso Me._dummyDoc IsNot Nothing Then
                         bendEqLength = Me._dummyDoc.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Length, bendEqLength)
                         bendLongEqLength = Me._dummyDoc.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Length, bendLongEqLength)
                     End If

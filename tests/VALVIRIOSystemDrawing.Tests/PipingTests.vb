@@ -248,6 +248,28 @@ Public Class PipingTests
         Assert.Equal(30.48D, Math.Round(System.MainTube.Length, 2))
     End Sub
 
+    ' In a project in feet, the pipe into a branch given two bends and no equivalent ratio in the branch's properties
+    ' (a double click on it): its equivalent length is its length plus 2 x 0.6 m for its 22.2 mm gas pipe (the allowances
+    ' were turned into feet and added to the metres, 2 x 1.97).
+    <Fact>
+    Public Sub BendsAddTheirAllowanceToTheEquivalentLengthInAProjectInFeet()
+        PlaceUnitsAndPipe()
+        _program.Window.ActiveDocument.IsPipingRuleChecked = True
+        _program.Window.ActiveDocument.UnitSetting.UnitSettingDict(PhysicalUnitType.Length) = PhysicalUnit.feet
+        System.MainTube.Length = 10D
+        Dim branch = CType(System.MainTube.OutItems(0), Branch)
+        _program.Page.Selection.Clear()
+        _program.Page.Selection.Add(branch.Shape)
+        ProgramUnderTest.WhenShown(Of BranchProperty)(Sub(dialog)
+                                                          ProgramUnderTest.Field(Of NumericUpDown)(dialog, "_equivalentRatioUpDown").Value = 0
+                                                          ProgramUnderTest.Field(Of NumericUpDown)(dialog, "_bendCountNormalUpDown").Value = 2
+                                                          ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
+                                                      End Sub)
+        _program.Page._windowPictureBox_MouseDoubleClick(Nothing, New MouseEventArgs(MouseButtons.Left, 2, 0, 0, 0))
+        Assert.Equal(2, System.MainTube.BendCountNormal)
+        Assert.Equal(Math.Round(System.MainTube.Length + 1.2D, 2), Math.Round(System.MainTube.EquivalentLength, 2))
+    End Sub
+
     <Fact>
     Public Sub ControlAndPowerWiringViewAutoAndClear()
         PlaceUnitsAndPipe()
