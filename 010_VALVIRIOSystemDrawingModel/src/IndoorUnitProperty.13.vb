@@ -335,7 +335,7 @@ Partial Public Class IndoorUnitProperty
                 Next
                 'システムkWを足す
                 target2 = target1 * currentcapabillitySum
-                capabillitySystemSum = requireCool + target2
+                capabillitySystemSum = requireCool + BtoDCapa(target2)
                 If inputCool > RoundDigit(capabillitySystemSum) Then
                     _coolErr = True
                 End If
@@ -346,8 +346,8 @@ Partial Public Class IndoorUnitProperty
                 If inputSensilbe > maxSensible Then
                     _sensErr = True
                 ElseIf inputSensilbe > requireSensible Then
-                    Dim tempDbcDouble As Decimal = TextTools.GetNumValue(_dbCoolingUpDown, True)
-                    Dim tempWbcDouble As Decimal = TextTools.GetNumValue(_wbCoolingUpDown, True)
+                    Dim tempDbcDouble As Decimal = DtoBTemp(TextTools.GetNumValue(_dbCoolingUpDown, True))
+                    Dim tempWbcDouble As Decimal = DtoBTemp(TextTools.GetNumValue(_wbCoolingUpDown, True))
                     ' Quadratic factor on the entered wet bulb. For example, WB 19 gives -0.2106 +
                     ' 1.0086 + 0.202, which is about 1.000.
                     Dim fanWbcDefault As Decimal = -0.0005833333 * tempWbcDouble * tempWbcDouble + 0.0530833333 * tempWbcDouble + 0.202
@@ -379,7 +379,7 @@ Partial Public Class IndoorUnitProperty
                     ' The sensible limit is built from the cooling requirement and cooling surplus
                     ' and then scaled by Ratio. requireSensible only takes part in the first
                     ' comparison.
-                    capabillitySystemSum = (requireCool + target2) * Ratio
+                    capabillitySystemSum = (requireCool + BtoDCapa(target2)) * Ratio
                     If RoundDigit(capabillitySystemSum) < inputSensilbe Then
                         _sensErr = True
                     End If
@@ -417,7 +417,7 @@ Partial Public Class IndoorUnitProperty
                     Next
                     'システムkWを足す
                     target2 = target1 * currentcapabillitySum
-                    capabillitySystemSum = requireHeat + target2
+                    capabillitySystemSum = requireHeat + BtoDCapa(target2)
                     If inputHeat > RoundDigit(capabillitySystemSum) Then
                         _heatErr = True
                     End If

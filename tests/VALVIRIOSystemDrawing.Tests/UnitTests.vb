@@ -273,7 +273,9 @@ Public Class UnitTests
 
     ''' <summary>
     ''' Two piped indoor units sharing a room in a project in kBTU/h: the property dialog adds the other unit's corrected
-    ''' capacities to its own in kBTU/h, so the room's load, which they cover, is shown as no shortfall (it added them in kW).
+    ''' capacities to its own in kBTU/h, so the room's load, which they cover, is shown as no shortfall (it added them in kW);
+    ''' so is, with Load Sharing and in °F, the capacity break of one unit that borrows the other's surplus (it added it in kW, and
+    ''' passed °F into the °C sensible ratio).
     ''' </summary>
     <Fact>
     Public Sub PropertyDialogInKbtuCountsTheRoomsOtherUnitInKbtu()
@@ -291,13 +293,24 @@ Public Class UnitTests
         Next
         _program.Window.ActiveDocument.UnitSetting.UnitSettingDict(PhysicalUnitType.Capacity) = PhysicalUnit.kBTU_h
         Dim shortfall As Boolean() = Nothing
-        _program.RightClick(IndoorUnit().Shape)
-        OnDialog(Sub(dialog)
-                     shortfall = {"_coolingErrLabel", "_sensibleErrLabel", "_heatingErrLabel"}.Select(Function(name) ProgramUnderTest.Field(Of Label)(dialog, name).Visible).ToArray()
-                     ProgramUnderTest.Field(Of Button)(dialog, "_cancelButton").PerformClick()
-                 End Sub)
-        _program.MenuItem("_propertyMenuItem")
-        Assert.Equal({False, False, False}, shortfall)
+        For Each sharing In {False, True}
+            ' With Load Sharing, the unit alone in a warm room, in °F too, may borrow the other unit's surplus (as in kW / °C).
+            If sharing Then
+                System.LoadSharing = True
+                _program.Window.ActiveDocument.UnitSetting.UnitSettingDict(PhysicalUnitType.Temperature) = PhysicalUnit.FahrenHeit
+                Dim other = System.IndoorUnits.Cast(Of IndoorUnit)().Last()
+                other.Room = Nothing : other.RequiredCooling = 0D : other.RequiredHeating = 0D
+                room.CoolDB = 30D : room.CoolWB = 23D : room.HeatDB = 10D
+                room.LoadCooling = 3.12D : room.LoadSensible = 2.03D : room.LoadHeating = 3.6D
+            End If
+            _program.RightClick(IndoorUnit().Shape)
+            OnDialog(Sub(dialog)
+                         shortfall = {"_coolingErrLabel", "_sensibleErrLabel", "_heatingErrLabel"}.Select(Function(name) ProgramUnderTest.Field(Of Label)(dialog, name).Visible).ToArray()
+                         ProgramUnderTest.Field(Of Button)(dialog, "_cancelButton").PerformClick()
+                     End Sub)
+            _program.MenuItem("_propertyMenuItem")
+            Assert.Equal({False, False, False}, shortfall)
+        Next
     End Sub
 
     ''' <summary>
