@@ -96,6 +96,14 @@ Public Class ChartDialogTests
         Assert.Equal({12D, charge}, Assert.Single(markers))
     End Sub
 
+    ''' <summary>In an indoor unit's property dialog: the ducted model whose PQ lines the master data holds, at 700 m3/h.</summary>
+    Private Shared Sub ChooseDuctedModelWithPQLines(dialog As IndoorUnitProperty)
+        ProgramUnderTest.Field(Of ComboBox)(dialog, "_typeComboBox").SelectedItem = "Ducted"
+        Dim models = ProgramUnderTest.Field(Of ComboBox)(dialog, "_modelComboBox")
+        models.SelectedItem = models.Items.Cast(Of Object)().Single(Function(m) CStr(m).StartsWith("IU-D056 "))
+        ProgramUnderTest.Field(Of NumericUpDown)(dialog, "_airVolumeNum").Value = 700
+    End Sub
+
     ''' <summary>
     ''' An indoor unit's properties switched to the ducted model whose PQ lines the master data
     ''' holds: its air volume runs the duct calculation, and the graph button opens the PQ graph
@@ -108,10 +116,7 @@ Public Class ChartDialogTests
         RightClick(iu)
         ProgramUnderTest.WhenShown(Of IndoorUnitProperty)(
             Sub(dialog)
-                ProgramUnderTest.Field(Of ComboBox)(dialog, "_typeComboBox").SelectedItem = "Ducted"
-                Dim models = ProgramUnderTest.Field(Of ComboBox)(dialog, "_modelComboBox")
-                models.SelectedItem = models.Items.Cast(Of Object)().Single(Function(m) CStr(m).StartsWith("IU-D056 "))
-                ProgramUnderTest.Field(Of NumericUpDown)(dialog, "_airVolumeNum").Value = 700
+                ChooseDuctedModelWithPQLines(dialog)
                 ProgramUnderTest.WhenShown(Of PQGraphDialog)(
                     Sub(graph)
                         graphed = ProgramUnderTest.Field(Of IndoorUnit)(graph, "_targetIu")
@@ -142,10 +147,7 @@ Public Class ChartDialogTests
         RightClick(iu)
         ProgramUnderTest.WhenShown(Of IndoorUnitProperty)(
             Sub(dialog)
-                ProgramUnderTest.Field(Of ComboBox)(dialog, "_typeComboBox").SelectedItem = "Ducted"
-                Dim models = ProgramUnderTest.Field(Of ComboBox)(dialog, "_modelComboBox")
-                models.SelectedItem = models.Items.Cast(Of Object)().Single(Function(m) CStr(m).StartsWith("IU-D056 "))
-                ProgramUnderTest.Field(Of NumericUpDown)(dialog, "_airVolumeNum").Value = 700
+                ChooseDuctedModelWithPQLines(dialog)
                 ProgramUnderTest.Field(Of NumericUpDown)(dialog, "_staticPressureNum").Value = 0.2D
                 ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
             End Sub)
