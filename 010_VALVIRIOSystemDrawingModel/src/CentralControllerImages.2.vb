@@ -215,10 +215,9 @@ Partial Public Class CentralControllerImages
                                                   Where keyValue.Value = _joinRs485Setting(item.Key) AndAlso keyValue.Key <> item.Key
                                                   Select Me(keyValue.Key)
                     Dim maxImage As CentralControllerImage = Nothing
-                    Dim preImage As CentralControllerImage = Nothing
-                    ' Partners are joined pairwise in X order; the first one only seeds
-                    ' preImage. The current interface is not in this list, so a single partner
-                    ' draws no wire but still sets isHide.
+                    Dim preImage As CentralControllerImage = item
+                    ' Partners are joined pairwise in X order, the first one to the current
+                    ' (leftmost) interface, so a group of n interfaces gets n - 1 wires.
                     For Each centralImage In otherNetRelayInterfaces.OrderBy(Function(otherCentral) otherCentral.ImageShape.Pin.X)
                         isHide = True
                         centralImage.InterfaceHeight = InterfaceHeight

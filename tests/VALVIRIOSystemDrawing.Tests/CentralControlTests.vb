@@ -251,6 +251,24 @@ Public Class CentralControlTests
     End Sub
 
     ''' <summary>
+    ''' Relay interfaces joined with RS485 are linked on the Central Controls page: two by one wire, a
+    ''' third joined to them by a second.
+    ''' </summary>
+    <Fact>
+    Public Sub RelayInterfacesJoinedWithRs485AreWiredTogether()
+        Dim systems = {_program.Control(Of TubingSystem)("_activeSystem"), NewSystem(), NewSystem()}
+        ShowTab("Central Controls")
+        Dim relays = systems.Select(Function(s) _program.DropController(3, ThumbnailOf(s))).ToArray()
+        Dim wires = Function() _program.Page.Shapes.Cast(Of SdoShape)().Count(Function(s) TypeOf s.Tag Is ControlWire AndAlso CType(s.Tag, ControlWire).Type = GlobalModule.ControlWireTypeKeys.CentralControl_ConnectNetRelayWire)
+        _program.RightClick(relays(0).ImageShape, relays(1).ImageShape)
+        _program.MenuItem("_joinWithRS485MenuItem")
+        Assert.Equal(1, wires())
+        _program.RightClick(relays(1).ImageShape, relays(2).ImageShape)
+        _program.MenuItem("_joinWithRS485MenuItem")
+        Assert.Equal(2, wires())
+    End Sub
+
+    ''' <summary>
     ''' Editing a system's properties keeps the Central Controls page: its thumbnail and the
     ''' controller on it stay.
     ''' </summary>
