@@ -576,6 +576,39 @@ Public Class ProjectTests
         Assert.False(_program.Window.ActiveDocument.ActiveSystem.SelectHiAmbient)
     End Sub
 
+    ''' <summary>
+    ''' New Project with Renewal Mode ticked (the data's VRF heat pump R32 has a renewal piping table): Automatic Piping
+    ''' sizes the main pipe from that table, its size label's context menu offers the pipe diameter, and a diameter
+    ''' entered there shows on the label and in the error list.
+    ''' </summary>
+    <Fact>
+    Public Sub NewProjectInRenewalModeSizesFromTheRenewalTableAndTakesAPipeDiameter()
+        Dim offered = False
+        OkOnFileProperty(Sub(dialog)
+                             Dim renewal = Find(Of CheckBox)(dialog, Function(c) c.Name = "_renewalModeCheckBox")
+                             offered = renewal.Visible
+                             renewal.Checked = True
+                         End Sub)
+        ClickLink("_startDragAndDropModeLinkLabel")
+        Assert.True(offered)
+        _program.DropFromToolBox(0, 300, 100)
+        _program.DropFromToolBox(1, 150, 300)
+        _program.DropFromToolBox(1, 450, 300)
+        ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
+        Click("_autoTubeRibbonButton")
+        Dim system = Window.ActiveDocument.ActiveSystem, main = system.MainTube
+        Dim label = Function() _program.Page.Shapes.OfType(Of Belnedex.DrawingObjects.SdoTextShape)().First(Function(s) TypeOf s.Tag Is Comment AndAlso CType(s.Tag, Comment).OwnerObject Is main)
+        ' 8 HP: gas 25.4 from the renewal table (the standard table gives 22.2).
+        Assert.Contains("12.7 / 25.4", label().Text)
+        Assert.Contains("_editPipeDiameter", _program.RightClick(label()))
+        _program.Control(Of ToolStripMenuItem)("_editPipeDiameter").PerformClick()
+        Dim editor = _program.Page.WindowClient.Controls.OfType(Of NumericUpDown)().Single()
+        editor.Text = "15.9"
+        ProgramUnderTest.Raise(editor, "OnKeyDown", New KeyEventArgs(Keys.Enter))
+        Assert.Contains("15.9 / 25.4", label().Text)
+        Assert.Contains(system.ErrorLists, Function(e) e.ErrorTypeKey = ErrorListTypeKeys.PipeDiameterForRenewal AndAlso e.RelatedObject Is main)
+    End Sub
+
     ''' <summary>Project Properties' OK keeps the active system's leak detector and battery kit defaults.</summary>
     <Fact>
     Public Sub ProjectPropertiesOkKeepsTheSystemsLeakDetectorAndBatteryKitDefaults()
