@@ -17,14 +17,14 @@ Public Class ResourceUtilityTests
     End Sub
 
     <Fact>
-    Public Sub EmptyLanguageCellsFallBackToEnglishExceptJapaneseScreens()
+    Public Sub EmptyLanguageCellsFallBackToEnglishJapaneseHasItsOwnTexts()
         Dim u As ResourceUtility = TestData.Utility()
         u.LoadLanguageResource(LanguageResources.French)
         Assert.Equal("OK", u.GetString("D0019F0052"))
         u.LoadLanguageResource(LanguageResources.Japanese)
         Assert.Equal(LanguageResources.Japanese, u.GetLanguageResource())
-        Assert.Equal("", u.GetString("D0019F0052"))
-        Assert.StartsWith("IDUs:", u.GetString("D0063M0081"))
+        Assert.Equal("閉じる", u.GetString("D0001F0020"))
+        Assert.Equal("室内機が接続されていません。", u.GetString("D0001M0015"))
         u.LoadLanguageResource(LanguageResources.English)
     End Sub
 

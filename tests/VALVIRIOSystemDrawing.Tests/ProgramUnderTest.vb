@@ -2,7 +2,7 @@ Imports System.IO
 
 ''' <summary>
 ''' Starts the program as Root.Run does once the licence checks are behind it: the shipped data put
-''' where the readers look, the English texts, the master data, AppConfig, the dialogs and the main
+''' where the readers look, the texts (English unless a language is given), the master data, AppConfig, the dialogs and the main
 ''' window. The user data folder is a new temporary one. Tests begin behind the licence checks.
 ''' </summary>
 Public Class ProgramUnderTest
@@ -10,6 +10,11 @@ Public Class ProgramUnderTest
     Implements IDisposable
 
     Public Sub New()
+        Me.New(MultiLanguageUtility.ResourceUtility.LanguageResources.English)
+    End Sub
+
+    ''' <summary>The start in <paramref name="language"/>, as Root.Run loads the one lang.txt names.</summary>
+    Friend Sub New(language As MultiLanguageUtility.ResourceUtility.LanguageResources)
         MyBase.New(NewUserFolder())
         UserFolder = Environment.GetEnvironmentVariable("HOME")
 
@@ -19,11 +24,11 @@ Public Class ProgramUnderTest
         ST.Common.AppDeclare.UpgradePictureFile(startup)
         _helpProvider = New HelpProvider()
         _temporaryFiles = New TemporaryFiles()
-        _language = MultiLanguageUtility.ResourceUtility.LanguageResources.English
+        _language = language
         MultiLanguageUtility.ResourceUtility.GetInstance.LoadLanguageResource(_language)
         FixedDatas.LoadFrst(startup)
         _appConfig = New AppConfig(New ST.Common.AppDeclare(ST.Common.AppDeclare.Applications.Tubing))
-        FixedDatas.Load(startup, GlobalModule.LanguageKeys.English)
+        FixedDatas.Load(startup, [Enum].Parse(GetType(GlobalModule.LanguageKeys), language.ToString()))
         _dialogs = New Dialogs(Me)
         _mainWindow = New MainWindow(Me, New String() {})
         _mainWindow.Show()

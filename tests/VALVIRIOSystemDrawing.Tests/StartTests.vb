@@ -46,13 +46,21 @@ Public Class UnregisteredStartTests
             Return
         End If
 
+        Dim shown = RunInChild(GetType(UnregisteredStartTests).FullName & ".UnregisteredUserIsRefusedAndTheStartEnds", ChildVariable)
+        Assert.Equal(2, shown.Length)
+        Assert.NotEmpty(shown(0))
+        Assert.EndsWith("(Code:002)", shown(1))
+    End Sub
+
+    ''' <summary>Runs test <paramref name="method"/> in a process of its own with a new user folder, <paramref name="variable"/> naming its report file, and returns the report's lines.</summary>
+    Friend Shared Function RunInChild(method As String, variable As String) As String()
         Dim home = Path.Combine(Path.GetTempPath(), "vsd-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(home)
-        report = Path.Combine(home, "shown.txt")
+        Dim report = Path.Combine(home, "shown.txt")
         Dim here = AppDomain.CurrentDomain.BaseDirectory
-        Dim child As New ProcessStartInfo("mono", "--debug xunit.console.exe VALVIRIOSystemDrawing.Tests.dll -noshadow -parallel none -method " & GetType(UnregisteredStartTests).FullName & ".UnregisteredUserIsRefusedAndTheStartEnds") With {
+        Dim child As New ProcessStartInfo("mono", "--debug xunit.console.exe VALVIRIOSystemDrawing.Tests.dll -noshadow -parallel none -method " & method) With {
             .WorkingDirectory = here, .UseShellExecute = False, .RedirectStandardOutput = True}
-        child.EnvironmentVariables(ChildVariable) = report
+        child.EnvironmentVariables(variable) = report
         child.EnvironmentVariables("HOME") = home
         child.EnvironmentVariables("XDG_DATA_HOME") = Path.Combine(home, ".local", "share")
         Using started = Process.Start(child)
@@ -60,12 +68,8 @@ Public Class UnregisteredStartTests
             Assert.True(started.WaitForExit(120000))
             Assert.Equal(0, started.ExitCode)
         End Using
-
-        Dim shown = File.ReadAllLines(report)
-        Assert.Equal(2, shown.Length)
-        Assert.NotEmpty(shown(0))
-        Assert.EndsWith("(Code:002)", shown(1))
-    End Sub
+        Return File.ReadAllLines(report)
+    End Function
 
     ''' <summary>In the child process: the program's start, each dialog answered as above.</summary>
     Private Shared Sub StartAndAnswer(report As String)
@@ -92,5 +96,28 @@ Public Class UnregisteredStartTests
                 Press(agreement, "ok_Button")
             End Sub)
         GetType(Root).GetMethod("Run", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(New Root(New String() {}), Nothing)
+    End Sub
+End Class
+
+''' <summary>
+''' The start in Japanese, as Root.Run loads it when lang.txt names Japanese (Application Setting ▸ Language): the main
+''' window opens with its 3-D view's tool box and shows the code's Japanese texts (the unit properties' [項目] column).
+''' The language and the master data are the process's, so it runs in a process of its own.
+''' </summary>
+Public Class JapaneseStartTests
+    Private Const ChildVariable As String = "VSD_JAPANESE_START"
+
+    <Fact>
+    Public Sub MainWindowOpensInJapaneseWithThe3DToolBox()
+        Dim report = Environment.GetEnvironmentVariable(ChildVariable)
+        If report IsNot Nothing Then
+            Using program As New ProgramUnderTest(MultiLanguageUtility.ResourceUtility.LanguageResources.Japanese)
+                File.WriteAllLines(report, {program.Window.Visible.ToString(), program.Control(Of MainWindowIsometricViewToolBox)("_isometricToolBox").Name,
+                                            program.Control(Of C1.Win.C1FlexGrid.C1FlexGrid)("_unitPropertiesFlexGrid").Cols(1).Caption})
+            End Using
+            Return
+        End If
+
+        Assert.Equal({"True", "MainWindowIsometricViewToolBox", "[項目]"}, UnregisteredStartTests.RunInChild(GetType(JapaneseStartTests).FullName & ".MainWindowOpensInJapaneseWithThe3DToolBox", ChildVariable))
     End Sub
 End Class
