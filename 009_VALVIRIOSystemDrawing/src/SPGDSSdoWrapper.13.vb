@@ -856,19 +856,22 @@ Partial Public Class SPGDSSdoWrapper
 #Region "Undo/Redo・貼り付け"
 
     ''' <summary>
-    ''' Undo/Redoで戻る図形から入力モードを設定する（配管・操作配線・電源配線）
+    ''' Undo/Redoで戻る図形から入力モードを設定する（配管・操作配線・電源配線）。
+    ''' 今のモードと同じなら切り替えない：切り替えは全系統のレイヤーを設定し直し、ビューが自分で表示したレイヤーを隠す
     ''' </summary>
     Private Sub SetInputModeForUndoRedoShape(ByVal shapeList As SdoShapeList)
+        Dim mode As GlobalModule.InputModeTypes
         For Each shape As SdoShape In shapeList
             If TypeOf shape.Tag Is Tube OrElse shape.LayerKey = 110 Then
-                InputMode = GlobalModule.InputModeTypes.Tube
+                mode = GlobalModule.InputModeTypes.Tube
             ElseIf TypeOf shape.Tag Is ControlWire OrElse shape.LayerKey = 111 Then
-                InputMode = GlobalModule.InputModeTypes.ControlWire
+                mode = GlobalModule.InputModeTypes.ControlWire
             ElseIf TypeOf shape.Tag Is PowerWire OrElse shape.LayerKey = 112 Then
-                InputMode = GlobalModule.InputModeTypes.PowerSupplyWire
+                mode = GlobalModule.InputModeTypes.PowerSupplyWire
             Else
                 Continue For
             End If
+            If mode <> InputMode Then InputMode = mode
             Exit For
         Next
     End Sub

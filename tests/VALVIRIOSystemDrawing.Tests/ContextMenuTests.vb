@@ -114,6 +114,11 @@ Public Class ContextMenuTests
         Ribbon("_undoRibbonButton")
         Assert.Equal(breakers, System.CircuitBreakerDataList)
         Assert.Equal(count, System.PowerWires.Count)
+        ' The view's power wires stay shown after Undo, and Redo shows the breaker again.
+        Assert.All(System.PowerWires.Cast(Of PowerWire)(), Sub(w) Assert.True(_program.Page.Layers(w.Shape.LayerKey).Visible))
+        Ribbon("_redoRibbonButton")
+        breaker = Assert.Single(System.CircuitBreakerDataList.Except(breakers))
+        Assert.True(_program.Page.Shapes.Contains(breaker.Shape) AndAlso _program.Page.Layers(breaker.Shape.LayerKey).Visible)
     End Sub
 
     <Fact>
