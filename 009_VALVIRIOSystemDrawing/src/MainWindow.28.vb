@@ -678,6 +678,8 @@ LABEL_UPDATEINPUTTYPEBUTTON_ACTUALLY:
     End Sub
 
     Private Sub MainWindow_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
+        ' Where Shown comes before Activated (Mono), the command-line file is opened here first; that handler runs once.
+        MainWindow_Activated(sender, e)
 
         UpdateInfomationDisplay(_startPanel, Label5, Label6, Label7)
 

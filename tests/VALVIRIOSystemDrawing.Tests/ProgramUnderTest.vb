@@ -178,6 +178,24 @@ Public Class ProgramUnderTest
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Runs <paramref name="test"/> on a main window started with command-line <paramref name="args"/> as Root.Run
+    ''' starts it (shown, with only the events Mono raises), then closes its project and goes back to the first window.
+    ''' </summary>
+    Public Sub StartedWith(args As String(), test As Action)
+        Dim first = _mainWindow
+        _mainWindow = New MainWindow(Me, args)
+        Try
+            _mainWindow.Show()
+            Application.DoEvents()
+            test()
+        Finally
+            CloseProject()
+            _mainWindow.Dispose()
+            _mainWindow = first
+        End Try
+    End Sub
+
     ''' <summary>The active system's page.</summary>
     Public ReadOnly Property Page As Belnedex.DrawingObjects.SdoPage
         Get

@@ -226,45 +226,31 @@ Public Class ProjectTests
         Assert.Contains(target, _program.Control(Of C1.Win.C1Ribbon.RibbonLabel)("_filePathLabel").Text)
     End Sub
 
+    ''' <summary>
+    ''' The program started with a saved project as its argument (as a file manager starts it) shows that project
+    ''' once its window is shown, whichever of Activated and Shown comes first (Mono raises Shown first, and no
+    ''' Activated without a window manager): start page hidden, the project's systems in the tabs, Save enabled,
+    ''' its zoom beside the slider. A file named with /TempFile opens untitled and is deleted; the recent list
+    ''' keeps its entries.
+    ''' </summary>
     <Fact>
     Public Sub ProjectOpensFromTheCommandLine()
         Dim target = SavedProject()
-        Using started As New MainWindow(_program, {target})
-            ProgramUnderTest.Raise(started, "OnActivated", EventArgs.Empty)
-            Assert.Equal(target, started.ActiveDocument.FilePath)
-            started.ActiveDocument.Close(False, started)
-        End Using
+        _program.StartedWith({target}, Sub()
+                                           Assert.False(_program.Control(Of Panel)("_startPanel").Visible)
+                                           Assert.Equal(target, Window.ActiveDocument.FilePath)
+                                           Assert.Contains(Window.ActiveDocument.ActiveSystem.Text, SystemTabs())
+                                           Assert.True(_program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_appMenu_Save").Enabled)
+                                           Assert.Equal("100%", _program.Control(Of C1.Win.C1Ribbon.RibbonLabel)("_zoomLabel").Text)
+                                       End Sub)
 
-        ' The program's window started so (no zoom shown yet): Shown shows the project, its zoom beside the slider.
-        Dim field = Function(name As String) GetType(MainWindow).GetField(name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
-        field("_commandLineArgs").SetValue(Window, New String() {target})
-        field("_initializeActivated").SetValue(Window, True)
-        _program.Control(Of C1.Win.C1Ribbon.RibbonLabel)("_zoomLabel").Text = ""
-        Try
-            ProgramUnderTest.Raise(Window, "OnActivated", EventArgs.Empty)
-            ProgramUnderTest.Raise(Window, "OnShown", EventArgs.Empty)
-            Assert.Equal("100%", _program.Control(Of C1.Win.C1Ribbon.RibbonLabel)("_zoomLabel").Text)
-        Finally
-            field("_commandLineArgs").SetValue(Window, New String() {})
-            field("_bootLoadStatus").SetValue(Window, 0)
-        End Try
-
-        ' A file named with /TempFile opens untitled and is deleted; the recent list keeps its entries.
-        _program.CloseProject()
         Dim temp = TempProjectPath()
         File.Copy(target, temp)
-        field("_commandLineArgs").SetValue(Window, New String() {temp, "/TempFile"})
-        field("_initializeActivated").SetValue(Window, True)
-        Try
-            ProgramUnderTest.Raise(Window, "OnActivated", EventArgs.Empty)
-            ProgramUnderTest.Raise(Window, "OnShown", EventArgs.Empty)
-            Assert.Equal("", Window.ActiveDocument.FilePath)
-            Assert.False(File.Exists(temp))
-            Assert.Equal(target, Window.FileAccessHistries.First())
-        Finally
-            field("_commandLineArgs").SetValue(Window, New String() {})
-            field("_bootLoadStatus").SetValue(Window, 0)
-        End Try
+        _program.StartedWith({temp, "/TempFile"}, Sub()
+                                                      Assert.Equal("", Window.ActiveDocument.FilePath)
+                                                      Assert.False(File.Exists(temp))
+                                                      Assert.Equal(target, Window.FileAccessHistries.First())
+                                                  End Sub)
     End Sub
 
     <Fact>
