@@ -124,6 +124,39 @@ Public Class ProjectTests
         Assert.Null(Window.ActiveDocument)
     End Sub
 
+    ''' <summary>
+    ''' A project opened after a new design mode project was left in its design dialog draws its units and pipe on
+    ''' its page window (it showed a white page, smaller, with neither).
+    ''' </summary>
+    <Fact>
+    Public Sub ProjectOpenedAfterALeftDesignProjectDrawsItsUnits()
+        _program.NewDragAndDropProject()
+        _program.DropFromToolBox(0, 300, 100)
+        _program.DropFromToolBox(1, 150, 350)
+        ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
+        Click("_autoTubeRibbonButton")
+        Dim target = TempProjectPath()
+        ProgramUnderTest.ChooseFile(target)
+        Click("_appMenu_SaveAs")
+        _program.CloseProject()
+        OkOnFileProperty()
+        ProgramUnderTest.WhenShown(Of DesignDialog)(Sub(design)
+                                                        ProgramUnderTest.Answer("No")
+                                                        design.Close()
+                                                    End Sub)
+        ClickLink("_startDesignModeLinkLabel")
+
+        ProgramUnderTest.ChooseFile(target)
+        Click("_appMenu_Open")
+        Application.DoEvents()
+        Dim client = _program.Page.WindowClient
+        Using shown As New Bitmap(client.Width, client.Height)
+            client.DrawToBitmap(shown, client.ClientRectangle)
+            Dim paperAndMargin = {SpgDrawingConfig.PaperColor.ToArgb(), SpgDrawingConfig.MarginColor.ToArgb()}
+            Assert.True(Enumerable.Range(0, shown.Width).Any(Function(x) Enumerable.Range(0, shown.Height).Any(Function(y) Not paperAndMargin.Contains(shown.GetPixel(x, y).ToArgb()))))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub NewQuotationProjectGoesBackFromTheIndoorUnitsToTheProjectDialog()
         Dim projectDialogs As Integer = 0
