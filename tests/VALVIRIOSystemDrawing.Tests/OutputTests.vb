@@ -502,6 +502,8 @@ Public Class OutputTests
 
     <PrinterFact>
     Public Sub PdfOutputHasOnePagePerSelectedSheet()
+        ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
+        _program.Control(Of Object)("_autoTubeRibbonButton").PerformClick()
         ' The project summary is ticked already; the cover, the index, the outdoor unit list, the system details, the refrigerant piping diagram and the indoor unit list are one page each too.
         Dim pages = OutputPdf(Sub(f)
                                   Tick(f, "selectAllSystemCheck")
@@ -540,12 +542,16 @@ Public Class OutputTests
         Dim inked = Enumerable.Range(x2, CInt(55 * dpi)).Where(Function(x) Enumerable.Range(model, CInt(7 * dpi)).Any(Function(y) ink(details, x, y))).ToList()
         Dim gap = inked.Zip(inked.Skip(1), Function(a, b) b - a).Max()
         Assert.True(gap > 3 * dpi, gap.ToString())
-        ' The diagram's drawing (an upright page) takes its own page, the sixth, not the system details' page before it
-        ' (the workbook's page of the diagram lies landscape); every page after the cover, the indoor unit list's last
+        ' The piped system's diagram is drawn on the sixth page between its title's rule and its lower rule (the page was
+        ' white: libgdiplus records nothing into the metafile it was drawn into).
+        Dim diagram = _previewPages(5)
+        Assert.True(Enumerable.Range(CInt(144 * dpi), CInt(360 * dpi)).Any(Function(y) Enumerable.Range(0, diagram.Width).Any(Function(x) diagram.GetPixel(x, y).GetBrightness() < 0.8)))
+        ' That drawing lies landscape, as its sheet, on its own page, the sixth, not the system details' page before it
+        ' (the workbook's page of the diagram lies landscape too); every page after the cover, the indoor unit list's last
         ' one too, carries the footer's stamps (as many contents as the index page).
         Dim pdf = Text.Encoding.GetEncoding(28591).GetString(File.ReadAllBytes(Path.Combine(_program.UserFolder, "report.pdf")))
         Dim dictionaries = Regex.Matches(Regex.Match(pdf, "/Type/Pages/Count \d+/Kids\[([^\]]*)\]").Groups(1).Value, "(\d+) 0 R").Cast(Of Match)().Select(Function(k) Regex.Match(pdf, "\n" & k.Groups(1).Value & " 0 obj\s*<<[^\n]*").Value).ToList()
-        Assert.True(dictionaries.Select(Function(d) Regex.Match(d, "/MediaBox\[([\d.]+) ([\d.]+) ([\d.]+) ([\d.]+)\]").Groups).All(Function(b) Val(b(4).Value) - Val(b(2).Value) > Val(b(3).Value) - Val(b(1).Value)))
+        Assert.Equal({True, True, True, True, True, False, True}, dictionaries.Select(Function(d) Regex.Match(d, "/MediaBox\[([\d.]+) ([\d.]+) ([\d.]+) ([\d.]+)\]").Groups).Select(Function(b) Val(b(4).Value) - Val(b(2).Value) > Val(b(3).Value) - Val(b(1).Value)))
         Dim contents = dictionaries.Select(Function(d) Regex.Matches(Regex.Match(d, "/Contents\[[^\]]*\]").Value, " R").Count).ToList()
         Assert.Equal(Enumerable.Repeat(contents(1), 6), contents.Skip(1))
     End Sub

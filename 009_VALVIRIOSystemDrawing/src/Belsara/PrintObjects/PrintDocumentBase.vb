@@ -102,6 +102,11 @@ Friend MustInherit Class PrintDocumentBase
     ''' </summary>
     Protected _pdfDocument As C1.C1Pdf.C1PdfDocument = Nothing
     ''' <summary>
+    ''' Mono difference (as GlobalModule.ChartCannotDraw): libgdiplus records nothing into a Metafile
+    ''' made from an HDC, so a PDF page is drawn into a bitmap instead.
+    ''' </summary>
+    Private Shared ReadOnly MetafileCannotRecord As Boolean = Type.GetType("Mono.Runtime") IsNot Nothing
+    ''' <summary>
     ''' a unit size (commonly 40.0*40.0)
     ''' </summary>
     ''' <remarks></remarks>
@@ -502,15 +507,21 @@ Friend MustInherit Class PrintDocumentBase
             ' MetafileFrameUnit.Inch; an A4 page of 827 x 1169 becomes 8.27 x 11.69.
             Dim mfrec = New RectangleF(CSng(e.PageBounds.X) / 100, CSng(e.PageBounds.Y) / 100, _
                                        CSng(e.PageBounds.Width) / 100, CSng(e.PageBounds.Height) / 100)
+            ' Mono difference: Mono's PageBounds stay upright on a landscape page (its MarginBounds turn).
+            If e.PageSettings.Landscape AndAlso mfrec.Width < mfrec.Height Then mfrec = New RectangleF(mfrec.Y, mfrec.X, mfrec.Height, mfrec.Width)
 
             'make a metafile and use as graphics object adrawing
             Dim hdc = CType(e.Graphics.GetHdc(), IntPtr)
             ' The metafile takes its reference resolution from the printer's HDC, so text measured
             ' on it matches what the page handler would measure on the printer.
-            Dim mf As New Metafile(hdc, mfrec, MetafileFrameUnit.Inch)
+            ' Under Mono the page is a white bitmap of the page's size, a pixel to the hundredth of an
+            ' inch the handler draws in (libgdiplus takes no page scale and draws text in pixels).
+            Dim mf As Image = If(MetafileCannotRecord, New Bitmap(CInt(mfrec.Width * 100), CInt(mfrec.Height * 100)), New Metafile(hdc, mfrec, MetafileFrameUnit.Inch))
             ' GetHdc locks the Graphics, so the HDC is released before any further drawing on it.
             e.Graphics.ReleaseHdc(hdc)
+            If MetafileCannotRecord Then CType(mf, Bitmap).SetResolution(100, 100)
             Dim gr As Graphics = Graphics.FromImage(mf)
+            If MetafileCannotRecord Then gr.Clear(Color.White)
 
             'setup PrintPageEventArgs with the metafile
             Dim ex As New PrintPageEventArgs(gr, e.MarginBounds, e.PageBounds, e.PageSettings)
