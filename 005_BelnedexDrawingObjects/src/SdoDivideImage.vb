@@ -240,6 +240,10 @@ Public Class SdoDivideImage
 				g.PixelOffsetMode = imageZoomQuality.OutPixelOffsetMode
 			End If
 		End If
+		' Mono difference: libgdiplus draws an image to three points without the world transform
+		' (a print page placed by TranslateTransform), so each tile's points are mapped and drawn untransformed.
+		Dim transform As Matrix = g.Transform
+		g.ResetTransform()
 		For Each divideImage1 As SdoDivideImageItem In Me.Items
 			' Both edges come from absolute offsets, so one tile's right edge (OffsetX + width) *
 			' scale rounds to the same value as the next tile's OffsetX * scale. This leaves no
@@ -315,6 +319,7 @@ Public Class SdoDivideImage
 			' touching the clip edge is still drawn.
 			If Not tmp1.X > clipRect.Right AndAlso Not tmp2.X < clipRect.Left AndAlso Not tmp1.Y > clipRect.Bottom AndAlso Not tmp2.Y < clipRect.Top Then
 				Dim resultImagePs As Point() = {resultImageOrigin, resultImageP4, resultImageP3}
+				transform.TransformPoints(resultImagePs)
 				Try
 					If imageAttr Is Nothing Then
 						g.DrawImage(divideImage1.ImageInfo.Image, resultImagePs, divideImage1.Viewport, GraphicsUnit.Pixel)
@@ -325,6 +330,7 @@ Public Class SdoDivideImage
 				End Try
 			End If
 		Next
+		g.Transform = transform
 		' The caller's interpolation and pixel offset modes are put back only when this method
 		' changed them.
 		If imageZoomQuality IsNot Nothing Then

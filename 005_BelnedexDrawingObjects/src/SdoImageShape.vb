@@ -516,11 +516,17 @@ Public Class SdoImageShape
             End If
         End If
 
+        ' Mono difference: libgdiplus draws an image to three points without the world transform
+        ' (a print page placed by TranslateTransform), so the points are mapped and drawn untransformed.
+        Dim transform As Matrix = g.Transform
+        transform.TransformPoints(destPs)
+        g.ResetTransform()
         If imageAttr Is Nothing Then
             g.DrawImage(_image, destPs, New Rectangle(0, 0, _image.Width, _image.Height), GraphicsUnit.Pixel)
         Else
             g.DrawImage(_image, destPs, New Rectangle(0, 0, _image.Width, _image.Height), GraphicsUnit.Pixel, imageAttr)
         End If
+        g.Transform = transform
 
         If imageZoomQuality IsNot Nothing Then
             g.InterpolationMode = interpolationMode

@@ -546,6 +546,15 @@ Public Class OutputTests
         ' white: libgdiplus records nothing into the metafile it was drawn into).
         Dim diagram = _previewPages(5)
         Assert.True(Enumerable.Range(CInt(144 * dpi), CInt(360 * dpi)).Any(Function(y) Enumerable.Range(0, diagram.Width).Any(Function(x) diagram.GetPixel(x, y).GetBrightness() < 0.8)))
+        ' The units' pictures lie where their pipes end: the highest and the lowest pipe pixels, the outdoor unit's and the
+        ' indoor units' pipe ends, meet a picture's grey frame (libgdiplus drew them up and left, off the page's offset).
+        Dim pipe = Function(c As Drawing.Color) c.R > c.G + 40 AndAlso c.G > c.B + 40
+        Dim grey = Function(c As Drawing.Color) c.GetBrightness() < 0.9 AndAlso Math.Abs(CInt(c.R) - c.B) < 20
+        Dim pipeRows = Enumerable.Range(CInt(144 * dpi), CInt(360 * dpi)).Where(Function(y) Enumerable.Range(0, diagram.Width).Any(Function(x) pipe(diagram.GetPixel(x, y)))).ToList()
+        For Each pipeEnd In {(pipeRows.First(), -1), (pipeRows.Last(), 1)}
+            Dim x = Enumerable.Range(0, diagram.Width).First(Function(px) pipe(diagram.GetPixel(px, pipeEnd.Item1)))
+            Assert.True(Enumerable.Range(1, CInt(3 * dpi)).Any(Function(d) grey(diagram.GetPixel(x, pipeEnd.Item1 + pipeEnd.Item2 * d))), pipeEnd.ToString())
+        Next
         ' That drawing lies landscape, as its sheet, on its own page, the sixth, not the system details' page before it
         ' (the workbook's page of the diagram lies landscape too); every page after the cover, the indoor unit list's last
         ' one too, carries the footer's stamps (as many contents as the index page).
