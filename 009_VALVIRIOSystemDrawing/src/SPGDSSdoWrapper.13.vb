@@ -660,6 +660,8 @@ Partial Public Class SPGDSSdoWrapper
         _textBox.Tag = tubeItem
         _textBox.Location = _sdoActivePage.ScreenDevice.GetDevicePoint(halfPoint.X, halfPoint.Y)
         _sdoActivePage.WindowClient.Controls.Add(_textBox)
+        ' 図面はマウスが入ると（メニューを閉じた時も）フォーカスを取るので、入力中は止める
+        _sdoActivePage.WindowEnterFocus = False
         _textBox.Focus()
     End Sub
 
@@ -670,6 +672,7 @@ Partial Public Class SPGDSSdoWrapper
             _textBox.Tag = Nothing
             _textBox.Dispose()
             _textBox = Nothing
+            If _sdoActivePage IsNot Nothing Then _sdoActivePage.WindowEnterFocus = True
         End If
     End Sub
 

@@ -601,7 +601,9 @@ Public Class ProjectTests
         ' 8 HP: gas 25.4 from the renewal table (the standard table gives 22.2).
         Assert.Contains("12.7 / 25.4", label().Text)
         Assert.Contains("_editPipeDiameter", _program.RightClick(label()))
-        _program.Control(Of ToolStripMenuItem)("_editPipeDiameter").PerformClick()
+        ' The item lies over the drawing: as the menu closes, the pointer is over the drawing again, which then takes the focus.
+        Cursor.Position = _program.Page.WindowClient.PointToScreen(_program.Middle(label()))
+        _program.MenuItem("_editPipeDiameter")
         Dim editor = _program.Page.WindowClient.Controls.OfType(Of NumericUpDown)().Single()
         editor.Text = "15.9"
         ProgramUnderTest.Raise(editor, "OnKeyDown", New KeyEventArgs(Keys.Enter))
