@@ -478,6 +478,24 @@ Public Class SelectionTests
     End Sub
 
     ''' <summary>
+    ''' 3 typed into the last quantity cell (the last ducted model's) and Enter: the dialog moves the focus out
+    ''' of the grid there, which commits the count; Next draws the three units beside the first unit's one.
+    ''' </summary>
+    <Fact>
+    Public Sub EnterInTheLastQuantityCellKeepsItsCount()
+        Dim model As String = Nothing
+        NewQuotationProject(1, Sub(dialog)
+                                   Dim grid = ProgramUnderTest.Field(Of C1FlexGrid)(dialog, "_indoorunitsC1FlexGrid")
+                                   grid.Select(grid.Rows.Count - 1, grid.Cols.Count - 1)
+                                   model = DirectCast(grid.GetCellRange(grid.Rows.Count - 4, grid.Cols.Count - 1).UserData, FixedIndoorUnit).ModelName
+                                   ProgramUnderTest.Raise(grid, "OnKeyPress", New KeyPressEventArgs("3"c))
+                                   ProgramUnderTest.Raise(grid.Editor, "OnKeyDown", New KeyEventArgs(Keys.Enter))
+                                   Application.DoEvents()
+                               End Sub)
+        Assert.Equal(3, _program.Window.ActiveDocument.ActiveSystem.IndoorUnits.Cast(Of IndoorUnit)().Count(Function(u) u.Master(False).ModelName = model))
+    End Sub
+
+    ''' <summary>
     ''' With outdoor units of 200/220 V in three and single phase, the voltage choice shows and each choice
     ''' offers the smallest outdoor unit of its voltage and phase; three phase ticked and Next keep that
     ''' choice with the system under the key the dialogs read it back by.

@@ -474,6 +474,33 @@ Public Class ToolsTests
             _program.CloseProject()
         End Try
     End Sub
+    ''' <summary>
+    ''' Project properties ▸ Client ▸ Select with two clients: the list marks the first, and OK with no row
+    ''' clicked fills in that client.
+    ''' </summary>
+    <Fact>
+    Public Sub ClientSelectOkWithNoClickTakesTheMarkedFirstClient()
+        Dim clients = _program.AppConfig.UserClientData.UserClientDict
+        Dim added = {New ClientData With {.CompanyName = "Alpha Ltd"}, New ClientData With {.CompanyName = "Beta GmbH"}}
+        Array.ForEach(added, Sub(c) clients.Add(c, clients.Count + 1))
+        Dim doc = NewDocument()
+        Try
+            ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog)
+                                                            Ctl(Of TabControl)(dialog, "_propertyTab").SelectedTab = Ctl(Of TabPage)(dialog, "_clientTabPage")
+                                                            ProgramUnderTest.WhenShown(Of SelectClientDialog)(Sub(d) Ctl(Of Button)(d, "Button1").PerformClick())
+                                                            Try
+                                                                Ctl(Of Button)(dialog, "_clientSelectButton").PerformClick()
+                                                            Finally
+                                                                Ctl(Of Button)(dialog, "_okButton").PerformClick()
+                                                            End Try
+                                                        End Sub)
+            Ribbon("_ribbonButton_Project").PerformClick()
+            Assert.Equal("Alpha Ltd", doc.Properties.CustomerName)
+        Finally
+            Array.ForEach(added, Sub(c) clients.Remove(c))
+            _program.CloseProject()
+        End Try
+    End Sub
 #End Region
 
 #Region "Unit pricing"

@@ -80,7 +80,7 @@ namespace C1.Win.C1FlexGrid
             }
             if (ed == _textEditor) _textEditor.ReadOnly = list == "...";
             if (ed.Parent != this) { ed.Parent?.Controls.Remove(ed); Controls.Add(ed); }
-            ed.Font = st.Font;
+            ed.Font = st.Font; ed.TabStop = false;   // an editor is no tab stop of its own: SelectNextControl from the grid moves past it, and the editor commits on leaving
             LoadEditor(ed, row, col, data, key, text);
             _editor = ed; _editRow = row; _editCol = col;
             PositionEditor();

@@ -359,9 +359,9 @@ namespace C1.Win.C1FlexGrid
         internal void LayoutChanged() { _layoutDirty = true; if (_redraw && IsHandleCreated) { UpdateScrollBars(); Invalidate(); } }
         internal void RowsColsChanged(bool rows)
         {
-            if (rows) { if (_row >= Rows.Count) _row = Rows.Count - 1; if (_rowSel >= Rows.Count) _rowSel = _row; }
+            if (rows) { if (_row >= Rows.Count) _row = Rows.Count > Rows.Fixed ? Rows.Count - 1 : -1; if (_rowSel >= Rows.Count) _rowSel = _row; }
             else { if (_col >= Cols.Count) _col = Cols.Count - 1; if (_colSel >= Cols.Count) _colSel = _col; }
-            if (_row < 0 && Rows.Count > Rows.Fixed && Cols.Count > Cols.Fixed && rows) { }
+            if (_row < 0 && Rows.Count > Rows.Fixed && Cols.Count > Cols.Fixed && rows) _row = _rowSel = Rows.Fixed;   // the cursor never stands on a fixed row: with scrollable rows it goes to the first
             if (IsEditing && (_editRow >= Rows.Count || _editCol >= Cols.Count)) CancelEditing();
             LayoutChanged();
         }
