@@ -454,18 +454,10 @@ Public Class ToolsTests
         clients.Add(client, clients.Count + 1)
         Dim doc = NewDocument()
         Try
-            ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog)
-                                                            Ctl(Of TabControl)(dialog, "_propertyTab").SelectedTab = Ctl(Of TabPage)(dialog, "_clientTabPage")
-                                                            Dim choose = Ctl(Of Button)(dialog, "_clientSelectButton")
-                                                            ProgramUnderTest.WhenShown(Of SelectClientDialog)(Sub(d)
-                                                                                                                  Dim grid = Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(d, "_grid")
-                                                                                                                  grid.Select(Enumerable.Range(1, grid.Rows.Count - 1).First(Function(r) CStr(grid(r, 1)) = "Chosen Ltd"), 1)
-                                                                                                                  Ctl(Of Button)(d, "Button1").PerformClick()
-                                                                                                              End Sub)
-                                                            choose.PerformClick()
-                                                            Ctl(Of Button)(dialog, "_okButton").PerformClick()
-                                                        End Sub)
-            Ribbon("_ribbonButton_Project").PerformClick()
+            SelectClientInProjectProperties(Sub(d)
+                                                Dim grid = Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(d, "_grid")
+                                                grid.Select(Enumerable.Range(1, grid.Rows.Count - 1).First(Function(r) CStr(grid(r, 1)) = "Chosen Ltd"), 1)
+                                            End Sub)
             Assert.Equal("Chosen Ltd", doc.Properties.CustomerName)
             Assert.Equal("Bath", doc.Properties.ClientTownCity)
             Assert.Equal("Site A", doc.Properties.SiteName)
@@ -485,21 +477,33 @@ Public Class ToolsTests
         Array.ForEach(added, Sub(c) clients.Add(c, clients.Count + 1))
         Dim doc = NewDocument()
         Try
-            ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog)
-                                                            Ctl(Of TabControl)(dialog, "_propertyTab").SelectedTab = Ctl(Of TabPage)(dialog, "_clientTabPage")
-                                                            ProgramUnderTest.WhenShown(Of SelectClientDialog)(Sub(d) Ctl(Of Button)(d, "Button1").PerformClick())
-                                                            Try
-                                                                Ctl(Of Button)(dialog, "_clientSelectButton").PerformClick()
-                                                            Finally
-                                                                Ctl(Of Button)(dialog, "_okButton").PerformClick()
-                                                            End Try
-                                                        End Sub)
-            Ribbon("_ribbonButton_Project").PerformClick()
+            SelectClientInProjectProperties(Sub(d)
+                                            End Sub)
             Assert.Equal("Alpha Ltd", doc.Properties.CustomerName)
         Finally
             Array.ForEach(added, Sub(c) clients.Remove(c))
             _program.CloseProject()
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' Project properties ▸ Client ▸ Select: pick runs in the select dialog before its OK; then the properties' OK (also
+    ''' when the select throws, so that a failure ends the test rather than leaving the dialog open).
+    ''' </summary>
+    Private Sub SelectClientInProjectProperties(pick As Action(Of SelectClientDialog))
+        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog)
+                                                        Ctl(Of TabControl)(dialog, "_propertyTab").SelectedTab = Ctl(Of TabPage)(dialog, "_clientTabPage")
+                                                        ProgramUnderTest.WhenShown(Of SelectClientDialog)(Sub(d)
+                                                                                                              pick(d)
+                                                                                                              Ctl(Of Button)(d, "Button1").PerformClick()
+                                                                                                          End Sub)
+                                                        Try
+                                                            Ctl(Of Button)(dialog, "_clientSelectButton").PerformClick()
+                                                        Finally
+                                                            Ctl(Of Button)(dialog, "_okButton").PerformClick()
+                                                        End Try
+                                                    End Sub)
+        Ribbon("_ribbonButton_Project").PerformClick()
     End Sub
 #End Region
 
