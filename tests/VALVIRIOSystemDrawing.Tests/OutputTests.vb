@@ -555,6 +555,13 @@ Public Class OutputTests
             Dim x = Enumerable.Range(0, diagram.Width).First(Function(px) pipe(diagram.GetPixel(px, pipeEnd.Item1)))
             Assert.True(Enumerable.Range(1, CInt(3 * dpi)).Any(Function(d) grey(diagram.GetPixel(x, pipeEnd.Item1 + pipeEnd.Item2 * d))), pipeEnd.ToString())
         Next
+        ' The legend's first box on the left, the System Information, shows its title and item names left of their values
+        ' (only the values were drawn: a text given no colour was drawn see-through): ink within 50 pt right of its left frame.
+        Dim frameLine = Function(x As Integer, y As Integer) Enumerable.Range(y, CInt(20 * dpi)).All(Function(d) diagram.GetPixel(x, d).GetBrightness() < 0.8)
+        Dim frameX = Enumerable.Range(0, diagram.Width \ 4).First(Function(x) Enumerable.Range(0, diagram.Height \ 2).Any(Function(y) frameLine(x, y)))
+        Dim frameTop = Enumerable.Range(0, diagram.Height \ 2).First(Function(y) frameLine(frameX, y))
+        Dim frameBottom = Enumerable.Range(frameTop, diagram.Height - frameTop).First(Function(y) diagram.GetPixel(frameX, y).GetBrightness() >= 0.8)
+        Assert.True(Enumerable.Range(frameTop + 3, frameBottom - frameTop - 6).Any(Function(y) Enumerable.Range(frameX + 3, CInt(50 * dpi)).Any(Function(x) ink(diagram, x, y))), String.Format("{0}, {1}-{2}", frameX, frameTop, frameBottom))
         ' That drawing lies landscape, as its sheet, on its own page, the sixth, not the system details' page before it
         ' (the workbook's page of the diagram lies landscape too); every page after the cover, the indoor unit list's last
         ' one too, carries the footer's stamps (as many contents as the index page).

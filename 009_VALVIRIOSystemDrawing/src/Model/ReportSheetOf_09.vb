@@ -1692,7 +1692,7 @@ Public Class ReportSheetOf_09 : Inherits ReportSheet
         nshp.TextFontHeight = 9
         nshp.PinType = Belnedex.DrawingObjects.SdoShapePinTypes.LeftTop
         nshp.Pin = New Belnedex.DrawingObjects.SdoPoint(x, y)
-        If IsNothing(textColor) = False AndAlso Not textColor.Equals(Color.Black) Then
+        If Not textColor.IsEmpty AndAlso Not textColor.Equals(Color.Black) Then
             nshp.TextColor = textColor
         End If
         nshp.Refresh()
@@ -1709,7 +1709,7 @@ Public Class ReportSheetOf_09 : Inherits ReportSheet
         nshp.TextFontBold = True
         nshp.PinType = Belnedex.DrawingObjects.SdoShapePinTypes.LeftTop
         nshp.Pin = New Belnedex.DrawingObjects.SdoPoint(x, y)
-        If IsNothing(textColor) = False AndAlso Not textColor.Equals(Color.Black) Then
+        If Not textColor.IsEmpty AndAlso Not textColor.Equals(Color.Black) Then
             nshp.TextColor = textColor
         End If
         nshp.Refresh()
