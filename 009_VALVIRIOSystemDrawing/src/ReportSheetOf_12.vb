@@ -991,7 +991,7 @@ Public Class ReportSheetOf_12
         shape.TextFontHeight = 9
         shape.PinType = SdoShapePinTypes.LeftTop
         shape.Pin = New SdoPoint(x, y)
-        If Not IsNothing(color) AndAlso Not color.Equals(Color.Black) Then
+        If Not color.IsEmpty AndAlso Not color.Equals(Color.Black) Then
             shape.TextColor = color
         End If
         shape.Refresh()
@@ -1019,7 +1019,7 @@ Public Class ReportSheetOf_12
         shape.TextFontBold = True
         shape.PinType = SdoShapePinTypes.LeftTop
         shape.Pin = New SdoPoint(x, y)
-        If Not IsNothing(color) AndAlso Not color.Equals(Color.Black) Then
+        If Not color.IsEmpty AndAlso Not color.Equals(Color.Black) Then
             shape.TextColor = color
         End If
         shape.Refresh()

@@ -582,6 +582,15 @@ Public Class OutputTests
                               End Sub)
         Assert.True(pages(0) > 4)
         Assert.Equal({pages(0), pages(0), pages(0)}, pages)
+        ' The piping and wiring diagram per system (11th page) and the project wiring diagram (15th) name the first control
+        ' wire left of its blue label in their legend's box (only the labels were drawn: a text given no colour was see-through).
+        Dim blue = Function(c As Drawing.Color) c.B > c.R + 80 AndAlso c.B > c.G + 80
+        For Each page In {_previewPages(10), _previewPages(14)}
+            Dim dpi = page.Width / 841.9
+            Dim label = Enumerable.Range(0, page.Height \ 3).SelectMany(Function(y) Enumerable.Range(0, page.Width).Where(Function(x) blue(page.GetPixel(x, y))).Select(Function(x) New Drawing.Point(x, y))).First()
+            Dim frameX = Enumerable.Range(0, label.X).Last(Function(x) Enumerable.Range(label.Y - CInt(5 * dpi), CInt(10 * dpi)).All(Function(y) page.GetPixel(x, y).GetBrightness() < 0.8))
+            Assert.True(Enumerable.Range(frameX + 3, label.X - frameX - 6).Any(Function(x) Enumerable.Range(label.Y - CInt(2 * dpi), CInt(7 * dpi)).Any(Function(y) page.GetPixel(x, y).GetBrightness() < 0.5)), label.ToString())
+        Next
     End Sub
 
     <PrinterFact>

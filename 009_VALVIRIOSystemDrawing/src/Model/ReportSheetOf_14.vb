@@ -621,7 +621,7 @@ Public Class ReportSheetOf_14 : Inherits ReportSheet
         shape.TextFontHeight = 9
         shape.PinType = SdoShapePinTypes.LeftTop
         shape.Pin = New Belnedex.DrawingObjects.SdoPoint(x, y)
-        If Not IsNothing(color) AndAlso Not color.Equals(Color.Black) Then
+        If Not color.IsEmpty AndAlso Not color.Equals(Color.Black) Then
             shape.TextColor = color
         End If
         shape.Refresh()
@@ -646,7 +646,7 @@ Public Class ReportSheetOf_14 : Inherits ReportSheet
         shape.TextFontHeight = 9
         shape.PinType = SdoShapePinTypes.CenterTop
         shape.Pin = New Belnedex.DrawingObjects.SdoPoint(x, y)
-        If Not IsNothing(color) AndAlso Not color.Equals(Color.Black) Then
+        If Not color.IsEmpty AndAlso Not color.Equals(Color.Black) Then
             shape.TextColor = color
         End If
         shape.Refresh()
@@ -661,7 +661,7 @@ Public Class ReportSheetOf_14 : Inherits ReportSheet
         shape.TextFontBold = True
         shape.PinType = SdoShapePinTypes.LeftTop
         shape.Pin = New Belnedex.DrawingObjects.SdoPoint(x, y)
-        If Not IsNothing(color) AndAlso Not color.Equals(Color.Black) Then
+        If Not color.IsEmpty AndAlso Not color.Equals(Color.Black) Then
             shape.TextColor = color
         End If
         shape.Refresh()
