@@ -319,35 +319,34 @@ namespace Belnedex.ExBook.EC
             difference = maxval - minval;
             if (difference != 0)
             {
-                if (maxval + minval <= 1)
+                if (maxval + minval <= 255)
                 {
-                    saturation = difference / (maxval + minval);
+                    saturation = difference * 255 / (maxval + minval);
                 }
                 else
                 {
-                    saturation = difference / (2 - (maxval + minval));
+                    saturation = difference * 255 / (510 - (maxval + minval));
                 }
 
                 if (r == maxval)
                 {
-                    hue = (g - b) / difference;
+                    hue = (g - b) * 60 / difference;
                 }
                 else if (g == maxval)
                 {
-                    hue = 2 + (b - r) / difference;
+                    hue = 120 + (b - r) * 60 / difference;
                 }
                 else if (b == maxval)
                 {
-                    hue = 4 + (r - g) / difference;
+                    hue = 240 + (r - g) * 60 / difference;
                 }
 
-                hue = hue * 60;
                 if (hue < 0)
                 {
                     hue += 360;
                 }
-                // The 0..359 degree hue is rescaled with 360/256 and then masked to 8 bits below.
-                hue = hue * 360 / 256;
+                // The 0..359 degree hue is rescaled with 256/360 and then masked to 8 bits below.
+                hue = hue * 256 / 360;
             }
 
             hue = hue & 255;
