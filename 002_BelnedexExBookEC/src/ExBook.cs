@@ -80,6 +80,9 @@ namespace Belnedex.ExBook.EC
                 this._bookName = "";
                 //Bookを閉じる
                 this._xlbook.Dispose();
+                this._xlbook = new ExcelCreator6.XlsxCreator();
+                this._xlbook.KeyWord = "\x1";
+                this._xlbook.ScaleMode = ExcelCreator6.xlScaleMode.xlScaleA4;
 
                 throw e;
             }
@@ -93,8 +96,12 @@ namespace Belnedex.ExBook.EC
         public bool SaveAs(string saveBookName)
         {
             bool ret = false;
-            // The stream is created before the open check, so the target file is created or
-            // truncated to empty even when no book is open and false is returned.
+            // The stream is created only when a book is open, so the target file is left untouched
+            // when false is returned for that reason.
+            if (!this.IsBookOpened())
+            {
+                return ret;
+            }
             System.IO.FileStream FS = new System.IO.FileStream(saveBookName, System.IO.FileMode.Create);
             try
             {
@@ -106,12 +113,14 @@ namespace Belnedex.ExBook.EC
                     ret = true;
                 }
             }
-            catch
+            catch (Exception e)
             {
+                this.Errors.Add(e.Message);
             }
             finally
             {
                 FS.Close();
+                this._bookName = "";
             }
             return ret;
         }
@@ -127,6 +136,7 @@ namespace Belnedex.ExBook.EC
                 // This also closes the book, so SaveAs and SavePdf cannot both be used on the same
                 // open book.
                 this._xlbook.CloseBook(true, filePath, false);
+                this._bookName = "";
                 ret = true;
             }
             catch (Exception e)
@@ -143,6 +153,7 @@ namespace Belnedex.ExBook.EC
         public void Close()
         {
             this._xlbook.Dispose();
+            this._bookName = "";
         }
 
         /// <summary>
@@ -150,7 +161,7 @@ namespace Belnedex.ExBook.EC
         /// </summary>
         public bool IsBookOpened()
         {
-            // This tracks only the path stored by Open; it is not reset after SaveAs, SavePdf or
+            // This tracks only the path stored by Open; it is reset after SaveAs, SavePdf or
             // Close.
             return (this._bookName.Length > 0);
         }
