@@ -26,7 +26,9 @@ namespace Belnedex.Win.Drawing {
                 BlockTableRecord objOpenState = (BlockTableRecord)currentSpaceId.GetObject((OpenMode)num);
                 try {
                     currentSpaceId = objOpenState.LayoutId;
-                    currentSpaceId = ((Teigha.DatabaseServices.Layout)currentSpaceId.GetObject((OpenMode)num)).CurrentViewportId;
+                    using (Teigha.DatabaseServices.Layout layout = (Teigha.DatabaseServices.Layout)currentSpaceId.GetObject((OpenMode)num)) {
+                        currentSpaceId = layout.CurrentViewportId;
+                    }
                     currentViewportTableRecordId = currentSpaceId;
                 } finally {
                     if ((object)objOpenState != null)
