@@ -118,6 +118,8 @@ namespace Belnedex.Win.Drawing
 
 		private void DrawingPage_MouseWheel(object sender, MouseEventArgs e)
 		{
+			if (_helperDevice == null)
+				return;
 			using (Teigha.GraphicsSystem.View pView = _helperDevice.ActiveView)
 			{
 				Point3d pt;
@@ -154,7 +156,9 @@ namespace Belnedex.Win.Drawing
 				catch (System.Exception ex)
 				{
 
-					_graphics.DrawString(ex.ToString(), new Font("Arial", 16), new SolidBrush(Color.Black), new PointF(150, 150));
+					using (Font font = new Font("Arial", 16))
+					using (SolidBrush brush = new SolidBrush(Color.Black))
+						_graphics.DrawString(ex.ToString(), font, brush, new PointF(150, 150));
 				}
 			}
 		}
@@ -183,6 +187,8 @@ namespace Belnedex.Win.Drawing
 
 		private void DrawingPage_MouseDown(object sender, MouseEventArgs e)
 		{
+			if (_helperDevice == null)
+				return;
 			if (e.Button == MouseButtons.Left && AllowOrbit)
 			{
 				_mouseMode = Mode.Orbit;
@@ -259,6 +265,7 @@ namespace Belnedex.Win.Drawing
 
 		protected override void OnResize(EventArgs e)
 		{
+			base.OnResize(e);
 			ResizeDrawingPage();
 		}
 		#endregion
@@ -380,6 +387,12 @@ namespace Belnedex.Win.Drawing
 			}
 			bool bFileOpenSuccess = true;
 
+
+			if (_helperDevice != null)
+			{
+				_helperDevice.Dispose();
+				_helperDevice = null;
+			}
 
 			if (_Database != null)
 			{
@@ -567,20 +580,29 @@ namespace Belnedex.Win.Drawing
 
 			RXObject.GetClass(typeof(Layout)).DelX(LayoutPaperPE.GetClass());
 
+			if (_layoutManager != null)
+			{
+				_layoutManager.LayoutSwitched -= new Teigha.DatabaseServices.LayoutEventHandler(ReinitGraphDevice);
+				HostApplicationServices.WorkingDatabase = null;
+				_layoutManager = null;
+			}
 
 			if (_graphics != null)
 			{
 				_graphics.Dispose();
+				_graphics = null;
 			}
 
 			if (_helperDevice != null)
 			{
 				_helperDevice.Dispose();
+				_helperDevice = null;
 			}
 
 			if (_Database != null)
 			{
 				_Database.Dispose();
+				_Database = null;
 			}
 
 		}
