@@ -13,9 +13,9 @@ namespace Belnedex.Win.Drawing {
             int pWidth, int pHeight, string filePath,
             Color backGroundColor
             ) {
-            // The bitmap is not disposed after saving.
-            Bitmap b = GetBitmap(database, helperDevice, pWidth, pHeight, backGroundColor);
-            b.Save(filePath);
+            // The bitmap is disposed after saving.
+            using (Bitmap b = GetBitmap(database, helperDevice, pWidth, pHeight, backGroundColor))
+                b.Save(filePath);
         }
         public static void SaveBitmap(Database database,
             int pWidth, int pHeight, string filePath,
@@ -31,11 +31,11 @@ namespace Belnedex.Win.Drawing {
                     using (Dictionary dictionary = d.Properties)
                         dictionary.AtPut("BitPerPixel", new Teigha.Runtime.RxVariant(bit));
 
-                    ContextForDbDatabase argContext = new ContextForDbDatabase(database);
+                    using (ContextForDbDatabase argContext = new ContextForDbDatabase(database)) {
                     argContext.PaletteBackground = backGroundColor;
 
-                    LayoutHelperDevice helperDevice =
-                        LayoutHelperDevice.SetupActiveLayoutViews((Teigha.GraphicsSystem.Device)d, (Context)argContext);
+                    using (LayoutHelperDevice helperDevice =
+                        LayoutHelperDevice.SetupActiveLayoutViews((Teigha.GraphicsSystem.Device)d, (Context)argContext)) {
                     helperDevice.SetLogicalPalette(Teigha.GraphicsSystem.Device.LightPalette);
 
                     System.Drawing.Rectangle r = new System.Drawing.Rectangle(0, 0, pWidth, pHeight);
@@ -58,6 +58,8 @@ namespace Belnedex.Win.Drawing {
                     helperDevice.Update();
 
                     Export_Import.ExportBitmap((Teigha.GraphicsSystem.Device)helperDevice, filePath);
+                    }
+                    }
                 }
             }
         }
