@@ -42,9 +42,9 @@ namespace ST.Common.Diagnosis
                     return;
 
                 // Candidates score below 90 (a missing score counts as 0) and are not functional
-                // words; the lowest score wins. A word with no score object still throws in the
-                // ordering, which the catch below logs.
-                var targetWord = m_wordsList.Where(w => (w.scores?.overall ?? 0f) * m_conversion < 90).Where(w => !FunctionalWord.FunctionalWords.Contains(w.word_parts[0].part)).OrderBy(w => w.scores.overall).FirstOrDefault() as WordsItem;
+                // words; the lowest score wins, a missing score again counting as 0 in the
+                // ordering.
+                var targetWord = m_wordsList.Where(w => (w.scores?.overall ?? 0f) * m_conversion < 90).Where(w => !FunctionalWord.FunctionalWords.Contains(w.word_parts[0].part)).OrderBy(w => w.scores?.overall ?? 0f).FirstOrDefault() as WordsItem;
                 if (targetWord == null)
                     return;
 
