@@ -154,7 +154,7 @@ namespace ST.Common.Models
             // was.
             translations.Add(translation);
 
-            return Translations;
+            return translations;
         }
 
         public async Task<ObservableCollection<Translation>> TranslatePrimarySource(string content, Language sourceLanguage, Language targetLanguage, int iIndex, int jIndex)
