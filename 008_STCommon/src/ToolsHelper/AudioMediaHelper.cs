@@ -57,6 +57,12 @@ namespace ST.Common.ToolsHelper
         private void RecorderStart()
         {
             GlobalUser.WavePlayer?.Stop();
+            if (GlobalUser.Recorder != null)
+            {
+                GlobalUser.Recorder.Stopped -= new EventHandler(this.OnRecorderStopped);
+                GlobalUser.Recorder.Stop();
+                ((object)GlobalUser.Recorder as IDisposable)?.Dispose();
+            }
             // Each start makes a new recorder, and the Stopped handler is attached to that
             // instance.
             GlobalUser.Recorder = new AudioRecorder();
