@@ -20,22 +20,36 @@ namespace ST.Common.ToolsHelper
             GlobalUser.WavePlayer.Play();
         }
 
+        private void ReleaseWavePlayer()
+        {
+            if (GlobalUser.WavePlayer != null)
+            {
+                GlobalUser.WavePlayer.PlaybackStopped -= new EventHandler<StoppedEventArgs>(this.OnPlayQuestionAudioStopped);
+                GlobalUser.WavePlayer.Stop();
+                GlobalUser.WavePlayer.Dispose();
+            }
+            this.m_waveStream?.Dispose();
+            this.m_waveStream = null;
+        }
+
         private void InitDIskWavePlayer(string audioUrl)
         {
             // The old player is stopped before it is replaced, so two outputs never play together.
-            GlobalUser.WavePlayer?.Stop();
+            this.ReleaseWavePlayer();
             GlobalUser.WavePlayer = new WaveOut();
             WaveStream waveStream = new AudioFileReader(audioUrl);
+            this.m_waveStream = waveStream;
             GlobalUser.WavePlayer.Init(waveStream);
         }
 
         private void InitNetWavePlayer(string audioUrl)
         {
-            GlobalUser.WavePlayer?.Stop();
+            this.ReleaseWavePlayer();
             GlobalUser.WavePlayer = new WaveOut();
             // MediaFoundationReader opens the network source, while disk files go through
             // AudioFileReader.
             WaveStream waveProvider = new MediaFoundationReader(audioUrl);
+            this.m_waveStream = waveProvider;
             GlobalUser.WavePlayer.Init(waveProvider);
         }
 
@@ -61,5 +75,6 @@ namespace ST.Common.ToolsHelper
 
         public static readonly AudoiPlayHelper Instance = new AudoiPlayHelper();
         private Action m_playStopedAction;
+        private WaveStream m_waveStream;
     }
 }
