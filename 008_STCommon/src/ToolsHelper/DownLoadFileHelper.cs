@@ -41,6 +41,7 @@ namespace ST.Common.ToolsHelper
             catch (Exception exception)
             {
                 this.DownloadError?.Invoke(this.BindObject, exception.Message);
+                this.m_client?.Dispose();
             }
         }
 
@@ -89,7 +90,7 @@ namespace ST.Common.ToolsHelper
         private void OnDownloadProgressChanged(object sender, DownloadProgressChangedEventArgs e)
         {
             // Progress is reported at most once every 50 ms.
-            if ((DateTime.Now - this.m_lastRefreshDate).TotalMilliseconds >= 50.0)
+            if ((e.TotalBytesToReceive > 0) && ((DateTime.Now - this.m_lastRefreshDate).TotalMilliseconds >= 50.0))
             {
                 // For example, 300 of 1200 bytes gives 25.
                 double num = (((double) e.BytesReceived) / ((double) e.TotalBytesToReceive)) * 100.0;
