@@ -56,14 +56,14 @@ namespace ST.Common.ToolsHelper
                     blnCanGo = true;
                 }
             }
-            if ((!model.CanRedo) && model.CanReSubmit && model.ratio_setting <= 0)
+            if ((!model.CanRedo) && model.CanReSubmit)
             {
                 if (model.status != "3")
                 {
                     blnCanGo = true;
                 }
             }
-            if ((!model.CanRedo) && (!model.CanReSubmit) && model.ratio_setting <= 0)
+            if ((!model.CanRedo) && (!model.CanReSubmit))
             {
                 if (model.exam_status == "0")
                 {
@@ -125,14 +125,14 @@ namespace ST.Common.ToolsHelper
                     blnCanGo = true;
                 }
             }
-            if ((!model.CanRedo) && model.CanReSubmit && model.ratio_setting <= 0)
+            if ((!model.CanRedo) && model.CanReSubmit)
             {
                 if (model.status != "3")
                 {
                     blnCanGo = true;
                 }
             }
-            if ((!model.CanRedo) && (!model.CanReSubmit) && model.ratio_setting <= 0)
+            if ((!model.CanRedo) && (!model.CanReSubmit))
             {
                 if (model.exam_status == "0")
                 {
