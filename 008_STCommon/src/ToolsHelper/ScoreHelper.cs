@@ -54,9 +54,10 @@ namespace ST.Common.ToolsHelper
 			// Kept in a static field so the delegate passed to native code is not collected while
 			// the engine may still call it.
 			callback = new EngineDelegete.EngineCallback(ScoreCallBack);
-			// Throws if no user is signed in, since USER is dereferenced before the
-			// null-coalescing on Mobile.
-			m_engine.Start(m_startParameter, ref id, callback, IntPtr.Zero, GlobalUser.USER.Mobile ?? "99999");
+			// Falls back to "99999" when no user is signed in or the user has no mobile number.
+			m_engine.Start(m_startParameter, ref id, callback, IntPtr.Zero, GlobalUser.USER?.Mobile ?? "99999");
+			try
+			{
 			using (Stream file = new FileStream(m_audioFileFullName, FileMode.Open, FileAccess.Read))
 			{
 				// Skips the first 44 bytes, the size of a standard WAV header, before feeding the
@@ -67,12 +68,24 @@ namespace ST.Common.ToolsHelper
 				file.Read(RIFF, 0, RIFF.Length);
 				while ((c = file.Read(buffer, 0, buffer.Length)) > 0)
 				{
-					// The whole buffer is fed each time, so a final short read also sends leftover
-					// bytes from the previous chunk.
-					m_engine.Feed(buffer);
+					// Only the bytes read in this pass are fed.
+					if (c < buffer.Length)
+					{
+						var chunk = new byte[c];
+						Array.Copy(buffer, chunk, c);
+						m_engine.Feed(chunk);
+					}
+					else
+					{
+						m_engine.Feed(buffer);
+					}
 				}
 			}
-			m_engine.Stop();
+			}
+			finally
+			{
+				m_engine.Stop();
+			}
 		}
         private static EngineDelegete.EngineCallback callback = null;
 
