@@ -220,7 +220,12 @@ Public Class MapiClient
                     ' When no account matches, the item is created but not sent, and the chosen
                     ' address replaces "$1" in the message.
                     If account.Length > 0 Then
-                        mail.SendUsingAccount = account
+                        For Each oAccount As Object In outlookApp.Session.Accounts
+                            If oAccount.SmtpAddress = account Then
+                                mail.SendUsingAccount = oAccount
+                                Exit For
+                            End If
+                        Next
                         mail.Send()
                     Else
                         HasError = True
