@@ -184,7 +184,8 @@ Public Class BaseForm
         ' Menu items are translated only when the drop-down button itself carries a tag.
         For Each i In item.DropDownItems
             If TypeOf i Is ToolStripMenuItem Then
-                i.Text = getString(i.Tag)
+                Dim menuText As String = getString(i.Tag)
+                If Not String.IsNullOrEmpty(menuText) Then i.Text = menuText
             End If
         Next
     End Sub
