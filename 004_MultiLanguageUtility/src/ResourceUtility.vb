@@ -175,9 +175,7 @@ Public Class ResourceUtility
             Dim path = "languageT"
             Dim lang = New ExcelToResourceUtility(path & ".xlsx")
             savePath = lang.GanerateResource(SourceDirectory, langName)
-            If savePath.Length = 0 Then
-                _hasError = True
-            End If
+            _hasError = (savePath.Length = 0)
             ' The table is cleared before reading, so after a failure it is empty or partly
             ' filled rather than still holding the previous language.
             _resource.Clear()
