@@ -300,9 +300,11 @@ Namespace BaseCollections
 
         Public Overridable Function Clone() As TCollection
             ' MemberwiseClone shares the list and dictionary references with the source. It also
-            ' copies the Changed handlers, so the source's subscribers receive the clone's events
-            ' as well.
+            ' copies the Changed handlers, so they are cleared to leave the clone with no
+            ' subscribers.
             Dim clonedCollection As TCollection = Me.MemberwiseClone
+            Dim clonedBase As FixedKeyCollectionBase(Of TCollection, TKey, TItem) = clonedCollection
+            clonedBase.ChangedEvent = Nothing
             ' New lists are needed here. Without them, Import would clear the source's own lists.
             ' The cloned items are new objects, but Import copies each Image reference, so those
             ' images are shared.
