@@ -483,7 +483,7 @@ Public Class DirectDXFConstants
     Public Const [GC_SPLINE_フィットの数] As Short = 74
     Public Const [GC_SPLINE_ノット許容差] As Short = 42
     Public Const [GC_SPLINE_制御点許容差] As Short = 43
-    Public Const [GC_SPLINE_フィット許容差] As Short = 43
+    Public Const [GC_SPLINE_フィット許容差] As Short = 44
     Public Const [GC_SPLINE_開始接線X] As Short = 12
     Public Const [GC_SPLINE_開始接線Y] As Short = 22
     Public Const [GC_SPLINE_開始接線Z] As Short = 32
