@@ -186,6 +186,7 @@ Public Class DirectDXFStream
             Else
                 If (GetHeaderACADVER(Items) >= "AC1021") Then  '2007以降
                     ActiveEncoding = _utf8Encoding
+                    fs.Position = 0
                     result = False
                 End If
             End If
@@ -306,7 +307,7 @@ Public Class DirectDXFStream
             ' a successful read.
             RaiseEvent Progress(Me, New SdoProgressEventArgs(val))
 
-            sr = New System.IO.StreamReader(fs, ActiveEncoding)
+            sr = New System.IO.StreamReader(fs, ActiveEncoding, True, 1024, True)
 
             Dim streamFileSize As Long = 0
             ' The stream must report a non-zero Length, because the percentage divides by it.
@@ -358,13 +359,15 @@ Public Class DirectDXFStream
 
                     '制御グループコードの追加
                     valText = sr.ReadLine()
-                    ' Any other code appends its pair to the most recent item.
-                    item.Values.Add(valCode, valText)
+                    ' Any other code appends its pair to the most recent item. Pairs before the
+                    ' first item are skipped.
+                    If (item IsNot Nothing) Then
+                        item.Values.Add(valCode, valText)
+                    End If
                 End If
             End While
 
-            ' Closing the reader also closes the stream it wraps, including a stream passed in by
-            ' the caller.
+            ' Closing the reader leaves the stream it wraps open. The caller of this method closes it.
             sr.Close()
 
             result = True
