@@ -388,7 +388,7 @@ Public Class DirectJWWConstants
             UDColorName(14) = "lavender"
             UDColorName(15) = "lightgray"
             UDColorName(16) = "darkgray"
-            For i As Integer = 0 To 256
+            For i As Integer = 17 To 256
                 UDColorName(i) = ""
             Next i
 
