@@ -491,14 +491,19 @@ Public Class DirectJWWforPage
                     'イメージファイルがない場合
                 End Try
                 If Not imageInfo Is Nothing Then
-                    Dim img As SdoDivideImage = SdoDivideImage.FromImageInfo(imageInfo)
-                    If Not img Is Nothing Then
-                        Dim shapeObj As SdoShape = page.Shapes.AddImage(location, size, img, layerObj.Key)
-                        imageInfo.Dispose()
-                        shapeObj.Refresh()
-                        addedShapeList.Add(shapeObj)
-                        _loadJWWDataRangeRect.AddMaxMin(shapeObj.RectRegion)
-                    End If
+                    Try
+                        Dim img As SdoDivideImage = SdoDivideImage.FromImageInfo(imageInfo)
+                        If Not img Is Nothing Then
+                            Dim shapeObj As SdoShape = page.Shapes.AddImage(location, size, img, layerObj.Key)
+                            imageInfo.Dispose()
+                            imageInfo = Nothing
+                            shapeObj.Refresh()
+                            addedShapeList.Add(shapeObj)
+                            _loadJWWDataRangeRect.AddMaxMin(shapeObj.RectRegion)
+                        End If
+                    Finally
+                        If Not imageInfo Is Nothing Then imageInfo.Dispose()
+                    End Try
                 End If
             End If
         End If
@@ -973,6 +978,7 @@ Public Class DirectJWWforPage
 
     Protected Function RemoveControlCharacter(textData As TextData) As String
         Dim newText As String = ""
+        _controlCharacter = True
         For i As Integer = 0 To textData.Text.Length - 1 Step 1
             newText &= CheckControlCharacter(textData, i)
         Next
@@ -988,7 +994,7 @@ Public Class DirectJWWforPage
     Protected Function CheckControlCharacter(textData As TextData, ByRef position As Integer) As String
         Dim isControlCharacterNextData As Boolean = False
         Dim text As String = ""
-        If textData.Text.Substring(position, 1) = "^" Then
+        If textData.Text.Substring(position, 1) = "^" AndAlso position + 1 < textData.Text.Length Then
             If _controlCharacter OrElse textData.Text.Substring(position + 1, 1) = "^" Then
                 Select Case textData.Text.Substring(position + 1, 1)
                     Case "*"   '下線の開始、終了
@@ -1001,7 +1007,7 @@ Public Class DirectJWWforPage
                         isControlCharacterNextData = True
                     Case "$"
                         '表示せん不可能なので読込んでよい
-                        Dim sunpou1 As String = textData.Text.Substring(position + 2, 1)
+                        Dim sunpou1 As String = Mid(textData.Text, position + 3, 1)
                         Dim suu As Integer = CInt(Val(sunpou1))
                         If 1 <= suu AndAlso suu <= 9 Then isControlCharacterNextData = True
                         If isControlCharacterNextData Then
@@ -1767,7 +1773,7 @@ Public Class DirectJWWforPage
                                     intCnt = intCnt + 1
                                 Case "$"
                                     Select Case Mid(textData.Text, intCnt + 2, 1)
-                                        Case 1 To 9
+                                        Case "1", "2", "3", "4", "5", "6", "7", "8", "9"
                                             intCnt = intCnt + 2
                                         Case Else
                                             shuLen = CSng(shuLen + textData.SizeX + textData.Kankaku)
@@ -1851,6 +1857,15 @@ Public Class DirectJWWforPage
 		Public Sub Initialize(ByRef header As DirectJWWHeader, ByRef objControl As Windows.Forms.Control)
 
             DrawObject = objControl
+            If DrawGraphics IsNot Nothing Then
+                DrawGraphics.Dispose()
+                DrawGraphics = Nothing
+            End If
+            If PenStyle IsNot Nothing Then
+                For Each oldPen As Drawing.Pen In PenStyle
+                    If oldPen IsNot Nothing Then oldPen.Dispose()
+                Next
+            End If
             If TypeName(objControl) <> "PrintDocument" Then
                 DrawGraphics = objControl.CreateGraphics
                 DpiX = DrawGraphics.DpiX
