@@ -68,7 +68,7 @@ Public Module Gdi32
 
     Public Enum DIBColorUses As UInteger
         DIB_RGB_COLORS = 0
-        DIB_PAL_COLORS = 2
+        DIB_PAL_COLORS = 1
     End Enum
 
     Public Enum Rops As Integer
