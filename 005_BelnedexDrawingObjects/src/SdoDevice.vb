@@ -149,10 +149,10 @@ Public NotInheritable Class SdoDevice
         End Get
         Set(value As Double)
             _viewWorldWidth = value
-            _surface.Graph.RenderingOrigin = GetDevicePoint(0, 0) 'アトリビュートの基点と元のW基準点をあわせる。
             ' This is pixels per world unit, e.g. 800 px / 200 world = 4. A width of 0 gives
             ' positive infinity, not an exception.
             _viewWorldPerDeviceX = _graphicsSize.Width / value
+            _surface.Graph.RenderingOrigin = GetDevicePoint(0, 0) 'アトリビュートの基点と元のW基準点をあわせる。
             _isViewWorldRectRegionEmpty = True
         End Set
     End Property
@@ -162,10 +162,10 @@ Public NotInheritable Class SdoDevice
         End Get
         Set(value As Double)
             _viewWorldHeight = value
-            _surface.Graph.RenderingOrigin = GetDevicePoint(0, 0) 'アトリビュートの基点と元のW基準点をあわせる。
             ' The sign is negative because device y grows downward while world y grows upward,
             ' e.g. 600 px / 150 world = −4.
             _viewWorldPerDeviceY = -(_graphicsSize.Height / value)
+            _surface.Graph.RenderingOrigin = GetDevicePoint(0, 0) 'アトリビュートの基点と元のW基準点をあわせる。
             _isViewWorldRectRegionEmpty = True
         End Set
     End Property
@@ -510,6 +510,7 @@ Public NotInheritable Class SdoDevice
     End Sub
     Public Sub DrawLines(pen As Pen, ps As SdoPointCollection)
         Dim dpList() As Point = Me.GetDevicePoints(ps)
+        If dpList Is Nothing Then : Return : End If
         ' Exactly two points go through DrawLineDevice so that coincident endpoints still draw a
         ' dot.
         If dpList.Length = 2 Then
@@ -532,9 +533,11 @@ Public NotInheritable Class SdoDevice
     Public Sub DrawPolygon(pen As Pen, region As SdoRegion)
         ' DrawLines does not close the ring. An outline is closed only when its last point repeats
         ' its first.
-        Me._surface.Graph.DrawLines(pen, Me.GetDevicePoints(region.Points))
+        Dim dps() As Point = Me.GetDevicePoints(region.Points)
+        If dps IsNot Nothing Then Me._surface.Graph.DrawLines(pen, dps)
         For i As Integer = 0 To region.ChildPointCount - 1
-            Me._surface.Graph.DrawLines(pen, Me.GetDevicePoints(region.ChildPoints(i)))
+            dps = Me.GetDevicePoints(region.ChildPoints(i))
+            If dps IsNot Nothing Then Me._surface.Graph.DrawLines(pen, dps)
         Next
     End Sub
     Public Sub DrawPolygon(pen As Pen, region As SdoRegion, offsetX As Double, offsetY As Double)
