@@ -43,6 +43,7 @@ Public NotInheritable Class SdoDeviceSurface
     '▲▲▲▲▲▲ Dispose ▲▲▲▲▲▲'
 
     Private Function CreateGraphics(ByVal bmp As Bitmap) As Graphics
+        If bmp Is Nothing Then : Return Nothing : End If
         Dim g As Graphics = System.Drawing.Graphics.FromImage(bmp) '↓gdiDc=IntPtr.Zero
         If bmp IsNot Nothing Then
             _surfaceSize = bmp.Size
