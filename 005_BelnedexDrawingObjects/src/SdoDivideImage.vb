@@ -189,7 +189,7 @@ Public Class SdoDivideImage
 		destPs(0) = device.GetDevicePoint(destP1.X, destP2.Y)
 		destPs(1) = device.GetDevicePoint(destP2.X, destP2.Y)
 		destPs(2) = device.GetDevicePoint(destP1.X, destP1.Y)
-		Me.DrawImage(device.Graph, destPs, imageZoomQuality, Nothing)
+		Me.DrawImage(device.Graph, destPs, imageZoomQuality, imageAttr)
 	End Sub
 
 	''' <summary>
@@ -276,6 +276,8 @@ Public Class SdoDivideImage
 				newP1 = SdoTools.GetRotationPoint(p1, about, lineAngle)
 				resultImageP4.X = newP1.X
 				resultImageP4.Y = newP1.Y
+				tmp1 = resultImageOrigin
+				tmp2 = resultImageOrigin
 				' tmp1 and tmp2 become the axis-aligned bounds of the four rotated corners.
 				' Without rotation they stay the unrotated corners.
 				If resultImageEnd.X < tmp1.X Then
@@ -470,10 +472,10 @@ Public Class SdoDivideImage
 		Dim divideImage As SdoDivideImage = Nothing
 		If bytes IsNot Nothing Then
 			Dim itemCount As Integer = SerializeTools.ToInteger(bytes, startIndex)
-			' A count of zero or less returns Nothing without reading width or height.
+			Dim imageWidth As Integer = SerializeTools.ToInteger(bytes, startIndex)
+			Dim imageHeight As Integer = SerializeTools.ToInteger(bytes, startIndex)
+			' A count of zero or less returns Nothing after reading width and height.
 			If itemCount > 0 Then
-				Dim imageWidth As Integer = SerializeTools.ToInteger(bytes, startIndex)
-				Dim imageHeight As Integer = SerializeTools.ToInteger(bytes, startIndex)
 				divideImage = New SdoDivideImage(imageWidth, imageHeight)
 				For i As Integer = 0 To itemCount - 1
 					Dim item1 As SdoDivideImageItem = SdoDivideImageItem.Deserialize(bytes, startIndex)
@@ -510,14 +512,16 @@ Public Class SdoDivideImage
 	Public Shared Function FromImageInfo(ByVal sourceImageInfo As SdoImageInfo, ByRef retException As Exception) As SdoDivideImage
 		Dim result As SdoDivideImage = New SdoDivideImage(sourceImageInfo.Width, sourceImageInfo.Height)
 		retException = Nothing
+		Dim workBitmap As Bitmap = Nothing
+		Dim g As Graphics = Nothing
 		Try
 			Dim sourceBitmap As Bitmap = TryCast(sourceImageInfo.Image, Bitmap)
 			If sourceBitmap IsNot Nothing Then
 				' The source is redrawn into a 96 dpi bitmap of the same pixel size, so Clone
 				' works in exact pixels whatever the source resolution.
-				Dim workBitmap As Bitmap = New Bitmap(sourceBitmap.Width, sourceBitmap.Height)
+				workBitmap = New Bitmap(sourceBitmap.Width, sourceBitmap.Height)
 				workBitmap.SetResolution(96, 96)
-				Dim g As Graphics = Graphics.FromImage(workBitmap)
+				g = Graphics.FromImage(workBitmap)
 				g.DrawImage(sourceBitmap, 0, 0, workBitmap.Width, workBitmap.Height)
 				g.Dispose()
 				' Example: for 2500 by 1500 there are columns at x 0, 1024 and 2048 with widths
@@ -574,6 +578,11 @@ Public Class SdoDivideImage
 			End If
 		Catch e As Exception
 			retException = e
+			If g IsNot Nothing Then g.Dispose()
+			If workBitmap IsNot Nothing Then workBitmap.Dispose()
+			For Each divideImage1 As SdoDivideImageItem In result.Items
+				If divideImage1.ImageInfo IsNot Nothing AndAlso divideImage1.ImageInfo.Image IsNot Nothing Then divideImage1.ImageInfo.Image.Dispose()
+			Next
 			result = Nothing
 		End Try
 		Return result
