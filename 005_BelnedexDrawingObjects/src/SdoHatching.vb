@@ -272,6 +272,7 @@ Public Class SdoHatching
         Dim device As SdoDevice = d.Device
         Dim rgn As SdoRectRegion = parentShape.RectRegion
         Dim interval As Double = LineInterval
+        If Not (interval > 0) Then Return
         Dim width As Single = LineWidth
 
         Dim pen As SdoDrawPen = parentShape.CreateDrawPen _
@@ -290,8 +291,8 @@ Public Class SdoHatching
                 ' Strips are built axis-aligned and the path is then rotated -45 degrees around
                 ' p0. Their length is the rectangle's diagonal plus the line width, centred on the
                 ' rotated center. The strip ends therefore fall outside the region and only the
-                ' long sides survive the clip. The interval must be positive; at 0, len1 stays 0
-                ' and the loop never exits.
+                ' long sides survive the clip. Draw returns before this point unless the interval
+                ' is positive.
                 If _pattern = Patterns.ForwardDiagonal OrElse _pattern = Patterns.Diamond Then
                     Dim gp As New GraphicsPath(FillMode.Winding)
                     Dim distance As Double = _
@@ -321,6 +322,7 @@ Public Class SdoHatching
                     matrix = New Matrix
                     matrix.RotateAt(-45, device.GetDevicePoint(p0))
                     gp.Transform(matrix)
+                    matrix.Dispose()
                     g.DrawPath(pen.Pen, gp)
                     gp.Dispose()
                 End If
@@ -352,6 +354,7 @@ Public Class SdoHatching
                     matrix = New Matrix
                     matrix.RotateAt(45, device.GetDevicePoint(p0))
                     gp.Transform(matrix)
+                    matrix.Dispose()
                     g.DrawPath(pen.Pen, gp)
                     gp.Dispose()
                 End If
