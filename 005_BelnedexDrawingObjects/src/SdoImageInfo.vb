@@ -262,8 +262,8 @@ Public Class SdoImageInfo
                 exAfter = ex2
             End Try
 
-            'オブジェクトから取得完了後に正常、異常によらず解放
-            If ms IsNot Nothing Then
+            'Imageはストリームに依存するため、取得に失敗した場合のみ解放
+            If exAfter IsNot Nothing AndAlso ms IsNot Nothing Then
                 ms.Close()
                 ms.Dispose()
             End If
