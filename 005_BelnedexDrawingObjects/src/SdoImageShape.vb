@@ -287,6 +287,16 @@ Public Class SdoImageShape
                 Me.DivideImage = SdoDivideImage.Deserialize(divideImageBytes, index)
             End If
         End If
+
+        Dim reverseHorizonBytes() As Byte = TryCast(datas("IsReverseHorizon"), Byte())
+        If reverseHorizonBytes IsNot Nothing AndAlso reverseHorizonBytes.Length > 0 Then
+            _isReverseHorizon = BitConverter.ToBoolean(reverseHorizonBytes, 0)
+        End If
+
+        Dim reverseVerticalBytes() As Byte = TryCast(datas("IsReverseVertical"), Byte())
+        If reverseVerticalBytes IsNot Nothing AndAlso reverseVerticalBytes.Length > 0 Then
+            _isReverseVertical = BitConverter.ToBoolean(reverseVerticalBytes, 0)
+        End If
     End Sub
 
     ''' <summary>
@@ -353,7 +363,11 @@ Public Class SdoImageShape
                     End If
                 Else
                     'モノクロ作画
-                    device.DrawLines(pen, imageShape.WorkDatas)
+                    Dim outline As SdoPointCollection = imageShape.WorkDatas.Clone()
+                    If outline.Count > 0 Then
+                        outline.Add(outline.Item(0))
+                    End If
+                    device.DrawLines(pen, outline)
                     pen.Dispose()
                 End If
 
