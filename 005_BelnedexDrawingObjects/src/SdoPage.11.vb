@@ -656,6 +656,9 @@ Partial Public NotInheritable Class SdoPage
     ''' </summary>
     Private Sub DrawSearchPointSnapMark(ByVal searchPointDatas As SdoSearchPointDatas, ByVal searchFoundPointDatas As SdoSearchFoundPointDatas)
 
+        Dim snap As SdoAllowSnaps = searchPointDatas.AllowSnaps
+        If snap Is Nothing Then snap = New SdoAllowSnaps
+
         With searchPointDatas
             ' In right-angle mode no pole line is drawn. A pole alignment only changes the mark
             ' style passed to DrawSnapMark.
@@ -666,9 +669,8 @@ Partial Public NotInheritable Class SdoPage
                                               searchFoundPointDatas.RightAngleNearConnectPoint, _
                                               searchFoundPointDatas.RightAngleNearConnectPoints)
                     If .SearchPrevPointFlag = True Then
-                        ' AllowSnaps is read here without a Nothing check, unlike in SearchPoint,
-                        ' so callers must set it.
-                        If searchPointDatas.AllowSnaps.PolePoint = True AndAlso _
+                        ' A missing AllowSnaps is treated as default settings, as in SearchPoint.
+                        If snap.PolePoint = True AndAlso _
                                 IsPoleLine(.SearchPrevPoint, _
                                 searchFoundPointDatas.FoundPoint) = True Then
 
@@ -687,7 +689,7 @@ Partial Public NotInheritable Class SdoPage
             Else
                 If .SearchPrevPointFlag = True Then
                     If searchFoundPointDatas.SnapType <> 0 Then
-                        If searchPointDatas.AllowSnaps.PolePoint = True AndAlso _
+                        If snap.PolePoint = True AndAlso _
                                 IsPoleLine(.SearchPrevPoint, _
                                 searchFoundPointDatas.FoundPoint) = True Then
 
@@ -709,7 +711,7 @@ Partial Public NotInheritable Class SdoPage
                     Else
                         ' With a previous point, the pole line and its mark are drawn even when no
                         ' snap was found, as long as the point lies on a pole line.
-                        If searchPointDatas.AllowSnaps.PolePoint = True AndAlso _
+                        If snap.PolePoint = True AndAlso _
                                 IsPoleLine(.SearchPrevPoint, _
                                 searchFoundPointDatas.FoundPoint) = True Then
 
@@ -915,7 +917,7 @@ Partial Public NotInheritable Class SdoPage
                     If SdoTools.GetLineIntersectPoint(linePoint1, linePoint2, sp, ep, ip) = True Then
                         ' The crossing counts only if it lies within deltaY of the search point.
                         If ip.Y >= searchPoint.Y - deltaY AndAlso ip.Y <= searchPoint.Y + deltaY Then
-                            foundPoint.Y = ip.Y
+                            foundPoint = ip
                             fY = True
                         End If
                     End If
@@ -931,7 +933,7 @@ Partial Public NotInheritable Class SdoPage
                     Dim ip As New SdoPoint
                     If SdoTools.GetLineIntersectPoint(linePoint1, linePoint2, sp, ep, ip) = True Then
                         If ip.X >= searchPoint.X - deltaX AndAlso ip.X <= searchPoint.X + deltaX Then
-                            foundPoint.X = ip.X
+                            foundPoint = ip
                             fX = True
                         End If
                     End If
