@@ -949,7 +949,7 @@ Partial Public NotInheritable Class SdoPage
         End If
 
         If undoEditShapeList.Count > 0 Then
-            OrganizeParentChildRelationship(undoDeleteShapeList)
+            OrganizeParentChildRelationship(undoEditShapeList)
 
             '再生成するシェイプがキーに含まれていない場合は削除
             For i As Integer = undoEditShapeList.Count - 1 To 0 Step -1
