@@ -1237,6 +1237,7 @@ Partial Public NotInheritable Class SdoPage
                 seq -= 1
             Loop
         End If
+        gridPen.Dispose()
         device.Graph.SmoothingMode = antiAliasMode
     End Sub
 
