@@ -285,9 +285,9 @@ Partial Public NotInheritable Class SdoPage
     Else
       Dim startAngle As Double = SdoMath.RepairRadians(SdoTools.GetLineAngle(centerPt, searchStartPoint))
       Dim endAngle As Double = SdoMath.RepairRadians(SdoTools.GetLineAngle(centerPt, searchEndPoint))
-      ' The angle from start to end is cut down to whole 45° steps with Floor. For example, start
+      ' The angle from start to end is rounded to the nearest whole 45° step. For example, start
       ' at 0° and end at 100° gives 100/45 = 2.22, so the step count is 2 and the snap is at 90°.
-      Dim stepCount As Integer = CInt(Math.Floor(SdoMath.RepairRadians(endAngle - startAngle) / (Math.PI / 4)))
+      Dim stepCount As Integer = CInt(Math.Round(SdoMath.RepairRadians(endAngle - startAngle) / (Math.PI / 4)))
       Dim snapAngle As Double = (Math.PI / 4) * stepCount
       Dim snapPoint As SdoPoint = searchStartPoint.ToRotation(centerPt, snapAngle)
       ' Both points are turned by -endAngle about the centre, which lays the centre-to-end line on
