@@ -690,6 +690,7 @@ Exit_function:
                                        _actionMouseMoveLocation.Y, _
                                        _actionMouseMoveLocation.X + addedShape.TextFontHeight * 10, _
                                        _actionMouseMoveLocation.Y + addedShape.TextFontHeight)
+            rectPenConstruction.Dispose()
 
             'テキストシェイプのダイナミックカーソルが表示される
             RefreshWindowSurface()
@@ -836,16 +837,17 @@ Exit_Function:
             Else
                 '追加の場合
 
+                'アンドゥバッファの作成およびコレクションへの追加
+                Dim undoBuffer As SdoUndoBuffer = _undoBuffers.Create()
+                undoBuffer.AddShape(SdoUndoActionTypes.Edit, activeShape.Key, True, False)
+                _undoBuffers.Add(undoBuffer)
+
                 '既存の機能点の削除
                 Dim functionPointExist As Integer = _
                     activeShape.FunctionPointFirstIndex(SdoFunctionPointTypes.LocationPoint)
                 ' A negative index means the shape has no location point yet.
                 If functionPointExist >= 0 Then activeShape.FunctionPoints.Remove(functionPointExist)
 
-                'アンドゥバッファの作成およびコレクションへの追加
-                Dim undoBuffer As SdoUndoBuffer = _undoBuffers.Create()
-                undoBuffer.AddShape(SdoUndoActionTypes.Edit, activeShape.Key, True, False)
-                _undoBuffers.Add(undoBuffer)
                 activeShape.FunctionPoints.Add(SdoFunctionPointTypes.LocationPoint, _
                                                 _actionMouseMoveLocation.X, _
                                                 _actionMouseMoveLocation.Y, _
