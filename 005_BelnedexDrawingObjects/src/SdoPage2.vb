@@ -311,40 +311,38 @@ Partial Public NotInheritable Class SdoPage
 		_windowPanel.BackColor = System.Drawing.SystemColors.Control
 		ownerContainer.Controls.Add(_windowPanel)
 
-		' 縦横スクロールバーを表示する場合
-		If _windowScrollbarVisible Then
-			' 縦スクロールバーを作成する。
-			_windowVScrollBar = New VScrollBar
-			With _windowVScrollBar
-				.Minimum = -32767
-				' Minimum is set before Value so that -32767 is within range when it is
-				' assigned; ScrollBar.Value throws outside Minimum..Maximum. Tag holds "1"
-				' only during this Value assignment and is cleared before Maximum is set.
-				.Tag = "1"
-				.Value = .Minimum
-				.Tag = ""
-				.Maximum = 0
-			End With
-			_windowPanel.Controls.Add(_windowVScrollBar)
+		' 縦横スクロールバーを作成する。表示／非表示は ResizeWindow で設定する。
+		' 縦スクロールバーを作成する。
+		_windowVScrollBar = New VScrollBar
+		With _windowVScrollBar
+			.Minimum = -32767
+			' Minimum is set before Value so that -32767 is within range when it is
+			' assigned; ScrollBar.Value throws outside Minimum..Maximum. Tag holds "1"
+			' only during this Value assignment and is cleared before Maximum is set.
+			.Tag = "1"
+			.Value = .Minimum
+			.Tag = ""
+			.Maximum = 0
+		End With
+		_windowPanel.Controls.Add(_windowVScrollBar)
 
-			' 横スクロールバーを作成する。
-			_windowHScrollBar = New HScrollBar
-			With _windowHScrollBar
-				.Minimum = 0
-				.Tag = "1"
-				.Value = .Minimum
-				.Tag = ""
-				' 65535 \ 2 = 32767, so the horizontal bar spans 0..32767 and the vertical bar
-				' spans -32767..0, giving both 32767 units.
-				.Maximum = UShort.MaxValue \ 2 ' 横スクロールバーの大きさをおおよそ縦スクロールバーの大きさにする。
-			End With
-			_windowPanel.Controls.Add(_windowHScrollBar)
+		' 横スクロールバーを作成する。
+		_windowHScrollBar = New HScrollBar
+		With _windowHScrollBar
+			.Minimum = 0
+			.Tag = "1"
+			.Value = .Minimum
+			.Tag = ""
+			' 65535 \ 2 = 32767, so the horizontal bar spans 0..32767 and the vertical bar
+			' spans -32767..0, giving both 32767 units.
+			.Maximum = UShort.MaxValue \ 2 ' 横スクロールバーの大きさをおおよそ縦スクロールバーの大きさにする。
+		End With
+		_windowPanel.Controls.Add(_windowHScrollBar)
 
-			' コーナーの PictureBox を作成する。
-			_windowCornerPanel = New WindowCornerPanel
-			_windowCornerPanel.BackColor = System.Drawing.SystemColors.Control
-			_windowPanel.Controls.Add(_windowCornerPanel)
-		End If
+		' コーナーの PictureBox を作成する。
+		_windowCornerPanel = New WindowCornerPanel
+		_windowCornerPanel.BackColor = System.Drawing.SystemColors.Control
+		_windowPanel.Controls.Add(_windowCornerPanel)
 
 		' 描画を行う PictureBox を作成する。
 		_windowPictureBox = New WindowPictureBox
@@ -821,6 +819,7 @@ Partial Public NotInheritable Class SdoPage
 				' have created them.
 				_windowHScrollBar.Visible = value
 				_windowVScrollBar.Visible = value
+				_windowCornerPanel.Visible = value
 				Me.ResizeWindowPictureBox()
 			End If
 		End Set
