@@ -551,7 +551,7 @@ Public Class SdoPointCollection
         For i = 0 To Me._count - 2
             ret.Add(New SdoLine(Me.Item(i), Me.Item(i + 1)))
         Next i
-        If close = True Then
+        If close = True AndAlso Me._count > 0 Then
             ret.Add(New SdoLine(Me.Item(Me._count - 1), Me.Item(0)))
         End If
         Return ret
