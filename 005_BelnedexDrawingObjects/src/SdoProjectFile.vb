@@ -76,11 +76,11 @@ Partial Public NotInheritable Class SdoPage
 
 												Dim distance = SdoTools.GetPointDistance(line1P2, tempCrossPoint)
 												If distance > 0 Then
-													' Either test can replace the candidate: a nearer
-													' crossing or a shorter end segment. Both shapes are
+													' The crossing nearest its tip wins; a shorter end
+													' segment only breaks a tie. Both shapes are
 													' checked, so either selected line may end up
 													' trimmed.
-													If distance < baseCrossPointDistance OrElse lines1(i1).Length() < baseLength Then
+													If distance < baseCrossPointDistance OrElse (distance = baseCrossPointDistance AndAlso lines1(i1).Length() < baseLength) Then
 														baseShape = shape1
 														baseLength = lines1(i1).Length()
 														baseCrossPoint = tempCrossPoint
