@@ -272,6 +272,9 @@ Public Class SdoRoot
 			Return Me._paperHeaderFont
 		End Get
            Set(ByVal value As Font)
+               If Me._paperHeaderFont IsNot Nothing AndAlso Me._paperHeaderFont IsNot value Then
+                   Me._paperHeaderFont.Dispose()
+               End If
                Me._paperHeaderFont = value
            End Set
 	End Property
