@@ -217,9 +217,9 @@ Public NotInheritable Class SdoSerializeData
                 Dim aEnumerator As Dictionary(Of String, Object).Enumerator = a._datas.GetEnumerator()
                 While aEnumerator.MoveNext()
                     Dim pair As KeyValuePair(Of String, Object) = aEnumerator.Current
-                    ' Values in b are fetched by a's keys through Item, which yields Nothing
-                    ' for a key that b lacks.
-                    If Not CompareObject(pair.Value, b(pair.Key)) Then
+                    ' Item yields Nothing for a key that b lacks, so Contains is checked
+                    ' first and a missing key counts as a mismatch.
+                    If (Not b.Contains(pair.Key)) OrElse (Not CompareObject(pair.Value, b(pair.Key))) Then
                         result = False
                         Exit While
                     End If
