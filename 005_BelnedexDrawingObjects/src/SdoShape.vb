@@ -1015,10 +1015,10 @@ Imports System.Xml
     '子
     For Each childKey As Integer In Me.ChildShapeKeys
       Me._ownerCollection.Item(childKey).DrawMoving(d, offsetX, offsetY)
-
-      'FunctionPoint
-      Me.DrawFunctionPoints(d, offsetX, offsetY)
     Next
+
+    'FunctionPoint
+    Me.DrawFunctionPoints(d, offsetX, offsetY)
   End Sub
 
   ''' <summary>
@@ -1358,6 +1358,7 @@ Imports System.Xml
         Dim gp As New System.Drawing.Drawing2D.GraphicsPath
         gp.AddPolygon(ps)
         rtnRegion = New System.Drawing.Region(gp)
+        gp.Dispose()
 
         '子(穴の部分)
         For i As Integer = 0 To Me.WorkDataChildCount - 1
@@ -1527,7 +1528,7 @@ Imports System.Xml
             rtn.X = Me.Width
         End Select
         'Y方向
-        Select Case Me._pinType
+        Select Case pinType
           Case SdoShapePinTypes.LeftTop, SdoShapePinTypes.CenterTop, SdoShapePinTypes.RightTop
             rtn.Y = Me.Height
           Case SdoShapePinTypes.LeftMiddle, SdoShapePinTypes.CenterMiddle, SdoShapePinTypes.RightMiddle
@@ -2815,6 +2816,7 @@ Imports System.Xml
                   foundLinePoint1 = .Item(firstPoint)
                   foundLinePoint2 = .Item(j)
                   ret = True
+                  i = WorkDataChildCount
                   Exit For
                 End If
               End If
