@@ -1826,7 +1826,6 @@ Public Class SdoShapeCollection
                                         regionAreas(workAreaIndex) = SdoTools.GetPolygonArea(regionLines.Item(workAreaIndex))
                                         If regionAreas(workAreaIndex) > -1.0E-08 AndAlso regionAreas(workAreaIndex) < 1.0E-08 Then
                                             regionLines.Item(workAreaIndex).Clear()
-                                            Exit For
                                         End If
                                     End If
                                 Next
@@ -3062,6 +3061,7 @@ Public Class SdoShapeCollection
                 End If
             End If
         Next
+        pen.Dispose()
     End Sub
 
     ''' <summary>
@@ -3118,7 +3118,7 @@ Public Class SdoShapeCollection
     ''' </summary>
     Public Sub RefreshSelectionByLayerChanged()
         For Each s As SdoShape In Selection
-            If Me.Contains(s) AndAlso s.Layer.CanEdit Then
+            If Me.Contains(s) AndAlso Not s.Layer.CanEdit Then
                 Selection.Remove(s)
             End If
         Next
