@@ -262,12 +262,13 @@ Public Class SdoShapeSelection
     ''' <returns>なければNothingを返します</returns>
     ''' <remarks></remarks>
     Public Function FirstTopMostShape() As SdoShape
-        ' There is no early exit, so the result is the last top-level shape in selection order, or
-        ' Nothing if none is selected.
+        ' The loop exits at the first top-level shape in selection order, or returns Nothing if
+        ' none is selected.
         Dim first As SdoShape = Nothing
         For Each shape As SdoShape In _items
             If shape.ParentShape Is Nothing Then
                 first = shape
+                Exit For
             End If
         Next
         Return first
@@ -1118,10 +1119,12 @@ Public Class SdoShapeSelection
     ''' <remarks></remarks>
     Public Sub Refresh()
         Dim addList As New SdoShapeList
-        ' Indexes are walked backwards because Remove shrinks _items. Additions are collected in
-        ' addList and made after the loop, so new entries are not revisited.
-        For sNo As Integer = Me._items.Count - 1 To 0 Step -1 '上位優先
-            Dim shape As SdoShape = Me._items(sNo)
+        ' A copy of _items is walked backwards because Remove can drop several entries.
+        ' Additions are collected in addList and made after the loop, so new entries are not
+        ' revisited.
+        Dim items As SdoShape() = Me._items.ToArray()
+        For sNo As Integer = items.Length - 1 To 0 Step -1 '上位優先
+            Dim shape As SdoShape = items(sNo)
             If shape.ParentShapeKey = -1 Then
                 '単独選択の場合
                 Dim tree As SdoShapeList = shape.GetAllChildShapeList
