@@ -426,7 +426,7 @@ Public Class SdoTextShape
     ''' 文字のインチ単位での高さを取得します。(指定されたDPIにおけるインチ換算)
     ''' </summary>
     Public Overridable Function GetTextFontSizeInch(ByVal dpi As Single) As Single
-        Return Me.TextFontHeight / dpi
+        Return Me.TextFontHeight / 25.4!
     End Function
 
     Public Shared Function GetTextFontSize(ByVal deviceHeight As Single, ByVal dpi As Single) As Single
@@ -512,6 +512,7 @@ Public Class SdoTextShape
             Else
                 font = New Font(s.TextFontName, h, s.TextFontStyle, GraphicsUnit.Pixel)
             End If
+            Dim pageFont As Font = If(page IsNot Nothing, font, Nothing)
             Dim textBrush As Brush = s.CreateTextBrush(d)
             Dim leftBottom As SdoPoint = s.GetLeftBottomPoint
             If s.TextNonAutoSize Then
@@ -533,9 +534,9 @@ Public Class SdoTextShape
                             drawFontHeight = drawFontHeight - 0.75!
                             If drawFontHeight <= 0.75 Then Exit Do
                             ' The starting font may belong to the page cache, which other shapes
-                            ' reuse. Only fonts made inside this loop may be disposed.
-                            If font IsNot defFont Then font.Dispose()
-                            font = New Font(s.TextFontName, drawFontHeight, s.TextFontStyle)
+                            ' reuse. Only fonts not taken from the page cache may be disposed.
+                            If font IsNot pageFont Then font.Dispose()
+                            font = New Font(s.TextFontName, drawFontHeight, s.TextFontStyle, GraphicsUnit.Pixel)
                         Loop
                     End If
                     ' When the box inside the margins is empty, drawFontHeight stays 0 and the
@@ -599,6 +600,8 @@ Public Class SdoTextShape
                     dev.Graph.Transform = matrix
                 End If
             End If
+            textBrush.Dispose()
+            If font IsNot pageFont Then font.Dispose()
         Else
             If Not s.LineDraw AndAlso s.WorkDatas.Count >= 2 Then
                 Dim pen As SdoDrawPen = s.CreateDrawPen(d, s.TextColor, DashStyle.Solid, 0)
@@ -654,6 +657,7 @@ Public Class SdoTextShape
                     ' sides that meet at the tip.
                     Dim b As New SolidBrush(pen.Pen.Color)
                     d.Device.FillPolygon(b, linePoints)
+                    b.Dispose()
                     d.Device.DrawLine(pen.Pen, linePoints.Item(1), linePoints.Item(2))
                 End If
                 d.Device.DrawLine(pen.Pen, linePoints.Item(0), linePoints.Item(1))
@@ -929,7 +933,7 @@ Public Class SdoTextShape
             Else
                 If Me.TextDrawerLineDraw Then
                     With Me.TextDrawerLinePoints
-                        If .Count >= 1 Then
+                        If .Count >= 2 Then
                             If SdoTools.LineInRect(searchRectOptimize, .Item(0), .Item(1)) Then
                                 result = True
                             End If
@@ -1356,10 +1360,10 @@ Public Class SdoTextShape
         Me.TextHAligin = CType(XmlTools.GetAttributeValueByte(parent, "TextHAligin"), SdoTextHAlignTypes)
         Me.TextVAligin = CType(XmlTools.GetAttributeValueByte(parent, "TextVAligin"), SdoTextVAlignTypes)
         Me.TextOrientation = CType(XmlTools.GetAttributeValueByte(parent, "TextOrientation"), SdoTextOrientationTypes)
-        Me.TextMarginLeft = XmlTools.GetAttributeValueShort(parent, "TextMarginLeft")
-        Me.TextMarginTop = XmlTools.GetAttributeValueShort(parent, "TextMarginTop")
-        Me.TextMarginRight = XmlTools.GetAttributeValueShort(parent, "TextMarginRight")
-        Me.TextMarginBottom = XmlTools.GetAttributeValueShort(parent, "TextMarginBottom")
+        Me.TextMarginLeft = XmlTools.GetAttributeValueDouble(parent, "TextMarginLeft")
+        Me.TextMarginTop = XmlTools.GetAttributeValueDouble(parent, "TextMarginTop")
+        Me.TextMarginRight = XmlTools.GetAttributeValueDouble(parent, "TextMarginRight")
+        Me.TextMarginBottom = XmlTools.GetAttributeValueDouble(parent, "TextMarginBottom")
         Me.TextNonAutoSize = XmlTools.GetAttributeValueBoolean(parent, "TextNonAutoSize")
         Me.TextShrinkToFit = XmlTools.GetAttributeValueBoolean(parent, "TextShrinkToFit")
         Me.TextDrawerLineColor = XmlTools.GetAttributeValueColor(parent, "TextDrawerLineColor")
@@ -1376,7 +1380,7 @@ Public Class SdoTextShape
         End If
         Me.TextDrawerLineType = CType(XmlTools.GetAttributeValueByte(parent, "TextDrawerLineType"), SdoTextDrawerLineTypes)
         Me.TextDrawerLineTipType = CType(XmlTools.GetAttributeValueByte(parent, "TextDrawerLineTipType"), SdoTextDrawerLineTipTypes)
-        Me.TextDrawerLineSize = XmlTools.GetAttributeValueShort(parent, "TextDrawerLineSize")
+        Me.TextDrawerLineSize = XmlTools.GetAttributeValueSingle(parent, "TextDrawerLineSize")
         Me.TextDrawerLineAngle = XmlTools.GetAttributeValueDouble(parent, "TextDrawerLineAngle")
         ' The points are cleared first, so a missing element loads as a leader with no points,
         ' matching WriteXmlElement, which skips an empty list.
