@@ -171,6 +171,10 @@ Public Class SdoShapeDrawArgs
 		' The pens and the brush are assigned, not copied. This instance and d hold the same
 		' Pen and Brush objects, so changing a pen's colour or width through one is seen by
 		' the other.
+		Me.ConnectPointDrawPen.Dispose()
+		Me.ConnectPointBackPen.Dispose()
+		Me.LocationPointDrawPen.Dispose()
+		Me.LocationPointFillBrash.Dispose()
 		Me.ConnectPointDrawPen = d.ConnectPointDrawPen
 		Me.ConnectPointBackPen = d.ConnectPointBackPen
 		Me.LocationPointDrawPen = d.LocationPointDrawPen
@@ -550,6 +554,11 @@ Public Class SdoDrawPen
 	Private _isDisposed As Boolean = False
 
 	''' <summary>
+	''' ペンをこのインスタンスが所有しているか
+	''' </summary>
+	Private _ownsPen As Boolean = False
+
+	''' <summary>
 	''' コンストラクタ
 	''' </summary>
 	''' <param name="pen"></param>
@@ -571,9 +580,12 @@ Public Class SdoDrawPen
 	''' <param name="disposing">Disposeを行うならTrue</param>
 	''' <remarks></remarks>
 	Protected Overridable Sub Dispose(ByVal disposing As Boolean)
-		' Only the references are cleared. The Pen and the CustomLineCap objects are not
-		' disposed here.
+		' The references are cleared. The Pen is disposed only when it was created by
+		' FromParam; the CustomLineCap objects are not disposed here.
 		If Me._isDisposed = False Then
+			If Me._ownsPen AndAlso Me.Pen IsNot Nothing Then
+				Me.Pen.Dispose()
+			End If
 			Me.Pen = Nothing
 			Me._newCustomStartCap = Nothing
 			Me._newCustomEndCap = Nothing
@@ -753,9 +765,11 @@ Public Class SdoDrawPen
 			End If
 		End If
 
-		' The pen is built fresh on every call. Disposing the returned SdoDrawPen does not
-		' dispose this Pen.
-		Return New SdoDrawPen(drawPen, customStartCap, customEndCap)
+		' The pen is built fresh on every call. Disposing the returned SdoDrawPen also
+		' disposes this Pen.
+		Dim result As New SdoDrawPen(drawPen, customStartCap, customEndCap)
+		result._ownsPen = True
+		Return result
 	End Function
 
 End Class
