@@ -286,6 +286,7 @@ Namespace Utilities
       Dim max As Integer = 0
       Dim min As Integer = 0
       Dim diff As Integer = 0
+      Dim hue As Double = 0
 
       '最大値・最小値・その差を得る
       max = System.Math.Max(R, G)
@@ -298,29 +299,29 @@ Namespace Utilities
       If (diff = 0) Then
       Else
         '彩度の算出
-        If ((max + min) <= 1) Then
-          S = diff \ (max + min)
+        If ((max + min) <= 255) Then
+          S = (diff * 255) \ (max + min)
         Else
-          S = diff \ (2 - (max + min))
+          S = (diff * 255) \ (510 - (max + min))
         End If
 
         '色相の算出
         If (R = max) Then
-          H = (G - B) \ diff
+          hue = (G - B) / diff
         ElseIf (G = max) Then
-          H = 2 + (B - R) \ diff
+          hue = 2 + (B - R) / diff
         ElseIf (B = max) Then
-          H = 4 + (R - G) \ diff
+          hue = 4 + (R - G) / diff
         End If
 
-        H = H * 60
+        H = CInt(hue * 60)
 
         If (H < 0) Then
           H += 360
         End If
 
         '8ビットに圧縮
-        H = (H * 360) \ 256
+        H = (H * 256) \ 360
       End If
 
       H = H And &HFF
