@@ -46,6 +46,7 @@ Namespace Utilities
         Try
           obj = binaryFormatter.Deserialize(stream)
         Catch ex As Exception
+          Throw
         End Try
         stream.Close()
       End Using
