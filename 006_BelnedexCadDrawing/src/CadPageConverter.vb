@@ -418,7 +418,8 @@ Public Module CadPageConverter
                 retShapes.Add(PolylineToPolyline(item, layerObj, shapes))
             End If
         Else
-            retShapes.Add(PolylineToPolyline(item, layerObj, shapes))
+            Dim polylineObj As SdoPolylineShape = PolylineToPolyline(item, layerObj, shapes)
+            If polylineObj IsNot Nothing Then retShapes.Add(polylineObj)
         End If
 
         ' 破棄する
@@ -499,7 +500,8 @@ Public Module CadPageConverter
                 retShapes.Add(Polyline2dToPolyline(item, layerObj, shapes))
             End If
         Else
-            retShapes.Add(Polyline2dToPolyline(item, layerObj, shapes))
+            Dim polylineObj As SdoPolylineShape = Polyline2dToPolyline(item, layerObj, shapes)
+            If polylineObj IsNot Nothing Then retShapes.Add(polylineObj)
         End If
 
         ' 破棄する
