@@ -112,6 +112,7 @@ Public Class CadPageShape
             Return _pageData
         End Get
         Set(ByVal value As CadPageData)
+            If _pageData IsNot value Then DisposeGraphicsPage()
             _pageData = value
             ' A newly assigned drawing starts at its lower extents. Assigning Nothing keeps
             ' the current offset.
@@ -616,7 +617,7 @@ Public Class CadPageShape
                 _pageData = New CadPageData()
                 _pageData.LoadFile(tempFileName)
             Catch
-                _pageData.Dispose()
+                If _pageData IsNot cadPage._pageData Then _pageData.Dispose()
                 _pageData = Nothing
                 Throw
             Finally
