@@ -105,9 +105,14 @@ Public Class CadPageTextStyleSelecter
     Public Overrides Sub Update(taCreated As CadPageTransaction)
         Dim ta As CadPageTransaction = taCreated
         If ta Is Nothing Then ta = PageData.CreateTransaction()
-        For Each statusItem As CadPageTextStyle In Items
-            statusItem.Update(ta)
-        Next
+        Try
+            For Each statusItem As CadPageTextStyle In Items
+                statusItem.Update(ta)
+            Next
+        Catch
+            If taCreated Is Nothing Then ta.Ta.Dispose()
+            Throw
+        End Try
         If taCreated Is Nothing Then PageData.CommitTransaction(ta)
     End Sub
     ''' <summary>
@@ -118,19 +123,28 @@ Public Class CadPageTextStyleSelecter
         Dim rtnItem As CadPageTextStyle = Nothing
         Dim ta As CadPageTransaction = taCreated
         If ta Is Nothing Then ta = PageData.CreateTransaction()
-        Using obj As DBObject = ta.Ta.GetObject(PageData.Database.TextStyleTableId, OpenMode.ForWrite, False)
-            Dim styleTable As TextStyleTable = TryCast(obj, TextStyleTable)
-            If styleTable IsNot Nothing Then
-                Dim pd As New TextStyleTableRecord
-                Dim font2 As New FontDescriptor(font.Name, font.Bold, font.Italic, CadPageTextStyle.SHIFTJIS_CHARSET, 50)
-                pd.Name = styleName
-                pd.Font = font2
+        Try
+            Using obj As DBObject = ta.Ta.GetObject(PageData.Database.TextStyleTableId, OpenMode.ForWrite, False)
+                Dim styleTable As TextStyleTable = TryCast(obj, TextStyleTable)
+                If styleTable IsNot Nothing Then
+                    Dim pd As New TextStyleTableRecord
+                    Dim font2 As New FontDescriptor(font.Name, font.Bold, font.Italic, CadPageTextStyle.SHIFTJIS_CHARSET, 50)
+                    Dim id As ObjectId
+                    Try
+                        pd.Name = styleName
+                        pd.Font = font2
 
-                Dim id As ObjectId = styleTable.Add(pd)
-                pd.Dispose()
-                rtnItem = New CadPageTextStyle(id)
-            End If
-        End Using
+                        id = styleTable.Add(pd)
+                    Finally
+                        pd.Dispose()
+                    End Try
+                    rtnItem = New CadPageTextStyle(id)
+                End If
+            End Using
+        Catch
+            If taCreated Is Nothing Then ta.Ta.Dispose()
+            Throw
+        End Try
         If taCreated Is Nothing Then PageData.CommitTransaction(ta)
         Return rtnItem
     End Function
