@@ -29,15 +29,16 @@ Friend Class GraphicsPage
     Public Sub New(ByVal database As Database, ByVal layoutId As ObjectId, ByVal logicalPalette As System.Drawing.Color(), ByVal backgroundColor As System.Drawing.Color, ByVal windowHWND As IntPtr, ByVal windowHDC As IntPtr)
         ' Every exception is swallowed. Callers must allow LayoutHelper to be Nothing, or to
         ' lack the palette and mode settings applied at the end.
+        Dim gs As GsModule = Nothing
+        Dim device As Device = Nothing
+        Dim context As ContextForDbDatabase = Nothing
         Try
             ' WinGDI(ダブルバッファ非対応)
-
-            Dim gs As GsModule = Nothing
             If gs Is Nothing Then
                 gs = DirectCast(SystemObjects.DynamicLinker.LoadModule("WinGDI.txv", False, True), GsModule)
             End If
 
-            Dim device As Device = gs.CreateDevice()
+            device = gs.CreateDevice()
             Dim properties As Dictionary = device.Properties
             ' デバイス生成に必要なハンドルを設定します.
             If windowHWND <> IntPtr.Zero AndAlso properties.Contains("WindowHWND") Then
@@ -58,7 +59,7 @@ Friend Class GraphicsPage
             End If
 
             ' 表示設定クラスを作成する.
-            Dim context As New ContextForDbDatabase(database)
+            context = New ContextForDbDatabase(database)
             context.PaletteBackground = backgroundColor
             context.UseGsModel = True
 
@@ -94,6 +95,18 @@ Friend Class GraphicsPage
             ' of reusing cached graphics.
             Me._layoutHelper.Model.Invalidate(InvalidationHint.kInvalidateAll) '200723ADD Showxy描画用変更
         Catch e As System.Exception
+            If device IsNot Nothing Then
+                device.Dispose()
+                device = Nothing
+            End If
+            If context IsNot Nothing Then
+                context.Dispose()
+                context = Nothing
+            End If
+            If gs IsNot Nothing Then
+                gs.Dispose()
+                gs = Nothing
+            End If
         End Try
 
     End Sub
