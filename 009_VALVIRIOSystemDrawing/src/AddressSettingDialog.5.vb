@@ -188,7 +188,7 @@ Partial Public Class AddressSettingDialog
                        End Select
                        If isCnvrtTargt Then
                            Dim groupAdrsVal As Integer = -1
-                           Integer.TryParse(addressItemTarget.GroupAddress, groupAdrsVal)
+                           If Not Integer.TryParse(addressItemTarget.GroupAddress, groupAdrsVal) Then groupAdrsVal = -1
                            ' Only group addresses 0, 1 and 2 are shown as numbers. Anything else
                            ' shows "-".
                            Select Case groupAdrsVal
@@ -249,7 +249,9 @@ Partial Public Class AddressSettingDialog
                                            If ic.TubingSystem.isLargePAC Then
                                                ou = ic.TubingSystem.LargePACUnits(LargePACSysPos.Primary).Units.Typical
                                            End If
-                                           Me._mainGrid(row, col) = ou.DrawingNumber
+                                           If Not ou Is Nothing Then
+                                               Me._mainGrid(row, col) = ou.DrawingNumber
+                                           End If
 
                                        Case ObjectTypeKeys.LeakDetectorIF
                                            Dim ic As LeakDetectorIF = DirectCast(addressItem.LinkedObject, LeakDetectorIF)
@@ -437,11 +439,11 @@ Partial Public Class AddressSettingDialog
                                        ' The tubing system is checked against the upper keys
                                        ' first, then the lower keys. A system found in neither
                                        ' keeps oldCommunication False and so gets the 128 range.
-                                       If keysUpper.Contains(currentTS) Then
-                                           oldCommunication = Me.IsExistOldComm(keysUpper)
+                                       If relationTSKeysUpper.Contains(currentTS) Then
+                                           oldCommunication = Me.IsExistOldComm(relationTSKeysUpper)
 
-                                       ElseIf keysLower.Contains(currentTS) Then
-                                           oldCommunication = Me.IsExistOldComm(keysLower)
+                                       ElseIf relationTSKeysLower.Contains(currentTS) Then
+                                           oldCommunication = Me.IsExistOldComm(relationTSKeysLower)
 
                                        End If
 
