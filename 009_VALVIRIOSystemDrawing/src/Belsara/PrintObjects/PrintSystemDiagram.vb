@@ -544,12 +544,14 @@ Namespace Global.Belsara.PrintObjects
             End If
             ' A subtitle that is empty or whitespace only is not drawn.
             If Not String.IsNullOrWhiteSpace(subtitle) Then
+                font.Dispose()
                 font = New Font(GlobalModule.SpgConstants.ReportFont, 12, FontStyle.Bold)
                 singleSize = g.MeasureString(subtitle, font)
                 Dim floorDrawRect As RectangleF = New RectangleF(printSpace.Left, drawingArea.Top - 32, printSpace.Width, singleSize.Height)
                 g.DrawString(subtitle, font, Brushes.Black, floorDrawRect)
             End If
             If _floor IsNot Nothing Then
+                font.Dispose()
                 font = New Font(GlobalModule.SpgConstants.ReportFont, 12)
                 sizeString = _sheet.GetFloorString(_floor)
                 singleSize = g.MeasureString(sizeString, font)
@@ -559,9 +561,11 @@ Namespace Global.Belsara.PrintObjects
                 '立面
                 sizeString = _sheet.GetElevationString(_floor)
                 Dim tmpX As Single = printSpace.Left + 160
-                Dim ElevationDrawRect As RectangleF = New RectangleF(tmpX, drawingArea.Top - 14, printSpace.Width - tmpX, singleSize.Height)
+                Dim ElevationDrawRect As RectangleF = New RectangleF(tmpX, drawingArea.Top - 14, printSpace.Right - tmpX, singleSize.Height)
                 g.DrawString(sizeString, font, Brushes.Black, ElevationDrawRect)
             End If
+            font.Dispose()
+            pen.Dispose()
             g = Nothing
 
         End Sub
