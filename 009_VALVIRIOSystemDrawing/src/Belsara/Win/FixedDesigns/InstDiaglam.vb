@@ -433,8 +433,9 @@ Imports VALVIRIO.SystemDrawing.Model.GlobalModule
             
             ' A new Bitmap starts fully transparent, so the padding stays transparent.
             Dim angjustImage As New Bitmap(imageWidth, imageHeight)
-            Dim g As Graphics = Graphics.FromImage(angjustImage)
-            g.DrawImage(editImage, adjX, adjY, editImage.Width, editImage.Height)
+            Using g As Graphics = Graphics.FromImage(angjustImage)
+                g.DrawImage(editImage, adjX, adjY, editImage.Width, editImage.Height)
+            End Using
             
             Return angjustImage
             
