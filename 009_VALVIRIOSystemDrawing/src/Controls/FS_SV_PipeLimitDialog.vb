@@ -422,6 +422,7 @@ Partial Public Class FS_SV_PipeLimitDialog
             Dim limit As Decimal = GlobalModule.CalcR32DlLimitLength(Me._fs, Me._sv, isPD, totalHP, coef, area, _maxLimit = 300, False, 0D)
 
             Dim isDisp As Boolean = True
+            row(1) = 0D
             row(2) = limit
             ' Zero-limit rows are held back, but the latest one is remembered.
             If limit = 0 Then
