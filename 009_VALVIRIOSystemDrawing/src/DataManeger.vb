@@ -151,6 +151,7 @@ Partial Public Class LC_QuotationDialog
                 If _grid.CanFocus AndAlso _grid.CanSelect Then
                     _grid.ShowCell(cRange.TopRow, cRange.LeftCol)
                 End If
+                Return True
             End Function
         End Class
 
