@@ -272,7 +272,7 @@ Partial Public Class DesignDialog
                     ' Setting SelectedNode to the node that is already selected raises no
                     ' AfterSelect, so the handler is called directly with Nothing for its event
                     ' args and must accept that.
-                    If _comboTree.SelectedNode.Equals(selectNode) Then
+                    If selectNode.Equals(_comboTree.SelectedNode) Then
                         _comboTree_AfterSelect(_comboTree, Nothing)
                     Else
                         _comboTree.SelectedNode = selectNode
