@@ -35,7 +35,7 @@ Partial Public Class DesignDialog
 
         Dim destFixedOutdoorUnit, sourceFixedOutdoorUnit As FixedOutdoorUnit
         ' A set outdoor unit on the source takes precedence over its typical master.
-        sourceFixedOutdoorUnit = sourceTs.OutdoorUnits.Typical.Master
+        sourceFixedOutdoorUnit = If(sourceTs.OutdoorUnits.Count > 0, sourceTs.OutdoorUnits.Typical.Master, Nothing)
         If sourceTs.SetOutdoorUnit IsNot Nothing Then
             sourceFixedOutdoorUnit = sourceTs.SetOutdoorUnit
         End If
@@ -51,7 +51,8 @@ Partial Public Class DesignDialog
         '將連部份不同設定為
         '在一樓設定為間接膨脹式，而上層則是設定為直接冷媒
         '可快速將一樓改了後複製到上層，但上層與一樓不同的連也保留，以供檢查
-        If destFixedOutdoorUnit Is Nothing OrElse sourceFixedOutdoorUnit.Key <> destFixedOutdoorUnit.Key _
+        If destFixedOutdoorUnit Is Nothing OrElse sourceFixedOutdoorUnit Is Nothing _
+            OrElse sourceFixedOutdoorUnit.Key <> destFixedOutdoorUnit.Key _
             OrElse destTs.OutdoorUnits.Count <> sourceTs.OutdoorUnits.Count Then
             ' Reset the target's typical unit only when it is missing, differs by key, or the
             ' unit counts differ.
