@@ -215,7 +215,7 @@ Partial Public Class DesignDialog
                     If iu.Equals(iuDoc) Then
 
                         'AgeNumber of document should be current age.
-                        If _document.AgeNumber <> 0 OrElse iuDoc.Master.AgeNumber = 0 Then
+                        If _document.AgeNumber <> 0 OrElse iuDoc.Master Is Nothing OrElse iuDoc.Master.AgeNumber = 0 Then
 
                             .Rows.Count += 1
                             gridRowCursor = .Rows.Count - 1
@@ -342,13 +342,13 @@ Partial Public Class DesignDialog
                         tipTextIu &= "    "
                     End If
 
-                    tipTextIu &= iu.Master.ModelName
+                    tipTextIu &= If(iu.Master IsNot Nothing, iu.Master.ModelName, "")
 
                     If diplayNodeTextIu.Length > 0 Then
                         diplayNodeTextIu &= "    "
                     End If
 
-                    diplayNodeTextIu &= iu.Master.ModelName
+                    diplayNodeTextIu &= If(iu.Master IsNot Nothing, iu.Master.ModelName, "")
 
                     Dim nodeSysOuIu As TreeNode = nodeSysOu.Nodes.Add(diplayNodeTextIu)
                     nodeSysOuIu.ToolTipText = tipTextIu
