@@ -508,6 +508,10 @@ Partial Public Class SelectIndoorUnitDialog
 
                 Next
 
+                If Not hasAddedBlock Then
+                    targetGrid.Rows.Count -= _unitRows
+                End If
+
             End If
 
         Next
