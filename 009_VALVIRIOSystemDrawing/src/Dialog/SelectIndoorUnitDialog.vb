@@ -219,6 +219,7 @@ Partial Public Class SelectIndoorUnitDialog
                 _systemComboBox.SelectedItem = tubingSystem
             Else
                 _document.TubingSystems.Remove(tubingSystem)
+                tubingSystem.Dispose()
             End If
         End If
     End Sub
@@ -231,9 +232,11 @@ Partial Public Class SelectIndoorUnitDialog
             ' selected.
             If _systemComboBox.Items.Count > 1 AndAlso _systemComboBox.SelectedItem IsNot Nothing Then
                 If System.Windows.Forms.MessageBox.Show("Delete " & _systemComboBox.SelectedItem.ToString & "?", System.Windows.Forms.Application.ProductName, System.Windows.Forms.MessageBoxButtons.OKCancel, System.Windows.Forms.MessageBoxIcon.Information) = Windows.Forms.DialogResult.OK Then
-                    _document.TubingSystems.Remove(CType(_systemComboBox.SelectedItem, Model.TubingSystem))
+                    Dim removedSystem As Model.TubingSystem = CType(_systemComboBox.SelectedItem, Model.TubingSystem)
+                    _document.TubingSystems.Remove(removedSystem)
                     RefreshSystemCombo()
                     _systemComboBox.SelectedIndex = 0
+                    removedSystem.Dispose()
                 End If
             End If
         End If
