@@ -57,8 +57,8 @@ Imports MultiLanguageUtility
                 '' 背景図面がスケールの下限にきていたら、スケールダウンはしない
                 If bgObj.Shape.Width < bgObj.Shape.Height Then
                     ' Only a shrinking step is checked: it is refused when the longer side would
-                    ' fall below zero. A growing step is never limited.
-                    If scale < 0 AndAlso bgObj.Shape.Height + scale < 0 Then
+                    ' fall to zero or below. A growing step is never limited.
+                    If scale < 0 AndAlso bgObj.Shape.Height + scale <= 0 Then
                         Exit Sub
                     End If
 
@@ -80,7 +80,7 @@ Imports MultiLanguageUtility
                 Else
                     ' Width is the longer side here, or the sides are equal, so the same rule runs
                     ' with width and height swapped.
-                    If scale < 0 AndAlso bgObj.Shape.Width + scale < 0 Then
+                    If scale < 0 AndAlso bgObj.Shape.Width + scale <= 0 Then
                         Exit Sub
                     End If
 
