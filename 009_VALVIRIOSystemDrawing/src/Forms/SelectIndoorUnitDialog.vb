@@ -74,7 +74,7 @@ Partial Public Class SelectIndoorUnitDialog
         noCheckEven.DataType = GetType(String)
 
         Dim ChkOdd As CellStyle = targetGrid.Styles.Add("CheckBox1")
-        noCheckOdd.BackColor = pmvString
+        ChkOdd.BackColor = pmvString
         ChkOdd.DataType = GetType(Boolean)
         ChkOdd.ImageAlign = ImageAlignEnum.CenterCenter
         Dim ChkEven As CellStyle = targetGrid.Styles.Add("CheckBox2")
