@@ -90,6 +90,9 @@ Public Class ImageTempViewer
 		canDeleteImagePath.Remove(target.Tag.ToString())
 		target.Dispose()
 		images.RemoveAt(index)
+		If (index < _selectedIndex) Then
+			_selectedIndex -= 1
+		End If
 
 		' 選択位置が範囲外になったら末尾に(空なら-1)
 		If (_selectedIndex > (images.Count - 1)) Then
@@ -111,6 +114,7 @@ Public Class ImageTempViewer
 			t.Dispose()
 		Next
 		images.Clear()
+		canDeleteImagePath.Clear()
 
 		_selectedIndex = -1
 		If _removeButton IsNot Nothing Then
@@ -263,9 +267,9 @@ Public Class ImageTempViewer
 		End Get
 		Set
 			_removeButton = value
-			' Here Enabled only reflects whether anything is selected, not whether that image's
+			' Here Enabled reflects whether anything is selected and whether that image's
 			' path may be deleted.
-			If _removeButton IsNot Nothing Then _removeButton.Enabled = _selectedIndex >= 0
+			If _removeButton IsNot Nothing Then _removeButton.Enabled = _selectedIndex >= 0 AndAlso canDeleteImagePath.Contains(SelectedImagePath)
 		End Set
 	End Property
 
