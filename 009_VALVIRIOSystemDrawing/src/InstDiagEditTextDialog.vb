@@ -91,6 +91,7 @@ Partial Public Class InstDiagEditTextDialog
 		'フォント
 
 		Dim text As String = ""
+		Dim textTaken As Boolean = False
 		Dim color As Color = Color.Empty
 		Dim font As Font = Nothing
 		Dim fontHeight As Single = 0
@@ -135,11 +136,12 @@ Partial Public Class InstDiagEditTextDialog
 				End Select
 
 
-				' An empty string means no text taken yet, so the next comment's text becomes the
+				' Until a comment's text has been taken, the next comment's text becomes the
 				' value to compare against.
 				If _textVarious = False Then
-					If text = "" Then
+					If Not textTaken Then
 						text = comment.Shape.Text
+						textTaken = True
 					Else
 						If comment.Shape.Text = text Then
 							'処理なし
@@ -231,7 +233,7 @@ Partial Public Class InstDiagEditTextDialog
 			End If
 		End If
 
-		If _fontVarious = False Then
+		If _fontVarious = False AndAlso Not font Is Nothing Then
 			Me.fontNameLabel.Font = font
 			Me.fontNameLabel.Text = font.Name
 		Else
@@ -275,6 +277,9 @@ Partial Public Class InstDiagEditTextDialog
 			' Any choice made here applies to every selected shape, even where the fonts differed.
 			_fontVarious = False
 		End If
+
+		'フォントダイアログボックスの破棄
+		Call fontDialog.Dispose()
 
 
 		Return
