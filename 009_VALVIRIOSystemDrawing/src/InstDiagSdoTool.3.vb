@@ -264,7 +264,7 @@ Partial Public Class InstDiagSdoTool
             End If
 
             ' Holding Ctrl while moving turns snapping off.
-            If (Control.ModifierKeys And Keys.Control) <> Keys.Control Then
+            If Not adjust AndAlso (Control.ModifierKeys And Keys.Control) <> Keys.Control Then
                 Select Case shp.ShapeType
                     Case SdoShapeTypes.イメージ
                         If TypeOf shp.Tag Is ShapeTagItem Then
@@ -293,7 +293,6 @@ Partial Public Class InstDiagSdoTool
                 delta = New SdoPoint(shpPos.X - ((Math.Round(shpPos.X) \ 200) * 200 + 100),
                                      shpPos.Y - ((Math.Round(shpPos.Y) \ 200) * 200 + 100))
                 ' Only the first qualifying shape sets the snap reference.
-                Exit For
             End If
         Next
         '------- Adjust moving for comment ------------
