@@ -325,9 +325,11 @@ Partial Public Class InstDiagSdoTool
                     Return False
                 End If
 
+                Dim ret As Boolean = False
                 Try
                     ' If Undo throws, the whole history is cleared and normalization still runs.
                     MySdoPage.Undo()
+                    ret = True
                 Catch ex As Exception
                     '続行不能であればバッファをクリア
                     Me.MyUndoBuffers.Clear()
@@ -335,6 +337,7 @@ Partial Public Class InstDiagSdoTool
 
                 'データとPAGEに残った図形のSYNC
                 NormalizationShapes()
+                Return ret
 
             Finally
                 ' 選択クリア
@@ -375,8 +378,10 @@ Partial Public Class InstDiagSdoTool
                     Return False
                 End If
 
+                Dim ret As Boolean = False
                 Try
                     MySdoPage.Redo()
+                    ret = True
                 Catch ex As Exception
                     '続行不能であればバッファをクリア
                     Me.MyUndoBuffers.Clear()
@@ -385,6 +390,7 @@ Partial Public Class InstDiagSdoTool
                 NormalizationShapes()
                 ' Unlike undo, drawing here happens only on the normal path.
                 Me.MySdoPage.Draw()
+                Return ret
             Finally
                 ' 選択クリア
                 Me.MySdoPage.Selection.Clear()
