@@ -232,6 +232,7 @@ Partial Public Class InstDiaglam
                     End If
                     _sdoTab.SelectedIndex = sdoIndex
                     _sdoTab.TabPages.Remove(currentTabPage)
+                    currentTabPage.Dispose()
                 End If
             End If
         Else
