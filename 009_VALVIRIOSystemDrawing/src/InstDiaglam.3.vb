@@ -214,15 +214,16 @@ Partial Public Class InstDiaglam
 		NumericUpDown_BGPosY.Value = CDec(diag.BackImageLocation.Y)
 		NumericUpDown_BGScale.Value = CDec(diag.BackImageScale)
 
-		' _eventCancel is always reset to False here, even if it was True on entry.
+		' _eventCancel is restored to its value on entry.
+		Dim prevEventCancel = Me._eventCancel
 		Me._eventCancel = True
 		_orientationCombo.SelectedItem = diag.Orientation
-		Me._eventCancel = False
+		Me._eventCancel = prevEventCancel
 	End Sub
 	Private Sub LoadDiagramShapes()
 		Dim dummy = "Ventilators"
-		' First throws InvalidOperationException when no tubing system's text matches.
-		Dim tubing As TubingSystem = Me._doc.TubingSystems.Where(Function(row) row.ToString() = dummy).First()
+		' tubing is Nothing when no tubing system's text matches.
+		Dim tubing As TubingSystem = Me._doc.TubingSystems.Where(Function(row) row.ToString() = dummy).FirstOrDefault()
 		Dim vts As List(Of FixedCentralController) = CentralControl.GetAllControllerData(_doc)
 		For Each adiag As TabPage In Me._sdoTab.TabPages
 			Dim diag As InstrumentDiagram = TryCast(adiag.Tag, InstrumentDiagram)
