@@ -459,7 +459,8 @@ Partial Public Class InstDiaglam
                             Try
                                 ' The file is loaded here only to check that it reads as an image.
                                 ' A file that fails is reported and not copied.
-                                Image.FromFile(priPicPath)
+                                Using checkImage As Image = Image.FromFile(priPicPath)
+                                End Using
                             Catch ex As Exception
 
                                 MessageBox.Show( _
