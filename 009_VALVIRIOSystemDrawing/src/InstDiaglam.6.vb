@@ -285,7 +285,7 @@ Partial Public Class InstDiaglam
                     If pReg.IsContact(shp.RectRegion) Then
                         If shp.Tag IsNot Nothing Then
                             If TypeOf shp.Tag Is Comment Then
-                                Dim ventSys As Ventilator = TryCast(CType(shp.Tag, Comment).OwnerObject, Ventilator)
+                                Dim ventSys As ERVKit = TryCast(CType(shp.Tag, Comment).OwnerObject, ERVKit)
                                 If ventSys IsNot Nothing AndAlso ventSys.Key <> ervItem.Key Then
                                     Continue For
                                 End If
