@@ -494,6 +494,7 @@ Partial Public Class InstDiaglam
                 End If
             Next
         Next
+        Return True
     End Function
 
     Private Function InitializeBackground(ByVal data As InstrumentDiagram) As Boolean
