@@ -326,9 +326,9 @@ Partial Public Class InstDiaglam
         Dim isDwgDxf As Boolean = False
 
         Dim retExt As String = IO.Path.GetExtension(filePath)
-        ' The extension check is case-sensitive, so ".DWG" or ".DXF" goes through FromFile instead
-        ' of the CAD renderer.
-        If retExt = ".dwg" OrElse retExt = ".dxf" Then
+        ' The extension check ignores case, so ".DWG" or ".DXF" also goes through the CAD
+        ' renderer.
+        If String.Equals(retExt, ".dwg", StringComparison.OrdinalIgnoreCase) OrElse String.Equals(retExt, ".dxf", StringComparison.OrdinalIgnoreCase) Then
             isDwgDxf = True
         End If
 
