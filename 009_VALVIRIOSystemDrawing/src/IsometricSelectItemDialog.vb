@@ -54,6 +54,7 @@ Public Class IsometricSelectItemDialog
         Me._isometricDatasGrid.Redraw = False
         ' Clears the data rows but keeps the fixed header row.
         Me._isometricDatasGrid.Rows.Count = Me._isometricDatasGrid.Rows.Fixed
+        Me._selectAllCheckBox.Checked = False
         Dim allSelected As Boolean = True
 
         ' _items must be set before this is called.
