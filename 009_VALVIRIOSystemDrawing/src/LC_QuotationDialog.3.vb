@@ -190,7 +190,7 @@ Partial Public Class LC_QuotationDialog
             ' The system's current combination is checked only if one attribute matches the
             ' outdoor unit, indoor unit, division, split type and unit class, and its range is
             ' valid. Otherwise focus goes to the top cell.
-            If Me._orgIdu IsNot Nothing Then
+            If Me._orgIdu IsNot Nothing AndAlso Me._orgOdu IsNot Nothing Then
                 ''ok set data
                 Dim attrs = From attr In Me._dataManeger.AllAttributes _
                             Where attr.CustomIdu.OutdoorUnitKey = Me._orgOdu.Key _
