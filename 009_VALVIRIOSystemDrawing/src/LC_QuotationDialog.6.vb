@@ -187,7 +187,11 @@ Partial Public Class LC_QuotationDialog
         ' The text and image are cleared first, so a null, NotAvailable or unchecked attribute
         ' leaves the panel empty. Details appear only for a checked cell in a valid range.
         Me._selectInfoTxt.Clear()
+        Dim oldImage As Image = Me._setNumberImage.Image
         Me._setNumberImage.Image = Nothing
+        If oldImage IsNot Nothing Then
+            oldImage.Dispose()
+        End If
 
         If attr Is Nothing Then
             Return
