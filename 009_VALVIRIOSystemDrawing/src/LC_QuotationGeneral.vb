@@ -571,9 +571,13 @@ Public Class LC_QuotationGeneral
             Me._ouModelLabel.Text = "- none -"
             Me._iuModelLabel.Text = "- none -"
             Me._grid.Redraw = True
-        ElseIf Me._seriesCombo.Items.Contains(Me._selectDetail.FilterSeries) AndAlso Me._regionCombo.Items.Contains(Me._selectDetail.FilterRegion) Then
-            Me._seriesCombo.SelectedItem = Me._selectDetail.FilterSeries
-            Me._regionCombo.SelectedItem = Me._selectDetail.FilterRegion
+        ElseIf (String.IsNullOrEmpty(Me._selectDetail.FilterSeries) OrElse Me._seriesCombo.Items.Contains(Me._selectDetail.FilterSeries)) AndAlso (String.IsNullOrEmpty(Me._selectDetail.FilterRegion) OrElse Me._regionCombo.Items.Contains(Me._selectDetail.FilterRegion)) Then
+            If Not String.IsNullOrEmpty(Me._selectDetail.FilterSeries) Then
+                Me._seriesCombo.SelectedItem = Me._selectDetail.FilterSeries
+            End If
+            If Not String.IsNullOrEmpty(Me._selectDetail.FilterRegion) Then
+                Me._regionCombo.SelectedItem = Me._selectDetail.FilterRegion
+            End If
             ' _loading is still True, so setting the combos above did not run GridSort. It is
             ' called once here instead.
             Me.GridSort()
@@ -977,7 +981,8 @@ Public Class LC_QuotationGeneral
 
     Private Function ConfirmChanged() As Boolean
         ' Only a DD-mode call that ends with a different detail counts as a change. In every other
-        ' case _changeState stays none and SaveData writes the lengths.
+        ' case _changeState stays none and SaveData writes the lengths, unless a DD-mode call
+        ' keeps the detail it was called with.
         If _callDD AndAlso _selectDetail IsNot Nothing AndAlso Not _selectDetail.Equals(_callDetail) Then
             Select Case True
                 Case _selectDetail.SplitType <> _callDetail.SplitType
@@ -1068,7 +1073,7 @@ Public Class LC_QuotationGeneral
 
                 '長さの基準値設定はダイアログ内で設定済みの場合と、別タイミングで設定されている場合の2パターンがある。
                 '組合せのみ変更された場合は、既に登録済みの長さは変更しない。
-                If _changeState <> ChangeStates.UnitCombiChange Then
+                If _changeState <> ChangeStates.UnitCombiChange AndAlso Not (_callDD AndAlso _selectDetail.Equals(_callDetail)) Then
                     .AutomaticFarthestPipeLength = Me._autoFarthestNumericUpDown.Value
                     .ManualMainPipeLength = Me._manualMainNumericUpDown.Value
                     .ManualBranchngPipeLength = Me._manualBranchingNumericUpDown.Value
