@@ -98,6 +98,7 @@ Partial Public Class LargePAC_QuotationDialog
             _sysDivKey = _activeSystem.SystemDivisionKey
             _selectSet = _activeSystem.LargePACDetail
             _pipeLength = _activeSystem.ManualMainPipeLength
+            TextTools.SetNumValue(_lengthNum, _pipeLength)
         End If
 
         _modelNameLabel.Text = ""
@@ -214,7 +215,7 @@ Partial Public Class LargePAC_QuotationDialog
 
         ' The 180 is the image column (80) plus the type column (100). For example, a width of 784
         ' with 4 data columns gives (784 - 180) / 4 = 151 each.
-        Dim outWidth As Integer = CInt((_grid.Width - 180) / (_grid.Cols.Count - ColKey.MinCol))
+        Dim outWidth As Integer = CInt((_grid.Width - 180) / Math.Max(1, _grid.Cols.Count - ColKey.MinCol))
         For i = ColKey.MinCol To _grid.Cols.Count - 1
             _grid.Cols(i).Width = outWidth
         Next
