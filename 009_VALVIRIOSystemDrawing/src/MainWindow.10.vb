@@ -69,6 +69,7 @@ Partial Public Class MainWindow
                         fPropertyCustom = False
                         fPropertyLargePAC = False
                     End If
+                    propertyDialog.Dispose()
                 Case QuotationModeStateKeys.SelectIndoorUnit
                     Dim bkWinState As FormWindowState = Me.WindowState
                     Dim dialogSelect As System.Windows.Forms.Form = Nothing
@@ -344,6 +345,7 @@ Partial Public Class MainWindow
                         Case Else
                             modeKey = DesignModeStateKeys.None
                     End Select
+                    propertyDialog.Dispose()
 
                 Case DesignModeStateKeys.SelectIndoorUnit '<システム追加ダイアログの表示>
                     Dim designForm As Form = New DesignDialog(_root, doc, True, False)
@@ -358,6 +360,7 @@ Partial Public Class MainWindow
                             modeKey = DesignModeStateKeys.None
                             hasAdditioned = False
                     End Select
+                    designForm.Dispose()
             End Select
         End While
 
