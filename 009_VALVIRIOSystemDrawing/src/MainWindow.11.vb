@@ -44,9 +44,9 @@ Partial Class MainWindow
                 Dim value As Integer = 0
                 ' up
                 If b < 100 Then
-                    ' Maps 1..100% to slider values -100..0. For example, 30% gives (100/70)*29 -
-                    ' 100, which is about -58.6 and is stored as -59.
-                    value = (100 / 70) * (b - 1) + -100
+                    ' Maps 1..100% to slider values -100..0. For example, 30% gives (100/99)*29 -
+                    ' 100, which is about -70.7 and is stored as -71.
+                    value = (100 / 99) * (b - 1) + -100
                 ElseIf b > 100 Then 'down
                     ' Maps 100..800% to slider values 0..100. For example, 450% gives 50. Exactly
                     ' 100% keeps the value at 0.
@@ -137,7 +137,7 @@ Partial Class MainWindow
                     ' Multiplying by 0.4 does not change the sign, so this is the same test as
                     ' .Value < 0.
                     If (.Value * 0.4D) < 0 Then
-                        zoom = 0.7 * (.Value - -100) + 1
+                        zoom = 0.99 * (.Value - -100) + 1
                     ElseIf (.Value * 0.4D) > 0 Then
                         zoom = 7.0 * (.Value - 0) + 100
                     End If
