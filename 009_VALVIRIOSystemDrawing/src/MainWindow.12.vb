@@ -146,7 +146,7 @@ Partial Public Class MainWindow
                             ' dialog end the loop.
                             Do
                                 'デフォルトの UserName, FloorName, RoolName をセットする。
-                                Dim lcDialog As New LC_QuotationDialog("", _root, _sdoWrapper, _activeDocument, LC_QuotationDialog.CustomCalleds.System)
+                                Using lcDialog As New LC_QuotationDialog("", _root, _sdoWrapper, _activeDocument, LC_QuotationDialog.CustomCalleds.System)
                                 lcDialog.StartPosition = FormStartPosition.CenterScreen
 
                                 Select Case lcDialog.ShowDialog(Me)
@@ -196,6 +196,7 @@ Partial Public Class MainWindow
                                     Case DialogResult.Ignore
                                         Exit Do
                                 End Select
+                                End Using
                             Loop
                             _systemC1DockingTab_SelectedTabChanged(Nothing, Nothing)
                         End If
