@@ -163,7 +163,7 @@ Partial Public Class MainWindow
     ''' </summary>
     Private Sub _showSensibleCheck_CheckedChanged(sender As Object, e As EventArgs) Handles _showSensibleCheck.CheckedChanged
         If _loadDispOpt Then Exit Sub
-        If _activeDocument Is Nothing Then Exit Sub
+        If _activeDocument Is Nothing OrElse _activeSystem Is Nothing Then Exit Sub
         _activeDocument.Properties.ShowSensible = _showSensibleCheck.Checked
         _activeSystem.Drawing.RefreshInformationLayer(False, False)
         _sdoActivePage.Draw()
@@ -204,6 +204,7 @@ Partial Public Class MainWindow
     ''' is Ventilators or ERV are skipped.
     ''' </summary>
     Private Sub _showBackgroundImagesRibbonCheckBox_CheckedChanged(sender As Object, e As EventArgs) Handles _showBackgroundImagesRibbonCheckBox.CheckedChanged
+        If _activeDocument Is Nothing Then Exit Sub
         For Each System As TubingSystem In _activeDocument.TubingSystems
             If "Ventilators".Equals(System.Text) OrElse "ERV".Equals(System.Text) Then Continue For
             ' In multi-unit floor mode each floor has its own background layer derived from 500,
