@@ -335,7 +335,7 @@ Partial Public Class MainWindow
                 oldContextKbn = contextMenuKbn.MultiFsUnit
             ElseIf _
                    (shutoffValveUnitCnt = 1 OrElse containFMSCnt = 1) AndAlso _
-                   CInt(shutoffValveUnitCnt + containFMSCnt + portLineCnt) = cnt + shoutoffValveCnt _
+                   cnt = CInt(shutoffValveUnitCnt + containFMSCnt + portLineCnt + shoutoffValveCnt) _
                 Then
                 oldContextKbn = contextMenuKbn.ShutoffValve
             ElseIf shoutoffValveCnt = cnt Then
@@ -540,6 +540,7 @@ Partial Public Class MainWindow
                         ' In Wiring and PowerWiring modes, Exit Select skips the piping-mode item,
                         ' the system pipe deletes and the paste lines at the end of this case.
                         If _sdoWrapper.InputMode = GlobalModule.InputModeTypes.Wiring Then
+                            _enterWiringModeMenuItem.Visible = True
                             _enterWiringModeMenuItem.Enabled = True
                             Exit Select
                         ElseIf _sdoWrapper.InputMode = GlobalModule.InputModeTypes.PowerWiring Then
@@ -1328,7 +1329,7 @@ Partial Public Class MainWindow
                     If _activeDocument.ActiveSystem.Rooms IsNot Nothing Then
                         For Each ri In _activeDocument.ActiveSystem.Rooms
                             If ri.Key <> current Then
-                                Dim item = _roomToolStripMenuItem.DropDownItems.Add(ri.RoomName, Nothing, New EventHandler(AddressOf _roomToolStripMenuItem_Click))
+                                Dim item = _roomToolStripMenuItem.DropDownItems.Add(TextTools.ReplaceAmpersand(ri.RoomName), Nothing, New EventHandler(AddressOf _roomToolStripMenuItem_Click))
                                 item.Tag = ri
                             End If
                         Next
@@ -1388,7 +1389,7 @@ Partial Public Class MainWindow
                     For Each selShape As SdoShape In _sdoWrapper.ActivePage.Selection
                         Dim shapeTag = selShape.Tag
 
-                        Dim tag As Riser = CType(selShape.Tag, Riser)
+                        Dim tag As Riser = TryCast(selShape.Tag, Riser)
                         Dim objType = GlobalModule.GetObjectType(selShape.Tag)
                         If objType = ObjectTypeKeys.立ち管 Then
                             rcd = _activeSystem.Risers.getDeleteRisersCondition(tag.Key)
