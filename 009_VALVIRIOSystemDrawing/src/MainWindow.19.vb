@@ -213,7 +213,7 @@ Partial Public Class MainWindow
                 Dim ElevLayerKey = 120
                 ' Both labels go on layer 120 as converted for the part's floor.
                 ElevLayerKey = _activeSystem.ConvertToFloorLayerKey(120, sdoP.FloorKey)
-                sdoText = _activeSystem.SdoPage.Shapes.AddText(CommentPin.X, CommentPin.Y, Me.Text, ElevLayerKey)
+                sdoText = _activeSystem.SdoPage.Shapes.AddText(CommentPin.X, CommentPin.Y, sdoP.Name, ElevLayerKey)
 
                 ' The links run both ways: the text shape's Tag points to the comment, the
                 ' comment's OwnerObject points to sdoP, and sdoP.NameText points to the comment.
