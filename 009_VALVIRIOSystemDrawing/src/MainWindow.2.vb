@@ -89,6 +89,7 @@ Partial Public Class MainWindow
                 End If
             End If
         Catch ex As Exception
+            MessageBox.Show(Me, ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             Cursor.Current = oldCursor
         End Try
