@@ -373,7 +373,7 @@ Partial Public Class MainWindow
 
                         If lSystemOudo IsNot Nothing Then
                             Dim lOutdoorUnitModelName As String = lSystemOudo.ModelName
-                            If lSystemOudo.ModelName(Me._activeSystem.AntiCorrosion) = modelname Then
+                            If TextTools.ReplaceAmpersand(lSystemOudo.ModelName(Me._activeSystem.AntiCorrosion)) = modelname Then
                                 lComboBox.SelectedIndex = lComboBox.Items.Count - 1
                             End If
                         End If
@@ -475,9 +475,9 @@ Partial Public Class MainWindow
                     '文字列内部に'&'があるとMenuITemではそこからショートカット扱いになるので文字列を一度置換してから図る
                     drawString = drawString.Replace("&&", "&")
                 End If
-                If Me._modelMenuItem.DropDownItems.ContainsKey(drawString) Then
+                If Me._contextModelDict.ContainsKey(drawString) Then
                     Dim addStringCount As Integer = 0
-                    For Each itemMenu In Me._modelMenuItem.DropDownItems
+                    For Each itemMenu In lComboBox.Items
                         '頭の市街が一致していれば一致カウンドを加算する
                         If CStr(itemMenu).StartsWith(drawString) Then
                             addStringCount += 1
