@@ -125,11 +125,9 @@ Partial Public Class MainWindow
             If flowSelector.Master.SeriesKey = 3 Then
                 ' DDFS ⇒ FS
                 selKey = 4
-                flowSelector.Shape.Image = Me._activeDocument.ImageManager.GetImage("tc_singlefs_4")
             ElseIf flowSelector.Master.SeriesKey = 4 Then
                 ' FS ⇒ DDFS
                 selKey = 3
-                flowSelector.Shape.Image = Me._activeDocument.ImageManager.GetImage("tc_singlefs_3")
             Else
                 '' 処理なし
             End If
@@ -149,6 +147,11 @@ Partial Public Class MainWindow
         ' that branch.
         If selectedFsList.Count > 0 Then
             ' 処理実行
+            If selKey = 4 Then
+                flowSelector.Shape.Image = Me._activeDocument.ImageManager.GetImage("tc_singlefs_4")
+            ElseIf selKey = 3 Then
+                flowSelector.Shape.Image = Me._activeDocument.ImageManager.GetImage("tc_singlefs_3")
+            End If
             flowSelector.Master = selectedFsList(0)
             ' 図面情報更新・スキャン
             Me._sdoWrapper.SetRefreshFlg_ModelNumber(True)
