@@ -412,6 +412,7 @@ Partial Public Class MainWindow
         Dim f As Form = New ElectricalInformation(Me._root)
         f.StartPosition = FormStartPosition.CenterScreen
         f.ShowDialog(Me)
+        f.Dispose()
 
     End Sub
 
