@@ -481,6 +481,7 @@ LABEL_UPDATEINPUTTYPEBUTTON_ACTUALLY:
         Dim bf As New Bitmap(retWidth, retheight)
         Dim gc As Graphics = Graphics.FromImage(bf)
         gc.DrawImage(img, posX, posY, img.Width, img.Height)
+        gc.Dispose()
         Return bf
     End Function
 
