@@ -311,6 +311,7 @@ Partial Public Class MainWindow
 
         '使用率を色で表示
         Dim brush As New System.Drawing.SolidBrush(useColor)
+        brush.Dispose()
 
         ' Because use is capped at 100 above, this value never goes past 100. CInt rounds halves
         ' to even, so 74.5 becomes 74.
