@@ -19,9 +19,19 @@ Partial Public Class MainWindow : Inherits BaseMainWindow
         ' The image lists are detached together with the items, so every early Exit Sub below
         ' leaves both lists empty with no stale images. The IMS button starts hidden for the same
         ' reason.
+        Dim oldUnitImages As ImageList = Me._unitListView.LargeImageList
         Me._unitListView.LargeImageList = Nothing
+        If oldUnitImages IsNot Nothing AndAlso oldUnitImages Is Me._unitListView.SmallImageList Then
+            Me._unitListView.SmallImageList = Nothing
+            oldUnitImages.Dispose()
+        End If
         Me._accessoryListView.Items.Clear()
+        Dim oldAccessoryImages As ImageList = Me._accessoryListView.LargeImageList
         Me._accessoryListView.LargeImageList = Nothing
+        If oldAccessoryImages IsNot Nothing AndAlso oldAccessoryImages Is Me._accessoryListView.SmallImageList Then
+            Me._accessoryListView.SmallImageList = Nothing
+            oldAccessoryImages.Dispose()
+        End If
         Me._callIMSButton.Hide()
 
         Call SetCtrlVisible(_customPanel, False)
@@ -64,9 +74,11 @@ Partial Public Class MainWindow : Inherits BaseMainWindow
             End Select
         End If
         ' One font instance is shared by both list views.
-        Dim f As New Font("Arial", 8, FontStyle.Regular)
-        Me._unitListView.Font = f
-        Me._accessoryListView.Font = f
+        If Not (Me._unitListView.Font.Name = "Arial" AndAlso Me._unitListView.Font.Size = 8 AndAlso Me._unitListView.Font.Style = FontStyle.Regular AndAlso Me._accessoryListView.Font Is Me._unitListView.Font) Then
+            Dim f As New Font("Arial", 8, FontStyle.Regular)
+            Me._unitListView.Font = f
+            Me._accessoryListView.Font = f
+        End If
 
         ' ListViewプロパティ設定
         Me._unitListView.View = View.Details     '表示スタイルを詳細表示にする
@@ -316,6 +328,7 @@ Continue_OU_IU:
         Me._accessoryListView.HeaderStyle = ColumnHeaderStyle.None
 
         ' 欄なし
+        Me._accessoryListView.Columns.Clear()
         Me._accessoryListView.Columns.Add(String.Empty, -2, HorizontalAlignment.Left)
         Dim pmvless As Boolean = False
         ' The PMV kit is hidden when the region's model entry has PMVLess set, except for
@@ -345,11 +358,11 @@ Continue_OU_IU:
         ' Select Case True takes the first case whose condition is True, so IsLC is tested before
         ' IsRAC, IsIMS and isLargePAC. When isDisabledHB ends True the accessory list is filled;
         ' when it ends False the list stays empty. A large PAC system therefore reaches the
-        ' accessory cases only when it is also LC of type MRFAN, and only then do the isLargePAC
-        ' checks inside the loop take effect.
+        ' accessory cases only when it is also LC of a type other than MRFAN, and only then do the
+        ' isLargePAC checks inside the loop take effect.
         Select Case True
             Case _activeSystem.IsLC
-                ' LC systems get accessories only when their type is MRFAN.
+                ' LC systems get accessories unless their type is MRFAN.
                 isDisabledHB = Not _activeSystem.LcType = LCType.MRFAN
             Case _activeSystem.IsRAC
                 isDisabledHB = False
@@ -1246,8 +1259,9 @@ Continue_ACC2:
             Me._accessoryListView.Enabled = False
             Me._pipngPanel.Enabled = False
             Me._callIMSButton.Enabled = False
+        Else
+            Me._pipngPanel.Enabled = True
         End If
-        Me._pipngPanel.Enabled = True
         Me._wiringPanel.Enabled = True
         ' On this path, large PAC systems always end with the wiring panel disabled.
         If _activeSystem.isLargePAC Then
