@@ -324,8 +324,16 @@ Partial Public Class MainWindow
         ''clear floor panel  in "ctrlList" fist because ctrl.Dispose();
         ''     will cause _floorPanel.Controls.Count: 2->1->0->-1   when grid.add() to floorPanel 
         For i As Integer = 0 To ctrlList.Count - 1
-            ' The controls are only removed from the panel here, not disposed.
+            ' The controls are removed from the panel here and then disposed, with their editors.
             _floorPanel.Controls.Remove(ctrlList.Item(i))
+            If TypeOf ctrlList.Item(i) Is C1.Win.C1FlexGrid.C1FlexGrid Then
+                Dim grd As C1.Win.C1FlexGrid.C1FlexGrid = CType(ctrlList.Item(i), C1.Win.C1FlexGrid.C1FlexGrid)
+                For Each styleName As String In New String() {System.Enum.GetName(GetType(FloorCol), FloorCol.Data) & "_Numeric", System.Enum.GetName(GetType(FloorCol), FloorCol.Unit) & "_Unit"}
+                    Dim st As CellStyle = grd.Styles.Item(styleName)
+                    If st IsNot Nothing AndAlso st.Editor IsNot Nothing Then st.Editor.Dispose()
+                Next
+            End If
+            ctrlList.Item(i).Dispose()
         Next
 
     End Sub
