@@ -471,6 +471,7 @@ Partial Public Class MainWindow
                         RefreshListViewItem()
 
                     End If
+                    frmGeneral.Dispose()
                     '--------------------------------------------------------------------------------------------------
             End Select
             '##################################################################################################
@@ -540,6 +541,7 @@ Partial Public Class MainWindow
                 'change information on system explorer
                 RefreshListViewItem()
             End If
+            frmCustom.Dispose()
             '--------------------------------------------------------------------------------------------------
         End If
 
@@ -606,6 +608,7 @@ Partial Public Class MainWindow
             RefreshListViewItem()
 
         End If
+        frmCustomPAC.Dispose()
     End Sub
 
 #End Region
