@@ -349,6 +349,8 @@ Partial Public Class MainWindow
         Else
             _systemC1DockingTab.SelectedIndex = -1
             _systemC1DockingTab.SelectedTab = _systemC1DockingTab.TabPages(0)
+            AddHandler _systemC1DockingTab.SelectedTabChanged, AddressOf _systemC1DockingTab_SelectedTabChanged
+            _sdoWrapper.InputMode = InputModeTypes.Normal
             Return
         End If
 
