@@ -124,7 +124,11 @@ Partial Public Class MainWindow
                                 ' match the name used when the style was added, or RemoveHandler
                                 ' targets another style.
                                 For i As Integer = 1 To 3
-                                    RemoveHandler roomGrid.Styles(CType(System.Enum.GetName(GetType(RoomCol), i), String) & "_Numeric").Editor.MouseWheel, AddressOf NumericUD_Mousewheel
+                                    Dim ed As Control = roomGrid.Styles(CType(System.Enum.GetName(GetType(RoomCol), i), String) & "_Numeric").Editor
+                                    RemoveHandler ed.MouseWheel, AddressOf NumericUD_Mousewheel
+                                    Dim edFont As Font = ed.Font
+                                    ed.Dispose()
+                                    edFont.Dispose()
                                 Next
                                 RemoveHandler roomGrid.GotFocus, AddressOf RoomGrid_GotFocus
                                 RemoveHandler roomGrid.AfterEdit, AddressOf RoomGrid_AfterEdit
@@ -137,6 +141,7 @@ Partial Public Class MainWindow
 
                     For i As Integer = 0 To removeLoadList.Count - 1
                         _loadPanel.Controls.Remove(removeLoadList(i))
+                        removeLoadList(i).Dispose()
                     Next
 
                     ' The list is refilled below in the document's room order, in step with the
