@@ -611,14 +611,16 @@ Public Class MainWindowIsometricViewToolBox
                         ' Hide page 
                         _isometricPage.DrawingPage.Visible = False
 
-                        ' Refresh Isometric Page
-                        RefreshIsometricPageForAutoCad(_isometricPage.ActiveItem)
-                        _isometricPage.DrawingPage.ZoomFitPage()
-
-                        ' A save error is reported but does not skip restoring the page.
+                        Dim saved As Boolean = False
+                        ' A rebuild or save error is reported but does not skip restoring the page.
                         Try
+                            ' Refresh Isometric Page
+                            RefreshIsometricPageForAutoCad(_isometricPage.ActiveItem)
+                            _isometricPage.DrawingPage.ZoomFitPage()
+
                             ' Save file
                             _isometricPage.Save(fn, format)
+                            saved = True
                         Catch ex As Exception
                             MessageBox.Show(Me, ex.Message, Me.Text)
                         End Try
@@ -629,13 +631,16 @@ Public Class MainWindowIsometricViewToolBox
                         ' Show page
                         _isometricPage.DrawingPage.Visible = True
 
-                        ' Message for success in export.
-                        MessageBox.Show(getString("D0002M0004"), _
-                                        Application.ProductName, _
-                                        MessageBoxButtons.OK, _
-                                        MessageBoxIcon.Information)
+                        If saved Then
+                            ' Message for success in export.
+                            MessageBox.Show(getString("D0002M0004"), _
+                                            Application.ProductName, _
+                                            MessageBoxButtons.OK, _
+                                            MessageBoxIcon.Information)
+                        End If
 
                     End If
+                    dlg.Dispose()
                 Else
                     Return
                 End If
@@ -1117,18 +1122,18 @@ Public Class MainWindowIsometricViewToolBox
 
     ''' <summary>
     ''' Rebuilds the active item for export in black. For non-vertical text the label height is set
-    ''' to 5 for the rebuild and then put back. Returns False when there are no outdoor units or
-    ''' when an exception is raised.
+    ''' to 5 for the rebuild and then put back. Returns False when there are no outdoor units. An
+    ''' exception is passed on to the caller after the height is put back.
     ''' </summary>
     Private Function RefreshIsometricPageForAutoCad(ByVal activeItem As IsometricData) As Boolean
 
         Dim s As Boolean = False
+        ' Save CurText Location Height V-1.5
+        Dim tmp As Integer = activeItem.TextLocationHeight
 
         Try
 
             If activeItem.TubingSystem.OutdoorUnits.Count > 0 Then
-                ' Save CurText Location Height V-1.5
-                Dim tmp As Integer = activeItem.TextLocationHeight
 
                 ' Change as Text is Horizontal 
                 If Not activeItem.TextOrientationOptions = IsometricDrawingPage.TextOrientationOptionKeys.LabelsFaceCamera Then ' textDirectionVertical=0
@@ -1149,6 +1154,9 @@ Public Class MainWindowIsometricViewToolBox
         Catch ex As Exception
 
             s = False
+            ' Revert activeItem
+            activeItem.TextLocationHeight = tmp
+            Throw
 
         End Try
 
