@@ -127,6 +127,7 @@ Partial Public Class DesignDialog : Inherits DialogBase
                             _unitPerRowNumericUpDown.Value = ts.UnitPerLow
                             _isFirstSystem = False
                         End If
+                        isCentral = False
                         For Each shape As SdoShape In ts.SdoPage.Shapes
                             ' Only the first tagged shape on a matching layer that is an outdoor
                             ' unit is checked. The GoTo leaves the scan at that shape whether or
