@@ -437,7 +437,7 @@ Imports VALVIRIO.Win
                     'CR-606,CR-607 AUG.2014 ADDED (S) ***************************************************************
                     If IsSelCentralControl() OrElse IsSelHeatExchange() OrElse IsSelERVKit() OrElse IsSelIsometric() Then
                         _systemC1DockingTab.CanMoveTabs = False
-                    ElseIf IsSelCentralControl() OrElse IsSelIsometric() OrElse _AutoHidingChangeFlag = False Then
+                    Else
                         _systemC1DockingTab.CanMoveTabs = True
                     End If
                     'CR-606,CR-607 AUG.2014 ADDED (E) ***************************************************************
