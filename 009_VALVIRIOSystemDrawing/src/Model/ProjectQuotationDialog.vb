@@ -138,7 +138,7 @@ Partial Public Class ProjectQuotationDialog
         End If
         If grid.Equals(_refrigerantGrid) Then
             ' A refrigerant row with nothing in column 5 is kept read-only.
-            If _refrigerantGrid.Rows(_refrigerantGrid.Row)(5) Is Nothing Then
+            If _refrigerantGrid.Rows(e.Row)(5) Is Nothing Then
                 e.Cancel = True
             End If
         End If
