@@ -427,9 +427,9 @@ Public Class ReportSheetOf_09 : Inherits ReportSheet
         Else
             If GetLegendTotalRowCount() > (exSheet.GetRow(Ckey.ImageEnd) - exSheet.GetRow(Ckey.System) + 1) Then
                 pos = LPos.Under
+            Else
+                pos = LPos.Left
             End If
-
-            pos = LPos.Left
         End If
 
         If pos = LPos.Left Then
@@ -678,6 +678,7 @@ Public Class ReportSheetOf_09 : Inherits ReportSheet
 
         For Each curShape As Belnedex.DrawingObjects.SdoShape In shapes
             SplitShapeKeys(ts, floorKey, curShape, 0, shapeKeys)
+        Next
             For i = 0 To shapeKeys.Count - 1
                 Dim page As New Belnedex.DrawingObjects.SdoPage(source.Root)
                 page.Import(source)
@@ -721,7 +722,6 @@ Public Class ReportSheetOf_09 : Inherits ReportSheet
                     End If
                 Next
             Next
-        Next
 
         Return pages
     End Function
@@ -1888,6 +1888,11 @@ Public Class ReportSheetOf_09 : Inherits ReportSheet
 
     End Sub
     Private Sub GetOIUnitLegend()
+        If _OIUnitLegends.Items IsNot Nothing Then
+            For Each i In _OIUnitLegends.Items
+                If i.Image IsNot Nothing Then i.Image.Dispose()
+            Next
+        End If
         _OIUnitLegends = New OILegends(GetString("D0111F0005"))
 
         With _OIUnitLegends
