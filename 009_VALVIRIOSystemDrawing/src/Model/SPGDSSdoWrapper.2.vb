@@ -269,21 +269,24 @@ Partial Public Class SPGDSSdoWrapper
                                             existingTextData.Shape = powerSupplyTextShape
                                             existingTextData.TakeInShapeParam()
                                         End If
-                                    ' Added only when no entry points at this shape yet. When one
-                                    ' does, skipFlg stays False and the shape goes through the
-                                    ' comment path below, which replaces its tag with a new
-                                    ' Comment.
+                                    ' Added back only when the same object is not already in the
+                                    ' list; either way the shape is linked to it again.
                                     Case TypeOf shape.Tag Is TubingSystem.U1U2TextData
                                         Dim u1u2TextShape As SdoTextShape = CType(shape, SdoTextShape)
                                         Dim u1u2TextData As TubingSystem.U1U2TextData = CType(shape.Tag, TubingSystem.U1U2TextData)
                                         u1u2TextData.Shape = u1u2TextShape
                                         u1u2TextShape.Tag = u1u2TextData
-                                        If Not _activeSystem.U1U2TextDataList.Where(Function(item As TubingSystem.U1U2TextData) item.Shape Is u1u2TextShape).Any Then
+                                        skipFlg = True
+                                        If Not _activeSystem.U1U2TextDataList.Where(Function(item As TubingSystem.U1U2TextData) item Is u1u2TextData).Any Then
                                             _activeSystem.U1U2TextDataList.Add(u1u2TextData)
-                                            u1u2TextData.TakeInShapeParam()
-                                            skipFlg = True
                                         End If
+                                        u1u2TextData.TakeInShapeParam()
                                 End Select
+                            End If
+
+                            If Not skipFlg AndAlso TypeOf shape.Tag Is Comment AndAlso CType(shape.Tag, Comment).OwnerObject IsNot Nothing Then
+                                deleteShapeList.Add(shape)
+                                skipFlg = True
                             End If
 
                             ' Text that is drawn, dropped or restored without a special tag
