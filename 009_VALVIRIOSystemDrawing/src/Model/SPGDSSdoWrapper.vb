@@ -45,7 +45,7 @@ Imports VALVIRIO.SystemDrawing.Model.GlobalModule
                             ' across all PAC groups, whose pin matches a line endpoint. If none
                             ' matches, the typical unit is still checked.
                             For Each pacunit In _activeSystem.LargePACUnits.Values
-                                Dim cseq = From a In pacunit.Units Where a.Shape.Pin.Identical(ptLineA) OrElse a.Shape.Pin.Identical(ptLineB)
+                                Dim cseq = From a In pacunit.Units Where a.Shape IsNot Nothing AndAlso (a.Shape.Pin.Identical(ptLineA) OrElse a.Shape.Pin.Identical(ptLineB))
                                 If cseq.Any Then
                                     outdoor = cseq.First
                                     Exit For
