@@ -54,12 +54,14 @@ Partial Public Class PrintDialog
         Dim profiles As OutputProfiles = Nothing
         Dim nowProfile As OutputProfile = Nothing
         Dim backupProfile As OutputProfile = Nothing
+        Dim backupProfiles As OutputProfiles = Nothing
         Dim selectedIndex As Integer = -1
 
         If _OutputFrom = OutputFrom.FromProfile Then
             profiles = New OutputProfiles()
             nowProfile = profiles.Add()
-            backupProfile = New OutputProfiles().Add()
+            backupProfiles = New OutputProfiles()
+            backupProfile = backupProfiles.Add()
             BackupNowProfile(backupProfile)
             BackupNowSetting(dummyList, nowProfile)
             selectedIndex = printItemList.SelectedIndex
@@ -120,6 +122,8 @@ Partial Public Class PrintDialog
         If profiles IsNot Nothing Then
             nowProfile.Dispose()
             profiles.Dispose()
+            backupProfile.Dispose()
+            backupProfiles.Dispose()
         End If
     End Sub
 
@@ -329,7 +333,9 @@ Partial Public Class PrintDialog
             End If
             If ts.ERVKits.Count > 0 Then
                 _existsTs = _existsTs Or ExistsTS.ERVKit
-                _tsHexErv.Add(ts)
+                If Not _tsHexErv.Contains(ts) Then
+                    _tsHexErv.Add(ts)
+                End If
             End If
             ' The check stops at the first FlexAir stand found. After that, later systems are not
             ' examined.
