@@ -297,10 +297,11 @@ Partial Public Class PrintDialog
                     ' If no main report node matches, the whole backup stops here and later nodes
                     ' are not recorded.
                     If mainRptItem Is Nothing Then Exit Sub
-                    Dim checkList As New List(Of Boolean)
-                    ' Builds OptionIndex + 1 entries with only this sub-report's entry set.
-                    ' Example: OptionIndex 2 checked gives [False, False, True]. The whole option
-                    ' state of the main report is replaced.
+                    Dim checkList As List(Of Boolean) = Nothing
+                    If Not bkNowProfile.OptionState.TryGetValue(mainRptItem.No, checkList) Then checkList = New List(Of Boolean)
+                    ' Extends the main report's option list to OptionIndex + 1 entries and sets
+                    ' this sub-report's entry. Example: OptionIndex 2 checked on an empty list gives
+                    ' [False, False, True]. Entries set by earlier sub-reports are kept.
                     For i As Integer = checkList.Count To subItem.OptionIndex
                         If i = subItem.OptionIndex Then
                             checkList.Add(treeNode.Checked)
