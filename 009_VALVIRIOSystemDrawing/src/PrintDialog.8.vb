@@ -236,6 +236,8 @@ Partial Public Class PrintDialog
                 Else
                     reportObj = Nothing
                 End If
+            Else
+                reportObj = Nothing
             End If
         Next
 
@@ -512,7 +514,10 @@ Partial Public Class PrintDialog
             ' The part after "model_" is parsed as a number and the highest one wins, so for
             ' "ABC_3.pdf" and "ABC_12.pdf" the file "ABC_12.pdf" is picked, not the one that
             ' sorts last as text.
-            Dim fileNameId As Integer = CInt(Path.GetFileNameWithoutExtension(filePath).Substring(model.Length + 1))
+            Dim fileNameId As Integer
+            If Not Integer.TryParse(Path.GetFileNameWithoutExtension(filePath).Substring(model.Length + 1), fileNameId) Then
+                Continue For
+            End If
             If String.IsNullOrWhiteSpace(filePath) OrElse fileNameId > fileId Then
                 fileId = fileNameId
                 maxFilePath = filePath
