@@ -292,7 +292,12 @@ Partial Public Class PrintDialog
                 End If
             Next
 
+            Dim oldControls(.Controls.Count - 1) As Control
+            .Controls.CopyTo(oldControls, 0)
             .Controls.Clear()
+            For Each oldCtrl As Control In oldControls
+                oldCtrl.Dispose()
+            Next
 
             For Each item As SystemDiaglamPrintItem In _document.SystemDiagramPrintItems
 
@@ -369,7 +374,12 @@ Partial Public Class PrintDialog
             rpt.Reports.Clear()
             With idOptions
                 .SuspendLayout()
+                Dim oldControls(.Controls.Count - 1) As Control
+                .Controls.CopyTo(oldControls, 0)
                 .Controls.Clear()
+                For Each oldCtrl As Control In oldControls
+                    oldCtrl.Dispose()
+                Next
 
                 For Each instDiag As InstrumentDiagram In _document.InstDiaglams '第一世代印刷用
                     Dim idx As Integer = _document.InstDiaglams.IndexOf(instDiag)
