@@ -40,7 +40,7 @@ Partial Public Class ProjectQuotationDialog
             If isLCPair Then
                 ' An LC pair is priced as one set under the LC detail key with quantity 1, in
                 ' place of a separate outdoor unit entry.
-                AddComponentItemList(getString("D0050F0034"), outDoorModelName, outdoorUnit.Division.DivisionName, GlobalModule.UnitPriceObjectKeys.FixedLCDetail_JP, lcDetail.Key, 1)
+                AddComponentItemList(getString("D0050F0034"), outDoorModelName, outdoorUnit.Division.DivisionName, GlobalModule.UnitPriceObjectKeys.FixedLCDetail_JP, tubingSystem.LCDetailsJP.Key, 1)
             ElseIf tubingSystem.isLargePAC Then
                 ' Large PAC systems replace the outdoor unit picked above with the unit from the
                 ' large PAC detail, and are priced as one set.
@@ -281,7 +281,7 @@ Partial Public Class ProjectQuotationDialog
                     '#####ERV#####
                 Next
             End If
-            If tubingSystem.Ventilators IsNot Nothing Then
+            If tubingSystem.ERVKits IsNot Nothing Then
                 For Each v In tubingSystem.ERVKits
                     ' ERV kits are priced together with their remotes and schedule timer, each at
                     ' quantity 1.
