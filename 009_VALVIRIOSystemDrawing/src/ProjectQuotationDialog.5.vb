@@ -74,6 +74,8 @@ Partial Public Class ProjectQuotationDialog
         End If
 
         additionalCharge = tubingSystem.AdditionalChargeAmount(False)
+        modelNumber = ""
+        accessoryItem = Nothing
 
         If tubingSystem.IsCustom Then
           Dim detail = tubingSystem.LCDetailsJP
