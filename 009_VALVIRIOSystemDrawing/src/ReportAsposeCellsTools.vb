@@ -175,6 +175,11 @@ Public Class ReportAsposeCellsTools
                 sheet.Protect(ProtectionType.All, password, Nothing)
             Next
 
+            If lastSave Then
+                ' 保存
+                workBook.Save(excelBookPath)
+            End If
+
         Catch ex As Exception
             Throw
 
