@@ -302,6 +302,7 @@ Public Module ReportManeger
                                     PutLog("ex.StackTrace=" & If(ex.StackTrace IsNot Nothing, ex.StackTrace.ToString, ""))
                                     PutLog("ex.GetType=" & ex.GetType.ToString)
                                     PutLog("ex.InnerException=" & If(ex.InnerException IsNot Nothing, ex.InnerException.ToString, ""))
+                                    Throw
                                 End Try
 
                                 If Not progress.CancellationPending Then
@@ -399,6 +400,7 @@ Public Module ReportManeger
 
     Private Function CreateAddPdfFile(root As Root, sheet As ReportSheet, progress As AnotherThreadProgress, paperKind As Drawing.Printing.PaperKind) As String
         Dim doc As New C1.C1Pdf.C1PdfDocument(paperKind)
+        Try
         doc.FontType = C1.C1Pdf.FontTypeEnum.TrueType
         ' This sheet type embeds its fonts; all other sheets use TrueType.
         If TypeOf sheet Is ReportSheetOf_38 Then
@@ -486,8 +488,10 @@ Public Module ReportManeger
         Dim fileName As String = System.IO.Path.GetTempFileName
 
         doc.Save(fileName)
-        doc.Dispose()
         Return fileName
+        Finally
+            doc.Dispose()
+        End Try
     End Function
 
     Private Sub printDiagrmItem(sheet As ReportSheet, ByRef doc As C1.C1Pdf.C1PdfDocument, printItem As Belsara.PrintObjects.PrintSystemDiagram)
@@ -1132,6 +1136,7 @@ Public Module ReportManeger
     End Sub
 
     Private Sub AddPdfAndSecurity(pdfBaseDoc As Aspose.Pdf.Document, outPdf As String, submittals As List(Of String), addPdfs As List(Of String), addStart As Boolean)
+        Dim openedDocs As New List(Of Aspose.Pdf.Document)
 
         'Submittalの添付
         If submittals IsNot Nothing Then
@@ -1139,6 +1144,7 @@ Public Module ReportManeger
             For Each path In submittals
                 If System.IO.File.Exists(path) Then
                     Dim submittalDoc As New Aspose.Pdf.Document(path)
+                    openedDocs.Add(submittalDoc)
                     pdfBaseDoc.Pages.Add(submittalDoc.Pages)
                 End If
             Next
@@ -1154,6 +1160,7 @@ Public Module ReportManeger
             For Each path In addPdfs
                 If System.IO.File.Exists(path) Then
                     Dim addDoc As New Aspose.Pdf.Document(path)
+                    openedDocs.Add(addDoc)
                     If addStart Then
                         pdfBaseDoc.Pages.Insert(addPos, addDoc.Pages)
                         addPos += addDoc.Pages.Count
@@ -1214,6 +1221,9 @@ Public Module ReportManeger
             If System.IO.File.Exists(tempFullPath) Then
                 System.IO.File.Delete(tempFullPath)
             End If
+            For Each openedDoc In openedDocs
+                openedDoc.Dispose()
+            Next
         End Try
     End Sub
 
@@ -1575,6 +1585,8 @@ Public Module ReportManeger
                 ' as writable.
                 fs = IO.File.OpenWrite(filePath)
             Catch ex As System.IO.IOException
+                isWrite = False
+            Catch ex As UnauthorizedAccessException
                 isWrite = False
             Catch ex As Exception
             End Try
