@@ -785,7 +785,7 @@ Public MustInherit Class ReportSheet
                 For j = 0 To dtlRowCnt - 1 Step 1
                     If dtlRowIndex > Me.LastBreakRow + (Me.PageRowCnt - 1) - FotInterval Then
                         Me.OffsetRow += Me.AddNewPage(exSheet, dtlRowIndex)
-                        Me.OffsetRow += CopyRow(exSheet, hedRowIndex, hedRowCnt, srcDtlRowIndex + Me.OffsetRow + i)
+                        Me.OffsetRow += CopyRow(exSheet, hedRowIndex, hedRowCnt, srcDtlRowIndex + Me.OffsetRow)
                     End If
 
                     If Me.Mode = Modes.Output Then
