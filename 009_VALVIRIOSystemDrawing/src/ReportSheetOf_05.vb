@@ -1518,7 +1518,7 @@ Public Class ReportSheetOf_05
                 For Each ldIf As LeakDetectorIF In ts.LeakDetectorIFs
                     If ldIf.Master IsNot Nothing AndAlso Not String.IsNullOrWhiteSpace(ldIf.Master.ModelName) Then
 
-                        AddAcList(UnitPriceObjectKeys.iu_opt, ldIf.Master.Key, ldIf.Master.ModelName, ldIf.Master.Description)
+                        AddLdIFList(UnitPriceObjectKeys.iu_opt, ldIf.Master.Key, ldIf.Master.ModelName, ldIf.Master.Description)
 
                         If ldIf.Master.LeakDetector IsNot Nothing AndAlso Not String.IsNullOrWhiteSpace(ldIf.Master.LeakDetector.ModelNumber) Then
 
@@ -1604,7 +1604,7 @@ Public Class ReportSheetOf_05
             For Each customPrice As UnitPricingData In _document.Properties.QuotationData.UnitPricingDatas
                 ' Only pricing entries of type noneCustom with an empty master data key and a
                 ' non-empty description become custom items.
-                If customPrice.objectKey = UnitPriceObjectKeys.noneCustom AndAlso customPrice.masterDataKey.Equals("") AndAlso customPrice.description.Length > 0 Then
+                If customPrice.objectKey = UnitPriceObjectKeys.noneCustom AndAlso String.IsNullOrEmpty(customPrice.masterDataKey) AndAlso customPrice.description.Length > 0 Then
                     AddCustList(customPrice)
                 End If
             Next
