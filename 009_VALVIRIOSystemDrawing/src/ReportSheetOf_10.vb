@@ -287,9 +287,10 @@ Public Class ReportSheetOf_10
                 _dpi = 200
             Case ReportSheet.QuarityMode.High
                 _dpi = 300
+            Case Else
+                _dpi = 144
         End Select
-        ' Any quality other than Medium or High keeps the current _dpi. That is 144 until one of
-        ' those cases has run on this instance.
+        ' Any quality other than Medium or High uses 144 dpi.
         _scaleDpi = _dpi / _originDpi
         ' DrawSettings must be built after the dpi is settled and before any drawing.
         _drawSetting = New DrawSettings(_scaleDpi)
@@ -362,6 +363,7 @@ Public Class ReportSheetOf_10
             Me.SetImage(exSheet, Ckey.ImageStart, Ckey.ImageEnd, Me.OffsetRow, bmpBuffer, True)
 
             ' The buffer is disposed only after SetImage has placed it.
+            gBuffer.Dispose()
             bmpBuffer.Dispose()
             _labelFont.Dispose()
             labelFont.Dispose()
@@ -1433,6 +1435,7 @@ Public Class ReportSheetOf_10
         points.Add(New PointF(textPoint.X + size.Width, textPoint.Y + size.Height / 2))
 
         g.DrawLines(backPen, points.ToArray())
+        backPen.Dispose()
 
     End Sub
 
