@@ -1163,6 +1163,7 @@ Public Class ReportSheetOf_12
                     Me._Legends.Add(legend)
                     legend = Nothing
                     rowCnt = 0
+                    spaceRow = 2
                 End If
                 If legend.Branches.Title Is Nothing Then
                     legend.Branches = New BLegends(branches.Title, branches.IsHasName)
@@ -1182,6 +1183,7 @@ Public Class ReportSheetOf_12
                     Me._Legends.Add(legend)
                     legend = Nothing
                     rowCnt = 0
+                    spaceRow = 2
                 End If
                 If legend.HeaderJoints.Title Is Nothing Then
                     legend.HeaderJoints = New BLegends(headerJoints.Title, headerJoints.IsHasName)
@@ -1201,6 +1203,7 @@ Public Class ReportSheetOf_12
                     Me._Legends.Add(legend)
                     legend = Nothing
                     rowCnt = 0
+                    spaceRow = 2
                 End If
                 If legend.FlowSelector.Title Is Nothing Then
                     legend.FlowSelector = New BLegends(flowSelector.Title, flowSelector.IsHasName)
@@ -1220,6 +1223,7 @@ Public Class ReportSheetOf_12
                     Me._Legends.Add(legend)
                     legend = Nothing
                     rowCnt = 0
+                    spaceRow = 2
                 End If
                 If legend.PMV.Title Is Nothing Then
                     legend.PMV = New PMVLegends(pmvLegends.Title)
