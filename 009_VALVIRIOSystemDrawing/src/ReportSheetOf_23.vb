@@ -600,10 +600,10 @@ Public Class ReportSheetOf_23
     ''' <param name="dValue">丸め対象の数値</param>
     ''' <param name="iDigits">小数点以下の有効桁数</param>
     ''' <returns>切り捨てされた値</returns>
-    Private Function ToRoundDown(ByVal dValue As Double, ByVal iDigits As Integer) As Double
+    Private Function ToRoundDown(ByVal dValue As Decimal, ByVal iDigits As Integer) As Decimal
         ' Truncates toward zero at iDigits decimals. For example, 2.567 with 2 digits gives 2.56,
         ' and -2.567 gives -2.56. Zero takes the Ceiling branch and stays 0.
-        Dim dCoef As Double = System.Math.Pow(10, iDigits)
+        Dim dCoef As Decimal = CDec(System.Math.Pow(10, iDigits))
 
         If dValue > 0 Then
             Return System.Math.Floor(dValue * dCoef) / dCoef
@@ -618,9 +618,9 @@ Public Class ReportSheetOf_23
     ''' <param name="decimalCount">表示する小数点以下の数</param>
     ''' <returns>結果</returns>
     Private Function ToOutputString(ByVal decimalValue As Decimal, ByVal decimalCount As Integer) As String
-        ' The Decimal is converted to Double before truncating. The format pads with zeros, so 5
+        ' The value is truncated as a Decimal. The format pads with zeros, so 5
         ' with 2 decimals becomes "5.00", and 0 decimals gives a whole number.
-        Dim value As Double = ToRoundDown(decimalValue, decimalCount)
+        Dim value As Decimal = ToRoundDown(decimalValue, decimalCount)
         Dim formatString As String = "0"
         If decimalCount > 0 Then
             formatString = "0." & New String("0"c, decimalCount)
