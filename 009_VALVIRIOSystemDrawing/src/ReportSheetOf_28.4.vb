@@ -124,7 +124,7 @@ Partial Public Class ReportSheetOf_28
 
             ' The liquid end sits the same distance below the AHU box bottom.
             bottom_p = New Point(_ds.DxKitImgX + p.TCTC6_AHULiqPipeOffsetX + offset_x, p.TCTC6_AHUDmP.Y + p.TCTC6_AHUDmS.Height + p.TCTC6_AHUPipeLen)
-            g.DrawLines(p.GasTubeLPen, New Point() {New Point(bottom_p.X, bottom_p.Y - p.TCTC6_AHUPipeLen), bottom_p})
+            g.DrawLines(p.LiqTubePen, New Point() {New Point(bottom_p.X, bottom_p.Y - p.TCTC6_AHUPipeLen), bottom_p})
 
             pipe = _values.TCCPipes.TCTC6_Dx_to_AHU(i)
             pd = getTccLiqPen(pipe.Length)
