@@ -218,7 +218,7 @@ Partial Public Class ReportSheetOf_28
                 ' Branch names are taken in group order, each model repeated by its count. Filling
                 ' stops once bound (4) names are collected. For example, counts 2, 1, 0 give b1,
                 ' b1, b2.
-                For j As Integer = 1 To bound
+                For j As Integer = 1 To 3
                     Select Case j
                         Case 1
                             gstart = kitFixedMaster.Branch1Key
@@ -287,7 +287,7 @@ Partial Public Class ReportSheetOf_28
                 Dim kitFixedMaster As FixedDXKit_Detail
                 kitFixedMaster = FixedDatas.DXKit_Details.GetItem(dxIF.Master.Key)
                 ' Same filling as PatternTCTC6, with the cap raised to five names.
-                For j As Integer = 1 To bound
+                For j As Integer = 1 To 3
                     Select Case j
                         Case 1
                             gstart = kitFixedMaster.Branch1Key
