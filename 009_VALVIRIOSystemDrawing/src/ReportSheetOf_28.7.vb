@@ -73,6 +73,10 @@ Partial Public Class ReportSheetOf_28
                 StringFar.Dispose()
                 StringFar = Nothing
             End If
+            If StringCenter IsNot Nothing Then
+                StringCenter.Dispose()
+                StringCenter = Nothing
+            End If
         End Sub
 
         Public ImgWidth As Integer = 800            'Image width
