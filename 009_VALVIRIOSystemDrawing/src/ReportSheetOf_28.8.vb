@@ -298,7 +298,16 @@ Partial Public Class ReportSheetOf_28
                 Me.AhuImg = Nothing
             End If
             If Me.RedImg IsNot Nothing Then
+                Me.RedImg.Dispose()
                 Me.RedImg = Nothing
+            End If
+            If Me.RedUpImg IsNot Nothing Then
+                Me.RedUpImg.Dispose()
+                Me.RedUpImg = Nothing
+            End If
+            If Me.RedDwImg IsNot Nothing Then
+                Me.RedDwImg.Dispose()
+                Me.RedDwImg = Nothing
             End If
         End Sub
     End Class
