@@ -590,9 +590,13 @@ Partial Public Class ReportSheetOf_28
                 ' BrOffsetY, so the branches step diagonally.
                 ofsX += _ds.DxKitOffsetX
                 btOfsY -= _ds.BrOffsetY
+                dxIndex += 1
             Next
 
         End With
+
+        fnt.Dispose()
+        strFsPt2.Dispose()
 
     End Sub
 #End Region
