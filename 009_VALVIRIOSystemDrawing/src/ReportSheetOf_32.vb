@@ -337,8 +337,9 @@ Public Class ReportSheetOf_32
             caddataExport.SetupDiagramParam(VALVIRIO.SystemDrawing.Model.CadDataExportPage.DiagramTypes.Report)
 
             ' An index at or past the page count leaves the new page without imported content.
-            If Me._drawSdoPageIndex < Me._sdoPageCount Then
-                sdoPage.Import(caddataExport.Pages(Me._drawSdoPageIndex))
+            Dim exportPages As List(Of Belnedex.DrawingObjects.SdoPage) = caddataExport.Pages
+            If Me._drawSdoPageIndex < exportPages.Count Then
+                sdoPage.Import(exportPages(Me._drawSdoPageIndex))
             End If
 
         Finally
@@ -372,6 +373,9 @@ Public Class ReportSheetOf_32
                                                  drawingArea.Bottom - stringSize.Height + 5, printSpace.Width, stringSize.Height)
 
         e.Graphics.DrawString(pageNumberString, font, Brushes.Black, stringArea)
+
+        font.Dispose()
+        frameLinePen.Dispose()
 
     End Sub
 
