@@ -227,6 +227,8 @@ Public Class ReportSheetOf_33
         Dim s As SizeF = e.Graphics.MeasureString(title, fontBold)
         Dim catchArea As New RectangleF(drawingArea.Right - s.Width, drawingArea.Bottom - s.Height + 5, printSpace.Width, s.Height)
         e.Graphics.DrawString(title, fontBold, Brushes.Black, catchArea)
+        fontBold.Dispose()
+        pnOutline.Dispose()
     End Sub
 End Class
 
@@ -425,5 +427,7 @@ Public Class ReportSheetOf_34
         Dim s As SizeF = e.Graphics.MeasureString(title, fontBold)
         Dim catchArea As New RectangleF(drawingArea.Right - s.Width, drawingArea.Bottom - s.Height + 5, printSpace.Width, s.Height)
         e.Graphics.DrawString(title, fontBold, Brushes.Black, catchArea)
+        fontBold.Dispose()
+        pnOutline.Dispose()
     End Sub
 End Class
