@@ -261,6 +261,7 @@ Public Class ReportSheetOf_35
             '' データセット前処理
             '' 図描画設定初期化
             initializeDrawSetting()
+            Try
             '' 図イメージ格納リスト
             ImageList = New Dictionary(Of Integer, List(Of ImageInfo))
             '' 単位タイトル
@@ -302,7 +303,9 @@ Public Class ReportSheetOf_35
             setOutOfSpec(exSheet)
 
             '' 後処理
-            _ds.Dispose()
+            Finally
+                _ds.Dispose()
+            End Try
             Return True
         End If
 
@@ -699,8 +702,8 @@ Public Class ReportSheetOf_35
 
 		If iu.FlexAirUnits IsNot Nothing Then
 			' minU ends as the last key newly added from FlexAirUnits, and that entry is flagged
-			' IsLastUnit. If FlexAirUnits is empty, minU stays 0, the list stays empty, and the
-			' lookup after the loop throws KeyNotFoundException.
+			' IsLastUnit. If FlexAirUnits is empty, minU stays 0, the list stays empty, and no
+			' unit is flagged.
 			Dim minU As FlexAirUnitPos = 0
 			For Each unitPair In iu.FlexAirUnits
 				If Not _values.InnerUnitList.ContainsKey(unitPair.Key) Then
@@ -716,9 +719,11 @@ Public Class ReportSheetOf_35
 				inner.UnitName = unitPair.Value.Name
 				_values.InnerUnitList(unitPair.Key) = inner
 			Next
-			Dim lu = _values.InnerUnitList(minU)
-			lu.IsLastUnit = True
-			_values.InnerUnitList(minU) = lu
+			If _values.InnerUnitList.Count > 0 Then
+				Dim lu = _values.InnerUnitList(minU)
+				lu.IsLastUnit = True
+				_values.InnerUnitList(minU) = lu
+			End If
 			If iu.FlexAirInnerTubes IsNot Nothing Then
 				For Each innerTubePair In iu.FlexAirInnerTubes
 					Dim uPos As FlexAirUnitPos = 0
