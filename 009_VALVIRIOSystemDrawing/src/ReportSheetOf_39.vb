@@ -513,7 +513,7 @@ Public Class ReportSheetOf_39
             ' The airflow value comes from the first property entry whose key matches the unit's
             ' master. If there is no match, nothing is written for that unit, not even the dash.
             Dim oup As FixedOutdoorUnitProperty2 = _
-                FixedDatas.OutdoorUnitProperties2.Where(Function(item) item.OutdoorUnitKey = ou.Master.Key). _
+                FixedDatas.OutdoorUnitProperties2.Where(Function(item) ou.Master IsNot Nothing AndAlso item.OutdoorUnitKey = ou.Master.Key). _
                                FirstOrDefault
             If oup IsNot Nothing Then
                 setValue(Ckey.AirflowRate, oup.AirVolume)
