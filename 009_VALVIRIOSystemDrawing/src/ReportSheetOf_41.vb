@@ -937,8 +937,9 @@ Public Class ReportSheetOf_41
             Dim antMaster = ts.GetSystemOuMaster()
 
             ' With no outdoor units or no system master, the outdoor cells of this block are
-            ' not written and no row copy is made.
+            ' not written, but the row copy the indoor list relies on is still made.
             If (outdoorUnits Is Nothing) OrElse (antMaster Is Nothing) Then
+                .CopyRow(Me._dtlRow + offsetRow, 1, (Me._dtlRow + offsetRow) + 1, True)
                 Exit Sub
             End If
 
