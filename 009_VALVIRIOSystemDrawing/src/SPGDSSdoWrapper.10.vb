@@ -150,7 +150,7 @@ Partial Public Class SPGDSSdoWrapper
                         End If
 
                         '元のロジックにペア判定を追加
-                        If coShape Is Nothing AndAlso fs.Master.IsMulti = False Then
+                        If coShape Is Nothing AndAlso (fs.Master Is Nothing OrElse fs.Master.IsMulti = False) Then
                             ' A selector without a multi master must sit on a tube line at its
                             ' pin. With no tube found there, the move is refused.
                             isPair = True
@@ -467,9 +467,8 @@ Partial Public Class SPGDSSdoWrapper
 
             Dim retDecoreShapesPower As New List(Of SdoShape)
             retDecoreShapesPower.AddRange(e.ShapeList.Where(Function(row) Not row.Tag Is Nothing AndAlso TypeOf row.Tag Is TubingSystem.PowerDecorationLineData))
-            ' This Clear drops the DecorationLineData rows added just above. After this loop the
-            ' list holds only the power decoration lines.
-            _activeSystem.InterlockingDeleteLines.Clear()
+            ' After this loop the list holds both the decoration lines added above and the power
+            ' decoration lines.
             For Each row In retDecoreShapesPower
                 If _activeSystem.SdoPage.Selection.Contains(row) Then
                     _activeSystem.SdoPage.Selection.Remove(row)
