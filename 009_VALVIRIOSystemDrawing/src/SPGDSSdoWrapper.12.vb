@@ -29,9 +29,8 @@ Partial Public Class SPGDSSdoWrapper : Inherits SdoWrapperBase
             Dim toWire As ControlWire = TryCast(flrWire.OutItems(0), ControlWire)
             If toWire Is Nothing Then Continue For
 
-            If toWire.Shape IsNot Nothing Then
-                Dim cnt As Integer = toWire.Shape.Vertexes.Count
-            End If
+            If toWire.Shape Is Nothing Then Continue For
+            If toWire.Shape.Vertexes.Count <> 2 Then Continue For
 
             'それぞれの座標点を取得
             Dim flrP0 As Belnedex.DrawingObjects.SdoPoint = flrWire.Shape.Vertexes.Item(0)
@@ -43,6 +42,7 @@ Partial Public Class SPGDSSdoWrapper : Inherits SdoWrapperBase
             If flrP0.IdenticalY(flrP1.Y) AndAlso flrP0.IdenticalY(toP0.Y) AndAlso flrP0.IdenticalY(toP1.Y) Then
                 removeTargets.Add(New ControlWire() {flrWire, toWire})
                 withRemoveIds.AddRange(New ControlWire() {flrWire, toWire})
+                Continue For
             End If
 
             'X座標が同じだったら修復対象
