@@ -263,7 +263,7 @@ Partial Public Class SPGDSSdoWrapper
                         ouList(0).TubingSystem.SetShapeGroupUnit(ouList(0))
                     End If
 
-                    If ouList.Item(0).Shape IsNot Nothing Then
+                    If ouList.Count > 0 AndAlso ouList.Item(0).Shape IsNot Nothing Then
                         Dim systemMaster As FixedOutdoorUnit = _activeSystem.GetSystemOuMaster()
                         Dim imageName As String
                         If systemMaster IsNot Nothing Then
