@@ -54,7 +54,7 @@ Partial Public Class SPGDSSdoWrapper
                 End If
                 RefreshImageShapeImageOutdoorUnit(_activeSystem.LargePACUnits(lpPos).Units.First.Shape, viewname, _activeSystem.OutdoorUnitZoom)
             End If
-        ElseIf _activeSystem.OutdoorUnits.First IsNot Nothing AndAlso _activeSystem.OutdoorUnits.First.Shape IsNot Nothing Then
+        ElseIf _activeSystem.OutdoorUnits.Any AndAlso _activeSystem.OutdoorUnits.First IsNot Nothing AndAlso _activeSystem.OutdoorUnits.First.Shape IsNot Nothing Then
 
             Dim ou As FixedOutdoorUnit = _activeSystem.GetSystemOuMaster()
             Dim viewname As String = ""
