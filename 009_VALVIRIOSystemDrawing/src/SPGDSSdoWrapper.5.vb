@@ -146,7 +146,7 @@ Partial Public Class SPGDSSdoWrapper
                                             ' For a polyline the result of
                                             ' ProccessOverlapLineVertex decides the overlap. When
                                             ' it returns False, the search goes on.
-                                            isOverlap = ProccessOverlapLineVertex(nSdoPolylineShape2.Vertexes, nLineList, SourceLine, nLine)
+                                            isOverlap = ProccessOverlapLineVertex(nSdoPolylineShape2.Vertexes, nLineList, SourceLine, nLine) OrElse isOverlap
                                             If isOverlap Then
                                                 Exit For
                                             End If
