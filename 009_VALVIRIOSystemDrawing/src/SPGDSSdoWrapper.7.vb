@@ -64,8 +64,8 @@ Partial Public Class SPGDSSdoWrapper
                     ' mouse inside one item does not redraw or flicker the tooltip.
                     If _toolTip.Tag IsNot Nothing Then
                         ' The front-view shape takes precedence over the page shape when both
-                        ' are hit and it has a Tag.
-                        If shape3D IsNot Nothing AndAlso shape3D.Tag IsNot Nothing Then
+                        ' are hit and its Tag is an error record.
+                        If shape3D IsNot Nothing AndAlso (TypeOf (shape3D.Tag) Is GlobalModule.ERROR_INFORMATION OrElse shape Is Nothing) Then
                             shapekey = shape3D.Key
                         Else
                             shapekey = shape.Key
@@ -83,7 +83,7 @@ Partial Public Class SPGDSSdoWrapper
                         Dim msg As String = String.Empty
                         'パーティクルオブジェクト用中心座標
                         Dim location As Point
-                        If shape3D IsNot Nothing Then
+                        If shape3D IsNot Nothing AndAlso (TypeOf (shape3D.Tag) Is GlobalModule.ERROR_INFORMATION OrElse shape Is Nothing) Then
                             ' The anchor is the middle of the top edge of the shape's bounding
                             ' box, converted from world to device coordinates. For example,
                             ' X1=100 and X2=200 give world x=150 at Y1, and the point is then
