@@ -23,7 +23,7 @@ Partial Public Class SPGDSSdoWrapper
         '表示ブロック最大数を超える場所への配置はNG
         If worldPt.X < 0 OrElse (worldPt.Y < 0 AndAlso _activeSystem.CanvasBlockCount_Y = 32) Then
             Return bRet
-        ElseIf (worldPt.X > 6400) OrElse
+        ElseIf (worldPt.X >= 6400) OrElse
                 (worldPt.Y >= (_activeSystem.CanvasBlockCount_Y * 200)) Then
             Return bRet
         End If
