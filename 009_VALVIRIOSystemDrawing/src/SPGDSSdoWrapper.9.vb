@@ -1006,7 +1006,7 @@ Partial Public Class SPGDSSdoWrapper
                                                             ' A flow selector or shutoff valve has two texts,
                                                             ' and the matching key decides whether the name text
                                                             ' or the room name text is detached.
-                                                            If flowSelectorItem.NameText.Key = commentItem.Key Then
+                                                            If flowSelectorItem.NameText IsNot Nothing AndAlso flowSelectorItem.NameText.Key = commentItem.Key Then
                                                                 flowSelectorItem.NameText = Nothing
                                                             ElseIf flowSelectorItem.RoomNameText.Key = commentItem.Key Then
                                                                 flowSelectorItem.RoomNameText = Nothing
@@ -1019,7 +1019,7 @@ Partial Public Class SPGDSSdoWrapper
                                                     If _activeSystem.ShutoffValves.Contains(shutoffValveItem.Key) Then
                                                         'Check Shutoff Valve not deleted
                                                         If Not e.ShapeList.Contains(CType(shutoffValveItem.Shape, SdoShape)) Then
-                                                            If shutoffValveItem.NameText.Key = commentItem.Key Then
+                                                            If shutoffValveItem.NameText IsNot Nothing AndAlso shutoffValveItem.NameText.Key = commentItem.Key Then
                                                                 shutoffValveItem.NameText = Nothing
                                                             ElseIf shutoffValveItem.RoomNameText.Key = commentItem.Key Then
                                                                 shutoffValveItem.RoomNameText = Nothing
