@@ -618,7 +618,7 @@ Public Class SdoWrapperBase
                 ' Tubes with a length above zero are dropped unless EnteredTube is set. The next
                 ' pass then steps from startShape to the new neighbour, so skipped candidates are
                 ' passed over one by one.
-                If CType(sls.Values(idx).Tag, VALVIRIO.SystemDrawing.Model.Tube).Length > 0 AndAlso Not EnteredTube Then
+                If TypeOf sls.Values(idx).Tag Is VALVIRIO.SystemDrawing.Model.Tube AndAlso CType(sls.Values(idx).Tag, VALVIRIO.SystemDrawing.Model.Tube).Length > 0 AndAlso Not EnteredTube Then
                     sls.RemoveAt(idx)
                 Else
                     Return sls.Values(idx)
