@@ -574,7 +574,6 @@ Public Class SelectDesignSystemDialog
                 End If
             Else
                 ' standery PipeSizedown
-                _pipeSizeDownCheckBox.Checked = _prjRegionInfo.Ts.PipeSizeDownSMMSeSTD
                 If _pipeSizeDownVisible Then
                     _prjRegionInfo.Ts.PipeSizeDownSMMSeSTD = _pipeSizeDownCheckBox.Checked
                 Else
@@ -587,8 +586,8 @@ Public Class SelectDesignSystemDialog
         ' becomes Dual only if some visible indoor unit for the project's second region can
         ' connect a PMV to it, and a VRFBDisable setting is never overwritten.
         Dim withPMV As Boolean = False
-        If _typeComboBox.SelectedValue IsNot Nothing Then
-            Dim div As FixedSystemDivision = TryCast(_typeComboBox.SelectedValue, FixedSystemDivision)
+        If _typeComboBox.SelectedItem IsNot Nothing Then
+            Dim div As FixedSystemDivision = TryCast(_typeComboBox.SelectedItem, FixedSystemDivision)
             If div IsNot Nothing Then
                 For Each idu As FixedIndoorUnit In FixedDatas.IndoorUnits
                     If Not idu.HideFlag AndAlso
@@ -1271,15 +1270,15 @@ Public Class SelectDesignSystemDialog
                 ' refrigerant-saving division while this box is checked, so clearing it first
                 ' makes the usability check below run on the plain division. The flag keeps the
                 ' box's CheckedChanged handler from reacting to the change.
+                Dim wasLoading As Boolean = _dataLoading
                 _dataLoading = True '読み込み中のフラグをセット
                 _RefrigerantSavingCheckBox.Checked = False
 
                 useRsuOnly = Me.IsUsablePipeSizeDown(PipeSizeDownTypes.RefrigerantSaving)
 
-                ' In a refrigerant-saving region this leaves _dataLoading False whatever it was on
-                ' entry. When the constructor calls this with isForcedExecution, the rest of the
-                ' constructor then runs with the event handlers no longer suppressed.
-                _dataLoading = False '読み込み中のフラグをOff
+                ' _dataLoading is put back to the value it had on entry, so a constructor call
+                ' with isForcedExecution keeps the event handlers suppressed.
+                _dataLoading = wasLoading '読み込み中のフラグを戻す
             End If
 
             ' Read before anything below changes the box, so the user's choice survives the
