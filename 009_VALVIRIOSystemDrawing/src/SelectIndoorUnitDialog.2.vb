@@ -299,10 +299,10 @@ Partial Public Class SelectIndoorUnitDialog
                 sl_TabCapacitys.Clear()
                 capIndex = 0
                 gridIndex += 1
-                ' Once every grid is used, loading stops here. Any remaining capacities are not
-                ' shown, and none of the steps below this loop run.
+                ' Once every grid is used, filling stops here. Any remaining capacities are not
+                ' shown, and the other grid sections are skipped.
                 If gridIndex > grids.Count - 1 Then
-                    Return
+                    GoTo GridsLoaded
                 End If
             End If
         Next
@@ -314,7 +314,7 @@ Partial Public Class SelectIndoorUnitDialog
             setGridData(grids(gridIndex), dicIndoorUnitSingle, sl_UnitDevisions_single, sl_TabCapacitys)
             gridIndex += 1
             If gridIndex > grids.Count - 1 Then
-                Return
+                GoTo GridsLoaded
             End If
         End If
 
@@ -332,7 +332,7 @@ Partial Public Class SelectIndoorUnitDialog
                     dxcapIndex = 0
                     gridIndex += 1
                     If gridIndex > grids.Count - 1 Then
-                        Return
+                        GoTo GridsLoaded
                     End If
                 End If
             Next
@@ -343,7 +343,7 @@ Partial Public Class SelectIndoorUnitDialog
                 setGridData(grids(gridIndex), dicIndoorUnitDxKit_, sl_UnitDivisions_DxKit, sl_TabCapacitys_DxKit)
                 gridIndex += 1
                 If gridIndex > grids.Count - 1 Then
-                    Return
+                    GoTo GridsLoaded
                 End If
             End If
         End If
@@ -364,7 +364,7 @@ Partial Public Class SelectIndoorUnitDialog
                     dxcapIndex = 0
                     gridIndex += 1
                     If gridIndex > grids.Count - 1 Then
-                        Return
+                        GoTo GridsLoaded
                     End If
                 End If
 
@@ -377,6 +377,7 @@ Partial Public Class SelectIndoorUnitDialog
             End If
         End If
 
+GridsLoaded:
         ' All four lengths are cleared first, so the mode that is not chosen below shows 0.
         _autoFarthestNumericUpDown.Value = 0
         _manualMainNumericUpDown.Value = 0
