@@ -421,6 +421,7 @@ Partial Public Class SelectIndoorUnitDialog
 
         If ShowDialog = DialogResult.OK Then
             SelectPattern = PipingDialg.SelectPattern
+            PipingDialg.Dispose()
             SaveData(SelectPattern)
 
             Dim currentSystem As TubingSystem = _document.ActiveSystem
@@ -452,6 +453,8 @@ Partial Public Class SelectIndoorUnitDialog
 
             Me.DialogResult = DialogResult.OK
             Me.Close()
+        Else
+            PipingDialg.Dispose()
         End If
     End Sub
 
