@@ -334,6 +334,8 @@ Public Class TextProperty
 
         End If
 
+        fontDlg.Dispose()
+
     End Sub
 
     ''' <summary>
@@ -568,7 +570,7 @@ Public Class TextProperty
                     _commentMaxLenght = 32
             End Select
 
-            Dim _setText As String = commentTextBox.Text & CStr(e.KeyChar)
+            Dim _setText As String = commentTextBox.Text.Remove(commentTextBox.SelectionStart, commentTextBox.SelectionLength).Insert(commentTextBox.SelectionStart, CStr(e.KeyChar))
 
             ' The limit counts Shift_JIS bytes, not characters. A full-width character counts as 2
             ' bytes, so a limit of 16 allows 8 full-width or 16 half-width characters.
@@ -576,11 +578,11 @@ Public Class TextProperty
                 e.Handled = True '入力は無効
 
                 Dim str As String = ""
-                ' When the key would overflow, the text plus the key is cut to the longest prefix
-                ' that fits. For example, "ABCDEFGHIJKLMNOPQ" (17 bytes) under a limit of 16
-                ' becomes "ABCDEFGHIJKLMNOP".
-                For i As Integer = _setText.Length To 1 Step -1
-                    str = _setText.Substring(0, i)
+                ' When the key would overflow, the key is refused and the current text is cut to
+                ' the longest prefix that fits. For example, "ABCDEFGHIJKLMNOPQ" (17 bytes) under a
+                ' limit of 16 becomes "ABCDEFGHIJKLMNOP".
+                For i As Integer = commentTextBox.Text.Length To 1 Step -1
+                    str = commentTextBox.Text.Substring(0, i)
                     If System.Text.Encoding.GetEncoding("Shift_JIS").GetByteCount(str) <= _commentMaxLenght Then
                         commentTextBox.Text = str
                         Return
