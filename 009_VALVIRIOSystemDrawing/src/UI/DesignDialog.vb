@@ -280,7 +280,7 @@ Partial Public Class DesignDialog
         Dim obj As Object = grid.GetUserData(grid.Selection.TopRow, 0)
         If obj Is Nothing OrElse TypeOf obj IsNot Integer Then Exit Sub
         Dim index As Integer = CInt(obj)
-        If index < 0 AndAlso Not _iuList.Count > index Then Exit Sub
+        If index < 0 OrElse Not _iuList.Count > index Then Exit Sub
         Dim upEnabled As Boolean = True
         Dim downEnabled As Boolean = True
         Dim indoorUnit As IndoorUnit = _iuList(index)
