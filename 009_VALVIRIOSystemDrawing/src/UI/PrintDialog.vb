@@ -77,6 +77,8 @@ Partial Public Class PrintDialog
                         ' nodes, the select-all box and the tree's visibility keep their previous
                         ' state.
                         If mainRo Is Nothing Then
+                            .EndUpdate()
+                            _profileNotProcess = False
                             Exit Sub
                         End If
                         Dim isOutput As List(Of Boolean)
@@ -146,7 +148,7 @@ Partial Public Class PrintDialog
             For Each tn As TreeNode In optionNode
                 If instrumentationDiagramOptionIsOutput IsNot Nothing AndAlso instrumentationDiagramOptionIsOutput.ContainsKey(tn.Text) Then
                     tn.Checked = instrumentationDiagramOptionIsOutput(tn.Text)
-                    isOutput(tn.Index) = instrumentationDiagramOptionIsOutput(tn.Text)
+                    If isOutput IsNot Nothing AndAlso tn.Index < isOutput.Count Then isOutput(tn.Index) = instrumentationDiagramOptionIsOutput(tn.Text)
                 Else
                     tn.Checked = CBool(tn.Tag)
                 End If
