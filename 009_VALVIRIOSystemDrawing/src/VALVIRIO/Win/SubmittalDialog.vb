@@ -253,7 +253,7 @@ Partial Friend Class SubmittalDialog
 
         arg.Status = False
 
-        Dim filePaths() As String = System.IO.Directory.GetFiles(arg.FromPath, "*.pdf", System.IO.SearchOption.TopDirectoryOnly)
+        Dim filePaths() As String = If(System.IO.Directory.Exists(arg.FromPath), System.IO.Directory.GetFiles(arg.FromPath, "*.pdf", System.IO.SearchOption.TopDirectoryOnly), New String() {})
         For Each filePath As String In filePaths
             Dim data As New SubmittalDataInfo
             data.FilePath = filePath
