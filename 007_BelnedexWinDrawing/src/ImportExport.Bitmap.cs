@@ -20,8 +20,8 @@ namespace Belnedex.Win.Drawing {
             string filePath = System.IO.Path.GetTempFileName();
             try {
                 using (GsModule gsModule = (GsModule)SystemObjects.DynamicLinker.LoadModule("WinOpenGL.txv", false, true))
-                using (Teigha.GraphicsSystem.Device d = gsModule.CreateBitmapDevice()) {
-                    ContextForDbDatabase argContext = new ContextForDbDatabase(database);
+                using (Teigha.GraphicsSystem.Device d = gsModule.CreateBitmapDevice())
+                using (ContextForDbDatabase argContext = new ContextForDbDatabase(database)) {
                     argContext.PaletteBackground = backGroundColor;
                     argContext.SetPlotGeneration(true);
 
