@@ -394,4 +394,22 @@ Public Class DrawingObjectsTests
         End Using
     End Sub
 
+    ' A file that opens with a 999 comment, as some exporters write one, loads its entities.
+    <Fact>
+    Public Sub DxfImport_ReadsAFileThatOpensWithAComment()
+        Dim file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".dxf")
+        IO.File.WriteAllText(file, String.Join(vbCrLf, {
+            "999", "written by an exporter",
+            "0", "SECTION", "2", "TABLES", "0", "TABLE", "2", "LAYER",
+            "0", "LAYER", "2", "WALL", "70", "0", "62", "1", "6", "CONTINUOUS",
+            "0", "ENDTAB", "0", "ENDSEC",
+            "0", "SECTION", "2", "ENTITIES",
+            "0", "LINE", "8", "WALL", "10", "0", "20", "0", "11", "100", "21", "50",
+            "0", "ENDSEC", "0", "EOF", ""}))
+        Dim stream As New DirectDXFStream()
+        Assert.True(stream.LoadFile(file, Nothing))
+        Dim page As New SdoPage(New SdoRoot())
+        Assert.Equal(1, New DirectDXFforPage().Load(page, Nothing, "", -1, stream, False, 0.0, 0.0))
+    End Sub
+
 End Class
