@@ -412,4 +412,19 @@ Public Class DrawingObjectsTests
         Assert.Equal(1, New DirectDXFforPage().Load(page, Nothing, "", -1, stream, False, 0.0, 0.0))
     End Sub
 
+    ' A 2007 or later drawing read from a stream is read again as UTF-8 from the same stream.
+    <Fact>
+    Public Sub DxfLoadFile_ReadsALaterVersionFromAStream()
+        Dim text = String.Join(vbCrLf, {
+            "0", "SECTION", "2", "HEADER", "9", "$ACADVER", "1", "AC1021", "0", "ENDSEC",
+            "0", "SECTION", "2", "ENTITIES",
+            "0", "LINE", "8", "WALL", "10", "0", "20", "0", "11", "100", "21", "50",
+            "0", "ENDSEC", "0", "EOF", ""})
+        Using data As New MemoryStream(Encoding.UTF8.GetBytes(text))
+            Dim stream As New DirectDXFStream()
+            Assert.True(stream.LoadFile(data, Nothing))
+            Assert.Single(stream.Items.GetItemListOfName("LINE"))
+        End Using
+    End Sub
+
 End Class
