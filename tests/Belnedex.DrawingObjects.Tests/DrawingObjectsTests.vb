@@ -427,4 +427,20 @@ Public Class DrawingObjectsTests
         End Using
     End Sub
 
+    ' Redo of a picture's flip shows it flipped again.
+    <Fact>
+    Public Sub FlipImageUndoRedo_KeepsTheFlip()
+        Using form As New Form()
+            Dim page = NewPage(form)
+            Dim image = DirectCast(page.Shapes.AddImage(New SdoPoint(0, 0), SdoDivideImage.FromImage(New Bitmap(4, 2))), SdoImageShape)
+            image.Select()
+            page.FlipShpaeHorizontal()
+            Assert.True(image.IsReverseHorizon)
+            page.Undo()
+            Assert.False(image.IsReverseHorizon)
+            page.Redo()
+            Assert.True(image.IsReverseHorizon)
+        End Using
+    End Sub
+
 End Class
