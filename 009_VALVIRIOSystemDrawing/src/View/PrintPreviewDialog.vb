@@ -138,8 +138,8 @@ Partial Public Class PrintPreviewDialog
                 ' The bytes are copied into memory rather than opening the file, so the cached PNG
                 ' stays unlocked and me_Closed can delete it.
                 Dim memStream = New MemoryStream(IO.File.ReadAllBytes(imagePath))
+                ' The image reads from its stream as long as it lives, so the stream stays open.
                 pageImage = Image.FromStream(memStream)
-                memStream.Dispose()
             Catch ex As Exception
             End Try
         Else
@@ -169,11 +169,10 @@ Partial Public Class PrintPreviewDialog
         Dim resolution = New Aspose.Pdf.Devices.Resolution(pdfImageResolution)
         Dim converter = New Aspose.Pdf.Devices.PngDevice(resolution)
         Try
-            Using memStream = New IO.MemoryStream()
-                converter.Process(pdfPage, memStream)
-                pageImage = Image.FromStream(memStream)
-                memStream.Close()
-            End Using
+            Dim memStream = New IO.MemoryStream()
+            ' As above, the stream stays open for the image.
+            converter.Process(pdfPage, memStream)
+            pageImage = Image.FromStream(memStream)
             Select Case pdfPage.Rotate
                 Case Aspose.Pdf.Rotation.on90
                 Case Aspose.Pdf.Rotation.on180
