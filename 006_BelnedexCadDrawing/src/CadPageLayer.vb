@@ -155,9 +155,14 @@ Public Class CadPageLayerSelecter
         OnUpdating(EventArgs.Empty)
         Dim ta As CadPageTransaction = taCreated
         If ta Is Nothing Then ta = PageData.CreateTransaction()
-        For Each statusItem As CadPageLayer In Items
-            statusItem.Update(ta)
-        Next
+        Try
+            For Each statusItem As CadPageLayer In Items
+                statusItem.Update(ta)
+            Next
+        Catch
+            If taCreated Is Nothing Then ta.Ta.Dispose()
+            Throw
+        End Try
         If taCreated Is Nothing Then PageData.CommitTransaction(ta)
         OnUpdated(EventArgs.Empty)
     End Sub
@@ -191,18 +196,27 @@ Public Class CadPageLayerSelecter
         Dim rtnItem As CadPageLayer = Nothing
         Dim ta As CadPageTransaction = taCreated
         If ta Is Nothing Then ta = PageData.CreateTransaction()
-        Using obj As DBObject = ta.Ta.GetObject(PageData.Database.LayerTableId, OpenMode.ForWrite, False)
-            Dim layerTable As LayerTable = TryCast(obj, LayerTable)
-            If layerTable IsNot Nothing Then
-                Dim pd As New LayerTableRecord
-                pd.Name = name
+        Try
+            Using obj As DBObject = ta.Ta.GetObject(PageData.Database.LayerTableId, OpenMode.ForWrite, False)
+                Dim layerTable As LayerTable = TryCast(obj, LayerTable)
+                If layerTable IsNot Nothing Then
+                    Dim pd As New LayerTableRecord
+                    Dim id As ObjectId
+                    Try
+                        pd.Name = name
 
-                Dim id As ObjectId = layerTable.Add(pd)
-                pd.Dispose()
-                rtnItem = New CadPageLayer(id)
-                rtnItem.Name = name
-            End If
-        End Using
+                        id = layerTable.Add(pd)
+                    Finally
+                        pd.Dispose()
+                    End Try
+                    rtnItem = New CadPageLayer(id)
+                    rtnItem.Name = name
+                End If
+            End Using
+        Catch
+            If taCreated Is Nothing Then ta.Ta.Dispose()
+            Throw
+        End Try
         If taCreated Is Nothing Then PageData.CommitTransaction(ta)
         Return rtnItem
     End Function
