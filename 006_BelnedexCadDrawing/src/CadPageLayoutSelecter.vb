@@ -59,11 +59,16 @@ Public Class CadPageLayoutSelecter : Inherits CadPageObjectSelecterBase(Of CadPa
         Dim ta As CadPageTransaction = taCreated
         ' The caller's transaction is used when given. Otherwise a new one is created here.
         If ta Is Nothing Then ta = Me.PageData.CreateTransaction()
-        For Each item As CadPageLayout In Me.Items
-            item.Update(ta)
-        Next
+        Try
+            For Each item As CadPageLayout In Me.Items
+                item.Update(ta)
+            Next
+        Catch
+            If taCreated Is Nothing Then ta.Ta.Dispose()
+            Throw
+        End Try
         ' Only a transaction created here is committed; a passed-in one is left for the caller
-        ' to commit. An exception from any item leaves the self-created one uncommitted.
+        ' to commit. An exception from any item ends the self-created one uncommitted.
         If taCreated Is Nothing Then Me.PageData.CommitTransaction(ta)
     End Sub
 
