@@ -443,4 +443,23 @@ Public Class DrawingObjectsTests
         End Using
     End Sub
 
+    ' A text value's left margin, as the system drawing sets it to line up columns, and the
+    ' leader's arrow size come back with their fractions when a saved page is opened.
+    <Fact>
+    Public Sub WriteXmlThenLoadXml_KeepsFractionalTextMarginAndArrowSize()
+        Using form As New Form()
+            Dim page = NewPage(form)
+            Dim text = page.Shapes.AddText(20, 20, "12.5 kW", -1)
+            text.TextMarginLeft = 3.25
+            text.TextDrawerLineSize = 2.5!
+            Dim doc As New XmlDocument()
+            doc.LoadXml(Xml(page))
+            Dim page2 As New SdoPage(page.Root)
+            page2.LoadXml(doc.DocumentElement, New SdoReadXmlIOArgs(Path.GetTempPath()))
+            Dim text2 = page2.Shapes.OfType(Of SdoTextShape).Single()
+            Assert.Equal(3.25, text2.TextMarginLeft)
+            Assert.Equal(2.5!, text2.TextDrawerLineSize)
+        End Using
+    End Sub
+
 End Class
