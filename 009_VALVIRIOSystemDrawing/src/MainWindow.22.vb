@@ -36,7 +36,7 @@ Partial Public Class MainWindow
         ' Only the first selected riser is handled. Exit Sub ends the command after it, and other
         ' selected risers are left unchanged.
         For Each shape As SdoShape In _sdoWrapper.ActivePage.Selection
-            Dim targetRiser As Riser = shape.Tag
+            Dim targetRiser As Riser = TryCast(shape.Tag, Riser)
             Dim objType As ObjectTypeKeys = GetObjectType(shape.Tag)
             If ObjectTypeKeys.立ち管 = objType Then
                 '元に戻すためのデータ作成
