@@ -62,6 +62,10 @@ Public Class ContextMenuTests
         PlaceUnitsAndPipe()
         Ribbon("_wireViewRibbonToggleButton")
         Ribbon("_autoWiringRibbonToggleButton")
+        ' A right click beside the drawing offers the view's wire input (the menu did not open).
+        _program.ClickPage(New Point(700, 600), MouseButtons.Right)
+        Assert.True(_program.Control(Of ToolStripMenuItem)("_enterWiringModeMenuItem").Available)
+        _program.Control(Of ContextMenuStrip)("_editContextMenuStrip").Close()
         Dim wire = System.ControlWires.Cast(Of ControlWire)().OrderByDescending(Function(w) w.Shape.RectRegion.Height).First()
         Assert.Contains("_addDecorationMenuItem", _program.RightClick(wire.Shape))
         Dim before = System.DecorationLineDataList.Count
