@@ -122,6 +122,8 @@ Public Class CentralControlTests
         Assert.True(_program.Control(Of C1.Win.C1Ribbon.RibbonToggleButton)("_pipeViewRibbonToggleButton").Pressed)
         Assert.Equal(GlobalModule.InputModeTypes.Normal, _program.Control(Of SPGDSSdoWrapper)("_sdoWrapper").InputMode)
         Assert.True(_program.Control(Of ListView)("_unitListView").Enabled)
+        ' Its tabs can be moved again, as before the Central Controls tab (they stayed fixed until the next switch).
+        Assert.True(_program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemC1DockingTab").CanMoveTabs)
     End Sub
 
     ''' <summary>
