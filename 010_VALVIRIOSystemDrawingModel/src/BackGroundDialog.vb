@@ -1270,8 +1270,8 @@ Public Class BackGroundDialog
         ' is Nothing, so callers must test both.
         Dim pageCreateMode As Boolean = False
 
-        Dim extension As String = Path.GetExtension(filePath)
-        ' The comparison is case-sensitive, so only lowercase .dwg and .dxf take the CAD path.
+        Dim extension As String = Path.GetExtension(filePath).ToLower()
+        ' The extension is compared in lower case, so .DWG and .DXF take the CAD path too.
         If extension = ".dwg" OrElse extension = ".dxf" Then
             pageCreateMode = True
         End If
