@@ -30,9 +30,9 @@ Partial Public Class MainWindow
             ' The longer side takes the full step and the shorter side a proportional share. A
             ' square image goes to the Else branch, where width is treated as the longer side.
             If BackGroundImage.Shape.Width < BackGroundImage.Shape.Height Then
-                ' Shrinking stops when the longer side would drop below zero. Only that side is
-                ' checked, because it changes by the full step.
-                If scaleDifference < 0 AndAlso (BackGroundImage.Shape.Height + Convert.ToDouble(scaleDifference)) < 0 Then
+                ' Shrinking stops when the longer side would fall to zero or below. Only that
+                ' side is checked, because it changes by the full step.
+                If scaleDifference < 0 AndAlso (BackGroundImage.Shape.Height + Convert.ToDouble(scaleDifference)) <= 0 Then
                     'Minimum value
                     Return
                 End If
@@ -56,7 +56,7 @@ Partial Public Class MainWindow
                 BackGroundImage.Shape.ChangeScale(BackGroundImage.Shape.Pin, scaleX, scaleY)
 
             Else
-                If scaleDifference < 0 AndAlso (BackGroundImage.Shape.Width + Convert.ToDouble(scaleDifference)) < 0 Then
+                If scaleDifference < 0 AndAlso (BackGroundImage.Shape.Width + Convert.ToDouble(scaleDifference)) <= 0 Then
                     'Minimum value
                     Return
                 End If
