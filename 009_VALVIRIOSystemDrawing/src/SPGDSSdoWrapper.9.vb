@@ -1141,7 +1141,7 @@ Partial Public Class SPGDSSdoWrapper
                                             e.ShapeList.Remove(deletingShape)
                                             Exit For
                                         Else
-                                            If leakDetector.NameText.Key = commentItem.Key Then
+                                            If leakDetector.NameText IsNot Nothing AndAlso leakDetector.NameText.Key = commentItem.Key Then
                                                 leakDetector.NameText = Nothing
                                             ElseIf leakDetector.RoomNameText.Key = commentItem.Key Then
                                                 leakDetector.RoomNameText = Nothing
