@@ -479,6 +479,32 @@ Public Class ViewTests
     End Sub
 
     ''' <summary>
+    ''' Job 18: the editor's background image shrunk with its size-down button as far as it goes keeps a size above
+    ''' zero (the step that took a side of a multiple of 50 to exactly zero was let through: a background of no size).
+    ''' </summary>
+    <Fact>
+    Public Sub InstallationDiagramBackgroundShrinksNoFurtherThanItsLastStep()
+        Dim doc = _program.NewDragAndDropProject()
+        Dim image = WriteImage("shrink.png", 50, 20)
+        Dim width = 0.0
+        ProgramUnderTest.WhenShown(Of InstDiaglam)(
+            Sub(editor)
+                InsertBackground(image)
+                Find(Of Button)(editor, "Button_LoadBGImage").PerformClick()
+                Find(Of CheckBox)(editor, "_adjustCheck").Checked = True
+                ' The image is fitted 3500 wide: 70 steps of 50 take it to zero.
+                For i = 1 To 80
+                    Find(Of Button)(editor, "_bgSizedownBtn").PerformClick()
+                Next
+                width = doc.BackGroundCollection.Cast(Of BackGroundObject)().Single(Function(b) b.ToolMode = ToolMode.InstrumentationDiagram).Shape.Width
+                ProgramUnderTest.Answer("OK")
+                Find(Of Button)(editor, "_closeBtn").PerformClick()
+            End Sub)
+        Click("_instDiagRbnBtn")
+        Assert.True(width > 0, width.ToString())
+    End Sub
+
+    ''' <summary>
     ''' Job 18: a system's Refrigerant piping dragged from the editor's Diagrams tree onto the page (the tree's
     ''' drag start, the drop on the page while the drag runs, the drag ended) brings the system's diagram with
     ''' its texts and its name as a caption, without asking for any text.
