@@ -505,6 +505,35 @@ Public Class ViewTests
     End Sub
 
     ''' <summary>
+    ''' Job 18: a CAD drawing named with an upper-case .DXF inserted as the editor's background, saved, and the editor
+    ''' built again over the document: both times the drawing is the background (the name sent it to the image loader,
+    ''' which refused it with the load error).
+    ''' </summary>
+    <Fact>
+    Public Sub InstallationDiagramBackgroundTakesADrawingWithAnUpperCaseExtension()
+        Dim doc = _program.NewDragAndDropProject()
+        Dim drawing = Path.Combine(_folder, "plan.DXF")
+        File.WriteAllText(drawing, String.Join(vbLf, {"0", "SECTION", "2", "ENTITIES", "0", "LINE", "8", "0", "10", "0", "20", "0", "30", "0",
+                                                      "11", "100", "21", "100", "31", "0", "0", "ENDSEC", "0", "EOF", ""}))
+        Dim refused As String = Nothing
+        Using ProgramUnderTest.Answer("OK", Sub(box) refused = box.Text)
+            ProgramUnderTest.WhenShown(Of InstDiaglam)(
+                Sub(editor)
+                    InsertBackground(drawing)
+                    Find(Of Button)(editor, "Button_LoadBGImage").PerformClick()
+                    CType(GetType(InstDiaglam).GetProperty("_saveButton", Flags).GetValue(editor), ToolStripButton).PerformClick()
+                    Find(Of Button)(editor, "_closeBtn").PerformClick()
+                End Sub)
+            Click("_instDiagRbnBtn")
+            Using again As New InstDiaglam(_program)
+                Dim page = CType(Find(Of TabControl)(again, "_sdoTab").TabPages(0).Tag, InstrumentDiagram).SdoPage
+                Assert.Contains(page.Shapes.Cast(Of SdoShape)(), Function(shape) shape.ShapeType = SdoShapeTypes.イメージ)
+            End Using
+        End Using
+        Assert.Null(refused)
+    End Sub
+
+    ''' <summary>
     ''' Job 18: a system's Refrigerant piping dragged from the editor's Diagrams tree onto the page (the tree's
     ''' drag start, the drop on the page while the drag runs, the drag ended) brings the system's diagram with
     ''' its texts and its name as a caption, without asking for any text.
