@@ -203,7 +203,7 @@ Public Class ReportSheetOf_33
             export.SetupDiagramParam(CadDataExportPage.DiagramTypes.Report)
 
             ' An out-of-range index leaves the page empty instead of failing.
-            If (_drawSdoPageIndex < _sdoPageCount) Then
+            If (_drawSdoPageIndex < export.Pages.Count) Then
                 page.Import(export.Pages(_drawSdoPageIndex)) ' ループ対象
             End If
         Finally
@@ -407,7 +407,7 @@ Public Class ReportSheetOf_34
             export.SetupDiagramParam(CadDataExportPage.DiagramTypes.Report)
 
             ' An out-of-range index leaves the page empty.
-            If (_drawSdoPageIndex < _sdoPageCount) Then
+            If (_drawSdoPageIndex < export.Pages.Count) Then
                 page.Import(export.Pages(_drawSdoPageIndex)) ' ループ対象
             End If
         Finally
