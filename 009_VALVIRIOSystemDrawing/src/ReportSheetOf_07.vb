@@ -1454,12 +1454,12 @@ Public Class ReportSheetOf_07
         End If
 
         If Me.TubingSystem.LeakDetectorIFs Is Nothing = False Then
-            ' Leak detector IF masters with a nonblank model name go into the accessory list,
-            ' together with their leak detector and options.
+            ' Leak detector IF masters with a nonblank model name go into the leak detector IF list,
+            ' their leak detector and options into the accessory list.
             For Each ctrl As Model.LeakDetectorIF In Me.TubingSystem.LeakDetectorIFs
                 If ctrl.Master IsNot Nothing Then
                     If String.IsNullOrWhiteSpace(ctrl.Master.ModelName) = False Then
-                        Me.AddAcList(Model.GlobalModule.UnitPriceObjectKeys.InnerOption, ctrl.Master.Key, ctrl.Master.ModelName, ctrl.Master.Description, 1)
+                        Me.AddLdIFList(Model.GlobalModule.UnitPriceObjectKeys.InnerOption, ctrl.Master.Key, ctrl.Master.ModelName, ctrl.Master.Description)
                         If ctrl.Master.LeakDetector IsNot Nothing Then
                             If String.IsNullOrWhiteSpace(ctrl.Master.LeakDetector.ModelNumber) = False Then
                                 Dim opt1 As Model.FixedIndoorUnit_Option = ctrl.Master.LeakDetector
