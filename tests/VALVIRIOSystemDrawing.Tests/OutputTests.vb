@@ -928,4 +928,18 @@ Public Class OutputTests
         Assert.Equal(previewed(0) + diagrams, previewed(1))
     End Sub
 
+    ' A leak detector interface stands in the project and the system equipment lists' Leak Detector Interface section,
+    ' its model right under the section's title and column headings (it went into accessories, leaving that section empty).
+    <PrinterFact>
+    Public Sub EquipmentListsGiveALeakDetectorInterfaceItsOwnSection()
+        _program.Drop(600, 200, "_accessoryListView", Function(tag) TypeOf tag Is FixedLeakDetectorIF)
+        Dim model = CStr(System.LeakDetectorIFs.Cast(Of LeakDetectorIF)().Single().Master.ModelName)
+        For Each no In {ReportNo.Rpt05, ReportNo.Rpt07}
+            File.Delete(Path.Combine(_program.UserFolder, "report-" & CInt(no) & ".xlsx"))
+            ExcelReportTexts(no)
+            Dim cells = TextCells(Path.Combine(_program.UserFolder, "report-" & CInt(no) & ".xlsx"))
+            Assert.Contains(New KeyValuePair(Of String, String)(Offset(cells.First(Function(c) c.Value = model).Key, -2), Resource("D0001F1489")), cells)
+        Next
+    End Sub
+
 End Class
