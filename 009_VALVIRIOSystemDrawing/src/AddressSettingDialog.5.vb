@@ -259,7 +259,9 @@ Partial Public Class AddressSettingDialog
                                            If ic.TubingSystem.isLargePAC Then
                                                ou = ic.TubingSystem.LargePACUnits(LargePACSysPos.Primary).Units.Typical
                                            End If
-                                           Me._mainGrid(row, col) = ou.DrawingNumber
+                                           If Not ou Is Nothing Then
+                                               Me._mainGrid(row, col) = ou.DrawingNumber
+                                           End If
                                    End Select
 
                            End Select
@@ -298,7 +300,7 @@ Partial Public Class AddressSettingDialog
                                    If Not ts Is Nothing Then
                                        If Not ts.SetOutdoorUnit Is Nothing Then
                                            Me._mainGrid(row, col) = ts.SetOutdoorUnit.ModelName(ts.AntiCorrosion)
-                                       Else
+                                       ElseIf Not ts.OutdoorUnits.Typical Is Nothing Then
                                            Me._mainGrid(row, col) = ts.OutdoorUnits.Typical.GetModelName()
                                        End If
                                    End If
