@@ -337,4 +337,27 @@ Public Class CentralControlTests
         MenuItem(Of AddressSettingDialog)("_addressSettingMenuItem", Sub(dialog) SetCell(dialog, "室内アドレス", Function(a) a Is ventilator.Address, "7"))
         Assert.Equal("7", ventilator.Address.IndoorUnitAddress)
     End Sub
+
+    ''' <summary>
+    ''' Address setting of a smart manager on the thumbnail of a system with an indoor unit lists that
+    ''' unit, its outdoor unit name and model left empty.
+    ''' </summary>
+    <Fact>
+    Public Sub AddressSettingListsTheIndoorUnitOfASystemWithoutOutdoorUnit()
+        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
+        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_systemAddRibbonButton").PerformClick()
+        _program.DropFromToolBox(1, 300, 350)
+        Dim system = _program.Control(Of TubingSystem)("_activeSystem")
+        Assert.Empty(system.OutdoorUnits)
+        ShowTab("Central Controls")
+        Dim manager = _program.DropController(2, ThumbnailOf(system))
+        Assert.Contains("_addressSettingMenuItem", _program.RightClick(manager.ImageShape))
+        Dim unit = system.IndoorUnits.First
+        Dim listed As Boolean = False
+        MenuItem(Of AddressSettingDialog)("_addressSettingMenuItem", Sub(dialog)
+                                                                         Dim grid = ProgramUnderTest.Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(dialog, "_mainGrid")
+                                                                         listed = Enumerable.Range(1, grid.Rows.Count - 1).Any(Function(r) CType(grid.GetUserData(r, 0), ControllerAddressItem).LinkedObject Is unit)
+                                                                     End Sub)
+        Assert.True(listed)
+    End Sub
 End Class
