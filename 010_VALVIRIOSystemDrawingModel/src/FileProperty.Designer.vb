@@ -889,7 +889,7 @@ Partial Class FileProperty
         Me._RefrigerantSavingCheckBox.Name = "_RefrigerantSavingCheckBox"
         Me._RefrigerantSavingCheckBox.Size = New System.Drawing.Size(159, 19)
         Me._RefrigerantSavingCheckBox.TabIndex = 0
-        Me._RefrigerantSavingCheckBox.Tag = "D0081F0002"
+        Me._RefrigerantSavingCheckBox.Tag = ""
         Me._RefrigerantSavingCheckBox.Text = "Refrigerant Saving"
         Me._RefrigerantSavingCheckBox.UseVisualStyleBackColor = True
         Me._RefrigerantSavingCheckBox.Visible = False
