@@ -132,9 +132,9 @@ Partial Public Class DesignDialog
             For Each indoorUnit As IndoorUnit In _documentCopy.ForDesignIndoorUnits
                 If iu.Equals(indoorUnit) Then
                     ' Exit For leaves only the inner loop, so the unit is skipped and the next
-                    ' _iuList entry is tried. Units are also skipped when the document's AgeNumber
-                    ' is 0 but the master's is not.
-                    If Not indoorUnit.Master(False).SystemDivisions.ContainsKey(tubingSystem.SystemDivisionKey) _
+                    ' _iuList entry is tried. Units are also skipped when they have no master, or
+                    ' when the document's AgeNumber is 0 but the master's is not.
+                    If indoorUnit.Master(False) Is Nothing OrElse Not indoorUnit.Master(False).SystemDivisions.ContainsKey(tubingSystem.SystemDivisionKey) _
                         OrElse _document.AgeNumber = 0 AndAlso indoorUnit.Master(False).AgeNumber <> 0 Then
                         Exit For
                     End If
