@@ -203,7 +203,7 @@ Public Class ReportSheetOf_33
             export.SetupDiagramParam(CadDataExportPage.DiagramTypes.Report)
 
             ' An out-of-range index leaves the page empty instead of failing.
-            If (_drawSdoPageIndex < _sdoPageCount) Then
+            If (_drawSdoPageIndex < export.Pages.Count) Then
                 page.Import(export.Pages(_drawSdoPageIndex)) ' ループ対象
             End If
         Finally
@@ -227,6 +227,8 @@ Public Class ReportSheetOf_33
         Dim s As SizeF = e.Graphics.MeasureString(title, fontBold)
         Dim catchArea As New RectangleF(drawingArea.Right - s.Width, drawingArea.Bottom - s.Height + 5, printSpace.Width, s.Height)
         e.Graphics.DrawString(title, fontBold, Brushes.Black, catchArea)
+        fontBold.Dispose()
+        pnOutline.Dispose()
     End Sub
 End Class
 
@@ -405,7 +407,7 @@ Public Class ReportSheetOf_34
             export.SetupDiagramParam(CadDataExportPage.DiagramTypes.Report)
 
             ' An out-of-range index leaves the page empty.
-            If (_drawSdoPageIndex < _sdoPageCount) Then
+            If (_drawSdoPageIndex < export.Pages.Count) Then
                 page.Import(export.Pages(_drawSdoPageIndex)) ' ループ対象
             End If
         Finally
@@ -425,5 +427,7 @@ Public Class ReportSheetOf_34
         Dim s As SizeF = e.Graphics.MeasureString(title, fontBold)
         Dim catchArea As New RectangleF(drawingArea.Right - s.Width, drawingArea.Bottom - s.Height + 5, printSpace.Width, s.Height)
         e.Graphics.DrawString(title, fontBold, Brushes.Black, catchArea)
+        fontBold.Dispose()
+        pnOutline.Dispose()
     End Sub
 End Class

@@ -394,4 +394,72 @@ Public Class DrawingObjectsTests
         End Using
     End Sub
 
+    ' A file that opens with a 999 comment, as some exporters write one, loads its entities.
+    <Fact>
+    Public Sub DxfImport_ReadsAFileThatOpensWithAComment()
+        Dim file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".dxf")
+        IO.File.WriteAllText(file, String.Join(vbCrLf, {
+            "999", "written by an exporter",
+            "0", "SECTION", "2", "TABLES", "0", "TABLE", "2", "LAYER",
+            "0", "LAYER", "2", "WALL", "70", "0", "62", "1", "6", "CONTINUOUS",
+            "0", "ENDTAB", "0", "ENDSEC",
+            "0", "SECTION", "2", "ENTITIES",
+            "0", "LINE", "8", "WALL", "10", "0", "20", "0", "11", "100", "21", "50",
+            "0", "ENDSEC", "0", "EOF", ""}))
+        Dim stream As New DirectDXFStream()
+        Assert.True(stream.LoadFile(file, Nothing))
+        Dim page As New SdoPage(New SdoRoot())
+        Assert.Equal(1, New DirectDXFforPage().Load(page, Nothing, "", -1, stream, False, 0.0, 0.0))
+    End Sub
+
+    ' A 2007 or later drawing read from a stream is read again as UTF-8 from the same stream.
+    <Fact>
+    Public Sub DxfLoadFile_ReadsALaterVersionFromAStream()
+        Dim text = String.Join(vbCrLf, {
+            "0", "SECTION", "2", "HEADER", "9", "$ACADVER", "1", "AC1021", "0", "ENDSEC",
+            "0", "SECTION", "2", "ENTITIES",
+            "0", "LINE", "8", "WALL", "10", "0", "20", "0", "11", "100", "21", "50",
+            "0", "ENDSEC", "0", "EOF", ""})
+        Using data As New MemoryStream(Encoding.UTF8.GetBytes(text))
+            Dim stream As New DirectDXFStream()
+            Assert.True(stream.LoadFile(data, Nothing))
+            Assert.Single(stream.Items.GetItemListOfName("LINE"))
+        End Using
+    End Sub
+
+    ' Redo of a picture's flip shows it flipped again.
+    <Fact>
+    Public Sub FlipImageUndoRedo_KeepsTheFlip()
+        Using form As New Form()
+            Dim page = NewPage(form)
+            Dim image = DirectCast(page.Shapes.AddImage(New SdoPoint(0, 0), SdoDivideImage.FromImage(New Bitmap(4, 2))), SdoImageShape)
+            image.Select()
+            page.FlipShpaeHorizontal()
+            Assert.True(image.IsReverseHorizon)
+            page.Undo()
+            Assert.False(image.IsReverseHorizon)
+            page.Redo()
+            Assert.True(image.IsReverseHorizon)
+        End Using
+    End Sub
+
+    ' A text value's left margin, as the system drawing sets it to line up columns, and the
+    ' leader's arrow size come back with their fractions when a saved page is opened.
+    <Fact>
+    Public Sub WriteXmlThenLoadXml_KeepsFractionalTextMarginAndArrowSize()
+        Using form As New Form()
+            Dim page = NewPage(form)
+            Dim text = page.Shapes.AddText(20, 20, "12.5 kW", -1)
+            text.TextMarginLeft = 3.25
+            text.TextDrawerLineSize = 2.5!
+            Dim doc As New XmlDocument()
+            doc.LoadXml(Xml(page))
+            Dim page2 As New SdoPage(page.Root)
+            page2.LoadXml(doc.DocumentElement, New SdoReadXmlIOArgs(Path.GetTempPath()))
+            Dim text2 = page2.Shapes.OfType(Of SdoTextShape).Single()
+            Assert.Equal(3.25, text2.TextMarginLeft)
+            Assert.Equal(2.5!, text2.TextDrawerLineSize)
+        End Using
+    End Sub
+
 End Class

@@ -479,6 +479,61 @@ Public Class ViewTests
     End Sub
 
     ''' <summary>
+    ''' Job 18: the editor's background image shrunk with its size-down button as far as it goes keeps a size above
+    ''' zero (the step that took a side of a multiple of 50 to exactly zero was let through: a background of no size).
+    ''' </summary>
+    <Fact>
+    Public Sub InstallationDiagramBackgroundShrinksNoFurtherThanItsLastStep()
+        Dim doc = _program.NewDragAndDropProject()
+        Dim image = WriteImage("shrink.png", 50, 20)
+        Dim width = 0.0
+        ProgramUnderTest.WhenShown(Of InstDiaglam)(
+            Sub(editor)
+                InsertBackground(image)
+                Find(Of Button)(editor, "Button_LoadBGImage").PerformClick()
+                Find(Of CheckBox)(editor, "_adjustCheck").Checked = True
+                ' The image is fitted 3500 wide: 70 steps of 50 take it to zero.
+                For i = 1 To 80
+                    Find(Of Button)(editor, "_bgSizedownBtn").PerformClick()
+                Next
+                width = doc.BackGroundCollection.Cast(Of BackGroundObject)().Single(Function(b) b.ToolMode = ToolMode.InstrumentationDiagram).Shape.Width
+                ProgramUnderTest.Answer("OK")
+                Find(Of Button)(editor, "_closeBtn").PerformClick()
+            End Sub)
+        Click("_instDiagRbnBtn")
+        Assert.True(width > 0, width.ToString())
+    End Sub
+
+    ''' <summary>
+    ''' Job 18: a CAD drawing named with an upper-case .DXF inserted as the editor's background, saved, and the editor
+    ''' built again over the document: both times the drawing is the background (the name sent it to the image loader,
+    ''' which refused it with the load error).
+    ''' </summary>
+    <Fact>
+    Public Sub InstallationDiagramBackgroundTakesADrawingWithAnUpperCaseExtension()
+        Dim doc = _program.NewDragAndDropProject()
+        Dim drawing = Path.Combine(_folder, "plan.DXF")
+        File.WriteAllText(drawing, String.Join(vbLf, {"0", "SECTION", "2", "ENTITIES", "0", "LINE", "8", "0", "10", "0", "20", "0", "30", "0",
+                                                      "11", "100", "21", "100", "31", "0", "0", "ENDSEC", "0", "EOF", ""}))
+        Dim refused As String = Nothing
+        Using ProgramUnderTest.Answer("OK", Sub(box) refused = box.Text)
+            ProgramUnderTest.WhenShown(Of InstDiaglam)(
+                Sub(editor)
+                    InsertBackground(drawing)
+                    Find(Of Button)(editor, "Button_LoadBGImage").PerformClick()
+                    CType(GetType(InstDiaglam).GetProperty("_saveButton", Flags).GetValue(editor), ToolStripButton).PerformClick()
+                    Find(Of Button)(editor, "_closeBtn").PerformClick()
+                End Sub)
+            Click("_instDiagRbnBtn")
+            Using again As New InstDiaglam(_program)
+                Dim page = CType(Find(Of TabControl)(again, "_sdoTab").TabPages(0).Tag, InstrumentDiagram).SdoPage
+                Assert.Contains(page.Shapes.Cast(Of SdoShape)(), Function(shape) shape.ShapeType = SdoShapeTypes.イメージ)
+            End Using
+        End Using
+        Assert.Null(refused)
+    End Sub
+
+    ''' <summary>
     ''' Job 18: a system's Refrigerant piping dragged from the editor's Diagrams tree onto the page (the tree's
     ''' drag start, the drop on the page while the drag runs, the drag ended) brings the system's diagram with
     ''' its texts and its name as a caption, without asking for any text.

@@ -132,9 +132,9 @@ Partial Public Class DesignDialog
             For Each indoorUnit As IndoorUnit In _documentCopy.ForDesignIndoorUnits
                 If iu.Equals(indoorUnit) Then
                     ' Exit For leaves only the inner loop, so the unit is skipped and the next
-                    ' _iuList entry is tried. Units are also skipped when the document's AgeNumber
-                    ' is 0 but the master's is not.
-                    If Not indoorUnit.Master(False).SystemDivisions.ContainsKey(tubingSystem.SystemDivisionKey) _
+                    ' _iuList entry is tried. Units are also skipped when they have no master, or
+                    ' when the document's AgeNumber is 0 but the master's is not.
+                    If indoorUnit.Master(False) Is Nothing OrElse Not indoorUnit.Master(False).SystemDivisions.ContainsKey(tubingSystem.SystemDivisionKey) _
                         OrElse _document.AgeNumber = 0 AndAlso indoorUnit.Master(False).AgeNumber <> 0 Then
                         Exit For
                     End If
@@ -280,7 +280,7 @@ Partial Public Class DesignDialog
         Dim obj As Object = grid.GetUserData(grid.Selection.TopRow, 0)
         If obj Is Nothing OrElse TypeOf obj IsNot Integer Then Exit Sub
         Dim index As Integer = CInt(obj)
-        If index < 0 AndAlso Not _iuList.Count > index Then Exit Sub
+        If index < 0 OrElse Not _iuList.Count > index Then Exit Sub
         Dim upEnabled As Boolean = True
         Dim downEnabled As Boolean = True
         Dim indoorUnit As IndoorUnit = _iuList(index)
