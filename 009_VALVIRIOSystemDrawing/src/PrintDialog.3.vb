@@ -42,13 +42,11 @@ Partial Public Class PrintDialog
 
         _outputMode = mode
 
-        ' Manual wiring of every system is optimised before the decoration refresh below.
         If _document IsNot Nothing Then
+            ' Manual wiring of every system is optimised before the decoration refresh below.
             For Each tubingSystem As TubingSystem In _document.TubingSystems
                 tubingSystem.Drawing.OptimizeManualWiring()
             Next
-        End If
-        If _document IsNot Nothing Then
             Dim t As TubingSystems = _document.TubingSystems
             If t.Count > 0 Then
                 For Each tubingSystem As TubingSystem In t
