@@ -285,16 +285,15 @@ Partial Public Class InstDiagSdoTool
                 End Select
 
             End If
-
-            If adjust Then
-                ' This snaps to the centre of a 200-unit grid cell. For example, X=437 gives
-                ' 437\200*200+100 = 500, so delta is -63 and the pin moves to 500. The \
-                ' operator truncates toward zero, so -50 snaps to 100, not -100.
-                delta = New SdoPoint(shpPos.X - ((Math.Round(shpPos.X) \ 200) * 200 + 100),
-                                     shpPos.Y - ((Math.Round(shpPos.Y) \ 200) * 200 + 100))
-                ' Only the first qualifying shape sets the snap reference.
-            End If
         Next
+        If adjust Then
+            ' This snaps to the centre of a 200-unit grid cell. For example, X=437 gives
+            ' 437\200*200+100 = 500, so delta is -63 and the pin moves to 500. The \
+            ' operator truncates toward zero, so -50 snaps to 100, not -100.
+            delta = New SdoPoint(shpPos.X - ((Math.Round(shpPos.X) \ 200) * 200 + 100),
+                                 shpPos.Y - ((Math.Round(shpPos.Y) \ 200) * 200 + 100))
+            ' shpPos is the first qualifying shape's: the loop above sets it only once.
+        End If
         '------- Adjust moving for comment ------------
         Dim comments = New List(Of InstDiagComment)
         For Each shp As SdoShape In e.ShapeList
