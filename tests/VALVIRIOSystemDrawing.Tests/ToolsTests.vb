@@ -765,7 +765,8 @@ Public Class ToolsTests
         End Try
     End Sub
 
-    ''' <summary>A project's PDF output lists on its Submittal Data tab the sheet imported for its indoor unit's model.</summary>
+    ''' <summary>A project's PDF output lists on its Submittal Data tab the sheet imported for its indoor unit's model, not a
+    ''' copy of it beside it whose name is not the model and a number.</summary>
     <PrinterFact>
     Public Sub SubmittalImportedForAUnitOfTheProjectIsListedForItsOutput()
         _program.NewDragAndDropProject()
@@ -773,35 +774,6 @@ Public Class ToolsTests
         _program.DropFromToolBox(1, 150, 350)
         Dim model = _program.Window.ActiveDocument.ActiveSystem.IndoorUnits.GetIndoorUnits().First().Master(False).ModelName
         Dim source = Path.Combine(_program.UserFolder, "submittals-project")
-        Directory.CreateDirectory(source)
-        File.WriteAllText(Path.Combine(source, model & "_02.pdf"), "%PDF-1.4")
-        Dim stored = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "SubmittalData", model & "_02.pdf")
-        Dim listed As New List(Of String)
-        Try
-            RunSubmittal(True, source)
-            ProgramUnderTest.WhenShown(Of PrintDialog)(Sub(dialog)
-                                                           ProgramUnderTest.Raise(Ctl(Of CheckBox)(dialog, "selectAllSystemCheck"), "OnClick", EventArgs.Empty)
-                                                           Dim items = Ctl(Of CheckedListBox)(dialog, "printItemSelectList")
-                                                           items.SetItemChecked(Enumerable.Range(0, items.Items.Count).First(Function(i) TypeOf items.Items(i) Is PrintDialog.ReportObject AndAlso CType(items.Items(i), PrintDialog.ReportObject).No = GlobalModule.ReportNo.Submittal), True)
-                                                           listed.AddRange(Ctl(Of ListBox)(dialog, "submittalDataList").Items.Cast(Of String)())
-                                                           dialog.Close()
-                                                       End Sub)
-            Ribbon("_pdfOutButton").PerformClick()
-        Finally
-            File.Delete(stored)
-            _program.CloseProject()
-        End Try
-        Assert.Equal({stored}, listed)
-    End Sub
-
-    ''' <summary>A copy of the imported sheet in the submittal folder, its name not the model and a number, is left off the list.</summary>
-    <PrinterFact>
-    Public Sub SubmittalCopyBesideTheImportedSheetIsNotListed()
-        _program.NewDragAndDropProject()
-        _program.DropFromToolBox(0, 300, 100)
-        _program.DropFromToolBox(1, 150, 350)
-        Dim model = _program.Window.ActiveDocument.ActiveSystem.IndoorUnits.GetIndoorUnits().First().Master(False).ModelName
-        Dim source = Path.Combine(_program.UserFolder, "submittals-copy")
         Directory.CreateDirectory(source)
         File.WriteAllText(Path.Combine(source, model & "_02.pdf"), "%PDF-1.4")
         Dim stored = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "SubmittalData", model & "_02.pdf")
