@@ -164,16 +164,34 @@ Public Class PrintHeaderSettingDialog
     Private Sub SetImage(ByVal imagePath As String)
 
         ' A blank or missing path clears the preview instead of letting Image.FromFile throw.
+        Me.ClearImage()
         If String.IsNullOrWhiteSpace(imagePath) OrElse System.IO.File.Exists(imagePath) = False Then
-            Me.headerPrintImagePictureBox.Image = Nothing
             Return
         End If
 
-        ' Only absence is checked above. An existing file that GDI+ cannot read as an image still
-        ' throws here, and the file stays open while the image is in use.
-        Dim headImage As Image = Image.FromFile(imagePath)
+        ' Only absence is checked above. An existing file that GDI+ cannot read as an image leaves
+        ' the preview cleared, and the file stays open while the image is in use.
+        Dim headImage As Image
+        Try
+            headImage = Image.FromFile(imagePath)
+        Catch ex As OutOfMemoryException
+            Return
+        End Try
         Me.headerPrintImagePictureBox.Image = headImage
 
+    End Sub
+
+
+    ''' <summary>
+    ''' 表示中の画像を外して破棄する
+    ''' </summary>
+    ''' <remarks></remarks>
+    Private Sub ClearImage()
+        Dim oldImage As Image = Me.headerPrintImagePictureBox.Image
+        Me.headerPrintImagePictureBox.Image = Nothing
+        If oldImage IsNot Nothing Then
+            oldImage.Dispose()
+        End If
     End Sub
 
 
