@@ -416,12 +416,12 @@ CheckEfficiency:
             End If
 
             If firstRow >= 0 Then
-                ' The "/" here is floating-point division and CInt rounds to the nearest integer,
-                ' with ties going to even, so the block index is rounded rather than truncated.
-                ' For example, with Fixed 1 and _unitRows 4, firstRow 3 gives 0.5, which becomes 0
-                ' and row 1, while firstRow 4 gives 0.75, which becomes 1 and row 5. _unitRows
+                ' The "\" here is integer division, which truncates, so the block index is that
+                ' of the block containing firstRow.
+                ' For example, with Fixed 1 and _unitRows 4, firstRow 4 gives 0 and row 1, while
+                ' firstRow 5 gives 1 and row 5. _unitRows
                 ' must be nonzero.
-                Dim rowIndex As Integer = CInt((firstRow - grid.Rows.Fixed) / _unitRows) * _unitRows + grid.Rows.Fixed
+                Dim rowIndex As Integer = ((firstRow - grid.Rows.Fixed) \ _unitRows) * _unitRows + grid.Rows.Fixed
 
                 ' Only the first block drawn gets the top-cell height as its offset. The following
                 ' blocks pass -1.
