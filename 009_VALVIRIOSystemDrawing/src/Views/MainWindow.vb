@@ -189,7 +189,8 @@ Partial Public Class MainWindow
         ' Two points carry the main pipe and the rest are outlets. For example, 6 points give 4
         ' outlets.
         pntcount = branch.Shape.FunctionPoints.Count - 2
-        ' The old points are cleared before the direction is checked.
+        ' A direction of None leaves the old points in place; otherwise they are cleared.
+        If direction = GlobalModule.HeaderJointDirectionKeys.None Then Return
         branch.Shape.FunctionPoints.Clear()
 
         Select Case direction
