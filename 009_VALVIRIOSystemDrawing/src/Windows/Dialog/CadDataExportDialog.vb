@@ -168,6 +168,7 @@ Friend Class CadDataExportDialog
 
                 Dim page As Belnedex.DrawingObjects.SdoPage = cadFilePage(filePath)
                 Dim cadData As New CadPageData
+                Try
 
                 Dim dir As String = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(filePath), System.IO.Path.GetFileNameWithoutExtension(filePath) & ".Images")
                 cadData.AddShapes(page, dir)
@@ -181,7 +182,9 @@ Friend Class CadDataExportDialog
                 cadData.SaveFile(filePath, cadDataFileFormat,
                                  CadPageData.FileVersions.Sxf_MM_R24,
                                  True)
-                cadData.Dispose()
+                Finally
+                    cadData.Dispose()
+                End Try
             Next
 
             _messageLabel.Visible = False
