@@ -424,6 +424,9 @@ Partial Public Class DesignDialog
             If targetSystem Is Nothing AndAlso TypeOf Me._comboTree.SelectedNode.Tag Is IndoorUnit Then
                 targetSystem = TryCast(Me._comboTree.SelectedNode.Parent.Tag, TubingSystem)
             End If
+            If targetSystem Is Nothing Then
+                Exit Sub
+            End If
 
             Dim ignoreMasterAdd As Boolean = False
 
