@@ -331,7 +331,7 @@ Partial Public Class MainWindow
                         _activeDocument.Close(False, Me)
                     End If
                     'REUSE_ドラッグドロップでエラー、アンドゥが可能 2012/06/27
-                    If _activeSystem.OperationMode = OperationModeKeys.QUOTATION Then
+                    If newDocument.TubingSystems.Count > 0 AndAlso _activeSystem.OperationMode = OperationModeKeys.QUOTATION Then
                         '削除される為、SdoPageも削除しておく
                         If Not _sdoWrapper Is Nothing AndAlso Not _sdoWrapper.Pages Is Nothing Then
                             _sdoWrapper.Pages.Clear()
