@@ -160,6 +160,10 @@ Public Class TemporaryFile : Inherits CountKeyObjectItemBase(Of TemporaryFiles, 
             num += 1
         Loop While dirInfo Is Nothing AndAlso num <= createTryCount
 
+        If dirInfo Is Nothing Then
+            tempPath = ""
+        End If
+
         Return tempPath
     End Function
 
