@@ -364,7 +364,7 @@ Public Class AccessoriesCreator
                                 Dim optQty As Integer = kvp.Value(ItemKey)
                                 ' An item is listed when the option is not hidden or its count is
                                 ' positive.
-                                If (Opt IsNot Nothing AndAlso (Not Opt.HideFlag)) OrElse optQty > 0 Then
+                                If Opt IsNot Nothing AndAlso ((Not Opt.HideFlag) OrElse optQty > 0) Then
                                     accDict.Add(i.ToString(), New AccessoryItem(optQty, Opt.ModelNumber, Opt.Name))
                                     i += 1
                                 End If
