@@ -1326,25 +1326,25 @@ ByRef np As IntPtr) As Integer
                                                                                                     _systemDiagramSections.Flags(SystemDiagramSectionKeys.冷媒配管_配管サイズ).ToString))
 
         _systemDiagramSections.Flags(SystemDiagramSectionKeys.冷媒配管_配管長チェック) = ConvertValue.ToBool(_configFile.GetAttr(SystemDiagramSectionNames.Key,
-                                                                                                    SystemDiagramSectionNames.TubingSize,
+                                                                                                    SystemDiagramSectionNames.TubingLengthCheck,
                                                                                                     SystemDiagramSectionNames.Value,
                                                                                                     _systemDiagramSections.Flags(SystemDiagramSectionKeys.冷媒配管_配管長チェック).ToString))
 
         _systemDiagramSections.Flags(SystemDiagramSectionKeys.冷媒配管_継ぎ手一覧) = ConvertValue.ToBool(_configFile.GetAttr(SystemDiagramSectionNames.Key,
-                                                                                                    SystemDiagramSectionNames.TubingSize,
+                                                                                                    SystemDiagramSectionNames.BranchList,
                                                                                                     SystemDiagramSectionNames.Value,
                                                                                                     _systemDiagramSections.Flags(SystemDiagramSectionKeys.冷媒配管_継ぎ手一覧).ToString))
         _systemDiagramSections.Flags(SystemDiagramSectionKeys.冷媒配管_機器一覧) = ConvertValue.ToBool(_configFile.GetAttr(SystemDiagramSectionNames.Key,
-                                                                                                    SystemDiagramSectionNames.TubingSize,
+                                                                                                    SystemDiagramSectionNames.UnitList,
                                                                                                     SystemDiagramSectionNames.Value,
                                                                                                     _systemDiagramSections.Flags(SystemDiagramSectionKeys.冷媒配管_機器一覧).ToString))
         _systemDiagramSections.Flags(SystemDiagramSectionKeys.操作配線_線種) = ConvertValue.ToBool(_configFile.GetAttr(SystemDiagramSectionNames.Key,
-                                                                                                    SystemDiagramSectionNames.TubingSize,
+                                                                                                    SystemDiagramSectionNames.WireList,
                                                                                                     SystemDiagramSectionNames.Value,
                                                                                                     _systemDiagramSections.Flags(SystemDiagramSectionKeys.操作配線_線種).ToString))
 
         _systemDiagramSections.Flags(SystemDiagramSectionKeys.操作配線_コントローラ一覧) = ConvertValue.ToBool(_configFile.GetAttr(SystemDiagramSectionNames.Key,
-                                                                                                    SystemDiagramSectionNames.TubingSize,
+                                                                                                    SystemDiagramSectionNames.ControllerList,
                                                                                                     SystemDiagramSectionNames.Value,
                                                                                                     _systemDiagramSections.Flags(SystemDiagramSectionKeys.操作配線_コントローラ一覧).ToString))
 
