@@ -455,10 +455,13 @@ Partial Public Class Application_Option
 		End Using
 
 		' Shown only if GetCellData has not already reported a bad cell, so the user sees at most
-		' one message. The import below still runs with whatever rows were read, possibly none.
+		' one message. The import below runs only when the whole workbook was read cleanly.
 		If Not finished AndAlso Not _isExistNotNumeric Then
 			' Document have some incorrectly
 			MessageBox.Show(Me.getString("D0061M0002"), Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Information)
+		End If
+		If Not finished Then
+			Return
 		End If
 
 		' Import Data
