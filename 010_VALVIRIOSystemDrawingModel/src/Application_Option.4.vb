@@ -63,8 +63,8 @@ Partial Public Class Application_Option
     ''' <remarks></remarks>
     Public Function IsFileWrite(ByVal filePath As String) As Boolean
         Dim flag As Boolean = True
-        ' A missing file counts as writable. Only IOException gives False, and any other exception
-        ' leaves True.
+        ' A missing file counts as writable. IOException and UnauthorizedAccessException give
+        ' False, and any other exception leaves True.
         If IO.File.Exists(filePath) Then
             ' 書き込みでオープンしてみる
             Dim fs As IO.FileStream = Nothing
@@ -73,6 +73,8 @@ Partial Public Class Application_Option
                 fs = System.IO.File.OpenWrite(filePath)
             Catch ex As IO.IOException
                 ' 使用中
+                flag = False
+            Catch ex As UnauthorizedAccessException
                 flag = False
             Catch
             End Try
@@ -498,8 +500,11 @@ Partial Public Class Application_Option
         Dim activationCount As Integer = 0
 
         ' EXEファイルの存在するパスを取得する
-        Dim expectedPath = IO.Path.Combine(IO.Path.GetDirectoryName(System.Diagnostics.Process.GetCurrentProcess.MainModule.FileName),
+        Dim expectedPath As String
+        Using currentProcess = System.Diagnostics.Process.GetCurrentProcess()
+            expectedPath = IO.Path.Combine(IO.Path.GetDirectoryName(currentProcess.MainModule.FileName),
                                            String.Format("{0}.exe", "ST.SystemDrawing")).ToLower()
+        End Using
 
         processes = System.Diagnostics.Process.GetProcessesByName("ST.SystemDrawing")
 
@@ -515,6 +520,8 @@ Partial Public Class Application_Option
             Catch ex As Exception
                 ' MainModule.FileNameにアクセスで例外発生ならパスが取得出来ないのでスキップ
 
+            Finally
+                process.Dispose()
             End Try
         Next
         Return activationCount
