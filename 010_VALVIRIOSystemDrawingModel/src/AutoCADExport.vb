@@ -360,6 +360,7 @@ Public Class AutoCADExport
             Next
             Me._filenamesFlexGrid.Refresh()
             Dim previousRow As Integer = -1
+            Dim written As New HashSet(Of String)
             ' A row's Done cell is ticked only when the next collected page starts, so a row is
             ' marked after its pages are saved. The last row is ticked after the loop.
             For Each page As String In pages.Keys
@@ -369,7 +370,7 @@ Public Class AutoCADExport
 
                 If previousRow < 0 Then
                     previousRow = pageno
-                Else
+                ElseIf previousRow <> pageno Then
                     Me._filenamesFlexGrid.SetCellCheck(previousRow, CInt(FilenamesCols.Done), CheckEnum.Checked)
                     Me._filenamesFlexGrid.Refresh()
                     previousRow = pageno
@@ -381,21 +382,32 @@ Public Class AutoCADExport
                 Me._messageLabel.Refresh()
 
                 Dim cadData As New Belnedex.CadDrawing.CadPageData
-                ' Images go to a folder beside the file named after it. For example,
-                ' "C:\out\P_S1_Piping_1.dxf" uses "C:\out\P_S1_Piping_1.Images".
-                Dim imagesPath As String = IO.Path.Combine(IO.Path.GetDirectoryName(page), IO.Path.GetFileNameWithoutExtension(page) & ".Images")
-                cadData.AddShapes(pg, imagesPath)
-                Dim allRect As Belnedex.DrawingObjects.SdoRectRegion = pg.Shapes.GetAllRangeRect
-                ' Frames all shapes with a 5% margin. For extents 200 x 100 around the centre, the
-                ' view is 210 x 105.
-                cadData.LayoutSelecter.ModelLayout.SetView(allRect.Center, allRect.Width * 1.05, allRect.Height * 1.05)
-                ' Each page is written as AutoCAD R2000. Any earlier file at the path is replaced;
-                ' the user has already confirmed this.
-                cadData.SaveFile(page, fileFormat, Belnedex.CadDrawing.CadPageData.FileVersions.R2000, True)
-                cadData.Dispose()
-                ' The page is disposed once saved, so the pages dictionary must not be read again
-                ' after this loop.
-                pg.Dispose()
+                written.Add(page)
+                Try
+                    ' Images go to a folder beside the file named after it. For example,
+                    ' "C:\out\P_S1_Piping_1.dxf" uses "C:\out\P_S1_Piping_1.Images".
+                    Dim imagesPath As String = IO.Path.Combine(IO.Path.GetDirectoryName(page), IO.Path.GetFileNameWithoutExtension(page) & ".Images")
+                    cadData.AddShapes(pg, imagesPath)
+                    Dim allRect As Belnedex.DrawingObjects.SdoRectRegion = pg.Shapes.GetAllRangeRect
+                    ' Frames all shapes with a 5% margin. For extents 200 x 100 around the centre, the
+                    ' view is 210 x 105.
+                    cadData.LayoutSelecter.ModelLayout.SetView(allRect.Center, allRect.Width * 1.05, allRect.Height * 1.05)
+                    ' Each page is written as AutoCAD R2000. Any earlier file at the path is replaced;
+                    ' the user has already confirmed this.
+                    cadData.SaveFile(page, fileFormat, Belnedex.CadDrawing.CadPageData.FileVersions.R2000, True)
+                Catch
+                    For Each remaining As KeyValuePair(Of String, Belnedex.DrawingObjects.SdoPage) In pages
+                        If Not written.Contains(remaining.Key) Then
+                            remaining.Value.Dispose()
+                        End If
+                    Next
+                    Throw
+                Finally
+                    cadData.Dispose()
+                    ' The page is disposed once saved, so the pages dictionary must not be read again
+                    ' after this loop.
+                    pg.Dispose()
+                End Try
 
             Next
             If previousRow >= 0 Then
