@@ -78,7 +78,7 @@ Partial Public Class AutoPowerSupply
         Dim voltageText As String = String.Empty
         '/*設定値があればそれを優先*/
 
-        Dim indoor As IndoorUnit = TryCast(indoorShape.Tag, IndoorUnit)
+        Dim indoor As IndoorUnit = If(indoorShape IsNot Nothing, TryCast(indoorShape.Tag, IndoorUnit), Nothing)
 
         Dim fp2 As FixedIndoorUnitProperty2
 
@@ -91,13 +91,13 @@ Partial Public Class AutoPowerSupply
             Dim code As String = ""
             Select Case _ts.SystemName
                 Case "Ventilators"
-                    divsion = TryCast(indoorShape.Tag, Ventilator)
+                    divsion = If(indoorShape IsNot Nothing, TryCast(indoorShape.Tag, Ventilator), Nothing)
                     If divsion IsNot Nothing Then
                         divsion = CType(divsion, Ventilator).MasterDivision
                         code = CType(divsion, FixedVentilatorDivision)(cycleKey)
                     End If
                 Case "ERV"
-                    divsion = TryCast(indoorShape.Tag, ERVKit)
+                    divsion = If(indoorShape IsNot Nothing, TryCast(indoorShape.Tag, ERVKit), Nothing)
                     If divsion IsNot Nothing Then
                         divsion = CType(divsion, ERVKit).MasterDivision
                         code = CType(divsion, FixedERVKitDivision)(cycleKey)
