@@ -79,7 +79,7 @@ Partial Public Class AutoPowerSupply
                     'アイコンをシートに描画する()
                     drawIndoorSupply(iFloorkey, layer, indoorPullBoxies(0), lineColor, drawMode, New List(Of SdoShape)() From {Item})
                 End If
-            ElseIf TypeOf Item.Tag IsNot Riser AndAlso TypeOf Item.Tag IsNot LeakDetectorIF AndAlso Item.Tag.ToString <> "uvLDI" Then
+            ElseIf TypeOf Item.Tag IsNot Riser AndAlso TypeOf Item.Tag IsNot LeakDetectorIF AndAlso (Item.Tag Is Nothing OrElse Item.Tag.ToString <> "uvLDI") Then
                 points.Add(drawPowerSupplyLineIndoor(iFloorkey, layer, Item, pullBoxies, points, isDrawOption, lineColor, drawMode))
             End If
         Next
