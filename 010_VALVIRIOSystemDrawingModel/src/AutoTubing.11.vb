@@ -230,7 +230,7 @@ Partial Public Class AutoTubing
                             If (uTmpX = Double.MinValue) Then
                                 uTmpX = uShapeInside.Pin.X + _returnOffset10
                             Else
-                                If (CDbl(uShapeInside.Pin.X) > uTmpX) Then
+                                If (CDbl(uShapeInside.Pin.X) + _returnOffset10 > uTmpX) Then
                                     uTmpX = uShapeInside.Pin.X + _returnOffset10
                                 End If
                             End If
@@ -325,7 +325,7 @@ Partial Public Class AutoTubing
                             If (uTmpX = _iuRangeRect.Right) Then
                                 uTmpX = uShapeInside.Pin.X - _returnOffset10
                             Else
-                                If (CDbl(uShapeInside.Pin.X) < uTmpX) Then
+                                If (CDbl(uShapeInside.Pin.X) - _returnOffset10 < uTmpX) Then
                                     uTmpX = uShapeInside.Pin.X - _returnOffset10
                                 End If
                             End If
