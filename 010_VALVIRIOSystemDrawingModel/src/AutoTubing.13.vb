@@ -233,9 +233,9 @@ Partial Public Class AutoTubing
 			End If
 		Next
 
-		' The lowest row must sit at least 200 from the canvas limit. With 10 blocks the limit
-		' is 2000, so a row at 1850 is refused. An empty iuShapes list makes Last throw here.
-		If _ts.CanvasBlockCount_Y * 200 - ConvertValue.Round(yShapeList.Last, 0) < 200 Then
+		' The top row must sit at least 200 from the canvas limit. With 10 blocks the limit
+		' is 2000, so a row at 1850 is refused. An empty iuShapes list makes First throw here.
+		If _ts.CanvasBlockCount_Y * 200 - ConvertValue.Round(yShapeList.First, 0) < 200 Then
 			If _ts.UseFsUnit = UseFsUnits.Multiport Then
 				MessageBox.Show(ResourceUtility.GetInstance.GetString("D0055M0008"), Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 			End If
