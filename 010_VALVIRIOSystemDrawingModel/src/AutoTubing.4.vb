@@ -196,6 +196,28 @@ Partial Public Class AutoTubing
             End If
         Next
 
+        Dim hasMultiFS As Boolean = FixedDatas.FlowSelectors.Any(
+            Function(fs) fs.HideFlag = False _
+                AndAlso (fs.DivisionKeys.Count = 0 _
+                         OrElse fs.DivisionKeys.Contains(Me._ts.SystemDivisionKey)) _
+                AndAlso fs.Cycle.Contains(Me._ts.Document.Properties.Cycle) _
+                AndAlso fs.IskW = False)
+        If Not hasMultiFS AndAlso
+            (_ts.UseFsUnit = 0 OrElse
+             _ts.UseFsUnit = UseFsUnits.Multiport_UVseries OrElse
+             _ts.UseFsUnit = UseFsUnits.Multiport_Useries) AndAlso
+            endShapeList.Any(Function(s)
+                                 Dim iu = TryCast(s.Tag, IndoorUnit)
+                                 Return iu IsNot Nothing AndAlso
+                                     (iu.Master(False).CapacityCode < _maxCapacityCode6Port OrElse
+                                      iu.Master(False).CapacityCode < _maxCapacityCode4Port OrElse
+                                      iu.Master(False).CapacityCode < _maxCapacityCode8Port OrElse
+                                      iu.Master(False).CapacityCode < _maxCapacityCode12Port)
+                             End Function) Then
+            MessageBox.Show("Not found selectable multi-FS.")
+            Return ret
+        End If
+
         'コマンドで作図されたシステム解除
         Me._ts.ClearTubingObjects(False)
 
@@ -549,8 +571,7 @@ Partial Public Class AutoTubing
                 If needAdd Then
                     IUExistIUAndOUShapeTable.Add(iuDic.Key, targetIU)
 
-                    ' Returning here comes after ClearTubingObjects ran, and the tubing already
-                    ' drawn in this run stays.
+                    ' This case is already rejected before ClearTubingObjects runs.
                     If multiFSKindList.Count = 0 Then
                         MessageBox.Show("Not found selectable multi-FS.")
                         Return False
