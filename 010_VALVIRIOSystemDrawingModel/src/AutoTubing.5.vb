@@ -123,7 +123,7 @@ Partial Public Class AutoTubing
             End If
         Next
         '室内機がある場合、屋外高さから二段目に室内機がなく、上から二段目に幹線がなかったらエラー
-        If iuYList.Any AndAlso _ts.CanvasBlockCount_Y * 200 - ConvertValue.Round(iuYList.First, 0) < 200 Then
+        If iuYList.Any AndAlso _ts.CanvasBlockCount_Y * 200 - ConvertValue.Round(iuYList.Max, 0) < 200 Then
             msg = ResourceUtility.GetInstance().GetString("D0055M0008")
             MessageBox.Show(msg, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Return res
@@ -170,6 +170,27 @@ Partial Public Class AutoTubing
             End If
         Next
 
+
+        '多枝指定fsが選択できない場合は配管前に終了する
+        Dim hasSelectableMultiFs As Boolean = False
+        For Each selectableFs In FixedDatas.FlowSelectors
+            If selectableFs.HideFlag = False AndAlso selectableFs.IsMulti = True AndAlso (selectableFs.DivisionKeys.Count = 0 OrElse selectableFs.DivisionKeys.Contains(_ts.SystemDivisionKey)) Then
+                hasSelectableMultiFs = True
+                Exit For
+            End If
+        Next
+        If hasSelectableMultiFs = False AndAlso (_ts.UseFsUnit = UseFsUnits.Auto OrElse _ts.UseFsUnit = UseFsUnits.Multiport_UVseries OrElse _ts.UseFsUnit = UseFsUnits.Multiport_Useries) Then
+            For Each candidateShape In endShapeList
+                Dim candidateIU As IndoorUnit = TryCast(candidateShape.Tag, IndoorUnit)
+                If Not candidateIU Is Nothing AndAlso (candidateIU.Master(False).CapacityCode < _maxCapacityCode6Port OrElse
+                    candidateIU.Master(False).CapacityCode < _maxCapacityCode4Port OrElse
+                    candidateIU.Master(False).CapacityCode < _maxCapacityCode8Port OrElse
+                    candidateIU.Master(False).CapacityCode < _maxCapacityCode12Port) Then
+                    MessageBox.Show("Not found selectable multi-FS.")
+                    Return res
+                End If
+            Next
+        End If
 
         'キャンバスクリア
         _ts.ClearTubingObjects(False)
@@ -469,8 +490,7 @@ Partial Public Class AutoTubing
                     ' collide.
                     branchPoints.Add(xkval.Key, xIU)
 
-                    ' Returns after the piping was cleared, so anything drawn for earlier rows
-                    ' stays.
+                    ' This case is already rejected before the piping is cleared.
                     If multiFsBranchCounts.Count = 0 Then
                         MessageBox.Show("Not found selectable multi-FS.")
                         Return False
