@@ -39,8 +39,8 @@ Partial Public Class AutoTubing
                                             ' not examined.
                                             Exit For
                                         End If
-                                        Dim newY As Double = pt.Y - _returnOffset3
-                                        If newY <= vertexes.Item(0).Y Then
+                                        Dim newY As Double = pt.Y + If(vertexes.Item(0).Y > pt.Y, _returnOffset3, -_returnOffset3)
+                                        If If(vertexes.Item(0).Y > pt.Y, newY >= vertexes.Item(0).Y, newY <= vertexes.Item(0).Y) Then
                                             Exit For
                                         End If
                                         pt.Y = newY
@@ -51,8 +51,8 @@ Partial Public Class AutoTubing
                                         If Not checkCross(False, pt) Then
                                             Exit For
                                         End If
-                                        Dim newX As Double = pt.X - _returnOffset3
-                                        If newX <= vertexes.Item(0).X Then
+                                        Dim newX As Double = pt.X + If(vertexes.Item(0).X > pt.X, _returnOffset3, -_returnOffset3)
+                                        If If(vertexes.Item(0).X > pt.X, newX >= vertexes.Item(0).X, newX <= vertexes.Item(0).X) Then
                                             Exit For
                                         End If
                                         pt.X = newX
@@ -446,6 +446,8 @@ Partial Public Class AutoTubing
                         _ts.Tubes.Remove(t)
                     End If
                     found = _ts.SearchSdoShapeEx(page, pt, GlobalModule.ReservedLayerKeys.RefrigerantTubing, CType(0, SdoShapeTypes), Nothing, 1)
+                Else
+                    Exit Do
                 End If
             Loop
         Next
