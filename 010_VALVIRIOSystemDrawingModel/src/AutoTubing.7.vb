@@ -116,6 +116,7 @@ Partial Public Class AutoTubing
         Next
 
         '1-1.Conract gathering information
+        If headerJoint Is Nothing Then Return blnResult
         If (Not headerJoint Is Nothing) AndAlso blockCount > headerJoint.Shape.FunctionPoints.Count - 2 Then
             MessageBox.Show(ResourceUtility.GetInstance().GetString("D0055M0009"), Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Return blnResult
@@ -128,7 +129,7 @@ Partial Public Class AutoTubing
                 MessageBox.Show(ResourceUtility.GetInstance().GetString("D0055M0010"), Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Return blnResult
             End If
-            RemoveExistingTube(From idu In iusy.Values Select idu)
+            RemoveExistingTube(From idu In iusx.Values Select idu)
             blnResult = HeaderJointAutoTubing_Vertical(headerJoint, iusx)
         ElseIf headerJoint.Direction = HeaderJointDirectionKeys.right OrElse headerJoint.Direction = HeaderJointDirectionKeys.left Then
             ' Horizontal joints need every unit in its own row.
@@ -246,6 +247,10 @@ Partial Public Class AutoTubing
                 If Not inTube.SizeText Is Nothing Then
                     If Not inTube.SizeText.Shape Is Nothing AndAlso _ts.SdoPage.Shapes.Contains(inTube.SizeText.Shape) Then
                         _ts.SdoPage.Shapes.Remove(inTube.SizeText.Shape, True)
+                        If Not inTube.SizeText.LeadLine Is Nothing Then
+                            _ts.SdoPage.Shapes.Remove(inTube.SizeText.LeadLine, True)
+                            inTube.SizeText.LeadLine = Nothing
+                        End If
                     End If
                     _ts.Comments.Remove(inTube.SizeText)
                 End If
