@@ -101,6 +101,10 @@ Partial Public Class AutoTubing
                 If tube.SizeText IsNot Nothing Then
                     If (tube.SizeText.Shape IsNot Nothing) AndAlso _ts.SdoPage.Shapes.Contains(tube.SizeText.Shape) Then
                         _ts.SdoPage.Shapes.Remove(tube.SizeText.Shape, True)
+                        If Not tube.SizeText.LeadLine Is Nothing Then
+                            _ts.SdoPage.Shapes.Remove(tube.SizeText.LeadLine, True)
+                            tube.SizeText.LeadLine = Nothing
+                        End If
                     End If
                     _ts.Comments.Remove(tube.SizeText)
                 End If
@@ -312,6 +316,7 @@ Partial Public Class AutoTubing
             End If
         Next
 
+        If fs Is Nothing Then Return ret
         'フローセレクタ台数が集合配管の口数に満たなければ処理を行わない
         If fs IsNot Nothing AndAlso iuCnt > fs.Shape.FunctionPoints.Count - 2 Then
             MessageBox.Show(ResourceUtility.GetInstance().GetString("D0055M0017"), Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
