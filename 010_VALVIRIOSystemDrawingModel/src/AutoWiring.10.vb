@@ -25,11 +25,12 @@ Partial Public Class AutoWiring
 
             '// fsが接続しているPrimaryチューブを探す
             For Each fs In singleFss
-                ' If any selector has no tube on its pin, Exit Sub leaves the whole method. Later
-                ' selectors get no wiring, and no leak-detector options are drawn for this floor.
+                ' A selector with no tube on its pin is skipped here and left out of the second
+                ' pass, which would find no tube for it either.
                 Dim conectPrimaryTube = _ts.Tubes.Where(Function(t) t.CheckConnection(fs.Shape.Pin))
                 If Not conectPrimaryTube.Any Then
-                    Exit Sub
+                    _currentFSs.Remove(fs)
+                    Continue For
                 End If
 
                 '//Primaryチューブに直接繋がっている押しの室内を、特定した（連結の場合はチェックなし）
