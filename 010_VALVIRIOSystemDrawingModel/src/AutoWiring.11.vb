@@ -154,6 +154,7 @@ Partial Public Class AutoWiring
 
                 Select Case getObjectType(nTube.OutItems(0))
                     Case ObjectTypeKeys.none
+                        Exit Sub
 
                     Case ObjectTypeKeys.室内機
                         Dim indoor As IndoorUnit = nTube.OutItems(0)
@@ -174,7 +175,7 @@ Partial Public Class AutoWiring
                             For Each iu In indoorUnits
                                 Dim fk = iu.FloorKey
                                 Select Case iu.GroupControl
-                                    Case GroupControlStats.None, GroupControlStats.Individual : If IsNothing(iu.Shape) Then Continue For
+                                    Case GroupControlStats.None, GroupControlStats.Individual, GroupControlStats.Header : If IsNothing(iu.Shape) Then Continue For
                                         If indoords.ContainsKey(iu.Shape.Pin.X) Then
                                             If indoords(iu.Shape.Pin.X).Shape.Pin.Y < iu.Shape.Pin.Y Then indoords(iu.Shape.Pin.X) = iu
                                         Else
@@ -314,7 +315,7 @@ Partial Public Class AutoWiring
             If svInstance.OutItems.Count > 0 AndAlso TypeOf svInstance.OutItems(0) Is Tube Then
                 Dim tube As Tube = svInstance.OutItems(0)
 
-                Dim indoorUnits = _ts.Connection.GetBottomConnectedIndoorUnits(tube)
+                Dim indoorUnits = _ts.Connection.GetBottomConnectedIndoorUnits(tube).Where(Function(iu) Not IsNothing(iu.Shape))
                 ' Wires to the connected unit with the largest pin Y, taking the smallest X
                 ' when several share that Y.
                 If indoorUnits.Any() Then _
