@@ -127,7 +127,7 @@ Partial Public Class AutoWiring
         dtm.TextColor = textColor
         dtm.TextFontName = SpgDrawingConfig.InformationFontName
         dtm.TextFontHeight = 10
-        dtm.PinType = CType(0, SdoShapePinTypes)
+        dtm.PinType = pinType
         dtm.Angle = 90
         dtm.Refresh()
 
