@@ -12,8 +12,8 @@ Partial Public Class AutoWiring
     ' label.
     Dim text = String.Concat(U3U4Str, Environment.NewLine, Replace(MultiLanguageUtility.ResourceUtility.GetInstance.GetString("D0114F0021"), "$1", vbCrLf))
     Dim lineMarks As List(Of List(Of Point)) = New List(Of List(Of Point))()
-    Dim u1 As IndoorUnit = _ts.IndoorUnits.First()
-    Math.Abs(u1.Shape.Pin.X + u1.Shape.Pin.Y)
+    Dim u1 As IndoorUnit = _ts.IndoorUnits.FirstOrDefault()
+    If u1 IsNot Nothing Then Math.Abs(u1.Shape.Pin.X + u1.Shape.Pin.Y)
     ' A unit qualifies when it has a RefPort and a linked function point whose wire is either
     ' absent or has vertexes.
     Dim rootUnitList As List(Of IndoorUnit) = _ts.IndoorUnits.Where(Function(unit) unit.FloorKey = floorkey AndAlso unit.RefPort IsNot Nothing AndAlso unit.Shape.FunctionPoints.Any(Function(p) p.IsLinked AndAlso (p.WireShape Is Nothing OrElse p.WireShape.Vertexes.Count > 0))).ToList()
