@@ -51,7 +51,7 @@ Partial Public Class AutoWiring
             Next riserItem
         End If
         'lds
-        Dim leakDetectorIfList = Me._ts.LeakDetectorIFs.Where(Function(item) PathUtil.IsEqual(item.Shape.Layer, autoWiringRiserLayer) _
+        Dim leakDetectorIfList = Me._ts.LeakDetectorIFs.Where(Function(item) item.Shape IsNot Nothing AndAlso PathUtil.IsEqual(item.Shape.Layer, autoWiringRiserLayer) _
                                                                AndAlso item.MasterFloor IsNot Nothing AndAlso item.MasterFloor.Key = floorkey)
         Dim shapeListOfLDI As New List(Of SdoShape)
         For Each ldi As LeakDetectorIF In leakDetectorIfList
