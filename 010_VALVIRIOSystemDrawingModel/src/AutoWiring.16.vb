@@ -551,7 +551,7 @@ Partial Public Class AutoWiring
                                     permitRiserOneSideList(pointCount).Y <> permitRiserOneSideList(pointCount + 1).Y Then
                     Continue For
                 End If
-                If pointCount + 2 < permitRiserOneSideList.Count - 1 Then
+                If pointCount + 2 < permitRiserOneSideList.Count Then
                     If permitRiserOneSideList(pointCount + 1).X <> permitRiserOneSideList(pointCount + 2).X AndAlso
                                     permitRiserOneSideList(pointCount + 1).Y <> permitRiserOneSideList(pointCount + 2).Y Then
                         Continue For
@@ -569,10 +569,11 @@ Partial Public Class AutoWiring
             Next
 
 
+            If startBendPointLineCount < 0 Then Return result
             Dim riserOneSideLine As New List(Of Point)
             ' This needs at least one candidate from the loop above, otherwise the index is -1.
             Dim TempRiserOneSideObj = permitRiserOneSideList(startBendPointLineCount)
-            Dim TempRiserOneSidePoint = permitRiserOneSideList(startBendPointLineCount)
+            Dim TempRiserOneSidePoint = riserOneSidePoint.ToPoint
             riserOneSideLine.Add(TempRiserOneSideObj)
 
             Dim riserOneSideBend As Nullable(Of Point) = Nothing
