@@ -147,16 +147,16 @@ Partial Public Class AutoWiring
         Select Case headerCount
 
             Case 0
-                Dim minY As Double = baseIndoorUnits.Min(Function(inner) inner.Pin.Y)
+                Dim minY As Double = baseIndoorUnits.Where(Function(inner) inner.Pin.Y <= (outdoorBlockPoint.Y) * GRID_SIZE).Min(Function(inner) inner.Pin.Y)
                 ' Several units can share minY. Their order is kept, so the first one in input
-                ' order wins. First throws if the lowest unit lies above the outdoor limit.
+                ' order wins. Only units within the outdoor limit are considered.
                 master = (From i As Belnedex.DrawingObjects.SdoShape In baseIndoorUnits Where i.Pin.Y = minY AndAlso i.Pin.Y <= (outdoorBlockPoint.Y) * GRID_SIZE Order By i.Pin.Y Descending).First()
             Case 1 '下位に左端が一個でも、Ｙ最大のマスター機ブロックを取得します
                 ' A single header unit is returned without the Y or outdoor-limit check.
                 master = orderItemsHeader.First
             Case Else
                 '（複数ある場合）室外機より上で、下位に左端があるもので、Ｙ最大のマスター機ブロックを取得します
-                Dim minY As Double = orderItemsHeader.Min(Function(inner) inner.Pin.Y)
+                Dim minY As Double = orderItemsHeader.Where(Function(inner) inner.Pin.Y <= (outdoorBlockPoint.Y) * GRID_SIZE).Min(Function(inner) inner.Pin.Y)
                 master = (From i As Belnedex.DrawingObjects.SdoShape In orderItemsHeader Where i.Pin.Y = minY AndAlso i.Pin.Y <= (outdoorBlockPoint.Y) * GRID_SIZE Order By i.Pin.Y Descending).First()
         End Select
 
@@ -188,14 +188,14 @@ Partial Public Class AutoWiring
         Select Case headerCount
 
             Case 0
-                Dim minY As Double = baseIndoorUnits.Min(Function(inner) inner.Shape.Pin.Y)
+                Dim minY As Double = baseIndoorUnits.Where(Function(inner) inner.Shape.Pin.Y <= (outdoorUnit.Shape.Pin.Y) * GRID_SIZE).Min(Function(inner) inner.Shape.Pin.Y)
                 ' Selects the same way as the overload above.
                 Return (From i As IndoorUnit In baseIndoorUnits Where i.Shape.Pin.Y = minY AndAlso i.Shape.Pin.Y <= (outdoorUnit.Shape.Pin.Y) * GRID_SIZE Order By i.Shape.Pin.Y Descending).First().Shape
             Case 1 '下位に左端が一個でも、Ｙ最大のマスター機ブロックを取得します
                 Return orderItemsHeader.First.Shape
             Case Else
                 '（複数ある場合）室外機より上で、下位に左端があるもので、Ｙ最大のマスター機ブロックを取得します
-                Dim minY As Double = orderItemsHeader.Min(Function(inner) inner.Shape.Pin.Y)
+                Dim minY As Double = orderItemsHeader.Where(Function(inner) inner.Shape.Pin.Y <= (outdoorUnit.Shape.Pin.Y) * GRID_SIZE).Min(Function(inner) inner.Shape.Pin.Y)
                 Return (From i As IndoorUnit In orderItemsHeader Where i.Shape.Pin.Y = minY AndAlso i.Shape.Pin.Y <= (outdoorUnit.Shape.Pin.Y) * GRID_SIZE Order By i.Shape.Pin.Y Descending).First().Shape
 
         End Select
