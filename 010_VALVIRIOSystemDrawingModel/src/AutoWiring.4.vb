@@ -485,9 +485,9 @@ Partial Public Class AutoWiring
                     End If
 
                     Dim isUniOrSingleHead As Boolean = True
-                    ' With the flag always True, this test holds only when systemId is TypeOld_2
+                    ' With the flag always True, this test holds only when systemId is TypeNew
                     ' and groupId is TypeNew.
-                    If isUniOrSingleHead = (systemId = AgeNumber.TypeOld_2 AndAlso groupId = AgeNumber.TypeNew) Then
+                    If isUniOrSingleHead = (systemId = AgeNumber.TypeNew AndAlso groupId = AgeNumber.TypeNew) Then
                         ' The name is swapped only where the literal "U3,U4" appears in the label
                         ' text.
                         ccText = ccText.Replace("U3,U4", CtrlLineName(LineType.U3U4_Uh, AgeNumber.TypeNew))
