@@ -435,7 +435,7 @@ Partial Public Class AutoWiring
                     isTestRight = False
                 End If
             Else
-                If topRowList.Max(Function(item) item.Pin.X) < rootList(0).Pin.X Then
+                If rootList.Max(Function(item) item.Pin.X) <= rootList(0).Pin.X Then
                     isTestRight = False
                 End If
             End If
