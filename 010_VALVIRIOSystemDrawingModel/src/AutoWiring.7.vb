@@ -34,7 +34,7 @@ Partial Public Class AutoWiring
         Dim IU1Pos As Point = rootList(0).Pin.ToPoint + IU1Correction
         Dim IU2Pos As Point = rootList(1).Pin.ToPoint + IU1Correction
         Dim List_Same_Y = From item As SdoShape In rootList
-                          Where (IU1Pos.Y = item.Pin.ToPoint.Y)
+                          Where (IU1Pos.Y = item.Pin.ToPoint.Y + IU1Correction.Y)
         Dim MaxPosY = (From item In List_Same_Y
                        Order By item.Pin.ToPoint.Y Descending).First.Pin.Y
         Dim List_Horizohtal = From item As SdoShape In List_Same_Y
