@@ -150,9 +150,10 @@ Partial Public Class AutoWiring
             Return True
         End If
         ' As with the outdoor check above, any in-unit shape at pin.X whose Y lies between the
-        ' next shape's Y and pin's Y blocks the direct line. Both ends are inclusive.
+        ' next shape's Y and pin's Y blocks the direct line. The next shape's end is inclusive;
+        ' pin's own Y is excluded so the shape at pin does not block itself.
         If (From i In inUnitShapes
-                  Where i.Pin.X = pin.X AndAlso i.Pin.Y <= pin.Y AndAlso i.Pin.Y >= nextIndoorShape.Pin.Y).Any Then
+                  Where i.Pin.X = pin.X AndAlso i.Pin.Y < pin.Y AndAlso i.Pin.Y >= nextIndoorShape.Pin.Y).Any Then
             Return True
         End If
 
