@@ -392,7 +392,7 @@ Partial Public Class AutoWiring
                 Dim minPoint As Double = 0
                 If items.Count = 0 Then
                     Dim minY As Double = Me._BaseSdoPoints.Min(Function(x) x.Y)
-                    minPoint = (From item In Me._BaseSdoPoints Where item.X = minY AndAlso item.Y <= Me.MasterBlockPoint.Y).Min(Function(x) x.X)
+                    minPoint = (From item In Me._BaseSdoPoints Where item.Y = minY).Min(Function(x) x.X)
                 Else
                     minPoint = items.Min(Function(x) x.X)
 
@@ -416,7 +416,7 @@ Partial Public Class AutoWiring
                     Dim minPoint As Double = 0
                     If items.Count = 0 Then
                         Dim maxY As Double = Me._BaseSdoPoints.Max(Function(x) x.Y)
-                        minPoint = (From item In Me._BaseSdoPoints Where item.X = maxY AndAlso item.Y > Me.MasterBlockPoint.Y).Min(Function(x) x.X)
+                        minPoint = (From item In Me._BaseSdoPoints Where item.Y = maxY).Min(Function(x) x.X)
                     Else
                         minPoint = items.Min(Function(x) x.X)
 
