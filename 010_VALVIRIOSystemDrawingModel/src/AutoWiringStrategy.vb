@@ -173,6 +173,10 @@ Partial Public Class AutoWiring
                     OrderBy(Function(n) n.Shape.Pin.Y).
                     ThenByDescending(Function(n) n.Shape.Pin.X)
 
+                        If (upCands.Count = 0) Then
+                            Return Nothing
+                        End If
+
                         '上昇が無ければ一番手前のリザーを上階の始点とする
                         '降下であれば中間を優先するので降下リザーの場合,
                         '中間リザーが無いので降下リザーになる
@@ -231,6 +235,10 @@ Partial Public Class AutoWiring
                                         n.Type = RISER_TYPE_ENUM.Middle).
                     OrderBy(Function(n) n.Shape.Pin.Y).
                     ThenByDescending(Function(n) n.Shape.Pin.X)
+
+                        If (downCands.Count = 0) Then
+                            Return Nothing
+                        End If
 
                         '一番手前のリザーを末尾にし開始点とするように
                         'リザーを入れ替える
