@@ -67,9 +67,8 @@ Public Class AutoWiringTarget(Of T)
     Public Property GroupName() As String Implements IAutoWiringTarget.GroupName
         Get
             If properties.ContainsKey(PropertyGroupName) Then
-                ' A property that returns Nothing makes ToString throw here instead of giving
-                ' String.Empty.
-                Return properties(PropertyGroupName).GetValue(target).ToString()
+                ' A property that returns Nothing gives String.Empty here.
+                Return Convert.ToString(properties(PropertyGroupName).GetValue(target))
             Else
                 Return String.Empty
             End If
