@@ -287,7 +287,7 @@ Partial Public Class AutoWiring
                     ' If it lands left of the pair's span it runs on to the left bus end, and
                     ' if right of it, to the right end. Inside the span it simply ends on the
                     ' bus.
-                    uhTurnPoint.X = uhTurnPoint.X + uh1pair.Width / 2
+                    uhTurnPoint.X = uhTurnPoint.X + singelS1.Width / 2
                     uhTurnPoint.Y = uhTurnPoint.Y + 10
                     uhSinglelist.Add(uhTurnPoint)
 
