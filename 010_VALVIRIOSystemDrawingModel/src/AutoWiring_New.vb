@@ -256,9 +256,9 @@ Partial Public Class AutoWiring
         Dim info2 As New WiringInformation
         info2.Y = autoWiringInformation.OutdoorBlockPoint.Y
         Dim Wiring As WiringInformation = Nothing
-        ' This takes the first entry in wiring order whose Y is below the outdoor block Y.
-        If wiringInformations.Where(Function(n) n.Y < autoWiringInformation.OutdoorBlockPoint.Y).Count > 0 Then
-            Wiring = wiringInformations.Where(Function(n) n.Y < autoWiringInformation.OutdoorBlockPoint.Y).First
+        ' This takes the first entry in wiring order whose Y equals the outdoor block Y.
+        If wiringInformations.Where(Function(n) n.Y = autoWiringInformation.OutdoorBlockPoint.Y).Count > 0 Then
+            Wiring = wiringInformations.Where(Function(n) n.Y = autoWiringInformation.OutdoorBlockPoint.Y).First
             info2.Direction = Wiring.Direction
             info2.Vertical = Wiring.Vertical
             info2.X = Wiring.X
