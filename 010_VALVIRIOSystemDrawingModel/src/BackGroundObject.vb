@@ -598,6 +598,7 @@ Public Class BackGroundObject
         ' The source image is copied under this object's own name, so the source and the copy
         ' never share a temp file. If the source file is missing, _originimageFileName is not set
         ' here.
+        _toolMode = item.ToolMode
         Dim targetBgFileName As String = GetTemporaryImagePath(item.OriginImageFileName)
         If System.IO.File.Exists(targetBgFileName) Then
             Dim extension As String = System.IO.Path.GetExtension(targetBgFileName)
@@ -609,8 +610,6 @@ Public Class BackGroundObject
         End If
 
         _brightness = item.Brightness
-
-        _toolMode = item.ToolMode
 
         _afterLoadShapePin = item.AfterLoadShapePin
 
