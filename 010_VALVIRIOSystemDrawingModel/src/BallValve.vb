@@ -92,8 +92,8 @@ Public Class BallValve
 
         ' Saving with no owner tube adopts the tube whose Shape is the one found at the
         ' valve's pin on the refrigerant tubing layer. This sets OwnerTube as a side effect
-        ' and requires Shape.
-        If _ownerTube Is Nothing Then
+        ' and is skipped when there is no Shape.
+        If _ownerTube Is Nothing AndAlso _shape IsNot Nothing Then
             Dim ts As TubingSystem = _ownerCollection.TubingSystem
             Dim btm As SdoShape = ts.SearchSdoShapeEx(ts.SdoPage, Me.Shape.Pin, ReservedLayerKeys.RefrigerantTubing, SdoShapeTypes.None, Nothing, 1)
 
