@@ -665,7 +665,7 @@ Public Class FixedLC_Details
                     If anticorrosion AndAlso String.IsNullOrEmpty(ou.AntiCorrosionName) Then
                         Continue For
                     End If
-                    If Not iu.Division.HideFlag AndAlso Not iu.HideFlag AndAlso iu.SystemDivisions.ContainsKey(division.Key) AndAlso iu.Cycle.Contains(CInt(cycle)) AndAlso iu.RegionKeys.Contains(SecondRegion) Then
+                    If iu.Division IsNot Nothing AndAlso Not iu.Division.HideFlag AndAlso Not iu.HideFlag AndAlso iu.SystemDivisions.ContainsKey(division.Key) AndAlso iu.Cycle.Contains(CInt(cycle)) AndAlso iu.RegionKeys.Contains(SecondRegion) Then
                         isUsable = True
                     End If
                 End If
