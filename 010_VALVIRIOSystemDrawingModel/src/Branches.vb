@@ -48,7 +48,7 @@ Public Class Branches
 
         For i As Integer = 1 To Count
             If itembrs.ContainsValue(i) = False Then
-                If setBr.Order = 0 Then
+                If setBr IsNot Nothing AndAlso setBr.Order = 0 Then
                     If maxOrder = 0 Then
                         setBr.Order = i
                     Else
