@@ -72,9 +72,9 @@ Partial Public Class CadDataExportDrawingPage
 
         Dim showBranchName As Boolean = True
 
-        ' The name label is drawn only when this flag is still True, the document's ShowBranchName
-        ' property is True and the branch has a master.
-        If br.OwnerCollection IsNot Nothing AndAlso br.OwnerCollection.Document IsNot Nothing AndAlso br.OwnerCollection.Document.Properties.ShowBranchName Then
+        ' No name label is drawn here: with the document's ShowBranchName property True, the
+        ' branch's own comment, copied with the other comments, already names it.
+        If br.OwnerCollection Is Nothing OrElse br.OwnerCollection.Document Is Nothing OrElse br.OwnerCollection.Document.Properties.ShowBranchName Then
             showBranchName = False
         End If
 
