@@ -404,7 +404,7 @@ Partial Public Class CadDataExportDrawingPage
             Next
         End If
 
-        Dim shape As SdoShape = CreatePmvKit(page, pmv.Shape.RectRegion.ToSize, la)
+        Dim shape As SdoShape = CreatePmvKit(page, pmv.Shape.RectRegion.ToSize, SdoMath.Degrees(la))
         shape.Pin = pmv.Shape.Pin
         shape.Tag = shape
         shape.Refresh()
@@ -445,9 +445,9 @@ Partial Public Class CadDataExportDrawingPage
         c2.Refresh()
 
         Dim gp As SdoGroupShape = page.Shapes.AddGroup(pmvSList)
-        ' Before rotation, the pipe ends lie on the Y axis at (0, ±Height/2).
-        gp.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, 0, size.Height / 2)
-        gp.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, 0, -size.Height / 2)
+        ' Before rotation, the pipe ends lie on the X axis at (∓Width/2, 0), as for the ball valve.
+        gp.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, -size.Width / 2, 0)
+        gp.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, size.Width / 2, 0)
 
         If lineAngle <> 0 Then
             gp.Angle = lineAngle
