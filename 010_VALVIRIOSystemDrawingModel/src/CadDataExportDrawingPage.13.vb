@@ -61,8 +61,8 @@ Partial Public Class CadDataExportDrawingPage
 		End If
 
 		'外枠自由拡大 (maxScale =1 : not changed，otherwise bigger);
-		Dim frameMin As SdoPoint = shapeList.Item(0).Pin
-		Dim frameMax As SdoPoint = shapeList.Item(0).Pin
+		Dim frameMin As SdoPoint = If(shapeList.Count > 0, shapeList.Item(0).Pin, New SdoPoint(0, 0))
+		Dim frameMax As SdoPoint = If(shapeList.Count > 0, shapeList.Item(0).Pin, New SdoPoint(0, 0))
 		For Each s In shapeList
 			If s.Pin.X < frameMin.X Then
 				frameMin.X = s.Pin.X
@@ -92,11 +92,11 @@ Partial Public Class CadDataExportDrawingPage
 		For Each s In shapeList
 			InitializeShape(s, FrameLayerName)
 			' Only top-level shapes are scaled and re-pinned. The pin is set to half the target
-			' width and height, measured from the origin rather than from insertPoint.
+			' width and height, measured from insertPoint.
 			If s Is s.TopMost Then
 				InitializeShape(s, FrameLayerName)
 				s.ChangeScale(s.Pin, fScale, fScale)
-				s.Pin = New SdoPoint((secondPoint.X - firstPoint.X) * 0.5, (secondPoint.Y - firstPoint.Y) * 0.5)
+				s.Pin = New SdoPoint(firstPoint.X + (secondPoint.X - firstPoint.X) * 0.5, firstPoint.Y + (secondPoint.Y - firstPoint.Y) * 0.5)
 				s.Refresh()
 			End If
 		Next
