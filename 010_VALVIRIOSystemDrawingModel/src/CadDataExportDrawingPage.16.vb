@@ -57,13 +57,13 @@ Partial Public Class CadDataExportDrawingPage
 
 
     Private Function AddIndoorUnitPicFile(ByVal page As Belnedex.DrawingObjects.SdoPage, ByVal divKey As Integer) As Belnedex.DrawingObjects.SdoShape
-        Dim fileName = FixedDatas.IndoorUnitDivisions(1).CadNameSys
+        Dim fileName = FixedDatas.IndoorUnitDivisions(divKey).CadNameSys
         Dim shape As Belnedex.DrawingObjects.SdoShape = _unitDxfManager.CreateUnitShapeFromFileName(fileName, "DETAIL")
         Dim shapeList As New Belnedex.DrawingObjects.SdoShapeList
         Try
             page.Shapes.AddShapeCopy(shape, page.Layers.ItemOfText(ModelLayerName), Nothing, True)
         Catch ex As Exception
-
+            Throw
         End Try
         Return shape
     End Function
