@@ -255,9 +255,7 @@ Partial Public Class CadDataExportDrawingPage
                     ' tube end at 130 give 100 + (100 - 130) = 70.
                     Dim _dis = tubePin2.X + (tubePin2.X - tubePin.X)
                     points.Add(New SdoPoint(_dis, tubePin.Y))
-                    points.Add(New SdoPoint(_dis, tubePin1.Y))
-                Else
-                    points.Add(tubePin1)
+                    tubePin1 = New SdoPoint(_dis, tubePin1.Y)
                 End If
 
                 points.Add(tubePin1)
