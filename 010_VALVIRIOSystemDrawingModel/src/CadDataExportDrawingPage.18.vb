@@ -678,6 +678,9 @@ Partial Public Class CadDataExportDrawingPage
             End If
 
             Dim pairWire As ControlWire = Me.GetPairControlWire(renketuWire)
+            If (wireList Is Nothing) Then
+                wireList = New List(Of ControlWire)
+            End If
             Me.GetDrawFlexAirDetailControlWirePinList(iuShapePin, renketuWire, pairWire, pinList, wireList)
 
             ' Direction is judged from pinList items 1 to 3 as filled by the overload. A
