@@ -305,7 +305,7 @@ NEXT_SYS_POS:
                                     ts_tubes = ts.Tubes.Where(Function(x) IsLinkTubeFlowSelector(myFlowSeleltorItem, x))
 
                                     If ts_tubes.Any = False Then
-                                        Exit Sub
+                                        Continue For
                                     End If
 
                                     ' Takes the first indoor unit found on the out items of the
@@ -391,7 +391,7 @@ NEXT_SYS_POS:
                             ts_tubes = ts.Tubes.Where(Function(x) IsLinkTubeShutoffValve(myShutOffValve, x))
 
                             If ts_tubes.Any = False Then
-                                Exit Sub
+                                Continue For
                             End If
 
                             Dim indoorUnits As IndoorUnit = Nothing
