@@ -228,7 +228,7 @@ Partial Public Class CadDataExportDrawingPage
                             Dim acLine = uPage.Shapes.AddPolyline
                             InitializeShape(acLine, AbLineLayerName)
                             acLine.Vertexes.Add(New SdoPoint(addPoint.X, addPoint.Y))
-                            acLine.Vertexes.Add(New SdoPoint(powerLines(0).Pin.X + 5, addPoint.Y))
+                            acLine.Vertexes.Add(New SdoPoint(powerLines(0).Pin.X, addPoint.Y))
                             acLine.Vertexes.Add(New SdoPoint(powerLines(0).Pin.X, powerLines(0).Pin.Y - (_leakDetectorSize.Height / 2 + 0)))
                             acLine.Refresh()
 
