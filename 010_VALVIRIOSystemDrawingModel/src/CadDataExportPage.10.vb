@@ -175,52 +175,52 @@ Partial Public Class CadDataExportPage
                     If outList(count).ObjectType = ObjectTypeKeys.分岐菅 AndAlso outList(count).InItems.Count > 1 Then
                         Dim outList2 As List(Of CadUnitLinkTree.CadNode) = CadUnitLinkTree.GetNonTubeOutItemList(outList(count))
                         If outList2.Count > 0 Then
-                            If outList2(count).ObjectType = ObjectTypeKeys.室内機 Then
-                                Dim hokanTubeY As Integer = ConvertValue.RoundDown(sysShapeDic(outList2(count)).Pin.Y / 200, 0)
+                            If outList2(0).ObjectType = ObjectTypeKeys.室内機 Then
+                                Dim hokanTubeY As Integer = ConvertValue.RoundDown(sysShapeDic(outList2(0)).Pin.Y / 200, 0)
                                 Dim tubePoints As New List(Of Belnedex.DrawingObjects.SdoPoint)
                                 tubePoints.Add(GetPoint(sysShapeDic, outList(count), 1))
                                 tubePoints.Add(New Belnedex.DrawingObjects.SdoPoint(ConstructionParam.PipeStartX, GetPoint(sysShapeDic, outList(count), 1).Y))
                                 tubePoints.Add(New Belnedex.DrawingObjects.SdoPoint(ConstructionParam.PipeStartX, 2770 - ConstructionParam.BranchStartHeight))
-                                tubePoints.Add(New Belnedex.DrawingObjects.SdoPoint(sysShapeDic(outList2(count)).Pin.X, 2770 - ConstructionParam.BranchStartHeight))
-                                tubePoints.Add(sysShapeDic(outList2(count)).Pin)
+                                tubePoints.Add(New Belnedex.DrawingObjects.SdoPoint(sysShapeDic(outList2(0)).Pin.X, 2770 - ConstructionParam.BranchStartHeight))
+                                tubePoints.Add(sysShapeDic(outList2(0)).Pin)
                                 Dim functionIndoorUnitList As New List(Of Belnedex.DrawingObjects.SdoShape)
-                                functionIndoorUnitList.Add(sysShapeDic(outList2(count)))
+                                functionIndoorUnitList.Add(sysShapeDic(outList2(0)))
                                 ProcessPointList(Nothing, functionIndoorUnitList, tubePoints)
-                                CreateTube(page, tubePoints, GetTubeList(outList(count), outList2(count)), sysShapeDic, True, True)
-                            ElseIf outList2(count).ObjectType = ObjectTypeKeys.分岐菅 AndAlso outList2(count).InItems.Count = 1 Then
+                                CreateTube(page, tubePoints, GetTubeList(outList(count), outList2(0)), sysShapeDic, True, True)
+                            ElseIf outList2(0).ObjectType = ObjectTypeKeys.分岐菅 AndAlso outList2(0).InItems.Count = 1 Then
                                 Dim tubePoints As New List(Of Belnedex.DrawingObjects.SdoPoint)
                                 tubePoints.Add(GetPoint(sysShapeDic, outList(count), 1))
                                 tubePoints.Add(New Belnedex.DrawingObjects.SdoPoint(ConstructionParam.PipeStartX, GetPoint(sysShapeDic, outList(count), 1).Y))
-                                tubePoints.Add(New Belnedex.DrawingObjects.SdoPoint(ConstructionParam.PipeStartX, GetPoint(sysShapeDic, outList2(count), 2).Y))
-                                tubePoints.Add(GetPoint(sysShapeDic, outList2(count), 2))
-                                CreateTube(page, tubePoints, GetTubeList(outList(count), outList2(count)), sysShapeDic, True, True)
-                            ElseIf outList2(count).ObjectType = ObjectTypeKeys.ヘッダー OrElse GetMoreThanOneFS(outList2(count)) Then
+                                tubePoints.Add(New Belnedex.DrawingObjects.SdoPoint(ConstructionParam.PipeStartX, GetPoint(sysShapeDic, outList2(0), 2).Y))
+                                tubePoints.Add(GetPoint(sysShapeDic, outList2(0), 2))
+                                CreateTube(page, tubePoints, GetTubeList(outList(count), outList2(0)), sysShapeDic, True, True)
+                            ElseIf outList2(0).ObjectType = ObjectTypeKeys.ヘッダー OrElse GetMoreThanOneFS(outList2(0)) Then
                                 Dim tubePoints As New List(Of Belnedex.DrawingObjects.SdoPoint)
                                 tubePoints.Add(GetPoint(sysShapeDic, outList(count), 1))
                                 tubePoints.Add(New Belnedex.DrawingObjects.SdoPoint(ConstructionParam.PipeStartX, GetPoint(sysShapeDic, outList(count), 1).Y))
-                                tubePoints.Add(New Belnedex.DrawingObjects.SdoPoint(ConstructionParam.PipeStartX, sysShapeDic(outList2(count)).FunctionPoints(0).Location.Y))
-                                tubePoints.Add(sysShapeDic(outList2(count)).FunctionPoints(0).Location)
-                                CreateTube(page, tubePoints, GetTubeList(outList(count), outList2(count)), sysShapeDic, True, True)
-                            ElseIf GetIsSingleFS(outList2(count)) OrElse outList2(count).ObjectType = ObjectTypeKeys.シャットオフバルブ Then
+                                tubePoints.Add(New Belnedex.DrawingObjects.SdoPoint(ConstructionParam.PipeStartX, sysShapeDic(outList2(0)).FunctionPoints(0).Location.Y))
+                                tubePoints.Add(sysShapeDic(outList2(0)).FunctionPoints(0).Location)
+                                CreateTube(page, tubePoints, GetTubeList(outList(count), outList2(0)), sysShapeDic, True, True)
+                            ElseIf GetIsSingleFS(outList2(0)) OrElse outList2(0).ObjectType = ObjectTypeKeys.シャットオフバルブ Then
                                 Dim tubePoints As New List(Of Belnedex.DrawingObjects.SdoPoint)
                                 tubePoints.Add(GetPoint(sysShapeDic, outList(count), 1))
 
                                 tubePoints.Add(New Belnedex.DrawingObjects.SdoPoint(ConstructionParam.PipeStartX, GetPoint(sysShapeDic, outList(count), 1).Y))
 
-                                If sysShapeDic(outList2(count)).FunctionPoints(0).Location.Y > 2770 - ConstructionParam.BranchStartHeight Then
-                                    tubePoints.Add(New Belnedex.DrawingObjects.SdoPoint(ConstructionParam.PipeStartX, sysShapeDic(outList2(count)).FunctionPoints(0).Location.Y))
+                                If sysShapeDic(outList2(0)).FunctionPoints(0).Location.Y > 2770 - ConstructionParam.BranchStartHeight Then
+                                    tubePoints.Add(New Belnedex.DrawingObjects.SdoPoint(ConstructionParam.PipeStartX, sysShapeDic(outList2(0)).FunctionPoints(0).Location.Y))
                                 Else
                                     tubePoints.Add(New Belnedex.DrawingObjects.SdoPoint(ConstructionParam.PipeStartX, 2770 - ConstructionParam.BranchStartHeight))
-                                    tubePoints.Add(New Belnedex.DrawingObjects.SdoPoint(sysShapeDic(outList2(count)).FunctionPoints(0).Location.X, 2770 - ConstructionParam.BranchStartHeight))
+                                    tubePoints.Add(New Belnedex.DrawingObjects.SdoPoint(sysShapeDic(outList2(0)).FunctionPoints(0).Location.X, 2770 - ConstructionParam.BranchStartHeight))
                                 End If
 
-                                tubePoints.Add(sysShapeDic(outList2(count)).FunctionPoints(0).Location)
+                                tubePoints.Add(sysShapeDic(outList2(0)).FunctionPoints(0).Location)
                                 Dim functionOutdoorUnitList As New List(Of Belnedex.DrawingObjects.SdoShape)
                                 functionOutdoorUnitList.Add(sysShapeDic(mainOutDoorUnitItem))
                                 Dim functionIndoorUnitList As New List(Of Belnedex.DrawingObjects.SdoShape)
-                                functionIndoorUnitList.Add(sysShapeDic(outList2(count)))
+                                functionIndoorUnitList.Add(sysShapeDic(outList2(0)))
                                 ProcessPointList(functionOutdoorUnitList, functionIndoorUnitList, tubePoints)
-                                CreateTube(page, tubePoints, GetTubeList(outList(count), outList2(count)), sysShapeDic, True, True)
+                                CreateTube(page, tubePoints, GetTubeList(outList(count), outList2(0)), sysShapeDic, True, True)
                             End If
                         End If
                     ElseIf outList(count).ObjectType = ObjectTypeKeys.分岐菅 AndAlso outList(count).InItems.Count = 1 AndAlso CType(outList(count).SystemObject, Branch).Direction <> GlobalModule.ManualBranchDirectionKeys.Triple Then
