@@ -109,7 +109,9 @@ Partial Public Class CadDataExportPage
                 Dim nextItemList As List(Of CadUnitLinkTree.CadNode) = GetNextItemList(currentNode)
                 ' Each index of the next-item list is also the connection point index passed
                 ' to GetPoint. A Nothing entry gets a cross mark instead of a pipe.
+                Dim nodePage As SdoPage = page
                 For index As Integer = 0 To nextItemList.Count - 1
+                    page = nodePage
                     If nextItemList(index) IsNot Nothing Then
                         Dim startPt As SdoPoint = GetPoint(sysShapeDic, currentNode, index)
                         Dim nextItem As CadUnitLinkTree.CadNode = nextItemList(index)
@@ -155,10 +157,10 @@ Partial Public Class CadDataExportPage
                                                 ' the second tube carries the pipe nodes.
                                                 firstTube = CreateTube(page, firstPtList, New List(Of CadUnitLinkTree.CadNode), sysShapeDic, True, True)
                                                 ' The page parameter itself is reassigned here. The
-                                                ' second tube, the detail piping, the recursive call
-                                                ' for the target and any later connection points of
-                                                ' currentNode in this loop all use the page of the
-                                                ' second marker.
+                                                ' second tube, the detail piping and the recursive
+                                                ' call for the target use the page of the second
+                                                ' marker. Later connection points of currentNode in
+                                                ' this loop start again from the node's own page.
                                                 page = _newLineShapeDic(sysShapeDic(targetItem))(1).OwnerCollection.Page
                                                 startPt = _newLineShapeDic(sysShapeDic(targetItem))(1).Pin
                                                 startRow = GetNowRow(startPt.Y)
