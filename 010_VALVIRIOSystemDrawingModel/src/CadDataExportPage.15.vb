@@ -590,9 +590,9 @@ Partial Public Class CadDataExportPage
         '後半
         If isFromLeft Then
             ' isFromLeft puts the second half 5 to the right of centerPt, otherwise 5 to the left.
-            AddWavyLine(page, New SdoPoint(centerPt.X + 5, centerPt.Y), layerKey)
+            lShapes.AddRange(AddWavyLine(page, New SdoPoint(centerPt.X + 5, centerPt.Y), layerKey))
         Else
-            AddWavyLine(page, New SdoPoint(centerPt.X - 5, centerPt.Y), layerKey)
+            lShapes.AddRange(AddWavyLine(page, New SdoPoint(centerPt.X - 5, centerPt.Y), layerKey))
         End If
 
         '記号のGroup化
