@@ -49,7 +49,7 @@ Partial Public Class CadDataExportPage
         Dim sysNewShapeStartY As Dictionary(Of SdoPage, SortedList(Of Integer, SortedSet(Of Double))) =
             New Dictionary(Of SdoPage, SortedList(Of Integer, SortedSet(Of Double)))
 
-        Dim outDoorUnitList As Dictionary(Of SdoPage, List(Of SdoShape)) = Nothing
+        Dim outDoorUnitList As Dictionary(Of SdoPage, List(Of SdoShape)) = New Dictionary(Of SdoPage, List(Of SdoShape))
 
         Dim outDoorUnitGvlCount As Integer = 0
         '上位系統だけの室外機も描画対象にする。
@@ -235,7 +235,7 @@ Partial Public Class CadDataExportPage
                                             End If
                                     End Select
                                 Next
-                                If sysShapeDic.ContainsKey(_cadUnitLinkTree.NodeDic(iuDic.First.Value)) = True Then
+                                If iuDic.Count > 0 AndAlso sysShapeDic.ContainsKey(_cadUnitLinkTree.NodeDic(iuDic.First.Value)) = True Then
                                     FlowSelectorShapeList_Dual(fs).Add(sysShapeDic(_cadUnitLinkTree.NodeDic(iuDic.First.Value)))
                                 End If
                             End If
@@ -300,8 +300,8 @@ Partial Public Class CadDataExportPage
             Dim VerticalAbLineMovePos As Double = 0
             Dim LastYPos As Double = 0
             ' Shapes are visited from the largest Pin.Y down. The anchor Y is taken from the first
-            ' LDI shape at the start or after any non-LDI shape, and each following LDI shape in
-            ' that run is measured against it.
+            ' LDI shape at the start, after any non-LDI shape, or after a drop of 10 or more from
+            ' the previous shape, and each following LDI shape in that run is measured against it.
             For Each fssv As SdoShape In optLdifShapes(sdopg).OrderByDescending(Function(x) x.Pin.Y).ToList
                 Dim optldi = TryCast(fssv.Tag, FsSvOptLDI)
                 If optldi Is Nothing Then
@@ -310,7 +310,7 @@ Partial Public Class CadDataExportPage
                     Continue For
                 End If
 
-                If VerticalAbLineMovePos = 0 OrElse (LastYPos + 10) <= fssv.Pin.Y Then
+                If VerticalAbLineMovePos = 0 OrElse (fssv.Pin.Y + 10) <= LastYPos Then
                     VerticalAbLineMovePos = fssv.Pin.Y
                 End If
 
