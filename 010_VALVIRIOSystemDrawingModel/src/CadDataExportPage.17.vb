@@ -180,6 +180,10 @@ Partial Public Class CadDataExportPage
         Dim maxLines As SdoLineShape = Nothing
         For Each page As SdoPage In outDoorList.Keys
             Dim vLine As SdoLineShape
+            maxLineX = Decimal.MinValue
+            minLineX = Decimal.MaxValue
+            underLineY = 0
+            maxLines = Nothing
             For i As Integer = 0 To outDoorList(page).Count - 1
                 Dim outDoorItem As SdoShape = outDoorList(page)(i)
                 ' Each outdoor unit gets a 13-unit stub 30 units left of its pin, starting at its
