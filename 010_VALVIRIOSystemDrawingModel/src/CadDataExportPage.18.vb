@@ -447,13 +447,13 @@ Partial Public Class CadDataExportPage
 							percentText5.TextFontName = _textFontName
 							percentText5.TextFontHeight = 15
 							' Above seven entries, the sixth row shows the total count and an
-							' ellipsis, and the seventh row shows ret_text.Last, after which the
+							' ellipsis, and the seventh row shows ret_text(0), after which the
 							' loop stops. With 10 entries, the rows are entries 10 to 6, then the
-							' total line, then ret_text.Last.
+							' total line, then entry 1.
 							Dim view_max As Integer = 7
 							If ret_text.Count > view_max Then
 								If idx = view_max - 1 Then
-									percentText5.Text = ret_text.Last
+									percentText5.Text = ret_text(0)
 									percentText5.Refresh()
 									Exit For
 								ElseIf idx = view_max - 2 Then
