@@ -40,7 +40,7 @@ Partial Public Class CadDataExportPage
                     Exit For
                 End If
             Next
-            If _cadUnitLinkTree.NodeDic.ContainsKey(item) Then
+            If _cadUnitLinkTree.NodeDic.ContainsKey(item) AndAlso sysShapeDic.ContainsKey(_cadUnitLinkTree.NodeDic(item)) Then
                 Dim unitNode As CadUnitLinkTree.CadNode = _cadUnitLinkTree.NodeDic(item)
                 ' Each text line sits 22.5 (15 * 1.5) further from the leader end than the one
                 ' before.
@@ -126,7 +126,7 @@ Partial Public Class CadDataExportPage
                     End If
                 End If
             End If
-        ElseIf _cadUnitLinkTree.NodeDic.ContainsKey(item) Then
+        ElseIf _cadUnitLinkTree.NodeDic.ContainsKey(item) AndAlso sysShapeDic.ContainsKey(_cadUnitLinkTree.NodeDic(item)) Then
             Dim unitNode As CadUnitLinkTree.CadNode = _cadUnitLinkTree.NodeDic(item)
             ' Unlike the LC case, lines here stack in +Y from the unit pin, 22.5 per line.
             Dim textPoint As New SdoPoint(sysShapeDic(unitNode).Pin.X - sysShapeDic(unitNode).Width / 2 - 200, sysShapeDic(unitNode).Pin.Y + lineCount * 15 * 1.5)
@@ -291,9 +291,9 @@ Partial Public Class CadDataExportPage
                                         ' "to page" label reads it back by point count.
                                         pageNoList.Add(_sdoPageList.IndexOf(shapePage) + 1)
                                     End If
-                                    ' The object whose index equals linkDataList.Count - 1
+                                    ' The object whose index equals linkObjectList.Count - 1
                                     ' gets no stub to the right. Its bend point ends the row.
-                                    If index <> linkDataList.Count - 1 Then
+                                    If index <> linkObjectList.Count - 1 Then
                                         shape = shapePage.Shapes.AddLine(startPoint, nextPoint, -1)
                                         InitializeShape(shape, layerName)
                                         If Not pointDic(shapePage).ContainsKey(CInt(ConvertValue.Round(nextPoint.Y, 0))) Then
