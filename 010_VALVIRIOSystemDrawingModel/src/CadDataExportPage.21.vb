@@ -159,10 +159,10 @@ Partial Public Class CadDataExportPage
                     drawShape.PinType = SdoShapePinTypes.LeftBottom
                     drawShape.Pin = New SdoPoint(leftTop.X + firstlabelLeft, leftTop.Y + cellHeight / 4 * 3)
                     drawShape.Refresh()
-                    ' The logo is scaled so its height becomes 100 * scale, half of
-                    ' cellHeight, whatever size the DXF was drawn at. Scaling about the pin
-                    ' keeps the left-bottom corner where it was just placed.
-                    Dim fixedScale As Double = Convert.ToDouble(100 * scale) / drawShape.Height
+                    ' The logo is scaled so its height becomes a quarter of cellHeight,
+                    ' whatever size the DXF was drawn at, so it ends at the horizontal line.
+                    ' Scaling about the pin keeps the left-bottom corner where it was just placed.
+                    Dim fixedScale As Double = (cellHeight / 4) / drawShape.Height
                     drawShape.ChangeScale(drawShape.Pin, fixedScale, fixedScale)
                     drawShape.Refresh()
                 End If
