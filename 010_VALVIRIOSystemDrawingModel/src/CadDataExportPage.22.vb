@@ -106,10 +106,10 @@ Partial Public Class CadDataExportPage
             End Try
         End If
         'SHAPEの群に対応する座標
-        basePinPoint = unitShapeList(0).Pin
-        ' The pin bounds are seeded from the first copied shape, so at least one shape is needed
-        ' here.
-        rightBottomPinPoint = unitShapeList(0).Pin
+        basePinPoint = If(unitShapeList.Count > 0, unitShapeList(0).Pin, New SdoPoint(0, 0))
+        ' The pin bounds are seeded from the first copied shape, or from the origin when none was
+        ' copied.
+        rightBottomPinPoint = If(unitShapeList.Count > 0, unitShapeList(0).Pin, New SdoPoint(0, 0))
         'SHAPE群に対応するサイズの最大,最小
         For Each unit As SdoShape In unitShapeList
             '枠のサイズ,座標の取得
@@ -151,9 +151,8 @@ Partial Public Class CadDataExportPage
                 chidtfloorUnit = unit
                 InitializeShape(chidtfloorUnit, CadDataExportPage.UnitLayerName)
                 chidtfloorUnit.ChangeScale(chidtfloorUnit.Pin, shareRate, shareRate)
-                ' The centre is half the width and height measured from the origin, so it matches
-                ' the target rectangle only when insertPoint is (0,0).
-                chidtfloorUnit.Pin = New SdoPoint((gPoint.X - basePoint.X) * 0.5, (gPoint.Y - basePoint.Y) * 0.5)
+                ' The centre is half the width and height measured from the insert point.
+                chidtfloorUnit.Pin = New SdoPoint(basePoint.X + (gPoint.X - basePoint.X) * 0.5, basePoint.Y + (gPoint.Y - basePoint.Y) * 0.5)
                 chidtfloorUnit.Refresh()
             End If
         Next
