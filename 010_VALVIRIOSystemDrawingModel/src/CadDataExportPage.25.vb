@@ -448,7 +448,8 @@ Partial Public Class CadDataExportPage
         Dim outputText As New List(Of String)
 
         ' _textFontName is Shared, so every instance measures with the same font.
-        Dim size = TextRenderer.MeasureText(text, New Font(_textFontName, 15))
+        Dim measureFont As New Font(_textFontName, 15)
+        Dim size = TextRenderer.MeasureText(text, measureFont)
         Dim testText As String
         Dim buildText As String
 
@@ -456,7 +457,7 @@ Partial Public Class CadDataExportPage
             buildText = ""
             For index = 0 To text.Length - 1
                 testText = buildText & text(index)
-                size = TextRenderer.MeasureText(testText, New Font(_textFontName, 15))
+                size = TextRenderer.MeasureText(testText, measureFont)
                 If size.Width > width Then
                     outputText.Add(buildText)
                     buildText = text(index)
@@ -470,6 +471,7 @@ Partial Public Class CadDataExportPage
         Else
             outputText.Add(text)
         End If
+        measureFont.Dispose()
         Return outputText
     End Function
 
