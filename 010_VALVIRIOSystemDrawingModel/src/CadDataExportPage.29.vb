@@ -213,14 +213,16 @@ Partial Public Class CadDataExportPage
             Else
                 Dim controlWiringIndoorUnitList As New List(Of ISystemObject)
                 Dim otherUnitList As New List(Of ISystemObject)
-                ' A unit reached through more than one group is placed once, but MoveBlockPoint is
-                ' still called each time.
+                ' A unit reached through more than one group is placed once, and MoveBlockPoint is
+                ' called only for that first placement.
                 For Each item1 As String In ts.Document.IndoorUnitGroups.Dict.Keys
                     If ts.Document.GroupNumberManager.GetControlWiringGroupKeyUsedTubingSystemList(item1).Contains(ts) Then
                         Dim indoorUnitList As List(Of ISystemObject) = ts.Document.GroupNumberManager.GetControlWiringGroupKeyUsedIndoorUnitList(item1)
                         For Each item4 As ISystemObject In indoorUnitList
-                            If item4.ObjectType = ObjectTypeKeys.全熱交換ユニット OrElse _
-                            item4.ObjectType = ObjectTypeKeys.ERVKit Then
+                            If (item4.ObjectType = ObjectTypeKeys.全熱交換ユニット OrElse _
+                            item4.ObjectType = ObjectTypeKeys.ERVKit) AndAlso _
+                            Not controlWiringIndoorUnitList.Contains(item4) Then
+                                controlWiringIndoorUnitList.Add(item4)
                                 SetCurrentBlock(tree.NodeDic(item4))
                                 MoveBlockPoint(BlockMoveTypes.Right)
                             End If
