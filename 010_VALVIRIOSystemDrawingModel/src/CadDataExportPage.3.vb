@@ -1329,10 +1329,10 @@ Partial Public Class CadDataExportPage
             _newShapeStartY.Add(sdoPageKey, newShapeY)
         Next
 
-        ' Pages after the first get the outdoor-unit row as their start Y, but only while their
-        ' index is greater than the number of entries stored so far.
+        ' Pages after the first get the outdoor-unit row as their start Y, but only when they
+        ' have no entry stored yet.
         For i As Integer = 0 To _sdoPageList.Count - 1
-            If i <> 0 AndAlso i > _newShapeStartY.Count Then
+            If i <> 0 AndAlso Not _newShapeStartY.ContainsKey(_sdoPageList(i)) Then
                 _newShapeStartY.Add(_sdoPageList(i), 2770 - ConstructionParam.OutDoorUnitStartHeight)
             End If
         Next
