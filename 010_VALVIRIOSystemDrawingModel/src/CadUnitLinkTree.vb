@@ -215,10 +215,10 @@ Public Class CadUnitLinkTree
     ' Only tubes are recorded, so the guard works only for cycles that pass through a tube.
     For Each tube As ISystemObject In item.OutItems
       If tube.ObjectType = ObjectTypeKeys.配管 Then
-        ' Exit For also drops the remaining OutItems of this item, not only the repeated tube.
+        ' Only the repeated tube is skipped; the remaining OutItems of this item are still walked.
         If loopCheckTbl.Contains(tube) Then
           '無限ループ対応。ループは切る。
-          Exit For
+          Continue For
         Else
           loopCheckTbl.Add(tube)
         End If
