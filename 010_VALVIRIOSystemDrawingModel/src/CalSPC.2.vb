@@ -497,10 +497,10 @@ Partial Public Class CalSPC
 
         ' 取出設定期間 天數
         Dim sumHeatingFirstDaysOfPeriod As Integer = CalOparationDays(Me._heatingFirstPeriod)
-        ' Each count is (EndDate - StartDate).Days, so the loops visit StartDate up to the day
-        ' before EndDate. Example: a start on the 1st and an end on the 10th give 9 days, the
-        ' 1st through the 9th. An end before the start gives a negative count, and the loop
-        ' does not run.
+        ' Each count is (EndDate - StartDate).Days + 1, so the loops visit StartDate through
+        ' EndDate. Example: a start on the 1st and an end on the 10th give 10 days, the
+        ' 1st through the 10th. An end before the start gives a count of zero or less, and the
+        ' loop does not run.
         Dim sumHeatingSecondDaysOfPeriod As Integer = CalOparationDays(Me._heatingSecondPeriod)
         Dim sumCoolingDaysOfPeriod As Integer = CalOparationDays(Me._coolingPeriod)
         Dim sumCoolingSecondDaysOfPeriod As Integer = CalOparationDays(Me._coolingSecondPeriod)
@@ -868,8 +868,8 @@ Partial Public Class CalSPC
     ''' <returns></returns>
     ''' <remarks></remarks>
     Private Function CalOparationDays(ByVal period As DataSPC.Period) As Integer
-        ' Counts whole days between the two dates, so the end day itself is excluded.
-        Return (period.EndDate - period.StartDate).Days
+        ' Counts whole days from the start day through the end day, both included.
+        Return (period.EndDate - period.StartDate).Days + 1
     End Function
 
     ''' <summary>
