@@ -288,7 +288,7 @@ Partial Public Class CalSPC
 
                     ' GetBlockCharge prices the hour against _totalPower as it stood before this
                     ' hour, so the cost must be taken before the power is added. Swapping the two
-                    ' lines would put each hour in the block of its own total.
+                    ' lines would count the hour's power twice.
                     If _isBlockCharge Then
                         cost = GetBlockCharge(power, typesToApply)
                         _totalPower += power
@@ -781,7 +781,7 @@ Partial Public Class CalSPC
             Case 5
                 If _designTemperatureCooling < 7 Then
                     '[冷房基準運転]　外気低温運転の場合
-                    ret = fou.HeatCapacity(Me._ts.UseHeatMax) + (0.015385 * Me._designTemperatureCooling + 0.9077)
+                    ret = fou.HeatCapacity(Me._ts.UseHeatMax) * (0.015385 * Me._designTemperatureCooling + 0.9077)
                 Else
                     ret = fou.HeatCapacity(Me._ts.UseHeatMax)
                 End If
@@ -883,11 +883,11 @@ Partial Public Class CalSPC
 
         Dim total = target + power
 
-        ' Picks the first block whose key is at least the consumption before this hour, so keys
+        ' Picks the first block whose key is at least the consumption including this hour, so keys
         ' must enumerate in ascending order. Example: keys 100 and 300 with 150 used so far select
         ' the block of key 300.
         For Each energyCharge In _energyChargeSettings
-            If _totalPower <= energyCharge.Key Then
+            If total <= energyCharge.Key Then
                 blockCharge = energyCharge.Value
                 Exit For
             End If
