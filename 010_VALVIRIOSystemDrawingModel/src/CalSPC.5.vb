@@ -115,7 +115,7 @@ Partial Public Class CalSPC
                                              + _miniCoefficient.CoolingF2 * LR + _miniCoefficient.CoolingG2)) _
                                              / _miniCoefficient.CoolingH
 
-                                ElseIf 25 <= weatherData AndAlso weatherData <= 34 Then
+                                ElseIf 25 <= weatherData AndAlso weatherData < 35 Then
                                     result = ((_miniCoefficient.CoolingA * LR ^ 5 _
                                          + _miniCoefficient.CoolingB * LR ^ 4 _
                                          + _miniCoefficient.CoolingC * LR ^ 3 _
@@ -130,7 +130,7 @@ Partial Public Class CalSPC
                                          + _miniCoefficient.CoolingF2 * LR + _miniCoefficient.CoolingG2)) _
                                          / _miniCoefficient.CoolingH
 
-                                ElseIf weatherData <= 24 Then
+                                ElseIf weatherData < 25 Then
                                     result = ((_miniCoefficient.CoolingA * LR ^ 5 _
                                          + _miniCoefficient.CoolingB * LR ^ 4 _
                                          + _miniCoefficient.CoolingC * LR ^ 3 _
@@ -158,7 +158,7 @@ Partial Public Class CalSPC
                                              + _miniCoefficient.CoolingE2)) _
                                              / _miniCoefficient.CoolingH
 
-                                ElseIf 25 <= weatherData AndAlso weatherData <= 34 Then
+                                ElseIf 25 <= weatherData AndAlso weatherData < 35 Then
                                     result = ((_miniCoefficient.CoolingA * LR ^ 5 _
                                          + _miniCoefficient.CoolingB * LR ^ 4 _
                                          + _miniCoefficient.CoolingC * LR ^ 3 _
@@ -173,7 +173,7 @@ Partial Public Class CalSPC
                                          + _miniCoefficient.CoolingF2 * LR + _miniCoefficient.CoolingG2)) _
                                          / _miniCoefficient.CoolingH
 
-                                ElseIf weatherData <= 24 Then
+                                ElseIf weatherData < 25 Then
                                     result = ((_miniCoefficient.CoolingA * LR ^ 6 _
                                          + _miniCoefficient.CoolingB * LR ^ 5 _
                                          + _miniCoefficient.CoolingC * LR ^ 4 _
