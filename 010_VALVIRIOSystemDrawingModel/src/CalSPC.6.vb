@@ -88,7 +88,7 @@ Partial Public Class CalSPC
             Case 8
                 ' A zero F16 leaves the result at 0 instead of dividing by zero.
                 If coeffstru.F16 <> 0 Then
-                    ret = (coeffstru.F4 * LR ^ 3 + coeffstru.F5 * LR ^ 2 + coeffstru.F5 * LR - 0.013) * Math.Exp(weatherData * (coeffstru.F11 * LR ^ 3 + coeffstru.F12 * LR ^ 2 - coeffstru.F13 * LR + coeffstru.F14)) * coeffstru.F15 / coeffstru.F16
+                    ret = (coeffstru.F4 * LR ^ 3 + coeffstru.F5 * LR ^ 2 + coeffstru.F6 * LR - 0.013) * Math.Exp(weatherData * (coeffstru.F11 * LR ^ 3 + coeffstru.F12 * LR ^ 2 - coeffstru.F13 * LR + coeffstru.F14)) * coeffstru.F15 / coeffstru.F16
                 End If
         End Select
 
