@@ -298,10 +298,10 @@ Partial Public Class CalSPC
                 If _isBlockCharge = True Then
                     _energyChargeSettings = New Dictionary(Of Decimal, BlockCharge)
                     Dim chargeDic As Dictionary(Of Decimal, Integer) = New Dictionary(Of Decimal, Integer)
-                    ' Block charges are re-keyed by EnergyCharge. Two blocks with the same
-                    ' EnergyCharge make Add throw ArgumentException.
+                    ' Block charges are re-keyed by EnergyCharge. Of two blocks with the same
+                    ' EnergyCharge, only the one enumerated later is kept.
                     For Each pair As KeyValuePair(Of Integer, BlockCharge) In _electricityExpense.BlockChargeTypes
-                        chargeDic.Add(pair.Value.EnergyCharge, pair.Key)
+                        chargeDic(pair.Value.EnergyCharge) = pair.Key
                     Next
                     If chargeDic.Count > 0 Then
                         ' Blocks are added to _energyChargeSettings in ascending EnergyCharge
