@@ -245,6 +245,7 @@ Public Class CalcR32RefrigerantInfo
         Me._calcCoefGG104 = 0
         Me._roomHeightLessThan2_2m = False
         Me._tsRefrigerant = 0
+        Me._hasHWM = False
         Me._graph = Nothing
 
         If room Is Nothing OrElse ts Is Nothing Then
@@ -637,7 +638,7 @@ Public Class CalcR32RefrigerantInfo
                 'ポンプダウン：個別設定時
                 'IU　個別（優先）：個別設定時
                 Dim isPD As Boolean = True
-                If Me._selectableSafety AndAlso Me._safetyMeasure = R32SafetyMeasurements.none Then
+                If Me._selectableSafety AndAlso Me._safetyMeasure = R32SafetyMeasurements.Individual Then
                     If leakDetectorOnly Then
                         Me._measurementText = ResourceUtility.GetInstance().GetString("D0005F0224")
                     Else
