@@ -366,11 +366,11 @@ Public Class CalcR32Refrigerant_JP
         ' 2.5 ≈ 44.1, so the axis tops out at 70.
         Select Case _maxAreaRef
             Case 0 To 60
-            Case 61 To 80
+            Case 60 To 80
                 refMax = 90
-            Case 81 To 100
+            Case 80 To 100
                 refMax = 110
-            Case 101 To 120
+            Case 100 To 120
                 refMax = 130
             Case Else
                 refMax = 160
@@ -485,7 +485,7 @@ Public Class CalcR32Refrigerant_JP
             ' 168 and others use key 169. Example: 0.307 × 100 × 2.5 = 76.75 kg.
             calcVal = commonPipingHP * area * _height
         Else
-            Dim commonVAL = 0.07675D
+            Dim commonVAL = 0.0767D
             If FixedDatas.DefaultValues.ContainsKey(169) Then
                 commonVAL = FixedDatas.DefaultValues.Item(169).Value
             End If
@@ -620,7 +620,7 @@ Public Class CalcR32Refrigerant_JP
                 ' Reads the AreaState written by Calc_Room, so every room must be rated before
                 ' this runs. The valve's own room is included unless it is AreaA, while
                 ' downstream rooms join only when they are AreaB.
-                If sv1.Room IsNot Nothing AndAlso sv1.Room.R32InformationJP.AreaState <> GlobalModule.R32GraphAreas.AreaA Then
+                If sv1.Room IsNot Nothing AndAlso sv1.Room.R32InformationJP IsNot Nothing AndAlso sv1.Room.R32InformationJP.AreaState <> GlobalModule.R32GraphAreas.AreaA Then
                     ServiceValveRooms.Add(sv1.Room.Key, Decimal.Zero)
                 End If
 
