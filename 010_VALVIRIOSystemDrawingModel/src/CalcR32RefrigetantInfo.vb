@@ -215,6 +215,7 @@ Public Class CalcR32RefrigetantInfo
         _calcCoef = Decimal.Zero
         _isIuInstallHeightOver1_8m = False
         _tsRefrigerant = Decimal.Zero
+        _hasHWM = False
 
         If ts.Document Is Nothing OrElse ts.Document.UnitSetting Is Nothing Then Exit Sub
 
@@ -300,7 +301,7 @@ Public Class CalcR32RefrigetantInfo
 
             ' The smallest coefficient found so far sets the limits. The height flag follows the
             ' unit that set it. On a tie, the flag is only ever raised, never cleared.
-            If _calcCoef = Decimal.Zero OrElse coef < _calcCoef Then
+            If coef <> Decimal.Zero AndAlso (_calcCoef = Decimal.Zero OrElse coef < _calcCoef) Then
                 _calcCoef = coef
                 _isIuInstallHeightOver1_8m = isOver1_8
 
@@ -531,10 +532,10 @@ Public Class CalcR32RefrigetantInfo
                     sfMeasures = R32SafetyMeasurements.PumpDown
                 End If
             Else
-                ' In this branch a measure is already stored, so the inner test does not pass and
-                ' the result is PumpDown.
+                ' In this branch a measure is already stored. A stored Individual is kept when the
+                ' path allows selection; otherwise the result is PumpDown.
                 Dim partialDecidedFlag = True
-                If _selectableSafety = True AndAlso _safetyMeasure = R32SafetyMeasurements.none Then
+                If _selectableSafety = True AndAlso _safetyMeasure = R32SafetyMeasurements.Individual Then
                     If leakDetectorIfSet = True Then
                         _measurementText = ResourceUtility.GetInstance().GetString("D0005F0224")
                         '充電接続具or遮断手段(各機器単位)(Charging connector or Shutoff Device (Individual)
@@ -928,10 +929,17 @@ Public Class CalcR32RefrigetantInfo
         End If
 
         Dim lsLimb = _graph.Series.Where(Function(sr) sr.Name = LineB)
-        ' Once removed here, the line b series is not added back for later reads of the reused
-        ' chart.
+        ' The line b series is removed with a hot water module and added back otherwise, for
+        ' later reads of the reused chart.
         If lsLimb.Any = True AndAlso _hasHWM = True Then
             _graph.Series.Remove(lsLimb.First)
+        ElseIf lsLimb.Any = False AndAlso _hasHWM = False Then
+            Dim limb = _graph.Series.Add(LineB)
+            limb.ChartType = Charting.SeriesChartType.Line
+            limb.XValueMember = _graphDataSet.Tables(0).Columns(0).ColumnName.ToString()
+            limb.YValueMembers = LineB
+            limb.Color = Color.DarkGreen
+            limb.LegendText = LineB + " - " + ResourceUtility.GetInstance().GetString("D0005F0199")
         End If
 
 
