@@ -94,8 +94,8 @@ Public Class CalcR454Refrigerant
 
         ' Fixed-point search: each pass computes Amin from the current mass, then rebuilds the
         ' mass from that Amin. It stops once the Amin of the new mass equals the Amin used to
-        ' build it. result is set only when that happens; after 100 passes a message box is
-        ' shown and the loop exits.
+        ' build it. After 100 passes without that, a message box is shown and the last
+        ' estimate is returned.
         Do
             Amin_mREL_536_9 = Calc_Amin(temp)
 
@@ -115,6 +115,7 @@ Public Class CalcR454Refrigerant
             i += 1
             If i = 100 Then
                 MsgBox("Amin逆算失敗")
+                result = temp
                 Exit Do
             End If
         Loop
