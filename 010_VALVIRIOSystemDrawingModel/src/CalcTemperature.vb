@@ -128,16 +128,21 @@ Public Class CalcTemperature
       DB = ConvertValue.BaseUnitToUnit(_firstRegion, DB, PhysicalUnit.Celsius)
     End If
     DB = Math.Round(DB, _digit, MidpointRounding.AwayFromZero)
-    Dim min As Decimal = 0
+    Dim min As Decimal = -CoefD
     Dim max As Decimal = 999
     Dim wb As Decimal = 0
-    ' The loop scans wet-bulb values from 0 °C upward in 0.1 steps and keeps the first whose
-    ' whole-number RH equals RH exactly. If nothing matches, wb is left at 999 after about
-    ' 10,000 CalcRH calls. Below-zero wet bulbs are never tried.
+    Dim bestDiff As Decimal = Decimal.MaxValue
+    ' The loop scans wet-bulb values from -CoefD °C upward in 0.1 steps and keeps the one whose
+    ' whole-number RH is closest to RH, the lowest among equals (the highest while RH is clamped
+    ' to 0). It stops once the computed RH passes RH.
     For incrementAt As Decimal = min To max Step 0.1
       Dim targetRH As Decimal = CalcRH(DB, incrementAt, kind, type, True)
-      wb = incrementAt
-      If targetRH = RH Then
+      Dim diff As Decimal = Abs(targetRH - RH)
+      If diff < bestDiff OrElse (diff = bestDiff AndAlso targetRH = 0) Then
+        bestDiff = diff
+        wb = incrementAt
+      End If
+      If targetRH > RH Then
         Exit For
       End If
     Next
