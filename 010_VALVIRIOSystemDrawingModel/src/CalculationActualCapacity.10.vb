@@ -264,7 +264,7 @@ Partial Public Class CalculationActualCapacity
 				resultHeat.室内外機器名称 = ""
 				resultHeat.室内機形名 = ""
 			End If
-			resultHeat.室内乾球温度 = iu.Temperature.DB.Cooling
+			resultHeat.室内乾球温度 = iu.Temperature.DB.Heating
 			resultHeat.室内相対湿度 = iu.Temperature.RH.Cooling
 			resultHeat.Fan補正設定 = iu.FanSpeed
 			resultHeat.FanFactor = iu.FanSpeedDetail.Heat.Factor(iu.FanSpeed)
