@@ -93,7 +93,7 @@ Partial Public Class CalculationActualCapacity
                 ' Under 2023 logic, Pipe_FactorOrg becomes the lowest original piping factor seen,
                 ' and the softened Pipe_Factor is overwritten with it. This is skipped while
                 ' Pipe_FactorOrg is still 0.
-                If _calcLogic2023 AndAlso _resultOuCool.Pipe_FactorOrg <> 0 Then
+                If iuValid AndAlso _calcLogic2023 AndAlso _resultOuCool.Pipe_FactorOrg <> 0 Then
                     _resultOuCool.Pipe_FactorOrg = Min(result_.配管FactorOrg, _resultOuCool.Pipe_FactorOrg)
                     _resultOuCool.Pipe_Factor = _resultOuCool.Pipe_FactorOrg
                 End If
