@@ -203,6 +203,7 @@ Partial Public Class CalculationActualCapacity
         If Me.TubingSystem.SystemDivision Is Nothing Then Return
         If Me.TubingSystem.IndoorUnits.Count = 0 Then Return
         If Me.TubingSystem.IndoorUnits.First.IsDummy Then Return
+        If Me.TubingSystem.IndoorUnits.First.Master(False) Is Nothing Then Return
         '馬力選定に使用する代表室外機の取得.
         Dim typicalOu = Me.TubingSystem.GetTypicalFixedOutdoorUnit
         If typicalOu Is Nothing Then Return
@@ -426,6 +427,7 @@ Partial Public Class CalculationActualCapacity
         If Me.TubingSystem.SystemDivision Is Nothing Then Return
         If Me.TubingSystem.IndoorUnits.Count = 0 Then Return
         If Me.TubingSystem.IndoorUnits.First.IsDummy Then Return
+        If Me.TubingSystem.IndoorUnits.First.Master(False) Is Nothing Then Return
 
         '馬力選定に使用する代表室外機の取得.
         Dim typicalOu = Me.TubingSystem.GetTypicalFixedOutdoorUnit
