@@ -189,7 +189,7 @@ Partial Public Class CalculationActualCapacity
 				resultH.室内機形名 = ""
 			End If
 
-			resultH.室内乾球温度 = Me.TubingSystem.InnerDesignCondition.DB.Cooling
+			resultH.室内乾球温度 = Me.TubingSystem.InnerDesignCondition.DB.Heating
 			resultH.室内相対湿度 = Me.TubingSystem.InnerDesignCondition.RH.Cooling
 
 			'補正係数を決定する
@@ -223,10 +223,6 @@ Partial Public Class CalculationActualCapacity
 			Else
 				'室番号の集合計を求める処理追加
 				'合算
-				required_cooling_capacity += iu.Room.LoadCooling
-				required_sensible_capacity += iu.Room.LoadSensible
-				required_heating_capacity += iu.Room.LoadHeating
-
 				Dim sameRoomGroup As RoomGroup = Nothing
 				' Linear search by room key: each further unit in the same room joins the first
 				' group created for that room.
@@ -244,6 +240,10 @@ Partial Public Class CalculationActualCapacity
 					newRoomGroup.Room = iu.Room
 
 					iuObj = New RoomGroup.iuData
+
+					required_cooling_capacity += iu.Room.LoadCooling
+					required_sensible_capacity += iu.Room.LoadSensible
+					required_heating_capacity += iu.Room.LoadHeating
 
 					newRoomGroup.RequiredCooling = iu.Room.LoadCooling
 					newRoomGroup.RequiredSensible = iu.Room.LoadSensible
