@@ -325,7 +325,7 @@ Partial Public Class CalculationActualCapacity
             resultHeat.室内外機器名称 = ""
             resultHeat.室内機形名 = ""
         End If
-        resultHeat.室内乾球温度 = iu1.Temperature.DB.Cooling
+        resultHeat.室内乾球温度 = iu1.Temperature.DB.Heating
         resultHeat.室内相対湿度 = iu1.Temperature.RH.Cooling
         resultHeat.Fan補正設定 = iu1.FanSpeed
         resultHeat.FanFactor = iu1.FanSpeedDetail.Heat.Factor(iu1.FanSpeed)
@@ -685,6 +685,8 @@ Partial Public Class CalculationActualCapacity
 
         ' Runs last, once both outdoor results hold their final values.
         CalcIndoorUnitsCorrect(coolOnly)
+
+        _isBusy = False
 
     End Sub
 
