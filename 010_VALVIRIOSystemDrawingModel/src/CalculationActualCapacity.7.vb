@@ -213,8 +213,10 @@ Partial Public Class CalculationActualCapacity
 
             ' The route was collected from the outdoor side, so reversing it makes the whole
             ' list run from indoor to outdoor.
-            resultL.Reverse()
-            resultList.AddRange(resultL)
+            If Not resultL Is Nothing Then
+                resultL.Reverse()
+                resultList.AddRange(resultL)
+            End If
             '=====================================================
         End If
 
