@@ -19,6 +19,7 @@ Partial Public Class CalculationActualCapacity
 
 
         Dim roomIds As New List(Of Integer)
+        Dim heatRoomIds As New List(Of Integer)
 
         '能力補正表参照結果を結果テーブルにセットする。
         Dim cool_actual As Decimal = 0   '補正後IU能力の合計
@@ -131,10 +132,11 @@ Partial Public Class CalculationActualCapacity
                 If Not roomIds.Contains(calcCool.iu.Room.Key) Then
                     requiredCoolingTotal += calcCool.iu.Room.LoadCooling
                     requiredSensibleTotal += calcCool.iu.Room.LoadSensible
-                    If Not IsOuCoolingOnly AndAlso Not calcCool.iu.IsCoolingOnly Then
-                        requiredHeatingTotal += calcCool.iu.RequiredHeating
-                    End If
                     roomIds.Add(calcCool.iu.Room.Key)
+                End If
+                If Not IsOuCoolingOnly AndAlso Not calcCool.iu.IsCoolingOnly AndAlso Not heatRoomIds.Contains(calcCool.iu.Room.Key) Then
+                    requiredHeatingTotal += calcCool.iu.Room.LoadHeating
+                    heatRoomIds.Add(calcCool.iu.Room.Key)
                 End If
 
 
@@ -474,7 +476,7 @@ Partial Public Class CalculationActualCapacity
             End If
 
             '室内条件
-            result_heat.室内乾球温度 = Me.TubingSystem.InnerDesignCondition.DB.Cooling
+            result_heat.室内乾球温度 = Me.TubingSystem.InnerDesignCondition.DB.Heating
             result_heat.室内相対湿度 = Me.TubingSystem.InnerDesignCondition.RH.Cooling
 
             'IU Fan速度による係数
