@@ -151,7 +151,7 @@ Partial Public Class CalculationActualCapacity
                 rh.室内機形名 = ""
             End If
 
-            rh.室内乾球温度 = TubingSystem.InnerDesignCondition.DB.Cooling
+            rh.室内乾球温度 = TubingSystem.InnerDesignCondition.DB.Heating
             rh.室内相対湿度 = TubingSystem.InnerDesignCondition.RH.Cooling
             rh.Fan補正設定 = iu.FanSpeed
             rh.FanFactor = 1
