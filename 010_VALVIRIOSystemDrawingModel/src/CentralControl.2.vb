@@ -165,7 +165,7 @@ Partial Public Class CentralControl
 
                             If conts2.Any() Then
 
-                                resultList.AddRange(conts2)
+                                resultList.AddRange(conts2.Where(Function(item) Not resultList.Contains(item)).ToList())
                             End If
                         End If
                     End If
@@ -194,7 +194,7 @@ Partial Public Class CentralControl
                                 CentralControl._instance._controllerImages.GetControllers(tcc.GroupKey)
 
                             If tccList.Any() Then
-                                resultList.AddRange(tccList)
+                                resultList.AddRange(tccList.Where(Function(item) Not resultList.Contains(item)).ToList())
                             End If
                         End If
                     Next
