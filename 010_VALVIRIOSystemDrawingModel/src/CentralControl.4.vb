@@ -202,6 +202,11 @@ Partial Public Class CentralControl
                                             removeUnitList.Add(idu)
                                         End If
                                     Next
+                                    For Each ledecDevice In tblSystem.LeakDetectorIFs
+                                        If removeUnitList.Contains(ledecDevice) = False Then
+                                            removeUnitList.Add(ledecDevice)
+                                        End If
+                                    Next
                                 End If
                             Case SystemTypes.Ventilator
                                 Dim vntlrSysTpl As Tuple(Of TubingSystem, Ventilator) = getVentilatorInstance(thumb.SystemKey)
