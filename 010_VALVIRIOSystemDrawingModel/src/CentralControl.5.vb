@@ -261,6 +261,8 @@ Partial Public Class CentralControl
         elem = parent.Item("ControllerAddress")
         If elem IsNot Nothing Then
             _controllerAddressXml = elem
+        Else
+            _controllerAddressXml = Nothing
         End If
 
         RefreshDraw()
