@@ -62,7 +62,7 @@ Partial Public Class CentralControl
                                         ' Example: system "A" with indoor order 3 gives "A-3".
                                         addrCtrl.IndoorUnitNumber = String.Format("{0}-{1}", tsTemp.SystemName, idu.Order.ToString)
                                         addrCtrl.LINE_No = lineNo
-                                        addrCtrl.RelayInterfaceAddress = lineNo
+                                        addrCtrl.RelayInterfaceAddress = relayAddress
                                     End If
                                     lstTCC.Add(New KeyValuePair(Of Integer, Object)(lineNo, idu))
                                 Next
@@ -74,7 +74,7 @@ Partial Public Class CentralControl
                                     Else
                                         addrCtrl.SystemName = tsTemp.SystemName
                                         addrCtrl.LINE_No = lineNo
-                                        addrCtrl.RelayInterfaceAddress = lineNo
+                                        addrCtrl.RelayInterfaceAddress = relayAddress
                                     End If
                                     lstTCC.Add(New KeyValuePair(Of Integer, Object)(lineNo, leakDetector))
                                 Next
@@ -87,7 +87,7 @@ Partial Public Class CentralControl
                                     addControllerAddressItemVentilator(ctrlAddr, ventilator.Item2, ventilator.Item1, lineNo, relayAddress)
                                 Else
                                     addrCtrl.LINE_No = lineNo
-                                    addrCtrl.RelayInterfaceAddress = lineNo
+                                    addrCtrl.RelayInterfaceAddress = relayAddress
                                 End If
                                 lstTCC.Add(New KeyValuePair(Of Integer, Object)(lineNo, ventilator.Item2))
                             End If
@@ -101,7 +101,7 @@ Partial Public Class CentralControl
                                     addControllerAddressItemERVKit(ctrlAddr, ervkit.Item2, ervkit.Item1, lineNo, relayAddress)
                                 Else
                                     addrCtrl.LINE_No = lineNo
-                                    addrCtrl.RelayInterfaceAddress = lineNo
+                                    addrCtrl.RelayInterfaceAddress = relayAddress
                                 End If
                                 lstTCC.Add(New KeyValuePair(Of Integer, Object)(lineNo, ervkit.Item2))
                             End If
