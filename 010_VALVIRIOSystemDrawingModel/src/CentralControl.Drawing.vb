@@ -172,11 +172,14 @@ Partial Public Class CentralControl
                         End If
 
                         If Not String.IsNullOrEmpty(indoor.Address.IndoorUnitAddress) Then
-                            ' Precondition: the indoor unit's tubing system must contain an
-                            ' outdoor unit. The first one's system address is used, e.g.
+                            ' An indoor unit whose tubing system has no outdoor unit is left
+                            ' out. The first one's system address is used, e.g.
                             ' system "1" and indoor "5" give "System Address:1 - IndoorUnit
                             ' Address:5".
                             Dim outdoors As OutdoorUnit = indoor.TubingSystem.OutdoorUnits.FirstOrDefault()
+                            If outdoors Is Nothing Then
+                                Continue For
+                            End If
                             Dim indoorAddrs As New AddressCheck
                             '#3555 mod
                             Dim indoorUnitAddrs As String = String.Format(_fmt_IndoorUnitAddress, outdoors.Address.SystemAddress, indoor.Address.IndoorUnitAddress)
