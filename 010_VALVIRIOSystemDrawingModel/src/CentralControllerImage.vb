@@ -474,6 +474,9 @@ Public Class CentralControllerImage
         _isPc = False
         _isDelete = True
         _isOldBacNet = False
+        _isNetRelayInterface = False
+        _isBACNet = False
+        _isUnknownController = False
         ' The type is read from the shape's tag, not from Master. ImageShape must be set and its
         ' Tag must hold a FixedCentralController, or this line throws.
         Dim stExtensionObject As FixedCentralController = CType(Me.ImageShape.Tag, FixedCentralController)
@@ -571,9 +574,9 @@ Public Class CentralControllerImage
                 End If
             End If
         End If
-        ' Anything still unclassified becomes UnknownController, except categories 35004 and
+        ' A found controller still unclassified becomes UnknownController, except categories 35004 and
         ' 35003, which stay Other.
-        If controllerType = CONTROLLER_TYPE_ENUM.Other Then
+        If controllerType = CONTROLLER_TYPE_ENUM.Other AndAlso con IsNot Nothing Then
             Select Case con.Category
                 Case 35004, 35003
                 Case Else
