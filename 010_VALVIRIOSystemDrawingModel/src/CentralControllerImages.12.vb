@@ -76,7 +76,7 @@ Partial Public Class CentralControllerImages
                             If Me.JoinRs485Setting.ContainsKey(targetController.Key) Then
                                 ' Every non-BACnet joined entry is scanned, not only the one
                                 ' for the target, and the first match is enough.
-                                For Each targetInfo As CentralControllerImage In From keyValue In Me.JoinRs485Setting.Where(Function(item) Not Me(item.Key).IsBACNet)
+                                For Each targetInfo As CentralControllerImage In From keyValue In Me.JoinRs485Setting.Where(Function(item) Me.Contains(item.Key) AndAlso Not Me(item.Key).IsBACNet)
                                                                                  Where Me.Contains(keyValue.Key)
                                                                                  Select Me(keyValue.Key)
                                     If targetInfo.ChildKeys.Any(Function(childKey) Contains(childKey) AndAlso
@@ -244,7 +244,7 @@ Partial Public Class CentralControllerImages
                     Dim targetShape As SdoShape
                     For Each targetShape In layerShapes
 
-                        For Each layerLine In targetShape.WorkDatas.ToLineList(.Closed)
+                        For Each layerLine In targetShape.WorkDatas.ToLineList(targetShape.Closed)
                             Dim cp As New SdoPoint
                             If SdoTools.GetLineIntersectPoint(targetLine.P1, targetLine.P2, layerLine.P1, layerLine.P2, cp) Then
                                 ' Meeting at an endpoint of either segment is a joint, not a
