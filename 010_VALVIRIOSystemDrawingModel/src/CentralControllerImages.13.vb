@@ -72,13 +72,14 @@ Partial Public Class CentralControllerImages
 
                 '保持するアドレスは行番号
                 For Each groupKey In groupKeysConnectControllerFromManager
+                    Dim groupLineNoInfoList As New List(Of ConnectLineNoInfo)
                     For Each LineNoInfo In groupKey.Value
                         ' Every collected entry gets the touch screen's relay address, not the
                         ' address stored on the entry.
-                        AddUniqLineNoInfoList(targetLineNoInfoList, LineNoInfo.GroupKey, LineNoInfo.LineNo, controllerRelayAddress)
+                        AddUniqLineNoInfoList(groupLineNoInfoList, LineNoInfo.GroupKey, LineNoInfo.LineNo, controllerRelayAddress)
 
                     Next
-                    AddConnectLineNoInfoList(groupKeys, groupKey.Key, targetLineNoInfoList)
+                    AddConnectLineNoInfoList(groupKeys, groupKey.Key, groupLineNoInfoList)
                 Next
             End If
 
@@ -213,14 +214,16 @@ Partial Public Class CentralControllerImages
         )
 
         ' Candidates are 1 to 12 minus the addresses of non-error images keyed in
-        ' _joinRs485Setting, and the smallest one is taken. For example, with 1, 2 and 4
-        ' taken, the interface gets 3. If all 12 are taken, the interface stays at 0 or below.
+        ' _joinRs485Setting and of the interfaces already set in this loop, and the smallest one
+        ' is taken. For example, with 1, 2 and 4 taken, the interface gets 3. If all 12 are taken,
+        ' the interface stays at 0 or below.
         For Each itemCheck In lstManagerInterface
             '選択されたNetリレーインターフェースを参照可能なマネージャーから，未使用のアドレスを設定する
             Dim arySelectAddress = Enumerable.Range(1, 12).ToList.Except(
-                From row In Me._joinRs485Setting
+                (From row In Me._joinRs485Setting
                 Where Me(row.Key).IsError = False
-                Select Me(row.Key).NetRelayAddress)
+                Select Me(row.Key).NetRelayAddress).Union(
+                From row In lstManagerInterface Select row.NetRelayAddress))
 
             '使用可能なアドレスがある場合はセット
             If arySelectAddress.Any Then
