@@ -188,7 +188,7 @@ Partial Public Class CentralControllerImages
                         If parentImage.IsNetRelayInterface = True AndAlso _joinRs485Setting.ContainsKey(parentImage.Key) = True Then
 
                             Dim jpRs485Setteling = From keyValue In _joinRs485Setting _
-                                                    Where keyValue.Value = parentImage.Key _
+                                                    Where keyValue.Value = _joinRs485Setting(parentImage.Key) _
                                                     Select Me.Item(keyValue.Key)
 
                             Dim maxRsSetting = (From rsitem In jpRs485Setteling Order By rsitem.ImageShape.Pin.X Descending).FirstOrDefault
@@ -496,13 +496,12 @@ Partial Public Class CentralControllerImages
                     targetY = control.ImageShape.Pin.Y
                     isFirst = False
                 Else
-                    ' A larger Y always wins. Failing that, a smaller X wins even if that
-                    ' controller's Y is lower.
+                    ' A larger Y always wins. Failing that, at the same Y a smaller X wins.
                     If targetY < control.ImageShape.Pin.Y Then
                         key = control.Key
                         targetX = control.ImageShape.Pin.X
                         targetY = control.ImageShape.Pin.Y
-                    ElseIf targetX > control.ImageShape.Pin.X Then
+                    ElseIf targetY = CInt(control.ImageShape.Pin.Y) AndAlso targetX > control.ImageShape.Pin.X Then
                         key = control.Key
                         targetX = control.ImageShape.Pin.X
                         targetY = control.ImageShape.Pin.Y
