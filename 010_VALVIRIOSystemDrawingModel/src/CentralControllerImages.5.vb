@@ -47,7 +47,7 @@ Partial Public Class CentralControllerImages
             Dim sc_itemList As IEnumerable(Of CentralControllerImage) = Me.Where(Function(item) item.GroupKey = parentGroupKey AndAlso (item.Master.Category = FixedCentralControllerCategory.PC))
 
             If sc_itemList.Any = True Then '自身超え対象が最も上にいるフラグ（itfh I/Fグループ配下=1n-接続の場合に新規マネージャ化するケース想定 この場合は親が自身同士の最上位の位置）
-                Dim interfaceList As IEnumerable(Of CentralControllerImage) = sc_itemList.Where(Function(item) item.Master.Category = FixedCentralControllerCategory.Interface)
+                Dim interfaceList As IEnumerable(Of CentralControllerImage) = Me.Where(Function(item) item.GroupKey = parentGroupKey AndAlso item.Master.Category = FixedCentralControllerCategory.Interface)
                 If drawControllerImage = True Then
                     downController = interfaceList.OrderByDescending(Function(item) item.ImageShape.Pin.Y).FirstOrDefault
                     If downController Is Nothing Then
