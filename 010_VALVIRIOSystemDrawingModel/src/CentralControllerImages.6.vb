@@ -128,7 +128,7 @@ Partial Public Class CentralControllerImages
                 ' wire's children and then becomes the wire's only new child.
                 If bewowItem.Master.Category = CentralControllerImage.MasterCategory.Wire AndAlso bewowItem.ChildKeys.Count > 1 Then
                     Dim beforeManager As CentralControllerImage = bewowItem
-                    For Each child As Integer In bewowItem.ChildKeys
+                    For Each child As Integer In bewowItem.ChildKeys.ToList()
                         Dim item As CentralControllerImage = Me(child)
                         RemoveUniquekey(item.ParentKeys, beforeManager.Key)
                         AddUniquekey(item.ParentKeys, settingItem.Key)
