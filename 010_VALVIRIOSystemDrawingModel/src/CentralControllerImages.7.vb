@@ -240,7 +240,7 @@ Partial Public Class CentralControllerImages
                 '連上層
                 Dim parentMaster2 As CentralControllerImage = Nothing
                 Dim childMaster2 As CentralControllerImage = Nothing
-                Dim sameGroupItems = Me.Where(Function(row) row.GroupKey = groupKey AndAlso Not rowOfThisManager.KeyBelongsToMe(row.Key))
+                Dim sameGroupItems = Me.Where(Function(row) row.GroupKey = rowOfThisManager.GroupKeyLineSetting.Value AndAlso Not rowOfThisManager.KeyBelongsToMe(row.Key))
 
                 ' A touch interface hangs under the lowest manager (largest Y). Any other
                 ' category hangs under the topmost item (smallest Y) that CanBeParent.
