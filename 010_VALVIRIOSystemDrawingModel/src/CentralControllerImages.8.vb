@@ -233,7 +233,7 @@ Partial Public Class CentralControllerImages
                     childcontroller = SearchControllerKey(childKey)
                     If parentcontroller.ImageShape.Pin.Y < childcontroller.ImageShape.Pin.Y Then
                         If isCheckExistsManagerUp(childcontroller) Then
-                            If parentcontroller.ImageShape.Pin.Y = childcontroller.ImageShape.Pin.Y + 200 Then
+                            If childcontroller.ImageShape.Pin.Y = parentcontroller.ImageShape.Pin.Y + 200 Then
 
                                 MoveObjectAddRow(childcontroller.ImageShape.Pin.Y, 200)
                                 isCheck = True
