@@ -42,7 +42,7 @@ Partial Public Class CentralControllerImages
         End If
 
         ' Output devices are chained under the pasted touch screen, in the same column.
-        If fixedCentralController.OutObj1 IsNot Nothing Then
+        If fixedCentralController.OutObj1 IsNot Nothing AndAlso newCentralControllerImage IsNot Nothing Then
             AddOutObjects(fixedCentralController, newCentralControllerImage)
         End If
 
@@ -96,10 +96,10 @@ Partial Public Class CentralControllerImages
             pinX = newParent.ImageShape.Pin.X
             '新しい位置より右にあるオブジェクトを右に移動
             If newParent IsNot Nothing AndAlso newParent.IsManager Then
-                ' Only plain children are shifted by -200. Relay interfaces, category 35003
+                ' Only plain children are shifted by 200. Relay interfaces, category 35003
                 ' items and unknown controllers stay in place.
                 For Each key As Integer In newParent.ChildKeys.Where(Function(controllerKey) Me(controllerKey).IsNetRelayInterface = False AndAlso Me(controllerKey).Master.Category <> 35003 AndAlso Not Me(controllerKey).IsUnknownController)
-                    MoveHorizon(key, -200, True)
+                    MoveHorizon(key, 200, True)
                 Next
             End If
             '操作盤の座標をコピーする
