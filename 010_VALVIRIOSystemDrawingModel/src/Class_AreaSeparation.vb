@@ -77,7 +77,7 @@ Public Class PageBreak
         MyBase.AppendXml(parent) 'Key, LockType
         ' A missing owner is taken as the first pipe whose shape lies under the marker's pin
         ' on the refrigerant tubing layer. The result stays on the item, not only in the XML.
-        If _ownerTube Is Nothing Then
+        If _ownerTube Is Nothing AndAlso _shape IsNot Nothing Then
             Dim ts As TubingSystem = _ownerCollection.TubingSystem
             Dim shd As Belnedex.DrawingObjects.SdoShape = ts.SearchSdoShapeEx(ts.SdoPage, Shape.Pin, GlobalModule.ReservedLayerKeys.RefrigerantTubing, Nothing, Nothing, 1)
             Dim op = From t In ts.Tubes Where (t.Shape Is shd)
