@@ -72,7 +72,7 @@
 
                 strValue = XmlTools.GetValue(parent, "FontHeight")
                 fntSize = 10.0
-                Single.TryParse(strValue, fntSize)
+                If Not Single.TryParse(strValue, fntSize) Then fntSize = 10.0
                 FontHeight = fntSize
 
                 strValue = XmlTools.GetValue(parent, "FontSize")
