@@ -159,7 +159,7 @@ Public Class ConfigFile
         Finally
             ' ReleaseMutex throws on a mutex this thread does not own.
             If hasHandle = True Then m.ReleaseMutex()
-            m.Close()
+            If m IsNot Nothing Then m.Close()
         End Try
     End Sub
 
