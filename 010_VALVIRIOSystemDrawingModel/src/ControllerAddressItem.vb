@@ -148,10 +148,10 @@ Public Class ControllerAddressItem
     Protected _indoorUnitSystemName As String = ""
     Public Property IndoorUnitSystemName() As String
         Get
-            ' The read value always comes from the linked unit's DrawingNumber. The field
-            ' written by the setter and by Import is never returned by this getter, so rows
-            ' linked to any other type read as empty.
-            Dim str As String = ""
+            ' A linked indoor unit or ventilator supplies its DrawingNumber. Rows linked to
+            ' any other type, or unlinked, return the field written by the setter and by
+            ' Import.
+            Dim str As String = _indoorUnitSystemName
             Select Case Me.LinkedObjectType
                 Case ObjectTypeKeys.室内機
                     'OL変換後
