@@ -310,6 +310,10 @@ Public Module ConvertValue
         ' Convert.ToInt32 on a Decimal rounds to the nearest step, with ties going to even.
         ' Example: 2.375 with digits 1 gives 0.375 / 0.0625 = 6, that is 6/16.
         rj = Convert.ToInt32(dl / dv)
+        If rj = fv Then
+            st += 1
+            rj = 0
+        End If
         ' This guard is needed because 0 Mod 2 is 0, so the loop would never end. A zero
         ' numerator keeps the full denominator.
         If rj <> 0 Then
@@ -360,6 +364,10 @@ Public Module ConvertValue
                 fv = 1024
         End Select
         rj = Convert.ToInt32(dl / dv)
+        If rj = fv Then
+            st += 1
+            rj = 0
+        End If
         If rj <> 0 Then
             Do While rj Mod 2 = 0
                 rj = rj / 2
@@ -395,7 +403,7 @@ Public Module ConvertValue
                     Case PhysicalUnit.metre
                         Return baseValue / 0.45359237
                     Case PhysicalUnit.feet
-                        Return baseValue / 16.184634
+                        Return baseValue / 16.018463
                 End Select
         End Select
         Return baseValue
@@ -455,7 +463,7 @@ Public Module ConvertValue
                     Case PhysicalUnit.metre
                         Return 0.45359237 * v
                     Case PhysicalUnit.feet
-                        Return 16.184634 * v
+                        Return 16.018463 * v
                 End Select
         End Select
         Return v '基本単位がどれかを想定しない場合
@@ -529,14 +537,14 @@ Public Module ConvertValue
                     Case PhysicalUnit.metre
                         Return v * 0.001163
                     Case PhysicalUnit.feet
-                        Return v * 0.001163 / 10.76391
+                        Return v * 0.001163 * 10.76391
                 End Select
             Case PhysicalUnit.Ton
                 Select Case LengthUnit
                     Case PhysicalUnit.metre
                         Return v * 3516.85
                     Case PhysicalUnit.feet
-                        Return v * 3516.85 / 10.76391
+                        Return v * 3516.85 * 10.76391
                 End Select
         End Select
         Return v
