@@ -63,7 +63,7 @@ Public Class CopyFloor
     Public Function ReflectionInputData() As Floor
         Return New Floor With {
             .FloorName = _nameTextBox.Text,
-            .Elevation = Decimal.Parse(_elevationNumUpDown.Text)
+            .Elevation = Math.Min(_elevationNumUpDown.Maximum, Math.Max(_elevationNumUpDown.Minimum, Decimal.Parse(_elevationNumUpDown.Text)))
         }
     End Function
 
@@ -129,6 +129,7 @@ Public Class CopyFloor
 
         If flagResult Then
             If Decimal.TryParse(_elevationNumUpDown.Text, elevationValueDecimal) Then
+                elevationValueDecimal = Math.Min(_elevationNumUpDown.Maximum, Math.Max(_elevationNumUpDown.Minimum, elevationValueDecimal))
                 For Each floorInformation As Floor In _Floors
                     If floorInformation.Elevation = elevationValueDecimal Then
                         flagResult = False
