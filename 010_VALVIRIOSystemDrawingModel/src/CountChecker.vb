@@ -58,11 +58,12 @@ Public Class CountChecker
     ''' <returns>削除した場合True; KeyValueの一致する項目がなければFalse</returns>
     Public Function DeleteItem(ByVal key As Decimal) As Boolean
 
-        ' A counted key loses only its count here. Its registrations stay in the list and can
-        ' still be found by GetObject methods.
+        ' A counted key loses its count and its registrations here, so GetObject methods no
+        ' longer find them.
         If dataCountDic.ContainsKey(key) Then
 
             dataCountDic.Remove(key)
+            registDataList.RemoveAll(Function(registData) registData.Key = key)
             Return True
 
         Else
