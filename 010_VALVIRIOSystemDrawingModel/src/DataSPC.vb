@@ -563,7 +563,7 @@ Public Class DataSPC
             End If
 
             cxn = XmlTools.AppendElement(parent, "UseSecondCoolingPeriod")
-            If (Not UseCoolingSetting Is Nothing) Then
+            If (Not UseSecondCoolingPeriod Is Nothing) Then
                 For Each uc As KeyValuePair(Of Integer, Boolean) In UseSecondCoolingPeriod
                     c = XmlTools.AppendElement(cxn, "UseSecondCoolingPeriod")
                     XmlTools.AppendValue(c, "SystemKey", uc.Key.ToString())
