@@ -436,6 +436,7 @@ Public Class DesignConditionsSetting
 
                         Me._activeDesignCondition = item
                         Me.LoadDesignConditions(Me._activeDesignCondition)
+                        Me._designConditionsGrid.Row = Me._designConditionsGrid.Rows.Count - 1
                         Me._isSaved = True
                         Me._UnitBox.Enabled = True
 
@@ -484,6 +485,7 @@ Public Class DesignConditionsSetting
                 Me.EnableOnlyNew()
             Else
                 Me.LoadDesignConditions(condition)
+                Me._activeDesignCondition = condition
                 Me._isSaved = True
                 Me.setToolEnabled()
             End If
