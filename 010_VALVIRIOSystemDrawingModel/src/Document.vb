@@ -645,7 +645,6 @@ Public Class Document
 
             If conclusion = OpenErrorType.Success Then
                 ''Try Opening CompressedFile
-                openTemporaryFolder = _temporaryFiles.AddFolder()
                 ' OpenZipFile returns Nothing when the file is not a zip or has no Data.xml at
                 ' its root; the Else branch then loads the temp copy as plain XML.
                 openTemporaryFolder = OpenZipFile(openTemporaryFile.FullPath)
@@ -812,6 +811,10 @@ Public Class Document
                 End If
 
 
+                If tempFile IsNot Nothing Then
+                    tempFile.OwnerCollection.Remove(tempFile)
+                    tempFile.Dispose()
+                End If
                 If Me._tempFolderPath.Length > 0 Then
                     'if exist CompressedFile, XmlFile Copy Temp Folder
                     tempFile = Me.CopyTemporaryFile(System.IO.Path.Combine(sourcePath, XmlDataFileName))
@@ -852,7 +855,7 @@ Public Class Document
                                         End If
 
                                     Else
-                                        conclusion = OpenErrorType.IsProModeError
+                                        conclusion = OpenErrorType.QuatationOnlyError
                                     End If
                                 Else
                                     conclusion = OpenErrorType.FileTypeError
@@ -2047,6 +2050,9 @@ Public Class Document
                 Catch
                 End Try
             End If
+
+            tempFile.OwnerCollection.Remove(tempFile)
+            tempFile.Dispose()
         End If
 
         If ex IsNot Nothing Then
