@@ -805,6 +805,7 @@ Public Class DocumentProperties
         XmlTools.AppendValue(parent, "TopView", ShowTopView.ToString())
         XmlTools.AppendValue(parent, "Display_ShowWiringBetweenOutdoorUnits", ShowBetweenOudWire.ToString())
         XmlTools.AppendValue(parent, "Display_GridLine", ShowGrid.ToString())
+        XmlTools.AppendValue(parent, "ShowIndoorCapability", ShowIndoorCapability.ToString())
 
     End Sub
 
