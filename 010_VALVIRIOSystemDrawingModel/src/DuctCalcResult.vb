@@ -60,10 +60,11 @@ Public Class DuctCalcResult
                 If differ >= 0D Then
                     If differ < _differPressure Then
                         _differPressure = differ
+                        _differAirVolume = 0D
                         found = True
                         isSelect = True
                     End If
-                    If differ > 0D Then
+                    If isSelect AndAlso differ > 0D Then
                         Dim reverseAV As Decimal = factor.ReverseCalc(requireSP)
                         If reverseAV > requireAV Then
                             _differAirVolume = reverseAV - requireAV
