@@ -504,13 +504,21 @@ Partial Public Class DxKitProperty3
             Dim idTxt As String = _dxGetter.BranchTubeDiameterText(i, _document)
             sz1 = g.MeasureString(idTxt, _dxFont, _pictBox.Width, sfNear)
             ' The diameter text ends 2 units before the button's right edge.
-            Dim pos3 As New Point(StPX0 + _tubeButtons(innerMark).Width - (sz1.Width + 2), StPY0 - 8)
+            Dim pos3 As New Point(StPX0 + _tubeButtons(innerMark).Width / dpiRate - (sz1.Width + 2), StPY0 - 8)
             g.DrawString(idTxt, _dxFont, Brushes.Black, pos3, sfNear)
 
         Next
 
         ' Restores the transform saved before scaling.
         g.Transform = transMatrix
+        transMatrix.Dispose()
+        penZero.Dispose()
+        penGas.Dispose()
+        penLiq.Dispose()
+        pen3rd.Dispose()
+        sfCenter.Dispose()
+        sfNear.Dispose()
+        sfFar.Dispose()
 
     End Sub
 
@@ -776,6 +784,14 @@ Partial Public Class DxKitProperty3
 
         ' Restores the transform saved before scaling.
         g.Transform = transMatrix
+        imgTCCReducer.Dispose()
+        penGas.Dispose()
+        penZero.Dispose()
+        pen3.Dispose()
+        pen3rd.Dispose()
+        penLiq.Dispose()
+        sfCenter.Dispose()
+        sfNear.Dispose()
 
 
     End Sub
