@@ -261,7 +261,7 @@ Partial Public Class DxKitProperty3
             pipeText = _unitset.BaseUnitToUnitWithUnitText(PhysicalUnitType.Length, _lengths(tccButtom))
             ' Right-pipe texts start at the button's right edge instead of ending at its left
             ' edge.
-            textPos = New Point(tubeX + btn.Width, tubeY + 8)
+            textPos = New Point(tubeX + btn.Width / dpiScale, tubeY + 8)
 
             If _document.Properties.ShowPipeLength = False Then
                 pipeText = ""
@@ -324,6 +324,14 @@ Partial Public Class DxKitProperty3
         End If
         ' Restores the transform saved at the start.
         g.Transform = oldTransform
+        gasPen.Dispose()
+        zeroPen.Dispose()
+        noGasPen.Dispose()
+        gasPen3.Dispose()
+        liqPen3.Dispose()
+        fmtRightHalf.Dispose()
+        fmtOld.Dispose()
+        imgReducer.Dispose()
 
     End Sub
 #End Region
@@ -659,6 +667,12 @@ Partial Public Class DxKitProperty3
 
         ' Restores the transform saved at the start.
         g.Transform = oldTransform
+        gasPen.Dispose()
+        gasPen2.Dispose()
+        zeroPen.Dispose()
+        noGasPen.Dispose()
+        gasPen3.Dispose()
+        liqPen3.Dispose()
 
     End Sub
 
