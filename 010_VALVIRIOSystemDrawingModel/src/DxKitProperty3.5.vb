@@ -349,7 +349,7 @@ Partial Public Class DxKitProperty3
             lines.Add(New PointF(gasBranchToAhuX, gasBranchesY(5 - i)))
             lines.Add(New PointF(gasBranchXs(i), gasBranchesY(5 - i)))
             lines.Add(New PointF(gasBranchXs(i), CSng(diameterY)))
-            g.DrawLines(If(_lengths(innerMark) = 0, toAhuSize, toAhuLiq), lines.ToArray())
+            g.DrawLines(If(_lengths(innerMark) = 0, toAhuSize, toAhuGas), lines.ToArray())
 
             X = gasBranchXs(i) + 5
 
@@ -410,6 +410,14 @@ Partial Public Class DxKitProperty3
                 End If
             Next
         End If
+
+        ltPipeSize.Dispose()
+        ltGasKitMain.Dispose()
+        toAhu.Dispose()
+        toAhuSize.Dispose()
+        toAhuGas.Dispose()
+        toAhuLiq.Dispose()
+        image45ElbowTypeDown.Dispose()
 
         'Clear transform
         g.Transform = matrix
