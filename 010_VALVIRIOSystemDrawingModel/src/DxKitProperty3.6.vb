@@ -461,6 +461,16 @@ Partial Public Class DxKitProperty3
             Next
         Next
 
+        zeroPen.Dispose()
+        thickGasPen.Dispose()
+        zeroPenNarrow.Dispose()
+        thickLiqPenNarrow.Dispose()
+        thin.Dispose()
+        centerStringFormat.Dispose()
+        leftStringFormat.Dispose()
+        liqReducerImage.Dispose()
+        gasReducerImage.Dispose()
+
         ' This restores the transform saved before scaling.
         g.Transform = oldm
 
