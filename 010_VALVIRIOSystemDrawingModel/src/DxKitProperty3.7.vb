@@ -153,13 +153,13 @@ Partial Public Class DxKitProperty3
         _lines.Add(New Point(pts(1).X, pts(1).Y - 7))
         ' _lengths must hold every TCTC6 mark, or the indexer throws. A segment whose length is 0
         ' is drawn with the zero pen instead of the gas or liquid pen.
-        g.DrawLines(If(_lengths(dxPos) = 0, penBlack, penGas), _lines.ToArray)
+        g.DrawLines(If(_lengths(dxPos) = 0, penGasBk, penGas), _lines.ToArray)
 
         dxPos = DxInnerMark.TCTC6_Br2_to_Br3_Gas
         _lines.Clear()
         _lines.Add(New Point(pts(1).X, pts(1).Y - 7))
         _lines.Add(New Point(pts(2).X, pts(2).Y - 7))
-        g.DrawLines(If(_lengths(dxPos) = 0, penBlack, penGas), _lines.ToArray)
+        g.DrawLines(If(_lengths(dxPos) = 0, penGasBk, penGas), _lines.ToArray)
 
 
         dxPos = DxInnerMark.TCTC6_Br1_to_Br4_Gas
@@ -168,7 +168,7 @@ Partial Public Class DxKitProperty3
         _lines.Add(New Point(pts(0).X + 30 / dx, pts(0).Y + 7))
         _lines.Add(New Point(pts(0).X + 30 / dx, pts(3).Y))
         _lines.Add(New Point(pts(3).X, pts(3).Y))
-        g.DrawLines(If(_lengths(dxPos) = 0, penBlack, penGas), _lines.ToArray)
+        g.DrawLines(If(_lengths(dxPos) = 0, penGasBk, penGas), _lines.ToArray)
 
         dxPos = DxInnerMark.TCTC6_Br2_to_Br5_Gas
         _lines.Clear()
@@ -176,7 +176,7 @@ Partial Public Class DxKitProperty3
         _lines.Add(New Point(pts(1).X + 70 / dx, pts(1).Y + 7))
         _lines.Add(New Point(pts(1).X + 70 / dx, pts(4).Y))
         _lines.Add(New Point(pts(4).X, pts(4).Y))
-        g.DrawLines(If(_lengths(dxPos) = 0, penBlack, penGas), _lines.ToArray)
+        g.DrawLines(If(_lengths(dxPos) = 0, penGasBk, penGas), _lines.ToArray)
 
 
         dxPos = DxInnerMark.TCTC6_Br1_to_Br2_Liq
@@ -529,6 +529,16 @@ Partial Public Class DxKitProperty3
         ' Puts back the transform saved before scaling. If anything above throws, this line is
         ' skipped and the caller keeps the scaled transform.
         g.Transform = a
+        a.Dispose()
+        penGasBk.Dispose()
+        penGas.Dispose()
+        penLiqBk.Dispose()
+        penLiq.Dispose()
+        penBlack.Dispose()
+        strFmtCenter.Dispose()
+        strFmtLeft.Dispose()
+        imageReductingR.Dispose()
+        imageReductingL.Dispose()
 
     End Sub
 
@@ -618,6 +628,7 @@ Partial Public Class DxKitProperty3
             End If
 
             g.DrawString(s, Me._dxFont, Brushes.Black, p, sf)
+            sf.Dispose()
 
         End If
 
