@@ -136,7 +136,7 @@ Public Class DxKitProperty3_AHU
             _eventCancel = False
 
             Dim tpx As Image = Me._document.ImageManager.GetImage("ahuimage2021")
-            e.Graphics.DrawImage(tpx, 0, 0, 240, 160)
+            e.Graphics.DrawImage(tpx, 0, 0, CType(Wi, Integer), CType(Ht, Integer))
         ElseIf (Me._tempImage IsNot Nothing) Then
             _eventCancel = True
 
@@ -189,7 +189,9 @@ Public Class DxKitProperty3_AHU
                 Select Case IO.Path.GetExtension(Me._imageFullPath).ToLower()
                     Case ".bmp", ".jpg", ".png"
                         Me._imageName = ofd.SafeFileName
+                        Dim oldImage As Image = Me._tempImage
                         Me._tempImage = System.Drawing.Image.FromFile(Me._imageFullPath)
+                        If (oldImage IsNot Nothing) Then oldImage.Dispose()
                         If (Me._tempImage IsNot Nothing) Then
                             ' A new image starts at the maximum width; the next paint shrinks it
                             ' if the height would exceed 154.
