@@ -165,10 +165,9 @@ Public Class ERVKit
     '▲------------------------------------------------------------------------------------
     Public ReadOnly Property FloorName() As String
         Get
-            ' This and RoomName read _room directly, so they skip the re-check that the Room
-            ' getter does.
-            If _room IsNot Nothing AndAlso _room.Floor IsNot Nothing Then
-                Return _room.Floor.FloorName
+            ' This and RoomName read through the Room getter, so they get its re-check.
+            If Room IsNot Nothing AndAlso Room.Floor IsNot Nothing Then
+                Return Room.Floor.FloorName
             End If
             Return ""
         End Get
@@ -176,8 +175,8 @@ Public Class ERVKit
 
     Public ReadOnly Property RoomName() As String
         Get
-            If _room IsNot Nothing Then
-                Return _room.RoomName
+            If Room IsNot Nothing Then
+                Return Room.RoomName
             End If
             Return ""
         End Get
@@ -418,17 +417,18 @@ Public Class ERVKit
                 '見つからない場合は他の系統を探す
                 If Not hasParent Then
                     ' The fallback covers only the indoor units of the other systems. It skips
-                    ' ERV kits there and the indoor units of this system. Exit For leaves only
-                    ' the inner loop, so a matching header in a later system overwrites one
-                    ' found earlier.
+                    ' ERV kits there and the indoor units of this system. The first matching
+                    ' header found wins.
                     For Each tubingSystem As TubingSystem In _ownerCollection.TubingSystem.OwnerCollection
                         If tubingSystem IsNot _ownerCollection.TubingSystem Then
                             For Each item As IndoorUnit In tubingSystem.IndoorUnits
                                 If item.GroupName = _groupName AndAlso item.GroupControl = GroupControlStats.Header Then
                                     Address.ParentIndoorUnitNumber = item.TubingSystem.Text & "-" & item.Order.ToString
+                                    hasParent = True
                                     Exit For
                                 End If
                             Next
+                            If hasParent Then Exit For
                         End If
                     Next
                 End If
