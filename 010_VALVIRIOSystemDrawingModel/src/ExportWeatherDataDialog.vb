@@ -241,8 +241,8 @@ Public Class ExportWeatherDataDialog
     Private Sub _exportToolStripButton_Click(sender As Object, e As EventArgs) Handles _exportToolStripButton.Click, _exportButton.Click
 
 
-        ' Set only after a weather data file has been written, so the completion message needs at
-        ' least one file. The template branch never sets it.
+        ' Set only after a file has been written, so the completion message needs at
+        ' least one file.
         Dim exportData As Boolean = False
 
         ' With an empty or nonexistent folder, only the warning is shown and nothing is created.
@@ -290,6 +290,8 @@ Public Class ExportWeatherDataDialog
                                 sr.WriteLine(lineData)
                             Next
                         End Using
+
+                        exportData = True
 
 
                     Case SelectedOutputSettingIndex.AllData
