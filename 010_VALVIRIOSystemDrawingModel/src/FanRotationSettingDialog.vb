@@ -158,22 +158,20 @@ Public Class FanRotationSettingDialog
                 lowH = False
         End Select
 
-        If midL Then
-            _mediumCoolingNumUD.Value = _fanSpeed.Cool.Middle
-            _mediumSensibleNumUD.Value = _fanSpeed.Sensible.Middle
-            _mediumHeatingNumUD.Value = _fanSpeed.Heat.Middle
-        Else
+        _mediumCoolingNumUD.Value = _fanSpeed.Cool.Middle
+        _mediumSensibleNumUD.Value = _fanSpeed.Sensible.Middle
+        _mediumHeatingNumUD.Value = _fanSpeed.Heat.Middle
+        If Not midL Then
             _mediumLabel.Hide()
             _mediumCoolingNumUD.Hide()
             _mediumSensibleNumUD.Hide()
             _mediumHeatingNumUD.Hide()
         End If
 
-        If lowL Then
-            _lowCoolingNumUD.Value = _fanSpeed.Cool.Low
-            _lowSensibleNumUD.Value = _fanSpeed.Sensible.Low
-            _lowHeatingNumUD.Value = _fanSpeed.Heat.Low
-        Else
+        _lowCoolingNumUD.Value = _fanSpeed.Cool.Low
+        _lowSensibleNumUD.Value = _fanSpeed.Sensible.Low
+        _lowHeatingNumUD.Value = _fanSpeed.Heat.Low
+        If Not lowL Then
             _lowLabel.Hide()
             _lowCoolingNumUD.Hide()
             _lowSensibleNumUD.Hide()
@@ -253,6 +251,7 @@ Public Class FanRotationSettingDialog
         For Each ctrl As Control In GroupBox1.Controls
             If TypeOf (ctrl) Is NumericUpDown Then
                 Dim num As NumericUpDown = TryCast(ctrl, NumericUpDown)
+                RemoveHandler num.Leave, AddressOf NumericUD_Leave
                 AddHandler num.Leave, AddressOf NumericUD_Leave
             End If
         Next
