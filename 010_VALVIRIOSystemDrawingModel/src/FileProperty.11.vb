@@ -280,8 +280,10 @@ Partial Public Class FileProperty
                     ' An entry outside the range is replaced by the nearer limit. An entry equal
                     ' to a limit is kept.
                     If newValue < min Then
+                        newValue = min
                         _roomsGrid.Item(e.Row, e.Col) = min
                     ElseIf max < newValue Then
+                        newValue = max
                         _roomsGrid.Item(e.Row, e.Col) = max
                     End If
 
