@@ -242,7 +242,7 @@ Partial Public Class FileProperty
         ' _keyscroll lets the scroll caused by this move through without resetting the selection.
         ' _rotCheckAction takes the column 33 state of the row being left.
         If result = True Then
-            _rotCheckAction = CBool(_roomsGrid.GetCellCheck(selRow, 33))
+            _rotCheckAction = (_roomsGrid.GetCellCheck(selRow, 33) = C1.Win.C1FlexGrid.CheckEnum.Checked)
             _keyscroll = True
         End If
 
