@@ -668,8 +668,8 @@ Partial Public Class FileProperty
 
     Private Function GetCoolColdUnitType() As UnitTypeKeys
         Dim retVal As UnitTypeKeys = UnitTypeKeys.None
-        Dim coldRegionCheckbox As CheckBox = Nothing
-        Dim coldRegionVisible As Boolean = False
+        Dim coldRegionCheckbox As CheckBox = GetColdRegionSpecCheckBox()
+        Dim coldRegionVisible As Boolean = coldRegionCheckbox IsNot Nothing AndAlso coldRegionCheckbox.Visible
 
         Select Case True
         ' Cool-only counts only while _coolOnlyVisible is set. A ticked but hidden box yields
