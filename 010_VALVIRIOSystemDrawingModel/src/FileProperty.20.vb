@@ -641,15 +641,15 @@ Partial Public Class FileProperty
                 End If
             Next
 
-            ' The multiport UV entry is also dropped when the single-port U series is unused, and
-            ' the multiport U entry when the single-port UV series is unused.
+            ' The multiport UV entry is also dropped when the single-port UV series is unused, and
+            ' the multiport U entry when the single-port U series is unused.
             If existMultiUvSeries AndAlso _
             (system.UnusedFSSeries(UseFsUnits.Multiport) _
-            OrElse system.UnusedFSSeries(UseFsUnits.Singleport_Useries)) Then existMultiUvSeries = False
+            OrElse system.UnusedFSSeries(UseFsUnits.Singleport_UVseries)) Then existMultiUvSeries = False
 
             If existMultiUsSeries AndAlso _
             (system.UnusedFSSeries(UseFsUnits.Multiport) _
-            OrElse system.UnusedFSSeries(UseFsUnits.Singleport_UVseries)) Then existMultiUsSeries = False
+            OrElse system.UnusedFSSeries(UseFsUnits.Singleport_Useries)) Then existMultiUsSeries = False
 
             If existMultiSeries AndAlso system.UnusedFSSeries(UseFsUnits.Multiport) Then existMultiSeries = False
             If exist3Series AndAlso system.UnusedFSSeries(UseFsUnits.Singleport_3series) Then exist3Series = False
