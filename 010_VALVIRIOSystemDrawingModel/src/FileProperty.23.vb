@@ -530,12 +530,13 @@ Partial Public Class FileProperty
             ' IMS_Selection is shown only for a new file or a changed multi configuration.
             ' Otherwise the existing division is kept.
             If IsNew OrElse ChangedIMS Then
-                Dim sd As New IMS_Selection(_activeSystem)
-                If sd.ShowDialog(Me) <> DialogResult.OK Then
-                    'キャンセルして戻ったならクリアする。　221119
-                    Result = DialogResult.Abort
-                    Exit Sub
-                End If
+                Using sd As New IMS_Selection(_activeSystem)
+                    If sd.ShowDialog(Me) <> DialogResult.OK Then
+                        'キャンセルして戻ったならクリアする。　221119
+                        Result = DialogResult.Abort
+                        Exit Sub
+                    End If
+                End Using
             Else
                 ' マルチから変更が無かったら引き継ぎ
                 SelectedSystemDivision = _activeSystem.SystemDivision
