@@ -346,7 +346,7 @@ Partial Public Class FileProperty
                                             End If
 
                                         Else
-                                            If _activeSystem.SeamlessTempDDC() = False Then
+                                            If item.SeamlessTempDDC() = False Then
                                                 With item.InnerDesignCondition
                                                     If iu.Temperature.DB.Cooling <> .DB.Cooling Then
                                                         isMatchedValue = False
