@@ -328,6 +328,8 @@ Partial Public Class FileProperty
 
                 If newElevation = 0 Then newElevation = firstElevation
                 floorInterval = newElevation + oldElevation
+                floorInterval = Math.Max(floorInterval, CDec(-999))
+                floorInterval = Math.Min(floorInterval, CDec(999))
                 .Item(RowCount, 2) = floorInterval
 
                 .Row = .Rows.Count - 1
@@ -418,12 +420,12 @@ Partial Public Class FileProperty
                     Me._floorsGrid(index, 2) = newFloor.Elevation
                 End If
                 frm.Dispose()
+            End If
 
-                'bug#8433 09/07/2016
-                If floors IsNot Nothing Then
-                    floors.Dispose()
-                    floors = Nothing
-                End If
+            'bug#8433 09/07/2016
+            If floors IsNot Nothing Then
+                floors.Dispose()
+                floors = Nothing
             End If
         End With
     End Sub
