@@ -117,19 +117,23 @@ Partial Public Class FileProperty
         '(3)50Hzのみ
         Select Case True
             Case (freq50 AndAlso freq60)
+                _50HzRadioBtn.Visible = True
                 ' The location is restored because an earlier 60Hz-only pass may have moved this
                 ' button onto the 50Hz spot.
                 _60HzRadioBtn.Location = _save60HzLocation
                 _60HzRadioBtn.Visible = True
 
             Case (freq50 AndAlso Not freq60)
+                _50HzRadioBtn.Visible = True
                 _60HzRadioBtn.Location = _save60HzLocation
                 _60HzRadioBtn.Visible = False
 
             Case (freq60 AndAlso Not freq50)
                 '50Hzの位置に60Hzを表示する
+                _50HzRadioBtn.Visible = False
                 _60HzRadioBtn.Location = _50HzRadioBtn.Location
                 _60HzRadioBtn.Visible = True
+                _60HzRadioBtn.Checked = True
 
         End Select
 
