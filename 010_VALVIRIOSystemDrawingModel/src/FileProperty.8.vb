@@ -286,7 +286,7 @@ Partial Public Class FileProperty
             SetNumericUpDownMaxLength(editDefault, 0)
 
             Dim styleArea As CellStyle = .Styles.Add("Area")
-            MakeAreaNumEditor()
+            styleArea.Editor = MakeAreaNumEditor()
 
             Dim styleinstallHeight As CellStyle = .Styles.Add("InstallHeight")
             styleinstallHeight.Editor = MakeInstallHeightNumEditor()
@@ -315,7 +315,8 @@ Partial Public Class FileProperty
                 .Cols(cnt).DataType = GetType(Decimal)
 
                 Select Case cnt
-                    Case RoomCols.RH, .Cols(cnt).Format = "0"
+                    Case RoomCols.RH
+                        .Cols(cnt).Format = "0"
 
                     Case RoomCols.Area
                         ' The Area format matches the editor precision in MakeAreaNumEditor: whole
