@@ -197,7 +197,7 @@ Partial Public Class FileProperty
         ' (12.5 becomes 12). Height and volume keep their decimals.
         info.RoomName = CStr(g(row, 2))
         info.Area = CInt(GetBaseArea(CDbl(g(row, 12))))
-        info.Height = CDec(GetBaseVolume(CDbl(g(row, 13))))
+        info.Height = CDec(Math.Sqrt(GetBaseArea(CDbl(g(row, 13)) * CDbl(g(row, 13)))))
         info.Volume = CDec(GetBaseVolume(CDbl(g(row, 14))))
         info.LowestChk = (g.GetCellCheck(row, 18) = CheckEnum.Checked)
         info.MoveRestrictedChk = (g.GetCellCheck(row, 20) = CheckEnum.Checked)
