@@ -193,7 +193,7 @@ Partial Public Class FileProperty
             For Each item As FixedSystemDivision In listDiv
                 Dim isUsableAnticorrosion As Boolean = False
                 Dim isUsableAnticorrosionCoat As Boolean = False
-                isUsableAnticorrosion = Me._antiCorrosionCheckBox.Checked
+                isUsableAnticorrosion = _antiCorrosionVisible AndAlso Me._antiCorrosionCheckBox.Checked
                 isUsableAnticorrosionCoat = False
                 Dim olu = FixedDatas.GetUsableLCOutdoorUnits(item, cont.Region2nd, cont.Frequency, phase, isUsableAnticorrosion, _
                                         isUsableAnticorrosionCoat)
