@@ -187,7 +187,7 @@ Partial Public Class FileProperty
         ' priority. A division, phase, unit type or anti-corrosion difference is reported before
         ' anything else is looked at.
         Select Case True
-            Case _activeSystem.SystemDivision Is Nothing = False AndAlso _activeSystem.SystemDivisionKey <> targetSystemDivision.Key
+            Case _activeSystem.SystemDivision Is Nothing = False AndAlso targetSystemDivision IsNot Nothing AndAlso _activeSystem.SystemDivisionKey <> targetSystemDivision.Key
                 ret = True
             Case _activeSystem.PhazeType = PhaseKeys.SinglePhase AndAlso _threePhaseRadio.Checked
                 ret = True
