@@ -13,6 +13,7 @@ Public Class FixedActualCapacityCalculations
       key = 1
       For Each row As DataRow In tb.Rows
         Me.Add(key).ReadFieldXML(tb, row)
+        key += 1
 
       Next
     End If
