@@ -155,8 +155,8 @@ End Class
 Public Class FixedControllers
     Inherits FixedControllersBase
     Public Sub New(ByVal cn As OleDbConnection)
-        Dim cmd As New OleDbCommand("SELECT * FROM [コントローラ]", cn)
-        Dim dr As OleDbDataReader = cmd.ExecuteReader()
+        Using cmd As New OleDbCommand("SELECT * FROM [コントローラ]", cn)
+        Using dr As OleDbDataReader = cmd.ExecuteReader()
 
         While dr.Read
             ' Only rows whose Category column is 3 or 7 are kept, in reader order.
@@ -165,6 +165,8 @@ Public Class FixedControllers
                 item.ReadField(dr)
             End If
         End While
+        End Using
+        End Using
     End Sub
 
     Public Sub RefreshSetModelRelations()
@@ -192,13 +194,13 @@ Public Class FixedAccessories
     Inherits FixedControllersBase
 
     Public Sub New(ByVal cn As OleDbConnection, ByVal controllerTypeKey As ControllerCategoryKeys)
-        Dim cmd As New OleDbCommand("SELECT * FROM [コントローラ]", cn)
-        Dim dr As OleDbDataReader = cmd.ExecuteReader()
-
         Dim store As New SortedList(Of Integer, FixedControllerBase)
 
         '2009/10/19,20,21,23,26  引数によって取得データを振り分ける
         Dim item As FixedControllerBase
+        Using cmd As New OleDbCommand("SELECT * FROM [コントローラ]", cn)
+        Using dr As OleDbDataReader = cmd.ExecuteReader()
+
         While dr.Read
             ' ControllerCategoryKeys.None takes every row.
             If CInt(dr("Category")) = controllerTypeKey OrElse controllerTypeKey = ControllerCategoryKeys.None Then
@@ -211,6 +213,8 @@ Public Class FixedAccessories
                 store.Add(CInt(item.Category) * 100 + item.Order, item)
             End If
         End While
+        End Using
+        End Using
         For Each item In store.Values
             Me.Add(item)
         Next item
