@@ -61,11 +61,12 @@ Public Class FixedCoolCapacityDecreaseCoefs
         MyBase.New()
 
         Dim cm As New OleDbCommand("SELECT * FROM [冷房能力ダウン係数]", cn)
-        Dim dr As OleDbDataReader = cm.ExecuteReader()
+        Using dr As OleDbDataReader = cm.ExecuteReader()
         While dr.Read
             Me.Add(CInt(dr("Key"))).ReadField(dr)
 
         End While
+        End Using
     End Sub
     Protected Overrides Function CreateItem(ByVal key As Integer) As Object
         Return New FixedCoolCapacityDecreaseCoef(Me, key)
