@@ -307,7 +307,7 @@ Partial Public Module FixedDatas
   End Function
 
   Public Function ReadFixedDataDecimal(dt As DataTable, dr As DataRow, colName As String, Optional defaultValue As Decimal = 0D) As Decimal
-    If dt.Columns.Contains(colName) Then
+    If dt.Columns.Contains(colName) AndAlso Not IsDBNull(dr(colName)) Then
       Dim value As String = CStr(dr(colName))
       ' Spaces and line breaks are removed before parsing, so " 1 2.5" followed by CR LF reads
       ' as 12.5. Parsing follows the current culture, which is ja-JP during Load.
@@ -416,7 +416,7 @@ Partial Public Module FixedDatas
       GetPipeDiameterText = diameter.ToString()
       ' Whole millimetre values get one decimal place, so 12 becomes "12.0mm" while 9.52 stays
       ' "9.52mm". Zero skips this formatting.
-      If diameter <> 0 AndAlso (CInt(diameter * 10) Mod 10) = 0 Then
+      If diameter <> 0 AndAlso (diameter Mod 1D) = 0D Then
         GetPipeDiameterText = diameter.ToString("0.0")
       End If
       If withoutUnit = False Then
