@@ -110,7 +110,7 @@ Partial Public Module FixedDatas
                         max = DefaultValues(173).Value
                     End If
                 End If
-                GetLimitOverValue(lo.Find(10012), us, min, max)
+                GetLimitOverValueRH(lo.Find(10012), min, max)
             Case GlobalModule.DesignConditionTypes.IndoorDBHeating
                 min = DefaultValues(35).Value
                 max = DefaultValues(36).Value
@@ -223,7 +223,7 @@ Partial Public Module FixedDatas
                 If hasFixedDiv AndAlso div.IntakeAirRHMax <> 999999 Then
                     max = div.IntakeAirRHMax
                 End If
-                GetLimitOverValue(lo.Find(10019), us, min, max)
+                GetLimitOverValueRH(lo.Find(10019), min, max)
             ' Other types leave min and max as the caller passed them.
             Case Else
         End Select
@@ -241,6 +241,17 @@ Partial Public Module FixedDatas
                     max = us.BaseUnitToUnit(GlobalModule.PhysicalUnitType.Temperature, limit.UpperLimit.Value)
                 End If
             End If
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Applies a relative-humidity override only when both bounds are set. Percentages are
+    ''' used as stored, without unit conversion.
+    ''' </summary>
+    Private Sub GetLimitOverValueRH(limit As LimitOverride, ByRef min As Decimal, ByRef max As Decimal)
+        If limit IsNot Nothing AndAlso limit.LowerLimit IsNot Nothing AndAlso limit.UpperLimit IsNot Nothing Then
+            min = limit.LowerLimit.Value
+            max = limit.UpperLimit.Value
         End If
     End Sub
 
