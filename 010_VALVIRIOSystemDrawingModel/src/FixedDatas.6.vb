@@ -133,8 +133,8 @@ Partial Public Module FixedDatas
                                 AndAlso lcDetail.SplitType = LCType.InnerPanelAir _
                                 ).GroupBy(Function(lcDetail) New With _
                                                              { _
-                                                               .OutdoorKey = lcDetail.OutdoorKey, _
-                                                               .Phase = lcDetail.Phase _
+                                                               Key .OutdoorKey = lcDetail.OutdoorKey, _
+                                                               Key .Phase = lcDetail.Phase _
                                                              } _
                                 , Function(a, b) New With _
                                                  { _
@@ -300,7 +300,7 @@ Partial Public Module FixedDatas
                                 Case "INTEGER"
                                     propValue = 0
                                 Case "DECIMAL"
-                                    propValue = 0
+                                    propValue = 0D
                                 Case "BOOLEAN"
                                     propValue = False
                             End Select
