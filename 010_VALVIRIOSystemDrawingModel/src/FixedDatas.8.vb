@@ -261,12 +261,14 @@ Public Class FixedTotalHeatExchangeUnits
 
         ' Order is a reserved word in SQL, so the column needs brackets. Rows are read in
         ' ascending Order, so items are added in that order.
-        Dim cmd As New OleDbCommand("SELECT * FROM [" & _tableName & "] ORDER BY [Order]", cn)
-        Dim dr As OleDbDataReader = cmd.ExecuteReader()
-        While dr.Read
-            ' Add returns the new item for this key, which then fills itself from the current row.
-            Add(CInt(dr("Key"))).ReadField(dr)
-        End While
+        Using cmd As New OleDbCommand("SELECT * FROM [" & _tableName & "] ORDER BY [Order]", cn)
+            Using dr As OleDbDataReader = cmd.ExecuteReader()
+                While dr.Read
+                    ' Add returns the new item for this key, which then fills itself from the current row.
+                    Add(CInt(dr("Key"))).ReadField(dr)
+                End While
+            End Using
+        End Using
     End Sub
 
     Protected Overrides Function CreateItem(key As Integer) As Object
