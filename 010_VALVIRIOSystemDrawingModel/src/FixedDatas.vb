@@ -253,6 +253,9 @@ Partial Public Module FixedDatas
             Catch ex As Exception
             End Try
         Next
+        If pathCount <= 0 Then
+            Return ""
+        End If
         ReDim verPaths(pathCount - 1)
         Array.Copy(pathList, verPaths, pathCount)
 
