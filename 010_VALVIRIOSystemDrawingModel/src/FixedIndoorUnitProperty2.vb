@@ -441,9 +441,8 @@ Imports VALVIRIO.Models
         ' dataset.
         _controller = FixedDatas.ReadFixedDataString(dt, dr, "controller", "")
         _drainDiameter = FixedDatas.ReadFixedDataString(dt, dr, "DrainDiameter", "")
-        ' Reads the value as a string and stores it in the Decimal field. The value in the
-        ' data must therefore be numeric.
-        _drainLift = FixedDatas.ReadFixedDataString(dt, dr, "DrainLift", "")
+        ' Reads the value as a Decimal, with zero as the default.
+        _drainLift = FixedDatas.ReadFixedDataDecimal(dt, dr, "DrainLift", Decimal.Zero)
         _pressureMediumPlus = FixedDatas.ReadFixedDataString(dt, dr, "PressureMediumPlus", "")
         _pressureMedium = FixedDatas.ReadFixedDataString(dt, dr, "PressureMedium", "")
         _pressureLowPlus = FixedDatas.ReadFixedDataString(dt, dr, "PressureLowPlus", "")
