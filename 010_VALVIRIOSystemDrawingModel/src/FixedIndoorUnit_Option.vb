@@ -273,6 +273,7 @@
         Dim key As Integer = _key
 
         Me._isTCCLink = FixedDatas.ReadFixedDataBoolean(dt, dr, "IsTCCLink", False)
+        Me._useWithOptions.Clear()
         Dim useWithOptionKeys As String = FixedDatas.ReadFixedDataString(dt, dr, "UseWithKeys", "")
         ' Entries that are not numeric are skipped. A key listed twice makes Dictionary.Add throw,
         ' so each key may appear only once per row.
