@@ -254,7 +254,7 @@ Public Class FixedIndoorUnits
                                                         ' With all factors at 1 this reduces to
                                                         ' SenesibleCapacity * shc, e.g. 4.0 * 0.8 = 3.2,
                                                         ' before the margin is applied.
-                                                        Dim sensible As Decimal = fiu.SenesibleCapacity * shc / (fiu.CoolCapacity * sensibleFactor) * fiu.CoolCapacity * coolFactor
+                                                        Dim sensible As Decimal = fiu.SenesibleCapacity * shc / sensibleFactor * coolFactor
                                                         sensible = CDec(CDbl(sensible) * (1 + sensibleMarginRaito / 100))
                                                         Dim cool As Decimal = fiu.CoolCapacity * coolFactor
                                                         cool = CDec(CDbl(cool) * (1 + coolingMarginRaito / 100))
