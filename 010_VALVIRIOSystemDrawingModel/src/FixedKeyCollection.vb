@@ -152,7 +152,7 @@ Public MustInherit Class FixedKeyCollectionBase(Of TCollection As FixedKeyCollec
     If IndexOf(item) <> index AndAlso index <= Count Then
       keyItems.Remove(item.Key)
       items.Remove(item)
-      Insert(index, item)
+      Insert(Math.Min(index, Count), item)
     End If
   End Sub
 
@@ -176,6 +176,9 @@ Public MustInherit Class FixedKeyCollectionBase(Of TCollection As FixedKeyCollec
     Dim index As Integer = Count
     If afterItem IsNot Nothing Then
       index = IndexOf(afterItem)
+      If IndexOf(item) >= 0 AndAlso IndexOf(item) < index Then
+        index -= 1
+      End If
     End If
     SetIndex(item, index)
   End Sub
