@@ -72,9 +72,9 @@ Public Class FixedMaxAndChargelessLength
     ''' <param name="cn">ＯＬＥＤＢコネクション</param>
     ''' <remarks></remarks>
     Private Sub ReadData(ByVal cn As OleDbConnection)
-        Dim command As OleDbCommand = _
+        Using command As OleDbCommand = _
         New OleDbCommand("SELECT * FROM " & _tableName, cn)
-        Dim reader As OleDbDataReader = command.ExecuteReader
+        Using reader As OleDbDataReader = command.ExecuteReader
         While reader.Read
             ' Rows with no Key are skipped and never take part in a lookup.
             If Not IsDBNull(reader.Item("Key")) Then
@@ -97,6 +97,8 @@ Public Class FixedMaxAndChargelessLength
                 _dataDic.Add(wkey, data)
             End If
         End While
+        End Using
+        End Using
     End Sub
 
     ''' <summary>
