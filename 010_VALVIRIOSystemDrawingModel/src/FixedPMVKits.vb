@@ -140,6 +140,7 @@ Public Class FixedPMVKit
         _capacity = FixedDatas.ReadFixedDataDecimal(dt, dr, "Capacity", Decimal.Zero)
         _typeName = FixedDatas.ReadFixedDataString(dt, dr, "TypeName", "")
         _model = FixedDatas.ReadFixedDataString(dt, dr, "Model", "")
+        _hideFlag = FixedDatas.ReadFixedDataBoolean(dt, dr, "HideFlag", False)
         _imageName = FixedDatas.ReadFixedDataString(dt, dr, "ImageName", "")
         _descriptionTextID = FixedDatas.ReadFixedDataInteger(dt, dr, "DescriptionTextID", 0)
         _description = FixedDatas.ReadFixedDataString(dt, dr, "Description", "")
