@@ -331,7 +331,7 @@ Partial Public Class AutoTubing
                 MessageBox.Show(ResourceUtility.GetInstance().GetString("D0055M0018"), Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Return ret
             End If
-            RemoveExistingTube(iuY.Select(Function(idu As KeyValuePair(Of Double, IndoorUnit)) idu.Value))
+            RemoveExistingTube(iuX.Select(Function(idu As KeyValuePair(Of Double, IndoorUnit)) idu.Value))
             ret = FlowSelectorAutoTubing_Vertical(fs, iuX)
         ElseIf fs.Direction = FlowSelectorDirectionKeys.right OrElse fs.Direction = FlowSelectorDirectionKeys.left Then
             ' A horizontal layout needs a distinct Y for each unit, since units are matched to
