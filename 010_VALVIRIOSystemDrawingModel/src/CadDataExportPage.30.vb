@@ -377,7 +377,7 @@ Partial Public Class CadDataExportPage
                                         ' different line from the one being arranged. Nodes never
                                         ' placed through Add are not in the map and are not
                                         ' counted.
-                                        If ConvertValue.RoundDown(p.X / CadDataExportPage.ConstructionParam.LineIndoorUnitCount, 0) + 1 <> lineNum Then
+                                        If ConvertValue.RoundUp(p.X / CadDataExportPage.ConstructionParam.LineIndoorUnitCount, 0) <> lineNum Then
                                             result(lineNum) += 1
                                         End If
                                     End If
@@ -391,7 +391,7 @@ Partial Public Class CadDataExportPage
                                         For Each node In CadUnitLinkTree.GetNonTubeInItemList(b.BranchItems(i2))
                                             If _sysItemPointDic.ContainsKey(node) Then
                                                 Dim p = _sysItemPointDic(node)
-                                                If ConvertValue.RoundDown(p.X / CadDataExportPage.ConstructionParam.LineIndoorUnitCount, 0) + 1 <> lineNum Then
+                                                If ConvertValue.RoundUp(p.X / CadDataExportPage.ConstructionParam.LineIndoorUnitCount, 0) <> lineNum Then
                                                     result(lineNum) += 1
                                                 End If
                                             End If
