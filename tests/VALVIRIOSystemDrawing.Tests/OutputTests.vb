@@ -755,6 +755,8 @@ Public Class OutputTests
         _program.DropFromToolBox(3, 650, 350)
         ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
         _program.Control(Of Object)("_autoTubeRibbonButton").PerformClick()
+        Dim branches = System.Branches.Cast(Of Branch)().Where(Function(b) b.Master IsNot Nothing).Select(Function(b) CStr(b.Master.ModelName)).ToList()
+        Assert.NotEmpty(branches)
         Dim folder = Path.Combine(_program.UserFolder, "cad")
         Directory.CreateDirectory(folder)
         Run("_cadOutButton", Function(f)
@@ -781,6 +783,11 @@ Public Class OutputTests
         Assert.Contains(Resource("D0002M0004"), _messages)
         Dim schematic = UnitDxfConverter.CreateDxfShapePage(Assert.Single(Directory.GetFiles(folder, "*_Drawing.dxf"), Function(f) Not f.Contains("_Ventilators_")), New SdoRoot())
         Assert.Equal(2, schematic.Shapes.OfType(Of SdoTextShape)().Count(Function(t) t.Text = "DXV-056"))
+        ' With the document's ShowBranchName on (its default), the branch's comment names it, as on
+        ' screen, and the branch itself adds no second label.
+        For Each name In branches
+            Assert.Equal(branches.Where(Function(b) b = name).Count(), schematic.Shapes.OfType(Of SdoTextShape)().Count(Function(t) t.Text = name))
+        Next
         Dim wiring = UnitDxfConverter.CreateDxfShapePage(Assert.Single(Directory.GetFiles(folder, "*_" & System.Text & "_Wiring_1.dxf")), New SdoRoot())
         ' Two breakers: the outdoor unit's and the one of the indoor units' shared power line.
         Assert.Equal(2, wiring.Shapes.OfType(Of SdoTextShape)().Count(Function(t) t.Text = "B"))
