@@ -382,10 +382,10 @@ Public Class CalcR32RefrigerantInfo
             End If
 
             ' 0 stands for "not set", so the first unit's value is always taken. A unit
-            ' without a coefficient sets the running value back to 0, after which the next
-            ' unit's value is taken. isSetted marks the unit whose value is now current, and
-            ' only that unit's piping and hot water module flag are checked below.
-            If Me._calcCoef = 0 OrElse coef < Me._calcCoef Then
+            ' without a coefficient leaves the running value as it is. isSetted marks the unit
+            ' whose value is now current, and only that unit's piping and hot water module flag
+            ' are checked below.
+            If coef <> 0 AndAlso (Me._calcCoef = 0 OrElse coef < Me._calcCoef) Then
                 Me._calcCoef = coef
 
                 If unit.IsHotWaterModule Then
@@ -403,7 +403,7 @@ Public Class CalcR32RefrigerantInfo
 
             ' Same rule for the GG104 coefficient, tracked on its own; it does not drive the
             ' piping check.
-            If Me._calcCoefGG104 = 0 OrElse coefGG104 < Me._calcCoefGG104 Then
+            If coefGG104 <> 0 AndAlso (Me._calcCoefGG104 = 0 OrElse coefGG104 < Me._calcCoefGG104) Then
                 Me._calcCoefGG104 = coefGG104
             End If
 
