@@ -176,7 +176,7 @@ Partial Public Class CalculationActualCapacity
                 iuResultHeat.E_室内温度 = iu.Temperature.DB.Heating
                 iuResultHeat.室内温度Factor = 1
                 iuResultHeat.室内温度FactorOrg = 1
-                iuResultHeat.室内乾球温度 = iu.Temperature.DB.Cooling
+                iuResultHeat.室内乾球温度 = iu.Temperature.DB.Heating
                 iuResultHeat.室内相対湿度 = iu.Temperature.RH.Cooling
                 iuResultHeat.Fan補正設定 = iu.FanSpeed
                 iuResultHeat.FanFactor = iu.FanSpeedDetail.Heat.Factor(iu.FanSpeed)
