@@ -378,7 +378,7 @@ Partial Public Class CalculationActualCapacity
                 rHeat.室内外機器名称 = ""
                 rHeat.室内機形名 = ""
             End If
-            rHeat.室内乾球温度 = iu.Temperature.DB.Cooling
+            rHeat.室内乾球温度 = iu.Temperature.DB.Heating
             rHeat.室内相対湿度 = iu.Temperature.RH.Cooling
             rHeat.Fan補正設定 = iu.FanSpeed
             rHeat.FanFactor = iu.FanSpeedDetail.Heat.Factor(iu.FanSpeed)
