@@ -10,10 +10,11 @@ Public Class FixedSolenoidValves
         ' Every row becomes an item keyed by its Key column, added in the order the reader
         ' returns them.
         Dim cm As New OleDb.OleDbCommand("SELECT * FROM [冷暖切替ユニット]", cn)
-        Dim dr As OleDb.OleDbDataReader = cm.ExecuteReader
+        Using dr As OleDb.OleDbDataReader = cm.ExecuteReader
         While dr.Read = True
             Me.Add(CInt(dr("Key"))).ReadField(dr)
         End While
+        End Using
     End Sub
 #End Region
 
