@@ -83,10 +83,11 @@ Public Class FixedTubes
 
     Public Sub New(ByVal cn As OleDb.OleDbConnection)
         Dim cm As New OleDb.OleDbCommand("SELECT * FROM [配管サイズテーブル]", cn)
-        Dim dr As OleDb.OleDbDataReader = cm.ExecuteReader
+        Using dr As OleDb.OleDbDataReader = cm.ExecuteReader
         While dr.Read = True
             Me.Add(CInt(dr("Key"))).ReadField(dr)
         End While
+        End Using
     End Sub
 
     ''' <summary>
