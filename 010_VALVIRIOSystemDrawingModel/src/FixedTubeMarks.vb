@@ -27,13 +27,14 @@ Public Class FixedTubeMarks
     ''' </summary>
     Public Sub New(ByVal cn As System.Data.OleDb.OleDbConnection)
         Dim cmd As New System.Data.OleDb.OleDbCommand("SELECT * FROM [配管記号]", cn)
-        Dim dr As System.Data.OleDb.OleDbDataReader = cmd.ExecuteReader
+        Using dr As System.Data.OleDb.OleDbDataReader = cmd.ExecuteReader
 
         While dr.Read
 
             ReadField(dr)
 
         End While
+        End Using
     End Sub
 
     Private Sub ReadField(ByVal dr As System.Data.OleDb.OleDbDataReader)
