@@ -11,10 +11,11 @@ Public Class FixedWiringInformations
 
     Public Sub New(ByVal cn As OleDbConnection)
         Dim cmd As New OleDbCommand("SELECT * FROM [" & _tableName & "]", cn)
-        Dim dr As OleDbDataReader = cmd.ExecuteReader
+        Using dr As OleDbDataReader = cmd.ExecuteReader
         While dr.Read
             Me.Add(CInt(dr("Key"))).ReadField(dr)
         End While
+        End Using
 
         '' 配線径に関する情報を分類しておく。
         Dim elem As FixedWiringInformation
