@@ -67,14 +67,13 @@ Public Class SeasonalPowerTests
     End Sub
 
     ''' <summary>
-    ''' Weekdays from first up to the day before last on which an hour of Berlin's weather file
-    ''' meets hit.
+    ''' Weekdays from first through last on which an hour of Berlin's weather file meets hit.
     ''' </summary>
     Private Shared Function WeatherDays(first As Date, last As Date, hit As Func(Of Decimal, Boolean)) As Integer
         Dim hours = File.ReadAllLines(Path.Combine(Application.StartupPath, "WeatherData", "WeatherData_EU_Germany_Berlin.csv")).
             Select(Function(l) l.Split(";"c)).
             ToLookup(Function(p) p(0).Substring(0, 5), Function(p) Decimal.Parse(p(1), CultureInfo.InvariantCulture))
-        Return Enumerable.Range(0, (last - first).Days).Select(Function(i) first.AddDays(i)).
+        Return Enumerable.Range(0, (last - first).Days + 1).Select(Function(i) first.AddDays(i)).
             Count(Function(d) d.DayOfWeek <> DayOfWeek.Saturday AndAlso d.DayOfWeek <> DayOfWeek.Sunday AndAlso
                               hours(d.ToString("MM/dd", CultureInfo.InvariantCulture)).Any(hit))
     End Function
