@@ -260,6 +260,35 @@ Public Class ModelTests
         Assert.Equal(R32SafetyMeasurements.PumpDown, room.R32Safety)
     End Sub
 
+    ''' <summary>
+    ''' The same room with the individual measure chosen in the rooms grid: it stays chosen when the system
+    ''' properties are opened and confirmed again, and stays the room's measure.
+    ''' </summary>
+    <Fact>
+    Public Sub RoomIndividualSafetyMeasureChosenInTheRoomsGridIsKeptOnReopening()
+        _program.NewDragAndDropProject(Function(d) d.Is3way)
+        _program.DropFromToolBox(0, 300, 100)
+        _program.DropFromToolBox(1, 150, 350)
+        ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
+        _program.Control(Of Object)("_autoTubeRibbonButton").PerformClick()
+        Dim room = RoomOf("Small", 10D, 25D, System.IndoorUnits.Cast(Of IndoorUnit)().Single())
+        Dim shown As New List(Of Integer)
+        For Each choice In {0, -1}
+            ProgramUnderTest.WhenShown(Of FileProperty)(
+                Sub(dialog)
+                    Dim grid = ProgramUnderTest.Field(Of C1FlexGrid)(dialog, "_roomsGrid")
+                    Dim row = Enumerable.Range(grid.Rows.Fixed, grid.Rows.Count - grid.Rows.Fixed).Single(Function(r) CStr(grid(r, 2)) = "Small")
+                    If choice >= 0 Then grid(row, 28) = choice
+                    shown.Add(CInt(grid(row, 28)))
+                    ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
+                End Sub)
+            _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_systemRibbonButton").PerformClick()
+        Next
+
+        Assert.Equal({0, 0}, shown)
+        Assert.Equal(R32SafetyMeasurements.Individual, room.R32Safety)
+    End Sub
+
     <Fact>
     Public Sub R454BChargeFollowsTheChosenStandard()
         PlaceUnitsAndPipe(RefrigerantTypeKeys.R454B)
