@@ -341,8 +341,10 @@ Partial Public Class FileProperty
                     max = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, max)
 
                     If newValue < min Then
+                        newValue = min
                         _roomsGrid.Item(e.Row, e.Col) = min
                     ElseIf max < newValue Then
+                        newValue = max
                         _roomsGrid.Item(e.Row, e.Col) = max
                     End If
                     If Me._calcTemp IsNot Nothing AndAlso Not Me._dataLoading Then
@@ -371,8 +373,10 @@ Partial Public Class FileProperty
                     ' RH limits are compared as returned. Only temperature limits go through
                     ' BaseUnitToUnit.
                     If newValue < min Then
+                        newValue = min
                         _roomsGrid.Item(e.Row, e.Col) = min
                     ElseIf max < newValue Then
+                        newValue = max
                         _roomsGrid.Item(e.Row, e.Col) = max
                     End If
 
@@ -432,8 +436,10 @@ Partial Public Class FileProperty
                     max = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, max)
 
                     If newValue < min Then
+                        newValue = min
                         _roomsGrid.Item(e.Row, e.Col) = min
                     ElseIf max < newValue Then
+                        newValue = max
                         _roomsGrid.Item(e.Row, e.Col) = max
                     End If
 
@@ -465,8 +471,10 @@ Partial Public Class FileProperty
                     max = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, max)
 
                     If newValue < min Then
+                        newValue = min
                         _roomsGrid.Item(e.Row, e.Col) = min
                     ElseIf max < newValue Then
+                        newValue = max
                         _roomsGrid.Item(e.Row, e.Col) = max
                     End If
 
