@@ -62,7 +62,7 @@ Partial Public Class MainWindow
         If Not (_activeSystem.Product = GlobalModule.ProductEnum.IMS) Then
             Return
         End If
-        Dim dg As New IMS_Selection(_activeSystem)
+        Using dg As New IMS_Selection(_activeSystem)
         If dg.ShowDialog(Me) = System.Windows.Forms.DialogResult.OK Then
             ' The selection is cleared before the combination is redrawn. Tubing runs after the
             ' combination is drawn.
@@ -77,6 +77,7 @@ Partial Public Class MainWindow
             _sdoActivePage.Draw()
             _sdoActivePage.ActionMode = SdoActionModes.選択
         End If
+        End Using
     End Sub
 
     Private Sub _IMSLabel_Click(sender As Object, e As EventArgs) Handles _IMSLabel.Click
