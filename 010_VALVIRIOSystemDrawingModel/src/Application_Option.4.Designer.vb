@@ -265,6 +265,7 @@ Partial Class Application_Option
                 _60HzRadioBtn.Visible = False
             Case has60Hz AndAlso Not has50Hz
                 _cycleType = CycleTypeKey.Only60
+                _50HzRadioBtn.Visible = False
                 _60HzRadioBtn.Location = _50HzRadioBtn.Location
                 _60HzRadioBtn.Visible = True
         End Select
