@@ -509,6 +509,36 @@ Public Class ProjectTests
     End Sub
 
     ''' <summary>
+    ''' System Properties ▸ Rooms: a room's cooling WB, then DB, put in above its range is taken as its maximum, and the
+    ''' humidity shown beside it is the one of that maximum, as for a room given the maximum itself (it was worked out
+    ''' from the value put in, over the one of the maximum).
+    ''' </summary>
+    <Fact>
+    Public Sub RoomCoolingTemperatureAboveItsRangeGivesTheHumidityOfItsMaximum()
+        _program.NewDragAndDropProject()
+        Dim maximums As New List(Of Decimal)
+        Dim humidities As New List(Of Decimal)
+        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog)
+                                                        Dim grid = ProgramUnderTest.Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(dialog, "_roomsGrid")
+                                                        ProgramUnderTest.Field(Of TabControl)(dialog, "_propertyTab").SelectedTab = ProgramUnderTest.Field(Of TabPage)(dialog, "_roomTabPage")
+                                                        Dim column = Function(caption As String) Enumerable.Range(0, grid.Cols.Count).First(Function(c) (CStr(grid(grid.Rows.Fixed - 1, c)) & "").StartsWith(caption))
+                                                        Press(dialog, "_newRoomButton")
+                                                        Press(dialog, "_newRoomButton")
+                                                        Dim first = grid.Rows.Count - 2
+                                                        For Each caption In {"WB", "DB"}
+                                                            grid(first, column(caption)) = 99D
+                                                            maximums.Add(CDec(grid(first, column(caption))))
+                                                            grid(first + 1, column(caption)) = maximums.Last()
+                                                            humidities.AddRange({CDec(grid(first, column("RH"))), CDec(grid(first + 1, column("RH")))})
+                                                        Next
+                                                        Press(dialog, "_cancelButton")
+                                                    End Sub)
+        Click("_systemRibbonButton")
+        Assert.All(maximums, Sub(m) Assert.True(m < 99D))
+        Assert.Equal({humidities(1), humidities(3)}, {humidities(0), humidities(2)})
+    End Sub
+
+    ''' <summary>
     ''' System Properties ▸ Rooms of a project in °F: a room exported to a Floors and Rooms workbook imports back
     ''' (its area, volume and load cells were checked against limits overflowing in °F).
     ''' </summary>
