@@ -423,6 +423,25 @@ Public Class UnitTests
         Assert.All(units, Sub(u) Assert.Equal(String.Empty, u.GroupName))
     End Sub
 
+    ''' <summary>Two units of one group side by side in a row are joined by one wire between them in the wiring view (each got a stub of its own, as if a unit stood between them).</summary>
+    <Fact>
+    Public Sub GroupOfTwoUnitsInARowIsWiredStraightAcross()
+        Drop(Of FixedOutdoorUnit)(200, 100)
+        Drop(Of FixedIndoorUnit)(150, 300)
+        Drop(Of FixedIndoorUnit)(400, 300)
+        Dim view = Sub(name As String) _program.Control(Of C1.Win.C1Ribbon.RibbonToggleButton)(name).PerformClick()
+        view("_wireViewRibbonToggleButton")
+        For Each iu As IndoorUnit In System.IndoorUnits
+            _program.Page.Selection.Add(iu.Shape)
+        Next
+        _program.MenuItem("_setGroupControlMenuItem")
+        view("_pipeViewRibbonToggleButton")
+        view("_wireViewRibbonToggleButton")
+        Dim pins = System.IndoorUnits.Cast(Of IndoorUnit)().Select(Function(u) u.Shape.Pin.ToPoint()).OrderBy(Function(p) p.X).ToList()
+        Assert.Contains(System.SdoPage.Shapes.OfType(Of SdoPolylineShape)(), Function(l) l.Vertexes.Count = 2 AndAlso
+            l.Vertexes.Item(0).X = pins(0).X + 40 AndAlso l.Vertexes.Item(1).X = pins(1).X - 40 AndAlso l.Vertexes.Item(1).Y = pins(1).Y - 40)
+    End Sub
+
     ''' <summary>A ventilator heading a group keeps it past an indoor unit's property dialog: a second ventilator's Follower list offers it.</summary>
     <Fact>
     Public Sub VentilatorGroupOutlivesAnIndoorUnitPropertyDialog()
