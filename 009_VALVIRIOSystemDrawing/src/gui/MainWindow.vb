@@ -76,8 +76,8 @@ Partial Public Class MainWindow
                 Dim scaleX = newWidth / BackGroundImage.Shape.Width
                 BackGroundImage.Shape.ChangeScale(BackGroundImage.Shape.Pin, scaleX, scaleY)
             End If
+            BackGroundImage.Shape.Refresh()
         End If
-        BackGroundImage.Shape.Refresh()
         _sdoActivePage.Draw()
     End Sub
     '2015.08.04 ADD END Background Image Resize by Keyboard
@@ -134,9 +134,9 @@ Partial Public Class MainWindow
                 newPos.YPosition = yPos
                 BackGroundImage.ShapePosition = newPos
             End If
+            BackGroundImage.Shape.Refresh()
         End If
 
-        BackGroundImage.Shape.Refresh()
         _sdoActivePage.Draw()
     End Sub
 #End Region
@@ -786,6 +786,7 @@ Partial Public Class MainWindow
         Dim id As New InstDiaglam(_root)
         id.StartPosition = FormStartPosition.CenterScreen
         id.ShowDialog(Me)
+        id.Dispose()
     End Sub
 
 #End Region
@@ -833,6 +834,7 @@ Partial Public Class MainWindow
                     _sdoWrapper.SetRefreshFlg_ErrorList(True)
                     _sdoWrapper.AfterEditProcedure(False)
                 End If
+                f.Dispose()
 
             End If
 
