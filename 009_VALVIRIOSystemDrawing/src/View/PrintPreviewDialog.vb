@@ -45,6 +45,7 @@ Partial Public Class PrintPreviewDialog
 
     Private _pageImagePathDic As New Dictionary(Of Integer, String)
     Private _currentPageNumber As Integer = 0
+    Private _pageImage As Image = Nothing
 
     Private Property GenerateTempDirPath As String = Nothing
     Private Property GenerateTempPdfPath As String = Nothing
@@ -89,6 +90,7 @@ Partial Public Class PrintPreviewDialog
             IO.Directory.CreateDirectory(Me.GenerateTempDirPath)
             IO.File.Delete(tempFilePath)
         Catch ex As Exception
+            Return False
         End Try
         Me.GenerateTempPdfPath = IO.Path.Combine(Me.GenerateTempDirPath, outputFileTitle & ".pdf")
         ' A False result makes me_Shown close the dialog. The same PDF path is later used for
@@ -123,6 +125,10 @@ Partial Public Class PrintPreviewDialog
             printDoc.Dispose()
             printDoc = Nothing
         End If
+        If Not IsNothing(_pageImage) Then
+            _pageImage.Dispose()
+            _pageImage = Nothing
+        End If
     End Sub
     ''' <summary>
     ''' 該当ページのドキュメント取得
@@ -155,6 +161,7 @@ Partial Public Class PrintPreviewDialog
             Catch ex As Exception
             End Try
         End If
+        _pageImage = pageImage
         Return Me.ImageToPrintDocument(pageImage)
     End Function
     ''' <summary>
@@ -331,6 +338,10 @@ Partial Public Class PrintPreviewDialog
             Catch ex As Exception
             End Try
         Next
+        If Not Me.PdfDocument Is Nothing Then
+            Me.PdfDocument.Dispose()
+            Me.PdfDocument = Nothing
+        End If
         Try
             If IO.Directory.Exists(Me.GenerateTempDirPath) Then
                 IO.Directory.Delete(Me.GenerateTempDirPath, True)
