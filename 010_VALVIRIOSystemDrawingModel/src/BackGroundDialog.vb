@@ -465,10 +465,10 @@ Public Class BackGroundDialog
             _undoToolStripButton.Enabled = _sdoActivePage.CanUndo()
             _redoToolStripButton.Enabled = _sdoActivePage.CanRedo()
             _deleteToolStripButton.Enabled = _sdoActivePage.CanDelete()
-            _imageSizeAdjustmentGroupBox.Enabled = False
-            _isSetBackGround = False
-            _transparencyNumericUpDown.Enabled = False
-            _transparencyTrackBar.Enabled = False
+            _isSetBackGround = CheckExistBackgroundImage()
+            _imageSizeAdjustmentGroupBox.Enabled = _isSetBackGround
+            _transparencyNumericUpDown.Enabled = _isSetBackGround
+            _transparencyTrackBar.Enabled = _isSetBackGround
         End If
 
     End Sub
@@ -737,9 +737,9 @@ Public Class BackGroundDialog
     Private Sub SdoActivePage_ShapeEditHandleMoving(sender As Object, e As SdoCancelShapeEditHandleEventArgs)
         Dim shapeMinValue As Double = -99999.9999
         Dim shapeMaxValue As Double = 99999.9999
-        ' Ratios below 0.1, the minimum of the magnification fields, or above 99999.9999 are
-        ' refused while dragging, so ShapeEditHandleMoved can write them back into the fields.
-        If (0.1 > e.Shape.Width / _imageWidth OrElse shapeMaxValue < e.Shape.Width / _imageWidth OrElse 0.1 > e.Shape.Height / _imageHeight OrElse _
+        ' An image's ratios below 0.1, the minimum of the magnification fields, or above 99999.9999
+        ' are refused while dragging, so ShapeEditHandleMoved can write them back into the fields.
+        If e.Shape.ShapeType = SdoShapeTypes.イメージ AndAlso (0.1 > e.Shape.Width / _imageWidth OrElse shapeMaxValue < e.Shape.Width / _imageWidth OrElse 0.1 > e.Shape.Height / _imageHeight OrElse _
                 shapeMaxValue < e.Shape.Height / _imageHeight) Then
             e.Cancel = True
         End If
@@ -1827,8 +1827,8 @@ Public Class BackGroundDialog
     ''' <remarks></remarks>
     Private Function UpdateOfBrightness(brightnessValue As Integer) As Boolean
         ' Redraws the background image shape's tiles from _divideImage with the given brightness.
-        ' Returns False only when the original file exists but cannot be loaded; a missing file
-        ' returns True and nothing is redrawn.
+        ' Returns False when the original file exists but cannot be loaded, or when the tiles
+        ' cannot be redrawn; a missing file returns True and nothing is redrawn.
         Dim isException As Boolean = False
 
         '関数の中で_divideImageを一時使用しており、先に一時使用した場合解放してから処理を行っている
@@ -1859,7 +1859,9 @@ Public Class BackGroundDialog
             For Each shape As SdoShape In _sdoActivePage.Shapes
                 If shape.LayerKey = _layerKey AndAlso shape.ShapeType = SdoShapeTypes.イメージ Then
                     Dim imageShape As SdoImageShape = shape
-                    SetDevideImage(imageShape.DivideImage, _divideImage, brightnessValue)
+                    If imageShape.DivideImage IsNot Nothing AndAlso SetDevideImage(imageShape.DivideImage, _divideImage, brightnessValue) Is Nothing Then
+                        isException = True
+                    End If
                     imageShape.Refresh()
                     _sdoActivePage.Saved = False
                     ' Only the first image shape on the current background layer is updated.
@@ -1904,6 +1906,7 @@ Public Class BackGroundDialog
                         g.Clear(Color.White)
                         g.DrawImage(originBmp, New Rectangle(0, 0, originBmp.Width, originBmp.Height), 0, 0, originBmp.Width, _
                                     originBmp.Height, GraphicsUnit.Pixel, m)
+                        m.Dispose()
 
                     End Using
                     i += 1
