@@ -3296,8 +3296,8 @@ Public Class UnitPricing
     End Function
 
     ''' <summary>
-    ''' OpenWrite does not truncate an existing file, so the probe leaves it unchanged. Only an
-    ''' IOException marks the file unwritable.
+    ''' OpenWrite does not truncate an existing file, so the probe leaves it unchanged. An
+    ''' IOException or UnauthorizedAccessException marks the file unwritable.
     ''' </summary>
     Public Function IsFileWrite(filePath As String) As Boolean
         Dim result As Boolean = True
@@ -3307,6 +3307,8 @@ Public Class UnitPricing
             Try
                 fStream = File.OpenWrite(filePath)
             Catch ex As IOException
+                result = False
+            Catch ex As UnauthorizedAccessException
                 result = False
             Catch
             End Try
