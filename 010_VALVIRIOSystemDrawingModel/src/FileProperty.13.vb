@@ -579,8 +579,8 @@ Partial Public Class FileProperty
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function IsFileWrite(ByVal filePath As String) As Boolean
-        ' Only an IOException marks the file as not writable. Any other exception is swallowed
-        ' and leaves the result True.
+        ' An IOException or UnauthorizedAccessException marks the file as not writable. Any other
+        ' exception is swallowed and leaves the result True.
         Dim isWritable As Boolean = True
 
         If System.IO.File.Exists(filePath) Then
@@ -590,6 +590,8 @@ Partial Public Class FileProperty
                 ' again right away, so the check leaves the file unchanged.
                 fi = System.IO.File.OpenWrite(filePath)
             Catch ex As IO.IOException
+                isWritable = False
+            Catch ex As UnauthorizedAccessException
                 isWritable = False
             Catch ex As Exception
             End Try
