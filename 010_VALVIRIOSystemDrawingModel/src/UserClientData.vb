@@ -1508,9 +1508,9 @@ Public Class UserClientData
     End Function
 
     ''' <summary>
-    ''' An IOException on opening for writing marks the file unwritable. A missing file returns
-    ''' True, and exceptions other than IOException, such as UnauthorizedAccessException, leave it
-    ''' True. OpenWrite on an existing file does not truncate it.
+    ''' An IOException or UnauthorizedAccessException on opening for writing marks the file
+    ''' unwritable. A missing file returns True, and other exceptions leave it True. OpenWrite on
+    ''' an existing file does not truncate it.
     ''' </summary>
     Public Function IsFileWrite(filePath As String) As Boolean
         Dim result As Boolean = True
@@ -1522,6 +1522,9 @@ Public Class UserClientData
                 fs = File.OpenWrite(filePath)
 
             Catch ex As IOException
+                result = False
+
+            Catch ex As UnauthorizedAccessException
                 result = False
 
             Catch ex As Exception
