@@ -372,6 +372,46 @@ Public Class ToolsTests
         Assert.InRange(office.FreshAir.RH.Cooling, 50D, 70D)
         Assert.Equal(_program.AppConfig.Internal.DB.Cooling * 9 / 5 + 32, newCoolingDB)
     End Sub
+
+    ''' <summary>
+    ''' A profile workbook with a temperature emptied in Excel is refused with one message, and the profiles stay as
+    ''' they were instead of taking the emptied temperature as 0.
+    ''' </summary>
+    <Fact>
+    Public Sub TemperatureProfilesWorkbookWithAnEmptiedTemperatureIsNotImported()
+        Dim book = Path.Combine(_program.UserFolder, "profiles-emptied.xlsx")
+        Dim messages As New List(Of String)
+        Dim office As DesignCondition = Nothing
+        Dim profiles = _program.AppConfig.DesignConditions
+        With profiles.Add()
+            .Name = "Office summer"
+            .FreshAir.DB.Cooling = 33D
+        End With
+        ProgramUnderTest.WhenShown(Of Application_Option)(Sub(dialog)
+                                                              Ctl(Of TabControl)(dialog, "_mainTabControl").SelectedTab = Ctl(Of TabPage)(dialog, "_tempretureTabPage")
+                                                              WhenPathAsked(book)
+                                                              AnsweringMessages(DialogResult.No, Sub() Ctl(Of Button)(dialog, "_exportButton").PerformClick())
+                                                              ' The profile's fresh air cooling DB (column 10 of its row, the first, 7) emptied in the workbook.
+                                                              Dim edit As New Belnedex.ExBook.EC.ReportBook(book, Path.GetFileName(book))
+                                                              edit.Open()
+                                                              For Each sheet In edit.ExBook.Sheets.Cast(Of Belnedex.ExBook.EC.ExSheet)().Where(Function(sh) "Office summer".Equals(sh.GetValueByAddress(7, 1)))
+                                                                  sheet.SetValueByAddress(7, 10, Nothing)
+                                                              Next
+                                                              edit.SaveAs(_program.UserFolder)
+                                                              edit.Close()
+                                                              WhenPathAsked(book)
+                                                              AnsweringMessages(DialogResult.OK, Sub() Ctl(Of Button)(dialog, "_importButton").PerformClick(), messages)
+                                                              office = Ctl(Of DesignConditions)(dialog, "_activeDesignConditions").Cast(Of DesignCondition)().Single(Function(d) d.Name = "Office summer")
+                                                              Ctl(Of Button)(dialog, "_cancelButton").PerformClick()
+                                                          End Sub)
+        Try
+            Ribbon("_appSettingButton").PerformClick()
+        Finally
+            profiles.Clear()
+        End Try
+        Assert.Equal({MultiLanguageUtility.ResourceUtility.GetInstance().GetString("D0061M0002")}, messages)
+        Assert.Equal(33D, office.FreshAir.DB.Cooling)
+    End Sub
 #End Region
 
 #Region "Client data"
