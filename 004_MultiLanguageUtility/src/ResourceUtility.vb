@@ -204,7 +204,7 @@ Public Class ResourceUtility
             If mutexAxisLimit Then
                 myMutex.ReleaseMutex()
             End If
-            myMutex.Close()
+            If myMutex IsNot Nothing Then myMutex.Close()
         End Try
     End Sub
 
