@@ -232,6 +232,24 @@ Public Class CentralControlTests
     End Sub
 
     ''' <summary>
+    ''' The manager's address table keeps its rows' relay interface address (none, 0, where its group
+    ''' has no relay interface) when its Address Setting is opened again: the line number stays out of it.
+    ''' </summary>
+    <Fact>
+    Public Sub ReopenedAddressSettingKeepsTheRelayInterfaceAddress()
+        Dim system = _program.Control(Of TubingSystem)("_activeSystem")
+        ShowTab("Central Controls")
+        Dim manager = _program.DropController(2, ThumbnailOf(system))
+        Dim unit = system.IndoorUnits.First
+        For Each time In {1, 2}
+            Assert.Contains("_addressSettingMenuItem", _program.RightClick(manager.ImageShape))
+            MenuItem(Of AddressSettingDialog)("_addressSettingMenuItem", Sub(dialog) Return)
+        Next
+        Dim items = ProgramUnderTest.Field(Of List(Of ControllerAddressItems))(Central, "_controllerAddress")(manager.AddressKey)
+        Assert.Equal("0", items.Single(Function(a) a.LinkedObject Is unit).RelayInterfaceAddress)
+    End Sub
+
+    ''' <summary>
     ''' Relay interfaces of two systems selected together are joined with RS485; two thumbnails
     ''' selected together go onto one TCC link.
     ''' </summary>
