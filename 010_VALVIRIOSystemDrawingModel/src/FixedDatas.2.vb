@@ -201,7 +201,7 @@ Partial Public Module FixedDatas
       If mtxHasHandle = True Then
         mtx.ReleaseMutex()  'ミューテックスを手放す。
       End If
-      mtx.Close() 'ミューテックスを手放す。
+      If mtx IsNot Nothing Then mtx.Close() 'ミューテックスを手放す。
     End Try
 
     ' LoadEnd becomes True even when loading threw, because the Catch above swallows every

@@ -650,7 +650,7 @@ Partial Public Module FixedDatas
             If (entered) Then
                 mtx.ReleaseMutex()
             End If
-            mtx.Close()
+            If mtx IsNot Nothing Then mtx.Close()
         End Try
 
     End Sub
