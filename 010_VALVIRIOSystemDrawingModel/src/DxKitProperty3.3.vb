@@ -744,7 +744,7 @@ Partial Public Class DxKitProperty3
         'インナーラインの内径表示
         Dim idTxt As String = _dxKit.GetDxInnerTubeText(innerMark, _document, "", True)
         sz1 = g.MeasureString(idTxt, _dxFont, _pictBox.Width, sfNear)
-        Dim pos3 As New Point(btnX + _tubeButtons(innerMark).Width - (sz1.Width + 2), btnY - 8)
+        Dim pos3 As New Point(btnX + _tubeButtons(innerMark).Width / dpiRate - (sz1.Width + 2), btnY - 8)
         g.DrawString(idTxt, _dxFont, Brushes.Black, pos3, sfNear)
 
         ' The reducers are drawn after the lines so they cover the line ends. The offsets -10/-6
@@ -784,6 +784,7 @@ Partial Public Class DxKitProperty3
 
         ' Restores the transform saved before scaling.
         g.Transform = transMatrix
+        transMatrix.Dispose()
         imgTCCReducer.Dispose()
         penGas.Dispose()
         penZero.Dispose()
