@@ -174,7 +174,7 @@ Partial Public Class DxKitProperty3
 
         Dim btnText As String = _dxKit.GetDxInnerTubeText(tccButtom, _document)
         textSize = g.MeasureString(btnText, _dxFont, _pictBox.Width, fmtOld)
-        Dim btnTextPos As New Point(tubeX + btn.Width - (textSize.Width + 2), tubeY - 8)
+        Dim btnTextPos As New Point(tubeX + btn.Width / dpiScale - (textSize.Width + 2), tubeY - 8)
         g.DrawString(btnText, _dxFont, Brushes.Black, btnTextPos, fmtRightHalf)
 
         Dim branchAhuStartX As Integer = lineStartX + 100
@@ -236,7 +236,7 @@ Partial Public Class DxKitProperty3
 
             btnText = _dxKit.GetDxInnerTubeText(tccButtom, _document)
             textSize = g.MeasureString(btnText, _dxFont, _pictBox.Width, fmtOld)
-            btnTextPos = New Point(tubeX + btn.Width - (textSize.Width + 2), tubeY - 8)
+            btnTextPos = New Point(tubeX + btn.Width / dpiScale - (textSize.Width + 2), tubeY - 8)
             g.DrawString(btnText, _dxFont, Brushes.Black, btnTextPos, fmtOld)
 
         Next
@@ -270,7 +270,7 @@ Partial Public Class DxKitProperty3
             g.DrawString(pipeText, _dxFont, TextBrush, textPos, fmtOld)
 
             btnText = _dxKit.GetDxInnerTubeText(tccButtom, _document)
-            btnTextPos = New Point(tubeX + btn.Width, tubeY - 8)
+            btnTextPos = New Point(tubeX + btn.Width / dpiScale, tubeY - 8)
             g.DrawString(btnText, _dxFont, Brushes.Black, btnTextPos, fmtRightHalf)
 
         Next
@@ -324,6 +324,7 @@ Partial Public Class DxKitProperty3
         End If
         ' Restores the transform saved at the start.
         g.Transform = oldTransform
+        oldTransform.Dispose()
         gasPen.Dispose()
         zeroPen.Dispose()
         noGasPen.Dispose()
@@ -472,7 +473,7 @@ Partial Public Class DxKitProperty3
 
         Dim btnText As String = _dxKit.GetDxInnerTubeText(tccButtom, _document)
         textSize = g.MeasureString(btnText, _dxFont, _pictBox.Width, fmtOld)
-        Dim btnTextPos As New Point(tubeX + btn.Width - (textSize.Width + 2), tubeY - 4)
+        Dim btnTextPos As New Point(tubeX + btn.Width / dpiScale - (textSize.Width + 2), tubeY - 4)
         g.DrawString(btnText, _dxFont, Brushes.Black, btnTextPos, fmtRightHalf)
 
         'Image connect Pipes
@@ -511,7 +512,7 @@ Partial Public Class DxKitProperty3
 
         btnText = _dxKit.GetDxInnerTubeText(tccButtom, _document)
         textSize = g.MeasureString(btnText, _dxFont, _pictBox.Width, fmtOld)
-        btnTextPos = New Point(tubeX + btn.Width - (textSize.Width + 2), tubeY - 4)
+        btnTextPos = New Point(tubeX + btn.Width / dpiScale - (textSize.Width + 2), tubeY - 4)
         g.DrawString(btnText, _dxFont, Brushes.Black, btnTextPos, fmtRightHalf)
 
         ' The incoming gas line has no button and is always drawn in the gas color.
@@ -576,7 +577,7 @@ Partial Public Class DxKitProperty3
 
             btnText = _dxKit.GetDxInnerTubeText(tccButtom, _document)
             textSize = g.MeasureString(btnText, _dxFont, _pictBox.Width, fmtOld)
-            btnTextPos = New Point(tubeX + btn.Width - (textSize.Width + 2), tubeY - 8)
+            btnTextPos = New Point(tubeX + btn.Width / dpiScale - (textSize.Width + 2), tubeY - 8)
             g.DrawString(btnText, _dxFont, Brushes.Black, btnTextPos, fmtOld)
 
         Next
@@ -603,7 +604,7 @@ Partial Public Class DxKitProperty3
 
             'Deploy text.
             pipeText = _unitset.BaseUnitToUnitWithUnitText(PhysicalUnitType.Length, _lengths(tccButtom))
-            textPos = New Point(tubeX + btn.Width, tubeY + 8)
+            textPos = New Point(tubeX + btn.Width / dpiScale, tubeY + 8)
 
             If _document.Properties.ShowPipeLength = False Then
                 pipeText = ""
@@ -611,7 +612,7 @@ Partial Public Class DxKitProperty3
             g.DrawString(pipeText, _dxFont, TextBrush, textPos, fmtOld)
 
             btnText = _dxKit.GetDxInnerTubeText(tccButtom, _document)
-            btnTextPos = New Point(tubeX + btn.Width, tubeY - 8)
+            btnTextPos = New Point(tubeX + btn.Width / dpiScale, tubeY - 8)
             g.DrawString(btnText, _dxFont, Brushes.Black, btnTextPos, fmtRightHalf)
         Next
 
@@ -667,12 +668,16 @@ Partial Public Class DxKitProperty3
 
         ' Restores the transform saved at the start.
         g.Transform = oldTransform
+        oldTransform.Dispose()
         gasPen.Dispose()
         gasPen2.Dispose()
         zeroPen.Dispose()
         noGasPen.Dispose()
         gasPen3.Dispose()
         liqPen3.Dispose()
+        fmtRightHalf.Dispose()
+        fmtOld.Dispose()
+        imgReducer.Dispose()
 
     End Sub
 
