@@ -212,7 +212,7 @@ Partial Public Class DxKitProperty3
             'Pipe name
             nameText = _dxKit.GetDxInnerTubeText(tubeMark, _document, "", True)
             meaSize = g.MeasureString(nameText, _dxFont, Me._pictBox.Width, sfNear)
-            nameLocation = New Point(X + _tubeButtons(tubeMark).Width - (meaSize.Width + 2), Y - 4)
+            nameLocation = New Point(X + _tubeButtons(tubeMark).Width / scalefactor - (meaSize.Width + 2), Y - 4)
             g.DrawString(nameText, _dxFont, System.Drawing.Brushes.Black, nameLocation, sf)
         Next
 
@@ -325,7 +325,7 @@ Partial Public Class DxKitProperty3
 
 
             meaSize = g.MeasureString(nameText, _dxFont, Me._pictBox.Width, sfNear)
-            nameLocation = New Point(X + _tubeButtons(innerMark).Width - (meaSize.Width + 2), Y - 8)
+            nameLocation = New Point(X + _tubeButtons(innerMark).Width / scalefactor - (meaSize.Width + 2), Y - 8)
             g.DrawString(nameText, _dxFont, System.Drawing.Brushes.Black, nameLocation, sfNear)
         Next
 
@@ -359,13 +359,13 @@ Partial Public Class DxKitProperty3
 
             'Pipe length
             meaText = _unitset.BaseUnitToUnitWithUnitText(PhysicalUnitType.Length, _lengths(innerMark), False, False)
-            meaPoint = New Point(X + _tubeButtons(innerMark).Width, Y + 8)
+            meaPoint = New Point(X + _tubeButtons(innerMark).Width / scalefactor, Y + 8)
             If Not _document.Properties.ShowPipeLength Then meaText = ""
             g.DrawString(meaText, _dxFont, brush, meaPoint, sfNear)
 
             'Pipe name
             nameText = _dxKit.GetDxInnerTubeText(innerMark, _document, "", True)
-            nameLocation = New Point(X + _tubeButtons(innerMark).Width, Y - 8)
+            nameLocation = New Point(X + _tubeButtons(innerMark).Width / scalefactor, Y - 8)
             g.DrawString(nameText, _dxFont, System.Drawing.Brushes.Black, nameLocation, sf)
         Next
 
@@ -418,9 +418,12 @@ Partial Public Class DxKitProperty3
         toAhuGas.Dispose()
         toAhuLiq.Dispose()
         image45ElbowTypeDown.Dispose()
+        sf.Dispose()
+        sfNear.Dispose()
 
         'Clear transform
         g.Transform = matrix
+        matrix.Dispose()
     End Sub
 #End Region
 
