@@ -473,6 +473,7 @@ Partial Public Class DxKitProperty3
 
         ' This restores the transform saved before scaling.
         g.Transform = oldm
+        oldm.Dispose()
 
     End Sub
 
