@@ -277,7 +277,17 @@ Partial Public Class DxKitProperty3
         SetTubeButton(g, DxInnerMark.TCTC4_Br1_to_Br2, New Point(tctcPoints(1).X - 16F / ratio, tctcPoints(1).Y - 50F / ratio), StringAlignment.Near)
         SetTubeButton(g, DxInnerMark.TCTC4_Br1_to_Br3, New Point(tctcPoints(2).X - 26F / ratio, tctcPoints(2).Y - 50F / ratio), StringAlignment.Near)
 
+        zeroPen.Dispose()
+        thickGasPen.Dispose()
+        zeroPenNarrow.Dispose()
+        thickLiqPenNarrow.Dispose()
+        thin.Dispose()
+        centerStringFormat.Dispose()
+        leftStringFormat.Dispose()
+        liqReducerImage.Dispose()
+        gasReducerImage.Dispose()
         g.Transform = oldm
+        oldm.Dispose()
 
     End Sub
 
