@@ -144,10 +144,9 @@ Public Class Ventilator
 
     Public ReadOnly Property FloorName As String
         Get
-            ' FloorName and RoomName read the field rather than Room, so they skip the key
-            ' check above.
-            If _room IsNot Nothing AndAlso _room.Floor IsNot Nothing Then
-                Return _room.Floor.FloorName
+            ' FloorName and RoomName read through Room, so they get the key check above.
+            If Room IsNot Nothing AndAlso Room.Floor IsNot Nothing Then
+                Return Room.Floor.FloorName
             End If
             Return ""
         End Get
@@ -155,8 +154,8 @@ Public Class Ventilator
 
     Public ReadOnly Property RoomName As String
         Get
-            If _room IsNot Nothing Then
-                Return _room.RoomName
+            If Room IsNot Nothing Then
+                Return Room.RoomName
             End If
             Return ""
         End Get
@@ -364,17 +363,18 @@ Public Class Ventilator
                 End If
             Next
             ' The search across the other tubing systems covers their IndoorUnits only, and it
-            ' uses Order rather than Key. Exit For leaves only the inner loop, so when several
-            ' other systems hold a matching header, the one visited last sets the value.
+            ' uses Order rather than Key. The first matching header found wins.
             If flag = False Then '追従機が別の系統に跨っているかもしれないのでさらに他の系統において親機を探す
                 For Each ts In _ownerCollection.TubingSystem.OwnerCollection
                     If Not ts Is _ownerCollection.TubingSystem Then
                         For Each item In ts.IndoorUnits
                             If item.GroupName = _groupName AndAlso item.GroupControl = GroupControlStats.Header Then
                                 Address.ParentIndoorUnitNumber = item.TubingSystem.Text + "-" + item.Order.ToString 'IndoorUnit_Addressの親機を求める
+                                flag = True
                                 Exit For
                             End If
                         Next
+                        If flag Then Exit For
                     End If
                 Next
             End If
