@@ -598,9 +598,11 @@ Partial Public Class IndoorUnit
                         For Each isr In ts.IndoorUnits
                             If isr.ControlWiringGroupKey = ControlWiringGroupKey AndAlso isr.IsControlWiringParent Then
                                 Address.ParentIndoorUnitNumber = isr.TubingSystem.Text & "－" & isr.Order.ToString
+                                parenInnerFound = True
                                 Exit For
                             End If
                         Next
+                        If parenInnerFound Then Exit For
                     End If
                 Next
             End If
