@@ -412,6 +412,38 @@ Public Class ToolsTests
         Assert.Equal({MultiLanguageUtility.ResourceUtility.GetInstance().GetString("D0061M0002")}, messages)
         Assert.Equal(33D, office.FreshAir.DB.Cooling)
     End Sub
+
+    <Fact>
+    Public Sub RemovingATemperatureProfileSavesEditsToTheOneShownNext()
+        Dim kept As List(Of DesignCondition) = Nothing
+        Dim heating As Decimal
+        Dim profiles = _program.AppConfig.DesignConditions
+        profiles.Add().Name = "Office"
+        profiles.Add().Name = "Shop"
+        profiles.Add().Name = "Store"
+        ProgramUnderTest.WhenShown(Of Application_Option)(Sub(dialog)
+                                                              Ctl(Of TabControl)(dialog, "_mainTabControl").SelectedTab = Ctl(Of TabPage)(dialog, "_tempretureTabPage")
+                                                              ' Edit Profile opens on the first profile; Remove shows Shop in its row, whose heating DB is then changed and saved.
+                                                              ProgramUnderTest.WhenShown(Of DesignConditionsSetting)(Sub(edit)
+                                                                                                                         Ctl(Of ToolStripButton)(edit, "_removeStripButton").PerformClick()
+                                                                                                                         Dim heatDB = Ctl(Of NumericUpDown)(edit, "_intHeatDBNum")
+                                                                                                                         heating = If(heatDB.Value < heatDB.Maximum, heatDB.Value + 1, heatDB.Value - 1)
+                                                                                                                         heatDB.Value = heating
+                                                                                                                         Ctl(Of ToolStripButton)(edit, "_saveStripButton").PerformClick()
+                                                                                                                         Ctl(Of Button)(edit, "_closeButton").PerformClick()
+                                                                                                                     End Sub)
+                                                              Ctl(Of Button)(dialog, "_editProfileButton").PerformClick()
+                                                              kept = Ctl(Of DesignConditions)(dialog, "_activeDesignConditions").Cast(Of DesignCondition)().ToList()
+                                                              Ctl(Of Button)(dialog, "_cancelButton").PerformClick()
+                                                          End Sub)
+        Try
+            Ribbon("_appSettingButton").PerformClick()
+        Finally
+            profiles.Clear()
+        End Try
+        Assert.Equal({"Shop", "Store"}, kept.Select(Function(d) d.Name))
+        Assert.Equal(heating, kept(0).Internal.DB.Heating)
+    End Sub
 #End Region
 
 #Region "Client data"
