@@ -196,13 +196,25 @@ Partial Public Class AutoTubing
             End If
         Next
 
-        Dim hasMultiFS As Boolean = FixedDatas.FlowSelectors.Any(
-            Function(fs) fs.HideFlag = False _
-                AndAlso (fs.DivisionKeys.Count = 0 _
-                         OrElse fs.DivisionKeys.Contains(Me._ts.SystemDivisionKey)) _
-                AndAlso fs.Cycle.Contains(Me._ts.Document.Properties.Cycle) _
-                AndAlso fs.IskW = False)
-        If Not hasMultiFS AndAlso
+        Dim multiFSKindList As New List(Of Integer)
+        ' Only visible, non-kW selectors for this division (or none) and the document cycle
+        ' count; their distinct BranchCount values are the offered port sizes.
+        Dim multiFSList = (From fs In FixedDatas.FlowSelectors _
+                               Where fs.HideFlag = False _
+                                   AndAlso (fs.DivisionKeys.Count = 0 _
+                                            OrElse fs.DivisionKeys.Contains(Me._ts.SystemDivisionKey)) _
+                                   AndAlso fs.Cycle.Contains(Me._ts.Document.Properties.Cycle) _
+                                   AndAlso fs.IskW = False)
+
+        If multiFSList.Any Then
+            For Each multiFS In multiFSList
+                If Not multiFSKindList.Contains(multiFS.BranchCount) Then
+                    multiFSKindList.Add(multiFS.BranchCount)
+                End If
+            Next
+        End If
+
+        If multiFSKindList.Count = 0 AndAlso
             (_ts.UseFsUnit = 0 OrElse
              _ts.UseFsUnit = UseFsUnits.Multiport_UVseries OrElse
              _ts.UseFsUnit = UseFsUnits.Multiport_Useries) AndAlso
@@ -489,24 +501,6 @@ Partial Public Class AutoTubing
             '1以上の場合はコネクタを作図して分岐幅Y分下げる
             Dim connectTubingPin2 As New SdoPoint
 
-            Dim multiFSKindList As New List(Of Integer)
-            ' Only visible, non-kW selectors for this division (or none) and the document cycle
-            ' count; their distinct BranchCount values are the offered port sizes.
-            Dim multiFSList = (From fs In FixedDatas.FlowSelectors _
-                                   Where fs.HideFlag = False _
-                                       AndAlso (fs.DivisionKeys.Count = 0 _
-                                                OrElse fs.DivisionKeys.Contains(Me._ts.SystemDivisionKey)) _
-                                       AndAlso fs.Cycle.Contains(Me._ts.Document.Properties.Cycle) _
-                                       AndAlso fs.IskW = False)
-
-            If multiFSList.Any Then
-                For Each multiFS In multiFSList
-                    If Not multiFSKindList.Contains(multiFS.BranchCount) Then
-                        multiFSKindList.Add(multiFS.BranchCount)
-                    End If
-                Next
-            End If
-
             Dim needFS4 As Boolean = False
 
             ' A split into two 4-port selectors is considered only when 4-port selectors are
@@ -570,12 +564,6 @@ Partial Public Class AutoTubing
 
                 If needAdd Then
                     IUExistIUAndOUShapeTable.Add(iuDic.Key, targetIU)
-
-                    ' This case is already rejected before ClearTubingObjects runs.
-                    If multiFSKindList.Count = 0 Then
-                        MessageBox.Show("Not found selectable multi-FS.")
-                        Return False
-                    End If
                 End If
 
                 Dim hadTerminal As Boolean = False

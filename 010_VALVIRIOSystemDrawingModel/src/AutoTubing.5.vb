@@ -171,15 +171,23 @@ Partial Public Class AutoTubing
         Next
 
 
-        '多枝指定fsが選択できない場合は配管前に終了する
-        Dim hasSelectableMultiFs As Boolean = False
-        For Each selectableFs In FixedDatas.FlowSelectors
-            If selectableFs.HideFlag = False AndAlso selectableFs.IsMulti = True AndAlso (selectableFs.DivisionKeys.Count = 0 OrElse selectableFs.DivisionKeys.Contains(_ts.SystemDivisionKey)) Then
-                hasSelectableMultiFs = True
-                Exit For
+        'fsの個数を集計する
+        Dim multiFsBranchCounts As New List(Of Integer)
+        ' Distinct branch counts of visible multi selectors usable by this system division;
+        ' empty DivisionKeys means usable by all. The result does not depend on the row.
+        For Each fs In FixedDatas.FlowSelectors
+            If fs.HideFlag = False AndAlso fs.IsMulti = True Then
+                '多枝指定fsの場合
+                If fs.DivisionKeys.Count = 0 OrElse fs.DivisionKeys.Contains(_ts.SystemDivisionKey) Then
+                    If multiFsBranchCounts.Contains(fs.BranchCount) = False Then
+                        multiFsBranchCounts.Add(fs.BranchCount)
+                    End If
+                End If
             End If
         Next
-        If hasSelectableMultiFs = False AndAlso (_ts.UseFsUnit = UseFsUnits.Auto OrElse _ts.UseFsUnit = UseFsUnits.Multiport_UVseries OrElse _ts.UseFsUnit = UseFsUnits.Multiport_Useries) Then
+
+        '多枝指定fsが選択できない場合は配管前に終了する
+        If multiFsBranchCounts.Count = 0 AndAlso (_ts.UseFsUnit = UseFsUnits.Auto OrElse _ts.UseFsUnit = UseFsUnits.Multiport_UVseries OrElse _ts.UseFsUnit = UseFsUnits.Multiport_Useries) Then
             For Each candidateShape In endShapeList
                 Dim candidateIU As IndoorUnit = TryCast(candidateShape.Tag, IndoorUnit)
                 If Not candidateIU Is Nothing AndAlso (candidateIU.Master(False).CapacityCode < _maxCapacityCode6Port OrElse
@@ -423,21 +431,6 @@ Partial Public Class AutoTubing
 
             '4FS_1FSの場合のみ変換可能
             'その他は4SDO or 6SDO or 8SDO で処理
-            'fsの個数を集計する
-            Dim multiFsBranchCounts As New List(Of Integer)
-            ' Distinct branch counts of visible multi selectors usable by this system division;
-            ' empty DivisionKeys means usable by all. The result does not depend on the row.
-            For Each fs In FixedDatas.FlowSelectors
-                If fs.HideFlag = False AndAlso fs.IsMulti = True Then
-                    '多枝指定fsの場合
-                    If fs.DivisionKeys.Count = 0 OrElse fs.DivisionKeys.Contains(_ts.SystemDivisionKey) Then
-                        If multiFsBranchCounts.Contains(fs.BranchCount) = False Then
-                            multiFsBranchCounts.Add(fs.BranchCount)
-                        End If
-                    End If
-                End If
-            Next
-
             Dim isLast3ForPorts As Boolean = False
             '上のmultiBranchが4ポートだけしかない場合とは、
             ' 「4はtrue, 8がfalse」
@@ -489,12 +482,6 @@ Partial Public Class AutoTubing
                     ' Keys are row X values, already unique through xDic, so this Add cannot
                     ' collide.
                     branchPoints.Add(xkval.Key, xIU)
-
-                    ' This case is already rejected before the piping is cleared.
-                    If multiFsBranchCounts.Count = 0 Then
-                        MessageBox.Show("Not found selectable multi-FS.")
-                        Return False
-                    End If
                 End If
                 'だけどインタバル呼応候補が4の場合だけなら本部判定はしない
                 Dim isLast As Boolean = False
