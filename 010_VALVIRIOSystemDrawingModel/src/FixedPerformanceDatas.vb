@@ -139,7 +139,7 @@ Public Class FixedPerformanceDatas
                         '○
                         ' - 選択されたTevaの値に対し特性値が確実に存在する場合
                         ' 
-                        For Each perData As FixedPerformanceData In vals.Where(Function(itm) itm.Teva = teva)
+                        For Each perData As FixedPerformanceData In vals.Where(Function(itm) itm.Teva = teva AndAlso itm.Cool_Heat = coolHeat)
                             '============================================================================
                             data = New PeformanceDBData(perData)
                             '============================================================================
@@ -177,8 +177,8 @@ Public Class FixedPerformanceDatas
                                 Exit For
                             End If
                         Next
-                        Dim valsUp As IEnumerable(Of FixedPerformanceData) = vals.Where(Function(itm) itm.Teva = retUpTeva)
-                        Dim valsDown As IEnumerable(Of FixedPerformanceData) = vals.Where(Function(itm) itm.Teva = retDownTeva)
+                        Dim valsUp As IEnumerable(Of FixedPerformanceData) = vals.Where(Function(itm) itm.Teva = retUpTeva AndAlso itm.Cool_Heat = coolHeat)
+                        Dim valsDown As IEnumerable(Of FixedPerformanceData) = vals.Where(Function(itm) itm.Teva = retDownTeva AndAlso itm.Cool_Heat = coolHeat)
                         For Each perData As FixedPerformanceData In valsUp
                             ' Each upper row is paired with the lower row of the same DB. With
                             ' no such row, the constructor takes the upper row's values
@@ -456,7 +456,7 @@ Public Class FixedPerformanceDatas
 
             Me.Teva = teva
             Me.DB = GetInterpolationValue(dataUp.Teva, dataDown.DB, Me.DB)
-            Me.WB = GetInterpolationValue(dataUp.Teva, dataDown.WB, Me.WB)
+            Me.WB = GetInterpolationValue(dataUp.WB, dataDown.WB, interpolationRate)
 
             Me.TC(PeformanceTempType.Percent100) = GetInterpolationValue(dataUp.TC_100, dataDown.TC_100, interpolationRate)
             ' Partial-load capacities are fixed fractions of the interpolated 100% value,
