@@ -36,7 +36,7 @@ Public Class FixedPressureLosts
     ''' <returns>圧力損失値。</returns>
     Public Function GetLostValue(ByVal tb As Tube, ByVal startObject As Object, Optional ByVal pipePos As CalcPressureLostPos = CalcPressureLostPos.None) As Decimal
         'システム区分
-        Dim systemOU As FixedOutdoorUnit = tb.TubingSystem.GetSystemOuMaster
+        Dim systemOU As FixedOutdoorUnit = If(tb.TubingSystem Is Nothing, Nothing, tb.TubingSystem.GetSystemOuMaster)
         ' With no outdoor unit master, the result is 0 and the tube is not examined.
         If systemOU Is Nothing Then
             Return 0.0
