@@ -469,7 +469,9 @@ Public Class FixedSEER_IndoorGroup
                 containGroups.Sort()
                 ' Only pattern 1 resolves a mix of groups. Any other pattern leaves the group
                 ' None, so the loop below finds no major division.
-                If Me.MixedOutPattern = 1 Then
+                If containGroups.Count = 1 Then
+                    rtnGroup = containGroups.First()
+                ElseIf Me.MixedOutPattern = 1 Then
 
                     Dim isMatch As Boolean = True
                     ' The loop walks the integer range between the enum values of Group06 and
@@ -490,8 +492,7 @@ Public Class FixedSEER_IndoorGroup
                         Else
 
                             ' By this point every group present sorts below Group06 and none is
-                            ' Group04. A single group with no majority division leaves the result
-                            ' None.
+                            ' Group04. A single group was already resolved above.
                             If containGroups.Count = 2 Then
 
                                 ' For example, {01,02} gives 02 and {01,03} gives 03, while a pair
@@ -545,13 +546,14 @@ Public Class FixedSEER_IndoorGroup
                 ' An equal share does not skip, so ties reach the Order check below.
                 If maxContainPer > per Then Continue For
 
-                maxContainPer = per
-                ' Once a division is set, a later one replaces it only if its Order is lower. For
+                ' A later division replaces the current one if its share is larger, or on an equal
+                ' share if its Order is lower. For
                 ' example, two Group03 divisions at 30% each resolve to the one with the lower
                 ' Order, whatever the loop order.
-                If rtnDivison Is Nothing OrElse divCap.Key.Order < rtnDivison.Order Then
+                If rtnDivison Is Nothing OrElse per > maxContainPer OrElse divCap.Key.Order < rtnDivison.Order Then
                     rtnDivison = divCap.Key
                 End If
+                maxContainPer = per
             Next
 
         End If
