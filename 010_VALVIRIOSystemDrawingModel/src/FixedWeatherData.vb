@@ -469,12 +469,13 @@ Public Class FixedWeatherData
                         checkDay1 = day1
                     End If
 
-                    ' The last line stores the open day and month, since no change of date follows
-                    ' to flush them.
-                    If i = list.Count - 1 Then
-                        setTempData.Add(checkDay1, checkAndSetTempData)
-                        _temperature.Add(checkMonth1, setTempData)
-                    End If
+                End If
+
+                ' The last line stores the open day and month, since no change of date follows
+                ' to flush them.
+                If i = list.Count - 1 Then
+                    setTempData.Add(checkDay1, checkAndSetTempData)
+                    _temperature.Add(checkMonth1, setTempData)
                 End If
             Next
 
@@ -568,15 +569,19 @@ Public Class FixedWeatherData
         '復号化するファイルを開く
         Dim srcFileStream As New FileStream(sourceFile, FileMode.Open, FileAccess.Read)
 
+        Dim decryptor As ICryptoTransform = Nothing
+        Dim cs As CryptoStream = Nothing
+        Dim destFileStream As FileStream = Nothing
+        Try
         ' Crytographicオブジェクトを作成
-        Dim decryptor As ICryptoTransform = rijndael.CreateDecryptor()
+        decryptor = rijndael.CreateDecryptor()
         ' Uses the RijndaelManaged defaults, CBC with PKCS7 padding. A wrong password or damaged
         ' file usually shows up as a CryptographicException near the end of the stream.
-        Dim cs As New CryptoStream(srcFileStream, decryptor, _
+        cs = New CryptoStream(srcFileStream, decryptor, _
             CryptoStreamMode.Read)
 
         '復号化後のファイルを開く
-        Dim destFileStream As New FileStream(destFile, FileMode.Create, FileAccess.Write)
+        destFileStream = New FileStream(destFile, FileMode.Create, FileAccess.Write)
 
         '復号化ストリームを読み込んで、ファイルに書き込む
         Dim fileBuf As Byte() = New Byte(1023) {}
@@ -591,11 +596,13 @@ Public Class FixedWeatherData
             End If
         End While
 
+        Finally
         '閉じる
-        destFileStream.Close()
-        cs.Close()
-        decryptor.Dispose()
+        If destFileStream IsNot Nothing Then destFileStream.Close()
         srcFileStream.Close()
+        If cs IsNot Nothing Then cs.Close()
+        If decryptor IsNot Nothing Then decryptor.Dispose()
+        End Try
 
     End Sub
 #End Region
