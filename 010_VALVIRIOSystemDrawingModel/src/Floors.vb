@@ -94,16 +94,16 @@ Public Class Floors
     Public Function GetFloorKeyListForSortedLow() As List(Of Integer)
         'make storedKeyList ordered by elevation through a sorted list
         Dim storedKeyList As New List(Of Integer)
-        Dim Hash As New System.Collections.Generic.SortedList(Of Integer, Integer)
+        Dim Hash As New System.Collections.Generic.SortedList(Of Double, List(Of Integer))
         For Each fl As Floor In Me
-            ' Convert.ToInt32 rounds half to even, so 2.5 becomes 2 and 3.5 becomes 4. Two floors
-            ' whose elevations round to the same integer make Add throw ArgumentException, and an
-            ' elevation outside the Int32 range throws OverflowException.
-            Hash.Add(Convert.ToInt32(fl.Elevation), fl.Key)
+            ' Floors sharing an elevation are kept together under one key, in collection order.
+            Dim elev As Double = Convert.ToDouble(fl.Elevation)
+            If Not Hash.ContainsKey(elev) Then Hash.Add(elev, New List(Of Integer))
+            Hash(elev).Add(fl.Key)
         Next
         ' SortedList enumerates in ascending key order, so the lowest elevation comes first.
-        For Each item As KeyValuePair(Of Integer, Integer) In Hash
-            storedKeyList.Add(item.Value)
+        For Each item As KeyValuePair(Of Double, List(Of Integer)) In Hash
+            storedKeyList.AddRange(item.Value)
         Next
 
         Return storedKeyList
