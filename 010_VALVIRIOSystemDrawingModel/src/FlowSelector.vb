@@ -161,7 +161,7 @@ Public Class FlowSelector
             ' writes _master directly, so loaded units never receive these defaults.
             Dim isFirstSet As Boolean = _master Is Nothing
             _master = value
-            If isFirstSet Then
+            If isFirstSet AndAlso _master IsNot Nothing Then
                 If _master.SeriesKey = 1 OrElse _master.SeriesKey = 5 Then
                     _options.Clear()
                     If _ownerCollection IsNot Nothing AndAlso _ownerCollection.TubingSystem IsNot Nothing Then
@@ -515,9 +515,9 @@ Public Class FlowSelector
         _roomWithin710mofLD = XmlTools.GetAttributeValue(parent, "RoomWithin710mofLD", 0) = "1"
         _roomUnoccupied = XmlTools.GetAttributeValue(parent, "RoomUnoccupied", 0) = "1"
 
-        ' Reads at most three option elements, Options1 to Options3, and skips values that are
+        ' Reads the numbered option elements, Options1 onwards, and skips values that are
         ' not integers or are unknown keys.
-        For i As Integer = 1 To 3
+        For i As Integer = 1 To parent.Attributes.Count
             Dim elementName As String = "Options" + i.ToString + ""
             Dim value As String = XmlTools.GetValue(parent, elementName)
             Dim pioi As Integer = 0
@@ -614,7 +614,7 @@ Public Class FlowSelector
             SetImageSize(_shape, fsUnitType)
             ' Multi-port units of series 1 or 5 hide function point 1, but only when the shape
             ' has more than two points.
-            If _master.IsMulti Then
+            If _master IsNot Nothing AndAlso _master.IsMulti Then
                 If _master.SeriesKey = 1 OrElse _master.SeriesKey = 5 Then
                     If _shape.FunctionPoints.Count > 2 Then
                         _shape.FunctionPoints(1).IsVisible = False
