@@ -46,7 +46,7 @@ Public Class ImageManager
         ' unchanged.
         _images.Add("digictrlinterface", _images("controller_base150x60"))
         _images.Add("acpowerinterface", _images("controller_base150x60"))
-        Dim imgLeftBranch As Image = DirectCast(_images("branchy_left"), Image)
+        Dim imgLeftBranch As Image = TryCast(_images("branchy_left"), Image)
         _images.Add("endcap_right", _images("endcap"))
         _images.Add("endcap_down", _images("endcap"))
         _images.Add("endcap_left", _images("endcap"))
@@ -224,6 +224,9 @@ Public Class ImageManager
                 ' Width is the sum of the part widths and height is the tallest part. For
                 ' example, parts of 100x40 and 60x80 give 160x80, and the area below the
                 ' shorter part stays undrawn.
+                If imageList.Count = 0 Then
+                    Return My.Resources.NoImage
+                End If
                 Dim combinedImage As New Bitmap(width, height, pixelFormat)
 
                 Dim rc As New Rectangle()
