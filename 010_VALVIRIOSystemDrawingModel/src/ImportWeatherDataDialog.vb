@@ -272,6 +272,12 @@ Public Class ImportWeatherDataDialog
 
                         Next
 
+                        ' After the 12-31 hour 23 row the expected position rolls over to month 13.
+                        If _checkImportMonth <> 13 OrElse _checkImportDay <> 1 OrElse _checkImportHour <> 0 Then
+                            MessageBox.Show(Me.getString("D0119M0001"), Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                            Exit Sub
+                        End If
+
                         '-- 登録先フォルダ存在チェック
                         Dim _importFolderPath As String = _weatherData.ImportDataSavingFloderPath
                         If Not System.IO.File.Exists(_importFolderPath) Then
