@@ -244,7 +244,7 @@ Partial Public Class IndoorUnit
                     End If
                 Next
 
-                lenghts.Add(dstnc_Br1_to_Br2 + dstnc_Br1_to_DX1)
+                lenghts.Add(dstnc_Br1_to_DX1)
                 lenghts.Add(dstnc_Br1_to_Br2 + dstnc_Br2_to_DX2)
                 lenghts.Add(dstnc_Br1_to_Br2 + dstnc_Br2_to_Br3 + dstnc_Br3_to_DX3)
                 lenghts.Add(dstnc_Br1_to_Br2 + dstnc_Br2_to_Br3 + dstnc_Br3_to_DX4)
