@@ -1090,7 +1090,7 @@ Public Class IndoorUnitGroups
                 If iu.Master(False) Is Nothing OrElse iu.Master(False).ControlBoardCount = 0 Then
                     If iu.IsDxKit Then
                         'DXキットの場合の計算処理
-                        chkNo = iu.GetDxControllerCount
+                        chkNo = chkNo + iu.GetDxControllerCount
                     Else
                         chkNo = chkNo + 1
                     End If
