@@ -297,9 +297,10 @@ Partial Public Class IndoorUnitProperty
     End Sub
 
     Private Sub _showGraphButton_Click(sender As Object, e As EventArgs) Handles _showGraphButton.Click
-        Dim frm As New PQGraphDialog(_indoorUnit, _hiSensibleCheck.Checked)
-        frm.StartPosition = FormStartPosition.CenterScreen
-        frm.ShowDialog()
+        Using frm As New PQGraphDialog(_indoorUnit, _hiSensibleCheck.Checked)
+            frm.StartPosition = FormStartPosition.CenterScreen
+            frm.ShowDialog()
+        End Using
     End Sub
 
     Private Sub SetSensibleMargin(sender As Object, e As EventArgs) Handles _sensMarginNum.ValueChanged
