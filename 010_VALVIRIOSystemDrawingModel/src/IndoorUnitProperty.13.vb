@@ -133,9 +133,9 @@ Partial Public Class IndoorUnitProperty
             ' rotation.
             targetIu.Shape.Angle = oriIu.RotateAngle
 
-            targetIu.CorrectedCooling = _indoorUnit.CorrectedCooling
-            targetIu.CorrectedSensible = _indoorUnit.CorrectedSensible
-            targetIu.CorrectedHeating = _indoorUnit.CorrectedHeating
+            targetIu.CorrectedCooling = oriIu.CorrectedCooling
+            targetIu.CorrectedSensible = oriIu.CorrectedSensible
+            targetIu.CorrectedHeating = oriIu.CorrectedHeating
             targetIu.SensibleMargin = oriIu.SensibleMargin
             targetIu.CoolingCapasityMargin = oriIu.CoolingCapasityMargin
         Next index
