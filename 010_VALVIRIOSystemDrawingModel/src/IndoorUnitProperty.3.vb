@@ -45,11 +45,9 @@ Partial Public Class IndoorUnitProperty
                         Dim removeComments As New List(Of Comment)
                         removeComments.AddRange(_activeSystem.Comments.Where(Function(cmt) cmt.OwnerObject Is typicalUnits))
                         Dim page As Belnedex.DrawingObjects.SdoPage = _activeSystem.SdoPage
-                        If page Is Nothing Then
-                            ' When the system has no page, the method stops here and none of
-                            ' the selected units below is updated.
-                            Return
-                        End If
+                        ' When the system has no page, the comments are left in place and only
+                        ' the selected units below are updated.
+                        If page IsNot Nothing Then
                         For Each cmt As Comment In removeComments
                             If cmt.Shape IsNot Nothing Then
                                 ' LeadLine is cleared only when its shape was removed from the
@@ -63,6 +61,7 @@ Partial Public Class IndoorUnitProperty
                             _activeSystem.Comments.Remove(cmt)
                         Next
                         _activeSystem.Drawing.RefreshInformationLayer(False, False)
+                        End If
                     End If
                 End If
             End If
