@@ -609,7 +609,7 @@ Partial Public Class IndoorUnitProperty
             Dim lcDD As FixedDatas.LCDetailData = Nothing
 
             ' When no detail data is found the labels keep their previous figures.
-            If Me._activeSystem.GetLCDetailData(lcDD, -1, iumodel.Key) Then
+            If Me._activeSystem IsNot Nothing AndAlso Me._activeSystem.GetLCDetailData(lcDD, -1, iumodel.Key) Then
 
                 Me._ratedCoolingLabel.Text = BtoDCapa(lcDD.CoolRated).ToString(Me._strFormat)
 
@@ -1208,6 +1208,8 @@ Partial Public Class IndoorUnitProperty
             Else
 
                 Me._rmFollwerC1Combo.ClearItems()
+
+                Me._2ndRmList.Clear()
 
                 Me._rmFollwerC1Combo.AddItem(Me.SetRemoconComboItem(rmHead2nd, True))
 
