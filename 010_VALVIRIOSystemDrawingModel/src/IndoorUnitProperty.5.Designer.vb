@@ -363,7 +363,9 @@ Partial Public Class IndoorUnitProperty
             _thisUnitKey = DirectCast(iuList(0), SpgDocumentCountKeyObjectItemBase(Of IndoorUnits, IndoorUnit)).Key
             For Each flexUnit As IndoorUnit.FlexAirUnit In _indoorUnit.FlexAirUnits.Values
                 flexUnit.OwnerKey = _thisUnitKey
-                flexUnit.SystemKey = _activeSystem.Key
+                If _activeSystem IsNot Nothing Then
+                    flexUnit.SystemKey = _activeSystem.Key
+                End If
             Next
             If iuList(0).GroupControl = GlobalModule.GroupControlStats.Header Then
                 _groupNameBack = iuList(0).GroupName
@@ -381,7 +383,9 @@ Partial Public Class IndoorUnitProperty
                 _bendCountNormalUpDown.Enabled = False
                 _bendCountLongUpDown.Enabled = False
             End If
-            _isAutoSizing = _activeSystem.IndoorunitAutoSize
+            If _activeSystem IsNot Nothing Then
+                _isAutoSizing = _activeSystem.IndoorunitAutoSize
+            End If
             _excludeAutoSizeCheckBox.Visible = _isAutoSizing
             If iuList.Count > 1 Then
                 _isEnabled = False
@@ -430,14 +434,16 @@ Partial Public Class IndoorUnitProperty
         ElseIf _utype.IMS Then
             _noCheckSens = True
         End If
-        TubingSystem.CustomSdoRoot = TubingSystem.CreateSdoRoot(_activeSystem.SdoPage.Root)
-        _tubingSystemCopy = iuList(0).TubingSystem.OwnerCollection.Add()
-        TubingSystem.CustomSdoRoot = Nothing
-        _tubingSystemCopy.Import(iuList(0).TubingSystem, False, True, True)
-        _tubingSystemCopy.Connection.RefreshConnections()
-        _tubingSystemCopyKey = _tubingSystemCopy.Key
-        _calcTubingSystem = iuList(0).TubingSystem
-        _calcActual = New CalculationActualCapacity(_tubingSystemCopy)
+        If _activeSystem IsNot Nothing Then
+            TubingSystem.CustomSdoRoot = TubingSystem.CreateSdoRoot(_activeSystem.SdoPage.Root)
+            _tubingSystemCopy = iuList(0).TubingSystem.OwnerCollection.Add()
+            TubingSystem.CustomSdoRoot = Nothing
+            _tubingSystemCopy.Import(iuList(0).TubingSystem, False, True, True)
+            _tubingSystemCopy.Connection.RefreshConnections()
+            _tubingSystemCopyKey = _tubingSystemCopy.Key
+            _calcTubingSystem = iuList(0).TubingSystem
+            _calcActual = New CalculationActualCapacity(_tubingSystemCopy)
+        End If
         If _calcTubingSystem IsNot Nothing Then
             _autoChk = _calcTubingSystem.EquivalentLengthRatio
         End If
