@@ -511,15 +511,13 @@ Partial Public Class IndoorUnitProperty
                 If Not _iuDivision.HideFlag AndAlso _iuDivision.Key < 10000000 Then
                     For Each _iu As FixedIndoorUnit In FixedDatas.IndoorUnits
                         If _iu.Key < 10000000 Then
-                            ' Meeting any unit tied to system division 6000, 6001 or 6002 ends
-                            ' the scan for this division. Units later in the list are then
-                            ' never checked for it, so the order of FixedDatas.IndoorUnits
-                            ' decides whether the division is listed.
+                            ' A unit tied to system division 6000, 6001 or 6002 is skipped, and
+                            ' the scan for this division goes on with the next unit.
                             If _iu.SystemDivisions.ContainsKey(6000) OrElse _iu.SystemDivisions.ContainsKey(6001) Then
-                                Exit For
+                                Continue For
                             End If
                             If _iu.SystemDivisions.ContainsKey(6002) Then
-                                Exit For
+                                Continue For
                             End If
                             If Not _iu.HideFlag AndAlso _iu.DivisionKey = _iuDivision.Key AndAlso _iu.RegionKeys.Contains(CurrentDocument.Properties.SecondRegion) AndAlso _iu.Cycle.Contains(CurrentDocument.Properties.Cycle) Then
                                 Dim key As String = _iuDivision.TypeName
