@@ -157,10 +157,9 @@ Partial Public Class IndoorUnitProperty
 
         If Not _idtype Is Nothing Then
 
-            ' An empty list makes SelectedIndex = 0 throw ArgumentOutOfRangeException, so each
-            ' branch above must add at least one model for a non-null type. The selection is
+            ' The first model is selected only when the list is not empty. The selection is
             ' made before the flags below because the ExceptCapa check reads GetSelectModel.
-            _modelComboBox.SelectedIndex = 0
+            If _modelComboBox.Items.Count > 0 Then _modelComboBox.SelectedIndex = 0
 
             ' These flags are derived from the unit type. Fresh skips the sensible check only
             ' when it has no sensible factor, and the two heat pump heating types are
@@ -376,12 +375,12 @@ Partial Public Class IndoorUnitProperty
                     End If
                 End If
 
-                ' Even a compatible item is not added again when an entry with the same Name
-                ' as cbxText is already in the dictionary.
+                ' Even a compatible item is not added again when an entry with the key dictKey
+                ' or with the same Name as cbxText is already in the dictionary.
                 If isContain = False Then
                     isContain = CType(cbxDict, Dictionary(Of String, FixedRemoteController)).Where(Function(kvp As KeyValuePair(Of String, FixedRemoteController)) As Boolean
                                                                                                          'ENOアプロではId（リモコン型番）
-                                                                                                         Return kvp.Value.Name = cbxText
+                                                                                                         Return kvp.Key = dictKey OrElse kvp.Value.Name = cbxText
                                                                                                      End Function).Any
                 End If
             Case ComboItemTypes.ScheduleTimer
@@ -574,7 +573,7 @@ Partial Public Class IndoorUnitProperty
                         '2013/4/26
                         If fm.RemoteControllers(_activeSysDiv).Count > 0 Then
                             isUsable = fm.RemoteControllers(_activeSysDiv).ContainsKey(remoteController.Key)
-                        Else
+                        ElseIf _idtype.RemoteControllersNew.Count > 0 Then
                             isUsable = _idtype.RemoteControllersNew.ContainsKey(remoteController.Key)
                         End If
 
