@@ -305,7 +305,7 @@ Partial Public Class IndoorUnit
                         ' The trailing digits no longer fit in an Integer. The remaining digits
                         ' are moved out of the prefix, and the result is the bare prefix with no
                         ' number.
-                        Do While Integer.TryParse(baseName.Substring(baseName.Count - n, 1), num)
+                        Do While n < baseName.Count AndAlso Integer.TryParse(baseName.Substring(baseName.Count - n, 1), num)
                             prefix = baseName.Substring(0, baseName.Count - n)
                             isMaxNumber = True
                             n += 1
@@ -435,7 +435,7 @@ Partial Public Class IndoorUnit
                                 ' The companion options of the chosen leak detector are added only
                                 ' when they pass the same combination and EN378 checks.
                                 For Each keyValue In leak.UseWithOptions
-                                    If _master.Options.ContainsKey(leak.Key) AndAlso _
+                                    If _master.Options.ContainsKey(keyValue.Key) AndAlso _
                                         keyValue.Value IsNot Nothing AndAlso keyValue.Value.CheckCombined(prod, secRegion, divKey, False) Then
                                         If keyValue.Value.CheckLeakDetectorOption(_ownerCollection.TubingSystem.LegislCompEN378, False) Then
                                             _accessories.Add(keyValue.Value)
