@@ -1084,6 +1084,7 @@ Imports Belnedex.DrawingObjects
             End If
         Next
 
+        If Me.SdoPage IsNot Nothing Then
         Me.Legends.Clear()
         For Each legendItem In item.Legends
             Dim item2 = New LegendItem
@@ -1132,6 +1133,7 @@ Imports Belnedex.DrawingObjects
                 Me.ImportItemZOrder(item.ShapeZOrders, legendItem.GroupShape, item2.GroupShape)
             End If
         Next
+        End If
     End Sub
     ''' <summary>
     ''' The first position recorded for a new shape wins. A source shape without a saved
