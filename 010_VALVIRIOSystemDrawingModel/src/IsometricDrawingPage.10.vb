@@ -45,9 +45,8 @@ Partial Public Class IsometricDrawingPage
                 Dim mapper As Teigha.GraphicsInterface.Mapper = New Teigha.GraphicsInterface.Mapper(Teigha.GraphicsInterface.Projection.Planar, Teigha.GraphicsInterface.Tiling.InheritTiling, Teigha.GraphicsInterface.Tiling.InheritTiling, Teigha.GraphicsInterface.AutoTransform.InheritAutoTransform, xform)
                 Dim diffuseMap As Teigha.GraphicsInterface.MaterialMap = New Teigha.GraphicsInterface.MaterialMap(Teigha.GraphicsInterface.Source.File, texture, 1,
                     mapper)
-                ' The image map is assigned only to the opacity component. No diffuse colour is
-                ' set here.
-                mat.Opacity = New Teigha.GraphicsInterface.MaterialOpacityComponent(1, diffuseMap)
+                ' The image map is assigned to the diffuse component.
+                mat.Diffuse = New Teigha.GraphicsInterface.MaterialDiffuseComponent(New Teigha.GraphicsInterface.MaterialColor(), diffuseMap)
 
                 mat.Mode = Teigha.GraphicsInterface.Mode.Realistic
                 mat.IlluminationModel = Teigha.GraphicsInterface.IlluminationModel.BlinnShader
@@ -271,8 +270,8 @@ Partial Public Class IsometricDrawingPage
                 If br.Shape Is Nothing Then Continue For
                 If currentFloor < 0 OrElse br.FloorKey = currentFloor Then
                     ' For both plain and tee branches, an existing block means keep scanning. The
-                    ' loop ends at the first block it creates. hasRisers becomes True only when
-                    ' the plain branch triangle is created here.
+                    ' loop also keeps scanning after creating a block, so both kinds get one. hasRisers
+                    ' becomes True only when the plain branch triangle is created here.
                     If br.IsTees = False Then
                         Dim btrnm As String = _btrNameBranch
                         Dim ppid = pBlocks(btrnm)
@@ -286,7 +285,7 @@ Partial Public Class IsometricDrawingPage
                             End Using
                         End If
                         hasRisers = True
-                        Exit For
+                        Continue For
                     Else
                         Dim btrnm As String = _btrNameTeesBranch
                         Dim ppid = pBlocks(btrnm)
@@ -297,7 +296,7 @@ Partial Public Class IsometricDrawingPage
                                 btr.Name = btrnm
                                 Dim idnew = pBlocks.Add(btr)
                                 AddTeesBranch(idnew, origin, 20, 20, _branchColor, _branchLayerId)
-                                Exit For
+                                Continue For
                             End Using
                         End If
                     End If

@@ -572,7 +572,7 @@ namespace Teigha.DatabaseServices
     {
         public string Name { get; set; } = "";
         public string Description { get; set; } = "";
-        public GraphicsInterface.MaterialOpacityComponent Opacity { get; set; }
+        public GraphicsInterface.MaterialDiffuseComponent Diffuse { get; set; }
         public GraphicsInterface.IlluminationModel IlluminationModel { get; set; }
         public GraphicsInterface.Mode Mode { get; set; }
     }

@@ -92,10 +92,12 @@ namespace Teigha.GraphicsInterface
         public MaterialMap(Source source, MaterialTexture texture, double blendFactor, Mapper mapper) { Source = source; Texture = texture; BlendFactor = blendFactor; Mapper = mapper; }
     }
 
-    public class MaterialOpacityComponent
+    public class MaterialColor { }
+
+    public class MaterialDiffuseComponent
     {
-        public double Percentage { get; } public MaterialMap Map { get; }
-        public MaterialOpacityComponent(double percentage, MaterialMap map) { Percentage = percentage; Map = map; }
+        public MaterialColor Color { get; } public MaterialMap Map { get; }
+        public MaterialDiffuseComponent(MaterialColor color, MaterialMap map) { Color = color; Map = map; }
     }
 
     public enum Units { Undefined = 0, Inch = 1, Foot, Mile, Millimeter, Centimeter, Meter, Kilometer }
