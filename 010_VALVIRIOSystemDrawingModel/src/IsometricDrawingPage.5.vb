@@ -320,9 +320,10 @@ Partial Public Class IsometricDrawingPage
                     Dim Vd As Vector3d = Vector3d.XAxis
                     Dim rad As Double = Vx.GetAngleTo(Vd)
                     ' GetAngleTo gives π/2 between Z and X. Turning by -π/2 about Y lays the
-                    ' frustum's Z axis along X. The body stays centered on the origin, so with
-                    ' width 12 the run spans X -6 to 6.
+                    ' frustum's Z axis along X. The body is then moved from the origin to pt, so
+                    ' with pt at the origin and width 12 the run spans X -6 to 6.
                     solidEnt.TransformBy(Matrix3d.Rotation(-rad, Vector3d.YAxis, New Point3d(0, 0, 0)))
+                    solidEnt.TransformBy(Matrix3d.Displacement(pt.GetAsVector()))
 
                     edgeId = solidEnt.Id
                 End Using
@@ -347,8 +348,10 @@ Partial Public Class IsometricDrawingPage
                     solidEnt.TransformBy(Matrix3d.Rotation(-rad, Vector3d.XAxis, New Point3d(0, 0, 0)))
                     ' After the rotation the stub spans Y from -width/4 to +width/4. Shifting it
                     ' by width/4 makes it start on the run's axis and end at +width/2, so it
-                    ' sticks out on one side only. With width 12 the stub spans Y 0 to 6.
+                    ' sticks out on one side only. With pt at the origin and width 12 the stub
+                    ' spans Y 0 to 6.
                     solidEnt.TransformBy(Matrix3d.Displacement(Vector3d.YAxis * width / 4))
+                    solidEnt.TransformBy(Matrix3d.Displacement(pt.GetAsVector()))
 
                     ' This overwrites the id of the first solid, so the caller gets only the
                     ' stub's id. The run cylinder stays in the block, but its id is not returned.
