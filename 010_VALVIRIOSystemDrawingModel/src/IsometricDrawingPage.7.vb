@@ -170,6 +170,17 @@ Partial Public Class IsometricDrawingPage
                         End Using
                     Else
                         blockId = bt(name)
+                        Using existingBtr As BlockTableRecord = CType(blockId.GetObject(OpenMode.ForRead), BlockTableRecord)
+                            For Each entId As ObjectId In existingBtr
+                                Using existingObj As DBObject = entId.GetObject(OpenMode.ForRead)
+                                    Dim existingText As MText = TryCast(existingObj, MText)
+                                    If existingText IsNot Nothing Then
+                                        insertPoint = New Point3d(location.X - (existingText.ActualWidth + _defaultTextFontHeight) / 2, location.Y, CDbl(elevation + locationHeight))
+                                        Exit For
+                                    End If
+                                End Using
+                            Next
+                        End Using
                     End If
                     Using br As New BlockReference(insertPoint, btrId)
                         br.SetDatabaseDefaults(pDb)
@@ -415,6 +426,7 @@ Partial Public Class IsometricDrawingPage
                             legendGraphics.Dispose()
                         End If
                     End Using
+                    legendFont.Dispose()
                     ' The pixel height is converted back to drawing units. For example, 625 px /
                     ' 3.125 = 200.
                     _legendHeight = CInt(imageHeight / (dpi / 96))
