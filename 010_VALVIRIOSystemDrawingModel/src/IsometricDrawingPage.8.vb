@@ -140,6 +140,7 @@ Partial Public Class IsometricDrawingPage
                         e.Dispose()
                     End If
                 End Using
+                font.Dispose()
 
                 ' Converts pixels back to drawing units by dividing by 300/96. For example,
                 ' 625 px wide gives 200.
@@ -487,13 +488,13 @@ Partial Public Class IsometricDrawingPage
         Dim remainder As Integer = 0
 
         ' Each pass takes index Mod 26 as a letter and prepends it. The loop stops when the
-        ' quotient reaches zero or the last remainder was zero. 0 gives "a" and 25 gives "z".
+        ' quotient minus one falls below zero. 0 gives "a", 25 gives "z" and 26 gives "aa".
         Do
             remainder = index Mod 26
             result = source.Chars(remainder) & result
-            index = index \ 26
+            index = index \ 26 - 1
 
-        Loop While (0 < index AndAlso 0 <> remainder)
+        Loop While (0 <= index)
 
         If isLarge = True Then
             result = result.ToUpper()
