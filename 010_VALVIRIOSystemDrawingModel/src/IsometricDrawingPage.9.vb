@@ -108,7 +108,7 @@ Partial Public Class IsometricDrawingPage
                                         ' The fourth point is added only after the face is
                                         ' built, so the face keeps three vertices while the
                                         ' outline polyline uses all four.
-                                        pipelist.Add(New Point3d(0, marKx / 2, 0))
+                                        pipelist.Add(New Point3d(0, marKx / 2 + okVal, 0))
                                         Add3dPolyline(id, pipelist, layerId, Drawing.Color.Black)
 
                                         isFill = True
@@ -128,7 +128,7 @@ Partial Public Class IsometricDrawingPage
                                 ' origin. The 10 by 10 request below keeps the bitmap square
                                 ' so it is not stretched.
                                 Dim locImagePt As New Point3d(pt.X - markAreaSize / 2, pt.Y - markAreaSize / 2, pt.Z + 0.1)
-                                Dim markImgFile As String = CreateImageText(mark, modelName, _defaultLegendMarkTextFontHeight, 10, 10, Drawing.Color.Black, backCol, isFill, False)
+                                Dim markImgFile As String = CreateImageText(mark, bts, _defaultLegendMarkTextFontHeight, 10, 10, Drawing.Color.Black, backCol, isFill, False)
                                 AddImage(id, locImagePt, markImgFile, modelName, markAreaSize, markAreaSize, layerId)
                             End If
                         End Using
@@ -581,7 +581,9 @@ Partial Public Class IsometricDrawingPage
 
                 bmp.Save(outPath)
             End Using
+            objfont.Dispose()
         End Using
+        font.Dispose()
 
         Return outPath
     End Function
