@@ -1088,7 +1088,7 @@ Public Class KitListCreator
             If kitList.ContainsKey(key) Then
                 kitList(key).Qty += 1
             Else
-                Dim description As String = kit.Master.Description
+                Dim description As String = If(kit.Master IsNot Nothing, kit.Master.Description, "")
 
                 kitList.Add(key, New KitListItem(key, 1, key, description))
             End If
