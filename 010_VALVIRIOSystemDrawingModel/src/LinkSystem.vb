@@ -178,10 +178,11 @@ Public Class LinkSystem
     Public Overrides Sub AppendXml(ByVal parent As System.Xml.XmlElement)
         MyBase.AppendXml(parent)
 
-        ' The key is written from _ts, not from _tubingSystemKey, so a link whose target was
-        ' never resolved is saved without TubingSystemKey.
+        ' The key is written from _ts when set; otherwise the loaded _tubingSystemKey is kept.
         If _ts IsNot Nothing Then
             XmlTools.AppendValue(parent, "TubingSystemKey", _ts.Key.ToString)
+        ElseIf _tubingSystemKey > 0 Then
+            XmlTools.AppendValue(parent, "TubingSystemKey", _tubingSystemKey.ToString)
         End If
         XmlTools.AppendValue(parent, "Direction", _direction.ToString)
         If _shape IsNot Nothing Then
