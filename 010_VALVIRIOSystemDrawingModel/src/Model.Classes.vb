@@ -446,6 +446,8 @@ Imports Belnedex.DrawingObjects
             XmlTools.AppendValue(parent, "RoomShapeKey", _
                         RoomNameText.Key.ToString)
         End If
+        XmlTools.AppendValue(parent, "RoomUnoccupied", _
+                    If(_roomUnoccupied, "1", "0"))
         Dim i As Integer = 0
         For Each opt As FixedIndoorUnit_Option In _options
             XmlTools.AppendValue(parent, "Options" & (i + 1).ToString, _
