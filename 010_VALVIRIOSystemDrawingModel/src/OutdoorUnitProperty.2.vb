@@ -383,9 +383,11 @@ Partial Public Class OutdoorUnitProperty
         copyOu.Import(Me._importOU, False)
 
         If dlg.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
+            dlg.Dispose()
             Call RefreshAccGrid()
             Exit Sub
         Else
+            dlg.Dispose()
             'キャンセル時は情報を元に戻す。
             Me._importOU.Options.Clear()
             For Each kvp As KeyValuePair(Of FixedOutdoorUnit_Option2, Dictionary(Of Integer, Integer)) In copyOu.Options
@@ -584,9 +586,6 @@ Partial Public Class OutdoorUnitProperty
             If (Me._isHasNot460V = False) Then
                 Me._autosize460VRadioButton.Enabled = True
             End If
-
-            Me._autosize230VRadioButton.Enabled = True
-            Me._autosizeSinglePhaseRadioButton.Enabled = True
 
             Me._calcTubingSystem.OutdoorunitAutoSize = Me._autosizeCheckbox.Checked
             Me._calcTubingSystem.AutoSizeCapacityRatio = TextTools.GetNumValue(Me._autosizeNumericUpDown, False)
