@@ -16,6 +16,7 @@ Partial Public Class OutdoorUnitProperty
         If _paramOuList.Count = 0 Then
             _viewsalesdataButton.Enabled = False
             _okButton.Enabled = False
+            Return
         End If
 
         _headType.Text = getString("D0020F0007") & _paramOuList.Item(0).MasterDivision.DivisionName
