@@ -219,6 +219,7 @@ Partial Public Class OutdoorUnitProperty
         ' Clearing items and setting SelectedIndex below fire SelectedIndexChanged on these
         ' combos; the flag makes slotCombo_Select ignore those events so the refresh does not
         ' re-enter itself.
+        Dim wasSlotLoading As Boolean = Me._slotLoading
         Me._slotLoading = True
 
         Dim hdTab As Boolean = tp Is Me._headAccTab
@@ -280,7 +281,7 @@ Partial Public Class OutdoorUnitProperty
                 optCmb.Enabled = fitItemSrc.Any
             End If
         Next
-        Me._slotLoading = False
+        Me._slotLoading = wasSlotLoading
     End Sub
 
     ''' <summary>ヘッダユニットのスロットに出すオプション: 非表示でなく、排他選択されていないもの</summary>
