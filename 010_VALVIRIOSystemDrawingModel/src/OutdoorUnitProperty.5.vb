@@ -113,6 +113,7 @@ Partial Public Class OutdoorUnitProperty
         Dim zeroPen As New Pen(
             GlobalModule.SpgDrawingConfig.TubeError_LengthZero,
             DrawSettings.TubeWidth)
+        Try
 
 
         ' The same fitting image is reused for the first, second and third branch.
@@ -375,7 +376,16 @@ Partial Public Class OutdoorUnitProperty
                                        DrawSettings.SecondBranchLeft, DrawSettings.SecondBranchTop,
                                        DrawSettings.BranchWidth, DrawSettings.BranchHeight)
 
-                    ouBranch = ts.OuConnectBranches.ItemAt(1)
+                    If ts.isLargePAC Then
+                        If lpPos > -1 AndAlso ts.LargePACUnits(lpPos).OuBranches.Count > 0 Then
+                            ouBranch = ts.LargePACUnits(lpPos).OuBranches.ItemAt(1)
+                        End If
+                        If ouBranch Is Nothing Then
+                            Exit Sub
+                        End If
+                    Else
+                        ouBranch = ts.OuConnectBranches.ItemAt(1)
+                    End If
                     If ouBranch.Master IsNot Nothing Then
                         Dim branchName As String = String.Empty
                         branchName = ouBranch.Master.ModelName
@@ -466,12 +476,14 @@ Partial Public Class OutdoorUnitProperty
 
         End If
 
+        Finally
         ' Puts back the transform g had on entry. The pens are disposed after this point.
         g.Transform = orgMatrx
 
         blackPen.Dispose()
         gridPen.Dispose()
         zeroPen.Dispose()
+        End Try
     End Sub
 
 #End Region
