@@ -98,6 +98,7 @@ Partial Public Class OutdoorUnitProperty
                 End Using
 
                 g.DrawImage(ouImage, ouPoint.X, ouPoint.Y, 68, 130)
+                ouImage.Dispose()
 
             End If
         Next
@@ -303,6 +304,7 @@ Partial Public Class OutdoorUnitProperty
         End If
         ' The saved transform is restored here to undo the DPI scaling.
         g.Transform = mtrx
+        mtrx.Dispose()
 
         pipePen.Dispose()
         outlinePen.Dispose()
