@@ -64,8 +64,8 @@ Public Class OutputProfile
 
 
     Public Overrides Sub Import(item As OutputProfile)
-        MyBase.Import(item)
-        Name = item.Name
+        If item IsNot Nothing Then MyBase.Import(item)
+        Name = If(item IsNot Nothing, item.Name, "")
         ' New dictionaries and lists are built, so later edits to either profile leave the other
         ' unchanged.
         IsOutput = New Dictionary(Of Integer, Boolean)
@@ -107,8 +107,13 @@ Public Class OutputProfile
             Next
         End If
 
-        AddPdfPosition = item.AddPdfPosition
-        AddPdfFiles = New List(Of String)(item.AddPdfFiles)
+        If item IsNot Nothing Then
+            AddPdfPosition = item.AddPdfPosition
+            AddPdfFiles = New List(Of String)(item.AddPdfFiles)
+        Else
+            AddPdfPosition = AddPdfPositionKeys.StartPosition
+            AddPdfFiles = New List(Of String)
+        End If
     End Sub
     Public Overrides Sub AppendXml(ByVal parent As System.Xml.XmlElement)
         Dim repsxe As System.Xml.XmlElement
