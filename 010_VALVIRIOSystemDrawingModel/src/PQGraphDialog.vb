@@ -101,7 +101,7 @@ Public Class PQGraphDialog
             Dim maxPressureSeriesName As String
             Dim valueY As Decimal
             'フル増加対応
-            Dim minVal As Decimal
+            Dim minVal As Decimal = Decimal.MaxValue
             For Each UnitSpeedData As FixedDuctCalclationFactor In _targetIu.DuctResult.FactorList
                 ' 静圧別のPQ曲線
                 Select Case UnitSpeedData.FanSpeed
@@ -146,10 +146,10 @@ Public Class PQGraphDialog
                             End If
                         End If
                         Me._mainChart.Series(pressureName).Points.AddXY(UnitSpeedData.Qmax_Q, UnitSpeedData.Qmax_P)
-                        ' minVal is overwritten on every pass. The X-axis minimum therefore
-                        ' follows the fan speed of the last factor in the list, taken over all
-                        ' factors.
-                        minVal = _targetIu.DuctResult.FactorList.Min(Function(f) f.Qmax_Q)
+                        ' minVal keeps the smallest value over every pass. The X-axis minimum
+                        ' therefore covers the fan speeds of all factors in the list, taken over
+                        ' all factors.
+                        minVal = Math.Min(minVal, _targetIu.DuctResult.FactorList.Min(Function(f) f.Qmax_Q))
                     Case GlobalModule.FanSpeeds.MediumPlus
                         If _isHiSensible = False Then
                             Me._mainChart.Series(pressureName).Points.AddXY(UnitSpeedData.PmidH_Q, UnitSpeedData.PmidH_P)
@@ -159,7 +159,7 @@ Public Class PQGraphDialog
                             End If
                         End If
                         Me._mainChart.Series(pressureName).Points.AddXY(UnitSpeedData.QmidH_Q, UnitSpeedData.QmidH_P)
-                        minVal = _targetIu.DuctResult.FactorList.Min(Function(f) f.QmidH_Q)
+                        minVal = Math.Min(minVal, _targetIu.DuctResult.FactorList.Min(Function(f) f.QmidH_Q))
                     Case GlobalModule.FanSpeeds.Medium
                         If _isHiSensible = False Then
                             Me._mainChart.Series(pressureName).Points.AddXY(UnitSpeedData.Qmid_Q, UnitSpeedData.Qmid_P)
@@ -169,7 +169,7 @@ Public Class PQGraphDialog
                             End If
                         End If
                         Me._mainChart.Series(pressureName).Points.AddXY(UnitSpeedData.Pmid_Q, UnitSpeedData.Pmid_P)
-                        minVal = _targetIu.DuctResult.FactorList.Min(Function(f) f.Pmid_Q)
+                        minVal = Math.Min(minVal, _targetIu.DuctResult.FactorList.Min(Function(f) f.Pmid_Q))
                     Case GlobalModule.FanSpeeds.LowPlus
                         If _isHiSensible = False Then
                             Me._mainChart.Series(pressureName).Points.AddXY(UnitSpeedData.PmidL_Q, UnitSpeedData.PmidL_P)
@@ -179,7 +179,7 @@ Public Class PQGraphDialog
                             End If
                         End If
                         Me._mainChart.Series(pressureName).Points.AddXY(UnitSpeedData.QmidL_Q, UnitSpeedData.QmidL_P)
-                        minVal = _targetIu.DuctResult.FactorList.Min(Function(f) f.QmidL_Q)
+                        minVal = Math.Min(minVal, _targetIu.DuctResult.FactorList.Min(Function(f) f.QmidL_Q))
                     Case GlobalModule.FanSpeeds.Low
                         If _isHiSensible = False Then
                             Me._mainChart.Series(pressureName).Points.AddXY(UnitSpeedData.Pmin_Q, UnitSpeedData.Pmin_P)
@@ -189,7 +189,7 @@ Public Class PQGraphDialog
                             End If
                         End If
                         Me._mainChart.Series(pressureName).Points.AddXY(UnitSpeedData.Qmin_Q, UnitSpeedData.Qmin_P)
-                        minVal = _targetIu.DuctResult.FactorList.Min(Function(f) f.Qmin_Q)
+                        minVal = Math.Min(minVal, _targetIu.DuctResult.FactorList.Min(Function(f) f.Qmin_Q))
                 End Select
 
                 '選択静圧は目立たせる
@@ -237,7 +237,7 @@ Public Class PQGraphDialog
                     ' For must follow the Add. In practice the first series checked triggers the
                     ' add.
                     For Each chartSeries As Series In Me._mainChart.Series
-                        If chartSeries.Name <> standardAirVolumeName Then
+                        If Me._mainChart.Series.IndexOf(standardAirVolumeName) < 0 Then
                             Me._mainChart.Series.Add(standardAirVolumeName)
                             Me._mainChart.Series(standardAirVolumeName).Points.AddXY(UnitSpeedData.StandardAirVolume, tempMaxValue)
                             Me._mainChart.Series(standardAirVolumeName).Points.AddXY(UnitSpeedData.StandardAirVolume, 0)
@@ -282,9 +282,9 @@ Public Class PQGraphDialog
             Me._mainChart.ChartAreas(0).AxisX.IsMarginVisible = False
 
             '軸表示範囲設定 "D0005F0140", "Externalstaticpressure", "Externalstaticpressure"
-            Me._mainChart.ChartAreas(0).AxisX.Minimum = GetDisplayPoint(minVal)
+            Me._mainChart.ChartAreas(0).AxisX.Minimum = GetDisplayPoint(If(minVal = Decimal.MaxValue, 0D, minVal))
             'フル増加対応
-            If hiSensibleAirVolume < Me._mainChart.Series(standardAirVolumeName).Points(0).XValue Then
+            If Me._mainChart.Series.IndexOf(standardAirVolumeName) >= 0 AndAlso hiSensibleAirVolume < Me._mainChart.Series(standardAirVolumeName).Points(0).XValue Then
                 hiSensibleAirVolume = Me._mainChart.Series(standardAirVolumeName).Points(0).XValue
             End If
             ' The X maximum covers the largest P-end or high-sensible airflow and the standard
