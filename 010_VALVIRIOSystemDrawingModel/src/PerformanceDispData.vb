@@ -210,9 +210,9 @@ Public Class PerformanceDispData
                         Dim tdt As New PerformanceTemperatureData(perf, setting)
                         _coolingDataList.Add(tdt)
                     Else
-                        ' AddValue receives Nothing instead of setting, so only the unit that
-                        ' created a row passes the unit setting into it.
-                        _coolingDataList(dataIndex).AddValue(perf, Nothing)
+                        ' AddValue receives setting as well, so every unit added to a row
+                        ' passes the unit setting into it.
+                        _coolingDataList(dataIndex).AddValue(perf, setting)
                     End If
                     dataIndex += 1
                 Next
@@ -225,7 +225,7 @@ Public Class PerformanceDispData
                         Dim tdt As New PerformanceTemperatureData(perf, setting)
                         _heatingDataList.Add(tdt)
                     Else
-                        _heatingDataList(dataIndex).AddValue(perf, Nothing)
+                        _heatingDataList(dataIndex).AddValue(perf, setting)
                     End If
                     dataIndex += 1
                 Next
