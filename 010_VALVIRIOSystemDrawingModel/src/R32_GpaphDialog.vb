@@ -32,6 +32,9 @@ Public Class R32_GpaphDialog
 
         ' Removes the designer placeholder chart. This must run before InitializeCombo, whose
         ' first selection adds a room chart that a later Clear would drop.
+        For i As Integer = _graphPanel.Controls.Count - 1 To 0 Step -1
+            _graphPanel.Controls(i).Dispose()
+        Next
         _graphPanel.Controls.Clear()
         ' Save room list
         _roomlist = roomList
