@@ -1140,6 +1140,7 @@ Partial Public Class Risers
                 Try
                     shp = page.Shapes.Search(searchPt, shp, permitted)
                 Catch ex As Exception
+                    shp = Nothing
                 End Try
             Loop
         Else
@@ -1152,6 +1153,7 @@ Partial Public Class Risers
                 Try
                     shp = page.Shapes.Search(searchPt, shp, permitted)
                 Catch ex As Exception
+                    shp = Nothing
                 End Try
             Loop
         End If
@@ -1281,9 +1283,9 @@ Partial Public Class Risers
         Dim fr = GetFloorRiser(targetFloor.Key)
         If Not fr.Any Then Return Nothing
         If targetFloor.Elevation > 0 Then
-            Return fr.Where(Function(row) row.Type <> RISER_TYPE_ENUM.Rise).OrderByDescending(Function(row) row.Type).ThenByDescending(Function(row) row.Key).First
+            Return fr.Where(Function(row) row.Type <> RISER_TYPE_ENUM.Rise).OrderByDescending(Function(row) row.Type).ThenByDescending(Function(row) row.Key).FirstOrDefault
         Else
-            Return fr.Where(Function(row) row.Type <> RISER_TYPE_ENUM.Descent).OrderBy(Function(row) row.Type).ThenBy(Function(row) row.Key).First
+            Return fr.Where(Function(row) row.Type <> RISER_TYPE_ENUM.Descent).OrderBy(Function(row) row.Type).ThenBy(Function(row) row.Key).FirstOrDefault
         End If
     End Function
 
