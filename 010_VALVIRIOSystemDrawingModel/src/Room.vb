@@ -462,9 +462,12 @@ Public Class Room
             Me.ROTCheck = .ROTCheck
             Me.ExcludeLimitDencity = .ExcludeLimitDencity
             Me.ExcludeLimitDencityReason = .ExcludeLimitDencityReason
-            ' ROTValues is a class, so both rooms now hold the same instance. A change to its
-            ' coefficients through one room shows in the other.
-            Me.ROTValue = item.ROTValue
+            ' ROTValues is a class, so this room gets its own instance with the coefficients
+            ' copied. A change through one room does not show in the other.
+            Me.ROTValue = New Room.ROTValues
+            Me.ROTValue.Cooling = .ROTValue.Cooling
+            Me.ROTValue.Sensible = .ROTValue.Sensible
+            Me.ROTValue.Heating = .ROTValue.Heating
             Me.DisableAutoSizeLeveling = .DisableAutoSizeLeveling
             Me.LoadMargin = .LoadMargin
             Me.HeightLessThan2_2m = .HeightLessThan2_2m
