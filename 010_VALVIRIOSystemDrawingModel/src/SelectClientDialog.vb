@@ -48,9 +48,9 @@ Public Class SelectClientDialog
                 _grid.Cols(1).Style = style
             End If
         Next
-        ' The first data row gets the marker only when at least two clients are listed, since row
+        ' The first data row gets the marker whenever at least one client is listed, since row
         ' 0 is the header.
-        If _grid.Rows.Count > 2 Then
+        If _grid.Rows.Count > 1 Then
             _grid.Item(1, 0) = "*"
         End If
         _grid.EndUpdate()
