@@ -591,10 +591,11 @@ Public Class ShutoffValve
         'シャットオフバルブの場合、Master=是なので、まったく実態なし。とりあえず引き継いでおく
         _room = item.Room
 
-        ' RoomKey is overwritten only when the item has a room. Otherwise the existing value
-        ' stays.
+        ' RoomKey follows the item's room, with 0 meaning no room.
         If Not item.Room Is Nothing Then
             RoomKey = item.Room.Key
+        Else
+            RoomKey = 0
         End If
 
         _roomWithin710mofLD = item.RoomWithin710mofLD
@@ -628,12 +629,16 @@ Public Class ShutoffValve
                     item.Shape.Pin, _
                     item.Shape.Image, item.Shape.LayerKey)
             End If
-            _shape.Import(item.Shape)
-            _shape.Refresh()
+            If _shape IsNot Nothing Then
+                _shape.Import(item.Shape)
+                _shape.Refresh()
+            End If
         End If
 
         'Shape.Tagを参照してL/Dを示す為、必須処理
-        _shape.Tag = Me
+        If _shape IsNot Nothing Then
+            _shape.Tag = Me
+        End If
 
     End Sub
 
