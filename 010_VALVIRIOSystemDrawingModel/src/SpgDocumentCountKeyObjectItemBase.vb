@@ -25,6 +25,14 @@ Public MustInherit Class SpgDocumentCountKeyObjectItemBase(Of TCollection As Spg
         _pwOutItems = New ArrayList
 
     End Sub
+
+    <System.Runtime.Serialization.OnDeserialized()>
+    Private Sub RestoreLinkLists(context As System.Runtime.Serialization.StreamingContext)
+        _inItems = New ArrayList
+        _outItems = New ArrayList
+        _pwInItems = New ArrayList
+        _pwOutItems = New ArrayList
+    End Sub
 #End Region
 
 #Region "Properties"
@@ -41,8 +49,8 @@ Public MustInherit Class SpgDocumentCountKeyObjectItemBase(Of TCollection As Spg
     End Property
 
     ''' <summary>
-    ''' These lists are not serialized. The count properties rely on the constructor having
-    ''' created them.
+    ''' These lists are not serialized. The constructor creates them, and they are created
+    ''' again, empty, after deserialization.
     ''' </summary>
     <NonSerialized()> Protected _inItems As ArrayList = Nothing
     Public ReadOnly Property InItems As ArrayList Implements ISystemObject.InItems
