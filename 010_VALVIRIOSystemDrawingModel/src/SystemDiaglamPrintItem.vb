@@ -17,8 +17,8 @@ Public Class SystemDiaglamPrintItem
 
         _details = New List(Of PrintItemDetail)
         ' Size is updated only by the BlockCount setter. The constructor and LoadXml set the
-        ' field directly and leave Size at 0x0.
-        _blockCount = GlobalModule.SpgDrawingConfig.PrintItemBlockCount
+        ' block count through that setter.
+        BlockCount = GlobalModule.SpgDrawingConfig.PrintItemBlockCount
 
     End Sub
 
@@ -71,8 +71,8 @@ Public Class SystemDiaglamPrintItem
         MyBase.LoadXml(parent)
 
         ' A missing value or 0 falls back to the configured block count.
-        _blockCount = ConvertValue.ToInt(XmlTools.GetValue(parent, "BlockCount"))
-        If _blockCount = 0 Then _blockCount = GlobalModule.SpgDrawingConfig.PrintItemBlockCount
+        BlockCount = ConvertValue.ToInt(XmlTools.GetValue(parent, "BlockCount"))
+        If _blockCount = 0 Then BlockCount = GlobalModule.SpgDrawingConfig.PrintItemBlockCount
 
         _orientation = CType(ConvertValue.ToInt(XmlTools.GetValue(parent, "Orientation")), OrientationMode)
         ' Compares against 0, so a missing or zero Orientation becomes Landscape.
