@@ -116,7 +116,7 @@ Public Class UnitDxfConverter
             Dim bmp2 As New Bitmap(rc.Width, rc.Height)
             Dim g2 As Graphics = Graphics.FromImage(bmp2)
             Dim sb As New SolidBrush(backFillColor)
-            g2.FillRectangle(sb, rc)
+            g2.FillRectangle(sb, 0, 0, rc.Width, rc.Height)
             sb.Dispose()
             g2.DrawImage(bmp, 0, 0)
             g2.Dispose()
@@ -147,7 +147,7 @@ Public Class UnitDxfConverter
         Dim bmpData As System.Drawing.Imaging.BitmapData = bmp.LockBits(New Rectangle(0, 0, bmp.Width, bmp.Height), _
         System.Drawing.Imaging.ImageLockMode.ReadOnly, bmp.PixelFormat)
         Dim ptr As IntPtr = bmpData.Scan0     ' ビットマップデータの先頭アドレスを取得
-        Dim pixels(bmpData.Height * bmpData.Width * byteCount) As Byte
+        Dim pixels(bmpData.Height * bmpData.Stride - 1) As Byte
         System.Runtime.InteropServices.Marshal.Copy(ptr, pixels, 0, pixels.Length)
 
         Dim top As Integer = -1
@@ -157,7 +157,7 @@ Public Class UnitDxfConverter
 
         ''上
         For h As Integer = 0 To bmpData.Height - 1
-            Dim pos1 As Integer = (h * bmpData.Width * byteCount)
+            Dim pos1 As Integer = (h * bmpData.Stride)
             For w As Integer = 0 To bmpData.Width - 1
                 ' Channels are stored in B, G, R order, so byte 0 is compared with B.
                 If pixels(pos1 + 0) <> backgroundColor.B OrElse pixels(pos1 + 1) <> backgroundColor.G OrElse pixels(pos1 + 2) <> backgroundColor.R Then
@@ -174,7 +174,7 @@ Public Class UnitDxfConverter
 
             ''下
             For h As Integer = bmpData.Height - 1 To 0 Step -1
-                Dim pos1 As Integer = (h * bmpData.Width * byteCount)
+                Dim pos1 As Integer = (h * bmpData.Stride)
                 For w As Integer = 0 To bmpData.Width - 1
                     If pixels(pos1 + 0) <> backgroundColor.B OrElse pixels(pos1 + 1) <> backgroundColor.G OrElse pixels(pos1 + 2) <> backgroundColor.R Then
                         bottom = h
@@ -193,7 +193,7 @@ Public Class UnitDxfConverter
                         w = bmpData.Width
                         Exit For
                     End If
-                    pos1 += (bmpData.Width * byteCount)
+                    pos1 += bmpData.Stride
                 Next
             Next
             ''右
@@ -205,7 +205,7 @@ Public Class UnitDxfConverter
                         w = 0
                         Exit For
                     End If
-                    pos1 += (bmpData.Width * byteCount)
+                    pos1 += bmpData.Stride
                 Next
             Next
             ' Both edge pixels are included. For example, left 3 and right 7 give a width of 5.
@@ -351,6 +351,7 @@ Public Class UnitDxfConverter
             Dim pg As New SdoPage(root)
             Dim lineLoader As New DirectDXFforPage()
             If lineLoader.Load(pg, Nothing, "", -1, dxfDraw, False, 0.0, 0.0) = 0 Then
+                pg.Dispose()
                 pg = Nothing
             Else
                 page = pg
@@ -516,10 +517,13 @@ Public Class UnitDxfManager
                 Dim page As SdoPage = UnitDxfConverter.CreateDxfShapePage(dxfFilePath, _sdoRoot)
                 If page Is Nothing = False Then
                     ' Always uses the DETAIL layer. Unlike CreateUnitShape, an empty list is
-                    ' returned as it is, and the page is never disposed here.
+                    ' returned as it is, and the page is disposed only when the layer is missing.
                     Dim layer = UnitDxfConverter.GetLayer(page, "DETAIL")
                     If layer Is Nothing = False Then
                         shapeList = page.Shapes.GetLayerShapeList(layer.Key)
+                    Else
+                        page.Dispose()
+                        page = Nothing
                     End If
                 End If
             Catch ex As Exception
