@@ -153,7 +153,7 @@ Public Module TextTools
                 Dim countArray() As Char = num.ToCharArray(i, 1)
                 ' Any other digit is raised by one through its Asc code, and the carry stops.
                 ' Leading zeros stay, so "007" gives "008".
-                countArray(0) = Chr(Asc(countArray(0)) + 1)
+                countArray(0) = ChrW(AscW(countArray(0)) + 1)
                 num = num.Remove(i, 1)
                 num = num.Insert(i, countArray(0).ToString())
                 Exit Do
@@ -193,7 +193,7 @@ Public Module TextTools
         ' Any earlier icon is removed first. A call with isCheck False therefore only clears the
         ' warning, and each out-of-range call builds a new icon.
         If num.Parent.Controls.Find(picName, True).Length > 0 Then
-            num.Parent.Controls.RemoveByKey(picName)
+            RemoveWarningPic(num.Parent, picName)
         End If
         If isCheck Then
             Dim toolTipString As String = "{0} : {1} {2} - {3} {2}"
@@ -458,6 +458,16 @@ Public Module TextTools
         End If
     End Sub
 
+    ''' <summary>直下の警告アイコンを外して破棄する</summary>
+    Private Sub RemoveWarningPic(parent As Control, picName As String)
+        Dim oldPic As PictureBox = TryCast(parent.Controls(picName), PictureBox)
+        parent.Controls.RemoveByKey(picName)
+        If oldPic Is Nothing Then Return
+        If _toolTip IsNot Nothing Then _toolTip.SetToolTip(oldPic, Nothing)
+        If oldPic.Image IsNot Nothing Then oldPic.Image.Dispose()
+        oldPic.Dispose()
+    End Sub
+
     ''' <summary> 摂氏 → 華氏 温度変換 </summary>
     Private Function ConvertTempCtoF(ByVal value As Double) As Double
         ' Rounded to one decimal, halves away from zero: 26.5 gives 79.7.
@@ -481,7 +491,7 @@ Public Module TextTools
         num.ForeColor = SystemColors.WindowText
         Dim picName As String = num.Name & "Pic"
         If num.Parent.Controls.Find(picName, True).Length > 0 Then
-            num.Parent.Controls.RemoveByKey(picName)
+            RemoveWarningPic(num.Parent, picName)
         End If
         If isCheck Then
             Dim toolTipString As String = "{0} : {1} {2} - {3} {2}"
@@ -565,13 +575,13 @@ Public Module TextTools
     ''' <param name="numericUpDown">設定対象のコントロール</param>
     ''' <param name="maxLength">入力可能桁数</param>
     Public Sub SetNumericUpDownMaxLength(ByRef numericUpDown As NumericUpDown, Optional maxLength As Integer = 0)
-        ' The length is computed only when maxLength is not positive. It is the integer digits of
-        ' Maximum, plus one for the point and DecimalPlaces for the decimals. Example: Maximum
+        ' The length is computed only when maxLength is not positive. It is the longer integer part,
+        ' with any sign, of Maximum or Minimum, plus one for the point and DecimalPlaces for the decimals. Example: Maximum
         ' 999.9 with DecimalPlaces 1 gives 3 + 1 + 1 = 5.
         If maxLength <= 0 Then
             maxLength = 0
             '整数部の桁数を計算
-            maxLength += Math.Floor(numericUpDown.Maximum).ToString.Length
+            maxLength += Math.Max(Math.Floor(numericUpDown.Maximum).ToString.Length, Math.Floor(numericUpDown.Minimum).ToString.Length)
             '小数点桁数が設定されている場合は桁数を計算
             If numericUpDown.DecimalPlaces > 0 Then
                 '小数点分
