@@ -520,7 +520,7 @@ Partial Public Class TubingSystem
                     result = 0
                 Else
                     patternKey = CType(ouMaster.AddChargePattern, GlobalModule.AddChargePatternKeys)
-                    Dim calcCoef As Decimal = _systemDivision.AddChargeCalcCoef
+                    Dim calcCoef As Decimal = If(_systemDivision IsNot Nothing, _systemDivision.AddChargeCalcCoef, 0D)
                     ' A nonzero coefficient on the outdoor unit overrides the system
                     ' division's coefficient, and zero means not set. Only the tube term is
                     ' scaled by it, and only for SMMS_e, SHRM_e and Mini_MCY_MAP.
@@ -567,7 +567,7 @@ Partial Public Class TubingSystem
                         Case GlobalModule.AddChargePatternKeys.SMMS_Infinity
                             amount = CDbl(AdditionalChargeAmountOutdoorUnit() + AdditionalChargeAmountTube(patternKey, GlobalModule.AddChargePipePosition.none) + AddChargeIndoorUnit_New(patternKey))
                         Case GlobalModule.AddChargePatternKeys.LargePAC
-                            amount = CDbl(AdditionalChargeAmountOutdoorUnit() * _largePACDetail.SystemCount + AdditionalChargeAmountTube(patternKey, GlobalModule.AddChargePipePosition.none) + AddChargeIndoorUnit_New(patternKey))
+                            amount = CDbl(AdditionalChargeAmountOutdoorUnit() * If(_largePACDetail IsNot Nothing, _largePACDetail.SystemCount, 1) + AdditionalChargeAmountTube(patternKey, GlobalModule.AddChargePipePosition.none) + AddChargeIndoorUnit_New(patternKey))
                         Case GlobalModule.AddChargePatternKeys.SHRMu_Euro
                             ' Tube charge is scaled by 1.3, or by 1.2 when the cooling ratio
                             ' is 1.35 or more. For example, a tube charge of 10 becomes 13, or
