@@ -585,7 +585,6 @@ Partial Public Class TubingSystem
                             GlobalModule.SystemTypeKeys.JPMini_2Series_SideBlow
                     ret = Not Me._indoorUnits.Where(Function(iu As IndoorUnit) iu.MasterDivision IsNot Nothing AndAlso
                                                  iu.MasterDivision.ExcludePressureCalc = True).Any
-                    ret = True
             End Select
 
         End If
