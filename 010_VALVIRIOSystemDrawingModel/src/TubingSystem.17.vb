@@ -151,10 +151,10 @@ Partial Public Class TubingSystem
                     Me._tubes.Item(srcTube.Key).Import(srcTube, shapeImport)
                 Next
                 For Each srcTube In item.OuConnectTubes
-                    Me._tubes.Item(srcTube.Key).Import(srcTube, False)
+                    Me._ouConnectTubes.Item(srcTube.Key).Import(srcTube, False)
                 Next
                 For Each srcTube In item.VerticalTubes
-                    Me._tubes.Item(srcTube.Key).Import(srcTube, False)
+                    Me._verticalTubes.Item(srcTube.Key).Import(srcTube, False)
                 Next
             Else
                 Me._tubes.Clear()
@@ -330,6 +330,7 @@ Partial Public Class TubingSystem
                 Next
                 ' Leak detector interfaces are added to the target's collection. The same loop
                 ' never puts their comments in the map.
+                Me._leakDetectorIFs.Clear()
                 For Each srcLeakDetectorIF In item.LeakDetectorIFs
                     Dim leakDetectorIFNew = Me._leakDetectorIFs.Add(srcLeakDetectorIF.Key)
                     leakDetectorIFNew.Import(srcLeakDetectorIF)
