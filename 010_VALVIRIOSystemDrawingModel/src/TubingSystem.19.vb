@@ -192,7 +192,7 @@ Partial Public Class TubingSystem
         '　1行目を使用　MasterOU - HeatCapacity
         '      ただし，手動選定があれば，そちら
         If _outdoorUnits.Count > 0 Then
-            Dim totalOutdoorRatio = _outdoorUnits.First.Master.HeatCapacity(UseHeatMax) 'SMMS u2, PH
+            Dim totalOutdoorRatio = If(_outdoorUnits.First.Master IsNot Nothing, _outdoorUnits.First.Master.HeatCapacity(UseHeatMax), Decimal.Zero) 'SMMS u2, PH
             ' A manually selected outdoor unit replaces the first unit's master capacity.
             If _setOutdoorUnit IsNot Nothing Then
                 totalOutdoorRatio = _setOutdoorUnit.HeatCapacity(UseHeatMax)
@@ -574,7 +574,7 @@ OtherCase:
         If ApplyUTypeAFA_NewLogic Then
             ' More control boards than the outdoor unit's maximum indoor units sets the minimum to
             ' 90.
-            If ControlBoardCount(False) > ou.MaxIndoorunits Then
+            If ou IsNot Nothing AndAlso ControlBoardCount(False) > ou.MaxIndoorunits Then
                 condiMin = True
                 capacityRatioMin = 90 'ok
             End If
