@@ -389,7 +389,7 @@ Partial Public Class TubingSystem
                                         If tb.Type = TubeTypes._3Way Then
                                             ' A cooling-only unit needs no discharge line, so a
                                             ' 3-way tube becomes 2-way.
-                                            If CType(downerObj, IndoorUnit).IsCoolingOnly Then
+                                            If iu.IsCoolingOnly Then
                                                 tb.Type = TubeTypes._2Way
                                             End If
                                         End If
@@ -798,7 +798,7 @@ Partial Public Class TubingSystem
                                         ' stay.
                                         If isSHRM_u AndAlso targetFixed Is FixedDatas.Piping_Mainpipe Then
                                             If IsSHRM_u_MainpiprSizeup() Then
-                                                Dim fm = FixedDatas.Piping_Mainpipe.Where(Function(item) item.Value.CapacityHP = 9999D).FirstOrDefault
+                                                Dim fm = FixedDatas.Piping_Mainpipe.Where(Function(item) item.Value.PipingTableKey = pipingTableKey AndAlso item.Value.CapacityHP = 9999D).FirstOrDefault
                                                 Dim fipForSHRMu = fm.Value
 
                                                 If fipForSHRMu Is Nothing OrElse fipForSHRMu.GasPipesize = 0D OrElse fipForSHRMu.DischargeSize = 0D OrElse fipForSHRMu.Liquidsize = 0D Then
