@@ -156,7 +156,7 @@ Condition15:
                 If h2CondiOver15 Then '	h2>15 Capacity
                     Return emf.CapacityRatioOver15
                 End If
-                Dim iuKitCount As Integer = _indoorUnits.Where(Function(iu) _indoorUnits.IndexOf(iu) < over15CountCondition).Count
+                Dim iuKitCount As Integer = _indoorUnits.Where(Function(iu) _indoorUnits.IndexOf(iu) >= over15CountCondition).Count
                 Dim iuFreshKitCount As Integer = _indoorUnits.Where(Function(iu) iu.IsLargeFreshAirInfluence OrElse iu.IsSmallFreshAirInfluence).Count
 
                 If iuKitCount > 0 Then
@@ -383,7 +383,7 @@ Condition15:
         End Select
         ' Under the new logic, more control boards than MaxIndoorunits switches to
         ' MaxCapacityRatio2, except for all-fresh U types.
-        If ApplyUTypeAFA_NewLogic AndAlso Not isUtypeAllFresh() AndAlso ControlBoardCount(False) > emf.MaxIndoorunits Then
+        If ApplyUTypeAFA_NewLogic AndAlso emf IsNot Nothing AndAlso Not isUtypeAllFresh() AndAlso ControlBoardCount(False) > emf.MaxIndoorunits Then
             _splCondi = True
             temp = emf.MaxCapacityRatio2
         End If
