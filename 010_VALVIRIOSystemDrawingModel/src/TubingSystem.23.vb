@@ -457,10 +457,10 @@ Partial Public Class TubingSystem
             cmtRemove = False
             For Each cmt As Comment In Me._comments
                 ' A comment without a shape is dropped together with its lead line. The
-                ' exception is a comment owned by a multi flow selector when the clear button
-                ' was used.
+                ' exception is a comment owned by a flow selector that the clear button keeps
+                ' above (a multi one, or one without a master).
                 If cmt.Shape Is Nothing Then
-                    If clearButtonPressed AndAlso TypeOf cmt.OwnerObject Is FlowSelector AndAlso CType(cmt.OwnerObject, FlowSelector).Master.IsMulti Then
+                    If clearButtonPressed AndAlso TypeOf cmt.OwnerObject Is FlowSelector AndAlso (CType(cmt.OwnerObject, FlowSelector).Master Is Nothing OrElse CType(cmt.OwnerObject, FlowSelector).Master.IsMulti) Then
                         Continue For
                     End If
                     If Not cmt.LeadLine Is Nothing Then
@@ -477,7 +477,7 @@ Partial Public Class TubingSystem
                 If CType(cmt.Shape, SdoShape).LayerKey = ReservedLayerKeys.indoorUnitComment _
                      OrElse CType(cmt.Shape, SdoShape).LayerKey = ReservedLayerKeys.FreeEffect Then
 
-                    If Not clearButtonPressed OrElse Not TypeOf (cmt.OwnerObject) Is FlowSelector OrElse Not CType(cmt.OwnerObject, FlowSelector).Master.IsMulti Then
+                    If Not clearButtonPressed OrElse Not TypeOf (cmt.OwnerObject) Is FlowSelector OrElse CType(cmt.OwnerObject, FlowSelector).Master IsNot Nothing AndAlso Not CType(cmt.OwnerObject, FlowSelector).Master.IsMulti Then
                         If Me._sdoPage.Shapes.Contains(CType(cmt.Shape, SdoShape).Key) Then
                             If Not cmt.LeadLine Is Nothing Then
                                 Me._sdoPage.Shapes.Remove(cmt.LeadLine, True)
