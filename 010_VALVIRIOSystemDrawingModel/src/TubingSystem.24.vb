@@ -158,10 +158,10 @@ Partial Public Class TubingSystem
                 For Each commentItem As Comment In _comments
                     ' Base layer 120 is the same icon layer that RemoveBatteryIcon clears.
                     If commentItem.Shape.LayerKey = ConvertToActiveFloorLayerKey(102) OrElse commentItem.Shape.LayerKey = ConvertToActiveFloorLayerKey(120) Then
-                        ' When the clear button is pressed, comments owned by a multi flow
-                        ' selector are kept, matching the multi selectors kept above. In every
+                        ' When the clear button is pressed, comments owned by a flow selector
+                        ' kept above (a multi one, or one without a master) are kept. In every
                         ' other case the matching comment is removed.
-                        If Not clearButtonPressed OrElse Not TypeOf (commentItem.OwnerObject) Is FlowSelector OrElse Not CType(commentItem.OwnerObject, FlowSelector).Master.IsMulti Then
+                        If Not clearButtonPressed OrElse Not TypeOf (commentItem.OwnerObject) Is FlowSelector OrElse CType(commentItem.OwnerObject, FlowSelector).Master IsNot Nothing AndAlso Not CType(commentItem.OwnerObject, FlowSelector).Master.IsMulti Then
                             ' The comment is dropped from _comments even when its shape is no
                             ' longer on the page.
                             If Me._sdoPage.Shapes.Contains(commentItem.Shape.Key) Then
