@@ -222,12 +222,11 @@ Partial Public Class TubingSystem
 
   ''' <summary>
   ''' Builds shapes only for entries whose Shape is Nothing, so entries that already have a shape
-  ''' are never drawn twice. floorKey 0 or less covers every floor. The layer key is computed once
-  ''' from the parameter.
+  ''' are never drawn twice. floorKey 0 or less covers every floor. The layer key is computed from
+  ''' each entry's own floor.
   ''' </summary>
   Public Sub RemakeShapeControlWiringObjects(Optional ByVal floorKey As Integer = 0)
 
-    Dim layerKey As Integer = Me.ConvertToFloorLayerKey(2, floorKey)
     For Each controlWire As ControlWire In _controlWires
       If controlWire.Shape Is Nothing Then
         If floorKey <= 0 OrElse controlWire.FloorKey = floorKey Then
@@ -245,7 +244,7 @@ Partial Public Class TubingSystem
           ' above.
           polylineShape.LinePrintWidth.Items.Clear()
           polylineShape.LineStyle = DashStyle.Solid
-          polylineShape.LayerKey = layerKey
+          polylineShape.LayerKey = Me.ConvertToFloorLayerKey(2, controlWire.FloorKey)
           polylineShape.Refresh()
           controlWire.Shape = polylineShape
         End If
@@ -268,7 +267,7 @@ Partial Public Class TubingSystem
           polylineShape.LineWidth = 1
           polylineShape.LinePrintWidth.Items.Clear()
           polylineShape.LineStyle = DashStyle.Solid
-          polylineShape.LayerKey = layerKey
+          polylineShape.LayerKey = Me.ConvertToFloorLayerKey(2, decorationLineData.FloorKey)
           polylineShape.Refresh()
           decorationLineData.Shape = polylineShape
         End If
@@ -292,7 +291,7 @@ Partial Public Class TubingSystem
           textShape.PinType = SdoShapePinTypes.LeftBottom
           textShape.TextHAligin = SdoTextHAlignTypes.左揃え
           textShape.TextVAligin = SdoTextVAlignTypes.下詰め
-          textShape.LayerKey = layerKey
+          textShape.LayerKey = Me.ConvertToFloorLayerKey(2, u1u2TextData.FloorKey)
           textShape.Refresh()
           u1u2TextData.Shape = textShape
         End If
