@@ -617,7 +617,7 @@ Partial Public Class TubingSystem
                 ' tried. It ends with Nothing when none matches.
                 shape = page.Shapes.Search(searchPt, shape, permitted)
             Catch ex As Exception
-
+                shape = Nothing
             End Try
 
         End While
