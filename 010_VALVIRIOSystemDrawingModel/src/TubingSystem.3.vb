@@ -151,7 +151,7 @@ Partial Public Class TubingSystem
             iduMaster = Me.GetSystemOuMaster
             ' Size-up is blocked only when SetFlag is False and this tube hangs off a branch whose
             ' single input is the main tube.
-            If Not iduMaster Is Nothing AndAlso iduMaster.SetFlag = False Then
+            If Not iduMaster Is Nothing AndAlso iduMaster.SetFlag = False AndAlso tb.InItems.Count > 0 Then
                 Dim br = TryCast(tb.InItems(0), Branch)
                 If Not (br Is Nothing) AndAlso br.InItems.Count = 1 Then
                     Dim branchtube = TryCast(br.InItems(0), Tube)
