@@ -224,6 +224,9 @@ Partial Public Class TubingSystem
                     ElseIf Vertex1.Y = Vertex2.Y Then
                         x = Vertex1.X - ouShape.Width / 2
                         y = Vertex1.Y
+                    Else
+                        x = (Vertex1.X + Vertex2.X) / 2
+                        y = (Vertex1.Y + Vertex2.Y) / 2
                     End If
 
                     pt = New Belnedex.DrawingObjects.SdoPoint(x, y)
@@ -431,7 +434,7 @@ Partial Public Class TubingSystem
                         Case ObjectTypeKeys.電磁弁
                             Dim SV As FlowSelector = CType(diffObject, FlowSelector)
                             If Not SV.Shape Is Nothing Then
-                                If SV.Master.IsMulti Then
+                                If SV.Master IsNot Nothing AndAlso SV.Master.IsMulti Then
                                     For Each fp As Belnedex.DrawingObjects.SdoFunctionPoint In CType(diffObject, FlowSelector).Shape.FunctionPoints
                                         If fp.Location.Identical(OUPoint) OrElse fp.Location.Identical(IUPoint) Then
                                             diffPoint = fp.Location
@@ -641,6 +644,7 @@ Partial Public Class TubingSystem
         ' A Create entry for the absorbed shape is dropped, and the Delete entry below is then
         ' skipped, so undo has one less creation to reverse. The loop runs backwards so
         ' removals do not shift items not yet visited.
+        If Not undo Is Nothing Then
         For i As Integer = undo.Count - 1 To 0 Step -1
             Dim shapeUndo As Belnedex.DrawingObjects.SdoUndoBufferItem = undo.Item(i)
             If shapeUndo.Action = Belnedex.DrawingObjects.SdoUndoActionTypes.Add AndAlso shapeUndo.ShapeKey = srcCombineShape.Key Then
@@ -649,6 +653,7 @@ Partial Public Class TubingSystem
                 existMergeInUndo = True
             End If
         Next
+        End If
         ' The update entry is added before the base's vertices are cleared.
         If Not undo Is Nothing Then undo.AddShape(Belnedex.DrawingObjects.SdoUndoActionTypes.Edit, srcShape.Key, False, False)
         srcShape.Vertexes.Clear()
