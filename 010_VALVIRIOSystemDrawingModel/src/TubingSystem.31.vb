@@ -220,8 +220,8 @@ Partial Public Class TubingSystem
     End If
     rIdx = 0
     Dim pt As DrawingObjects.SdoPoint
-    ' Only a segment whose ends share crossPt's X with Y falling from pl(i) to pl(i + 1), or
-    ' share its Y with X rising, is matched, and crossPt must lie strictly between the two ends.
+    ' Only a segment whose ends share crossPt's X, or share its Y, is matched, in either
+    ' direction, and crossPt must lie strictly between the two ends.
     ' If no segment matches, rIdx stays 0 and the cut falls after the first vertex.
     For i As Integer = 0 To pl.Count - 2
       pt = pl(i)
@@ -229,7 +229,7 @@ Partial Public Class TubingSystem
       If pt.IdenticalX(crossPt.X) Then
         pt = pl(i + 1)
         If pt.IdenticalX(crossPt.X) Then
-          If pl(i).Y > crossPt.Y AndAlso crossPt.Y > pl(i + 1).Y Then
+          If (pl(i).Y > crossPt.Y AndAlso crossPt.Y > pl(i + 1).Y) OrElse (pl(i).Y < crossPt.Y AndAlso crossPt.Y < pl(i + 1).Y) Then
             rIdx = i
             Exit For
           End If
@@ -240,7 +240,7 @@ Partial Public Class TubingSystem
       If pt.IdenticalY(crossPt.Y) Then
         pt = pl(i + 1)
         If pt.IdenticalY(crossPt.Y) Then
-          If pl(i).X < crossPt.X AndAlso crossPt.X < pl(i + 1).X Then
+          If (pl(i).X < crossPt.X AndAlso crossPt.X < pl(i + 1).X) OrElse (pl(i).X > crossPt.X AndAlso crossPt.X > pl(i + 1).X) Then
             rIdx = i
             Exit For
           End If
