@@ -153,7 +153,7 @@ Partial Public Class TubingSystem
                         l.Enabled = True
                         l.PointSearch = True
                 End Select
-                Select Case key
+                Select Case key Mod 1000
                     Case ReservedLayerKeys.ControlWiring,
                     ReservedLayerKeys.ControlWiringDecoration,
                     ReservedLayerKeys.PowerSupplyWiring,
@@ -282,7 +282,7 @@ Partial Public Class TubingSystem
 
 #Region "背景画像の初期化"
     Public Sub RefreshDrawArea(Optional page As SdoPage = Nothing)
-        InitializeSdoPageBackGround(Me._sdoPage)
+        InitializeSdoPageBackGround(If(page, Me._sdoPage))
     End Sub
 
     ''' <summary>
@@ -332,7 +332,11 @@ Partial Public Class TubingSystem
         page.PaperMarginPixel = New Point(32, 32)
         page.PaperOriginalSize = New Size(checked_PageWidth, checked_PageHeight)
         ' Old grid shapes are removed first so repeated calls do not stack duplicate lines.
-        currentSystem.Drawing.RemoveShapesByLayerKey(page, ReservedLayerKeys.Grid)
+        If currentSystem IsNot Nothing Then
+            currentSystem.Drawing.RemoveShapesByLayerKey(page, ReservedLayerKeys.Grid)
+        Else
+            page.Shapes.RemoveAll(ReservedLayerKeys.Grid)
+        End If
 
         ' Grid shape keys count up from Integer.MinValue, one per line drawn.
         Dim shpKey As Integer = Integer.MinValue
