@@ -328,6 +328,8 @@ Partial Public Class TubingSystem
         Dim ouShape As SdoImageShape = CType(baseShape, SdoImageShape)
         If ouShape Is Nothing Then
             ouShape = SpgAddSdoImageShape(SdoPage.Shapes, pin, imageName, ObjectTypeKeys.室外機, ReservedLayerKeys.Unit, False)
+        Else
+            pin = ouShape.Pin
         End If
 
         Dim topY As Double = ouShape.Pin.Y - ouShape.Height * 0.5
