@@ -109,7 +109,7 @@ Partial Public Class TubingSystem
         Dim tsKey = Me.Key
         Dim grpKey = ctlCtrl.GetThumbnailGroupKey(tsKey)
         Dim mngr = ctlCtrl.GetCntrAdrsSetting(grpKey)
-        If topMngr Is Nothing Then
+        If mngr Is Nothing Then
             ' This picks the first controller image whose key equals this system's thumbnail group
             ' key, or Nothing if none matches.
             topMngr = Enumerable.FirstOrDefault(Enumerable.Where(ctlCtrl.ControllerImages, Function(item) item.Key = grpKey))
@@ -357,7 +357,7 @@ Partial Public Class TubingSystem
                 ' position.
                 If pin1.X <> pin2.X AndAlso pin1.Y <> pin2.Y Then
                     If rectDevice2.Left <= pin2.X AndAlso pin2.X <= rectDevice2.Right AndAlso
-                        rectDevice2.Bottom <= pin2.Y AndAlso pin2.Y <= rectDevice2.Top Then
+                        rectDevice2.Top <= pin2.Y AndAlso pin2.Y <= rectDevice2.Bottom Then
                         Continue For
                     Else
 
