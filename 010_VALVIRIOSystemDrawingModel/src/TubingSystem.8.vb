@@ -683,7 +683,9 @@ Partial Public Class TubingSystem
         Dim capa As Decimal = CDec(Me._connection.GetBottomConnectedIndoorUnitsCapacity(outtube, If(isKW, CapacityKinds.BykW, CapacityKinds.ByHorsePower), CoolHeatKeys.冷房, Nothing))
 
         Dim cand = From item In FixedDatas.ShutoffValves
-                   Where item.DivisionKeys.Contains(Me._systemDivision.Key)
+                   Where item.DivisionKeys.Contains(Me._systemDivision.Key) _
+                   AndAlso item.HideFlag = False _
+                   AndAlso item.IskW = isKW
 
         If cand.Any = True Then
             For Each item In cand
@@ -693,8 +695,8 @@ Partial Public Class TubingSystem
                     Exit For
                 End If
             Next
-            ' When no rating exceeds the load, the last division valve in table order is used, so
-            ' the result is Nothing only if the division has no valves. With ratings 10, 20 and
+            ' When no rating exceeds the load, the last visible division valve of this unit in table
+            ' order is used, so the result is Nothing only if there is none. With ratings 10, 20 and
             ' 28, a load of 30 gets the 28 valve.
             If resultItem Is Nothing Then
                 resultItem = cand.Last
