@@ -209,7 +209,7 @@ Partial Public Class AutoPowerSupply
                         decolationpoint.X -= 4
                     Next
 
-                    drawPowerSupplyLine(layer, TubingSystem.PowerBaseData.ColorType.特殊, color, T1center, OUY2, T1center, OUY, floorKey, Nothing)
+                    drawPowerSupplyLine(layer, TubingSystem.PowerBaseData.ColorType.特殊, color, T1center, OUY2, T1center, OUY, floorKey, outdoors.First.Shape)
                     drawPowerSupplyLine(layer, TubingSystem.PowerBaseData.ColorType.特殊, color, T1center, OUY, T1center + OUYOffset, OUY2, floorKey, outdoors.First.Shape)
 
                     line1 = drawPowerSupplyLine(layer, TubingSystem.PowerBaseData.ColorType.特殊, color, T1center + OUYOffset, OUY2, T2center, OUY2, floorKey, Nothing)
