@@ -99,6 +99,7 @@ Partial Public Class TubingSystemDrawing
                                                            ' unchanged.
                                                            If tag Is Nothing OrElse sh.Tag Is Nothing OrElse Not TypeOf sh.Tag Is FlowSelector _
                                                                AndAlso Not TypeOf sh.Tag Is ShutoffValve Then Return False
+                                                           If sh.Tag IsNot tag Then Return False
                                                            Return True
                                                        End Function)
         Dim removeList As New List(Of SdoShape)
