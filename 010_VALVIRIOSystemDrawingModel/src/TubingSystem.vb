@@ -490,11 +490,12 @@ Partial Public Class TubingSystem
                         If sizeSelected Then
                             ' Each size takes the thinner result. Example: HP gas 28 and kW gas 22
                             ' give 22. HP liquid 12 and kW liquid 15 give 12.
-                            tb.BasePipes.Gaz = Math.Min(tb.BasePipes.Gaz, kwSize.Gaz)
-                            tb.BasePipes.Liquid = Math.Min(tb.BasePipes.Liquid, kwSize.Liquid)
+                            ' A size HP could not give (zero) takes the kW size.
+                            tb.BasePipes.Gaz = If(tb.BasePipes.Gaz = 0, kwSize.Gaz, Math.Min(tb.BasePipes.Gaz, kwSize.Gaz))
+                            tb.BasePipes.Liquid = If(tb.BasePipes.Liquid = 0, kwSize.Liquid, Math.Min(tb.BasePipes.Liquid, kwSize.Liquid))
                             ' For a tube that is not 3-way, a zero kW discharge makes the
                             ' discharge 0.
-                            tb.BasePipes.Discharge = Math.Min(tb.BasePipes.Discharge, kwSize.Discharge)
+                            tb.BasePipes.Discharge = If(tb.Type = TubeTypes._3Way AndAlso tb.BasePipes.Discharge = 0, kwSize.Discharge, Math.Min(tb.BasePipes.Discharge, kwSize.Discharge))
                             ' The standard sizes are also held to no larger than they were before
                             ' this call.
                             tb.StandardGasPipeSize = Math.Min(tb.StandardGasPipeSize, stdGasSize)
