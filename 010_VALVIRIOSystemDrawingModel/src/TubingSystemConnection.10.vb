@@ -180,7 +180,7 @@ Partial Public Class TubingSystemConnection
 
                 If Not checkedList(objType).Contains(riser1.Key) Then
                     checkedList(objType).Add(riser1.Key)
-                    cap += Me.GetTopConnectedOutdoorUnitsCapacity(riser1.InItems(0), getKind, clhtKey, checkedList)
+                    If riser1.InItems.Count > 0 Then cap += Me.GetTopConnectedOutdoorUnitsCapacity(riser1.InItems(0), getKind, clhtKey, checkedList)
                 End If
 
                 '*** UPGRADE V2.0.1 室内機に向かう接続を追加 ***'
