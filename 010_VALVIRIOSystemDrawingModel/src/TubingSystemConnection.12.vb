@@ -111,6 +111,7 @@ Partial Public Class TubingSystemConnection
                 If pipe.InItems.Count > 0 Then
                     If Not checkedList.ContainsKey(objType) Then checkedList.Add(objType, New List(Of Integer))
                     If Not checkedList(objType).Contains(pipe.Key) Then
+                        checkedList(objType).Add(pipe.Key)
                         Dim upObjects As List(Of Object) = GetUpperConnectedObjects(pipe.InItems(0), checkedList, floorKey, branchAllDir)
                         For Each upObj In upObjects
                             If Not retObjects.Contains(upObj) Then retObjects.Add(upObj)
