@@ -35,21 +35,25 @@ Partial Public Class TubingSystemConnection
                 Dim tube = DirectCast(startObj, Tube)
                 For Each item In tube.OutItems
                     ret = FindDownerFSUnit(item, checkedList) '再帰的にFSをサーチ
+                    If (ret IsNot Nothing) Then Exit For
                 Next
             Case ObjectTypeKeys.分岐菅
                 Dim branch = DirectCast(startObj, Branch)
                 For Each item In branch.OutItems
                     ret = FindDownerFSUnit(item, checkedList) '再帰的にFSをサーチ
+                    If (ret IsNot Nothing) Then Exit For
                 Next
             Case ObjectTypeKeys.ヘッダー
                 Dim header = DirectCast(startObj, HeaderJoint)
                 For Each item In header.OutItems
                     ret = FindDownerFSUnit(item, checkedList) '再帰的にFSをサーチ
+                    If (ret IsNot Nothing) Then Exit For
                 Next
             Case ObjectTypeKeys.シャットオフバルブ
                 Dim shutoffValve = DirectCast(startObj, ShutoffValve)
                 For Each item In shutoffValve.OutItems
                     ret = FindDownerFSUnit(item, checkedList) '再帰的にFSをサーチ
+                    If (ret IsNot Nothing) Then Exit For
                 Next
             Case ObjectTypeKeys.電磁弁
                 Dim fs = DirectCast(startObj, FlowSelector)
@@ -194,7 +198,7 @@ Partial Public Class TubingSystemConnection
         Dim multiFsList As New List(Of FlowSelector)
 
         For Each fs As FlowSelector In _tubingSystem.FlowSelectors
-            If fs.Master.IsMulti = True AndAlso fs.InItems.Count > 0 Then
+            If fs.Master IsNot Nothing AndAlso fs.Master.IsMulti = True AndAlso fs.InItems.Count > 0 Then
                 multiFsList.Add(fs)
             End If
         Next
