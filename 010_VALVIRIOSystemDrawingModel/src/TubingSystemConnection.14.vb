@@ -329,6 +329,7 @@ Partial Public Class TubingSystemConnection
                         ' out in order from the start object downward. A tube with no OutItems
                         ' leaves the Select above and is never listed, and only OutItems(0) is
                         ' followed.
+                        checkedList.Item(GetObjectType(startObj)).Add(TubeObj.Key)
                         tubes.Add(TubeObj)
                     Else
                         Exit Select
