@@ -32,7 +32,7 @@ Partial Public Class TubingSystemConnection
                     End If
                     If checkedList(objType).Contains(outUnit.Key) Then
                         ' Exit Function returns the function's own implicit value, not res, so a
-                        ' revisited unit or a unit with no outputs yields the default value of
+                        ' revisited unit yields the default value of
                         ' ObjectTypeKeys.
                         Exit Function
                     Else
@@ -40,7 +40,7 @@ Partial Public Class TubingSystemConnection
                         res = GetPowerSupplyWiringBottomConnectedObjectType(outUnit.PWOutItems(0), checkedList)
                     End If
                 Else
-                    Exit Function
+                    res = objType
                 End If
             Case ObjectTypeKeys.室内機
                 Dim inUnit As IndoorUnit = CType(startObj, IndoorUnit)
@@ -293,10 +293,10 @@ Partial Public Class TubingSystemConnection
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function GetTubeLength(ByVal startTb As Tube, isBendEquivalentLength As Boolean) As Decimal
-        Dim tubeLen As Decimal = 0D
+        Dim tubeLen As Decimal = startTb.Length
 
-        ' Each direction starts at the neighbour, not at startTb, so startTb.Length is not counted
-        ' by this overload. Only the first item on each side is followed.
+        ' Each direction starts at the neighbour, not at startTb, so startTb.Length is counted
+        ' once here. Only the first item on each side is followed.
         If startTb.InItems.Count > 0 Then
             tubeLen += GetTubeLength(startTb.InItems(0), isBendEquivalentLength, True)
         End If
