@@ -88,7 +88,8 @@ Partial Public Class TubingSystemConnection
 
     End Function
     ''' <summary>
-    ''' Returns startObj followed by the longest route below it. When a branch reaches endObj,
+    ''' Returns startObj followed by the first branch reaching endObj (startObj alone when none does),
+    ''' or by the longest route below it when no endObj is given. When a branch reaches endObj,
     ''' that call returns an empty list, so endObj itself is never in the route.
     ''' </summary>
     Public Function GetConnectRoute(ByVal isBottom As Boolean, ByVal startObj As Object, ByRef hitFlag As Boolean, Optional ByVal endObj As Object = Nothing, Optional ByVal checkedList As Dictionary(Of ObjectTypeKeys, List(Of Integer)) = Nothing) As ArrayList
@@ -136,14 +137,15 @@ Partial Public Class TubingSystemConnection
                         memList(startObjType).Add(itemIn.Key)
 
                         '接続先に向けこのメソッドを再帰的呼び出し。最も大きい値を格納。
-                        Dim wkCollection As ArrayList = Me.GetConnectRoute(isBottom, itemIn, hitFlag, endObj, memList)
+                        Dim branchHit As Boolean = False
+                        Dim wkCollection As ArrayList = Me.GetConnectRoute(isBottom, itemIn, branchHit, endObj, memList)
+                        If branchHit = True Then hitFlag = True
                         If Not endObj Is Nothing Then
-                            ' The longest branch by element count wins whether or not endObj
-                            ' was given, and hitFlag does not stop the loop. On a tie the
-                            ' earlier branch is kept.
-                            If wkCollection.Count > hVal Then
+                            ' The first branch that reaches endObj is kept.
+                            If branchHit = True Then
                                 hVal = wkCollection.Count
                                 hCollection = wkCollection
+                                Exit For
                             End If
                         Else
                             If wkCollection.Count > hVal Then
