@@ -84,14 +84,14 @@ Partial Public Class TubingSystemConnection
                                         rec.Y1 -= sayu
                                         rec.Y2 += sayu
                                         If rec.InPoint(wp1) = True Then
-                                            wire.InItems.Add(flrRiser)
+                                            If wire.InItems.Contains(flrRiser) = False Then wire.InItems.Add(flrRiser)
                                             dic.Add(wire, wp2)
                                             ' A wire is linked to the first riser whose widened
                                             ' box holds one of its ends, so dic.Add never sees the
                                             ' same wire twice here.
                                             Exit For
                                         ElseIf rec.InPoint(wp2) = True Then
-                                            wire.InItems.Add(flrRiser)
+                                            If wire.InItems.Contains(flrRiser) = False Then wire.InItems.Add(flrRiser)
                                             dic.Add(wire, wp1)
                                             Exit For
                                         End If
@@ -206,7 +206,7 @@ Partial Public Class TubingSystemConnection
 
                                             End If
                                         Case ObjectTypeKeys.室外機
-                                            chkr = New SdoRectRegion(outdoor.Shape.RectRegion)
+                                            chkr = New SdoRectRegion(CType(wire.InItems(0), OutdoorUnit).Shape.RectRegion)
                                             chkf = 1
                                         Case ObjectTypeKeys.立ち管
                                             Dim stand = CType(wire.InItems(0), Riser)
@@ -303,23 +303,27 @@ Partial Public Class TubingSystemConnection
                         Exit For
                     End If
                     If wire1.InItems.Contains(wire) = False Then
-                        If wire1.InItems.Count > 1 Then Exit For
+                        If wire1.InItems.Count > 1 Then
+                            wire.OutItems.Remove(wire1)
+                            dic.Remove(wire1)
+                            Continue For
+                        End If
                         If wire1.InItems.Count = 1 Then
                             Select Case chkConItem(wire1)(0)
                                 ' A wire whose single incoming link is an outdoor unit or riser
-                                ' starts its own chain, so it is not linked as a continuation of
-                                ' this one.
+                                ' starts its own chain, so this wire is not added to its incoming
+                                ' links; it stays among this wire's outgoing ones.
                                 Case ObjectTypeKeys.室外機, ObjectTypeKeys.立ち管
-                                    Exit For
+                                    Continue For
                                 Case Else
 
                             End Select
                         End If
                         wire1.InItems.Add(wire)
                         If wire1.InItems.Count = 2 Then
-                            ' Returning here also skips the recursion below, so wires already
-                            ' collected in dic during this call are not followed further.
-                            Return
+                            ' A merge point is followed from its first incoming wire, so it is
+                            ' not followed again from this call.
+                            dic.Remove(wire1)
                         End If
                     Else
                         Exit For
@@ -353,7 +357,7 @@ Partial Public Class TubingSystemConnection
                     If wiret1.Shape.Vertexes.Count <> 2 Then Continue For
                     If wiret1.OutItems.Count <> 1 Then Continue For
                     Dim wiret2 As ControlWire = TryCast(wiret1.OutItems(0), ControlWire)
-                    If wiret2 Is Nothing = False Then
+                    If wiret2 Is Nothing = False AndAlso wiret2.Shape.Vertexes.Count = 2 Then
 
                         '２統合(横線)
                         Dim p1 As SdoPoint = wiret1.Shape.Vertexes.Item(0)
