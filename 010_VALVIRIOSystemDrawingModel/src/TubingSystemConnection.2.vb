@@ -354,6 +354,7 @@ Partial Public Class TubingSystemConnection
                 End If
             End With
         Catch ex As System.Exception
+            Throw
         Finally
             ' Runs after an early return or any caught exception, so the layer visibility seen
             ' by the user never stays forced on.
