@@ -452,7 +452,7 @@ Partial Public Class TubingSystemConnection
                 If isFindKey = False Then
                     If keyList.Count >= 3 = True AndAlso isNoTarget = False Then
                         'キーとなるリストが登録されていない場合のみ追加
-                        Dim pnt As SdoPoint = flw.Shape.Vertexes.Item(1)
+                        Dim pnt As SdoPoint = flw.Shape.Vertexes.Item(flw.Shape.Vertexes.Count - 1)
                         crossDic.Add(keyList, pnt)
                     End If
                 End If
