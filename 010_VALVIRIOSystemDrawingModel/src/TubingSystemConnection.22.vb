@@ -183,13 +183,14 @@ Partial Public Class TubingSystemConnection
 
 			End If
 
-			' If any wire here already sits in a group, the new wires extend only the first such
-			' group instead of starting another.
+			' If any wire here already sits in a group, the new wires extend the first such
+			' group, and any other group they touch is merged into it.
 			If tgtWires.Count >= 2 Then
 				'一連のパワー線がtgtWireに登録されている状態
 
 				'既存の連続したパワー線のコレクションに存在しているか
 				Dim isInCol As Boolean : isInCol = False
+				Dim firstCol As List(Of PowerWire) = Nothing
 				For Each powerWires As List(Of PowerWire) In tmpCols
 					For Each pw As PowerWire In tgtWires
 						If powerWires.Contains(pw) Then
@@ -207,9 +208,23 @@ Partial Public Class TubingSystemConnection
 							End If
 						Next
 
+						firstCol = powerWires
 						Exit For
 					End If
 				Next
+
+				If isInCol Then
+					For Each otherCol As List(Of PowerWire) In tmpCols.ToArray()
+						If Not otherCol Is firstCol AndAlso otherCol.Exists(Function(x As PowerWire) firstCol.Contains(x)) Then
+							For Each pw As PowerWire In otherCol
+								If firstCol.Contains(pw) = False Then
+									firstCol.Add(pw)
+								End If
+							Next
+							tmpCols.Remove(otherCol)
+						End If
+					Next
+				End If
 
 				If Not isInCol Then
 					'既存の連続したパワー線のコレクションに存在しないときは、
