@@ -68,7 +68,13 @@ Partial Public Class TubingSystemConnection
 
         ' Any item without a shape stops here, after the reset. The matching below reads
         ' Shape.Vertexes and Pin without null checks.
-        If isDeleted = True Then Exit Sub
+        If isDeleted = True Then
+            _tubingSystem.SdoPage.Layers(_tubingSystem.ConvertToActiveFloorLayerKey(1)).Visible = activeFloorLayerVisible
+            _tubingSystem.SdoPage.Layers(13).Visible = pipeLayerVisible
+            _tubingSystem.SdoPage.Layers(_tubingSystem.ConvertToActiveFloorLayerKey(11)).Visible = branchLayerVisible
+            _tubingSystem.SdoPage.Layers(100).Visible = workingSurfaceLayerVisible
+            Exit Sub
+        End If
 
         ' Expected tube counts per layout are: twin 3 (main plus two indoor), triple 4 (main plus
         ' three from the header), and double-twin 7 (main, two connecting, four indoor). Any other
@@ -84,6 +90,10 @@ Partial Public Class TubingSystemConnection
         End Select
         If tmpCheck = True Then
             RemoveAllBranches()
+            _tubingSystem.SdoPage.Layers(_tubingSystem.ConvertToActiveFloorLayerKey(1)).Visible = activeFloorLayerVisible
+            _tubingSystem.SdoPage.Layers(13).Visible = pipeLayerVisible
+            _tubingSystem.SdoPage.Layers(_tubingSystem.ConvertToActiveFloorLayerKey(11)).Visible = branchLayerVisible
+            _tubingSystem.SdoPage.Layers(100).Visible = workingSurfaceLayerVisible
             Exit Sub
         End If
 
@@ -262,7 +272,7 @@ Partial Public Class TubingSystemConnection
                         End If
                     Next
                     'tee definitions
-                    If IsIncludeNothing(p1, pw, p2, p3) Then Exit Sub
+                    If IsIncludeNothing(p1, pw, p2, p3) Then Exit Select
 
                     If p1 Is Nothing = False Then
                         od.OutItems.Add(p1)
@@ -387,7 +397,7 @@ Partial Public Class TubingSystemConnection
                                 p1.InItems.Add(od)
                                 p1.IsMainTube = True
                                 Me._tubingSystem.MainTube = p1
-                                oqd.Add(WTwinTubePos.Oud, If(oVertex.Identical(od.Shape.Pin) = True, oVertexEnd, oVertex))
+                                oqd(WTwinTubePos.Oud) = If(oVertex.Identical(od.Shape.Pin) = True, oVertexEnd, oVertex)
                             End If
                             'Tube 2
                             If oVertex.Identical(id.Shape.Pin) = True OrElse _
@@ -396,7 +406,7 @@ Partial Public Class TubingSystemConnection
                                 p2.OutItems.Add(id)
                                 id.InItems.Add(p2)
                                 p2.IsMainTube = False
-                                oqd.Add(WTwinTubePos.Iud1, If(oVertex.Identical(id.Shape.Pin) = True, oVertexEnd, oVertex))
+                                oqd(WTwinTubePos.Iud1) = If(oVertex.Identical(id.Shape.Pin) = True, oVertexEnd, oVertex)
                             End If
                             'Tube 3
                             If oVertex.Identical(id2.Shape.Pin) = True OrElse _
@@ -405,7 +415,7 @@ Partial Public Class TubingSystemConnection
                                 pw1.OutItems.Add(id2)
                                 id2.InItems.Add(pw1)
                                 pw1.IsMainTube = False
-                                oqd.Add(WTwinTubePos.Iud2, If(oVertex.Identical(id2.Shape.Pin) = True, oVertexEnd, oVertex))
+                                oqd(WTwinTubePos.Iud2) = If(oVertex.Identical(id2.Shape.Pin) = True, oVertexEnd, oVertex)
                             End If
                             'Tube 4
                             If oVertex.Identical(id3.Shape.Pin) = True OrElse _
@@ -414,7 +424,7 @@ Partial Public Class TubingSystemConnection
                                 pw3.OutItems.Add(id3)
                                 id3.InItems.Add(pw3)
                                 pw3.IsMainTube = False
-                                oqd.Add(WTwinTubePos.Iud3, If(oVertex.Identical(id3.Shape.Pin) = True, oVertexEnd, oVertex))
+                                oqd(WTwinTubePos.Iud3) = If(oVertex.Identical(id3.Shape.Pin) = True, oVertexEnd, oVertex)
                             End If
                             'Tube 5
                             If oVertex.Identical(id4.Shape.Pin) = True OrElse _
@@ -423,7 +433,7 @@ Partial Public Class TubingSystemConnection
                                 p3.OutItems.Add(id4)
                                 id4.InItems.Add(p3)
                                 p3.IsMainTube = False
-                                oqd.Add(WTwinTubePos.Iud4, If(oVertex.Identical(id4.Shape.Pin) = True, oVertexEnd, oVertex))
+                                oqd(WTwinTubePos.Iud4) = If(oVertex.Identical(id4.Shape.Pin) = True, oVertexEnd, oVertex)
                             End If
                             'type
                             .Type = TubeTypes._2Way
