@@ -50,6 +50,7 @@ Partial Public Class TubingSystemConnection
             If Not tees Is Nothing AndAlso Not tees.Shape Is Nothing Then
                 _tubingSystem.SdoPage.Shapes.Remove(tees.Shape, True)
                 _tubingSystem.Branches.Remove(tees)
+                tees = Nothing
             End If
         End If
     End Sub
@@ -78,6 +79,7 @@ Partial Public Class TubingSystemConnection
             If Not tees Is Nothing AndAlso Not tees.Shape Is Nothing Then
                 _tubingSystem.SdoPage.Shapes.Remove(tees.Shape, True)
                 _tubingSystem.Branches.Remove(tees)
+                tees = Nothing
             End If
         End If
     End Sub
@@ -179,9 +181,10 @@ Partial Public Class TubingSystemConnection
                     ' indexes.
                     tb.BasePipes.Gaz = 0
                     tb.BasePipes.Liquid = 0
-                    tb.Shape.LineColor = GlobalModule.SpgDrawingConfig.RefrigerantTube_2way
                     If tb.Shape Is Nothing Then
                         ErrExist = True
+                    Else
+                        tb.Shape.LineColor = GlobalModule.SpgDrawingConfig.RefrigerantTube_2way
                     End If
                 Next
                 'Re-Collect Tubes
@@ -207,8 +210,7 @@ Partial Public Class TubingSystemConnection
                 Next
 
                 ' A missing shape on any unit, tube, branch or header leaves every link
-                ' cleared and nothing relinked. The four layers are only restored on this
-                ' path, so they stay visible after an error.
+                ' cleared and nothing relinked. The four layers are restored on both paths.
                 If Not ErrExist Then
                     With _tubingSystem
                         If Not .PacMainTube_1 Is Nothing Then
@@ -244,15 +246,14 @@ Partial Public Class TubingSystemConnection
                             .PacMainTube_3.IsMainTube = True
                             .SetTubeSize(.PacMainTube_3, False)
                         End If
-
-
-                        ' Puts back the visibility captured before the relink.
-                        .SdoPage.Layers.Item(.ConvertToActiveFloorLayerKey(1)).Visible = isOnDisplay1
-                        .SdoPage.Layers.Item(ReservedLayerKeys.WidthDimension).Visible = isOnDisplay13
-                        .SdoPage.Layers.Item(.ConvertToActiveFloorLayerKey(11)).Visible = isOnDisplay11
-                        .SdoPage.Layers.Item(ReservedLayerKeys.Caption).Visible = isOnDisplay100
                     End With
                 End If
+
+                ' Puts back the visibility captured before the relink.
+                _tubingSystem.SdoPage.Layers.Item(_tubingSystem.ConvertToActiveFloorLayerKey(1)).Visible = isOnDisplay1
+                _tubingSystem.SdoPage.Layers.Item(ReservedLayerKeys.WidthDimension).Visible = isOnDisplay13
+                _tubingSystem.SdoPage.Layers.Item(_tubingSystem.ConvertToActiveFloorLayerKey(11)).Visible = isOnDisplay11
+                _tubingSystem.SdoPage.Layers.Item(ReservedLayerKeys.Caption).Visible = isOnDisplay100
             End If
         End If
     End Sub
