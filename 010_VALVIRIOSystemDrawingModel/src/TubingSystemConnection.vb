@@ -240,8 +240,8 @@ Partial Public Class TubingSystemConnection
                                 ouBranch.Import(oldBranches(ouBranch.Key), False)
                                 ouBranch.InItems.Clear()
                                 ouBranch.OutItems.Clear()
-                                ouBranch.IsOuConnect = True
                             End If
+                            ouBranch.IsOuConnect = True
                         Next
                         ouTube1 = ouTubes(0)
                         ouTube2 = ouTubes(1)
