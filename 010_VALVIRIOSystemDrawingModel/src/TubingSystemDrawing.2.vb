@@ -2188,7 +2188,6 @@ Partial Public Class TubingSystemDrawing
                                                            directOpenPoint = New SdoPoint(fsShape.Pin.X + 50, selVtx.Item(selVtx.Count - 2).Y)
                                                        End If
                                                    End If
-                                                   directOpenPoint = New SdoPoint(fsShape.Pin.X - 50, selVtx.Item(selVtx.Count - 2).Y)
                                                End If
                                                selVtx = Nothing
                                            End If
