@@ -194,7 +194,7 @@ Partial Public Class TubingSystemDrawing
                 ' cool text 40 wide after the 10-wide title image gives 50 here.
                 offsetX += textShape.Width + titleImageShape.Width
                 If sensibleComment Is Nothing Then
-                    textShape = Me._tubingSystem.SdoPage.Shapes.AddText(textPin.X + offsetX + titleImageShape.Width, textPin.Y, unitText, floorLayerKey)
+                    textShape = Me._tubingSystem.SdoPage.Shapes.AddText(textPin.X + offsetX, textPin.Y, unitText, floorLayerKey)
                     textShape.PinType = SdoShapePinTypes.LeftTop
                     textShape.TextFontName = "Arial"
                     textShape.TextFontHeight = 10
@@ -460,6 +460,7 @@ Partial Public Class TubingSystemDrawing
                     0, 0, img.Width, img.Height, GraphicsUnit.Pixel, attrs)
 
         g.Dispose()
+        attrs.Dispose()
 
         Return bm
     End Function
