@@ -123,7 +123,7 @@ Partial Public Class TubingSystemDrawing
                                 isJoint1 = True
                         End Select
                         ' Finds the vertex next to whichever end of each in or out tube sits on
-                        ' pinPoint: the second vertex, or the second to last. If neither end
+                        ' the branch pin: the second vertex, or the second to last. If neither end
                         ' matches, vertex 0 is used. If any such vertex has a larger Y than the
                         ' branch pin, isJoint is set and the inner loop stops; the outer loop
                         ' still runs but cannot clear the flag.
@@ -135,9 +135,9 @@ Partial Public Class TubingSystemDrawing
                                 Dim tube As Tube = TryCast(tubeOjb, Tube)
                                 If tube IsNot Nothing Then
                                     Dim branchIndex As Integer = 0
-                                    If tube.Shape.Vertexes.Item(0).Identical(pinPoint) Then
+                                    If tube.Shape.Vertexes.Item(0).Identical(branchItem.Shape.Pin) Then
                                         branchIndex = 1
-                                    ElseIf tube.Shape.Vertexes.Item(tube.Shape.Vertexes.Count - 1).Identical(pinPoint) Then
+                                    ElseIf tube.Shape.Vertexes.Item(tube.Shape.Vertexes.Count - 1).Identical(branchItem.Shape.Pin) Then
                                         branchIndex = tube.Shape.Vertexes.Count - 2
                                     End If
                                     Dim vertex As SdoPoint = tube.Shape.Vertexes.Item(branchIndex)
