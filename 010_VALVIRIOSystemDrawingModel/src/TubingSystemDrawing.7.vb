@@ -111,10 +111,10 @@ Partial Public Class TubingSystemDrawing
                 Dim intersectPoint As New SdoPoint
                 If SdoTools.GetLineIntersectPoint(ln.P1, ln.P2, lineShape.Vertexes.Item(0), lineShape.Vertexes.Item(1), intersectPoint) = True Then
                     Dim l As Decimal = CDec(SdoTools.GetPointDistance(intersectPoint, lineShape.Vertexes.Item(0)))
-                    ' Despite the variable name, this keeps the intersection farthest from
-                    ' vertex 0. For example, edges crossed at distances 4 and 10 move the end
-                    ' vertex to the point at distance 10.
-                    If minLength < l Then
+                    ' This keeps the intersection nearest to vertex 0. For example, edges
+                    ' crossed at distances 4 and 10 move the end vertex to the point at
+                    ' distance 4.
+                    If minLength = -1 OrElse l < minLength Then
                         intersectPoint2 = intersectPoint
                         minLength = l
                     End If
