@@ -98,6 +98,9 @@ Partial Public Class TubingSystemErrorCheck
                 If (wLimitValue IsNot Nothing) Then PosUpper = Convert.ToInt32(wLimitValue.Limit1)
                 wLimitValue = GetLimitValue(SystemCheckKeys.HWM混在_HWM_室内機間落差H5_室外機が下)
                 If (wLimitValue IsNot Nothing) Then PosLower = Convert.ToInt32(wLimitValue.Limit1)
+                '機器接続位置(上下)を無視し制限値は65m以下
+                GetCMN_Limit_H5 = 65
+                Return GetCMN_Limit_H5
             Else
                 '機器接続位置(上下)に応じた制限値を取得する
                 wLimitValue = GetLimitValue(SystemCheckKeys.HWM混在_HWM_室内機間落差H5_室外機が上)
