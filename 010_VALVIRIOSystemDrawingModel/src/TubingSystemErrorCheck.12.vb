@@ -641,9 +641,11 @@ Partial Public Class TubingSystemErrorCheck
         '省冷媒対象型式：MSMMS-e, MiNi-SMMS-e
         Dim ou As OutdoorUnit = _tubingSystem.OutdoorUnits.FirstOrDefault()
         If (ou Is Nothing) Then Return
-        Dim OuCapcode As Decimal = ou.Master.CapacityCode
+        Dim OuCapcode As Decimal
         If (_tubingSystem.SetOutdoorUnit IsNot Nothing) Then
             OuCapcode = _tubingSystem.SetOutdoorUnit.CapacityCode
+        Else
+            OuCapcode = ou.Master.CapacityCode
         End If
         ' An outdoor capacity code of 14 or more ends the check. The set model's code
         ' overrides the first unit's master code when a set model exists.
