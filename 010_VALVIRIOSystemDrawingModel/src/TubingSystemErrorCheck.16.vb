@@ -269,8 +269,8 @@ Partial Public Class TubingSystemErrorCheck
                                 condition = target.LimitItem.Condi3
                                 limit = target.LimitItem.Limit3
                             Case 4
-                                condition = 3
-                                limit = target.LimitItem.Limit3
+                                condition = target.LimitItem.Condi4
+                                limit = target.LimitItem.Limit4
                             Case 5
                                 condition = target.LimitItem.Condi5
                                 limit = target.LimitItem.Limit5
