@@ -471,7 +471,7 @@ Partial Public Class TubingSystemErrorCheck
         ' of the first outdoor unit.
         If _tubingSystem.SetOutdoorUnit IsNot Nothing Then
             odu = _tubingSystem.SetOutdoorUnit
-        Else
+        ElseIf _tubingSystem.OutdoorUnits.Count > 0 Then
             odu = _tubingSystem.OutdoorUnits.First.Master
         End If
         Return odu
