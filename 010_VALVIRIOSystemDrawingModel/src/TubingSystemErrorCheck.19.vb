@@ -996,7 +996,7 @@ Partial Public Class TubingSystemErrorCheck
                             valueMax = Math.Max(valueMax, valueUp)
                         Next
                         If valueMin = Decimal.MaxValue OrElse valueMax = Decimal.MinValue Then
-                            value = 0
+                            value = Math.Max(value, 0)
                         Else
                             value = Math.Max(value, valueMax - valueMin)
                         End If
