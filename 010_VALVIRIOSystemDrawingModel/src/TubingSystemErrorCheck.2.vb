@@ -71,6 +71,7 @@ Partial Public Class TubingSystemErrorCheck
                 End If
 
                 outdoorUnitCheckedSystemKeys.Clear()
+                indoorUnitCheckedSystemKeys.Clear()
 
                 If centralControllerImage.IsManager Then
                     ' Only a manager with no manager directly above it counts its own group by
@@ -248,7 +249,7 @@ Partial Public Class TubingSystemErrorCheck
                                         ' boards over a limit of 0 is reported.
                                         If currentSystem.ControlBoardCount(False) > currentSystem.SystemDivision.UnderCentralIndoorCount Then
                                             outputCentralControlErrorListSystems(image, centralControllerImages, CentralControlErrorListMessage.SHRM_e, key, _
-                                                                                    centralControllerImage.Master.ModelNumber, FixedDatas.SystemDivisions(201).UnderCentralIndoorCount, "(SHRM-u)")
+                                                                                    centralControllerImage.Master.ModelNumber, shrm.UnderCentralIndoorCount, "(SHRM-u)")
                                             errSysKey = image.SystemKey
                                             shrmAdv = True
                                         End If
@@ -322,6 +323,7 @@ Partial Public Class TubingSystemErrorCheck
         Dim systemKeys As TubingSystems = thumbnailImageGroups.TubingSystem.OwnerCollection
 
         'グループキーを保管する
+        If checkedGroupKey.Contains(groupKey) Then Exit Sub
         checkedGroupKey.Add(groupKey)
         Dim thumbnailImageGroup As ThumbnailImageGroup = thumbnailImageGroups(groupKey)
 
