@@ -29,7 +29,8 @@ Partial Public Class TubingSystemErrorCheck
 
       ' The set outdoor unit, when present, overrides the first outdoor unit's master. The same
       ' precedence is repeated for lengths and refrigerant limits below.
-      Dim capacityCode As Decimal = _tubingSystem.OutdoorUnits.First.Master.CapacityCode
+      Dim capacityCode As Decimal = 0
+      If _tubingSystem.OutdoorUnits.Count > 0 Then capacityCode = _tubingSystem.OutdoorUnits.First.Master.CapacityCode
       If _tubingSystem.SetOutdoorUnit IsNot Nothing Then
          capacityCode = _tubingSystem.SetOutdoorUnit.CapacityCode
       End If
