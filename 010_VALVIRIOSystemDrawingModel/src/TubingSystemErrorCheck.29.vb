@@ -220,9 +220,20 @@ Partial Public Class TubingSystemErrorCheck
         End If
         item = New SystemCheckList.CheckItem
         If _results.GetItemByItemKey(SystemCheckKeys.室内外容量比, item) Then
-            ' Here H2toNH keeps the value read from the 室内外容量比 item. The Condi1 comparisons
-            ' below use it as it stands.
+            ' This value is replaced below by the elevation spread of the indoor units, which
+            ' the Condi1 comparisons use.
             H2toNH = item.Value
+        End If
+        Dim minEleOU As Decimal = Decimal.MaxValue
+        Dim maxEleOU As Decimal = Decimal.MinValue
+        For Each Iu As IndoorUnit In _tubingSystem.IndoorUnits
+            minEleOU = Math.Min(minEleOU, Iu.Elevation)
+            maxEleOU = Math.Max(maxEleOU, Iu.Elevation)
+        Next
+        If maxEleOU >= minEleOU Then
+            H2toNH = Math.Abs(maxEleOU - minEleOU)
+        Else
+            H2toNH = 0
         End If
 
         Dim ou As FixedOutdoorUnit = _tubingSystem.GetSystemOuMaster
