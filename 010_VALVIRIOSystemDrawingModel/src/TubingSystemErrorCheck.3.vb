@@ -93,7 +93,7 @@ Partial Public Class TubingSystemErrorCheck
                         (False)
                 Else
                     ' Otherwise the system counts as old only if the group of some grouped indoor
-                    ' unit holds an old ERV kit, outdoor master, indoor unit or controller.
+                    ' unit holds an old ventilator, ERV kit, outdoor master, indoor unit or controller.
                     Dim nOld As Boolean = False
                     '確認週邊有沒有新設備
                     For Each idu As IndoorUnit In targetTS.IndoorUnits
@@ -103,7 +103,8 @@ Partial Public Class TubingSystemErrorCheck
                             If vents.Any(Function(vent) (vent.Master IsNot Nothing AndAlso vent.Master.AgeNumber <> 0) OrElse
                                     vent.RemoteControllers.Any(Function(rc) rc.AgeNumber <> 0) OrElse
                                     (vent.ScheduleTimer IsNot Nothing AndAlso vent.ScheduleTimer.AgeNumber <> 0)) Then
-                                Continue For
+                                nOld = True
+                                Exit For
                             End If
 
                             Dim ervs As List(Of ERVKit) = _tubingSystem.Document.IndoorUnitGroups.GetERVKitList(vtKey, targetTS.Key)
@@ -116,7 +117,7 @@ Partial Public Class TubingSystemErrorCheck
                                 Dim alliu As List(Of IndoorUnit) = _tubingSystem.Document.IndoorUnitGroups.GetIndoorUnitList(vtKey, targetTS.Key)
                                 If alliu.Any Then
                                     For Each ru In alliu
-                                        If ru.TubingSystem IsNot Nothing AndAlso ru.TubingSystem.GetSystemOuMaster.AgeNumber <> 0 Then
+                                        If ru.TubingSystem IsNot Nothing AndAlso ru.TubingSystem.GetSystemOuMaster IsNot Nothing AndAlso ru.TubingSystem.GetSystemOuMaster.AgeNumber <> 0 Then
                                             nOld = True
                                             Exit For
                                         ElseIf ru.Master(False) IsNot Nothing AndAlso ru.Master(False).AgeNumber <> 0 Then
