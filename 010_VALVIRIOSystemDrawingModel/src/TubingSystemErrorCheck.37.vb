@@ -255,7 +255,7 @@ Partial Public Class TubingSystemErrorCheck
             Case SystemCheckKeys.Ou_台数
                 target.Value = _tubingSystem.LargePACDetail.OutdoorCount
             Case SystemCheckKeys.Iu_接続台数
-                target.Value = _tubingSystem.LargePACDetail.OutdoorUnit.MaxIndoorunits
+                target.Value = _tubingSystem.IndoorUnits.Count()
             Case SystemCheckKeys.Ou_馬力合計
                 target.Value = _tubingSystem.LargePACDetail.CapacityHP
             Case SystemCheckKeys.Ou_冷房合計_kW
