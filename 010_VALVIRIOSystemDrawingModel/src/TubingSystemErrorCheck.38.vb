@@ -477,10 +477,9 @@ Partial Public Class TubingSystemErrorCheck
             If MainOu.PipingTableKey <> 0 Then comp.SystemDivisionKey = MainOu.PipingTableKey
             Dim itemlst = FixedDatas.Piping_Mainpipe.Values.Where(AddressOf comp.Equals)
             If itemlst.Any Then
-              ' Only the first matching entry is used. A main tube liquid size equal to either
-              ' its standard or its size-up liquid size counts as size-up.
-              If _tubingSystem.MainTube.GetPipeSize.Liquid = itemlst.FirstOrDefault.Liquidsize OrElse
-               _tubingSystem.MainTube.GetPipeSize.Liquid = itemlst.FirstOrDefault.SizeupLiquid Then
+              ' Only the first matching entry is used. A main tube liquid size equal to its
+              ' size-up liquid size counts as size-up.
+              If _tubingSystem.MainTube.GetPipeSize.Liquid = itemlst.FirstOrDefault.SizeupLiquid Then
                 isSizeUp = True
               End If
             End If
