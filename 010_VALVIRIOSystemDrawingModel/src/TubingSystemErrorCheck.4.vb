@@ -325,11 +325,11 @@ Partial Public Class TubingSystemErrorCheck
             Else
               Dim checkAddress As Boolean = targetSystem.GetAddressState = False
 
-              ' The first entry with OldODUCount 0 and a non-negative UvIDU_bySystem sets the
+              ' The first entry with OldODUCount 0 and a UvIDU_bySystem of -1 or more sets the
               ' per-system limit. With no such entry the limit stays 0, so any control board on
               ' the system is reported.
               Dim searchLinq = From fcl As FixedControllerLimit In FixedDatas.ControllerLimits _
-                               Where fcl.OldODUCount = 0 AndAlso fcl.UvIDU_bySystem >= 0
+                               Where fcl.OldODUCount = 0 AndAlso fcl.UvIDU_bySystem >= -1
               If searchLinq.Any Then
                 'データが見つかればデータの値を取得する
                 targetDefLimit = searchLinq.FirstOrDefault.UvIDU_bySystem
@@ -447,7 +447,7 @@ Partial Public Class TubingSystemErrorCheck
               Dim checkAddress As Boolean = targetSystem.GetAddressState = False
 
               Dim searchLinq = From fcl As FixedControllerLimit In FixedDatas.ControllerLimits _
-                               Where fcl.OldODUCount = 0 AndAlso fcl.UvIDU_bySystem >= 0
+                               Where fcl.OldODUCount = 0 AndAlso fcl.UvIDU_bySystem >= -1
               If searchLinq.Any Then
                 'データが見つかればデータの値を取得する
                 targetDefLimit = searchLinq.FirstOrDefault.UvIDU_bySystem
