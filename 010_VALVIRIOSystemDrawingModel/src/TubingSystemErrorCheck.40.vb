@@ -166,7 +166,7 @@ Partial Public Class TubingSystemErrorCheck
                 rm.R32InformationJP.Calc_Room(rm, _tubingSystem, Nothing)
                 ' This is a deferred query, so it is evaluated again each time it is enumerated
                 ' below.
-                Dim fiuList = _tubingSystem.IndoorUnits.Where(Function(iu) iu.Room.Equals(rm))
+                Dim fiuList = _tubingSystem.IndoorUnits.Where(Function(iu) iu.Room IsNot Nothing AndAlso iu.Room.Equals(rm))
                 Select Case rm.R32InformationJP.AreaState
                     Case R32GraphAreas.AreaB
                         ' An AreaB room without ventilation is flagged once, using the first unit
