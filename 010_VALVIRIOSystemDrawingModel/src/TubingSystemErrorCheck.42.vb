@@ -56,7 +56,7 @@ Partial Public Class TubingSystemErrorCheck
                 ' An interface with no room is an error only if it is not marked as unoccupied.
                 If ldif.Room Is Nothing AndAlso ldif.RoomUnoccupied = False Then
                     noRoomLeakDetectorIFs.Add(ldif)
-                Else
+                ElseIf ldif.Room IsNot Nothing Then
                     Dim room As Room = ldif.Room
 
                     'W32 EU range check G8
@@ -259,11 +259,11 @@ Partial Public Class TubingSystemErrorCheck
                                     ' Rooms below this selector mix Individual and PumpDown
                                     ' measures, so the shorter of the master and non-master limits
                                     ' applies.
-                                    LimitLength = Math.Min(LimitLength, pLimitLength)
                                     If pLimitLength < LimitLength Then
                                         CalcLengthToGrayLmt = pCalcLengthToGrayLmt
                                         GrayLmtLength = pGrayLmtLength
                                     End If
+                                    LimitLength = Math.Min(LimitLength, pLimitLength)
 
                                 End If
                             End If
@@ -378,11 +378,11 @@ Partial Public Class TubingSystemErrorCheck
                                     Dim pCalcLengthToGrayLmt As Boolean = False
                                     Dim pGrayLmtLength As Decimal = 0
                                     Dim pLimitLength = CalcR32DlLimitLength(Nothing, sv, False, capacity, minCalcCoef, rm.Area, issidedischarge, pCalcLengthToGrayLmt, pGrayLmtLength)
-                                    LimitLength = Math.Min(LimitLength, pLimitLength)
                                     If pLimitLength < LimitLength Then
                                         CalcLengthToGrayLmt = pCalcLengthToGrayLmt
                                         GrayLmtLength = pGrayLmtLength
                                     End If
+                                    LimitLength = Math.Min(LimitLength, pLimitLength)
                                 End If
                             End If
 
