@@ -271,7 +271,7 @@ Partial Public Class TubingSystemErrorCheck
                     If chk.ItemKey <> 1038 Then
                         isError = True
                     End If
-                    If checkValueChange = False Then Exit For
+                    If isError AndAlso checkValueChange = False Then Exit For
                 End If
             End If
             If checkValueChange Then
