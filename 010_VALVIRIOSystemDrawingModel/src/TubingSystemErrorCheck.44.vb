@@ -448,7 +448,9 @@ CheckValue:
                                     CountResult.IsGreater = True
                                 End If
                             End If
-                            _results(SystemCheckKeys.ControlBoardCount) = CountResult
+                            If itemExist Then
+                                _results(CountResult.LimitItem.Order) = CountResult
+                            End If
                         End If
                     End If
 
