@@ -225,7 +225,8 @@ Partial Public Class TubingSystemErrorCheck
                                                      _descStr, ErrorLevelKeys.Critical, masterIUWhole_TCC).SubMessage = _advStr
                     End If
 
-                ElseIf _tubingSystem.ZoningTemperatureControl = ZoningTempControls.TF OrElse _tubingSystem.ZoningTemperatureControl = ZoningTempControls.DDC_TF Then
+                End If
+                If _tubingSystem.ZoningTemperatureControl = ZoningTempControls.TF OrElse _tubingSystem.ZoningTemperatureControl = ZoningTempControls.DDC_TF Then
                     ' With TF or DDC_TF, TCC-division units may not be mixed with units of
                     ' other divisions. The message lists those other divisions.
                     If TCTC_MixIU_C10_TotalCount > 0 AndAlso TCTC_MixIU_C0_Over_TotalCount > 0 Then
