@@ -62,6 +62,7 @@ Partial Public Class TubingSystemErrorCheck
                             possibleIUQty(curIUChkCap).Add(tmpIU)
                         End If
                         dxNa_Count += 1
+                        dxTaGtCap96_Count += 1
                         If dxNa_Master Is Nothing Then dxNa_Master = tmpIU
                     Else
                         sum_dxNa_cap += curIUChkCap
@@ -113,7 +114,8 @@ Partial Public Class TubingSystemErrorCheck
                     End If
                     Return
                 End If
-            Else
+            End If
+            If dxNa_Master IsNot Nothing Then
                 If sum_dxTa_cap > 0 AndAlso dxNa_Count > 0 Then
                     _descStr = _langUty.GetString("D0063M0076")     '"IDUs: There are one or more cooling IDUS over capacity (Cooling capacity above 96)"
                     Dim errListItem = _tubingSystem.ErrorLists.Add( _
@@ -328,7 +330,6 @@ Partial Public Class TubingSystemErrorCheck
         Dim chk_RemoteKeys() As Integer = CType(Array.CreateInstance(GetType(Integer), 1), Integer())
 
         If useOri Then
-            useOri = False
             chk_SpActionKeys = {SpecialActionKeys.SA_CS_Free_Piping_4Way_Cassette, _
                                 SpecialActionKeys.SA_CS_Free_Piping_4Way_Cassette_Plus, _
                                 SpecialActionKeys.SA_CS_Free_Piping_4Way_Cassette_AC2, _
@@ -344,7 +345,6 @@ Partial Public Class TubingSystemErrorCheck
         End If
 
         If useOri Then
-            useOri = False
             chk_RemoteKeys = {RemoteKeys.P8_WireRemote, _
                               RemoteKeys.P10_MainRemote, _
                               RemoteKeys.P11_SubRemote, _
