@@ -297,7 +297,7 @@ Partial Public Class TubingSystemErrorCheck
             Case ObjectTypeKeys.分岐菅
                 Dim target As Branch = CType(startObj, Branch)
                 For Each obj In target.OutItems
-                    result = FindDownMFSorHeader(obj, errObj, checkedList)
+                    If FindDownMFSorHeader(obj, errObj, checkedList) Then result = True
                 Next
 
             Case ObjectTypeKeys.シャットオフバルブ
