@@ -489,12 +489,14 @@ Partial Public Class TubingSystemErrorCheck
                     ' does too.
                     If branchFlag OrElse riserItem.IsBranch _
                         OrElse (tb.OutItems.Count > 0 AndAlso GlobalModule.GetObjectType(tb.OutItems(0)) <> ObjectTypeKeys.室内機) Then
-                        loss += FixedDatas.PressureLosts.GetLostValue(riserItem.Tube, riserItem, GlobalModule.CalcPressureLostPos.BetweenBranch)
-                        betweenBranches += loss
+                        Dim riserLoss As Decimal = FixedDatas.PressureLosts.GetLostValue(riserItem.Tube, riserItem, GlobalModule.CalcPressureLostPos.BetweenBranch)
+                        loss += riserLoss
+                        betweenBranches += riserLoss
                         branchFlag = True
                     Else
-                        loss += FixedDatas.PressureLosts.GetLostValue(riserItem.Tube, riserItem, GlobalModule.CalcPressureLostPos.IndoorUnit)
-                        indoorUnitConnection += loss
+                        Dim riserLoss As Decimal = FixedDatas.PressureLosts.GetLostValue(riserItem.Tube, riserItem, GlobalModule.CalcPressureLostPos.IndoorUnit)
+                        loss += riserLoss
+                        indoorUnitConnection += riserLoss
                     End If
 
                     If riserItem.InItems.Count <= 0 OrElse GlobalModule.GetObjectType(riserItem.InItems(0)) <> ObjectTypeKeys.立ち管 Then Exit Do
