@@ -147,7 +147,7 @@ Partial Public Class TubingSystemErrorCheck
 							' back-board system only indoor units in mix blend mode count,
 							' while other systems keep every unit.
 							Dim targetIndoorUnitViews = From indoorUnit In indoorUnitViewsOnHeader
-														Where (((TubingSystem.IsBackBoardType = False OrElse indoorUnit.IsBlendMode(AppConst.IndoorUnitBlend.Mix)) AndAlso TubingSystem.IsHotWaterType = False))
+														Where (indoorUnit.TubingSystem Is TubingSystem AndAlso ((TubingSystem.IsBackBoardType = False OrElse indoorUnit.IsBlendMode(AppConst.IndoorUnitBlend.Mix)) AndAlso TubingSystem.IsHotWaterType = False))
 
 							Dim tempIU_count As Integer = CInt(0)
 							Dim frontIndoorUnitViews = targetIndoorUnitViews.Where(Function(iu) iu.IsRearBlock = False)
