@@ -197,10 +197,10 @@ Partial Public Class TubingSystemErrorCheck
 
         Dim compMgrInfs As New List(Of CompliantManagerInfo)
 
-        ' Sorting by Pin.X makes the leftmost image of each group key the one recorded for that
-        ' group. Later images with the same key are ignored.
+        ' Sorting by Pin.X makes the leftmost image of each group key and second line the one
+        ' recorded for that pair. Later images with the same key and line are ignored.
         For Each ccImg In ccImgs.OrderBy(Function(alias01) alias01.ImageShape.Pin.X)
-            If compMgrInfs.Where(Function(alias02) alias02.GroupKey = ccImg.GroupKey).Count = 0 Then
+            If compMgrInfs.Where(Function(alias02) alias02.GroupKey = ccImg.GroupKey AndAlso alias02.Line2 = If(ccImg.GroupKeyLineSetting.HasValue, ccImg.GroupKeyLineSetting.Value, 0)).Count = 0 Then
                 Dim cmInf As New CompliantManagerInfo()
                 cmInf.GroupKey = ccImg.GroupKey
 
