@@ -331,8 +331,9 @@ Partial Public Class TubingSystemErrorCheck
                         ' tagetObject or the call fails at run time.
                         errItem = _tubingSystem.ErrorLists.Add(errType, errMessage, errLevel, obj.tagetObject)
                         errItem.SubMessage = subMessage
+                    Else
+                        errItem.RelatedObjects.Add(obj.tagetObject)
                     End If
-                    errItem.RelatedObjects.Add(obj.tagetObject)
                 End If
 
             Case CentralControlErrorListMessage.DxCoilInterfaceConnect
