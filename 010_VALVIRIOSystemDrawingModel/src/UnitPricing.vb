@@ -926,6 +926,10 @@ Public Class UnitPricing
 
             result = True
 
+        Catch ex As Exception
+            ' result stays False, so the caller shows the failure message.
+            result = False
+
         Finally
             rb.Close()
         End Try
@@ -2181,15 +2185,13 @@ Public Class UnitPricing
 
         Me._priceFlexGrid.Cols(Cols.ItemPrice).Format = Me._format
 
-        ' Resetting to defaults falls back to zero prices when the dictionary is empty, when its
-        ' first list has no entries, or when there is no default entry.
+        ' Resetting to defaults falls back to zero prices when the dictionary is empty, when the
+        ' default list has no entries, or when there is no default entry.
         If defaultPriceFlg = True Then
             If Me._unitPricingDic.Count = 0 Then
                 zeroPriceFlg = True
             Else
-                Dim firstPriceData As KeyValuePair(Of String, List(Of UnitPricingData)) = Me._unitPricingDic.First
-
-                If firstPriceData.Value.Count = 0 Then
+                If Me._unitPricingDic.ContainsKey(_defaultUnitPricingName) AndAlso Me._unitPricingDic(_defaultUnitPricingName).Count = 0 Then
                     zeroPriceFlg = True
                 Else
                     If Me._unitPricingDic.ContainsKey(_defaultUnitPricingName) = True Then
@@ -2341,7 +2343,7 @@ Public Class UnitPricing
                 End If
 
                 If findFlg = False Then
-                    If row.Description.IndexOf(searchText, System.StringComparison.OrdinalIgnoreCase) >= 0 Then
+                    If row.Description IsNot Nothing AndAlso row.Description.IndexOf(searchText, System.StringComparison.OrdinalIgnoreCase) >= 0 Then
                         searchedData = row
                         findFlg = True
                     End If
