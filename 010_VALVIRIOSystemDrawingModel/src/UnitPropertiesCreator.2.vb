@@ -479,17 +479,16 @@ Partial Public Class UnitPropertiesCreator
                 Dim mainTubeMaxEquivalentLength As Nullable(Of Decimal) = getUnitPropetiesLimitValue(activeSystem, TubingSystemErrorCheck.SystemCheckKeys.メイン配管最大相当長)
 
                 ' subtubeCount becomes the last argument of the total liquid pipe row. It stays 0
-                ' when a main-pipe equivalent-length limit exists. Otherwise it is 0 when the
-                ' main-pipe real-length limit converts to True, and 2 when that limit is missing
-                ' or zero. Convert.ToBoolean on a number is True for any nonzero value, so a limit
-                ' of 90 gives 0 and no limit gives 2.
+                ' when a main-pipe equivalent-length limit exists. Otherwise it is 0 when a
+                ' main-pipe real-length limit exists, even one of zero, and 2 when that limit is
+                ' missing, so a limit of 90 gives 0 and no limit gives 2.
                 If Not mainTubeMaxEquivalentLength.HasValue Then
                     Dim mainTubeMaxRealLength As Nullable(Of Decimal) = getUnitPropetiesLimitValue(activeSystem, TubingSystemErrorCheck.SystemCheckKeys.メイン配管最大実長)
 
                     If Not mainTubeMaxRealLength.HasValue Then
                         isVertical = False
                     Else
-                        isVertical = Convert.ToBoolean(mainTubeMaxRealLength.Value)
+                        isVertical = True
                     End If
                     subtubeCount = If(isVertical, 0, 2)
                 End If
@@ -503,7 +502,7 @@ Partial Public Class UnitPropertiesCreator
                 Dim maxMainpipeEquivalentLength_str = _unitSetting.BaseUnitToUnitText(PhysicalUnitType.Length, maxMainpipeEquivalentLength.Value, False, False).ToString()
                 str = _resourceUtilInstance.GetString("D0001F0386")
                 ' Only the presence of a main-pipe real-length limit matters here, so the
-                ' equivalent-length row passes 2 only when no real-length row follows it. Unlike
+                ' equivalent-length row passes 2 only when no real-length row follows it. As in
                 ' the liquid row above, a limit of zero still counts as present.
                 Dim isVertical As Boolean = getUnitPropetiesLimitValue(activeSystem, TubingSystemErrorCheck.SystemCheckKeys.メイン配管最大実長).HasValue
                 propertyList.Add(New UnitProperties(1, str, String.Format("{0} {1}", maxMainpipeEquivalentLength_str, _lengthUnit), If(isVertical, 0, 2)))
