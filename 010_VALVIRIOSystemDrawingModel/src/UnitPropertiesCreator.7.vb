@@ -20,6 +20,10 @@ Partial Public Class UnitPropertiesCreator
                 Return ret
             End If
 
+            If iu.InItems.Count < 1 Then
+                Return ret
+            End If
+
             ' IMS結合情報を確認
             Dim IMS_IuProperty As FixedIMS_IuProperty = (From prop In FixedDatas.IMS_IuProperties
                                                              Where prop.MainUnit = iu.InItems(0).Product.ItemName).FirstOrDefault
@@ -378,7 +382,7 @@ Partial Public Class UnitPropertiesCreator
                 ' The property is looked up again for each item, using that item's runtime type.
                 Dim modelNameMainPropInfo As PropertyInfo = prop.GetType().GetProperty(propName)
                 If modelNameMainPropInfo IsNot Nothing Then
-                    propVal = modelNameMainPropInfo.GetValue(prop).ToString
+                    propVal = Convert.ToString(modelNameMainPropInfo.GetValue(prop))
                     If Not String.IsNullOrEmpty(propVal) Then
                         If String.IsNullOrEmpty(propValue) Then
                             propValue = propVal
@@ -424,7 +428,7 @@ Partial Public Class UnitPropertiesCreator
             End If
 
             ' ５で暗黙で使用している Tag のデフォルト値を考慮
-            For Each convVal As Integer In values
+            For Each convVal As Decimal In values
                 ' 999999 はTagのデフォルト値のため、null 値扱い
                 If convVal <> 999999 Then
                     ret = convVal
