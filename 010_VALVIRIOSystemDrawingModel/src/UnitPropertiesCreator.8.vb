@@ -21,10 +21,11 @@ Partial Public Class UnitPropertiesCreator
         ''' <param name="odu">対象室外機</param>
         ''' <param name="actTS">対象系統</param>
         Public Function GetDataSourceFreeCombi(odu As OutdoorUnit, actTS As TubingSystem) As List(Of UnitProperties)
-            ' Unit captions are cached in fields before any early return, so they are set even
-            ' when an empty list comes back.
+            ' Unit captions are cached in fields before the later early returns, so they are set
+            ' even when an empty list comes back.
             Dim list As New List(Of UnitProperties)
             Dim Sp As String = String.Empty
+            If actTS Is Nothing Then Return list
             _unitSetting = actTS.Document.UnitSetting
             _temperatureUnit = _unitSetting.GetUnitText(PhysicalUnitType.Temperature, False)
             _lengthUnit = _unitSetting.GetUnitText(PhysicalUnitType.Length, False)
@@ -208,8 +209,8 @@ Partial Public Class UnitPropertiesCreator
                 If pct.sum_PConHeat <> 0 Then _Pa3 = ConvertValue.Round((_h1 / pct.sum_PConHeat), 2)
             End If
             '定格
-            Dim pco As String = pct.sum_PConCool
-            Dim phe As String = pct.sum_PConHeat
+            Dim pco As String = _Pa1
+            Dim phe As String = _Pa2
             Dim KW_C_H As String = $"{Trim(pco.Replace("kW", ""))} / {Trim(phe.Replace("kW", ""))}"
 
             AddUnitProperty(True, list, 0, "D0001F0339", KW_C_H, 1, True)
@@ -412,13 +413,12 @@ Partial Public Class UnitPropertiesCreator
                 Dim _RoundPoint As Integer
                 ' The last argument of this row is 2 only when neither following row will
                 ' carry it. That happens when there is no main-pipe equivalent limit and the
-                ' real limit is absent or zero.
+                ' real limit is absent.
                 If _maxLengthRealX Is Nothing Then
                     _maxLengthRealX = getUnitPropetiesLimitValue(actTS, TubingSystemErrorCheck.SystemCheckKeys.メイン配管最大実長)
-                    ' Convert.ToBoolean on a Decimal is True for any non-zero value. So a real
-                    ' limit of 0 is treated like a missing one, while 12.5 counts as present.
-                    Dim b As Boolean? = If(_maxLengthRealX IsNot Nothing, Convert.ToBoolean(_maxLengthRealX.GetValueOrDefault()), Nothing)
-                    If Not b.GetValueOrDefault() Then _RoundPoint = 2 Else _RoundPoint = 0
+                    ' Any real limit, including 0, adds the later real-limit row, so only a
+                    ' missing one leaves the 2 here.
+                    If _maxLengthRealX Is Nothing Then _RoundPoint = 2 Else _RoundPoint = 0
                 Else
                     _RoundPoint = 0
                 End If
