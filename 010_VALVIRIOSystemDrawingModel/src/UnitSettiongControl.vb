@@ -69,7 +69,7 @@ Public Class UnitSettiongControl
                     "|" & UnitSetting.PhysicalUnitLongText(GlobalModule.PhysicalUnit.cfm) &
                     "|" & UnitSetting.PhysicalUnitLongText(GlobalModule.PhysicalUnit.m3_h) &
                     "|" & UnitSetting.PhysicalUnitLongText(GlobalModule.PhysicalUnit.m3_min) &
-                    "|" & UnitSetting.PhysicalUnitLongText(GlobalModule.PhysicalUnit.l_sec) & "|"
+                    "|" & UnitSetting.PhysicalUnitLongText(GlobalModule.PhysicalUnit.l_sec)
                 unitStyles.Add(GlobalModule.PhysicalUnitType.AirFlow, cellStyle)
 
                 cellStyle = Me.grid.Styles.Add(GlobalModule.PhysicalUnitType.Capacity.ToString)
