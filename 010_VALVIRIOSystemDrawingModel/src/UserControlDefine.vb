@@ -46,8 +46,8 @@ Public Class ProductGroup
             Return _code
         End Get
         Set(ByVal value As String)
-            ' Code is stored upper-cased. IsExist compares its argument as given against this
-            ' stored value.
+            ' Code is stored upper-cased. IsExist upper-cases its argument before comparing it
+            ' against this stored value.
             _code = UCase(value)
             _isChanged = True
         End Set
@@ -155,13 +155,13 @@ Public Class ProductGroups
     End Sub
 
     Public Sub dftLoad()
-        ' Takes model entries with keys from 20001 to 20501 inclusive, in the dictionary's
+        ' Takes model entries with keys from 20001 to 20500 inclusive, in the dictionary's
         ' enumeration order. Existing items are kept and the new ones are appended.
         Dim restKey As Integer = 20001 ' 系ｺｰﾄﾞ
 
         Dim iCt As Integer = 0
         Dim ModelList = From item In FixedDatas.Region_ModelEnums.Values
-                        Where item.Key >= restKey AndAlso item.Key <= restKey + _maxcount
+                        Where item.Key >= restKey AndAlso item.Key < restKey + _maxcount
         For Each fd As FixedRegion_ModelEnum In ModelList
             Dim fChkData As New ProductGroup(fd.SystemModelShort, fd.SystemModelFull, _order:=iCt)
             ' Stored orders run 1, 2, 3..., one above the zero-based counter passed to the
@@ -247,7 +247,7 @@ Public Class ProductGroups
         For Each rcd In Me
             ' The first match wins. Duplicate codes are not detected here, and DuplicateFlag is
             ' never set in this class.
-            If rcd.Code = chkCode Then Return rcd
+            If rcd.Code = UCase(chkCode) Then Return rcd
         Next
         Return Nothing
     End Function
