@@ -45,9 +45,9 @@ Public Class ValueAndNoteObjectItem(Of TValue)
             Return _note
         End Get
         Set(ByVal value As String)
-            ' Is compares string references, not text, so assigning a different instance with
-            ' the same text still marks the note unsaved.
-            If Not _note Is value Then
+            ' The text is compared, so assigning a different instance with the same text leaves
+            ' the note saved.
+            If Not String.Equals(_note, value) Then
                 _note = value
                 _saved = False
             End If
