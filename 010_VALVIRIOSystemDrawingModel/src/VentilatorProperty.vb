@@ -267,7 +267,7 @@ Public Class VentilatorProperty
     Private Sub SetEnableState()
         For Each ctrl As Control In Controls
             If TypeOf ctrl Is GroupBox Then
-                ctrl.Enabled = _readOnly
+                ctrl.Enabled = Not _readOnly
             End If
         Next
     End Sub
@@ -2103,7 +2103,7 @@ Public Class VentilatorProperty
 
         '表示をもどしておく
         Dim _brm As Integer = -1
-        If _roomList.ContainsKey(_roomComboBox.SelectedItem) Then
+        If _roomComboBox.SelectedItem IsNot Nothing AndAlso _roomList.ContainsKey(_roomComboBox.SelectedItem) Then
             _brm = _roomList(_roomComboBox.SelectedItem).Key
         End If
 
