@@ -134,9 +134,12 @@ Public Class WeatherGraphDialog
             result = Decimal.Add(result, temperature.Value)
         Next
 
-        ' Always divides by 24, not by the number of readings, so 24 readings summing to 240
-        ' give 10, and 12 readings summing to 120 give 5.
-        Return Decimal.Divide(result, 24)
+        ' Divides by the number of readings, so 24 readings summing to 240 give 10, and
+        ' 12 readings summing to 120 give 10.
+        If dayTemperatures.Count = 0 Then
+            Return result
+        End If
+        Return Decimal.Divide(result, dayTemperatures.Count)
     End Function
 
     Private Sub SetTotalTemperatureChart(ByVal minTemperature As Decimal, ByVal maxTemperature As Decimal)
