@@ -105,6 +105,7 @@ Public Class actualCapacity_Dialog
             grid.AllowMerging = C1.Win.C1FlexGrid.AllowMergingEnum.Custom
 
             grid.Clear()
+            grid.MergedRanges.Clear()
 
             Dim isCoolOnlyMode As Boolean = False
 
@@ -1256,8 +1257,8 @@ Public Class actualCapacity_Dialog
                 str = ""
                 ' D2O combines the pipe factor, the unadjusted indoor temperature factor and the
                 ' outdoor temperature factor. Each label carries its value at five decimals.
-                If FixedActualCapacityCalculations.GetFormula(OU.FormulaD2O, _calc.ResultOU_Cool.Pipe_Factor, _
-                                                            "PipeOrg:" & _calc.ResultOU_Cool.Pipe_FactorOrg.ToString("0.00000"), _calc.ResultOU_Cool.Pipe_Factor, str, _
+                If FixedActualCapacityCalculations.GetFormula(OU.FormulaD2O, _calc.ResultOU_Cool.Pipe_FactorOrg, _
+                                                            "PipeOrg:" & _calc.ResultOU_Cool.Pipe_FactorOrg.ToString("0.00000"), _calc.ResultOU_Cool.Pipe_FactorOrg, str, _
                                                             "IU Temp:" & _calc.ResultOU_Cool.IT_FactorOrg.ToString("0.00000"), _calc.ResultOU_Cool.IT_FactorOrg, _
                                                             "OU Temp:" & _calc.ResultOU_Cool.ODB_Factor.ToString("0.00000"), _calc.ResultOU_Cool.ODB_Factor) Then
                     SetJoinCell(grid, col, Cols2.E, Cols2.N, str, forExcel)
@@ -1564,7 +1565,11 @@ Public Class actualCapacity_Dialog
                 grid(ix, 7) = calc.ResultOU_Heat.FinalSLC.ToString("0.00000")
 
                 grid(col, 9) = "Diversity Dash"
-                SetJoinCell(grid, col, Cols2.J, Cols2.N, "Outdoor Corrected/Total Std Indoor Capability * Bld.Diversity", forExcel)
+                If calc.TubingSystem.IsUseMaximumBuildingDiversity Then
+                    SetJoinCell(grid, col, Cols2.J, Cols2.N, "Outdoor Corrected/Total corrected Indoor Capability * Bld.Diversity", forExcel)
+                Else
+                    SetJoinCell(grid, col, Cols2.J, Cols2.N, "Outdoor Corrected/Total Std Indoor Capability * Bld.Diversity", forExcel)
+                End If
                 col += 1
 
                 grid(col, 10) = "Std Diversity"
@@ -1704,10 +1709,9 @@ Public Class actualCapacity_Dialog
                 ' or with zero capability, the proportion shown is 1 and the share is the
                 ' corrected sensible value itself.
                 If Not calc.TubingSystem.isUseMaximumBuildingDiversity AndAlso Not de.Value.iu.CapabilityCooling = Decimal.Zero Then
-                    ' Decimal.Round with no digit count rounds to a whole number using banker's
-                    ' rounding, so the proportion is an integer: 0.8 gives 1, 0.4 gives 0, 2.5
-                    ' gives 2. The zero check above keeps this division from throwing.
-                    Dim iud As Decimal = Decimal.Round((de.Value.iu.CorrectedCooling / de.Value.iu.CapabilityCooling))
+                    ' The ratio is rounded to five decimals, matching the format shown. The zero
+                    ' check above keeps this division from throwing.
+                    Dim iud As Decimal = Decimal.Round((de.Value.iu.CorrectedCooling / de.Value.iu.CapabilityCooling), 5)
 
                     grid(rowIndex, 9) = iud.ToString("0.00000")
                     grid(rowIndex, 10) = CurrentDocument.UnitSetting.BaseUnitToUnitMaxDecWithUnitText(PhysicalUnitType.Capacity, de.Value.iu.CorrectedSensible * iud)
@@ -1963,8 +1967,8 @@ Public Class actualCapacity_Dialog
                     Call _resultGridExcelOut.SaveExcel(dlgSaveFile.FileName, "ActualCalc", C1.Win.C1FlexGrid.FileFlags.AsDisplayed Or C1.Win.C1FlexGrid.FileFlags.NoFreezing)
 
                 Catch ex As Exception
-                    ' Every exception from SaveExcel is reported with this one message.
-                    MsgBox("output file is already opened.")
+                    ' Every exception from SaveExcel is reported with its own message.
+                    MsgBox(ex.Message)
 
                 End Try
 
