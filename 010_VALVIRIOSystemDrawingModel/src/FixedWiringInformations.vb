@@ -178,9 +178,7 @@ Public Class FixedWiringInformations
             Else
                 Dim wireGauge As Decimal = pair.Value.Capacity
                 If pair.Value.Group = FixedWiringInformation.GroupKey.配線最小太さ_単線 Then
-                    ' This rounds, so diameter 2.6 compares as 5.31 here but as 5.30 in
-                    ' GetMinimumWireGauge. A load between the two can pick different rows.
-                    wireGauge = Math.Round(Math.Pow(CDbl(wireGauge / 2), 2) * 3.14, 2)
+                    wireGauge = Math.Truncate(Math.Pow(CDbl(wireGauge / 2), 2) * 3.14 * 100) / 100
                 End If
                 If chkValue <= wireGauge Then
                     GetMinimumWireGaugeStr = pair.Value.Capacity.ToString
