@@ -802,9 +802,9 @@ Public Class GraphDialog_2
             summation += hourTemperature.Value
 
         Next
-        ' The sum is always divided by 24, so one reading per hour is assumed. Twenty-four
-        ' readings summing to 240 give 10. An empty day gives 0.
-        returnValue = summation / 24
+        ' The sum is divided by the number of readings, so 24 readings summing to 240 give 10,
+        ' and 12 readings summing to 120 give 10. An empty day gives 0.
+        If dayTemperatures.Count > 0 Then returnValue = summation / dayTemperatures.Count
 
         Return returnValue
 
