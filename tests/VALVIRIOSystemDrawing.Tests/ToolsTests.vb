@@ -150,6 +150,40 @@ Public Class ToolsTests
             _program.CloseProject()
         End Try
     End Sub
+
+    ''' <summary>
+    ''' A weather file whose hours run on from January 1, hour 0, but stop before the year ends
+    ''' (here after January) is refused with the import error, and nothing is saved for the city.
+    ''' </summary>
+    <Fact>
+    Public Sub WeatherDataImportRefusesAFileThatStopsBeforeTheYearEnds()
+        Dim source = Path.Combine(_program.UserFolder, "january.csv")
+        Dim lines As New List(Of String) From {"Month" & vbTab & "Day" & vbTab & "Hour" & vbTab & "DBT"}
+        For d As Integer = 1 To 31
+            For h As Integer = 0 To 23
+                lines.Add(String.Join(vbTab, 1, d, h, "5.0"))
+            Next
+        Next
+        File.WriteAllLines(source, lines)
+        Dim imported = Path.Combine(FixedDatas.WeatherData.ImportDataSavingFloderPath, "999_ImportData_Testland_Januarycity.csv")
+        Dim messages As New List(Of String)
+        Try
+            ProgramUnderTest.WhenShown(Of ImportWeatherDataDialog)(Sub(dialog)
+                                                                       Ctl(Of ComboBox)(dialog, "_countryComboBox").Text = "Testland"
+                                                                       Ctl(Of ComboBox)(dialog, "_cityComboBox").Text = "Januarycity"
+                                                                       Ctl(Of TextBox)(dialog, "_fileNameTextBox").Text = source
+                                                                       WhenMessage(DialogResult.OK, messages)
+                                                                       Ctl(Of Button)(dialog, "_importButton").PerformClick()
+                                                                       dialog.Close()
+                                                                   End Sub)
+            Ribbon("_weatherDataImportButton").PerformClick()
+            Assert.Equal({MultiLanguageUtility.ResourceUtility.GetInstance().GetString("D0119M0001")}, messages)
+            Assert.False(File.Exists(imported))
+        Finally
+            File.Delete(imported)
+            FixedDatas.WeatherData = New FixedWeatherData()
+        End Try
+    End Sub
 #End Region
 
 #Region "Application settings"
