@@ -13,6 +13,25 @@ Public Class StartTests
         Assert.True(FixedDatas.LoadEnd)
         Assert.True(_program.Control(Of LinkLabel)("_startQuotationModeLinkLabel").Visible)
     End Sub
+
+    ''' <summary>
+    ''' A picture folder holding a branchy_left picture, one of the pictures the image table names,
+    ''' still gives the start its image manager (as the main window's first activation makes it), and
+    ''' the picture is served.
+    ''' </summary>
+    <Fact>
+    Public Sub ImageManagerIsMadeWithABranchyLeftPictureInThePictureFolder()
+        Dim folder = Path.Combine(_program.AppConfig.PicturePath, "Common")
+        Dim picture = Path.Combine(folder, "branchy_left.png")
+        File.Copy(Path.Combine(folder, "brancht_left.png"), picture)
+        Try
+            _program.InitializeImageManager()
+            Assert.Equal("branchy_left", _program.ImageManager.GetImage("branchy_left").Tag)
+        Finally
+            File.Delete(picture)
+            _program.InitializeImageManager()
+        End Try
+    End Sub
 End Class
 
 ''' <summary>
