@@ -158,7 +158,7 @@ Public Class ReportSheetOf_09 : Inherits ReportSheet
             End If
         End Sub
         ''' <summary>
-        ''' Index 0 gives "a" and 25 gives "z".
+        ''' Index 0 gives "a", 25 gives "z" and 26 gives "aa".
         ''' </summary>
         Private Function ToAlphabet(index As Integer) As String
             Dim word As String = "abcdefghijklmnopqrstuvwxyz"
@@ -167,8 +167,8 @@ Public Class ReportSheetOf_09 : Inherits ReportSheet
             Do
                 p = index Mod 26
                 value = word(p) & value
-                index \= 26
-            Loop While 0 < index AndAlso p <> 0
+                index = index \ 26 - 1
+            Loop While 0 <= index
             Return value
         End Function
         ''' <summary>
