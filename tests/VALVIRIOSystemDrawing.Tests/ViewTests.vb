@@ -338,6 +338,34 @@ Public Class ViewTests
         Assert.DoesNotMatch("\\P\\C\d+;kW", written)
     End Sub
 
+    ''' <summary>
+    ''' Job 17: a piped system with a branch kit and a tee (the branch drawn by hand is a tee) shows both on the 3D View
+    ''' tab (the first kind's block ended the search for branch blocks, so the other kind was not drawn).
+    ''' </summary>
+    <Fact>
+    Public Sub IsometricTabShowsBothBranchKitsAndTees()
+        Dim doc = _program.NewDragAndDropProject()
+        _program.DropFromToolBox(0, 300, 100)
+        _program.DropFromToolBox(1, 150, 350)
+        _program.DropFromToolBox(2, 450, 350)
+        _program.DropFromToolBox(1, 700, 350)
+        ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
+        Click("_autoTubeRibbonButton")
+        Dim branches = doc.ActiveSystem.Branches.Cast(Of Branch)().ToList()
+        Assert.True(branches.Count >= 2)
+        Assert.DoesNotContain(branches, Function(b) b.IsTees)
+        branches.Last().Direction = ManualBranchDirectionKeys.Tees_Left
+        ClickIsometricTab()
+
+        Dim isometric = _program.Control(Of IsometricDrawingPage)("_isometricPage").DrawingPage.Database
+        Using tr = isometric.TransactionManager.StartTransaction()
+            Dim read = Function(id As Teigha.DatabaseServices.ObjectId) tr.GetObject(id, Teigha.DatabaseServices.OpenMode.ForRead)
+            Dim names = CType(read(isometric.CurrentSpaceId), Teigha.DatabaseServices.BlockTableRecord).Cast(Of Teigha.DatabaseServices.ObjectId)().Select(read).OfType(Of Teigha.DatabaseServices.BlockReference)().Select(Function(b) b.Name).ToList()
+            Assert.Equal(branches.Count - 1, names.Where(Function(n) n = "BtrBranch").Count())
+            Assert.Equal(1, names.Where(Function(n) n = "BtrTeesBranch").Count())
+        End Using
+    End Sub
+
     ''' <summary>The tool box's AutoCAD export, through the file and option dialogs; the written file read back.</summary>
     Private Function Export3D(toolBox As MainWindowIsometricViewToolBox, file As String) As Teigha.DatabaseServices.Database
         ChooseFile(file, "Save")
