@@ -610,6 +610,34 @@ Public Class ProjectTests
         Assert.Equal(ConvertValue.DensityKgmeter_to_LbFeet(metric), shown())
     End Sub
 
+    ''' <summary>
+    ''' System Properties ▸ Rooms: a room's rule of thumb changed in its details (the row's button, then Close) is kept by
+    ''' OK and dropped by Cancel (the dialog's copy of the room held the system room's coefficients themselves, so Cancel
+    ''' kept the change).
+    ''' </summary>
+    <Fact>
+    Public Sub SystemPropertiesCancelLeavesTheRoomsRuleOfThumb()
+        Dim doc = _program.NewDragAndDropProject()
+        Dim room = doc.ActiveSystem.Rooms.Add()
+        room.RoomName = "Hall"
+        room.ROTCheck = True
+        Dim before = room.ROTValue.Cooling
+        For Each button In {"_cancelButton", "_okButton"}
+            ProgramUnderTest.WhenShown(Of FileProperty)(Sub(dialog)
+                                                            Dim grid = ProgramUnderTest.Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(dialog, "_roomsGrid")
+                                                            ProgramUnderTest.Field(Of TabControl)(dialog, "_propertyTab").SelectedTab = ProgramUnderTest.Field(Of TabPage)(dialog, "_roomTabPage")
+                                                            ProgramUnderTest.Raise(grid, "OnCellButtonClick", New C1.Win.C1FlexGrid.RowColEventArgs(grid.Rows.Fixed, 1))
+                                                            Dim cooling = ProgramUnderTest.Field(Of NumericUpDown)(dialog, "_rotCoolUpDown")
+                                                            cooling.Value += 10 * cooling.Increment
+                                                            Press(dialog, "_roomDetailCloseButton")
+                                                            Press(dialog, button)
+                                                        End Sub)
+            Click("_systemRibbonButton")
+            If button = "_cancelButton" Then Assert.Equal(before, room.ROTValue.Cooling)
+        Next
+        Assert.True(room.ROTValue.Cooling > before)
+    End Sub
+
     ''' <summary>A new project left at the Dx kit (DDC) mode Standard is not taken for High Ambient.</summary>
     <Fact>
     Public Sub NewProjectLeftAtDxKitModeStandardIsNotHighAmbient()
