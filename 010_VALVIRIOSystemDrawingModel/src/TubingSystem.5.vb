@@ -293,9 +293,10 @@ Partial Public Class TubingSystem
                     ' Each size becomes the smaller of the HP and kW results, e.g. HP gas 22.22
                     ' and kW gas 19.05 give 19.05. For a non-3-way tube a zero kW discharge size
                     ' gives 0.
-                    tb.BasePipes.Gaz = Math.Min(tb.BasePipes.Gaz, baseSize.Gaz)
-                    tb.BasePipes.Liquid = Math.Min(tb.BasePipes.Liquid, baseSize.Liquid)
-                    tb.BasePipes.Discharge = Math.Min(tb.BasePipes.Discharge, baseSize.Discharge)
+                    ' A size HP could not give (zero) takes the kW size.
+                    tb.BasePipes.Gaz = If(tb.BasePipes.Gaz = 0, baseSize.Gaz, Math.Min(tb.BasePipes.Gaz, baseSize.Gaz))
+                    tb.BasePipes.Liquid = If(tb.BasePipes.Liquid = 0, baseSize.Liquid, Math.Min(tb.BasePipes.Liquid, baseSize.Liquid))
+                    tb.BasePipes.Discharge = If(tb.Type = GlobalModule.TubeTypes._3Way AndAlso tb.BasePipes.Discharge = 0, baseSize.Discharge, Math.Min(tb.BasePipes.Discharge, baseSize.Discharge))
 
                     tb.StandardGasPipeSize = Math.Min(tb.StandardGasPipeSize, defG)
                     tb.StandardLiquidPipeSise = Math.Min(tb.StandardLiquidPipeSise, defL)
