@@ -89,6 +89,7 @@ Partial Public Class TubingSystem
                 resA = SetBranchSizeBase(capaHP, br, betweenOu, False)
                 resB = SetBranchSizeBase(capaKW, br, betweenOu, True)
                 If resA Is Nothing Then
+                    Return resB
                 Else
                     If resB Is Nothing Then
                         Return resA
