@@ -608,7 +608,7 @@ OtherCase:
                 If iu <> Decimal.Zero Then
                     '全室内機は、容量が同じ
                     If IsAllSameCapacityIndoorunits(iu) Then
-                        If citem.LowerLimit > 0 Then
+                        If citem.LowerLimit > 0 AndAlso ou IsNot Nothing Then
                             ' Rounded up to a whole percent. For example, LowerLimit 2 × 25 /
                             ' capacity code 60 × 100 = 83.33, which becomes 84.
                             capacityRatioMin = Math.Ceiling((citem.LowerLimit * iu) / ou.CapacityCode * 100)
