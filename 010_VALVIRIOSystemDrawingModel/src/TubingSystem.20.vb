@@ -343,7 +343,7 @@ Condition15:
             Case IsJPmini_1fan AndAlso _pmvKits.Any()
                 Dim findLimit = From item As FixedLimitValue In FixedDatas.LimitValues
                                 Where item.SystemCheckTableKey = emf.SystemCheckTableKey
-                If findLimit.Any Then
+                If emf IsNot Nothing AndAlso findLimit.Any Then
                     Dim limitValue As FixedLimitValue = findLimit.First
                     ' The lengths of all units are summed here, whether or not they have
                     ' PMVConnect.
@@ -411,7 +411,7 @@ Condition15:
                 If ErrorCheckClass.Results.GetItemByItemKey(1003, checkItem) Then
                     Dim value As Decimal = checkItem.LimitItem.Condi2
                     If value <> 0 Then
-                        If IsAllSameCapacityIndoorunits(value) AndAlso checkItem.UpperLimit > 0 Then
+                        If IsAllSameCapacityIndoorunits(value) AndAlso checkItem.UpperLimit > 0 AndAlso emf IsNot Nothing Then
                             Dim constCapa As Integer = checkItem.UpperLimit
                             ' Replaces the value instead of capping it. For example,
                             ' UpperLimit 3 and Condi2 2.5 give 7.5, which over capacity code 8
