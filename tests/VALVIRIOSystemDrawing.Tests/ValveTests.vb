@@ -185,6 +185,39 @@ Public Class ValveTests
         Ribbon("_undoRibbonButton")
         Assert.DoesNotContain(_program.Page.Shapes.Cast(Of SdoShape)(), Function(s) s.Tag Is sv)
     End Sub
+    ''' <summary>
+    ''' Two shutoff valves, each with a battery kit: each shows its own battery icon beside it (the
+    ''' second's icons took the first's away, as every valve or flow selector icon on the layer was
+    ''' taken for the one being drawn).
+    ''' </summary>
+    <Fact>
+    Public Sub EachShutoffValveKeepsItsOwnBatteryIcon()
+        PlaceUnitsAndPipe()
+        For Each iu In System.IndoorUnits.Cast(Of IndoorUnit)().OrderBy(Function(u) u.Shape.Pin.X).ToList()
+            Dim pt = OnPipeTo(iu)
+            _program.Drop(pt.X, pt.Y, "_accessoryListView", Function(tag) TypeOf tag Is FixedShutoffValve)
+        Next
+        Dim valves = System.ShutoffValves.Cast(Of ShutoffValve)().ToList()
+        Assert.Equal(2, valves.Count)
+        For i = 1 To 4
+            Ribbon("_zoomInRibbonButton")
+        Next
+        For Each sv In valves
+            Assert.Contains("_fssvBTMenu", RightClick(sv.Shape))
+            ProgramUnderTest.WhenShown(Of BatteryKitDialog)(Sub(dialog)
+                                                                 Dim combo = ProgramUnderTest.Field(Of ComboBox)(dialog, "_no1Combo")
+                                                                 combo.SelectedItem = combo.Items.OfType(Of FixedIndoorUnit_Option)().First()
+                                                                 ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
+                                                             End Sub)
+            _program.MenuItem("_fssvBTMenu")
+            Assert.Single(sv.Options)
+        Next
+        For Each sv In valves
+            Dim icon = Assert.Single(_program.Page.Shapes.Cast(Of SdoShape)().Where(Function(s) s.LayerKey = ReservedLayerKeys.Icon AndAlso TypeOf s Is SdoImageShape AndAlso s.Tag Is sv))
+            Assert.Equal({sv.Shape.Pin.X - 10, sv.Shape.Pin.Y + 10}, {icon.Pin.X, icon.Pin.Y})
+        Next
+    End Sub
+
     ''' <summary>A ball valve dropped off any pipe is refused with a message that says why (it was empty).</summary>
     <Fact>
     Public Sub BallValveDroppedOffAPipeIsRefusedWithItsReason()
