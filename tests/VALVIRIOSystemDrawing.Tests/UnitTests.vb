@@ -612,6 +612,30 @@ Public Class UnitTests
     End Sub
 
     ''' <summary>
+    ''' An outdoor unit model that is a set of two units, chosen in the unit's property dialog, is drawn
+    ''' as one shape; deleting that shape takes every unit of the set out of the system (removing
+    ''' only the drawn unit left outdoor units without shapes).
+    ''' </summary>
+    <Fact>
+    Public Sub DeletedOutdoorUnitSetLeavesNoOutdoorUnit()
+        Drop(Of FixedOutdoorUnit)(200, 100)
+        Dim ou As OutdoorUnit = System.OutdoorUnits.Cast(Of OutdoorUnit)().Single()
+        _program.RightClick(ou.Shape)
+        OnDialog(Sub(dialog)
+                     Dim types = ProgramUnderTest.Field(Of ComboBox)(dialog, "_typeCombobox")
+                     Dim setModel = FixedDatas.OutdoorUnits.Cast(Of FixedOutdoorUnit)().First(Function(f) f.SetFlag)
+                     types.SelectedItem = types.Items.Cast(Of Object)().First(Function(i) i.ToString() = setModel.ModelName)
+                     ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
+                 End Sub)
+        _program.MenuItem("_propertyMenuItem")
+        Assert.Equal(2, System.OutdoorUnits.Count)
+        ou = System.OutdoorUnits.Cast(Of OutdoorUnit)().Single(Function(u) u.Shape IsNot Nothing)
+        Assert.Contains("_deleteMenuItem", _program.RightClick(ou.Shape))
+        _program.MenuItem("_deleteMenuItem")
+        Assert.Empty(System.OutdoorUnits)
+    End Sub
+
+    ''' <summary>
     ''' An outdoor unit dropped on 2F (3.5 m) of a system drawn per floor: OK to the question moves every floor down so
     ''' that 2F stands at 0 m, and the floor grids above the drawing show the new heights (they kept 3.50 and 0.00).
     ''' </summary>
