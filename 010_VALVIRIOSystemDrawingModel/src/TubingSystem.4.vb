@@ -833,11 +833,11 @@ Partial Public Class TubingSystem
                                 If isSHRM_u AndAlso pipingDiameterTable Is FixedDatas.Piping_Mainpipe_kW Then
 
                                     If IsSHRM_u_MainpiprSizeup() Then
-                                        ' Takes the first IsSizeup row of the whole main-pipe
-                                        ' table, whatever its table key or capacity. If there is
+                                        ' Takes the first IsSizeup row of this table key in the
+                                        ' main-pipe table, whatever its capacity. If there is
                                         ' none, FirstOrDefault yields a pair whose Value is
                                         ' Nothing, and the current row's sizes stay.
-                                        Dim dicVal = FixedDatas.Piping_Mainpipe_kW.FirstOrDefault(Function(l) l.Value.IsSizeup = True).Value
+                                        Dim dicVal = FixedDatas.Piping_Mainpipe_kW.FirstOrDefault(Function(l) l.Value.PipingTableKey = pipingTabelKey AndAlso l.Value.IsSizeup = True).Value
                                         If dicVal Is Nothing OrElse dicVal.GasPipesize = 0 OrElse dicVal.DischargeSize = 0 OrElse dicVal.Liquidsize = 0 Then
                                             Exit For
                                         End If
