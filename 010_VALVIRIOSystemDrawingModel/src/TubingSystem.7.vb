@@ -536,7 +536,7 @@ Partial Public Class TubingSystem
                                 '存在した場合それを使う
                                 Dim mainItem As FixedPipingBase =
                                         (From listItem As KeyValuePair(Of Integer, FixedPipingBase) In FixedDatas.Piping_Mainpipe_kW
-                                        Where listItem.Value.CoolCapacity = items.CoolCapacity).FirstOrDefault().Value
+                                        Where listItem.Value.PipingTableKey = selectTable AndAlso listItem.Value.CoolCapacity = items.CoolCapacity).FirstOrDefault().Value
                                 If mainItem IsNot Nothing Then
                                     If mainItem.GasPipesize = 0 OrElse
                                         mainItem.DischargeSize = 0 OrElse
