@@ -289,6 +289,7 @@ Partial Public Class TubingSystemConnection
                 If pipe.OutItems.Count > 0 Then
                     If Not checkedList.ContainsKey(objType) Then checkedList.Add(objType, New List(Of Integer))
                     If Not checkedList(objType).Contains(pipe.Key) Then
+                        checkedList(objType).Add(pipe.Key)
                         retObjects.AddRange(GetBottomConnectedObjects(pipe.OutItems(0), checkedList, floorKey))
                     End If
                 End If
