@@ -218,6 +218,41 @@ Public Class ValveTests
         Next
     End Sub
 
+    ''' <summary>
+    ''' A shutoff valve on the main pipe serving a pump-down room and an individual-measure room of 470 m² each:
+    ''' the shorter limit without pump down (497 m, under the valve's cap of 500 m) is exceeded by 499 m of pipe below
+    ''' the valve, and the rooms get a floor area they need (the cap reached with pump down was kept, and no area was
+    ''' worked out).
+    ''' </summary>
+    <Fact>
+    Public Sub ShutoffValveServingMixedSafetyRoomsGivesTheRoomsANeededArea()
+        PlaceUnitsAndPipe()
+        Dim v = Enumerable.Range(0, System.MainTube.Shape.Vertexes.Count).Select(Function(k) System.MainTube.Shape.Vertexes.Item(k)).ToList()
+        Dim i = Enumerable.Range(0, v.Count - 1).OrderByDescending(Function(k) Math.Abs(v(k + 1).X - v(k).X) + Math.Abs(v(k + 1).Y - v(k).Y)).First()
+        Dim pt = _program.Page.ScreenDevice.GetDevicePoint((v(i).X + v(i + 1).X) / 2, (v(i).Y + v(i + 1).Y) / 2)
+        _program.Drop(pt.X, pt.Y, "_accessoryListView", Function(tag) TypeOf tag Is FixedShutoffValve)
+        Dim sv = System.ShutoffValves.Cast(Of ShutoffValve)().Single()
+        Assert.Equal(2, System.Connection.GetBottomConnectedIndoorUnits(sv, Nothing).Count)
+        For Each t As Tube In System.Tubes
+            t.Length = If(sv.OutItems.Contains(t), 497D, 1D)
+        Next
+        Dim rooms = New List(Of Room)
+        For Each iu As IndoorUnit In System.IndoorUnits
+            Dim room = System.Rooms.Add()
+            room.RoomName = "Room " & (rooms.Count + 1)
+            room.Area = 470
+            room.R32Safety = If(rooms.Count = 0, R32SafetyMeasurements.Individual, R32SafetyMeasurements.PumpDown)
+            iu.Room = room
+            rooms.Add(room)
+        Next
+
+        System.ErrorCheck()
+        For Each room In rooms
+            Assert.Equal(497D, room.R32Information.LimitLength)
+            Assert.True(room.FsSvLengthError)
+            Assert.True(room.FsSvErrorArea > room.Area)
+        Next
+    End Sub
     ''' <summary>A ball valve dropped off any pipe is refused with a message that says why (it was empty).</summary>
     <Fact>
     Public Sub BallValveDroppedOffAPipeIsRefusedWithItsReason()
