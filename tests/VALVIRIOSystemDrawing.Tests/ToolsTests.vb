@@ -670,6 +670,26 @@ Public Class ToolsTests
         Assert.True(File.Exists(book))
         Assert.Equal(77.25D, back)
     End Sub
+
+    ''' <summary>
+    ''' Import of a file that is no workbook says that the file could not be read (an unhandled exception left the Import
+    ''' button instead).
+    ''' </summary>
+    <Fact>
+    Public Sub ImportingAFileThatIsNoWorkbookSaysItCouldNotBeRead()
+        Dim book = Path.Combine(_program.UserFolder, "notes.xlsx")
+        File.WriteAllText(book, "no workbook")
+        Dim texts As New List(Of String)
+        Dim thrown As Exception = Nothing
+        WithUnitPricing(Sub(grid, dialog)
+                            WhenPathAsked(book)
+                            thrown = Record.Exception(Sub() AnsweringMessages(DialogResult.OK, Sub() Ctl(Of Button)(dialog, "_importButton").PerformClick(), texts))
+                            Ctl(Of Button)(dialog, "_cancelButton").PerformClick()
+                        End Sub)
+        Assert.Null(thrown)
+        Assert.Contains("Some data in the file could not be read.", texts)
+    End Sub
+
 #End Region
 
 #Region "Proxy"
