@@ -690,6 +690,33 @@ Public Class ToolsTests
         Assert.Contains("Some data in the file could not be read.", texts)
     End Sub
 
+    ''' <summary>
+    ''' Reset all of a client gives the default price list's prices, also when the first client listed has no prices of
+    ''' its own (every price became 0).
+    ''' </summary>
+    <Fact>
+    Public Sub ResetAllGivesTheDefaultPricesWhenTheFirstClientHasNone()
+        Dim clients = _program.AppConfig.UserClientData.UserClientDict
+        Dim kept = clients.ToList()
+        clients.Clear()
+        clients.Add(New ClientData With {.CompanyName = "Plain Ltd"}, 0)
+        kept.ForEach(Sub(c) clients.Add(c.Key, c.Value))
+        Dim reset As Decimal = -1
+        Try
+            WithUnitPricing(Sub(grid, dialog)
+                                ' The dialog opens on the default price list.
+                                grid(1, 3) = 55D
+                                Ctl(Of ComboBox)(dialog, "_clientComboBox").SelectedValue = "Plain Ltd"
+                                AnsweringMessages(DialogResult.Yes, Sub() Ctl(Of Button)(dialog, "_resetAllButton").PerformClick())
+                                reset = CDec(grid(1, 3))
+                                Ctl(Of Button)(dialog, "_cancelButton").PerformClick()
+                            End Sub)
+        Finally
+            clients.Clear()
+            kept.ForEach(Sub(c) clients.Add(c.Key, c.Value))
+        End Try
+        Assert.Equal(55D, reset)
+    End Sub
 #End Region
 
 #Region "Proxy"
