@@ -63,6 +63,8 @@ Public Class FlowSelector
         _room = item.Room
         If item.Room IsNot Nothing Then
             RoomKey = item.Room.Key
+        Else
+            RoomKey = 0
         End If
         _roomWithin710mofLD = item.RoomWithin710mofLD
         _roomUnoccupied = item.RoomUnoccupied
