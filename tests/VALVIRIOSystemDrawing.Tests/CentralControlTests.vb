@@ -86,6 +86,19 @@ Public Class CentralControlTests
                                          End Sub)
         _program.MenuItem(name)
     End Sub
+
+    ''' <summary>Context menu ▸ Property of an indoor unit of the active system: header of a new group, or follower of one.</summary>
+    Private Sub SetGroupControl(unit As IndoorUnit, radio As String, group As String)
+        _program.RightClick(unit.Shape)
+        ProgramUnderTest.WhenShown(Of IndoorUnitProperty)(
+            Sub(dialog)
+                ProgramUnderTest.Field(Of RadioButton)(dialog, radio).Checked = True
+                Dim combo = ProgramUnderTest.Field(Of ComboBox)(dialog, "_groupComboBox")
+                If radio = "_ctlHeaderRadioButton" Then combo.Text = group Else combo.SelectedItem = group
+                ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
+            End Sub)
+        _program.MenuItem("_propertyMenuItem")
+    End Sub
 #End Region
 
     ''' <summary>
@@ -377,5 +390,25 @@ Public Class CentralControlTests
                                                                          listed = Enumerable.Range(1, grid.Rows.Count - 1).Any(Function(r) CType(grid.GetUserData(r, 0), ControllerAddressItem).LinkedObject Is unit)
                                                                      End Sub)
         Assert.True(listed)
+    End Sub
+
+    ''' <summary>
+    ''' The outdoor unit of a system whose indoor unit follows a group headed in another system is
+    ''' deleted: the checks that follow run through, and on the Central Controls tab a manager dropped
+    ''' on the first system's thumbnail heads it.
+    ''' </summary>
+    <Fact>
+    Public Sub OutdoorUnitOfASystemInAnotherSystemsGroupIsDeleted()
+        Dim first = _program.Control(Of TubingSystem)("_activeSystem")
+        SetGroupControl(first.IndoorUnits.First, "_ctlHeaderRadioButton", "G1")
+        Dim second = NewSystem()
+        SetGroupControl(second.IndoorUnits.First, "_ctlFollowerRadioButton", "G1")
+        _program.RightClick(second.OutdoorUnits.First.Shape)
+        _program.MenuItem("_deleteMenuItem")
+        Assert.Empty(second.OutdoorUnits)
+        Assert.Equal({"G1", "G1"}, {first.IndoorUnits.First.GroupName, second.IndoorUnits.First.GroupName})
+        ShowTab("Central Controls")
+        Dim manager = _program.DropController(2, ThumbnailOf(first))
+        Assert.Same(manager, CentralControl.SearchParentMost(first.Key))
     End Sub
 End Class
