@@ -179,6 +179,7 @@ Partial Public Class TubingSystemErrorCheck
 
                 Dim shrme As Boolean = False
                 Dim shrmAdv As Boolean = False
+                Dim shrmAdvLimit As Integer = 0
                 Dim errSysKey As String = ""
                 For Each key As Integer In outdoorUnitCheckedSystemKeys
                     Dim group As ThumbnailImageGroup = thumbnailImageGroups(key)
@@ -209,6 +210,7 @@ Partial Public Class TubingSystemErrorCheck
                                                 centralControllerImage.Master.ModelNumber, shrm.UnderCentralIndoorCount, "(SHRM Advance)")
                                                 errSysKey = image.SystemKey
                                                 shrmAdv = True
+                                                shrmAdvLimit = shrm.UnderCentralIndoorCount
                                             End If
                                         End If
                                     End If
@@ -252,6 +254,7 @@ Partial Public Class TubingSystemErrorCheck
                                                                                     centralControllerImage.Master.ModelNumber, shrm.UnderCentralIndoorCount, "(SHRM-u)")
                                             errSysKey = image.SystemKey
                                             shrmAdv = True
+                                            shrmAdvLimit = shrm.UnderCentralIndoorCount
                                         End If
                                     End If
                                 End If
@@ -272,7 +275,7 @@ Partial Public Class TubingSystemErrorCheck
                 End If
                 If shrmAdv Then
                     outputCentralControlErrorListMessage(CentralControlErrorListMessage.SHRM_e, centralControllerImage, errSysKey, _
-                        centralControllerImage.Master.ModelNumber, FixedDatas.SystemDivisions(201).UnderCentralIndoorCount, "(SHRM-u)")
+                        centralControllerImage.Master.ModelNumber, shrmAdvLimit, "(SHRM-u)")
                     centralControllerImage.IsError = True
                 End If
 
