@@ -224,7 +224,7 @@ Public Class FlowSelector
                                     ' it, and only if they pass the same combination and EN378
                                     ' checks.
                                     For Each useWith As KeyValuePair(Of Integer, FixedIndoorUnit_Option) In selectedLd.UseWithOptions
-                                        If _master.LDs.ContainsKey(selectedLd.Key) AndAlso useWith.Value IsNot Nothing AndAlso useWith.Value.CheckCombined(product, secondRegion, systemDivisionKey, False) AndAlso useWith.Value.CheckLeakDetectorOption(_ownerCollection.TubingSystem.LegislCompEN378, True) Then
+                                        If _master.LDs.ContainsKey(useWith.Key) AndAlso useWith.Value IsNot Nothing AndAlso useWith.Value.CheckCombined(product, secondRegion, systemDivisionKey, False) AndAlso useWith.Value.CheckLeakDetectorOption(_ownerCollection.TubingSystem.LegislCompEN378, True) Then
                                             _leakDetectors.Add(useWith.Value)
                                         End If
                                     Next

@@ -301,7 +301,7 @@ Public Class ShutoffValve
                                 Me._leakDetectors.Add(defSetsei)
                                 'あったうちの1つ目を追記
                                 For Each uwo In defSetsei.UseWithOptions
-                                    If Me._master.LDs.ContainsKey(defSetsei.Key) Then
+                                    If Me._master.LDs.ContainsKey(uwo.Key) Then
 
                                         '_masterの能力をLD条件に適応する
                                         If Not uwo.Value Is Nothing AndAlso uwo.Value.CheckCombined(psec, scc, psdc, False) AndAlso uwo.Value.CheckLeakDetectorOption(Me._ownerCollection.TubingSystem.LegislCompEN378, True) Then
