@@ -430,8 +430,15 @@ Partial Public Class OutdoorUnitProperty
                                        DrawSettings.ThirdBranchLeft, DrawSettings.ThirdBranchTop,
                                        DrawSettings.BranchWidth, DrawSettings.BranchHeight)
 
-                    ' The third fitting's name is taken from the system's third connect branch.
-                    ouBranch = ts.OuConnectBranches.ItemAt(2)
+                    ' The third fitting's name comes from the third branch of the same large PAC
+                    ' unit, or from the system's third connect branch.
+                    If ts.isLargePAC Then
+                        If lpPos > -1 AndAlso ts.LargePACUnits(lpPos).OuBranches.Count > 2 Then
+                            ouBranch = ts.LargePACUnits(lpPos).OuBranches.ItemAt(2)
+                        End If
+                    Else
+                        ouBranch = ts.OuConnectBranches.ItemAt(2)
+                    End If
                     If ouBranch.Master IsNot Nothing Then
                         Dim branchName As String = String.Empty
                         branchName = ouBranch.Master.ModelName
