@@ -88,6 +88,7 @@ Partial Public Class OutdoorUnitProperty
             End Using
 
             g.DrawImage(ouImg, loc.X, loc.Y, DrawSettings.ImageWidth, DrawSettings.ImageHeight)
+            ouImg.Dispose()
 
         Next
 
@@ -486,6 +487,7 @@ Partial Public Class OutdoorUnitProperty
         Finally
         ' Puts back the transform g had on entry. The pens are disposed after this point.
         g.Transform = orgMatrx
+        orgMatrx.Dispose()
 
         blackPen.Dispose()
         gridPen.Dispose()
