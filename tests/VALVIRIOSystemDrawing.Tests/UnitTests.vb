@@ -184,6 +184,38 @@ Public Class UnitTests
         Assert.Equal(2, System.IndoorUnits.Count)
     End Sub
 
+    ''' <summary>
+    ''' With the numbering of pasted indoor units on, a copy of a unit named with a number too long for an Integer is pasted
+    ''' (the paste stopped: reading the name's digits one by one ran past its start).
+    ''' </summary>
+    <Fact>
+    Public Sub PastedCopyOfAUnitNamedWithALongNumberIsPasted()
+        Dim config = _program.AppConfig
+        Dim wasOn = config.AutoNumberIU
+        Try
+            config.AutoNumberIU = True
+            Drop(Of FixedOutdoorUnit)(200, 100)
+            Drop(Of FixedIndoorUnit)(200, 300)
+            Dim original = IndoorUnit()
+            _program.RightClick(original.Shape)
+            OnDialog(Sub(dialog)
+                         ProgramUnderTest.Field(Of TextBox)(dialog, "_iuNameTextBox").Text = "12345678901"
+                         ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
+                     End Sub)
+            _program.MenuItem("_propertyMenuItem")
+            Assert.Equal("12345678901", original.UnitName)
+            _program.ClickPage(_program.Middle(original.Shape))
+            Ribbon("_copyRibbonButton")
+            Ribbon("_pasteRibbonButton")
+            _program.ClickPage(New Point(450, 300))
+            Escape()
+            Dim copy = Assert.Single(System.IndoorUnits.Cast(Of IndoorUnit)(), Function(u) u IsNot original)
+            Assert.StartsWith("1", copy.UnitName)
+        Finally
+            config.AutoNumberIU = wasOn
+        End Try
+    End Sub
+
     ''' <summary>A copied header branch kit pasted onto an indoor unit is refused with a message that says why (it was empty).</summary>
     <Fact>
     Public Sub HeaderBranchKitPastedOntoAUnitIsRefusedWithItsReason()
