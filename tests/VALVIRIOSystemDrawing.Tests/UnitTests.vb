@@ -509,6 +509,40 @@ Public Class UnitTests
         Assert.Equal({"Group1"}, offered)
     End Sub
 
+    ''' <summary>
+    ''' The Rooms button of the property dialog of a ventilator without a room can be pressed twice (the second press
+    ''' looked up the room of an empty selection, which the first leaves, and failed).
+    ''' </summary>
+    <Fact>
+    Public Sub VentilatorPropertyDialogsRoomsButtonWorksTwiceWithoutARoom()
+        Drop(Of FixedOutdoorUnit)(200, 100)
+        Dim tabs = _program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemC1DockingTab")
+        tabs.SelectedTab = tabs.TabPages.Cast(Of C1.Win.C1Command.C1DockingTabPage)().First(Function(p) CType(p.Tag, TubingSystem).Text = "Ventilators")
+        _program.Drop(300, 200, "_heatExchangerListView", Function(tag) True)
+        Dim vent = System.Ventilators.Cast(Of Ventilator)().Single()
+        Assert.Null(vent.Room)
+        Dim failure As Exception = Nothing
+        Dim roomDialogs = 0
+        _program.RightClick(vent.Shape)
+        OnDialog(Sub(d)
+                     Try
+                         For Each press In {1, 2}
+                             ProgramUnderTest.WhenShown(Of FileProperty)(Sub(rooms)
+                                                                             roomDialogs += 1
+                                                                             ProgramUnderTest.Field(Of Button)(rooms, "_cancelButton").PerformClick()
+                                                                         End Sub)
+                             ProgramUnderTest.Field(Of Button)(d, "_roomsButton").PerformClick()
+                         Next
+                     Catch ex As Exception
+                         failure = ex
+                     End Try
+                     ProgramUnderTest.Field(Of Button)(d, "_cancelButton").PerformClick()
+                 End Sub)
+        _program.MenuItem("_propertyMenuItem")
+        Assert.Null(failure)
+        Assert.Equal(2, roomDialogs)
+    End Sub
+
     ''' <summary>A unit dragged with the mouse keeps its labels beside it, also when the ribbon's Undo and Redo move it back and forth.</summary>
     <Fact>
     Public Sub UnitDraggedWithTheMouseKeepsItsLabelsBesideIt()
