@@ -1037,6 +1037,13 @@ Public Module GlobalModule
     Public Enum DxInnerMark
         None = 0
         ' TCEU inner pipes: DxKitProperty3.MakeButtonList walks each group as one range (first To last).
+        Connect_Kit1
+        Connect_Kit2
+        Connect_Kit3
+        Connect_Kit4
+        Connect_Kit5
+        Connect_Kit6
+        ConnectExtB4
         BranchToBranch1
         BranchToBranch2
         BranchToBranch3
@@ -1050,98 +1057,83 @@ Public Module GlobalModule
         BranchToFS5
         BranchToFS6
         SlideAdjust
-        Connect_Kit1
-        Connect_Kit2
-        Connect_Kit3
-        Connect_Kit4
-        Connect_Kit5
-        Connect_Kit6
-        ConnectExtB4
         TCC4_LiqBranchUpToLiqBranchDown
         TCC4_LiqConnect_Kit1
         TCC4_LiqConnect_Kit2
         TCC4_LiqConnect_Kit3
-        TCTC5_Br1_to_Br2_Liq
-        TCTC6_Br1_to_Br2_Liq
         TCC2_LiqConnect_Kit1
         TCC2_LiqConnect_Kit2
         TCC3_LiqConnect_Kit1
         TCC3_LiqConnect_Kit2
-        TCTC5_Br2_to_Dx5_Liq
-        TCTC6_Br3_to_Dx6_Liq
-        TCTC5_Br1_to_Br3_Liq
-        TCTC5_Br2_to_Br4_Liq
+        TCTC6_Br1_to_Br2_Gas
+        TCTC6_Br1_to_Br2_Liq
         TCTC6_Br1_to_Br4_Liq
         TCTC6_Br2_to_Br3_Liq
         TCTC6_Br2_to_Br5_Liq
-        V4TCTC_Br1_to_Br2_liq
-        TCTC5_Br3_to_Dx1_Liq
-        TCTC5_Br3_to_Dx2_Liq
-        TCTC5_Br4_to_Dx3_Liq
-        TCTC5_Br4_to_Dx4_Liq
         TCTC6_Br4_to_Dx1_Liq
         TCTC6_Br4_to_Dx2_Liq
         TCTC6_Br5_to_Dx3_Liq
         TCTC6_Br5_to_Dx4_Liq
         TCTC6_Br3_to_Dx5_Liq
-        TCTC5_Br1_to_Br2_Gas
-        V4TCTC_Br2_to_Br3_liq
-        TCTC6_Br1_to_Br2_Gas
-        TCC4_GasBranchUpToAhu1
-        TCC4_GasBranchDownToAhu3
-        TCTC5_Br1_to_Br3_Gas
-        TCTC5_Br2_to_Br4_Gas
         TCTC6_Br2_to_Br3_Gas
         TCTC6_Br1_to_Br4_Gas
         TCTC6_Br2_to_Br5_Gas
+        TCTC6_Br3_to_Dx6_Liq
+        TCTC6_Br4_to_AHU1_Gas
+        TCTC6_Br4_to_AHU2_Gas
+        TCTC6_Br5_to_AHU3_Gas
+        TCTC6_Br5_to_AHU4_Gas
+        TCTC6_Br3_to_AHU5_Gas
+        TCTC6_Br3_to_AHU6_Gas
+        TCTC6_Dx1_to_AHU1_Liq
+        TCTC6_Dx2_to_AHU2_Liq
+        TCTC6_Dx3_to_AHU3_Liq
+        TCTC6_Dx4_to_AHU4_Liq
+        TCTC6_Dx5_to_AHU5_Liq
+        TCTC6_Dx6_to_AHU6_Liq
         TCC2_AhuToBranch
-        TCC4_GasBranchDownToAhu2
         TCC3_BranchToAhu1
         TCC3_BranchToAhu2
+        TCC4_GasBranchUpToAhu1
         TCC4_GasBranchUpToBranchDown
-        V4TCTC_Br3_to_Dx4
+        TCC4_GasBranchDownToAhu2
+        TCC4_GasBranchDownToAhu3
         TCC1_AhuToKit
         TCC4_GasConnect_Kit1
         TCC4_GasConnect_Kit2
         TCC4_GasConnect_Kit3
-        TCTC5_Br3_to_AHU1_Gas
-        TCTC6_Br4_to_AHU1_Gas
-        V4TCTC_Br1_to_AHU1
-        TCTC5_Dx1_to_AHU1_Liq
-        TCTC6_Dx1_to_AHU1_Liq
-        TCTC5_Dx5_to_AHU5_Liq
-        TCTC6_Dx6_to_AHU6_Liq
-        V4TCTC_Br1_to_Br2_gas
-        V4TCTC_Br2_to_Br3_gas
         TCC2_GasConnect_Kit1
         TCC2_GasConnect_Kit2
         TCC3_GasConnect_Kit1
         TCC3_GasConnect_Kit2
+        TCTC5_Br1_to_Br2_Gas
+        TCTC5_Br1_to_Br2_Liq
+        TCTC5_Br1_to_Br3_Gas
+        TCTC5_Br2_to_Br4_Gas
+        TCTC5_Br1_to_Br3_Liq
+        TCTC5_Br2_to_Br4_Liq
+        TCTC5_Br3_to_Dx1_Liq
+        TCTC5_Br3_to_Dx2_Liq
+        TCTC5_Br4_to_Dx3_Liq
+        TCTC5_Br4_to_Dx4_Liq
+        TCTC5_Br2_to_Dx5_Liq
+        TCTC5_Br3_to_AHU1_Gas
         TCTC5_Br3_to_AHU2_Gas
-        TCTC6_Br4_to_AHU2_Gas
         TCTC5_Br4_to_AHU3_Gas
-        TCTC6_Br5_to_AHU3_Gas
         TCTC5_Br4_to_AHU4_Gas
-        TCTC6_Br5_to_AHU4_Gas
         TCTC5_Br2_to_AHU5_Gas
-        TCTC6_Br3_to_AHU5_Gas
-        TCTC6_Br3_to_AHU6_Gas
-        V4TCTC_Br1_to_Dx1
+        TCTC5_Dx1_to_AHU1_Liq
         TCTC5_Dx2_to_AHU2_Liq
-        TCTC6_Dx2_to_AHU2_Liq
         TCTC5_Dx3_to_AHU3_Liq
-        TCTC6_Dx3_to_AHU3_Liq
         TCTC5_Dx4_to_AHU4_Liq
-        TCTC6_Dx4_to_AHU4_Liq
-        TCTC6_Dx5_to_AHU5_Liq
+        TCTC5_Dx5_to_AHU5_Liq
+        TCTC5_Br4_to_Dx5_Liq
         TCTC4_Br1_to_Br2
         TCTC4_Br1_to_Br3
         TCTC4_Br2_to_Dx1_Liq
         TCTC4_Br2_to_Dx2_Liq
         TCTC4_Br3_to_Dx3_Liq
         TCTC4_Br3_to_Dx4_Liq
-        V4TCTC_Br2_to_Dx2
-        V4TCTC_Br3_to_DX3
         Pt1_AhuToKit
         Pt2_AhuToBranch
         Pt2_GasToKit1
@@ -1241,6 +1233,15 @@ Public Module GlobalModule
         TC_EU_DX2_TC_EU_4Pipe
         TC_EU_DX3_TC_EU_4Pipe
         TC_EU_DX4_TC_EU_4Pipe
+        V4TCTC_Br1_to_AHU1
+        V4TCTC_Br1_to_Br2_liq
+        V4TCTC_Br1_to_Dx1
+        V4TCTC_Br2_to_Br3_liq
+        V4TCTC_Br2_to_Dx2
+        V4TCTC_Br3_to_DX3
+        V4TCTC_Br3_to_Dx4
+        V4TCTC_Br1_to_Br2_gas
+        V4TCTC_Br2_to_Br3_gas
         V4TCTC_Br2_to_AHU2
         V4TCTC_Br3_to_AHU3
         V4TCTC_Br3_to_AHU4
@@ -1248,13 +1249,12 @@ Public Module GlobalModule
         V4TCTC_AHU3_to_Dx2
         V4TCTC_AHU2_to_Dx3
         V4TCTC_AHU1_to_Dx4
+        V4TCTC_Dx4_to_AHU4_Liq
         V4TCTC_Br1_to_AHU2_gas
         TCC4_LiqBranchUp_AhuToBranchDown
         TCC4_LiqBranchDown_ToAhu2
         TCC4_LiqBranchDown_ToAhu3
-        TCTC5_Br4_to_Dx5_Liq
         Line_Seal
-        V4TCTC_Dx4_to_AHU4_Liq
         TCTC4_Br2_to_AHU1_Gas
         TCTC4_Dx1_to_AHU1_Liq
         TCTC4_Br2_to_AHU2_Gas
