@@ -156,7 +156,7 @@ Condition15:
                 If h2CondiOver15 Then '	h2>15 Capacity
                     Return emf.CapacityRatioOver15
                 End If
-                Dim iuKitCount As Integer = _indoorUnits.Where(Function(iu) _indoorUnits.IndexOf(iu) < over15CountCondition).Count
+                Dim iuKitCount As Integer = _indoorUnits.Where(Function(iu) _indoorUnits.IndexOf(iu) >= over15CountCondition).Count
                 Dim iuFreshKitCount As Integer = _indoorUnits.Where(Function(iu) iu.IsLargeFreshAirInfluence OrElse iu.IsSmallFreshAirInfluence).Count
 
                 If iuKitCount > 0 Then
@@ -343,7 +343,7 @@ Condition15:
             Case IsJPmini_1fan AndAlso _pmvKits.Any()
                 Dim findLimit = From item As FixedLimitValue In FixedDatas.LimitValues
                                 Where item.SystemCheckTableKey = emf.SystemCheckTableKey
-                If findLimit.Any Then
+                If emf IsNot Nothing AndAlso findLimit.Any Then
                     Dim limitValue As FixedLimitValue = findLimit.First
                     ' The lengths of all units are summed here, whether or not they have
                     ' PMVConnect.
@@ -383,7 +383,7 @@ Condition15:
         End Select
         ' Under the new logic, more control boards than MaxIndoorunits switches to
         ' MaxCapacityRatio2, except for all-fresh U types.
-        If ApplyUTypeAFA_NewLogic AndAlso Not isUtypeAllFresh() AndAlso ControlBoardCount(False) > emf.MaxIndoorunits Then
+        If ApplyUTypeAFA_NewLogic AndAlso emf IsNot Nothing AndAlso Not isUtypeAllFresh() AndAlso ControlBoardCount(False) > emf.MaxIndoorunits Then
             _splCondi = True
             temp = emf.MaxCapacityRatio2
         End If
@@ -411,7 +411,7 @@ Condition15:
                 If ErrorCheckClass.Results.GetItemByItemKey(1003, checkItem) Then
                     Dim value As Decimal = checkItem.LimitItem.Condi2
                     If value <> 0 Then
-                        If IsAllSameCapacityIndoorunits(value) AndAlso checkItem.UpperLimit > 0 Then
+                        If IsAllSameCapacityIndoorunits(value) AndAlso checkItem.UpperLimit > 0 AndAlso emf IsNot Nothing Then
                             Dim constCapa As Integer = checkItem.UpperLimit
                             ' Replaces the value instead of capping it. For example,
                             ' UpperLimit 3 and Condi2 2.5 give 7.5, which over capacity code 8

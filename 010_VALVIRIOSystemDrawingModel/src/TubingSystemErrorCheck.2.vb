@@ -71,6 +71,7 @@ Partial Public Class TubingSystemErrorCheck
                 End If
 
                 outdoorUnitCheckedSystemKeys.Clear()
+                indoorUnitCheckedSystemKeys.Clear()
 
                 If centralControllerImage.IsManager Then
                     ' Only a manager with no manager directly above it counts its own group by
@@ -178,6 +179,7 @@ Partial Public Class TubingSystemErrorCheck
 
                 Dim shrme As Boolean = False
                 Dim shrmAdv As Boolean = False
+                Dim shrmAdvLimit As Integer = 0
                 Dim errSysKey As String = ""
                 For Each key As Integer In outdoorUnitCheckedSystemKeys
                     Dim group As ThumbnailImageGroup = thumbnailImageGroups(key)
@@ -208,6 +210,7 @@ Partial Public Class TubingSystemErrorCheck
                                                 centralControllerImage.Master.ModelNumber, shrm.UnderCentralIndoorCount, "(SHRM Advance)")
                                                 errSysKey = image.SystemKey
                                                 shrmAdv = True
+                                                shrmAdvLimit = shrm.UnderCentralIndoorCount
                                             End If
                                         End If
                                     End If
@@ -248,9 +251,10 @@ Partial Public Class TubingSystemErrorCheck
                                         ' boards over a limit of 0 is reported.
                                         If currentSystem.ControlBoardCount(False) > currentSystem.SystemDivision.UnderCentralIndoorCount Then
                                             outputCentralControlErrorListSystems(image, centralControllerImages, CentralControlErrorListMessage.SHRM_e, key, _
-                                                                                    centralControllerImage.Master.ModelNumber, FixedDatas.SystemDivisions(201).UnderCentralIndoorCount, "(SHRM-u)")
+                                                                                    centralControllerImage.Master.ModelNumber, shrm.UnderCentralIndoorCount, "(SHRM-u)")
                                             errSysKey = image.SystemKey
                                             shrmAdv = True
+                                            shrmAdvLimit = shrm.UnderCentralIndoorCount
                                         End If
                                     End If
                                 End If
@@ -271,7 +275,7 @@ Partial Public Class TubingSystemErrorCheck
                 End If
                 If shrmAdv Then
                     outputCentralControlErrorListMessage(CentralControlErrorListMessage.SHRM_e, centralControllerImage, errSysKey, _
-                        centralControllerImage.Master.ModelNumber, FixedDatas.SystemDivisions(201).UnderCentralIndoorCount, "(SHRM-u)")
+                        centralControllerImage.Master.ModelNumber, shrmAdvLimit, "(SHRM-u)")
                     centralControllerImage.IsError = True
                 End If
 
@@ -322,6 +326,7 @@ Partial Public Class TubingSystemErrorCheck
         Dim systemKeys As TubingSystems = thumbnailImageGroups.TubingSystem.OwnerCollection
 
         'グループキーを保管する
+        If checkedGroupKey.Contains(groupKey) Then Exit Sub
         checkedGroupKey.Add(groupKey)
         Dim thumbnailImageGroup As ThumbnailImageGroup = thumbnailImageGroups(groupKey)
 

@@ -150,6 +150,40 @@ Public Class ToolsTests
             _program.CloseProject()
         End Try
     End Sub
+
+    ''' <summary>
+    ''' A weather file whose hours run on from January 1, hour 0, but stop before the year ends
+    ''' (here after January) is refused with the import error, and nothing is saved for the city.
+    ''' </summary>
+    <Fact>
+    Public Sub WeatherDataImportRefusesAFileThatStopsBeforeTheYearEnds()
+        Dim source = Path.Combine(_program.UserFolder, "january.csv")
+        Dim lines As New List(Of String) From {"Month" & vbTab & "Day" & vbTab & "Hour" & vbTab & "DBT"}
+        For d As Integer = 1 To 31
+            For h As Integer = 0 To 23
+                lines.Add(String.Join(vbTab, 1, d, h, "5.0"))
+            Next
+        Next
+        File.WriteAllLines(source, lines)
+        Dim imported = Path.Combine(FixedDatas.WeatherData.ImportDataSavingFloderPath, "999_ImportData_Testland_Januarycity.csv")
+        Dim messages As New List(Of String)
+        Try
+            ProgramUnderTest.WhenShown(Of ImportWeatherDataDialog)(Sub(dialog)
+                                                                       Ctl(Of ComboBox)(dialog, "_countryComboBox").Text = "Testland"
+                                                                       Ctl(Of ComboBox)(dialog, "_cityComboBox").Text = "Januarycity"
+                                                                       Ctl(Of TextBox)(dialog, "_fileNameTextBox").Text = source
+                                                                       WhenMessage(DialogResult.OK, messages)
+                                                                       Ctl(Of Button)(dialog, "_importButton").PerformClick()
+                                                                       dialog.Close()
+                                                                   End Sub)
+            Ribbon("_weatherDataImportButton").PerformClick()
+            Assert.Equal({MultiLanguageUtility.ResourceUtility.GetInstance().GetString("D0119M0001")}, messages)
+            Assert.False(File.Exists(imported))
+        Finally
+            File.Delete(imported)
+            FixedDatas.WeatherData = New FixedWeatherData()
+        End Try
+    End Sub
 #End Region
 
 #Region "Application settings"
@@ -635,6 +669,53 @@ Public Class ToolsTests
                         End Sub)
         Assert.True(File.Exists(book))
         Assert.Equal(77.25D, back)
+    End Sub
+
+    ''' <summary>
+    ''' Import of a file that is no workbook says that the file could not be read (an unhandled exception left the Import
+    ''' button instead).
+    ''' </summary>
+    <Fact>
+    Public Sub ImportingAFileThatIsNoWorkbookSaysItCouldNotBeRead()
+        Dim book = Path.Combine(_program.UserFolder, "notes.xlsx")
+        File.WriteAllText(book, "no workbook")
+        Dim texts As New List(Of String)
+        Dim thrown As Exception = Nothing
+        WithUnitPricing(Sub(grid, dialog)
+                            WhenPathAsked(book)
+                            thrown = Record.Exception(Sub() AnsweringMessages(DialogResult.OK, Sub() Ctl(Of Button)(dialog, "_importButton").PerformClick(), texts))
+                            Ctl(Of Button)(dialog, "_cancelButton").PerformClick()
+                        End Sub)
+        Assert.Null(thrown)
+        Assert.Contains("Some data in the file could not be read.", texts)
+    End Sub
+
+    ''' <summary>
+    ''' Reset all of a client gives the default price list's prices, also when the first client listed has no prices of
+    ''' its own (every price became 0).
+    ''' </summary>
+    <Fact>
+    Public Sub ResetAllGivesTheDefaultPricesWhenTheFirstClientHasNone()
+        Dim clients = _program.AppConfig.UserClientData.UserClientDict
+        Dim kept = clients.ToList()
+        clients.Clear()
+        clients.Add(New ClientData With {.CompanyName = "Plain Ltd"}, 0)
+        kept.ForEach(Sub(c) clients.Add(c.Key, c.Value))
+        Dim reset As Decimal = -1
+        Try
+            WithUnitPricing(Sub(grid, dialog)
+                                ' The dialog opens on the default price list.
+                                grid(1, 3) = 55D
+                                Ctl(Of ComboBox)(dialog, "_clientComboBox").SelectedValue = "Plain Ltd"
+                                AnsweringMessages(DialogResult.Yes, Sub() Ctl(Of Button)(dialog, "_resetAllButton").PerformClick())
+                                reset = CDec(grid(1, 3))
+                                Ctl(Of Button)(dialog, "_cancelButton").PerformClick()
+                            End Sub)
+        Finally
+            clients.Clear()
+            kept.ForEach(Sub(c) clients.Add(c.Key, c.Value))
+        End Try
+        Assert.Equal(55D, reset)
     End Sub
 #End Region
 

@@ -184,6 +184,38 @@ Public Class UnitTests
         Assert.Equal(2, System.IndoorUnits.Count)
     End Sub
 
+    ''' <summary>
+    ''' With the numbering of pasted indoor units on, a copy of a unit named with a number too long for an Integer is pasted
+    ''' (the paste stopped: reading the name's digits one by one ran past its start).
+    ''' </summary>
+    <Fact>
+    Public Sub PastedCopyOfAUnitNamedWithALongNumberIsPasted()
+        Dim config = _program.AppConfig
+        Dim wasOn = config.AutoNumberIU
+        Try
+            config.AutoNumberIU = True
+            Drop(Of FixedOutdoorUnit)(200, 100)
+            Drop(Of FixedIndoorUnit)(200, 300)
+            Dim original = IndoorUnit()
+            _program.RightClick(original.Shape)
+            OnDialog(Sub(dialog)
+                         ProgramUnderTest.Field(Of TextBox)(dialog, "_iuNameTextBox").Text = "12345678901"
+                         ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
+                     End Sub)
+            _program.MenuItem("_propertyMenuItem")
+            Assert.Equal("12345678901", original.UnitName)
+            _program.ClickPage(_program.Middle(original.Shape))
+            Ribbon("_copyRibbonButton")
+            Ribbon("_pasteRibbonButton")
+            _program.ClickPage(New Point(450, 300))
+            Escape()
+            Dim copy = Assert.Single(System.IndoorUnits.Cast(Of IndoorUnit)(), Function(u) u IsNot original)
+            Assert.StartsWith("1", copy.UnitName)
+        Finally
+            config.AutoNumberIU = wasOn
+        End Try
+    End Sub
+
     ''' <summary>A copied header branch kit pasted onto an indoor unit is refused with a message that says why (it was empty).</summary>
     <Fact>
     Public Sub HeaderBranchKitPastedOntoAUnitIsRefusedWithItsReason()
@@ -477,6 +509,40 @@ Public Class UnitTests
         Assert.Equal({"Group1"}, offered)
     End Sub
 
+    ''' <summary>
+    ''' The Rooms button of the property dialog of a ventilator without a room can be pressed twice (the second press
+    ''' looked up the room of an empty selection, which the first leaves, and failed).
+    ''' </summary>
+    <Fact>
+    Public Sub VentilatorPropertyDialogsRoomsButtonWorksTwiceWithoutARoom()
+        Drop(Of FixedOutdoorUnit)(200, 100)
+        Dim tabs = _program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemC1DockingTab")
+        tabs.SelectedTab = tabs.TabPages.Cast(Of C1.Win.C1Command.C1DockingTabPage)().First(Function(p) CType(p.Tag, TubingSystem).Text = "Ventilators")
+        _program.Drop(300, 200, "_heatExchangerListView", Function(tag) True)
+        Dim vent = System.Ventilators.Cast(Of Ventilator)().Single()
+        Assert.Null(vent.Room)
+        Dim failure As Exception = Nothing
+        Dim roomDialogs = 0
+        _program.RightClick(vent.Shape)
+        OnDialog(Sub(d)
+                     Try
+                         For Each press In {1, 2}
+                             ProgramUnderTest.WhenShown(Of FileProperty)(Sub(rooms)
+                                                                             roomDialogs += 1
+                                                                             ProgramUnderTest.Field(Of Button)(rooms, "_cancelButton").PerformClick()
+                                                                         End Sub)
+                             ProgramUnderTest.Field(Of Button)(d, "_roomsButton").PerformClick()
+                         Next
+                     Catch ex As Exception
+                         failure = ex
+                     End Try
+                     ProgramUnderTest.Field(Of Button)(d, "_cancelButton").PerformClick()
+                 End Sub)
+        _program.MenuItem("_propertyMenuItem")
+        Assert.Null(failure)
+        Assert.Equal(2, roomDialogs)
+    End Sub
+
     ''' <summary>A unit dragged with the mouse keeps its labels beside it, also when the ribbon's Undo and Redo move it back and forth.</summary>
     <Fact>
     Public Sub UnitDraggedWithTheMouseKeepsItsLabelsBesideIt()
@@ -609,6 +675,30 @@ Public Class UnitTests
         Dim handled = GetType(C1.Win.C1Ribbon.C1RibbonForm).GetMethod("ProcessCmdKey", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(_program.Window, args)
         Assert.True(CBool(handled))
         Assert.Empty(System.IndoorUnits)
+    End Sub
+
+    ''' <summary>
+    ''' An outdoor unit model that is a set of two units, chosen in the unit's property dialog, is drawn
+    ''' as one shape; deleting that shape takes every unit of the set out of the system (removing
+    ''' only the drawn unit left outdoor units without shapes).
+    ''' </summary>
+    <Fact>
+    Public Sub DeletedOutdoorUnitSetLeavesNoOutdoorUnit()
+        Drop(Of FixedOutdoorUnit)(200, 100)
+        Dim ou As OutdoorUnit = System.OutdoorUnits.Cast(Of OutdoorUnit)().Single()
+        _program.RightClick(ou.Shape)
+        OnDialog(Sub(dialog)
+                     Dim types = ProgramUnderTest.Field(Of ComboBox)(dialog, "_typeCombobox")
+                     Dim setModel = FixedDatas.OutdoorUnits.Cast(Of FixedOutdoorUnit)().First(Function(f) f.SetFlag)
+                     types.SelectedItem = types.Items.Cast(Of Object)().First(Function(i) i.ToString() = setModel.ModelName)
+                     ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
+                 End Sub)
+        _program.MenuItem("_propertyMenuItem")
+        Assert.Equal(2, System.OutdoorUnits.Count)
+        ou = System.OutdoorUnits.Cast(Of OutdoorUnit)().Single(Function(u) u.Shape IsNot Nothing)
+        Assert.Contains("_deleteMenuItem", _program.RightClick(ou.Shape))
+        _program.MenuItem("_deleteMenuItem")
+        Assert.Empty(System.OutdoorUnits)
     End Sub
 
     ''' <summary>
