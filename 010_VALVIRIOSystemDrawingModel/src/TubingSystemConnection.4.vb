@@ -22,8 +22,8 @@ Partial Public Class TubingSystemConnection
         If id.Master(False) Is Nothing Then Exit Sub
 
         ' Each layer's visibility is saved before forcing it visible and is put back after
-        ' RefreshModelNumbers. Keep these four save and force pairs matched with the four restores
-        ' below.
+        ' RefreshModelNumbers, or before an early exit, by restoreLayers. Keep these four save and
+        ' force pairs matched with its four restores.
         Dim activeFloorLayerVisible As Boolean = _tubingSystem.SdoPage.Layers(_tubingSystem.ConvertToActiveFloorLayerKey(1)).Visible
         _tubingSystem.SdoPage.Layers(_tubingSystem.ConvertToActiveFloorLayerKey(1)).Visible = True
         Dim pipeLayerVisible As Boolean = _tubingSystem.SdoPage.Layers(13).Visible
@@ -32,6 +32,12 @@ Partial Public Class TubingSystemConnection
         _tubingSystem.SdoPage.Layers(_tubingSystem.ConvertToActiveFloorLayerKey(11)).Visible = True
         Dim workingSurfaceLayerVisible As Boolean = _tubingSystem.SdoPage.Layers(100).Visible
         _tubingSystem.SdoPage.Layers(100).Visible = True
+        Dim restoreLayers As Action = Sub()
+                                          _tubingSystem.SdoPage.Layers(_tubingSystem.ConvertToActiveFloorLayerKey(1)).Visible = activeFloorLayerVisible
+                                          _tubingSystem.SdoPage.Layers(13).Visible = pipeLayerVisible
+                                          _tubingSystem.SdoPage.Layers(_tubingSystem.ConvertToActiveFloorLayerKey(11)).Visible = branchLayerVisible
+                                          _tubingSystem.SdoPage.Layers(100).Visible = workingSurfaceLayerVisible
+                                      End Sub
 
         ' Every link, pipe size and master is reset before any check, so a system that fails a
         ' check below is left with cleared links rather than stale ones.
@@ -69,10 +75,7 @@ Partial Public Class TubingSystemConnection
         ' Any item without a shape stops here, after the reset. The matching below reads
         ' Shape.Vertexes and Pin without null checks.
         If isDeleted = True Then
-            _tubingSystem.SdoPage.Layers(_tubingSystem.ConvertToActiveFloorLayerKey(1)).Visible = activeFloorLayerVisible
-            _tubingSystem.SdoPage.Layers(13).Visible = pipeLayerVisible
-            _tubingSystem.SdoPage.Layers(_tubingSystem.ConvertToActiveFloorLayerKey(11)).Visible = branchLayerVisible
-            _tubingSystem.SdoPage.Layers(100).Visible = workingSurfaceLayerVisible
+            restoreLayers()
             Exit Sub
         End If
 
@@ -90,10 +93,7 @@ Partial Public Class TubingSystemConnection
         End Select
         If tmpCheck = True Then
             RemoveAllBranches()
-            _tubingSystem.SdoPage.Layers(_tubingSystem.ConvertToActiveFloorLayerKey(1)).Visible = activeFloorLayerVisible
-            _tubingSystem.SdoPage.Layers(13).Visible = pipeLayerVisible
-            _tubingSystem.SdoPage.Layers(_tubingSystem.ConvertToActiveFloorLayerKey(11)).Visible = branchLayerVisible
-            _tubingSystem.SdoPage.Layers(100).Visible = workingSurfaceLayerVisible
+            restoreLayers()
             Exit Sub
         End If
 
@@ -598,10 +598,7 @@ Partial Public Class TubingSystemConnection
             ' through Exit Select.
             Me._tubingSystem.RefreshModelNumbers()
 
-            _tubingSystem.SdoPage.Layers(_tubingSystem.ConvertToActiveFloorLayerKey(1)).Visible = activeFloorLayerVisible
-            _tubingSystem.SdoPage.Layers(13).Visible = pipeLayerVisible
-            _tubingSystem.SdoPage.Layers(_tubingSystem.ConvertToActiveFloorLayerKey(11)).Visible = branchLayerVisible
-            _tubingSystem.SdoPage.Layers(100).Visible = workingSurfaceLayerVisible
+            restoreLayers()
         End With
     End Sub
 #End Region

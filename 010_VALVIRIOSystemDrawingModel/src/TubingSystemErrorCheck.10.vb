@@ -90,14 +90,10 @@ Partial Public Class TubingSystemErrorCheck
 
         'Get the key to which the building currently belongs
         buildKey = GlobalModule.GetBuildRegionKey()
-        ' Every branch reads Limit1 of the same upper and lower H5 keys. A key missing from the
-        ' saved limits leaves that side at 0.
+        ' Every branch but the forced China one reads Limit1 of the same upper and lower H5
+        ' keys. A key missing from the saved limits leaves that side at 0.
         If buildKey = GlobalModule.FirstRegionKeys.China Then
             If forcedH5 Then
-                wLimitValue = GetLimitValue(SystemCheckKeys.HWM混在_HWM_室内機間落差H5_室外機が上)
-                If (wLimitValue IsNot Nothing) Then PosUpper = Convert.ToInt32(wLimitValue.Limit1)
-                wLimitValue = GetLimitValue(SystemCheckKeys.HWM混在_HWM_室内機間落差H5_室外機が下)
-                If (wLimitValue IsNot Nothing) Then PosLower = Convert.ToInt32(wLimitValue.Limit1)
                 '機器接続位置(上下)を無視し制限値は65m以下
                 GetCMN_Limit_H5 = 65
                 Return GetCMN_Limit_H5

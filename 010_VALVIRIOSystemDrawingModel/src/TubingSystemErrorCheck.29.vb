@@ -218,12 +218,7 @@ Partial Public Class TubingSystemErrorCheck
         If _results.GetItemByItemKey(SystemCheckKeys.第一分岐後の最遠実長, item) Then
             L2toN = item.Value
         End If
-        item = New SystemCheckList.CheckItem
-        If _results.GetItemByItemKey(SystemCheckKeys.室内外容量比, item) Then
-            ' This value is replaced below by the elevation spread of the indoor units, which
-            ' the Condi1 comparisons use.
-            H2toNH = item.Value
-        End If
+        ' H2toNH is the elevation spread of the indoor units, which the Condi1 comparisons use.
         Dim minEleOU As Decimal = Decimal.MaxValue
         Dim maxEleOU As Decimal = Decimal.MinValue
         For Each Iu As IndoorUnit In _tubingSystem.IndoorUnits
