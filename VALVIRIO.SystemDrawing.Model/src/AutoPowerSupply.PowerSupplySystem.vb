@@ -413,8 +413,8 @@ Partial Public Class AutoPowerSupply
             If targetFloorkey = 0 OrElse elem.FloorKey = targetFloorkey Then
                 ' The breaker is a rectangle centred on its pin. With Size 40 × 20 and Pin (100,
                 ' 100), the corners run from X 280 to 320 after the shift and from Y 110 to 90.
-                Dim MinWidth As Double = CType(elem.Size.Width / 2, Double)
-                Dim MinHeight As Double = CType(elem.Size.Height / 2, Double)
+                Dim MinWidth As Double = elem.Size.Width / 2
+                Dim MinHeight As Double = elem.Size.Height / 2
 
                 Dim rectangleShape As Belnedex.DrawingObjects.SdoRectangleShape
 

@@ -428,15 +428,15 @@ Partial Public Class TubingSystem
         ' overlap. At 95 percent or above no case matches and the correction stays 0. For
         ' example, a ratio of 0.75 gives rs = 75 and a correction of -1.5 kg.
         Select Case wk
-            Case CType(rs < 60, Boolean)
+            Case rs < 60
                 rt = -2.5
-            Case CType((rs >= 60) AndAlso (rs < 70), Boolean)
+            Case (rs >= 60) AndAlso (rs < 70)
                 rt = -2
-            Case CType((rs >= 70) AndAlso (rs < 80), Boolean)
+            Case (rs >= 70) AndAlso (rs < 80)
                 rt = -1.5
-            Case CType((rs >= 80) AndAlso (rs < 90), Boolean)
+            Case (rs >= 80) AndAlso (rs < 90)
                 rt = -1
-            Case CType((rs >= 90) AndAlso (rs < 95), Boolean)
+            Case (rs >= 90) AndAlso (rs < 95)
                 rt = -0.5
         End Select
 
@@ -452,15 +452,15 @@ Partial Public Class TubingSystem
             ' In the Euro table, a cooling share below 50 percent matches no band and returns
             ' 0, not the largest deduction.
             Select Case wk
-                Case CType((rs >= 50) AndAlso (rs < 60), Boolean)
+                Case (rs >= 50) AndAlso (rs < 60)
                     rt = -4.5
-                Case CType((rs >= 60) AndAlso (rs < 70), Boolean)
+                Case (rs >= 60) AndAlso (rs < 70)
                     rt = -3.5
-                Case CType((rs >= 70) AndAlso (rs < 80), Boolean)
+                Case (rs >= 70) AndAlso (rs < 80)
                     rt = -2.5
-                Case CType((rs >= 80) AndAlso (rs < 90), Boolean)
+                Case (rs >= 80) AndAlso (rs < 90)
                     rt = -1.5
-                Case CType((rs >= 90) AndAlso (rs < 95), Boolean)
+                Case (rs >= 90) AndAlso (rs < 95)
                     rt = -0.5
             End Select
         Else
@@ -468,15 +468,15 @@ Partial Public Class TubingSystem
             ' The non-Euro bands are the same as the Euro ones but carry larger deductions,
             ' for example -7.72 kg against -3.5 kg at 60–70 percent.
             Select Case wk
-                Case CType((rs >= 50) AndAlso (rs < 60), Boolean)
+                Case (rs >= 50) AndAlso (rs < 60)
                     rt = -9.92
-                Case CType((rs >= 60) AndAlso (rs < 70), Boolean)
+                Case (rs >= 60) AndAlso (rs < 70)
                     rt = -7.72
-                Case CType((rs >= 70) AndAlso (rs < 80), Boolean)
+                Case (rs >= 70) AndAlso (rs < 80)
                     rt = -5.51
-                Case CType((rs >= 80) AndAlso (rs < 90), Boolean)
+                Case (rs >= 80) AndAlso (rs < 90)
                     rt = -3.31
-                Case CType((rs >= 90) AndAlso (rs < 95), Boolean)
+                Case (rs >= 90) AndAlso (rs < 95)
                     rt = -1.1
             End Select
         End If
@@ -493,11 +493,11 @@ Partial Public Class TubingSystem
         ' Below 80 percent no band matches and the result is 0. The explicit 0 at 95 and above
         ' only documents that end of the table.
         Select Case wk
-            Case CType((rs >= 80) AndAlso (rs < 90), Boolean)
+            Case (rs >= 80) AndAlso (rs < 90)
                 rt = -1
-            Case CType((rs >= 90) AndAlso (rs < 95), Boolean)
+            Case (rs >= 90) AndAlso (rs < 95)
                 rt = -0.5
-            Case CType(rs >= 95, Boolean)
+            Case rs >= 95
                 rt = 0
         End Select
         Return rt
@@ -521,11 +521,11 @@ Partial Public Class TubingSystem
         Dim wk As Boolean = True ' True
         ' Both below 80 and at 130 percent or above, no band matches and the result is 0.
         Select Case wk
-            Case CType((rs >= 80) AndAlso (rs < 90), Boolean)
+            Case (rs >= 80) AndAlso (rs < 90)
                 rt = -0.4
-            Case CType((rs >= 90) AndAlso (rs < 95), Boolean)
+            Case (rs >= 90) AndAlso (rs < 95)
                 rt = -0.2
-            Case CType((rs >= 95) AndAlso (rs < 130), Boolean)
+            Case (rs >= 95) AndAlso (rs < 130)
                 rt = 0
         End Select
         Return rt

@@ -123,7 +123,7 @@ Partial Public Class TubingSystem
         For Each k In layers
             ' A floor layer key is the reserved key plus floorKey * 1000, so floor 3 puts
             ' every reserved key k at 3000 + k.
-            Dim key = CInt(k.Key) + floorKey * CInt(1000)
+            Dim key = CInt(k.Key) + floorKey * 1000
             Dim lay = k.Value
             If Not SdoPage.Layers.Contains(key) Then
                 Dim l = SdoPage.Layers.Add(key, lay)
@@ -191,7 +191,7 @@ Partial Public Class TubingSystem
         layers.Add(ReservedLayerKeys.LeadLine, "LeadLine")
 
         For Each k In layers
-            Dim key = CInt(k.Key) + floorKey * CInt(1000)
+            Dim key = CInt(k.Key) + floorKey * 1000
             For Each sh In SdoPage.Shapes.GetLayerShapeList(key)
                 Select Case GetObjectType(sh.Tag)
                     Case ObjectTypeKeys.室外機

@@ -103,8 +103,8 @@ Partial Public Class TubingSystem
             For i As Integer = 0 To _outdoorUnits.Count - 1
                 Dim FOutdoor As FixedOutdoorUnit = _outdoorUnits.ItemAt(i).Master
                 If FOutdoor IsNot Nothing Then
-                    over += CType(FOutdoor.CapacityCode, Decimal)
-                    Str += CType(FOutdoor.CapacityCode, Decimal).ToString() + "HP"
+                    over += FOutdoor.CapacityCode
+                    Str += FOutdoor.CapacityCode.ToString() + "HP"
                     If i < _outdoorUnits.Count - 1 Then
                         Str += "+"
                     End If

@@ -1318,7 +1318,7 @@ Partial Public Class TubingSystemDrawing
 
                                ' The marker is centered 15 left of the pin and 15 off it in Y.
                                ' Example: a pin at (200, 100) gives (185, 115).
-                               Dim tmpPoint As New SdoPoint(CType(indoorUnit.Shape.Pin.X - 15, Double), CType(indoorUnit.Shape.Pin.Y + 15, Double))
+                               Dim tmpPoint As New SdoPoint(indoorUnit.Shape.Pin.X - 15, indoorUnit.Shape.Pin.Y + 15)
                                Dim img As Image = _tubingSystem.Document.ImageManager.GetImage("exerror")
                                Dim tmpSize As New SdoSize(15, 15)
                                Dim backImage As SdoImageShape = _tubingSystem.SdoPage.ViewFrontShapes.AddImage(tmpPoint, tmpSize, img, -1)
