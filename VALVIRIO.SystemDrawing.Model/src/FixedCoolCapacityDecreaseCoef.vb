@@ -45,8 +45,7 @@ Public Class FixedCoolCapacityDecreaseCoef
         ' With Length1 0, Length2 100, Parcent1 100 and Parcent2 80, the slope is 0.2 and a
         ' length of 50 gives 90. Lengths below Length1 are not clamped and extrapolate above
         ' Parcent1.
-        Dim ans As Decimal = Me.Parcent1 - (dec * x)
-        Return ans
+        Return Me.Parcent1 - (dec * x)
     End Function
 
 End Class

@@ -851,9 +851,7 @@ Public Class IndoorUnitGroups
         Next
 
         Dim typeList As New Dictionary(Of ObjectTypeKeys, List(Of Integer))
-        Dim ref = _document.TubingSystems.First().Connection.GetBottomConnectedIndoorUnits(outPortConnect, typeList)
-
-        Return ref
+        Return _document.TubingSystems.First().Connection.GetBottomConnectedIndoorUnits(outPortConnect, typeList)
 
     End Function
 #End Region

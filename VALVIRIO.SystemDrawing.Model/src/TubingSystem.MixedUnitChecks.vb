@@ -357,8 +357,7 @@ Partial Public Class TubingSystem
 	End Function
 
 	Public Function LargeFreshAirState(Optional ByRef errUnit As IndoorUnit = Nothing) As FreshAirMixState
-		Dim returnValue As FreshAirMixState = FreshAirMixState.none
-		Return returnValue
+		Return FreshAirMixState.none
 	End Function
 
 	''' <summary>Check if the system is a HWM system whicht contains only one HWM</summary>
