@@ -622,7 +622,7 @@ Public Class GraphDialog_2
             ' Commas are removed because the column names become YValueMembers, where a comma
             ' separates several Y members.
             Dim thremoOHeatingfOfflCol As String = getString("D0066F0042").Replace(",", "")
-            Dim thremoOCoolingffCol As String = getString("D0066F0043").Replace(",", "")
+            Dim coolingThermoOffCol As String = getString("D0066F0043").Replace(",", "")
             For Each temp As AverageDailyTemperatureCols In [Enum].GetValues(GetType(AverageDailyTemperatureCols))
                 Select Case temp
                     Case AverageDailyTemperatureCols.DayNumber
@@ -636,7 +636,7 @@ Public Class GraphDialog_2
                     Case AverageDailyTemperatureCols.ThremoOffHeating
                         averageDailyTemperatureTable.Columns.Add(thremoOHeatingfOfflCol, System.Type.GetType("System.Decimal"))
                     Case AverageDailyTemperatureCols.ThremoOffCooling
-                        averageDailyTemperatureTable.Columns.Add(thremoOCoolingffCol, System.Type.GetType("System.Decimal"))
+                        averageDailyTemperatureTable.Columns.Add(coolingThermoOffCol, System.Type.GetType("System.Decimal"))
 
                 End Select
             Next
@@ -696,7 +696,7 @@ Public Class GraphDialog_2
                     ' reference lines. The cooling line gets values only when cooling is used.
                     row(thremoOHeatingfOfflCol) = heatingThermoOffSettings
                     If _isUseCooling Then
-                        row(thremoOCoolingffCol) = coolingThermoOffSettings
+                        row(coolingThermoOffCol) = coolingThermoOffSettings
                     End If
                     averageDailyTemperatureTable.Rows.Add(row)
                     count += 1
