@@ -1,4 +1,4 @@
-// Stand-in for the LayoutPaper of 006 (which 007 does not reference): an empty paper extension.
+// Stand-in for the LayoutPaper of Belnedex.CadDrawing (which Belnedex.Win.Drawing does not reference): an empty paper extension.
 using Teigha.GraphicsSystem;
 
 namespace Belnedex.Win.Drawing {

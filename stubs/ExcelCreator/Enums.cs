@@ -1,8 +1,8 @@
 // Stand-in for the enumerations of the ExcelCreator 6 spreadsheet library (AdvanceSoftware),
-// holding only the members that 002 and 009 name.
+// holding only the members that Belnedex.ExBook.EC and VALVIRIO.SystemDrawing name.
 namespace ExcelCreator6
 {
-    /// <summary>Border line styles; xlLineNone is 0 (009 also passes a plain 0 for no line).</summary>
+    /// <summary>Border line styles; xlLineNone is 0 (VALVIRIO.SystemDrawing also passes a plain 0 for no line).</summary>
     public enum xlBorderStyle
     {
         xlLineNone = 0,

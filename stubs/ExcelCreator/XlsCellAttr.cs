@@ -96,7 +96,7 @@ namespace ExcelCreator6
                 case xlBorderStyle.xlLineSlantDashDot: return ExcelBorderStyle.MediumDashDot; // EPPlus has no slanted line
                 case xlBorderStyle.xlLineThick: return ExcelBorderStyle.Thick;
                 default:
-                    // xlLineThin, and a style number this stand-in does not name (009
+                    // xlLineThin, and a style number this stand-in does not name (VALVIRIO.SystemDrawing
                     // ReportSheetOf_28 passes 16777216 for its boxes), draw a thin line.
                     return ExcelBorderStyle.Thin;
             }

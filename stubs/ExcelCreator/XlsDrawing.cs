@@ -1,6 +1,6 @@
 // Stand-in for the drawing object of the ExcelCreator 6 spreadsheet library (AdvanceSoftware)
 // that XlsCell.Drawing returns; the callers never name its type. It stands in the ExcelCreator
-// namespace, which 002 and 009 import. Pictures are placed with EPPlus.
+// namespace, which Belnedex.ExBook.EC and VALVIRIO.SystemDrawing import. Pictures are placed with EPPlus.
 using System;
 using System.Drawing;
 using System.IO;

@@ -1,5 +1,5 @@
 // Stand-in for ExcelCreator6.XlsxCreator of the ExcelCreator 6 spreadsheet library
-// (AdvanceSoftware), written from its callers in 002 and 009: one open .xlsx book, a current
+// (AdvanceSoftware), written from its callers in Belnedex.ExBook.EC and VALVIRIO.SystemDrawing: one open .xlsx book, a current
 // sheet (SheetNo) that Pos/Cell reach, and 0-based column/row indexes. EPPlus reads and writes
 // the book.
 using System;

@@ -1,4 +1,4 @@
-// Stand-in for Outlook.Application, the mail program that 003 (MapiClient) creates by
+// Stand-in for Outlook.Application, the mail program that MapiMailClient (MapiClient) creates by
 // CreateObject("Outlook.Application") and drives by late binding. Mono's CreateObject finds this
 // class by its full name in the assemblies beside the caller.
 namespace Outlook

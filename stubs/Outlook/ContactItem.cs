@@ -1,5 +1,5 @@
 // Stand-in for Outlook's ContactItem, DistListItem and Recipient: the entries of the contacts
-// folder as 003 MapiClient reads them (Class 40 contact, Class 69 distribution list).
+// folder as MapiMailClient's MapiClient reads them (Class 40 contact, Class 69 distribution list).
 using System.Collections.Generic;
 
 namespace Outlook

@@ -1,4 +1,4 @@
-// Stand-in for Outlook's MailItem and Attachments, as 003 MapiClient fills and sends them:
+// Stand-in for Outlook's MailItem and Attachments, as MapiMailClient's MapiClient fills and sends them:
 // To/CC/BCC ("; "-separated), Subject, Body, Attachments.Add(path, 1), SendUsingAccount, Send.
 // Send writes the mail as an .eml file into the profile's pickup folder through
 // System.Net.Mail's SmtpClient (SpecifiedPickupDirectory), with X-Sender/X-Receiver envelope headers.

@@ -1,5 +1,5 @@
 // Stand-in for Outlook's NameSpace (MAPI session), Folder, Items, Accounts and Account, written
-// from the calls in 003 MapiClient: Logon, GetDefaultFolder(10).Items, Accounts(*).SmtpAddress.
+// from the calls in MapiMailClient's MapiClient: Logon, GetDefaultFolder(10).Items, Accounts(*).SmtpAddress.
 using System;
 using System.Collections;
 using System.Collections.Generic;

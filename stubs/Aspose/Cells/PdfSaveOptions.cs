@@ -1,5 +1,5 @@
 // Stand-in for Aspose.Cells.PdfSaveOptions, SaveFormat, ProtectionType, CellsHelper and the
-// Aspose.Cells.Rendering enums, with the members 009 sets. The plain renderer draws every page
+// Aspose.Cells.Rendering enums, with the members VALVIRIO.SystemDrawing sets. The plain renderer draws every page
 // the same way; the optimization, image type, compression and compliance are kept but not used.
 namespace Aspose.Cells
 {

@@ -1,5 +1,5 @@
 // Stand-in for Aspose.Cells.Workbook, WorksheetCollection and Worksheet, written from the callers
-// in 009 (ReportAsposeCellsTools: open, fit to page, protect, save as .xlsx or PDF;
+// in VALVIRIO.SystemDrawing (ReportAsposeCellsTools: open, fit to page, protect, save as .xlsx or PDF;
 // ReportSheetOf_04: a new book that measures wrapped text). EPPlus holds the book.
 using System;
 using System.Collections;

@@ -1,4 +1,4 @@
-// Stand-in for Aspose.Pdf.Document, written from the callers in 009 (ReportManeger: open from a
+// Stand-in for Aspose.Pdf.Document, written from the callers in VALVIRIO.SystemDrawing (ReportManeger: open from a
 // path or a stream, pages, merge, optimize, save back to the stream or to a path;
 // PrintPreviewDialog: pages to images). PDFsharp holds the document.
 using System;

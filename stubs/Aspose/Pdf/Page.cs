@@ -1,5 +1,5 @@
 // Stand-in for Aspose.Pdf.PageCollection, Page, Rectangle, PageSize and Rotation, written from the
-// callers in 009: 1-based pages, count, add and insert the pages of another document, delete
+// callers in VALVIRIO.SystemDrawing: 1-based pages, count, add and insert the pages of another document, delete
 // pages, media box, stamps and images. PDFsharp does the work.
 using System;
 using System.Collections;
