@@ -23,28 +23,28 @@ namespace Belnedex.Win.Drawing {
                 ObjectId currentSpaceId = database.CurrentSpaceId;
                 // Paper space: the active viewport belongs to the layout of the current space
                 // block, so the block record is opened first and disposed in the finally block.
-                BlockTableRecord objOpenState = (BlockTableRecord)currentSpaceId.GetObject((OpenMode)num);
+                BlockTableRecord spaceRecord = (BlockTableRecord)currentSpaceId.GetObject((OpenMode)num);
                 try {
-                    currentSpaceId = objOpenState.LayoutId;
+                    currentSpaceId = spaceRecord.LayoutId;
                     using (Teigha.DatabaseServices.Layout layout = (Teigha.DatabaseServices.Layout)currentSpaceId.GetObject((OpenMode)num)) {
                         currentSpaceId = layout.CurrentViewportId;
                     }
                     currentViewportTableRecordId = currentSpaceId;
                 } finally {
-                    if ((object)objOpenState != null)
-                        objOpenState.Dispose();
+                    if ((object)spaceRecord != null)
+                        spaceRecord.Dispose();
                 }
                 return currentViewportTableRecordId;
             }
         }
         public static void PreparePlotstyles(Database database, ContextForDbDatabase ctx) {
-            BlockTableRecord objOpenState1 = (BlockTableRecord)database.CurrentSpaceId.GetObject((OpenMode)0);
+            BlockTableRecord spaceRecord = (BlockTableRecord)database.CurrentSpaceId.GetObject((OpenMode)0);
             try {
-                using (Teigha.DatabaseServices.Layout objOpenState2 = (Teigha.DatabaseServices.Layout)objOpenState1.LayoutId.GetObject((OpenMode)0)) {
+                using (Teigha.DatabaseServices.Layout layout = (Teigha.DatabaseServices.Layout)spaceRecord.LayoutId.GetObject((OpenMode)0)) {
                     // Plot styles apply only when the layout enables them for the current mode:
                     // plotting uses PlotPlotStyles, screen display uses ShowPlotStyles.
-                    if (ctx.IsPlotGeneration ? ((PlotSettings)objOpenState2).PlotPlotStyles : ((PlotSettings)objOpenState2).ShowPlotStyles) {
-                        string currentStyleSheet = ((PlotSettings)objOpenState2).CurrentStyleSheet;
+                    if (ctx.IsPlotGeneration ? ((PlotSettings)layout).PlotPlotStyles : ((PlotSettings)layout).ShowPlotStyles) {
+                        string currentStyleSheet = ((PlotSettings)layout).CurrentStyleSheet;
                         // An empty style sheet name means none is assigned, so nothing is loaded.
                         if (currentStyleSheet.Length > 0) {
                             HostAppServ current = (HostAppServ)HostApplicationServices.Current;
@@ -63,8 +63,8 @@ namespace Belnedex.Win.Drawing {
                 }
             }
             finally {
-                if ((object)objOpenState1 != null)
-                    objOpenState1.Dispose();
+                if ((object)spaceRecord != null)
+                    spaceRecord.Dispose();
             }
         }
         /// <summary>
