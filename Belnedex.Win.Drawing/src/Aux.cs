@@ -19,14 +19,13 @@ namespace Belnedex.Win.Drawing {
             }
             else {
                 ObjectId currentViewportTableRecordId;
-                int num = 0;
                 ObjectId currentSpaceId = database.CurrentSpaceId;
                 // Paper space: the active viewport belongs to the layout of the current space
                 // block, so the block record is opened first and disposed in the finally block.
-                BlockTableRecord spaceRecord = (BlockTableRecord)currentSpaceId.GetObject((OpenMode)num);
+                BlockTableRecord spaceRecord = (BlockTableRecord)currentSpaceId.GetObject(OpenMode.ForRead);
                 try {
                     currentSpaceId = spaceRecord.LayoutId;
-                    using (Teigha.DatabaseServices.Layout layout = (Teigha.DatabaseServices.Layout)currentSpaceId.GetObject((OpenMode)num)) {
+                    using (Teigha.DatabaseServices.Layout layout = (Teigha.DatabaseServices.Layout)currentSpaceId.GetObject(OpenMode.ForRead)) {
                         currentSpaceId = layout.CurrentViewportId;
                     }
                     currentViewportTableRecordId = currentSpaceId;
@@ -38,24 +37,22 @@ namespace Belnedex.Win.Drawing {
             }
         }
         public static void PreparePlotstyles(Database database, ContextForDbDatabase ctx) {
-            BlockTableRecord spaceRecord = (BlockTableRecord)database.CurrentSpaceId.GetObject((OpenMode)0);
+            BlockTableRecord spaceRecord = (BlockTableRecord)database.CurrentSpaceId.GetObject(OpenMode.ForRead);
             try {
-                using (Teigha.DatabaseServices.Layout layout = (Teigha.DatabaseServices.Layout)spaceRecord.LayoutId.GetObject((OpenMode)0)) {
+                using (Teigha.DatabaseServices.Layout layout = (Teigha.DatabaseServices.Layout)spaceRecord.LayoutId.GetObject(OpenMode.ForRead)) {
                     // Plot styles apply only when the layout enables them for the current mode:
                     // plotting uses PlotPlotStyles, screen display uses ShowPlotStyles.
-                    if (ctx.IsPlotGeneration ? ((PlotSettings)layout).PlotPlotStyles : ((PlotSettings)layout).ShowPlotStyles) {
-                        string currentStyleSheet = ((PlotSettings)layout).CurrentStyleSheet;
+                    if (ctx.IsPlotGeneration ? layout.PlotPlotStyles : layout.ShowPlotStyles) {
+                        string currentStyleSheet = layout.CurrentStyleSheet;
                         // An empty style sheet name means none is assigned, so nothing is loaded.
                         if (currentStyleSheet.Length > 0) {
                             HostAppServ current = (HostAppServ)HostApplicationServices.Current;
-                            Database database1 = database;
-                            int num = (int)0;
-                            string path = current.FindFile(currentStyleSheet, database1, (FindFileHint)num);
+                            string path = current.FindFile(currentStyleSheet, database, FindFileHint.Default);
                             // An empty path means the style sheet file was not found, and the
                             // table is left unloaded.
                             if (path.Length > 0) {
                                 using (FileStreamBuf fileStreamBuf = new FileStreamBuf(path)) {
-                                    ctx.LoadPlotStyleTable((StreamBuf)fileStreamBuf);
+                                    ctx.LoadPlotStyleTable(fileStreamBuf);
                                 }
                             }
                         }
@@ -76,8 +73,8 @@ namespace Belnedex.Win.Drawing {
             if (!database.TileMode) {
                 // The viewport is opened for write, as AbstractViewportData is given the opened
                 // object.
-                using (DBObject dbObject = GetActiveViewportId(database).GetObject((OpenMode)1)) {
-                    AbstractViewportData abstractViewportData = new AbstractViewportData((RXObject)dbObject);
+                using (DBObject dbObject = GetActiveViewportId(database).GetObject(OpenMode.ForWrite)) {
+                    AbstractViewportData abstractViewportData = new AbstractViewportData(dbObject);
                     if ((DisposableWrapper)null != (DisposableWrapper)abstractViewportData) {
                         View gsView = abstractViewportData.GsView;
                         if ((DisposableWrapper)null != (DisposableWrapper)gsView)

@@ -35,7 +35,7 @@ namespace Belnedex.Win.Drawing {
                     argContext.PaletteBackground = backGroundColor;
 
                     using (LayoutHelperDevice helperDevice =
-                        LayoutHelperDevice.SetupActiveLayoutViews((Teigha.GraphicsSystem.Device)d, (Context)argContext)) {
+                        LayoutHelperDevice.SetupActiveLayoutViews(d, argContext)) {
                     helperDevice.SetLogicalPalette(Teigha.GraphicsSystem.Device.LightPalette);
 
                     System.Drawing.Rectangle r = new System.Drawing.Rectangle(0, 0, pWidth, pHeight);
@@ -57,7 +57,7 @@ namespace Belnedex.Win.Drawing {
                     // rendering.
                     helperDevice.Update();
 
-                    Export_Import.ExportBitmap((Teigha.GraphicsSystem.Device)helperDevice, filePath);
+                    Export_Import.ExportBitmap(helperDevice, filePath);
                     }
                     }
                 }
