@@ -161,7 +161,7 @@ System.Security.Permissions.SecurityAction.Demand)> _
         ' non-empty InstallFolder.
         If Not dataExists Then
             ' UserdataDir\Picturesを削除
-            Dim path = System.IO.Path.Combine(_AppDeclare.UserDataDirectory.ToString, "Pictures")
+            Dim path = System.IO.Path.Combine(_AppDeclare.UserDataDirectory.ToString, PictureDir)
             TryFolderDelete(path, True)
 
             Dim filePath = System.IO.Path.Combine(_AppDeclare.UserDataDirectory.ToString, "dataType.txt")
