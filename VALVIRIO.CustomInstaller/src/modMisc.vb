@@ -317,8 +317,7 @@ Friend Module InstallTools
             If Not regKey Is Nothing Then
                 ' DirectCast throws for a non-string value such as a DWORD. The Catch below
                 ' then leaves res at defaultValue.
-                Dim s As String = DirectCast(regKey.GetValue(valueName, defaultValue), String)
-                res = s
+                res = DirectCast(regKey.GetValue(valueName, defaultValue), String)
             End If
         Catch ex As Exception
         End Try
