@@ -124,21 +124,21 @@ System.Security.Permissions.SecurityAction.Demand)> _
         TryFolderDelete(dir_sub, True)
 
         Dim baseRegKey = Registry.LocalMachine
-        Dim rr As New List(Of RegionRegPath)
-        rr.Add(New RegionRegPath(AppDeclare.Brands.Solvimex, AppDeclare.FirstRegions.Europe))
-        rr.Add(New RegionRegPath(AppDeclare.Brands.Solvimex, AppDeclare.FirstRegions.Japan))
-        rr.Add(New RegionRegPath(AppDeclare.Brands.Solvimex, AppDeclare.FirstRegions.MiddleEast))
-        rr.Add(New RegionRegPath(AppDeclare.Brands.Solvimex, AppDeclare.FirstRegions.Russia))
-        rr.Add(New RegionRegPath(AppDeclare.Brands.Solvimex, AppDeclare.FirstRegions.SEAsia))
-        rr.Add(New RegionRegPath(AppDeclare.Brands.Solvimex, AppDeclare.FirstRegions.UK))
-        rr.Add(New RegionRegPath(AppDeclare.Brands.Solvimex, AppDeclare.FirstRegions.USA))
-        rr.Add(New RegionRegPath(AppDeclare.Brands.Carrier, AppDeclare.FirstRegions.Japan))
-        rr.Add(New RegionRegPath(AppDeclare.Brands.Carrier, AppDeclare.FirstRegions.UK))
+        Dim regionPaths As New List(Of RegionRegPath)
+        regionPaths.Add(New RegionRegPath(AppDeclare.Brands.Solvimex, AppDeclare.FirstRegions.Europe))
+        regionPaths.Add(New RegionRegPath(AppDeclare.Brands.Solvimex, AppDeclare.FirstRegions.Japan))
+        regionPaths.Add(New RegionRegPath(AppDeclare.Brands.Solvimex, AppDeclare.FirstRegions.MiddleEast))
+        regionPaths.Add(New RegionRegPath(AppDeclare.Brands.Solvimex, AppDeclare.FirstRegions.Russia))
+        regionPaths.Add(New RegionRegPath(AppDeclare.Brands.Solvimex, AppDeclare.FirstRegions.SEAsia))
+        regionPaths.Add(New RegionRegPath(AppDeclare.Brands.Solvimex, AppDeclare.FirstRegions.UK))
+        regionPaths.Add(New RegionRegPath(AppDeclare.Brands.Solvimex, AppDeclare.FirstRegions.USA))
+        regionPaths.Add(New RegionRegPath(AppDeclare.Brands.Carrier, AppDeclare.FirstRegions.Japan))
+        regionPaths.Add(New RegionRegPath(AppDeclare.Brands.Carrier, AppDeclare.FirstRegions.UK))
 
         Dim dataExists As Boolean = False
         ' The loop stops at the first non-empty InstallFolder, because one registered edition
         ' is enough to keep the shared data.
-        For Each rPath In rr
+        For Each rPath In regionPaths
             Dim doCheck As Boolean = True
             ' The Solvimex Japan entry is listed but never checked, so its registration alone
             ' never keeps the shared Pictures folder and dataType.txt.
