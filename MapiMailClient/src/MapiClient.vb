@@ -182,27 +182,27 @@ Public Class MapiClient
         '初期化
         If Not HasError Then
 
-            Dim x As New NewEmail(_root, OutlookContacts, Me.accountList, MyMailAddress, Attachement)
-            x.ShowDialog()
+            Dim dialog As New NewEmail(_root, OutlookContacts, Me.accountList, MyMailAddress, Attachement)
+            dialog.ShowDialog()
             ' When the dialog is not confirmed, no item is created and HasError is left as it was.
-            If x.DialogResult = DialogResult.OK Then
+            If dialog.DialogResult = DialogResult.OK Then
 
                 Try
                     mail = outlookApp.CreateItem(0)
 
-                    mail.To = x.ToAddress
-                    mail.CC = x.CcAddress
-                    mail.BCC = x.BccAddress
-                    mail.Subject = x.Subject
-                    mail.Body = x.Body
+                    mail.To = dialog.ToAddress
+                    mail.CC = dialog.CcAddress
+                    mail.BCC = dialog.BccAddress
+                    mail.Subject = dialog.Subject
+                    mail.Body = dialog.Body
 
-                    If x.Attachement.Length > 0 Then
-                        mail.Attachments.Add(x.Attachement, 1)
+                    If dialog.Attachement.Length > 0 Then
+                        mail.Attachments.Add(dialog.Attachement, 1)
                     End If
 
                     ' 送信可能なアドレスが直接指定されているかを確認する。
                     ' 一覧にない場合は、空を返す。
-                    MyMailAddress = x.MyMailAddress
+                    MyMailAddress = dialog.MyMailAddress
                     Dim mailAddress As String = MyMailAddress
 
                     ' アカウントを確認する。
