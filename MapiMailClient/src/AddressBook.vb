@@ -156,8 +156,7 @@ Public Class AddressBook
     Private Sub reformatText(ByVal ctrl As TextBox, ByVal list As List(Of String))
         ' The "; " separator splits back on ";" and trims cleanly, so the text round-trips through
         ' rebuildMailAddress.
-        Dim text As String = String.Join("; ", list)
-        ctrl.Text = text
+        ctrl.Text = String.Join("; ", list)
     End Sub
 
     Private Sub addressGrid_Click(sender As Object, e As EventArgs) Handles addressGrid.Click
