@@ -93,8 +93,8 @@ namespace ST.Common.ToolsHelper
             if ((e.TotalBytesToReceive > 0) && ((DateTime.Now - this.m_lastRefreshDate).TotalMilliseconds >= 50.0))
             {
                 // For example, 300 of 1200 bytes gives 25.
-                double num = (((double) e.BytesReceived) / ((double) e.TotalBytesToReceive)) * 100.0;
-                this.DownloaProgressChanged?.Invoke(this.BindObject, (int) num);
+                double percent = (((double) e.BytesReceived) / ((double) e.TotalBytesToReceive)) * 100.0;
+                this.DownloaProgressChanged?.Invoke(this.BindObject, (int) percent);
                 this.m_lastRefreshDate = DateTime.Now;
             }
         }
