@@ -299,61 +299,61 @@ Partial Public Class MainWindow
                                                         unitCmtCnt + _
                                                         outdoorUnitAccCnt Then
                 oldContextKbn = contextMenuKbn.OutdoorUnit
-            ElseIf cnt = CInt(unitCmtCnt + _
+            ElseIf cnt = unitCmtCnt + _
                     pipeCmtCnt + _
-                  portLineCnt) Then
+                  portLineCnt Then
                 'CentralControlContextの本来の初期化状態と、選卮0具合が異なるため無効化は別の処理で行う必要あり
                 If _activeSystem.Text = "Central Controls" Then
                     oldContextKbn = contextMenuKbn.None
                 Else
                     oldContextKbn = contextMenuKbn.UnitComment
                 End If
-            ElseIf indoorUnitCnt > 0 AndAlso cnt = CInt(indoorUnitCnt + _
+            ElseIf indoorUnitCnt > 0 AndAlso cnt = indoorUnitCnt + _
                    pmvCnt + _
                     unitCmtCnt + _
-                 indoorUnitAccCnt) Then
+                 indoorUnitAccCnt Then
                 If indoorUnitCnt = 1 Then
                     oldContextKbn = contextMenuKbn.IndoorUnit
                 Else
                     oldContextKbn = contextMenuKbn.IndoorUnits
                 End If
-            ElseIf riserCnt = 1 AndAlso cnt = CInt(riserCnt + portLineCnt) Then
+            ElseIf riserCnt = 1 AndAlso cnt = riserCnt + portLineCnt Then
                 oldContextKbn = contextMenuKbn.Riser
-            ElseIf branchCnt = 1 AndAlso cnt = CInt(branchCnt + portLineCnt) Then
+            ElseIf branchCnt = 1 AndAlso cnt = branchCnt + portLineCnt Then
                 oldContextKbn = contextMenuKbn.Branch
-            ElseIf headerCnt = 1 AndAlso cnt = CInt(headerCnt + portLineCnt) Then
+            ElseIf headerCnt = 1 AndAlso cnt = headerCnt + portLineCnt Then
                 oldContextKbn = contextMenuKbn.HeaderBranch
             ElseIf _
                    (flowSelectorCnt = 1 OrElse flowLineCnt = 1) AndAlso _
-                   cnt = CInt(flowSelectorCnt + flowLineCnt + portLineCnt + shoutoffValveCnt) _
+                   cnt = flowSelectorCnt + flowLineCnt + portLineCnt + shoutoffValveCnt _
                 Then
                 oldContextKbn = contextMenuKbn.SingleFsUnit
             ElseIf _
                    (multiFlowSelectorCnt = 1 OrElse flowLineCnt = 1) AndAlso _
-                   cnt = CInt(multiFlowSelectorCnt + flowLineCnt + portLineCnt + shoutoffValveCnt) _
+                   cnt = multiFlowSelectorCnt + flowLineCnt + portLineCnt + shoutoffValveCnt _
                 Then
                 oldContextKbn = contextMenuKbn.MultiFsUnit
             ElseIf _
                    (shutoffValveUnitCnt = 1 OrElse containFMSCnt = 1) AndAlso _
-                   cnt = CInt(shutoffValveUnitCnt + containFMSCnt + portLineCnt + shoutoffValveCnt) _
+                   cnt = shutoffValveUnitCnt + containFMSCnt + portLineCnt + shoutoffValveCnt _
                 Then
                 oldContextKbn = contextMenuKbn.ShutoffValve
             ElseIf shoutoffValveCnt = cnt Then
                 oldContextKbn = contextMenuKbn.BatteryKit
             ElseIf indoorUnitCnt > 0 AndAlso _
                    headerCnt = 1 AndAlso _
-                   cnt = CInt(indoorUnitCnt + _
+                   cnt = indoorUnitCnt + _
                               pmvCnt + _
                               headerCnt + _
                               tubeCount + _
                               unitCmtCnt + _
                               pipeCmtCnt + _
                               portLineCnt + _
-                              indoorUnitAccCnt) Then
+                              indoorUnitAccCnt Then
                 oldContextKbn = contextMenuKbn.IndoorUnit_Head
             ElseIf indoorUnitCnt > 0 And _
                    multiFlowSelectorCnt = 1 AndAlso _
-                   cnt = CInt(indoorUnitCnt + _
+                   cnt = indoorUnitCnt + _
                               pmvCnt + _
                               multiFlowSelectorCnt + _
                               tubeCount + _
@@ -361,25 +361,25 @@ Partial Public Class MainWindow
                               pipeCmtCnt + _
                               portLineCnt + _
                               indoorUnitAccCnt + _
-                              shoutoffValveCnt) Then
+                              shoutoffValveCnt Then
                 oldContextKbn = contextMenuKbn.IndoorUnit_Multi
             ElseIf ventilatorCnt > 0 AndAlso _
-                   cnt = CInt(ventilatorCnt + _
-                              unitCmtCnt) Then
+                   cnt = ventilatorCnt + _
+                              unitCmtCnt Then
                 If ventilatorCnt = 1 Then
                     oldContextKbn = contextMenuKbn.Ventilator
                 Else
                     oldContextKbn = contextMenuKbn.Ventilators
                 End If
             ElseIf (pmvCnt = 1 OrElse pmvkitCnt = 1) AndAlso _
-                    cnt = CInt(pmvCnt + pmvkitCnt) Then
+                    cnt = pmvCnt + pmvkitCnt Then
                 oldContextKbn = contextMenuKbn.PMVKit
             ElseIf LeakDetectorIfCnt = 1 AndAlso _
-                   cnt = CInt(LeakDetectorIfCnt + unitCmtCnt) Then
+                   cnt = LeakDetectorIfCnt + unitCmtCnt Then
                 oldContextKbn = contextMenuKbn.LeakDetectorIF
             ElseIf _activeSystem.SystemName = "Central Controls" Then
                 oldContextKbn = contextMenuKbn.CentralControl
-            ElseIf tubeCount = 1 AndAlso cnt = CInt(tubeCount + unitCmtCnt) Then
+            ElseIf tubeCount = 1 AndAlso cnt = tubeCount + unitCmtCnt Then
                 oldContextKbn = contextMenuKbn.Tube
             ElseIf wireCount = 1 Then
                 oldContextKbn = contextMenuKbn.Wire

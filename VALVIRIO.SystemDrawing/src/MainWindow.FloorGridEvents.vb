@@ -170,7 +170,7 @@ Partial Public Class MainWindow
                     Dim num As Decimal = CType(data, Decimal)
                     ' Rounds to two places with Math.Round's default to-even rule, so 12.345
                     ' becomes 12.34 and 12.355 becomes 12.36.
-                    num = VALVIRIO.SystemDrawing.Model.ConvertValue.ToDecimal(Math.Round(CType(num, Decimal), 2).ToString("0." + New String("0"c, 2)))
+                    num = VALVIRIO.SystemDrawing.Model.ConvertValue.ToDecimal(Math.Round(num, 2).ToString("0." + New String("0"c, 2)))
                     ' Compares the printed text, not the values, so a number that only prints
                     ' differently from its rounded form also gets written back.
                     If data.ToString() <> num.ToString() Then

@@ -690,7 +690,7 @@ Partial Public Class MainWindow
         If _activeDocument IsNot Nothing AndAlso _activeDocument.ImageManager IsNot Nothing Then
             If OuAutoFlag Then
                 _ouAutoBtn.Enabled = True
-                If CBool(_activeSystem.OutdoorunitAutoSize) = True Then
+                If _activeSystem.OutdoorunitAutoSize = True Then
                     _ouAutoBtn.BackgroundImage = _activeDocument.ImageManager.GetImage("cduauto_on")
                 Else
                     _ouAutoBtn.BackgroundImage = _activeDocument.ImageManager.GetImage("cduauto_enable")
@@ -708,7 +708,7 @@ Partial Public Class MainWindow
 
         If _activeSystem IsNot Nothing Then
             With _activeSystem
-                If CBool(.OutdoorunitAutoSize) = True Then
+                If .OutdoorunitAutoSize = True Then
                     .OutdoorunitAutoSize = False
                 Else
                     .OutdoorunitAutoSize = True
@@ -742,7 +742,7 @@ Partial Public Class MainWindow
         If _activeDocument IsNot Nothing AndAlso _activeDocument.ImageManager IsNot Nothing Then
             If IuAutoFlag Then
                 _iuAutoBtn.Enabled = True
-                If CBool(_activeSystem.IndoorunitAutoSize) = True Then
+                If _activeSystem.IndoorunitAutoSize = True Then
                     _iuAutoBtn.BackgroundImage = _activeDocument.ImageManager.GetImage("iduauto_on")
                 Else
                     _iuAutoBtn.BackgroundImage = _activeDocument.ImageManager.GetImage("iduauto_enable")
@@ -759,7 +759,7 @@ Partial Public Class MainWindow
     Private Sub IuAutoClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles _iuAutoBtn.Click
         If _activeSystem IsNot Nothing Then
             With _activeSystem
-                If CBool(.IndoorunitAutoSize) = True Then
+                If .IndoorunitAutoSize = True Then
                     .IndoorunitAutoSize = False
                 Else
                     .IndoorunitAutoSize = True

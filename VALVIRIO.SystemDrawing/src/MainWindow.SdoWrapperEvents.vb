@@ -454,8 +454,8 @@ LABEL_UPDATEINPUTTYPEBUTTON_ACTUALLY:
         ' Pads the image with transparent margins to the requested aspect, centred. Example with
         ' 4:3 and a 100x50 image: 25 > 16.67, so the result is 100x75 and the image is drawn at Y
         ' = 12 (12.5 rounded to even).
-        Dim baseAspectX As Double = CType(img.Width / aspectX, Double)
-        Dim baseAspectY As Double = CType(img.Height / aspectY, Double)
+        Dim baseAspectX As Double = img.Width / aspectX
+        Dim baseAspectY As Double = img.Height / aspectY
         Dim posX As Integer = 0
         Dim posY As Integer = 0
         Dim retWidth As Integer = 0
