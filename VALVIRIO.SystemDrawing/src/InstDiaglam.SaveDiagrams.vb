@@ -546,13 +546,13 @@ Partial Public Class InstDiaglam
 
             Dim itType As GlobalModule.InputModeTypes = CType(node.Tag, GlobalModule.InputModeTypes)
 
-            Dim djson As List(Of Integer) = New List(Of Integer)
-            GetDataLayers(itType, djson, tubSys, floorItem, item)
+            Dim dataLayers As List(Of Integer) = New List(Of Integer)
+            GetDataLayers(itType, dataLayers, tubSys, floorItem, item)
             ' The shapes are assembled in a separate collection with no owner, which is then
             ' handed to the tool as the drag source.
             Dim cpsys As SdoShapeCollection = New SdoShapeCollection(Nothing)
             Dim target As SdoShapeList = New SdoShapeList()
-            CopyDiaglamShape(cpsys, target, djson, tubSys, upSys, vent, kit, item)
+            CopyDiaglamShape(cpsys, target, dataLayers, tubSys, upSys, vent, kit, item)
 
             Dim gp As SdoGroupShape = cpsys.AddGroup(target, -1)
             ' The group carries its SysItem as its tag.
