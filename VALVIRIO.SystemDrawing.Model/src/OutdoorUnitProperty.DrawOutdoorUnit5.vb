@@ -39,10 +39,10 @@ Partial Public Class OutdoorUnitProperty
         g.SmoothingMode = SmoothingMode.None
         'Images for drawing
         For ouCounter As Integer = 0 To 4
-            ouPoint.Y = 30
+            ouPoint.Y = DrawOu5.StartY
             ' Units sit 90 apart from x=20 (20, 110, 200, 290, 380), each drawn 68 wide and 130
             ' tall from y=30.
-            ouPoint.X = 20 + (90 * ouCounter)
+            ouPoint.X = DrawOu5.StartX + (DrawOu5.ImageSpan * ouCounter)
 
             ' With ouCount fixed at 5, this branch runs for all five units.
             If ouCounter <= ouCount - 1 Then
@@ -83,8 +83,8 @@ Partial Public Class OutdoorUnitProperty
                                 strpoint = New PointF(ouPoint.X - defaultMargin, strpoint.Y)
                             End If
                         Case 4
-                            If strpoint.X + measureLabelModelNamesizeString.Width > ouPoint.X + 68 + defaultMargin Then
-                                strpoint = New PointF(ouPoint.X + 68 + defaultMargin - measureLabelModelNamesizeString.Width, strpoint.Y)
+                            If strpoint.X + measureLabelModelNamesizeString.Width > ouPoint.X + DrawOu5.ImageWidth + defaultMargin Then
+                                strpoint = New PointF(ouPoint.X + DrawOu5.ImageWidth + defaultMargin - measureLabelModelNamesizeString.Width, strpoint.Y)
                             End If
                         Case Else
                     End Select
@@ -97,15 +97,15 @@ Partial Public Class OutdoorUnitProperty
                     g.DrawString(ouName, labelModelNameFont, Brushes.Black, strpoint)
                 End Using
 
-                g.DrawImage(ouImage, ouPoint.X, ouPoint.Y, 68, 130)
+                g.DrawImage(ouImage, ouPoint.X, ouPoint.Y, DrawOu5.ImageWidth, DrawOu5.ImageHeight)
                 ouImage.Dispose()
 
             End If
         Next
 
         'Pipes for drawing
-        Dim pipeSrtY As Integer = 185 'OUの最下部の座標
-        Dim pipeSrtX As Integer = 10
+        Dim pipeSrtY As Integer = DrawOu5.TubeTop 'OUの最下部の座標
+        Dim pipeSrtX As Integer = DrawOu5.TubeLeft
         ' This is a vertical bar 5 wide, centred on x=10, from just above the joint row down to
         ' the bottom edge.
         Dim targetRect As New Rectangle(pipeSrtX - 2, pipeSrtY - 2, 5, CInt(height - pipeSrtY))
@@ -152,11 +152,11 @@ Partial Public Class OutdoorUnitProperty
         ' The main pipe rises from the bottom edge to y=185 and turns right into the first joint
         ' image, which spans x 15 to 39.
         points.Add(New Point(pipeSrtX, CInt(height)))
-        pipeSrtY = 185
+        pipeSrtY = DrawOu5.TubeTop
         points.Add(New Point(pipeSrtX, pipeSrtY))
-        points.Add(New Point(15, pipeSrtY))
+        points.Add(New Point(DrawOu5.FirstBranchLeft, pipeSrtY))
         g.DrawLines(pipePen, points.ToArray)
-        g.DrawImage(branchRightImage, 15, 169, 24, 32)
+        g.DrawImage(branchRightImage, DrawOu5.FirstBranchLeft, DrawOu5.FirstBranchTop, DrawOu5.BranchWidth, DrawOu5.BranchHeight)
         '左から1台目Outdoorへの枝管
         Dim targetModelName As String
         ' Only four branches exist for five units; ItemAt(3) feeds both the fourth and fifth
@@ -175,9 +175,9 @@ Partial Public Class OutdoorUnitProperty
             End Using
         End If
         points.Clear()
-        points.Add(New Point(39, 180))
-        points.Add(New Point(71, 180))
-        points.Add(New Point(71, 107))
+        points.Add(New Point(DrawOu5.FirstBranchRight, DrawOu5.FirstBranchTopTubeY))
+        points.Add(New Point(DrawOu5.FirstOutdoorunitTubeX, DrawOu5.FirstBranchTopTubeY))
+        points.Add(New Point(DrawOu5.FirstOutdoorunitTubeX, 107))
         ' A zero or negative length is still drawn, but in the error colour.
         If GetTube(ts, TubeLocationKeys.FirstOutdoorunit, LargePACSysPos.none).Length <= 0 Then
             '2010/04/01 長さが０でも描画する
@@ -189,14 +189,14 @@ Partial Public Class OutdoorUnitProperty
         ' Each joint image sits 5 lower than the previous one (169, 174, 179, 184); the branch to
         ' a unit runs at joint Y+11 and the line to the next joint at Y+21.
         points.Clear()
-        points.Add(New Point(39, 190))
-        points.Add(New Point(105, 190))
+        points.Add(New Point(DrawOu5.FirstBranchRight, DrawOu5.FirstBranchBottomTubeY))
+        points.Add(New Point(DrawOu5.SecondBranchLeft, DrawOu5.FirstBranchBottomTubeY))
         If GetTube(ts, TubeLocationKeys.BranchToBranch, LargePACSysPos.none).Length <= 0 Then
             g.DrawLines(notDrawpen, points.ToArray)
         Else
             g.DrawLines(pipePen, points.ToArray)
         End If
-        g.DrawImage(branchRightImage, 105, 174, 24, 32)
+        g.DrawImage(branchRightImage, DrawOu5.SecondBranchLeft, DrawOu5.SecondBranchTop, DrawOu5.BranchWidth, DrawOu5.BranchHeight)
         '左から2台目Outdoorへの枝管
         ouBranch = CType(ts.OuConnectBranches.ItemAt(1), Model.Branch)
         If ouBranch.Master IsNot Nothing Then
@@ -215,24 +215,24 @@ Partial Public Class OutdoorUnitProperty
             End Using
         End If
         points.Clear()
-        points.Add(New Point(129, 185))
-        points.Add(New Point(161, 185))
-        points.Add(New Point(161, 107))
+        points.Add(New Point(DrawOu5.SecondBranchRight, DrawOu5.SecondBranchTopTubeY))
+        points.Add(New Point(DrawOu5.SecondOutdoorunitTubeX, DrawOu5.SecondBranchTopTubeY))
+        points.Add(New Point(DrawOu5.SecondOutdoorunitTubeX, 107))
         If GetTube(ts, TubeLocationKeys.SecondOutdoorunit, LargePACSysPos.none).Length <= 0 Then
             g.DrawLines(notDrawpen, points.ToArray)
         Else
             g.DrawLines(pipePen, points.ToArray)
         End If
         points.Clear()
-        points.Add(New Point(129, 195))
-        points.Add(New Point(195, 195))
+        points.Add(New Point(DrawOu5.SecondBranchRight, DrawOu5.SecondBranchBottomTubeY))
+        points.Add(New Point(DrawOu5.ThirdBranchLeft, DrawOu5.SecondBranchBottomTubeY))
         If GetTube(ts, TubeLocationKeys.BranchToBranch2, LargePACSysPos.none).Length <= 0 Then
             g.DrawLines(notDrawpen, points.ToArray)
         Else
             g.DrawLines(pipePen, points.ToArray)
         End If
 
-        g.DrawImage(branchRightImage, 195, 179, 24, 32)
+        g.DrawImage(branchRightImage, DrawOu5.ThirdBranchLeft, DrawOu5.ThirdBranchTop, DrawOu5.BranchWidth, DrawOu5.BranchHeight)
         '左から3台目Outdoorへの枝管
         ouBranch = CType(ts.OuConnectBranches.ItemAt(2), Model.Branch)
         If ouBranch.Master IsNot Nothing Then
@@ -249,24 +249,24 @@ Partial Public Class OutdoorUnitProperty
             End Using
         End If
         points.Clear()
-        points.Add(New Point(219, 190))
-        points.Add(New Point(251, 190))
-        points.Add(New Point(251, 107))
+        points.Add(New Point(DrawOu5.ThirdBranchRight, DrawOu5.ThirdBranchTopTubeY))
+        points.Add(New Point(DrawOu5.ThirdOutdoorunitTubeX, DrawOu5.ThirdBranchTopTubeY))
+        points.Add(New Point(DrawOu5.ThirdOutdoorunitTubeX, 107))
         If GetTube(ts, TubeLocationKeys.ThirdOutdoorunit, LargePACSysPos.none).Length <= 0 Then
             g.DrawLines(notDrawpen, points.ToArray)
         Else
             g.DrawLines(pipePen, points.ToArray)
         End If
         points.Clear()
-        points.Add(New Point(219, 200))
-        points.Add(New Point(285, 200))
+        points.Add(New Point(DrawOu5.ThirdBranchRight, DrawOu5.ThirdBranchBottomTubeY))
+        points.Add(New Point(DrawOu5.ForthBranchLeft, DrawOu5.ThirdBranchBottomTubeY))
         If GetTube(ts, TubeLocationKeys.BranchToBranch3, LargePACSysPos.none).Length <= 0 Then
             g.DrawLines(notDrawpen, points.ToArray)
         Else
             g.DrawLines(pipePen, points.ToArray)
         End If
 
-        g.DrawImage(branchRightImage, 285, 184, 24, 32)
+        g.DrawImage(branchRightImage, DrawOu5.ForthBranchLeft, DrawOu5.ForthBranchTop, DrawOu5.BranchWidth, DrawOu5.BranchHeight)
         '左から4台目Outdoorへの枝管
         ouBranch = CType(ts.OuConnectBranches.ItemAt(3), Model.Branch)
         If ouBranch.Master IsNot Nothing Then
@@ -283,9 +283,9 @@ Partial Public Class OutdoorUnitProperty
             End Using
         End If
         points.Clear()
-        points.Add(New Point(309, 195))
-        points.Add(New Point(341, 195))
-        points.Add(New Point(341, 107))
+        points.Add(New Point(DrawOu5.ForthBranchRight, DrawOu5.ForthBranchTopTubeY))
+        points.Add(New Point(DrawOu5.ForthOutdoorunitTubeX, DrawOu5.ForthBranchTopTubeY))
+        points.Add(New Point(DrawOu5.ForthOutdoorunitTubeX, 107))
         If GetTube(ts, TubeLocationKeys.ForthOutdoorunit, LargePACSysPos.none).Length <= 0 Then
             g.DrawLines(notDrawpen, points.ToArray)
         Else
@@ -294,9 +294,9 @@ Partial Public Class OutdoorUnitProperty
         ' The fifth unit takes the last joint's straight outlet, so no joint image is drawn after
         ' the fourth.
         points.Clear()
-        points.Add(New Point(309, 205))
-        points.Add(New Point(431, 205))
-        points.Add(New Point(431, 107))
+        points.Add(New Point(DrawOu5.ForthBranchRight, DrawOu5.ForthBranchBottomTubeY))
+        points.Add(New Point(DrawOu5.FifthOutdoorunitTubeX, DrawOu5.ForthBranchBottomTubeY))
+        points.Add(New Point(DrawOu5.FifthOutdoorunitTubeX, 107))
         If GetTube(ts, TubeLocationKeys.FifthOutdoorunit, LargePACSysPos.none).Length <= 0 Then
             g.DrawLines(notDrawpen, points.ToArray)
         Else
