@@ -222,7 +222,7 @@ Partial Public Class IndoorUnitProperty
         _coolpercentLabel.Visible = False
         _sensMarginLabel.Text = "Sensible Margin"
         _sensMarginLabel.Location = New Point(14, 13)
-        _sensMarginNum.Location = New Point(148, WM_SETREDRAW)
+        _sensMarginNum.Location = New Point(148, 11)
         _senspercentLabel.Location = New Point(212, 13)
         _sensMarginGroup.Hide()
     End Sub
@@ -546,7 +546,7 @@ Partial Public Class IndoorUnitProperty
         _coolpercentLabel.Visible = False
         _sensMarginLabel.Text = "Sensible Margin"
         _sensMarginLabel.Location = New Point(14, 13)
-        _sensMarginNum.Location = New Point(148, WM_SETREDRAW)
+        _sensMarginNum.Location = New Point(148, 11)
         _senspercentLabel.Location = New Point(212, 13)
     End Sub
 
