@@ -156,8 +156,7 @@ Partial Public Class CalSPC
     ''' </summary>
     Private Function CheckWeatherData(month As Integer, day As Integer) As Boolean
         ' AndAlso keeps the inner lookup from running when the month is absent.
-        Dim ret As Boolean = _weatherData.ContainsKey(month) AndAlso _weatherData(month).ContainsKey(day)
-        Return ret
+        Return _weatherData.ContainsKey(month) AndAlso _weatherData(month).ContainsKey(day)
     End Function
 #End Region
 

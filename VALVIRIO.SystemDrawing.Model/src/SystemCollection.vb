@@ -34,8 +34,7 @@ Public Class Tubes
 #Region "メソッド"
 
     Protected Overrides Function CreateItem(ByVal key As Integer) As Object
-        Dim tb As Object = New Tube(Me, key)
-        Return tb
+        Return New Tube(Me, key)
     End Function
 
     Public Sub DisposeItems()

@@ -17,8 +17,7 @@ Public Class SystemDiaglamPrintItems
     End Function
 
     Protected Overrides Function CreateItem(key As Integer) As Object
-        Dim item As Object = New SystemDiaglamPrintItem(Me, key)
-        Return item
+        Return New SystemDiaglamPrintItem(Me, key)
     End Function
 
 End Class

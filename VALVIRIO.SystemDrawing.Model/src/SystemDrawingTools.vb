@@ -432,8 +432,7 @@ Public Class UnitDxfManager
     Public Function GetDxfFileName(ByVal dxfFileNamePrefix As String, ByVal dataOrientationType As DataOrientationTypes) As String
         ' Each "*" in the prefix becomes the orientation number. For example, "UNIT_*" with 側面図
         ' gives "UNIT_2.dxf".
-        Dim dxfFileName As String = dxfFileNamePrefix.Replace("*", CInt(dataOrientationType).ToString()) & ".dxf"
-        Return dxfFileName
+        Return dxfFileNamePrefix.Replace("*", CInt(dataOrientationType).ToString()) & ".dxf"
     End Function
 
     Public Function CreateUnitShape(ByVal dxfFileNamePrefix As String, ByVal dataOrientationType As DataOrientationTypes) As SdoShape

@@ -255,8 +255,7 @@ Public Class TripleBranches
     End Property
 
     Protected Overrides Function CreateItem(ByVal key As Integer) As Object
-        Dim item As TripleBranch = New TripleBranch(Me, key)
-        Return item
+        Return New TripleBranch(Me, key)
     End Function
 
     Public Sub DisposeItems()
