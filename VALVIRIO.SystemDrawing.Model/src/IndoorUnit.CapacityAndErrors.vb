@@ -587,15 +587,15 @@ Partial Public Class IndoorUnit
 
                 ElseIf _ownerCollection.TubingSystem.SystemDivision IsNot Nothing AndAlso _ownerCollection.TubingSystem.SystemDivision.Is3way Then
                     ret = False
-                    Dim bkbx As Dictionary(Of ObjectTypeKeys, List(Of Integer)) = New Dictionary(Of ObjectTypeKeys, List(Of Integer))()
+                    Dim checkedList As Dictionary(Of ObjectTypeKeys, List(Of Integer)) = New Dictionary(Of ObjectTypeKeys, List(Of Integer))()
                     ' For 3-way systems the unit counts as cooling only when a path from the
                     ' typical outdoor unit reaches it, its last tube has incoming items, and no
                     ' 電磁弁 entry was recorded on that path. Every other system division returns
                     ' False.
-                    Dim Tubes As List(Of Tube) = _ownerCollection.TubingSystem.Connection.GetTopConnectedTubes(Me, _ownerCollection.TubingSystem.OutdoorUnits.Typical, bkbx)
+                    Dim Tubes As List(Of Tube) = _ownerCollection.TubingSystem.Connection.GetTopConnectedTubes(Me, _ownerCollection.TubingSystem.OutdoorUnits.Typical, checkedList)
                     If Tubes.Count > 0 AndAlso Tubes.Item(Tubes.Count - 1).InItems.Count > 0 Then
                         ' A missing 電磁弁 key and an empty list are treated alike.
-                        If bkbx.ContainsKey(ObjectTypeKeys.電磁弁) = False OrElse bkbx.Item(ObjectTypeKeys.電磁弁).Count <= 0 Then
+                        If checkedList.ContainsKey(ObjectTypeKeys.電磁弁) = False OrElse checkedList.Item(ObjectTypeKeys.電磁弁).Count <= 0 Then
                             ret = True
 
                         End If

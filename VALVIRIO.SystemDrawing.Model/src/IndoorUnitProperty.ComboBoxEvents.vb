@@ -450,7 +450,7 @@ Partial Public Class IndoorUnitProperty
             Return
         End If
         Dim backFanSpeed As FanSpeeds = Me.GetSelectFanSpeed()
-        Dim Countsstr As Integer = Me._fanSpeedComboBox.Items.Count
+        Dim fanSpeedCount As Integer = Me._fanSpeedComboBox.Items.Count
         Dim ctlCheck As Boolean, followerCheck As Boolean
 
         Me.RefreshFanCombo()
@@ -469,7 +469,7 @@ Partial Public Class IndoorUnitProperty
         If Me._dataLoading = False Then
             ' Only the item count is compared, so a new list of the same length leaves the
             ' _fanSpeed settings as they were.
-            If Not Countsstr = Me._fanSpeedComboBox.Items.Count Then
+            If Not fanSpeedCount = Me._fanSpeedComboBox.Items.Count Then
                 If Not Me._fanSpeed Is Nothing Then
                     Me._fanSpeed.GetDefaultValues()
                 End If

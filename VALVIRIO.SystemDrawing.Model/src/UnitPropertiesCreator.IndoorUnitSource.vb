@@ -165,7 +165,7 @@ Partial Public Class UnitPropertiesCreator
 
 				Dim depthValue As String = getNumericValueText(Math.Round(_unitSetting.BaseUnitToUnit(PhysicalUnitType.Diameter, fid.Depth), 1))
 
-				Dim tmtdts As String = String.Format("{0} / {1} / {2}", heightValue, widthValue, depthValue)
+				Dim sizeText As String = String.Format("{0} / {1} / {2}", heightValue, widthValue, depthValue)
 
 				Dim cpValue = _unitSetting.BaseUnitToUnit(PhysicalUnitType.Diameter, fid.CeilingPanelHeight)
 				Dim cpte As String = getNumericValueText(Math.Round(cpValue, 1))
@@ -178,11 +178,11 @@ Partial Public Class UnitPropertiesCreator
 				' non-empty, giving e.g. "300 / 800 / 600, 35 / 950 / 950". Otherwise only the
 				' body sizes are shown.
 				If cpte.Length > 0 OrElse cpti.Length > 0 OrElse cpts.Length > 0 Then
-					tmtdts = tmtdts & ", " & cpte2
+					sizeText = sizeText & ", " & cpte2
 				End If
 				'高さ/幅/奥行
 				id = _resourceUtilInstance.GetString("D0001F0428")
-				result.Add(New UnitProperties(0, id, tmtdts, 1, True))
+				result.Add(New UnitProperties(0, id, sizeText, 1, True))
 				'高さ
 				id = _resourceUtilInstance.GetString("D0001F0354")
 				result.Add(New UnitProperties(1, id, getCombineValueAndUnitText(heightValue, _diameterUnit), 0, True))
