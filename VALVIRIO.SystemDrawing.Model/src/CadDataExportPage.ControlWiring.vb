@@ -1441,7 +1441,7 @@ Partial Public Class CadDataExportPage
                         ' しかし、NewUnitStartY は座標を共通クラスに逃がすために全てに影響が出る為、
                         ' 今回は変更しないこととする（この部分はチーム共通方針）
                         'かならず上の方法でYシフト数を計算を行っていること。
-                        cc.Pin = New SdoPoint(CType(NewUnitStartX, Double), CType(_newShapeStartY(sdopg), Double))
+                        cc.Pin = New SdoPoint(NewUnitStartX, CType(_newShapeStartY(sdopg), Double))
                         cc.Refresh()
 
                         Dim txt = sdopg.Shapes.AddText(0, 0, String.Format(MultiLanguageUtility.ResourceUtility.GetInstance.GetString("D0002F0016"), sPtn.ToString()), -1)
@@ -1456,7 +1456,7 @@ Partial Public Class CadDataExportPage
                         vlne = sdopg.Shapes.AddPolyline(-1)
                         InitializeShape(vlne, layerName)
                         vlne.Vertexes.Add(cc.Pin)
-                        vlne.Vertexes.Add(CType(NewUnitStartX, Double), keyY)
+                        vlne.Vertexes.Add(NewUnitStartX, keyY)
                         vlne.Refresh()
 
                     End If

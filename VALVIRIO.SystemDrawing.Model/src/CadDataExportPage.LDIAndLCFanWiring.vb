@@ -134,7 +134,7 @@ Partial Public Class CadDataExportPage
         gShapes.Add(outCircle)
         gShapes.AddRange(lShapes)
         ' The group goes on the layer looked up by its text, so layerName must exist on the page.
-        Dim groupShape As SdoShape = CType(page.Shapes.AddGroup(gShapes, page.Layers.ItemOfText(layerName).Key), SdoShape)
+        Dim groupShape As SdoShape = page.Shapes.AddGroup(gShapes, page.Layers.ItemOfText(layerName).Key)
         groupShape.Refresh()
 
         'LDI電源記号が追加されていたらフラグON
@@ -596,7 +596,7 @@ Partial Public Class CadDataExportPage
         End If
 
         '記号のGroup化
-        Dim groupShape As SdoShape = CType(page.Shapes.AddGroup(lShapes, -1), SdoShape)
+        Dim groupShape As SdoShape = page.Shapes.AddGroup(lShapes, -1)
 
         Return groupShape
     End Function

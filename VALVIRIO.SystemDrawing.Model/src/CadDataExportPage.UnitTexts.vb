@@ -99,7 +99,7 @@ Partial Public Class CadDataExportPage
             ' first matching tube is taken, so the list holds zero or one node. endObj is
             ' matched by reference.
             If (item.ObjectType = ObjectTypeKeys.配管) AndAlso Not item.OutItems.Count = 0 AndAlso item.OutItems(0) Is endObj Then
-                result.Add(CType(item, CadUnitLinkTree.CadNode))
+                result.Add(item)
                 Exit For
 
             End If

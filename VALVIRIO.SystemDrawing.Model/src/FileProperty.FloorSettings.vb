@@ -274,7 +274,7 @@ Partial Public Class FileProperty
                 ' first non-zero value is kept, and so is the last non-zero value after it.
                 For i As Integer = grid.Rows.Fixed To grid.Rows.Count - 1
                     Decimal.TryParse(CStr(grid.Item(i, 2)), newFloorElevation)
-                    If CDec(newFloorElevation) = 0 Then
+                    If newFloorElevation = 0 Then
 
                     ElseIf firstElevation = 0 Then
                         firstElevation = newFloorElevation
@@ -316,7 +316,7 @@ Partial Public Class FileProperty
             With grid
                 For i As Integer = grid.Rows.Fixed To grid.Rows.Count - 1
                     Decimal.TryParse(CStr(grid.Item(i, 2)), newFloorElevation)
-                    If CDec(newFloorElevation) = 0 Then
+                    If newFloorElevation = 0 Then
                     ElseIf firstElevation = 0 Then
                         firstElevation = newFloorElevation
                         oldElevation = newFloorElevation

@@ -926,7 +926,7 @@ Partial Public Class FileProperty
                 ' LC, RAC and IMS systems store the phase on the system itself. Others take it
                 ' from the master of the first outdoor unit.
                 If _activeSystem.IsLC OrElse _activeSystem.IsRAC OrElse _activeSystem.IsIMS Then
-                    retPhase = CType(_activeSystem.PhazeType, PhaseKeys)
+                    retPhase = _activeSystem.PhazeType
                 Else
                     ' Count is used as a Boolean here, so any nonzero count is True. With no
                     ' outdoor units, single phase is kept.

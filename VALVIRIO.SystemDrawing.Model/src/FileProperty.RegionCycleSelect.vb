@@ -84,7 +84,7 @@ Partial Public Class FileProperty
                 Dim fullname As String = Region_ModelEnums(CInt(region)).SystemModelFull
                 ' Keys are the full model names shown in the combo box; Add throws if two regions
                 ' share a full name.
-                _secondRegions.Add(fullname, CType(region, SecondRegionKeys))
+                _secondRegions.Add(fullname, region)
             End If
         Next region
 
