@@ -426,9 +426,7 @@ Partial Public Class CadDataExportDrawingPage
         End If
 
         ' Ventilator shapes go on the indoor unit layer.
-        Dim newshape As SdoShape = AddDxfFileShape(page, vt.Shape, cadName, IndoorUnitLayerName, 0, 0)
-
-        Return newshape
+        Return AddDxfFileShape(page, vt.Shape, cadName, IndoorUnitLayerName, 0, 0)
     End Function
 
     ''' <summary>ERVキットを追加します。 </summary>
@@ -450,9 +448,7 @@ Partial Public Class CadDataExportDrawingPage
         End If
 
         ' ERV kit shapes go on the indoor unit layer.
-        Dim newshape As SdoShape = AddDxfFileShape(page, erv.Shape, cadName, IndoorUnitLayerName, 0, 0)
-
-        Return newshape
+        Return AddDxfFileShape(page, erv.Shape, cadName, IndoorUnitLayerName, 0, 0)
     End Function
 #End Region
 

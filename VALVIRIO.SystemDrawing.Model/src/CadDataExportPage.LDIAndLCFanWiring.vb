@@ -596,9 +596,7 @@ Partial Public Class CadDataExportPage
         End If
 
         '記号のGroup化
-        Dim groupShape As SdoShape = page.Shapes.AddGroup(lShapes, -1)
-
-        Return groupShape
+        Return page.Shapes.AddGroup(lShapes, -1)
     End Function
 
 

@@ -91,9 +91,7 @@ Public Class PmvKit
 
 	Public ReadOnly Property ModelName As String
 		Get
-			Dim name As String = ""
-
-			Return name
+			Return ""
 		End Get
 	End Property
 

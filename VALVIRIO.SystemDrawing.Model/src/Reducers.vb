@@ -44,8 +44,7 @@ Public Class Reducers
 #Region "protected"
 
     Protected Overrides Function CreateItem(ByVal key As Integer) As Object
-        Dim item As Object = New Reducer(Me, key)
-        Return item
+        Return New Reducer(Me, key)
     End Function
 
 #End Region
