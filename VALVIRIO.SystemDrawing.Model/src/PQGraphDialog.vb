@@ -307,7 +307,7 @@ Public Class PQGraphDialog
             End If
             Me._mainChart.ChartAreas(0).AxisY.Title = yName
 
-            Me._mainChart.ChartAreas(0).AxisY.Minimum = 0
+            Me._mainChart.ChartAreas(0).AxisY.Minimum = MinimumSP
             Me._mainChart.ChartAreas(0).AxisY.Maximum = tempMaxValue
             Me._mainChart.ChartAreas(0).AxisY.Interval = 50
 
@@ -360,10 +360,10 @@ Public Class PQGraphDialog
         ' Below 200 the axis stays at 200. Otherwise the value climbs from 200 in steps of 10
         ' until it is at least 20 above the peak. For example, a peak of 235 gives 260, and a peak
         ' of exactly 200 gives 220.
-        If tempMaxValue < 200 Then
-            retValue = 200
+        If tempMaxValue < MaximumSP Then
+            retValue = MaximumSP
         Else
-            Dim tempValue As Decimal = 200
+            Dim tempValue As Decimal = MaximumSP
             Do
                 tempValue = tempValue + 10
             Loop While tempValue - tempMaxValue < 20
