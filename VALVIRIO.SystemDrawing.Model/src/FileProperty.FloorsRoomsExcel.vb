@@ -67,7 +67,7 @@ Partial Public Class FileProperty
         ElseIf e.Col = 12 Then
             ' The Room is kept as user data in column 33 of the row. Rows without one get no
             ' tip.
-            Dim rm As Room = CType(_roomsGrid.GetUserData(e.Row, 33), Room)
+            Dim rm As Room = CType(_roomsGrid.GetUserData(e.Row, RoomCols.ROT), Room)
 
             ' Show tooltip if the room has floor area error
             If Not rm Is Nothing AndAlso rm.FsSvLengthError AndAlso rm.FsSvErrorArea <> 0 Then

@@ -185,9 +185,9 @@ Partial Public Class FileProperty
 
                 ' Column 33 carries both the Room object as user data and the check box that
                 ' enables CalcRoomLoad.
-                Dim r As Room = CType(_roomsGrid.GetUserData(rowIdx, 33), Room)
+                Dim r As Room = CType(_roomsGrid.GetUserData(rowIdx, RoomCols.ROT), Room)
                 If r IsNot Nothing Then
-                    Dim useCheck As Boolean = _roomsGrid.GetCellCheck(rowIdx, 33) = CheckEnum.Checked
+                    Dim useCheck As Boolean = _roomsGrid.GetCellCheck(rowIdx, RoomCols.ROT) = CheckEnum.Checked
                     If useCheck Then
                         ' _rotCheckAction is true only while CalcRoomLoad runs, so its writes to
                         ' columns 30 to 32 reach the Case 30 To 32 branch without clearing the
@@ -227,7 +227,7 @@ Partial Public Class FileProperty
                 ' A direct change to columns 30 to 32 clears the column 33 check. Changes made by
                 ' CalcRoomLoad in the column 12 branch are the only ones that leave it set.
                 If Me._rotCheckAction = False Then
-                    Dim useCheck As Boolean = _roomsGrid.GetCellCheck(rowIdx, 33) = CheckEnum.Checked
+                    Dim useCheck As Boolean = _roomsGrid.GetCellCheck(rowIdx, RoomCols.ROT) = CheckEnum.Checked
                     If useCheck Then
                         Me._roomsGrid.SetCellCheck(rowIdx, 33, CheckEnum.Unchecked)
                     End If
@@ -550,7 +550,7 @@ Partial Public Class FileProperty
                 ' Empty names are not copied to R32Information. The Room object comes from the
                 ' column 33 user data.
                 If _roomsGrid.Item(e.Row, e.Col) <> "" Then
-                    Dim r As Room = TryCast(_roomsGrid.GetUserData(e.Row, 33), Room)
+                    Dim r As Room = TryCast(_roomsGrid.GetUserData(e.Row, RoomCols.ROT), Room)
                     If r IsNot Nothing AndAlso r.R32Information IsNot Nothing Then
                         r.R32Information.SetRoomName(CStr(_roomsGrid.Item(e.Row, e.Col)))
                     End If

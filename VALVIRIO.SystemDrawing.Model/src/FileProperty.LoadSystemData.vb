@@ -274,7 +274,7 @@ Partial Public Class FileProperty
                 End If
 
                 ' The ROT flag and the row's Room object are both kept on column 33.
-                .Item(i, 33) = NRM.ROTCheck
+                .Item(i, RoomCols.ROT) = NRM.ROTCheck
                 .SetUserData(i, 33, NRM)
 
             End With

@@ -176,7 +176,7 @@ Partial Public Class FileProperty
 
         Dim g = _roomsGrid
 
-        Dim rm As Room = TryCast(g.GetUserData(row, 33), Room)
+        Dim rm As Room = TryCast(g.GetUserData(row, RoomCols.ROT), Room)
         If rm Is Nothing Then
             Exit Sub
         End If
@@ -195,7 +195,7 @@ Partial Public Class FileProperty
 
         ' Area is converted to the base unit and rounded to an integer, with ties going to even
         ' (12.5 becomes 12). Height and volume keep their decimals.
-        info.RoomName = CStr(g(row, 2))
+        info.RoomName = CStr(g(row, RoomCols.Room))
         info.Area = CInt(GetBaseArea(CDbl(g(row, 12))))
         info.Height = CDec(Math.Sqrt(GetBaseArea(CDbl(g(row, 13)) * CDbl(g(row, 13)))))
         info.Volume = CDec(GetBaseVolume(CDbl(g(row, 14))))

@@ -57,9 +57,9 @@ Partial Public Class FileProperty
         Me.SetRoomTabEnable(False)
         With _roomsGrid
             'Set Name
-            _roomNameLabel.Text = .Item(e.Row, 2)
+            _roomNameLabel.Text = .Item(e.Row, RoomCols.Room)
             'Set Density
-            Dim rm As Room = .GetUserData(e.Row, 33)
+            Dim rm As Room = .GetUserData(e.Row, RoomCols.ROT)
             _excludeDensityCheckBox.Checked = rm.ExcludeLimitDencity
             _excludeReasonTextBox.Text = rm.ExcludeLimitDencityReason
             'Set ROT
@@ -69,7 +69,7 @@ Partial Public Class FileProperty
             ' ROT values are loaded for every room, but they can only be edited while column 33 is
             ' checked. When it is unchecked, leveling is shown as off without changing
             ' rm.DisableAutoSizeLeveling.
-            If .Item(e.Row, 33) = True Then
+            If .Item(e.Row, RoomCols.ROT) = True Then
                 _ROTGroupBox.Enabled = True
                 _disableLevelingCheckBox.Checked = rm.DisableAutoSizeLeveling
             Else
@@ -88,7 +88,7 @@ Partial Public Class FileProperty
         ' Column 28 can only be edited when the room's R32 information allows a safety choice.
         ' Rooms without R32 information are not blocked.
         If e.Col = 28 Then
-            Dim rm As Room = TryCast(_roomsGrid.GetUserData(e.Row, 33), Room)
+            Dim rm As Room = TryCast(_roomsGrid.GetUserData(e.Row, RoomCols.ROT), Room)
             If rm IsNot Nothing AndAlso rm.R32Information IsNot Nothing Then
                 If rm.R32Information.SelectableSafety = False Then e.Cancel = True
             End If
@@ -115,7 +115,7 @@ Partial Public Class FileProperty
             Case 33
                 'ROT荷重の再計算
                 If _roomsGrid.GetCellCheck(row, col) = C1.Win.C1FlexGrid.CheckEnum.Checked Then
-                    Dim rm As Room = _roomsGrid.GetUserData(e.Row, 33)
+                    Dim rm As Room = _roomsGrid.GetUserData(e.Row, RoomCols.ROT)
                     If rm IsNot Nothing Then
                         ' _rotCheckAction is True only while CalcRoomLoad runs.
                         _rotCheckAction = True
@@ -242,7 +242,7 @@ Partial Public Class FileProperty
         ' _keyscroll lets the scroll caused by this move through without resetting the selection.
         ' _rotCheckAction takes the column 33 state of the row being left.
         If result = True Then
-            _rotCheckAction = (_roomsGrid.GetCellCheck(selRow, 33) = C1.Win.C1FlexGrid.CheckEnum.Checked)
+            _rotCheckAction = (_roomsGrid.GetCellCheck(selRow, RoomCols.ROT) = C1.Win.C1FlexGrid.CheckEnum.Checked)
             _keyscroll = True
         End If
 
@@ -283,13 +283,13 @@ Partial Public Class FileProperty
     Private Sub _roomDetailCloseButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _roomDetailCloseButton.Click
 
         Dim row As Integer = _roomDetailRow
-        Dim bt As Room = Me._roomsGrid.GetUserData(row, 33)
+        Dim bt As Room = Me._roomsGrid.GetUserData(row, RoomCols.ROT)
 
         bt.ExcludeLimitDencity = _excludeDensityCheckBox.Checked
         bt.ExcludeLimitDencityReason = _excludeReasonTextBox.Text
         ' The density exclusion fields are always saved. ROT values and leveling are saved and
         ' recalculated only when column 33 is checked.
-        If Me._roomsGrid.Item(row, 33) = True Then
+        If Me._roomsGrid.Item(row, RoomCols.ROT) = True Then
             ' Converts the displayed value back to kW/m². GetBaseROT rounds to 2 places in every
             ' unit, e.g. 0.005 kW/ft² / 0.09293046 = 0.0538, stored as 0.05.
             bt.ROTValue.Cooling = CDec(GetBaseROT(TextTools.GetNumValue(_rotCoolUpDown, False)))
@@ -320,7 +320,7 @@ Partial Public Class FileProperty
         For i As Integer = Me._roomsGrid.Rows.Fixed To Me._roomsGrid.Rows.Count - 1
             With Me._roomsGrid
                 .SetCellCheck(i, 33, If(Me._allROTCheckBox.Checked, C1.Win.C1FlexGrid.CheckEnum.Checked, C1.Win.C1FlexGrid.CheckEnum.Unchecked))
-                Dim rm As Room = .GetUserData(i, 33)
+                Dim rm As Room = .GetUserData(i, RoomCols.ROT)
                 If Me._allROTCheckBox.Checked Then
                     CalcRoomLoad(i, rm) 'カバー面積の再計算
                 Else
@@ -385,11 +385,11 @@ Partial Public Class FileProperty
         'For R32
         Dim rooms As New List(Of Room)
         For i As Integer = Me._roomsGrid.Rows.Fixed To Me._roomsGrid.Rows.Count - 1
-            Dim rm As Room = TryCast(_roomsGrid.GetUserData(i, 33), Room)
+            Dim rm As Room = TryCast(_roomsGrid.GetUserData(i, RoomCols.ROT), Room)
             If rm Is Nothing Then Continue For
             ' Overwrites each room's RoomName with the grid text in column 2. Rows without a Room
             ' are skipped, and no dialog opens if none remain.
-            rm.RoomName = _roomsGrid.Item(i, 2).ToString
+            rm.RoomName = _roomsGrid.Item(i, RoomCols.Room).ToString
             rooms.Add(rm)
         Next
         If rooms.Any Then
@@ -478,7 +478,7 @@ Partial Public Class FileProperty
                 ' ソート解除
                 SaveRooms(True)
 
-                Dim rm As Room = TryCast(Me._roomsGrid.GetUserData(Me._roomsGrid.Selection.TopRow, 33), Room)
+                Dim rm As Room = TryCast(Me._roomsGrid.GetUserData(Me._roomsGrid.Selection.TopRow, RoomCols.ROT), Room)
                 If rm IsNot Nothing Then
                     Dim selectedRow As Integer = 0
                     Dim col As Integer = Me._roomsGrid.Col

@@ -558,18 +558,18 @@ Partial Public Class FileProperty
 
 
             For i As Integer = startRow To lastRow Step 1
-                Dim loadedRoom As Room = CType(.GetUserData(i, 33), Room)
+                Dim loadedRoom As Room = CType(.GetUserData(i, RoomCols.ROT), Room)
                 ' Rows with an empty column 2 keep their current values.
-                If .Item(i, 2) IsNot Nothing Then
-                    .Item(i, 4) = GetInitRoomTemperature(False, RoomCols.DB)
-                    .Item(i, 5) = GetInitRoomTemperature(False, RoomCols.WB)
-                    .Item(i, 6) = GetInitRoomTemperature(False, RoomCols.RH)
-                    .Item(i, 7) = GetInitRoomTemperature(False, RoomCols.DBHeat)
+                If .Item(i, RoomCols.Room) IsNot Nothing Then
+                    .Item(i, RoomCols.DB) = GetInitRoomTemperature(False, RoomCols.DB)
+                    .Item(i, RoomCols.WB) = GetInitRoomTemperature(False, RoomCols.WB)
+                    .Item(i, RoomCols.RH) = GetInitRoomTemperature(False, RoomCols.RH)
+                    .Item(i, RoomCols.DBHeat) = GetInitRoomTemperature(False, RoomCols.DBHeat)
 
-                    .Item(i, 8) = GetInitRoomTemperature(False, RoomCols.AFADB_C)
-                    .Item(i, 9) = GetInitRoomTemperature(False, RoomCols.AFAWB)
-                    .Item(i, 10) = GetInitRoomTemperature(False, RoomCols.AFARH)
-                    .Item(i, 11) = GetInitRoomTemperature(False, RoomCols.AFADB_H)
+                    .Item(i, RoomCols.AFADB_C) = GetInitRoomTemperature(False, RoomCols.AFADB_C)
+                    .Item(i, RoomCols.AFAWB) = GetInitRoomTemperature(False, RoomCols.AFAWB)
+                    .Item(i, RoomCols.AFARH) = GetInitRoomTemperature(False, RoomCols.AFARH)
+                    .Item(i, RoomCols.AFADB_H) = GetInitRoomTemperature(False, RoomCols.AFADB_H)
                 End If
 
             Next
