@@ -585,7 +585,7 @@ Partial Public Class CadDataExportPage
 
                         vpt20.X = Math.Min(vpt.X, vpt21.X)
                         vpt20.Y -= 12 'てきとう
-                        text2 = iu.OwnerCollection.Page.Shapes.AddText(vpt20.X, vpt20.Y, "*" + gn.ToString() + vbCrLf + ang45, -1)
+                        text2 = iu.OwnerCollection.Page.Shapes.AddText(vpt20.X, vpt20.Y, "*" + gn + vbCrLf + ang45, -1)
                         text2.TextFontName = _textFontName
                         text2.TextFontHeight = 13
                         text2.PinType = Belnedex.DrawingObjects.SdoShapePinTypes.LeftTop
