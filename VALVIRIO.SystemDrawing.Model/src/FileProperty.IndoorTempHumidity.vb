@@ -292,15 +292,15 @@ Partial Public Class FileProperty
                     ' this one.
                     If Me._calcTemp IsNot Nothing AndAlso Not Me._dataLoading Then
                         Me._dataLoading = True
-                        Dim tDB As Decimal = CDec(_roomsGrid.GetData(e.Row, 5))
+                        Dim tWB As Decimal = CDec(_roomsGrid.GetData(e.Row, 5))
 
                         newValue = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, newValue)
-                        tDB = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, tDB)
+                        tWB = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, tWB)
                         ' Both cooling cases pass column 4 first and column 5 second to CalcRH,
                         ' and the intake air cases pass column 8 then column 9. Grid values are in
                         ' user units and are converted to base units before the call. The RH
                         ' result is stored unconverted.
-                        Dim tRH As Decimal = Me._calcTemp.CalcRH(newValue, tDB, CalcTemperature.RHKind.Cool, CalcTemperature.RHType.Internal, False)
+                        Dim tRH As Decimal = Me._calcTemp.CalcRH(newValue, tWB, CalcTemperature.RHKind.Cool, CalcTemperature.RHType.Internal, False)
                         _roomsGrid.Item(e.Row, 6) = tRH
                         Me._dataLoading = False
                     End If
@@ -447,11 +447,11 @@ Partial Public Class FileProperty
                         Me._dataLoading = True
                         ' Column 9 is paired with column 8 for intake air, and the result goes to
                         ' column 10.
-                        Dim tDB As Decimal = CDec(_roomsGrid.GetData(e.Row, 9))
+                        Dim tWB As Decimal = CDec(_roomsGrid.GetData(e.Row, 9))
 
                         newValue = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, newValue)
-                        tDB = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, tDB)
-                        Dim tRH As Decimal = Me._calcTemp.CalcRH(newValue, tDB, CalcTemperature.RHKind.Cool, CalcTemperature.RHType.Internal, False)
+                        tWB = CurrentDocument.UnitSetting.UnitToBaseUnit(PhysicalUnitType.Temperature, tWB)
+                        Dim tRH As Decimal = Me._calcTemp.CalcRH(newValue, tWB, CalcTemperature.RHKind.Cool, CalcTemperature.RHType.Internal, False)
                         _roomsGrid.Item(e.Row, 10) = tRH
                         Me._dataLoading = False
                     End If
