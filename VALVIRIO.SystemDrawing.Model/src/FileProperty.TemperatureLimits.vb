@@ -65,7 +65,7 @@ Partial Public Class FileProperty
         ' EnableOu receives the keys as the integer text of their enum values.
         Dim regionText As String = CInt(ts.Document.Properties.SecondRegion).ToString
         Dim cycleText As String = CInt(ts.Document.Properties.Cycle).ToString
-        Dim systemText As String = CInt(systemDivision.Key).ToString
+        Dim systemText As String = systemDivision.Key.ToString
 
         For Each fixOutdoorUnit As FixedOutdoorUnit In FixedDatas.OutdoorUnits
             If fixOutdoorUnit.EnableOu(regionText, cycleText, systemText, "") Then
