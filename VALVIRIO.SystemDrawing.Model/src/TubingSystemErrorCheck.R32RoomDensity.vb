@@ -173,7 +173,7 @@ Partial Public Class TubingSystemErrorCheck
                             End If
 
 
-                            Dim uniStr = CStr(_unitSet.LimitDensityUnit)
+                            Dim uniStr = _unitSet.LimitDensityUnit
 
                             ei.SubMessage = ReplaceErrorText(baseStr, roomDensityStr & uniStr, limitValueStr & uniStr, "")
 

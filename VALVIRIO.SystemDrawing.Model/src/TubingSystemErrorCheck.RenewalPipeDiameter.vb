@@ -270,7 +270,7 @@ Partial Public Class TubingSystemErrorCheck
                         ' positive capacity qualifies.
                         rayOU = If(iu.Master(False) IsNot Nothing, iu.Master(False).CapacityRank, 0)
                     End If
-                    If CBool(iu.IsDxKit) Then
+                    If iu.IsDxKit Then
                     End If
 
                     Dim targetTubeingDiameterMaster = FixedDatas.Piping_IndoorunitConnect

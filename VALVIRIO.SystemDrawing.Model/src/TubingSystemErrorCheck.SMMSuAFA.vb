@@ -358,7 +358,7 @@ Partial Public Class TubingSystemErrorCheck
                         Dim iPipeJudge50 = (From Iu As IndoorUnit In _tubingSystem.IndoorUnits
                                      Where ((Iu.EquivalentLength = 0 OrElse Iu.RealMeasurement = 0) AndAlso
                                              (Iu.RefnetJoint Is Nothing AndAlso Iu.Limit1 = 0) OrElse
-                                             (CStr(Iu.SerialNumber).StartsWith("50") OrElse CStr(Iu.SerialNumber).StartsWith("60"))
+                                             (Iu.SerialNumber.StartsWith("50") OrElse Iu.SerialNumber.StartsWith("60"))
                                             )
                                      Select Iu).ToList.Count
                         ' This count differs only in requiring EquivalentLength > 0 for the
@@ -368,7 +368,7 @@ Partial Public Class TubingSystemErrorCheck
                         Dim iPipeJudge50_Eq = (From Iu As IndoorUnit In _tubingSystem.IndoorUnits
                                      Where ((Iu.EquivalentLength = 0 OrElse Iu.RealMeasurement = 0) AndAlso
                                              (Iu.RefnetJoint Is Nothing AndAlso Iu.Limit1 = 0) OrElse
-                                             (Iu.EquivalentLength > 0 AndAlso CStr(Iu.SerialNumber).StartsWith("50") OrElse CStr(Iu.SerialNumber).StartsWith("60")))
+                                             (Iu.EquivalentLength > 0 AndAlso Iu.SerialNumber.StartsWith("50") OrElse Iu.SerialNumber.StartsWith("60")))
                                      Select Iu).ToList.Count
 
                         If iPipeJudge50 > 0 AndAlso iPipeJudge50 = iPipeJudge50_Eq Then
