@@ -137,8 +137,7 @@ Public Class ControllerAddressItem
     Private _OutdoorUnitSystemName As String = ""
     Public Property OutdoorUnitSystemName() As String
         Get
-            Dim str As String = _OutdoorUnitSystemName
-            Return str
+            Return _OutdoorUnitSystemName
         End Get
         Set(value As String)
             _OutdoorUnitSystemName = value
@@ -170,8 +169,7 @@ Public Class ControllerAddressItem
     Private _ParentIndoorUnitNumber As String = ""
     Public Property ParentIndoorUnitNumber() As String
         Get
-            Dim str As String = _ParentIndoorUnitNumber
-            Return str
+            Return _ParentIndoorUnitNumber
         End Get
         Set(value As String)
             _ParentIndoorUnitNumber = value
@@ -181,8 +179,7 @@ Public Class ControllerAddressItem
     Private _GroupAddress As String = ""
     Public Property GroupAddress() As String
         Get
-            Dim str As String = _GroupAddress
-            Return str
+            Return _GroupAddress
         End Get
         Set(value As String)
             _GroupAddress = value
@@ -192,8 +189,7 @@ Public Class ControllerAddressItem
     Private _SystemAddress As String = ""
     Public Property SystemAddress() As String
         Get
-            Dim str As String = _SystemAddress
-            Return str
+            Return _SystemAddress
         End Get
         Set(value As String)
             _SystemAddress = value
@@ -203,8 +199,7 @@ Public Class ControllerAddressItem
     Private _IndoorUnitAddress As String = ""
     Public Property IndoorUnitAddress() As String
         Get
-            Dim str As String = _IndoorUnitAddress
-            Return str
+            Return _IndoorUnitAddress
         End Get
         Set(value As String)
             _IndoorUnitAddress = value
@@ -214,8 +209,7 @@ Public Class ControllerAddressItem
     Private _CentralizationAddress As String = ""
     Public Property CentralizationAddress() As String
         Get
-            Dim str As String = _CentralizationAddress
-            Return str
+            Return _CentralizationAddress
         End Get
         Set(value As String)
             _CentralizationAddress = value
@@ -225,8 +219,7 @@ Public Class ControllerAddressItem
     Private _SystemName As String = ""
     Public Property SystemName() As String
         Get
-            Dim str As String = _SystemName
-            Return str
+            Return _SystemName
         End Get
         Set(value As String)
             _SystemName = value
@@ -236,8 +229,7 @@ Public Class ControllerAddressItem
     Private _TenantName As String = ""
     Public Property TenantName() As String
         Get
-            Dim str As String = _TenantName
-            Return str
+            Return _TenantName
         End Get
         Set(value As String)
             _TenantName = value
@@ -247,8 +239,7 @@ Public Class ControllerAddressItem
     Private _OutdoorUnitName As String = ""
     Public Property OutdoorUnitName() As String
         Get
-            Dim str As String = _OutdoorUnitName
-            Return str
+            Return _OutdoorUnitName
         End Get
         Set(value As String)
             _OutdoorUnitName = value
@@ -285,8 +276,7 @@ Public Class ControllerAddressItem
     Private _LINE_No As String = ""
     Public Property LINE_No() As String
         Get
-            Dim str As String = _LINE_No
-            Return str
+            Return _LINE_No
         End Get
         Set(value As String)
             _LINE_No = value
@@ -296,8 +286,7 @@ Public Class ControllerAddressItem
     Private _RelayInterfaceAddress As String = ""
     Public Property RelayInterfaceAddress() As String
         Get
-            Dim str As String = _RelayInterfaceAddress
-            Return str
+            Return _RelayInterfaceAddress
         End Get
         Set(value As String)
             _RelayInterfaceAddress = value

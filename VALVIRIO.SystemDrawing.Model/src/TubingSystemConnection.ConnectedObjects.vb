@@ -470,8 +470,7 @@ Partial Public Class TubingSystemConnection
             ' The search stops at the first flow selector met, even if others lie further
             ' upstream.
             Case ObjectTypeKeys.電磁弁
-                Dim fs As FlowSelector = DirectCast(startObj, FlowSelector)
-                Return fs
+                Return DirectCast(startObj, FlowSelector)
 
             Case ObjectTypeKeys.立ち管
                 Dim vt As Riser = DirectCast(startObj, Riser)

@@ -480,8 +480,7 @@ Partial Public Class TubingSystemErrorCheck
     ''' This always returns True.
     ''' </summary>
     Private Function ErrChk_HWMonCoolingOnly() As Boolean
-        Dim OK As Boolean = True
-        Return OK
+        Return True
     End Function
 
 #Region "HWM機についてのエラーチェック記述"
