@@ -199,8 +199,8 @@ Partial Public Class TubingSystemErrorCheck
 
         ' Sorting by Pin.X makes the leftmost image of each group key and second line the one
         ' recorded for that pair. Later images with the same key and line are ignored.
-        For Each ccImg In ccImgs.OrderBy(Function(alias01) alias01.ImageShape.Pin.X)
-            If compMgrInfs.Where(Function(alias02) alias02.GroupKey = ccImg.GroupKey AndAlso alias02.Line2 = If(ccImg.GroupKeyLineSetting.HasValue, ccImg.GroupKeyLineSetting.Value, 0)).Count = 0 Then
+        For Each ccImg In ccImgs.OrderBy(Function(img) img.ImageShape.Pin.X)
+            If compMgrInfs.Where(Function(info) info.GroupKey = ccImg.GroupKey AndAlso info.Line2 = If(ccImg.GroupKeyLineSetting.HasValue, ccImg.GroupKeyLineSetting.Value, 0)).Count = 0 Then
                 Dim cmInf As New CompliantManagerInfo()
                 cmInf.GroupKey = ccImg.GroupKey
 
@@ -284,7 +284,7 @@ Partial Public Class TubingSystemErrorCheck
         ' Only groups holding at least one one-line manager are recorded, and each is represented
         ' by its leftmost controller image. Line2 falls back to 0 when the image has no line
         ' setting.
-        For Each ccImage As CentralControllerImage In centralControllerImages.OrderBy(Function(alias01) alias01.ImageShape.Pin.X)
+        For Each ccImage As CentralControllerImage In centralControllerImages.OrderBy(Function(img) img.ImageShape.Pin.X)
             Dim GroupKey As Integer = ccImage.GroupKey
             Dim centmgrs As New List(Of CentralControllerImage)
             centmgrs = centralControllerImages.GetControllers(GroupKey)
@@ -292,7 +292,7 @@ Partial Public Class TubingSystemErrorCheck
             Dim ccMgr = From mgr In centmgrs
                         Where mgr.IsOneLegManage
 
-            If ccMgr.Any() AndAlso ccMgrs.Where(Function(alias02) alias02.GroupKey = ccImage.GroupKey).Count = 0 Then
+            If ccMgr.Any() AndAlso ccMgrs.Where(Function(info) info.GroupKey = ccImage.GroupKey).Count = 0 Then
                 Dim cmInf As New CompliantManagerInfo()
                 cmInf.GroupKey = ccImage.GroupKey
 

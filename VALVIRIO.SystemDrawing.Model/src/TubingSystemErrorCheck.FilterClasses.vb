@@ -11,7 +11,7 @@ Imports System.Text.RegularExpressions
 Imports VALVIRIO.SystemDrawing.Model.TubingSystem.OuiduLimitGroup
 
 Partial Public Class TubingSystemErrorCheck
-  Partial Friend NotInheritable Class oy
+  Partial Friend NotInheritable Class UnitFilters
 
     Friend Function HasOldAgeMaster(ByVal tgc As CentralControllerImage) As Boolean
       ' A controller with no master is never treated as old.
@@ -33,17 +33,17 @@ Partial Public Class TubingSystemErrorCheck
     ''' <summary>
     ''' 床置き台数
     ''' </summary>
-    Friend Function IsFloorStandingHotWaterModule(ByVal alias01 As IndoorUnit) As Boolean
+    Friend Function IsFloorStandingHotWaterModule(ByVal iu As IndoorUnit) As Boolean
       ' Only the floor's division key decides this. Units on any other division key are counted
       ' as neither floor-standing nor suspended.
-      Return alias01.IsHotWaterModule AndAlso alias01.Master.DivisionKey = 20
+      Return iu.IsHotWaterModule AndAlso iu.Master.DivisionKey = 20
     End Function
 
     ''' <summary>
     ''' 吊り台数
     ''' </summary>
-    Friend Function IsSuspendedHotWaterModule(ByVal alias01 As IndoorUnit) As Boolean
-      Return alias01.IsHotWaterModule AndAlso alias01.Master.DivisionKey = 26
+    Friend Function IsSuspendedHotWaterModule(ByVal iu As IndoorUnit) As Boolean
+      Return iu.IsHotWaterModule AndAlso iu.Master.DivisionKey = 26
     End Function
 
     ''' <summary>
@@ -96,10 +96,10 @@ Partial Public Class TubingSystemErrorCheck
     ''' <summary>
     ''' 集中配置概要項目 X軸をリスト化する
     ''' </summary>
-    Friend Function GetPinX(ByVal alias01 As CentralControllerImage) As Double
+    Friend Function GetPinX(ByVal cci As CentralControllerImage) As Double
       ' ImageShape must be an SdoShape. Any other shape type throws InvalidCastException, and
       ' Nothing throws NullReferenceException at Pin.
-      Return CType(alias01.ImageShape, SdoShape).Pin.X
+      Return CType(cci.ImageShape, SdoShape).Pin.X
     End Function
 
     ''' <summary>
@@ -133,8 +133,8 @@ Partial Public Class TubingSystemErrorCheck
       Return CType(ccImg.ImageShape, Belnedex.DrawingObjects.SdoShape).Pin.Y
     End Function
 
-    Friend Function GetPinX2(ByVal alias01 As CentralControllerImage) As Double
-      Return CType(alias01.ImageShape, SdoShape).Pin.X
+    Friend Function GetPinX2(ByVal cci As CentralControllerImage) As Double
+      Return CType(cci.ImageShape, SdoShape).Pin.X
     End Function
 
     Friend Function IsOneLegManageImage(ByVal ccImg As CentralControllerImage) As Boolean
@@ -518,10 +518,10 @@ Partial Public Class TubingSystemErrorCheck
   Friend NotInheritable Class ActionKeyFilter
     Public ActionKeys As Generic.List(Of Integer)
 
-    Friend Function ContainsActionKey(ByVal alias01 As IndoorUnit) As Boolean
+    Friend Function ContainsActionKey(ByVal iu As IndoorUnit) As Boolean
       ' Piping and ActionKeys must both be set. Unlike HasNamedActionKey, a unit without Piping
       ' throws instead of returning False.
-      Return ActionKeys.Contains(alias01.Master.SpecialActionKey)
+      Return ActionKeys.Contains(iu.Master.SpecialActionKey)
     End Function
 
   End Class
@@ -873,10 +873,10 @@ Partial Public Class TubingSystemErrorCheck
       End If
     End Sub
 
-    Friend Function IsOwnedSystem(ByVal alias01 As ThumbnailImage) As Boolean
+    Friend Function IsOwnedSystem(ByVal thumbnail As ThumbnailImage) As Boolean
       ' IsNumeric guards CInt against text, but CInt still throws OverflowException on a numeric
       ' string beyond Integer range. It rounds fractions to even, so "2.5" looks up owner 2.
-      Return IsNumeric(alias01.SystemKey) AndAlso Groups.TubingSystem.OwnerCollection.Contains(CInt(alias01.SystemKey))
+      Return IsNumeric(thumbnail.SystemKey) AndAlso Groups.TubingSystem.OwnerCollection.Contains(CInt(thumbnail.SystemKey))
     End Function
 
   End Class
@@ -890,10 +890,10 @@ Partial Public Class TubingSystemErrorCheck
       End If
     End Sub
 
-    Friend Function IsInCategory(ByVal alias01 As CentralControllerImage) As Boolean
+    Friend Function IsInCategory(ByVal cci As CentralControllerImage) As Boolean
       ' Master must be non-null and Categories must be set. Contains here is the LINQ extension
       ' over the array.
-      Return Categories.Contains(alias01.Master.Category)
+      Return Categories.Contains(cci.Master.Category)
     End Function
 
   End Class

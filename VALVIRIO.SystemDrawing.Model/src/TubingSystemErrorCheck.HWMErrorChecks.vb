@@ -610,7 +610,7 @@ Partial Public Class TubingSystemErrorCheck
     Private Sub ErrChk_HWM_ConnectionCapacity(errIu As IndoorUnit, hmCombinations As GlobalModule.HWMCombinationState, ByRef capaHWM As Decimal)
 
         '接続合計容量(FS接続時はIU台数で判定、HWM総台数＜FS容量＜＝FS容量の時は、FS容量以内であること 暫定2015.12.2)
-        Dim hwmFilter As New oy()
+        Dim hwmFilter As New UnitFilters()
         Dim hwmIus As IEnumerable(Of IndoorUnit) = _tubingSystem.IndoorUnits.Where(AddressOf hwmFilter.IsHotWaterModuleWithPiping2)
         ' Capacity is the capacity code summed over every hot-water module with a master.
         Dim sumConnectedCapa As Decimal = hwmIus.Select(AddressOf hwmFilter.GetCapacityCode).Sum
