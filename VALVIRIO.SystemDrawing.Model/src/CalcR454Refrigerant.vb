@@ -44,9 +44,7 @@ Public Class CalcR454Refrigerant
 
         Dim mREL_other As Decimal = mREL_IU_FSSV + mREL_Pipe
 
-        Dim result = Area_eh + AreaQh + mREL_other
-
-        Return result
+        Return Area_eh + AreaQh + mREL_other
 
     End Function
 
@@ -193,9 +191,7 @@ Public Class CalcR454Refrigerant
         ' The charge reported is the largest of the three candidates.
         mReL_FLAR = Math.Max(Math.Max(mReL_FLAR_R407C, mReL_FLAR_R410A), mReL_FLAR_R453a)
 
-        Dim outer = mReL_FLAR
-
-        Return outer
+        Return mReL_FLAR
     End Function
 
     ''' <summary>Calculate Mass of Refrigerant of Indoor Unit and FSSV (536.8)</summary>

@@ -19,9 +19,7 @@ Public Class ControllerAddressItems
     End Sub
 
     Protected Overrides Function CreateItem(key As Integer) As Object
-        Dim item As ControllerAddressItem = New ControllerAddressItem(Me, key)
-
-        Return item
+        Return New ControllerAddressItem(Me, key)
     End Function
 
     Private _linkedObject As Object = Nothing
@@ -773,9 +771,7 @@ Public Class ControlWires
     End Sub
 
     Protected Overrides Function CreateItem(key As Integer) As Object
-        Dim item As ControlWire = New ControlWire(Me, key)
-
-        Return item
+        Return New ControlWire(Me, key)
     End Function
 
     ''' <summary>

@@ -166,9 +166,7 @@ Partial Public Class TubingSystemConnection
     End Function
     Public Function GetObjectEquivalentLength(ByVal startObj As Object) As Decimal
 
-        Dim reVal As Decimal = 0
-
-        Return reVal
+        Return 0
 
     End Function
 
