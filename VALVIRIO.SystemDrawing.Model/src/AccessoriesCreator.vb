@@ -63,10 +63,10 @@ Public Class AccessoriesCreator
             'Caption Settings.
             For Each col As C1.Win.C1FlexGrid.Column In target.Cols
                 Dim colName As String = "col" & col.Index
-                Dim sAcC1 As C1.Win.C1FlexGrid.CellStyle = target.Styles.Add(colName)
-                sAcC1.BackColor = System.Drawing.SystemColors.ScrollBar
-                sAcC1.Border.Color = System.Drawing.SystemColors.ControlDark
-                target.SetCellStyle(0, col.Index, sAcC1)
+                Dim headerStyle As C1.Win.C1FlexGrid.CellStyle = target.Styles.Add(colName)
+                headerStyle.BackColor = System.Drawing.SystemColors.ScrollBar
+                headerStyle.Border.Color = System.Drawing.SystemColors.ControlDark
+                target.SetCellStyle(0, col.Index, headerStyle)
             Next
 
             ' Custom mode merges only the cells listed in MergedRanges.
@@ -294,10 +294,10 @@ Public Class AccessoriesCreator
             ' call.
             For Each r As C1.Win.C1FlexGrid.Row In target.Rows
                 Dim rowName As String = "row" & r.Index
-                Dim sAcC1 As C1.Win.C1FlexGrid.CellStyle = target.Styles.Add(rowName)
-                sAcC1.BackColor = System.Drawing.SystemColors.ScrollBar
-                sAcC1.Border.Color = System.Drawing.SystemColors.ControlDark
-                target.SetCellStyle(r.Index, 0, sAcC1)
+                Dim headerStyle As C1.Win.C1FlexGrid.CellStyle = target.Styles.Add(rowName)
+                headerStyle.BackColor = System.Drawing.SystemColors.ScrollBar
+                headerStyle.Border.Color = System.Drawing.SystemColors.ControlDark
+                target.SetCellStyle(r.Index, 0, headerStyle)
             Next
 
             'Revise Part.No column width Only Accessory table initializing.
