@@ -480,11 +480,11 @@ Partial Public Class TubingSystemErrorCheck
             ' code is above 48 or there are more than 2 outdoor units. The "2" in the message
             ' matches the unit limit. For example, 50 fails, and so do 3 units totalling 40.
             If MaxOuCapacitySMMSuAFA < _tubingSystem.OutdoorUnitTotalCapacityCode OrElse
-               _tubingSystem.OutdoorUnits.Count > 2 _
+               _tubingSystem.OutdoorUnits.Count > MaxOuCountSMMSuAFA _
                Then
                 _descStr = _langUty.GetString("D0063M0376")
                 _advStr = _langUty.GetString("D0063M0377")
-                _advStr = ReplaceErrorText(_advStr, MaxOuCapacitySMMSuAFA.ToString, "2", "")
+                _advStr = ReplaceErrorText(_advStr, MaxOuCapacitySMMSuAFA.ToString, MaxOuCountSMMSuAFA.ToString, "")
                 _tubingSystem.ErrorLists.
                   Add(ErrorListTypeKeys.SystemError, _descStr, ErrorLevelKeys.Critical, Nothing).SubMessage = _advStr
             End If
