@@ -23,7 +23,7 @@ namespace ST.Common.Tests
         public string Root { get; }
 
         /// <summary>
-        /// The user data folder as the readers in 004 and 010 build it.
+        /// The user data folder as the readers in MultiLanguageUtility and VALVIRIO.SystemDrawing.Model build it.
         /// </summary>
         public string UserDatas
         {

@@ -163,7 +163,7 @@ Public Class UnitTests
         Ribbon("_pasteRibbonButton")
         _program.ClickPage(_program.Middle(original.Shape))
         Assert.Single(System.IndoorUnits)
-        ' Beside it the copy would stand on its cell centre across the original's edge (#3346): refused too.
+        ' Beside it the copy would stand on its cell centre across the original's edge: refused too.
         _program.ClickPage(_program.Middle(original.Shape) + New Size(60, 0))
         Assert.Single(System.IndoorUnits)
         _program.ClickPage(New Point(450, 300))
