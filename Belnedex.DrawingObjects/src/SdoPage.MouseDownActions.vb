@@ -87,7 +87,7 @@ Partial Public NotInheritable Class SdoPage
                 SdoTools.GetCircleData(pt1, pt3, pt2, pt0, r)
                 ' A radius under 0.0001 counts as degenerate. No arc is added, and nothing is
                 ' recorded or redrawn.
-                If r < 0.0001 Then
+                If r < SdoConstants.MinValueRadius Then
                     isAddUndoBuffer = False
                     isRedraw = False
                     GoTo Next_Module

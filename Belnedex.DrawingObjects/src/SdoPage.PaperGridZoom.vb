@@ -545,10 +545,10 @@ Partial Public NotInheritable Class SdoPage
 
     ''' <summary>拡大率の制限値を返す</summary>
     Private Function ZoomLimitFilter(ByVal oldZoom As Double, ByVal newZoom As Double) As Double
-        If newZoom < 0.01 Then
-            newZoom = 0.01
-        ElseIf newZoom > 2000 Then
-            newZoom = 2000
+        If newZoom < SdoConstants.MinZoom Then
+            newZoom = SdoConstants.MinZoom
+        ElseIf newZoom > SdoConstants.MaxZoom Then
+            newZoom = SdoConstants.MaxZoom
         End If
         'フロートの誤差修正
         If Math.Round(SdoPoint.GetRoundPointValue(newZoom), 0) = 100 Then

@@ -880,7 +880,7 @@ Partial Public NotInheritable Class SdoPage
             Dim arc As SdoArcShape = CType(targetShape, SdoArcShape)
             ' An arc whose radius falls below 0.0001 is always rejected, even when no handler
             ' cancelled.
-            If arc.Radius < 0.0001 Then
+            If arc.Radius < SdoConstants.MinValueRadius Then
                 args.Cancel = True
             End If
         End If

@@ -353,7 +353,7 @@ Partial Public NotInheritable Class SdoPage
 		' タイマーを作成する。
 		_autoScrollTimer = New Windows.Forms.Timer
 		With _autoScrollTimer
-			.Interval = 50
+			.Interval = SdoConstants.AutoScrollInterval
 			.Enabled = False
 		End With
 

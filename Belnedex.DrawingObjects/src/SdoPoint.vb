@@ -98,7 +98,7 @@ Public Structure SdoPoint
     ''' 0.00012.
     ''' </summary>
     Public Shared Function IdenticalPointValue(ByVal pv1 As Double, ByVal pv2 As Double) As Boolean
-        Return SdoPoint.IdenticalPointValue(pv1, pv2, 0.0001)
+        Return SdoPoint.IdenticalPointValue(pv1, pv2, SdoConstants.EqualPointPermitRange)
     End Function
     Public Shared Function IdenticalPointValue(ByVal pv1 As Double, ByVal pv2 As Double, ByVal errorRange As Double) As Boolean
         Return (System.Math.Abs(pv1 - pv2) < errorRange)

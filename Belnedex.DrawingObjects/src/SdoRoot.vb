@@ -290,7 +290,7 @@ Public Class SdoRoot
        End Property
 	Private _autoScroll As Boolean = False
 
-       Private _maxUndoCount As Integer = 50
+       Private _maxUndoCount As Integer = SdoConstants.DefaultMaxUndoCount
 
        Public Property DefaultTextFontHeight() As Single
            Get
@@ -300,7 +300,7 @@ Public Class SdoRoot
                Me._defaultTextFontHeight = value
            End Set
        End Property
-       Private _defaultTextFontHeight As Single = 200
+       Private _defaultTextFontHeight As Single = SdoConstants.DefaultTextFontHeight
 
        Public Property CircleDivMaxLineLength() As Integer
            Get
@@ -363,7 +363,7 @@ Public Class SdoRoot
                Me._mouseWheelZoomRate = value
            End Set
        End Property
-       Private _mouseWheelZoomRate As Double = 1.6
+       Private _mouseWheelZoomRate As Double = SdoConstants.MouseWheelZoomRate
 
        Private Shared _lineTipPointStyles As SdoLineTipPointStyleCollection = Nothing
        ''' <summary>

@@ -222,8 +222,8 @@ Public Class SdoTextShape
         End Get
         Set(ByVal value As String)
             ' Text longer than 16384 characters keeps only its first 16384.
-            If value IsNot Nothing AndAlso value.Length > 16384 Then
-                value = value.Substring(0, 16384)
+            If value IsNot Nothing AndAlso value.Length > SdoConstants.TextMaxLength Then
+                value = value.Substring(0, SdoConstants.TextMaxLength)
             End If
             _text = value
         End Set

@@ -306,7 +306,7 @@ End Class
     Private _page As SdoPage = Nothing
 
     ''' <summary>最大Undoリドゥ数</summary>
-    Private _maxUndoCount As Integer = 50
+    Private _maxUndoCount As Integer = SdoConstants.DefaultMaxUndoCount
 
     ''' <summary>バッファコレクション</summary>
     Private _items As Generic.List(Of SdoUndoBuffer) = Nothing
