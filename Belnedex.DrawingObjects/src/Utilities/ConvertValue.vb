@@ -261,7 +261,7 @@ Namespace Utilities
       Dim values As Integer() = New Integer() {}
       Dim items() = text.Split(New String() {separator}, StringSplitOptions.RemoveEmptyEntries)
       If items.Length <> 0 Then
-        ReDim values(CType(items.Length - 1, Integer))
+        ReDim values(items.Length - 1)
         Dim index As Integer = 0
         For Each item In items
           values(index) = ConvertValue.ToInt(item)
