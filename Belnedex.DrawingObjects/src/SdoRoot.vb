@@ -304,8 +304,7 @@ Public Class SdoRoot
 
        Public Property CircleDivMaxLineLength() As Integer
            Get
-               Dim result As Integer = Me._circleDivMaxLineLength
-               Return result
+               Return Me._circleDivMaxLineLength
            End Get
            Set(ByVal value As Integer)
                Me._circleDivMaxLineLength = value
