@@ -234,20 +234,20 @@ JumpOut:
             End Select
         Next
 
-        Dim isolated As Boolean = True
+        Dim showPmvKitColumns As Boolean = True
 
         If FixedDatas.Region_ModelEnums.ContainsKey(CInt(_document.Properties.SecondRegion)) = True AndAlso
             FixedDatas.Region_ModelEnums.Item(CInt(_document.Properties.SecondRegion)).PMVLess = True Then
-            isolated = False
+            showPmvKitColumns = False
         End If
 
         If _document.ActiveSystem IsNot Nothing AndAlso _document.ActiveSystem.IsJPmini_1fan = True Then    'PDev5638対応(JPmini_1fanの場合は全機種に対して表示)
-            isolated = True
+            showPmvKitColumns = True
         End If
 
         ' Columns 21 and 22 are hidden when the region is listed with PMVLess set.
-        CType(_iuGrid.Cols(21), C1.Win.C1FlexGrid.Column).Visible = isolated
-        CType(_iuGrid.Cols(22), C1.Win.C1FlexGrid.Column).Visible = isolated
+        CType(_iuGrid.Cols(21), C1.Win.C1FlexGrid.Column).Visible = showPmvKitColumns
+        CType(_iuGrid.Cols(22), C1.Win.C1FlexGrid.Column).Visible = showPmvKitColumns
         _comboIuGrid.Rows(0).Height = 24
         _comboIuGrid.AutoSizeCols()
         _comboIuGrid.AllowResizing = C1.Win.C1FlexGrid.AllowResizingEnum.Both

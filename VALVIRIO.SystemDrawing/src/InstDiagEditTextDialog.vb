@@ -102,7 +102,7 @@ Partial Public Class InstDiagEditTextDialog
 		'切り替え用のコメントステータス
 		Dim ContentStatus As CommentStatusKeys = 0
 		'コメント複数選択時　色選択無効
-		Dim equation As Boolean = False
+		Dim disableColorSelection As Boolean = False
 
 		For Each shape As SdoShape In SdoShapeCollectionelection
 			If TypeOf shape.Tag Is Comment Then
@@ -119,7 +119,7 @@ Partial Public Class InstDiagEditTextDialog
 						' In Editing mode, any Tube-owned comment in the selection disables colour
 						' selection for the whole dialog.
 						If _document.ActiveSystem.OperationMode = OperationModeKeys.Editing AndAlso Not comment.OwnerObject Is Nothing AndAlso TypeOf (comment.OwnerObject) Is Tube Then
-							equation = True
+							disableColorSelection = True
 						End If
 						If textShape.LayerKey = 102 Then
 							textEditValidity = False
@@ -240,7 +240,7 @@ Partial Public Class InstDiagEditTextDialog
 			Me.fontNameLabel.Text = ""
 		End If
 
-		Me._colorGroupBox.Enabled = Not equation
+		Me._colorGroupBox.Enabled = Not disableColorSelection
 
 		'ウィンドウの初期化
 		Call Me.initializeWindow(Me)

@@ -276,7 +276,7 @@ Partial Public Class PrintDialog
     End Sub
 
     Private Sub SetMulitSystemsSheets(ByRef rpt As ReportObject)
-        Dim boss As New PageNumber("", Nothing)
+        Dim emptyPageNumber As New PageNumber("", Nothing)
 
         rpt.Reports.Clear()
         With msOptions
@@ -336,7 +336,7 @@ Partial Public Class PrintDialog
 
                 If Not isExist Then Continue For 'なにもないページは出力しない
 
-                Dim report As New ReportSheetOf_25(_root, item, _document, boss)
+                Dim report As New ReportSheetOf_25(_root, item, _document, emptyPageNumber)
                 rpt.Reports.Add(report)
 
                 Dim cbox As New CheckBox
@@ -370,7 +370,7 @@ Partial Public Class PrintDialog
         ' Sheets and checkboxes are built only when instrument diagrams are output. New checkboxes
         ' start unchecked.
         If _isOutputInstDiag = True Then
-            Dim boss As New PageNumber("", Nothing)
+            Dim emptyPageNumber As New PageNumber("", Nothing)
             rpt.Reports.Clear()
             With idOptions
                 .SuspendLayout()
@@ -383,7 +383,7 @@ Partial Public Class PrintDialog
 
                 For Each instDiag As InstrumentDiagram In _document.InstDiaglams '第一世代印刷用
                     Dim idx As Integer = _document.InstDiaglams.IndexOf(instDiag)
-                    Dim report As New ReportSheetOf_38(_document, instDiag, Nothing, boss)
+                    Dim report As New ReportSheetOf_38(_document, instDiag, Nothing, emptyPageNumber)
                     rpt.Reports.Add(report)
 
                     Dim cbox As New CheckBox

@@ -88,13 +88,13 @@ Partial Class ProjectQuotationDialog
     Private Sub PipeGrid_ValidateEditt(sender As Object, e As C1.Win.C1FlexGrid.ValidateEditEventArgs) Handles _pipeGrid.ValidateEdit
         Try
             If _pipeGrid.Col = 5 Then
-                Dim amark = GetMarkUp()
+                Dim newMarkup = GetMarkUp()
                 With _pipeGrid.Rows(_pipeGrid.Row)
                     ' Subtotal nodes and rows without a price item in user data are not checked.
                     If Not .IsNode AndAlso _pipeGrid.GetUserData(_pipeGrid.Row, 0) IsNot Nothing Then
-                        Dim currentPrice = GetMarkUp(amark, .Item(4), _pipeGrid.Editor.Text)
-                        Dim college = GetMarkUp(amark, .Item(4), .Item(5))
-                        Dim testtext = Decimal.Add(Decimal.Subtract(Decimal.Parse(_totalTextBox.Text), college), currentPrice)
+                        Dim currentPrice = GetMarkUp(newMarkup, .Item(4), _pipeGrid.Editor.Text)
+                        Dim minusPrice = GetMarkUp(newMarkup, .Item(4), .Item(5))
+                        Dim total = Decimal.Add(Decimal.Subtract(Decimal.Parse(_totalTextBox.Text), minusPrice), currentPrice)
                     End If
                 End With
             End If
@@ -299,12 +299,12 @@ Partial Class ProjectQuotationDialog
     Private Sub RefrigerantGrid_ValidateEditt(sender As Object, e As C1.Win.C1FlexGrid.ValidateEditEventArgs) Handles _refrigerantGrid.ValidateEdit
         Try
             If _refrigerantGrid.Col = 4 Then
-                Dim amark = GetMarkUp()
+                Dim newMarkup = GetMarkUp()
                 With _refrigerantGrid.Rows(_refrigerantGrid.Row)
                     If Not .IsNode AndAlso (_refrigerantGrid.GetUserData(_refrigerantGrid.Row, 1) IsNot Nothing AndAlso .Item(4) IsNot Nothing) Then
-                        Dim currentPrice = GetMarkUp(amark, .Item(3), _refrigerantGrid.Editor.Text)
-                        Dim college = GetMarkUp(amark, .Item(3), .Item(4))
-                        Dim testtext = Decimal.Add(Decimal.Subtract(Decimal.Parse(_totalTextBox.Text), college), currentPrice)
+                        Dim currentPrice = GetMarkUp(newMarkup, .Item(3), _refrigerantGrid.Editor.Text)
+                        Dim minusPrice = GetMarkUp(newMarkup, .Item(3), .Item(4))
+                        Dim total = Decimal.Add(Decimal.Subtract(Decimal.Parse(_totalTextBox.Text), minusPrice), currentPrice)
                     End If
                 End With
             End If

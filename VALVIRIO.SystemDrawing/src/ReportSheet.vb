@@ -1018,10 +1018,10 @@ Public MustInherit Class ReportSheet
             Else
                 ' Without expansion the image is only ever shrunk, anchored at the area's
                 ' top-left; an image that fits is placed at its original size.
-                Dim shingate As Double = Math.Min(width / (outputImage.Width * ratio), height / (outputImage.Height * ratio))
-                If shingate < 1.0 Then
-                    Dim imageW As Double = outputImage.Width * ratio * shingate
-                    Dim imageH As Double = outputImage.Height * ratio * shingate
+                Dim shrinkRatio As Double = Math.Min(width / (outputImage.Width * ratio), height / (outputImage.Height * ratio))
+                If shrinkRatio < 1.0 Then
+                    Dim imageW As Double = outputImage.Width * ratio * shrinkRatio
+                    Dim imageH As Double = outputImage.Height * ratio * shrinkRatio
                     .SetImageByAddress(startRow, startCol, endRow, endCol, outputImage, 0.0, 0.0, imageW, imageH)
                 Else
                     .SetImageByAddress(startRow, startCol, outputImage, 0.0, 0.0, ratio)
