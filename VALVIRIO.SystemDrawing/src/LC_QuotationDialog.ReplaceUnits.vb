@@ -124,7 +124,7 @@ Partial Public Class LC_QuotationDialog
         Dim findIdu As Boolean = (activeTS.IndoorUnits IsNot Nothing AndAlso activeTS.IndoorUnits.Count > 0)
 
         'リモコンを左上に配置
-        Select Case CType(splitType, LCType)
+        Select Case splitType
             Case LCType.Single
                 If findIdu Then
                     masterIdu = activeTS.IndoorUnits.ItemAt(0)

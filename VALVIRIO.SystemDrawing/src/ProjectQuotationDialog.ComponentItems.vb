@@ -248,7 +248,7 @@ Partial Public Class ProjectQuotationDialog
                         End If
 
                         If isSetPanel = True Then
-                            Dim Panel = DirectCast(iuPanel, FixedIndoorUnit_Option)
+                            Dim Panel = iuPanel
                             ' A unit without a chosen ceiling panel is priced with the model's
                             ' default panel.
                             If Panel Is Nothing Then Panel = indoorUnit.Master(False).DefaultPanel

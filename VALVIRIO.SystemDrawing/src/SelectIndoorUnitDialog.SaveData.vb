@@ -18,7 +18,7 @@ Partial Public Class SelectIndoorUnitDialog
         End If
 
         ' CType throws if the active system is not a TubingSystem.
-        Dim tbs As TubingSystem = CType(MyBase._document.ActiveSystem, TubingSystem)
+        Dim tbs As TubingSystem = MyBase._document.ActiveSystem
         tbs.PipingPattern = ptn
 
         'Delete existing OC

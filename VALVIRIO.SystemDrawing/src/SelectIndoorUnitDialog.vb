@@ -183,7 +183,7 @@ Partial Public Class SelectIndoorUnitDialog
                     If ofoutdoor Is Nothing OrElse targetSystem.MainTube Is Nothing Then
                         Continue For
                     End If
-                    Dim startPoint As SdoPoint = DirectCast(DirectCast(targetSystem.MainTube.Shape, SdoShape).Vertexes.Item.First(), SdoPoint)
+                    Dim startPoint As SdoPoint = DirectCast(targetSystem.MainTube.Shape, SdoShape).Vertexes.Item.First()
                     Dim imageName As String = ofoutdoor.ImageViewName(_document.Properties.ShowTopView)
                     Dim sdoImageShape As SdoImageShape = targetSystem.SpgAddSdoImageShape(targetSystem.SdoPage.Shapes, originPoint, imageName, ObjectTypeKeys.室外機, ReservedLayerKeys.FixedOutdoorunit, False)
                     ' Tag and Shape link the shape and the unit both ways. The Shape checks above

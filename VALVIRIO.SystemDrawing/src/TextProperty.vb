@@ -118,7 +118,7 @@ Public Class TextProperty
         Dim CommentFlagStatus As Model.CommentStatusKeys = Model.CommentStatusKeys.Normal
         Dim _frontCommentFlag As Boolean = False
         For Each SdoShapeElection As Belnedex.DrawingObjects.SdoShape In SdoShapeCollectionelection
-            If CBool(TypeOf SdoShapeElection.Tag Is Model.Comment) Then
+            If TypeOf SdoShapeElection.Tag Is Model.Comment Then
                 Dim comment As Model.Comment = CType(SdoShapeElection.Tag, Model.Comment)
                 Dim SdoTxtShapeElection As Belnedex.DrawingObjects.SdoTextShape = CType(SdoShapeElection, Belnedex.DrawingObjects.SdoTextShape)
 
