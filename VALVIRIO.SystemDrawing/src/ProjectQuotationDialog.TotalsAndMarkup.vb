@@ -527,8 +527,7 @@ Partial Public Class ProjectQuotationDialog
         If decimalNum = -1 Then
             Return 0
         Else
-            Dim numericDecimalLen As Integer = text.Substring(decimalNum + 1).Length
-            Return numericDecimalLen
+            Return text.Substring(decimalNum + 1).Length
         End If
     End Function
 
