@@ -246,8 +246,8 @@ JumpOut:
         End If
 
         ' Columns 21 and 22 are hidden when the region is listed with PMVLess set.
-        _iuGrid.Cols(21).Visible = showPmvKitColumns
-        _iuGrid.Cols(22).Visible = showPmvKitColumns
+        _iuGrid.Cols(IuCols.PMVKit).Visible = showPmvKitColumns
+        _iuGrid.Cols(IuCols.PMVKitElevation).Visible = showPmvKitColumns
         _comboIuGrid.Rows(0).Height = 24
         _comboIuGrid.AutoSizeCols()
         _comboIuGrid.AllowResizing = C1.Win.C1FlexGrid.AllowResizingEnum.Both

@@ -104,7 +104,7 @@ Partial Public Class ReportSheetOf_28
             If indoor.IsDxKit = False Then Continue For
 
             ' シート名展開
-            exSheet.SetValue(1001, Me.OffsetRow, 0, Me.TubingSystem.SystemName)
+            exSheet.SetValue(Ckey.System, Me.OffsetRow, 0, Me.TubingSystem.SystemName)
 
             ' Fills _values for this indoor unit. setExSheetValues and DrawDXKit below read
             ' it, so this call must come first.
@@ -139,7 +139,7 @@ Partial Public Class ReportSheetOf_28
             g.Dispose()
 
             If Me.ProcessingMode = OutputMode.Excel Then
-                Me.SetImage(exSheet, 1003, 1004, Me.OffsetRow, bmp, True, 0, 0, 0, 0)
+                Me.SetImage(exSheet, Ckey.ImageStart, Ckey.ImageEnd, Me.OffsetRow, bmp, True, 0, 0, 0, 0)
             Else
                 ' GetTempFileName creates an empty file to reserve a unique name. That file is
                 ' deleted and the PNG is written under the same path. The PNG stays on disk
@@ -210,7 +210,7 @@ Partial Public Class ReportSheetOf_28
     Private Sub setExSheetValues(ByVal exSheet As Belnedex.ExBook.EC.ExSheet)
 
         ' Indoor Model
-        exSheet.SetValue(1002, Me.OffsetRow, 0, _values.ModelName)
+        exSheet.SetValue(Ckey.DxkitModel, Me.OffsetRow, 0, _values.ModelName)
 
         Dim dxIndex As Integer = 0
         Dim xovs As Integer = -1
@@ -218,17 +218,17 @@ Partial Public Class ReportSheetOf_28
         For Each pair As KeyValuePair(Of Integer, DxkitValue) In _values.DxkitList
 
             ' Fitting size, DxControl, DxValve, Elevation
-            exSheet.SetValue(1101, Me.OffsetRow, dxIndex, pair.Value.Size)
-            exSheet.SetValue(1102, Me.OffsetRow, dxIndex, pair.Value.DxControl)
-            exSheet.SetValue(1103, Me.OffsetRow, dxIndex, pair.Value.DxValve)
-            exSheet.SetValue(1104, Me.OffsetRow, dxIndex, pair.Value.Elevation)
+            exSheet.SetValue(Ckey.Size, Me.OffsetRow, dxIndex, pair.Value.Size)
+            exSheet.SetValue(Ckey.DxControl, Me.OffsetRow, dxIndex, pair.Value.DxControl)
+            exSheet.SetValue(Ckey.DxValve, Me.OffsetRow, dxIndex, pair.Value.DxValve)
+            exSheet.SetValue(Ckey.Elevation, Me.OffsetRow, dxIndex, pair.Value.Elevation)
 
             ' Dxkit model
-            exSheet.SetValue(1105, Me.OffsetRow, dxIndex, pair.Value.Name)
+            exSheet.SetValue(Ckey.Name, Me.OffsetRow, dxIndex, pair.Value.Name)
 
             If Me._drawFSmodel Then
                 ' Fixed flow selector model
-                exSheet.SetValue(1105, Me.OffsetRow + 1, dxIndex, pair.Value.FsName)
+                exSheet.SetValue(Ckey.Name, Me.OffsetRow + 1, dxIndex, pair.Value.FsName)
             End If
 
             ' The first kit sits at offset 0, the next at 2, then one column each. Example
@@ -238,7 +238,7 @@ Partial Public Class ReportSheetOf_28
                 dxIndex += 2
             Else
                 If xovs = -1 Then
-                    xovs = exSheet.GetCol(1101) + dxIndex
+                    xovs = exSheet.GetCol(Ckey.Size) + dxIndex
                     xove = xovs
                 Else
                     xove += 1
@@ -251,8 +251,8 @@ Partial Public Class ReportSheetOf_28
         ' The box is drawn only when at least two kits were written; with a single kit xovs
         ' stays -1.
         If xovs >= 0 Then
-            Dim yovs As Integer = exSheet.GetRow(1101)
-            Dim yove As Integer = exSheet.GetRow(1105)
+            Dim yovs As Integer = exSheet.GetRow(Ckey.Size)
+            Dim yove As Integer = exSheet.GetRow(Ckey.Name)
             ' When the flow selector row is filled, the box grows by one row to take in the
             ' row under 1105.
             If Me._drawFSmodel Then
