@@ -358,22 +358,21 @@ Public Class ReportSheetOf_05
 
     Private Sub setHidePriceHeader(ByVal exSheet As ExSheet)
 
-        ' These literal keys equal the Ckey *Price values, e.g. 1003 is OutdoorUnitsPrice. Row
-        ' offset -1 is the row above each price cell, and it is cleared when prices are hidden.
+        ' Row offset -1 is the row above each price cell, and it is cleared when prices are hidden.
         ' CustomItemPrice is not listed because that block gets no rows when prices are hidden.
         If Mode = Modes.Output AndAlso Not IsShowPrice Then
-            exSheet.SetValue(1003, -1, 0, "")
-            exSheet.SetValue(1103, -1, 0, "")
-            exSheet.SetValue(2003, -1, 0, "")
-            exSheet.SetValue(1113, -1, 0, "")
-            exSheet.SetValue(1123, -1, 0, "")
-            exSheet.SetValue(1203, -1, 0, "")
-            exSheet.SetValue(1303, -1, 0, "")
-            exSheet.SetValue(1353, -1, 0, "")
-            exSheet.SetValue(1403, -1, 0, "")
-            exSheet.SetValue(1503, -1, 0, "")
-            exSheet.SetValue(1603, -1, 0, "")
-            exSheet.SetValue(1703, -1, 0, "")
+            exSheet.SetValue(Ckey.OutdoorUnitsPrice, -1, 0, "")
+            exSheet.SetValue(Ckey.IndoorUnitsPrice, -1, 0, "")
+            exSheet.SetValue(Ckey.DXKitItemsPrice, -1, 0, "")
+            exSheet.SetValue(Ckey.VentilatorsPrice, -1, 0, "")
+            exSheet.SetValue(Ckey.ERVControlInterfacesPrice, -1, 0, "")
+            exSheet.SetValue(Ckey.YJointsPrice, -1, 0, "")
+            exSheet.SetValue(Ckey.MultiFlowSelectorsPrice, -1, 0, "")
+            exSheet.SetValue(Ckey.LeakDetectorIFsPrice, -1, 0, "")
+            exSheet.SetValue(Ckey.AccessoriesPrice, -1, 0, "")
+            exSheet.SetValue(Ckey.CentralControlDevicesPrice, -1, 0, "")
+            exSheet.SetValue(Ckey.PipingLengthPrice, -1, 0, "")
+            exSheet.SetValue(Ckey.TotalRefrigerantChargeAmountPrice, -1, 0, "")
         End If
 
     End Sub

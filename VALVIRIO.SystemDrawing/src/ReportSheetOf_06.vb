@@ -224,9 +224,9 @@ Public Class ReportSheetOf_06
         If Me.Mode <> Modes.Output OrElse warn <= 0 Then Return
 
         If Me._isQuotationMode Then
-            ' 1301 is the same code as Ckey.Overall. In quotation mode only the verdict cell is
-            ' blanked and the warning cell is left untouched.
-            exSheet.SetValue(1301, rowOffests(1), 0, "－")
+            ' In quotation mode only the verdict cell is blanked and the warning cell is left
+            ' untouched.
+            exSheet.SetValue(Ckey.Overall, rowOffests(1), 0, "－")
         Else
 
             exSheet.SetValue(Ckey.Warning, rowOffests(0), 0, Me._values.Warning)

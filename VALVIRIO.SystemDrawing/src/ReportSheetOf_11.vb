@@ -97,7 +97,7 @@ Public Class ReportSheetOf_11
         ' PageCnt = 階層数
 
         Dim floorCnt As Integer = MyBase.GetFloorCnt(Nothing)
-        exSheet.SetValue(1000, 0, 0, Me.TitleName)
+        exSheet.SetValue(Ckey.Title, 0, 0, Me.TitleName)
         ' Indirect表示用にシートタイトルをセット
         If SystemDrawing.Model.RootConstants.IsSimpleMode AndAlso MyBase.ProcessingMode = ReportSheet.OutputMode.Excel Then
             exSheet.SetValue(Ckey.Title10001, GetString("D0059F0022"))

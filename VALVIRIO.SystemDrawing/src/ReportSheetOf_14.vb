@@ -247,9 +247,7 @@ Public Class ReportSheetOf_14 : Inherits ReportSheet
                 End If
                 ' image
                 Dim bmp = GetImage(ts, floor)
-                ' 1003 and 1004 are the values of Ckey.ImageStart and Ckey.ImageEnd written as
-                ' literals; keep them in step with the enum.
-                SetImage(exSheet, 1003, 1004, OffsetRow, bmp, False, rowOfsset, 0, 0, 0)
+                SetImage(exSheet, Ckey.ImageStart, Ckey.ImageEnd, OffsetRow, bmp, False, rowOfsset, 0, 0, 0)
                 ' The bitmap comes from GetImage and is disposed here once placed.
                 bmp.Dispose()
 

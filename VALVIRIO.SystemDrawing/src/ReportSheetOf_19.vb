@@ -89,17 +89,17 @@ Public Class ReportSheetOf_19
 
         ' The layout is chosen by the first detail key that has a row in the template, so A wins
         ' over B and so on. If none is present, only the building name is filled.
-        If exSheet.GetRow(101) <> 0 Then 'A型
+        If exSheet.GetRow(Ckey.TypeA) <> 0 Then 'A型
             updateSheetTypeA(exSheet)
-        ElseIf exSheet.GetRow(201) <> 0 Then 'B型
+        ElseIf exSheet.GetRow(Ckey.TypeB) <> 0 Then 'B型
             updateSheetTypeB(exSheet)
-        ElseIf exSheet.GetRow(301) <> 0 Then 'C型
+        ElseIf exSheet.GetRow(Ckey.TypeC) <> 0 Then 'C型
             updateSheetTypeC(exSheet)
-        ElseIf exSheet.GetRow(401) <> 0 Then  'D型
+        ElseIf exSheet.GetRow(Ckey.TypeD) <> 0 Then  'D型
             updateSheetTypeD(exSheet)
-        ElseIf exSheet.GetRow(501) <> 0 Then  'E型
+        ElseIf exSheet.GetRow(Ckey.TypeE) <> 0 Then  'E型
             updateSheetTypeE(exSheet)
-        ElseIf exSheet.GetRow(601) <> 0 Then  'F型
+        ElseIf exSheet.GetRow(Ckey.TypeF) <> 0 Then  'F型
             updateSheetTypeF(exSheet)
         End If
 

@@ -291,8 +291,8 @@ Public Class ReportSheetOf_21
                 Dim Count As Integer
 
                 'SEER/SCOP関係ない場合は消し込む
-                startCol = exSheet.GetCol(122)
-                Count = exSheet.GetCol(131) - startCol + 1
+                startCol = exSheet.GetCol(Ckey.SEER)
+                Count = exSheet.GetCol(Ckey.SCOP) - startCol + 1
                 exSheet.DeleteColumn(startCol, Count)
             End If
             ' Removes the one spare template row left below the last filled row. When no system
