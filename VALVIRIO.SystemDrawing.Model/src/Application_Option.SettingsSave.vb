@@ -34,13 +34,13 @@ Partial Public Class Application_Option
         ' select.
         _productComboBox.Items.Add(GlobalModule.ProductEnum.VRF)
         Dim fixedOUList As IEnumerable(Of FixedOutdoorUnit) =
-                FixedDatas.OutdoorUnits.Where(Function(alias01) alias01.EnableOu(CStr(secondRegion), CStr(cycle), "", ""))
+                FixedDatas.OutdoorUnits.Where(Function(ou) ou.EnableOu(CStr(secondRegion), CStr(cycle), "", ""))
         ' The LC product is offered only if at least one outdoor unit valid for this region and
         ' cycle is an LC unit.
-        If fixedOUList.Where(Function(alias01) alias01.IsLC).Count > 0 Then
+        If fixedOUList.Where(Function(ou) ou.IsLC).Count > 0 Then
             _productComboBox.Items.Add(GlobalModule.ProductEnum.LC)
         End If
-        If fixedOUList.Where(Function(alias01) alias01.IsRAC).Count > 0 Then
+        If fixedOUList.Where(Function(ou) ou.IsRAC).Count > 0 Then
             _productComboBox.Items.Add(GlobalModule.ProductEnum.SingleSplit)
         End If
         '選択されていたプロダクトが設定可能な項目に有れば、それを選択する（登録しなおすと置き換わるため）

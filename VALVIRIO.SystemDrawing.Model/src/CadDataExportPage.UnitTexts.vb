@@ -585,8 +585,8 @@ Partial Public Class CadDataExportPage
             ElseIf TypeOf item Is HeaderJoint Then
                 Return Nothing
             ElseIf TypeOf item Is Tube Then
-                Dim obj1 As ISystemObject = GetInItemFirstFlowSelector(CType(item, ISystemObject))
-                If TypeOf obj1 Is FlowSelector Then Return obj1
+                Dim fs As ISystemObject = GetInItemFirstFlowSelector(CType(item, ISystemObject))
+                If TypeOf fs Is FlowSelector Then Return fs
             End If
         Next
         Return Nothing

@@ -12,7 +12,7 @@ Partial Public Class CentralControl
                                            Optional systemTabTextList As List(Of String) = Nothing) As KeyValuePair(Of String, Object)
 
         'ControllerAddress決定
-        Dim adrsList = srcAdrsList.Where(Function(alias01) TypeOf alias01.UnitObject Is OutdoorUnit AndAlso alias01.IsGroupMember).Select(Function(alias01) New With {.AddressCheck = alias01, .UnitObject = alias01.UnitObject, .OutdoorUnit = CType(alias01.UnitObject, OutdoorUnit), .AddressItem = CType(alias01.UnitObject, OutdoorUnit).Address})
+        Dim adrsList = srcAdrsList.Where(Function(adrsCheck) TypeOf adrsCheck.UnitObject Is OutdoorUnit AndAlso adrsCheck.IsGroupMember).Select(Function(adrsCheck) New With {.AddressCheck = adrsCheck, .UnitObject = adrsCheck.UnitObject, .OutdoorUnit = CType(adrsCheck.UnitObject, OutdoorUnit), .AddressItem = CType(adrsCheck.UnitObject, OutdoorUnit).Address})
 
         Dim targetAdrsList As IEnumerable(Of AddressCheck) = Nothing
         Dim isLcs As Boolean = False
@@ -21,15 +21,15 @@ Partial Public Class CentralControl
         ' With no target system, every group-member outdoor unit is checked; otherwise only those
         ' whose system has the same LC kind as the target.
         If targetSystem Is Nothing Then
-            targetAdrsList = adrsList.Select(Function(alias01) alias01.AddressCheck)
+            targetAdrsList = adrsList.Select(Function(item) item.AddressCheck)
         ElseIf targetSystem.IsLC Then
             isLcs = True
-            Dim lcList = adrsList.Where(Function(alias01) alias01.OutdoorUnit.TubingSystem.IsLC)
+            Dim lcList = adrsList.Where(Function(item) item.OutdoorUnit.TubingSystem.IsLC)
             ' True when every LC member is SplitSingle, and also when there are none, since 0 = 0.
-            isLcSplit = lcList.Count = lcList.Where(Function(alias01) alias01.OutdoorUnit.TubingSystem.LcType = LCType.SplitSingle).Count
-            targetAdrsList = lcList.Select(Function(alias01) alias01.AddressCheck)
+            isLcSplit = lcList.Count = lcList.Where(Function(item) item.OutdoorUnit.TubingSystem.LcType = LCType.SplitSingle).Count
+            targetAdrsList = lcList.Select(Function(item) item.AddressCheck)
         Else
-            targetAdrsList = adrsList.Where(Function(alias01) Not alias01.OutdoorUnit.TubingSystem.IsLC).Select(Function(alias01) alias01.AddressCheck)
+            targetAdrsList = adrsList.Where(Function(item) Not item.OutdoorUnit.TubingSystem.IsLC).Select(Function(item) item.AddressCheck)
         End If
 
         ' One pool, cleared and refilled for each unit category, so addresses in different
@@ -37,7 +37,7 @@ Partial Public Class CentralControl
         Dim adrsSum As New List(Of String)
 
         '他system設定分
-        Dim lastOtherAdrs As IEnumerable(Of String) = srcAdrsList.Where(Function(alias01) TypeOf alias01.UnitObject Is OutdoorUnit AndAlso Not alias01.IsGroupMember).Select(Function(alias01) alias01.Address)
+        Dim lastOtherAdrs As IEnumerable(Of String) = srcAdrsList.Where(Function(adrsCheck) TypeOf adrsCheck.UnitObject Is OutdoorUnit AndAlso Not adrsCheck.IsGroupMember).Select(Function(adrsCheck) adrsCheck.Address)
         If lastOtherAdrs IsNot Nothing Then
             adrsSum.AddRange(lastOtherAdrs)
         End If
@@ -66,14 +66,14 @@ Partial Public Class CentralControl
         Next
 
         'IU address 
-        Dim iuList As IEnumerable(Of AddressCheck) = srcAdrsList.Where(Function(alias01) TypeOf alias01.UnitObject Is IndoorUnit OrElse TypeOf alias01.UnitObject Is LeakDetectorIF).Select(Function(alias01) alias01)
+        Dim iuList As IEnumerable(Of AddressCheck) = srcAdrsList.Where(Function(adrsCheck) TypeOf adrsCheck.UnitObject Is IndoorUnit OrElse TypeOf adrsCheck.UnitObject Is LeakDetectorIF).Select(Function(adrsCheck) adrsCheck)
         '当systemかつ、Lineの設定分
-        targetAdrsList = iuList.Where(Function(alias01) alias01.IsGroupMember)
+        targetAdrsList = iuList.Where(Function(adrsCheck) adrsCheck.IsGroupMember)
         adrsSum.Clear()
 
         ' Indoor units and leak detectors share one pool, so a member of either kind clashes with
         ' a non-member of either kind.
-        Dim lastIuAdrs = iuList.Where(Function(alias01) Not alias01.IsGroupMember).Select(Function(alias01) alias01.Address)
+        Dim lastIuAdrs = iuList.Where(Function(adrsCheck) Not adrsCheck.IsGroupMember).Select(Function(adrsCheck) adrsCheck.Address)
 
         If lastIuAdrs IsNot Nothing Then
             adrsSum.AddRange(lastIuAdrs)
@@ -92,12 +92,12 @@ Partial Public Class CentralControl
         Next
 
         'Ventilator
-        Dim ventilatorList As IEnumerable(Of AddressCheck) = srcAdrsList.Where(Function(alias01) TypeOf alias01.UnitObject Is Ventilator).Select(Function(alias01) alias01)
+        Dim ventilatorList As IEnumerable(Of AddressCheck) = srcAdrsList.Where(Function(adrsCheck) TypeOf adrsCheck.UnitObject Is Ventilator).Select(Function(adrsCheck) adrsCheck)
         '当systemかつ、Lineの設定分
-        targetAdrsList = ventilatorList.Where(Function(alias01) alias01.IsGroupMember)
+        targetAdrsList = ventilatorList.Where(Function(adrsCheck) adrsCheck.IsGroupMember)
         adrsSum.Clear()
 
-        Dim lastVentilatorAddress = ventilatorList.Where(Function(alias01) Not alias01.IsGroupMember).Select(Function(alias01) alias01.Address)
+        Dim lastVentilatorAddress = ventilatorList.Where(Function(adrsCheck) Not adrsCheck.IsGroupMember).Select(Function(adrsCheck) adrsCheck.Address)
 
         If lastVentilatorAddress IsNot Nothing Then
             adrsSum.AddRange(lastVentilatorAddress)
@@ -111,12 +111,12 @@ Partial Public Class CentralControl
         Next
 
         'erv
-        Dim ervList As IEnumerable(Of AddressCheck) = srcAdrsList.Where(Function(alias01) TypeOf alias01.UnitObject Is ERVKit).Select(Function(alias01) alias01)
+        Dim ervList As IEnumerable(Of AddressCheck) = srcAdrsList.Where(Function(adrsCheck) TypeOf adrsCheck.UnitObject Is ERVKit).Select(Function(adrsCheck) adrsCheck)
         '当systemかつ、Lineの設定分
-        targetAdrsList = ervList.Where(Function(alias01) alias01.IsGroupMember)
+        targetAdrsList = ervList.Where(Function(adrsCheck) adrsCheck.IsGroupMember)
         adrsSum.Clear()
 
-        Dim lastERVAddress = ervList.Where(Function(alias01) Not alias01.IsGroupMember).Select(Function(alias01) alias01.Address)
+        Dim lastERVAddress = ervList.Where(Function(adrsCheck) Not adrsCheck.IsGroupMember).Select(Function(adrsCheck) adrsCheck.Address)
 
         If lastERVAddress IsNot Nothing Then
             adrsSum.AddRange(lastERVAddress)

@@ -46,15 +46,15 @@ Partial Public Class CentralControl
                         If Integer.TryParse(itemIden.SystemKey, systemKey) Then
                             ' The match is on the key's string form, so leading zeros or signs
                             ' in SystemKey would not match.
-                            Dim tsTemp As TubingSystem = _thumbnailGroups.TubingSystem.OwnerCollection.Where(Function(alias01) alias01.Key.ToString = itemIden.SystemKey).FirstOrDefault
+                            Dim tsTemp As TubingSystem = _thumbnailGroups.TubingSystem.OwnerCollection.Where(Function(ts) ts.Key.ToString = itemIden.SystemKey).FirstOrDefault
                             If Not tsTemp Is Nothing Then
-                                For Each alias01 As OutdoorUnit In tsTemp.OutdoorUnits
-                                    lstTCC.Add(New KeyValuePair(Of Integer, Object)(lineNo, alias01))
+                                For Each odu As OutdoorUnit In tsTemp.OutdoorUnits
+                                    lstTCC.Add(New KeyValuePair(Of Integer, Object)(lineNo, odu))
                                 Next
                                 For Each idu As IndoorUnit In tsTemp.IndoorUnits
                                     ' An existing entry is only refreshed, so calling this
                                     ' repeatedly does not duplicate units.
-                                    Dim addrCtrl As ControllerAddressItem = ctrlAddr.Where(Function(alias02) alias02.LinkedObject.Equals(idu)).FirstOrDefault
+                                    Dim addrCtrl As ControllerAddressItem = ctrlAddr.Where(Function(item) item.LinkedObject.Equals(idu)).FirstOrDefault
                                     If addrCtrl Is Nothing Then
                                         addControllerAddressItem(ctrlAddr, idu, tsTemp, lineNo, relayAddress)
                                     Else
@@ -68,7 +68,7 @@ Partial Public Class CentralControl
                                 Next
                                 'Add leak detector interface
                                 For Each leakDetector As LeakDetectorIF In tsTemp.LeakDetectorIFs
-                                    Dim addrCtrl As ControllerAddressItem = ctrlAddr.Where(Function(alias02) alias02.LinkedObject.Equals(leakDetector)).FirstOrDefault
+                                    Dim addrCtrl As ControllerAddressItem = ctrlAddr.Where(Function(item) item.LinkedObject.Equals(leakDetector)).FirstOrDefault
                                     If addrCtrl Is Nothing Then
                                         addControllerAddressItemLeakDetectorIF(ctrlAddr, leakDetector, tsTemp, lineNo, relayAddress)
                                     Else

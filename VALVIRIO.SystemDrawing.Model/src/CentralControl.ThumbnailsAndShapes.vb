@@ -419,7 +419,7 @@ Partial Public Class CentralControl
             ' Ventilator systems are picked out from their siblings by the Text "Ventilators"
             ' or "ERV".
             Dim lvItems As IEnumerable(Of TubingSystem) = _
-                Me._instance._thumbnailGroups.TubingSystem.OwnerCollection.Where(Function(alias01) alias01.Text = "Ventilators" OrElse alias01.Text = "ERV")
+                Me._instance._thumbnailGroups.TubingSystem.OwnerCollection.Where(Function(ts) ts.Text = "Ventilators" OrElse ts.Text = "ERV")
 
             For Each lvItem As TubingSystem In lvItems
                 Call lvItem.DrawWiringDecoration(False)
@@ -478,7 +478,7 @@ Partial Public Class CentralControl
 
             'プロジェクトに所属している全グループ線を描画し直す
             Dim lvItems As IEnumerable(Of TubingSystem) = _
-                Me._thumbnailGroups.TubingSystem.OwnerCollection.Where(Function(alias01) alias01.Text = "Ventilators" OrElse alias01.Text = "ERV")
+                Me._thumbnailGroups.TubingSystem.OwnerCollection.Where(Function(ts) ts.Text = "Ventilators" OrElse ts.Text = "ERV")
 
             For Each lvItem As TubingSystem In lvItems
                 Call lvItem.DrawWiringDecoration(False)
@@ -519,7 +519,7 @@ Partial Public Class CentralControl
 
         'プロジェクトに所属している全グループ線を描画し直す
         Dim lvItems As IEnumerable(Of TubingSystem) = _
-            Me._thumbnailGroups.TubingSystem.OwnerCollection.Where(Function(alias01) alias01.Text = "Ventilators" OrElse alias01.Text = "ERV")
+            Me._thumbnailGroups.TubingSystem.OwnerCollection.Where(Function(ts) ts.Text = "Ventilators" OrElse ts.Text = "ERV")
 
         For Each lvItem As TubingSystem In lvItems
             Call lvItem.DrawWiringDecoration(False)
@@ -598,7 +598,7 @@ Partial Public Class CentralControl
 
 
         Dim lvItems As IEnumerable(Of TubingSystem) = _
-            Me._thumbnailGroups.TubingSystem.OwnerCollection.Where(Function(alias01) alias01.Text = "Ventilators" OrElse alias01.Text = "ERV")
+            Me._thumbnailGroups.TubingSystem.OwnerCollection.Where(Function(ts) ts.Text = "Ventilators" OrElse ts.Text = "ERV")
 
 
         For Each lvItem As TubingSystem In lvItems
@@ -652,7 +652,7 @@ Partial Public Class CentralControl
 
                 ' A group that already has controllers decides through CanDropToolBoxItem. An
                 ' empty group accepts the drop.
-                If Me._controllerImages.Where(Function(alias01) alias01.GroupKey = group.Key).Any Then
+                If Me._controllerImages.Where(Function(cci) cci.GroupKey = group.Key).Any Then
                     'システムが追加モードかどうか
                     '切り替えられない場合は
                     okToDrop = Me._controllerImages.CanDropToolBoxItem(sc, group.Key, sdoPoint)

@@ -152,7 +152,7 @@ Partial Public Class CentralControl
         ' decoration, so removed links are not left highlighted.
         Me._thumbnailGroups.TubingSystem.SdoPage.Selection.Clear()
 
-        For Each tubing As TubingSystem In From alias01 In Me._thumbnailGroups.TubingSystem.OwnerCollection Where alias01.Text = "Ventilators" OrElse alias01.Text = "ERV"
+        For Each tubing As TubingSystem In From ts In Me._thumbnailGroups.TubingSystem.OwnerCollection Where ts.Text = "Ventilators" OrElse ts.Text = "ERV"
             tubing.DrawWiringDecoration(False)
         Next
 
@@ -247,7 +247,7 @@ Partial Public Class CentralControl
         End If
         ' Only controllers with no parent are attached to their group. A group that already
         ' has a controller keeps it, so the first root controller found wins.
-        For Each item As CentralControllerImage In From alias01 In Me._controllerImages Where Not alias01.ParentKeys.Any()
+        For Each item As CentralControllerImage In From cci In Me._controllerImages Where Not cci.ParentKeys.Any()
             If Me._thumbnailGroups.Contains(item.GroupKey) Then
                 Dim grp As ThumbnailImageGroup = Me._thumbnailGroups.Item(item.GroupKey)
                 If Not grp.Controllers.Any Then

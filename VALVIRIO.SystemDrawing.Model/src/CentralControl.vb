@@ -248,8 +248,8 @@ Partial Public Class CentralControl
 		Dim ccis = _instance._controllerImages.GetControllers(groupKey)
 
 		' Same choice as in the report: the highest addressed controller in the group.
-		targetCCtrl = ccis.Where(Function(alias01) alias01.GetAddressType(True) <> ControllerTypeKeys.None). _
-			OrderByDescending(Function(alias01) alias01.ImageShape.Pin.Y).FirstOrDefault
+		targetCCtrl = ccis.Where(Function(cci) cci.GetAddressType(True) <> ControllerTypeKeys.None). _
+			OrderByDescending(Function(cci) cci.ImageShape.Pin.Y).FirstOrDefault
 
 		If targetCCtrl IsNot Nothing Then
 			Dim shapeTarget As List(Of SdoImageShape) = New List(Of SdoImageShape)

@@ -28,7 +28,7 @@ Partial Public Class FileProperty
         If usableSysDiv Is Nothing OrElse Not usableSysDiv.Any Then
             Exit Sub
         End If
-        If usableSysDiv.Where(Function(alias01) alias01.IsLC).Any Then
+        If usableSysDiv.Where(Function(unit) unit.IsLC).Any Then
             'LC
             Me._productComboBox.Items.Add(ProductEnum.LC)
         End If
@@ -37,7 +37,7 @@ Partial Public Class FileProperty
         If cont.Region1st = FirstRegionKeys.Japanese Then
             'SingleSplit
         Else
-            If usableSysDiv.Where(Function(alias01) alias01.IsRAC).Any Then
+            If usableSysDiv.Where(Function(unit) unit.IsRAC).Any Then
                 Me._productComboBox.Items.Add(ProductEnum.SingleSplit)
             End If
         End If
@@ -188,7 +188,7 @@ Partial Public Class FileProperty
                           Where usableDiv.SystemModelKey = product
             ' PromodeOnly divisions are offered only when IsSelectCustom is true.
             If Not Me.IsSelectCustom() Then
-                listDiv = listDiv.Where(Function(alias01) Not alias01.PromodeOnly)
+                listDiv = listDiv.Where(Function(usableDiv) Not usableDiv.PromodeOnly)
             End If
             For Each item As FixedSystemDivision In listDiv
                 Dim isUsableAnticorrosion As Boolean = False

@@ -314,7 +314,7 @@ Partial Public Class FileProperty
                             Where uData.TypeEnum <> UnitTypeKeys.CoolOnly AndAlso uData.TypeEnum <> UnitTypeKeys.CoolOnly_with_HighEfficiency
             End If
             If unitsList IsNot Nothing Then
-                existanyFlg = (From alias01 As FixedOutdoorUnit In unitsList Where alias01.IsAntiCorrosion).Any
+                existanyFlg = (From uData As FixedOutdoorUnit In unitsList Where uData.IsAntiCorrosion).Any
             End If
         End If
         ' Step3 Affect ui
@@ -413,9 +413,9 @@ Partial Public Class FileProperty
         If CanSelectHighAmbient() AndAlso _hAmbient = True Then
             Dim HighAmbientFixedODUList As IEnumerable(Of FixedOutdoorUnit) = GetHighAmbientFixedOUList()
             If HighAmbientFixedODUList IsNot Nothing AndAlso HighAmbientFixedODUList.Count > 0 Then
-                Dim DivisionGroupedODU = From alias01 As FixedOutdoorUnit In HighAmbientFixedODUList
-                                                Group By alias01.DivisionKey Into Group
-                Dim ExistOuDivKeyList = (From alias01 In DivisionGroupedODU Select alias01.DivisionKey).OrderBy(Function(DivisionKey) DivisionKey)
+                Dim DivisionGroupedODU = From ou As FixedOutdoorUnit In HighAmbientFixedODUList
+                                                Group By ou.DivisionKey Into Group
+                Dim ExistOuDivKeyList = (From divGroup In DivisionGroupedODU Select divGroup.DivisionKey).OrderBy(Function(DivisionKey) DivisionKey)
                 Dim iuKeyList As New List(Of FixedIndoorUnit)
                 For Each ouDivKey In ExistOuDivKeyList
                     Dim usableUnitDivisionAry = From iu As FixedIndoorUnit In FixedDatas.IndoorUnits

@@ -103,13 +103,13 @@ Partial Public Class OutdoorUnitProperty
             ' Only visible units of this division that support the document's region and cycle
             ' are kept. They are sorted by type, then Order, then Key, and that order becomes
             ' the combo box order.
-            Dim orderedFlag As IEnumerable(Of FixedOutdoorUnit) = (From alias01 In FixedDatas.OutdoorUnits
-                                                                   Where alias01.HideFlag = False AndAlso alias01.DivisionKey = Me._calcTubingSystem.SystemDivision.Key AndAlso
-                                                                       alias01.RegionKeys.Contains(CurrentDocument.Properties.SecondRegion) AndAlso alias01.Cycle.Contains(CurrentDocument.Properties.Cycle)).OrderBy(Function(ord1) ord1.TypeEnum).ThenBy(Function(ord4) ord4.Order).ThenBy(Function(ord5) ord5.Key)
+            Dim orderedFlag As IEnumerable(Of FixedOutdoorUnit) = (From ou In FixedDatas.OutdoorUnits
+                                                                   Where ou.HideFlag = False AndAlso ou.DivisionKey = Me._calcTubingSystem.SystemDivision.Key AndAlso
+                                                                       ou.RegionKeys.Contains(CurrentDocument.Properties.SecondRegion) AndAlso ou.Cycle.Contains(CurrentDocument.Properties.Cycle)).OrderBy(Function(ord1) ord1.TypeEnum).ThenBy(Function(ord4) ord4.Order).ThenBy(Function(ord5) ord5.Key)
 
             If checkCold Then
-                orderedFlag = orderedFlag.Where(Function(alias02) alias02.TypeEnum <> UnitTypeKeys.ColdRegionSpec _
-                                                    Or (alias02.TypeEnum = UnitTypeKeys.ColdRegionSpec AndAlso checkCold = False))
+                orderedFlag = orderedFlag.Where(Function(ou) ou.TypeEnum <> UnitTypeKeys.ColdRegionSpec _
+                                                    Or (ou.TypeEnum = UnitTypeKeys.ColdRegionSpec AndAlso checkCold = False))
             End If
             'ADD 2013/11/14 No2 Usable the cold region spec if only in use type? E
 
@@ -117,12 +117,12 @@ Partial Public Class OutdoorUnitProperty
             If heavyanti Then
                 ' Heavy anti-corrosion takes precedence. Only when it is off does plain
                 ' anti-corrosion filter the list.
-                orderedFlag = From alias01 In orderedFlag
-                              Where (alias01.IsHeavyAntiCorrosion = True)
+                orderedFlag = From ou In orderedFlag
+                              Where (ou.IsHeavyAntiCorrosion = True)
 
             ElseIf anti Then
-                orderedFlag = From alias01 In orderedFlag
-                              Where (alias01.IsAntiCorrosion = True)
+                orderedFlag = From ou In orderedFlag
+                              Where (ou.IsAntiCorrosion = True)
             End If
             'ADD 2012-07-02 S
             For Each ou In orderedFlag

@@ -60,17 +60,17 @@ Partial Public Class TubingSystem
         Dim upstreamType As ObjectTypeKeys = ObjectTypeKeys.None
         Dim downstreamType As ObjectTypeKeys = ObjectTypeKeys.None
 
-        Dim obj1 As Object = Nothing
-        Dim obj2 As Object = Nothing
+        Dim upstreamObj As Object = Nothing
+        Dim downstreamObj As Object = Nothing
 
         Dim pipingDiameterTable As SortedDictionary(Of Integer, FixedPipingBase) = Nothing
         Dim capacity As Decimal = 0
 
-        obj1 = Connection.GetUpperObjectUnitOrAccessory(tb, Nothing)
-        obj2 = Connection.GetDownerObjectUnitOrAccessory(tb, Nothing)
+        upstreamObj = Connection.GetUpperObjectUnitOrAccessory(tb, Nothing)
+        downstreamObj = Connection.GetDownerObjectUnitOrAccessory(tb, Nothing)
 
-        upstreamType = GetObjectType(obj1)
-        downstreamType = GetObjectType(obj2)
+        upstreamType = GetObjectType(upstreamObj)
+        downstreamType = GetObjectType(downstreamObj)
 
         ' A 立ち管 is handled as a 分岐菅 at either end, so the same Cases below apply to it.
         If upstreamType = ObjectTypeKeys.立ち管 Then
@@ -124,7 +124,7 @@ Partial Public Class TubingSystem
 
         ' The last three arguments are read further down. When chkSVasIu_1on1 is True, the tube is
         ' sized as the connection of topIuInvalid, using topIuLength as its length.
-        Call CheckSVconnectIU_1on1(tb, obj1, obj2, downstreamType, chkSVasIu_1on1, topIuInvalid, topIuLength)
+        Call CheckSVconnectIU_1on1(tb, upstreamObj, downstreamObj, downstreamType, chkSVasIu_1on1, topIuInvalid, topIuLength)
 
         Dim sizeDown_SHRMu As Boolean = False
         Dim sizeup_SHRMu As Boolean = False
@@ -143,8 +143,8 @@ Partial Public Class TubingSystem
                 Case tb.IsOuConnect
 
                     pipingDiameterTable = FixedDatas.Piping_OutdoorunitConnects_kW
-                    ' obj1 must be an OutdoorUnit here; CType throws otherwise.
-                    capacity = CType(obj1, OutdoorUnit).Master.CoolCapacity
+                    ' upstreamObj must be an OutdoorUnit here; CType throws otherwise.
+                    capacity = CType(upstreamObj, OutdoorUnit).Master.CoolCapacity
 
                 Case tb.IsMainTube OrElse upstreamType = ObjectTypeKeys.室外機
 
@@ -165,7 +165,7 @@ Partial Public Class TubingSystem
                         ' becomes the unit's CapacityRank and is compared with the rank table's
                         ' CoolCapacity. A match forces a 2-way tube and returns, skipping every
                         ' later rule.
-                        capacity = CType(obj2, IndoorUnit).Master.CapacityRank
+                        capacity = CType(downstreamObj, IndoorUnit).Master.CapacityRank
 
                         For Each pipingData As FixedPiping_IndoorunitConnect In FixedDatas.Piping_IndoorunitConnect_Rank.Values
 
@@ -248,7 +248,7 @@ Partial Public Class TubingSystem
                     ''日本向けR32 VRFの場合のみ実装
                     If GetBuildRegionKey() = FirstRegionKeys.Japanese AndAlso isR32VRF Then
                         '上流がSVかさらにその上流の場合は主管扱い
-                        Dim sv As ShutoffValve = TryCast(obj1, ShutoffValve)
+                        Dim sv As ShutoffValve = TryCast(upstreamObj, ShutoffValve)
                         If Not sv Is Nothing Then
                             If sv.InItems.Count = 1 Then
                                 Dim t As Tube = TryCast(sv.InItems(0), Tube)
@@ -271,7 +271,7 @@ Partial Public Class TubingSystem
 
                 Case downstreamType = ObjectTypeKeys.室内機 OrElse chkSVasIu_1on1
 
-                    Dim Iu As IndoorUnit = TryCast(obj2, IndoorUnit)
+                    Dim Iu As IndoorUnit = TryCast(downstreamObj, IndoorUnit)
                     If chkSVasIu_1on1 Then
                         Iu = topIuInvalid
                     End If
@@ -288,7 +288,7 @@ Partial Public Class TubingSystem
 
                     Dim topFs As Boolean = False
                     Dim fsLength As Decimal = 0
-                    CheckFsToIu_1on1_SHRMu(obj1, obj2, topFs, fsLength)
+                    CheckFsToIu_1on1_SHRMu(upstreamObj, downstreamObj, topFs, fsLength)
                     If Iu.IsDxKit Then
                         Select Case GetBuildRegionKey()
                             Case FirstRegionKeys.NorthAmerica
@@ -337,10 +337,10 @@ Partial Public Class TubingSystem
                                 Dim same As Boolean = False
                                 Dim chkF As Boolean = False
                                 ' chkF is set only for a non-multi FlowSelector whose SeriesKey is
-                                ' 3 or 5. When upstream is 電磁弁, obj1 must be a FlowSelector, as
+                                ' 3 or 5. When upstream is 電磁弁, upstreamObj must be a FlowSelector, as
                                 ' CType throws otherwise.
                                 If upstreamType = ObjectTypeKeys.電磁弁 Then
-                                    Dim fs As FlowSelector = CType(obj1, FlowSelector)
+                                    Dim fs As FlowSelector = CType(upstreamObj, FlowSelector)
                                     If Not fs.Master Is Nothing Then
                                         If Not fs.Master.IsMulti Then
 
@@ -354,7 +354,7 @@ Partial Public Class TubingSystem
                                 ' Reset on every row, so an fsLength override taken at one
                                 ' CheckLength row does not carry over to the next. In the shut-off
                                 ' valve case the length from CheckSVconnectIU_1on1 replaces it.
-                                topTube = Connection.GetTopConnectedTubeLength(obj2, obj1, False, Nothing)
+                                topTube = Connection.GetTopConnectedTubeLength(downstreamObj, upstreamObj, False, Nothing)
 
                                 If chkSVasIu_1on1 Then
                                     topTube = topIuLength

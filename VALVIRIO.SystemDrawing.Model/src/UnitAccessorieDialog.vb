@@ -1290,8 +1290,8 @@ Public Class UnitAccessorieDialog
                 For Each kvp In dic
                     Dim uwo As FixedIndoorUnit_Option = kvp.Value
                     Dim id As Integer = kvp.Key
-                    If uwo.UseWithOptions.Values.Where(Function(alias01)
-                                                           Return alias01.Key = iuo1.Key
+                    If uwo.UseWithOptions.Values.Where(Function(iuO)
+                                                           Return iuO.Key = iuo1.Key
                                                        End Function).Count > 0 Then
                         If defaultCheckState Then
                             Me._accGrid.SetCellCheck(id, GridCol.check, CheckEnum.Checked)

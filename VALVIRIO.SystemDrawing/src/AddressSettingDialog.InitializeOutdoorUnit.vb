@@ -127,8 +127,8 @@ Partial Public Class AddressSettingDialog
 
             ' システム数・室内ユニット取得
             For Each groupUnit In Me._outdoorUnit.TubingSystem.IndoorUnits.GetSystemGroupIndoorUnits(outdoorUnit.SystemGroupKey) _
-                                                                           .OrderBy(Function(alias02) alias02.TubingSystem.Key) _
-                                                                           .ThenBy(Function(alias03) alias03.Order) _
+                                                                           .OrderBy(Function(iu) iu.TubingSystem.Key) _
+                                                                           .ThenBy(Function(iu) iu.Order) _
                                                                            .ToList
                 _List.Add(groupUnit)
             Next
@@ -176,10 +176,10 @@ Partial Public Class AddressSettingDialog
 
             ' Rows are sorted by system tab, system name, group name and order, so the final row
             ' order does not depend on collection order.
-            For Each item In addresses.OrderBy(Function(alias01) Me.GetSystemTabIndex(alias01.TubingSystemName)) _
-                                      .ThenBy(Function(alias02) alias02.TubingSystemName) _
-                                      .ThenBy(Function(alias03) alias03.GetGroupName) _
-                                      .ThenBy(Function(alias04) alias04.Order)
+            For Each item In addresses.OrderBy(Function(address) Me.GetSystemTabIndex(address.TubingSystemName)) _
+                                      .ThenBy(Function(address) address.TubingSystemName) _
+                                      .ThenBy(Function(address) address.GetGroupName) _
+                                      .ThenBy(Function(address) address.Order)
                 AddRow(item)
             Next
 
@@ -233,10 +233,10 @@ Partial Public Class AddressSettingDialog
                 End Select
             Next
 
-            For Each item In addresses.OrderBy(Function(alias01) Me.GetSystemTabIndex(alias01.TubingSystemName)) _
-                                      .ThenBy(Function(alias02) alias02.TubingSystemName) _
-                                      .ThenBy(Function(alias03) alias03.GetGroupName) _
-                                      .ThenBy(Function(alias04) alias04.Order)
+            For Each item In addresses.OrderBy(Function(address) Me.GetSystemTabIndex(address.TubingSystemName)) _
+                                      .ThenBy(Function(address) address.TubingSystemName) _
+                                      .ThenBy(Function(address) address.GetGroupName) _
+                                      .ThenBy(Function(address) address.Order)
                 AddRow(item)
             Next
 

@@ -28,7 +28,7 @@ Partial Public Class MainWindow
             Dim Groups = CentralControl.GetThumbnailGroups()
             '該当化判定
             If GroupKey > -1 AndAlso Groups IsNot Nothing Then
-                Dim ThumbnailList = Groups(GroupKey).Items.Where(Function(alias01) alias01.SystemKey = _activeSystem.Key.ToString).ToList
+                Dim ThumbnailList = Groups(GroupKey).Items.Where(Function(thumbnail) thumbnail.SystemKey = _activeSystem.Key.ToString).ToList
                 ' When other systems share this thumbnail group, only this system's thumbnail is
                 ' reset, so the group's controllers stay in place for the others.
                 If ThumbnailList IsNot Nothing AndAlso ThumbnailList.First.Group.Items.Count > 1 Then
@@ -37,13 +37,13 @@ Partial Public Class MainWindow
 
                     ' Controllers left of the area have their TCC links removed and controllers
                     ' right of it have their lines unset, each taken top to bottom by pin Y.
-                    Dim leftControllers = (From alias01 As CentralControllerImage In CC.ControllerImages Where alias01.ImageShape.Pin.X < CC.AreaRect.X).ToList
-                    For Each c As CentralControllerImage In From alias01 In leftControllers Order By alias01.ImageShape.Pin.Y
+                    Dim leftControllers = (From cci As CentralControllerImage In CC.ControllerImages Where cci.ImageShape.Pin.X < CC.AreaRect.X).ToList
+                    For Each c As CentralControllerImage In From cci In leftControllers Order By cci.ImageShape.Pin.Y
                         CC.ControllerImages.RemoveThisTCCLinkFromSmartCompliantManagers(c.GroupKey, Groups, c)
                     Next
 
-                    Dim rightControllers = (From alias01 As CentralControllerImage In CC.ControllerImages Where alias01.ImageShape.Pin.X > CC.AreaRect.Right).ToList
-                    For Each c As CentralControllerImage In From alias01 In rightControllers Order By alias01.ImageShape.Pin.Y
+                    Dim rightControllers = (From cci As CentralControllerImage In CC.ControllerImages Where cci.ImageShape.Pin.X > CC.AreaRect.Right).ToList
+                    For Each c As CentralControllerImage In From cci In rightControllers Order By cci.ImageShape.Pin.Y
                         CC.ControllerImages.LineUnSetting(c.Key)
                     Next
                     ' The group's controllers are removed only when this system was the group's

@@ -167,7 +167,7 @@ Partial Public Class MainWindow
         ' Only comments whose shape carries a tag and whose status is listed here survive the
         ' copy. The "To" ranges depend on the numeric order of CommentStatusKeys, so reordering
         ' that enum changes which comments are kept.
-        For Each cmt As Comment In DuplicateSystem.Comments.Where(Function(alias01) alias01.Shape.Tag IsNot Nothing)
+        For Each cmt As Comment In DuplicateSystem.Comments.Where(Function(comment) comment.Shape.Tag IsNot Nothing)
             Select Case cmt.Status
                 Case CommentStatusKeys.Normal,
                     CommentStatusKeys.AutoPipeSize To CommentStatusKeys.ManualHeaderJointName,

@@ -797,7 +797,7 @@ Partial Public Class MainWindow
         With _activeSystem
             If _activeSystem.IsRAC Then
                 ' On RAC, dummy indoor units are not counted.
-                iuCount = _activeSystem.IndoorUnits.Where(Function(alias01) alias01.isDummy = False).Count
+                iuCount = _activeSystem.IndoorUnits.Where(Function(iu) iu.isDummy = False).Count
             Else
                 iuCount = .IndoorUnits.Count
             End If

@@ -373,7 +373,7 @@ Partial Public Class MainWindow
 
         ' For fixed tabs, Text is the literal key the code matches on, and the caption the
         ' user sees is taken from DisplayText.
-        For Each ts In (From alias01 In _activeDocument.TubingSystems Where alias01.IsFixedTab)
+        For Each ts In (From system In _activeDocument.TubingSystems Where system.IsFixedTab)
             Select Case ts.Text
                 Case "Central Controls", "3D View", "Ventilators", "ERV"
                     ts.TabPage.Text = ts.DisplayText

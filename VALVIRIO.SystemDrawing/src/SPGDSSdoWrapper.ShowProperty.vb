@@ -789,7 +789,7 @@ Partial Public Class SPGDSSdoWrapper
             AfterEditProcedure(False)
             'ワイヤー表示
             Dim allSystems As TubingSystems = _activeSystem.Document.TubingSystems
-            For Each wiringSystem2 As TubingSystem In allSystems.Where(Function(alias01 As TubingSystem) alias01.Text = "Ventilators" OrElse alias01.Text = "ERV")
+            For Each wiringSystem2 As TubingSystem In allSystems.Where(Function(ts As TubingSystem) ts.Text = "Ventilators" OrElse ts.Text = "ERV")
                 wiringSystem2.DrawWiringDecoration(False)
             Next
             'UC制御配線

@@ -1687,19 +1687,19 @@ Public Class SelectDesignSystemDialog
                     ' anti-corrosion variant; otherwise only the other units are.
                     If _coolOnlyCheckBox.Checked Then
                         If _coolOnlyCheckBox.Checked Then
-                            res = odus.Where(Function(alias01 As FixedOutdoorUnit) unitKeys.Contains(alias01.TypeEnum))
+                            res = odus.Where(Function(ou As FixedOutdoorUnit) unitKeys.Contains(ou.TypeEnum))
                         Else
                             res = odus
                         End If
                     Else
-                        res = odus.Where(Function(alias01 As FixedOutdoorUnit) Not (unitKeys.Contains(alias01.TypeEnum)))
+                        res = odus.Where(Function(ou As FixedOutdoorUnit) Not (unitKeys.Contains(ou.TypeEnum)))
 
                     End If
 
                     If res IsNot Nothing Then
                         'anti corrosion
-                        chkEnable = res.Where(Function(alias01 As FixedOutdoorUnit) _
-                                            alias01.IsAntiCorrosion).Count > 0
+                        chkEnable = res.Where(Function(ou As FixedOutdoorUnit) _
+                                            ou.IsAntiCorrosion).Count > 0
                     End If
 
                 End If
