@@ -204,7 +204,7 @@ Public Enum ObjectTypeKeys
     コントロールボックス
     ドレン
 
-    ' Names that the print-item editor, the instrument-diagram tool and the drag code of 009 compare with.
+    ' Names that the print-item editor, the instrument-diagram tool and the drag code of VALVIRIO.SystemDrawing compare with.
     Arc
     Area
     Arrow
