@@ -19,43 +19,40 @@ namespace Belnedex.Win.Drawing {
             }
             else {
                 ObjectId currentViewportTableRecordId;
-                int num = 0;
                 ObjectId currentSpaceId = database.CurrentSpaceId;
                 // Paper space: the active viewport belongs to the layout of the current space
                 // block, so the block record is opened first and disposed in the finally block.
-                BlockTableRecord objOpenState = (BlockTableRecord)currentSpaceId.GetObject((OpenMode)num);
+                BlockTableRecord spaceRecord = (BlockTableRecord)currentSpaceId.GetObject(OpenMode.ForRead);
                 try {
-                    currentSpaceId = objOpenState.LayoutId;
-                    using (Teigha.DatabaseServices.Layout layout = (Teigha.DatabaseServices.Layout)currentSpaceId.GetObject((OpenMode)num)) {
+                    currentSpaceId = spaceRecord.LayoutId;
+                    using (Teigha.DatabaseServices.Layout layout = (Teigha.DatabaseServices.Layout)currentSpaceId.GetObject(OpenMode.ForRead)) {
                         currentSpaceId = layout.CurrentViewportId;
                     }
                     currentViewportTableRecordId = currentSpaceId;
                 } finally {
-                    if ((object)objOpenState != null)
-                        objOpenState.Dispose();
+                    if ((object)spaceRecord != null)
+                        spaceRecord.Dispose();
                 }
                 return currentViewportTableRecordId;
             }
         }
         public static void PreparePlotstyles(Database database, ContextForDbDatabase ctx) {
-            BlockTableRecord objOpenState1 = (BlockTableRecord)database.CurrentSpaceId.GetObject((OpenMode)0);
+            BlockTableRecord spaceRecord = (BlockTableRecord)database.CurrentSpaceId.GetObject(OpenMode.ForRead);
             try {
-                using (Teigha.DatabaseServices.Layout objOpenState2 = (Teigha.DatabaseServices.Layout)objOpenState1.LayoutId.GetObject((OpenMode)0)) {
+                using (Teigha.DatabaseServices.Layout layout = (Teigha.DatabaseServices.Layout)spaceRecord.LayoutId.GetObject(OpenMode.ForRead)) {
                     // Plot styles apply only when the layout enables them for the current mode:
                     // plotting uses PlotPlotStyles, screen display uses ShowPlotStyles.
-                    if (ctx.IsPlotGeneration ? ((PlotSettings)objOpenState2).PlotPlotStyles : ((PlotSettings)objOpenState2).ShowPlotStyles) {
-                        string currentStyleSheet = ((PlotSettings)objOpenState2).CurrentStyleSheet;
+                    if (ctx.IsPlotGeneration ? layout.PlotPlotStyles : layout.ShowPlotStyles) {
+                        string currentStyleSheet = layout.CurrentStyleSheet;
                         // An empty style sheet name means none is assigned, so nothing is loaded.
                         if (currentStyleSheet.Length > 0) {
                             HostAppServ current = (HostAppServ)HostApplicationServices.Current;
-                            Database database1 = database;
-                            int num = (int)0;
-                            string path = current.FindFile(currentStyleSheet, database1, (FindFileHint)num);
+                            string path = current.FindFile(currentStyleSheet, database, FindFileHint.Default);
                             // An empty path means the style sheet file was not found, and the
                             // table is left unloaded.
                             if (path.Length > 0) {
                                 using (FileStreamBuf fileStreamBuf = new FileStreamBuf(path)) {
-                                    ctx.LoadPlotStyleTable((StreamBuf)fileStreamBuf);
+                                    ctx.LoadPlotStyleTable(fileStreamBuf);
                                 }
                             }
                         }
@@ -63,8 +60,8 @@ namespace Belnedex.Win.Drawing {
                 }
             }
             finally {
-                if ((object)objOpenState1 != null)
-                    objOpenState1.Dispose();
+                if ((object)spaceRecord != null)
+                    spaceRecord.Dispose();
             }
         }
         /// <summary>
@@ -76,8 +73,8 @@ namespace Belnedex.Win.Drawing {
             if (!database.TileMode) {
                 // The viewport is opened for write, as AbstractViewportData is given the opened
                 // object.
-                using (DBObject dbObject = GetActiveViewportId(database).GetObject((OpenMode)1)) {
-                    AbstractViewportData abstractViewportData = new AbstractViewportData((RXObject)dbObject);
+                using (DBObject dbObject = GetActiveViewportId(database).GetObject(OpenMode.ForWrite)) {
+                    AbstractViewportData abstractViewportData = new AbstractViewportData(dbObject);
                     if ((DisposableWrapper)null != (DisposableWrapper)abstractViewportData) {
                         View gsView = abstractViewportData.GsView;
                         if ((DisposableWrapper)null != (DisposableWrapper)gsView)

@@ -124,21 +124,21 @@ System.Security.Permissions.SecurityAction.Demand)> _
         TryFolderDelete(dir_sub, True)
 
         Dim baseRegKey = Registry.LocalMachine
-        Dim rr As New List(Of RegionRegPath)
-        rr.Add(New RegionRegPath(AppDeclare.Brands.Solvimex, AppDeclare.FirstRegions.Europe))
-        rr.Add(New RegionRegPath(AppDeclare.Brands.Solvimex, AppDeclare.FirstRegions.Japan))
-        rr.Add(New RegionRegPath(AppDeclare.Brands.Solvimex, AppDeclare.FirstRegions.MiddleEast))
-        rr.Add(New RegionRegPath(AppDeclare.Brands.Solvimex, AppDeclare.FirstRegions.Russia))
-        rr.Add(New RegionRegPath(AppDeclare.Brands.Solvimex, AppDeclare.FirstRegions.SEAsia))
-        rr.Add(New RegionRegPath(AppDeclare.Brands.Solvimex, AppDeclare.FirstRegions.UK))
-        rr.Add(New RegionRegPath(AppDeclare.Brands.Solvimex, AppDeclare.FirstRegions.USA))
-        rr.Add(New RegionRegPath(AppDeclare.Brands.Carrier, AppDeclare.FirstRegions.Japan))
-        rr.Add(New RegionRegPath(AppDeclare.Brands.Carrier, AppDeclare.FirstRegions.UK))
+        Dim regionPaths As New List(Of RegionRegPath)
+        regionPaths.Add(New RegionRegPath(AppDeclare.Brands.Solvimex, AppDeclare.FirstRegions.Europe))
+        regionPaths.Add(New RegionRegPath(AppDeclare.Brands.Solvimex, AppDeclare.FirstRegions.Japan))
+        regionPaths.Add(New RegionRegPath(AppDeclare.Brands.Solvimex, AppDeclare.FirstRegions.MiddleEast))
+        regionPaths.Add(New RegionRegPath(AppDeclare.Brands.Solvimex, AppDeclare.FirstRegions.Russia))
+        regionPaths.Add(New RegionRegPath(AppDeclare.Brands.Solvimex, AppDeclare.FirstRegions.SEAsia))
+        regionPaths.Add(New RegionRegPath(AppDeclare.Brands.Solvimex, AppDeclare.FirstRegions.UK))
+        regionPaths.Add(New RegionRegPath(AppDeclare.Brands.Solvimex, AppDeclare.FirstRegions.USA))
+        regionPaths.Add(New RegionRegPath(AppDeclare.Brands.Carrier, AppDeclare.FirstRegions.Japan))
+        regionPaths.Add(New RegionRegPath(AppDeclare.Brands.Carrier, AppDeclare.FirstRegions.UK))
 
         Dim dataExists As Boolean = False
         ' The loop stops at the first non-empty InstallFolder, because one registered edition
         ' is enough to keep the shared data.
-        For Each rPath In rr
+        For Each rPath In regionPaths
             Dim doCheck As Boolean = True
             ' The Solvimex Japan entry is listed but never checked, so its registration alone
             ' never keeps the shared Pictures folder and dataType.txt.
@@ -161,7 +161,7 @@ System.Security.Permissions.SecurityAction.Demand)> _
         ' non-empty InstallFolder.
         If Not dataExists Then
             ' UserdataDir\Picturesを削除
-            Dim path = System.IO.Path.Combine(_AppDeclare.UserDataDirectory.ToString, "Pictures")
+            Dim path = System.IO.Path.Combine(_AppDeclare.UserDataDirectory.ToString, PictureDir)
             TryFolderDelete(path, True)
 
             Dim filePath = System.IO.Path.Combine(_AppDeclare.UserDataDirectory.ToString, "dataType.txt")
@@ -317,8 +317,7 @@ Friend Module InstallTools
             If Not regKey Is Nothing Then
                 ' DirectCast throws for a non-string value such as a DWORD. The Catch below
                 ' then leaves res at defaultValue.
-                Dim s As String = DirectCast(regKey.GetValue(valueName, defaultValue), String)
-                res = s
+                res = DirectCast(regKey.GetValue(valueName, defaultValue), String)
             End If
         Catch ex As Exception
         End Try

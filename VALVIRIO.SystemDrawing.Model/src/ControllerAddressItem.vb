@@ -19,9 +19,7 @@ Public Class ControllerAddressItems
     End Sub
 
     Protected Overrides Function CreateItem(key As Integer) As Object
-        Dim item As ControllerAddressItem = New ControllerAddressItem(Me, key)
-
-        Return item
+        Return New ControllerAddressItem(Me, key)
     End Function
 
     Private _linkedObject As Object = Nothing
@@ -137,8 +135,7 @@ Public Class ControllerAddressItem
     Private _OutdoorUnitSystemName As String = ""
     Public Property OutdoorUnitSystemName() As String
         Get
-            Dim str As String = _OutdoorUnitSystemName
-            Return str
+            Return _OutdoorUnitSystemName
         End Get
         Set(value As String)
             _OutdoorUnitSystemName = value
@@ -170,8 +167,7 @@ Public Class ControllerAddressItem
     Private _ParentIndoorUnitNumber As String = ""
     Public Property ParentIndoorUnitNumber() As String
         Get
-            Dim str As String = _ParentIndoorUnitNumber
-            Return str
+            Return _ParentIndoorUnitNumber
         End Get
         Set(value As String)
             _ParentIndoorUnitNumber = value
@@ -181,8 +177,7 @@ Public Class ControllerAddressItem
     Private _GroupAddress As String = ""
     Public Property GroupAddress() As String
         Get
-            Dim str As String = _GroupAddress
-            Return str
+            Return _GroupAddress
         End Get
         Set(value As String)
             _GroupAddress = value
@@ -192,8 +187,7 @@ Public Class ControllerAddressItem
     Private _SystemAddress As String = ""
     Public Property SystemAddress() As String
         Get
-            Dim str As String = _SystemAddress
-            Return str
+            Return _SystemAddress
         End Get
         Set(value As String)
             _SystemAddress = value
@@ -203,8 +197,7 @@ Public Class ControllerAddressItem
     Private _IndoorUnitAddress As String = ""
     Public Property IndoorUnitAddress() As String
         Get
-            Dim str As String = _IndoorUnitAddress
-            Return str
+            Return _IndoorUnitAddress
         End Get
         Set(value As String)
             _IndoorUnitAddress = value
@@ -214,8 +207,7 @@ Public Class ControllerAddressItem
     Private _CentralizationAddress As String = ""
     Public Property CentralizationAddress() As String
         Get
-            Dim str As String = _CentralizationAddress
-            Return str
+            Return _CentralizationAddress
         End Get
         Set(value As String)
             _CentralizationAddress = value
@@ -225,8 +217,7 @@ Public Class ControllerAddressItem
     Private _SystemName As String = ""
     Public Property SystemName() As String
         Get
-            Dim str As String = _SystemName
-            Return str
+            Return _SystemName
         End Get
         Set(value As String)
             _SystemName = value
@@ -236,8 +227,7 @@ Public Class ControllerAddressItem
     Private _TenantName As String = ""
     Public Property TenantName() As String
         Get
-            Dim str As String = _TenantName
-            Return str
+            Return _TenantName
         End Get
         Set(value As String)
             _TenantName = value
@@ -247,8 +237,7 @@ Public Class ControllerAddressItem
     Private _OutdoorUnitName As String = ""
     Public Property OutdoorUnitName() As String
         Get
-            Dim str As String = _OutdoorUnitName
-            Return str
+            Return _OutdoorUnitName
         End Get
         Set(value As String)
             _OutdoorUnitName = value
@@ -285,8 +274,7 @@ Public Class ControllerAddressItem
     Private _LINE_No As String = ""
     Public Property LINE_No() As String
         Get
-            Dim str As String = _LINE_No
-            Return str
+            Return _LINE_No
         End Get
         Set(value As String)
             _LINE_No = value
@@ -296,8 +284,7 @@ Public Class ControllerAddressItem
     Private _RelayInterfaceAddress As String = ""
     Public Property RelayInterfaceAddress() As String
         Get
-            Dim str As String = _RelayInterfaceAddress
-            Return str
+            Return _RelayInterfaceAddress
         End Get
         Set(value As String)
             _RelayInterfaceAddress = value
@@ -784,9 +771,7 @@ Public Class ControlWires
     End Sub
 
     Protected Overrides Function CreateItem(key As Integer) As Object
-        Dim item As ControlWire = New ControlWire(Me, key)
-
-        Return item
+        Return New ControlWire(Me, key)
     End Function
 
     ''' <summary>
