@@ -424,11 +424,11 @@ namespace Belnedex.ExBook.EC
                 // it down, so the copy reads the rows that moved below the insertion.
                 if (sourceRowIndex >= destRowIndex)
                 {
-                    // 貼り付け元範囲：挿入する行の１行下（sourceRowCount行コピー）
-                    xlBook.Pos(0, destRowIndex + sourceRowCount + 1, this._pageCols - 1, destRowIndex + sourceRowCount + 1 + sourceRowCount).Copy();
+                    // 貼り付け元範囲：挿入行数分下へずれた元の行（sourceRowCount行コピー）
+                    xlBook.Pos(0, sourceRowIndex + sourceRowCount, this._pageCols - 1, sourceRowIndex + sourceRowCount + sourceRowCount - 1).Copy();
 
                     // 挿入要求行から
-                    xlBook.Pos(0, destRowIndex, this._pageCols - 1, destRowIndex + sourceRowCount).Paste();
+                    xlBook.Pos(0, destRowIndex, this._pageCols - 1, destRowIndex + sourceRowCount - 1).Paste();
                 }
                 else
                 {
@@ -449,8 +449,8 @@ namespace Belnedex.ExBook.EC
             // 行高さをコピー
             for (int r = 0; r < sourceRowCount; r++)
             {
-                // コピー元の行高取得
-                double RowHight = XlBook.Pos(0, sourceRowIndex + r).RowHeight;
+                // コピー元の行高取得（挿入でずれた元の行から）
+                double RowHight = XlBook.Pos(0, sourceRowIndex + r + (isInsert && sourceRowIndex >= destRowIndex ? sourceRowCount : 0)).RowHeight;
 
                 // コピー先の行へ適用
                 XlBook.Pos(0, destRowIndex + r).RowHeight = RowHight;

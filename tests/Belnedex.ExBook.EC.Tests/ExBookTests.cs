@@ -1,6 +1,7 @@
 using System;
 using System.Drawing;
 using System.IO;
+using System.Linq;
 using Belnedex.ExBook.EC;
 using OfficeOpenXml;
 using OfficeOpenXml.Style;
@@ -149,6 +150,10 @@ namespace Belnedex.ExBook.EC.Tests
             Assert.Equal("r0", s.GetValueByAddress(2, 0));
             Assert.Equal("r2", s.GetValueByAddress(3, 0));
             Assert.Equal(25, s.Cell(2, 0).RowHeight);
+            // The source below the target: the insertion moves it down one row, and that row is pasted, with its height.
+            s.CopyRow(2, 1, 1, true);
+            Assert.Equal(new[] { "r0", "r0", "r1", "r0", "r2" }, new[] { 0, 1, 2, 3, 4 }.Select(r => (string)s.GetValueByAddress(r, 0)).ToArray());
+            Assert.Equal(25, s.Cell(1, 0).RowHeight);
             s.InsertColumn(0, 2);
             Assert.Equal("r0", s.GetValueByAddress(0, 2));
             s.DeleteColumn(0, 1);
