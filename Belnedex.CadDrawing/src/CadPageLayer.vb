@@ -116,9 +116,9 @@ Public Class CadPageLayer
                     End If
                     ' The colour is rewritten on every Update, even when it has not changed.
                     If ColorIndex >= 0 Then
-                        layer.Color = Teigha.Colors.Color.FromColorIndex(ColorMethod.None, CShort(ColorIndex))
+                        layer.Color = Teigha.Colors.Color.FromColorIndex(ColorMethod.ByAci, CShort(ColorIndex))
                     ElseIf Color.IsEmpty Then
-                        layer.Color = Teigha.Colors.Color.FromColorIndex(ColorMethod.None, ColorIndexes.BlackOrWhite)
+                        layer.Color = Teigha.Colors.Color.FromColorIndex(ColorMethod.ByAci, ColorIndexes.BlackOrWhite)
                     Else
                         layer.Color = Teigha.Colors.Color.FromColor(Color)
                     End If
