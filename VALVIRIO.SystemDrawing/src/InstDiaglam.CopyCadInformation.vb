@@ -87,7 +87,7 @@ Partial Public Class InstDiaglam
             Else
                 ' The floor start is the first outdoor unit if it sits on this floor, otherwise
                 ' the chosen riser.
-                If ts.OutdoorUnits.First.FloorKey = flr.Key Then
+                If ts.OutdoorUnits.Any AndAlso ts.OutdoorUnits.First.FloorKey = flr.Key Then
                     Dim point As New SdoFunctionPoint(SdoFunctionPointTypes.LocationPoint, ts.OutdoorUnits.First.Shape.Pin)
                     fPoints.Add(point)
                 Else
