@@ -536,7 +536,7 @@ Partial Public Class MainWindow
         ' processing it.
         For Each shape As SdoShape In Me._sdoWrapper.ActivePage.Selection
 
-            Dim riser As Riser = CType(shape.Tag, Riser)
+            Dim riser As Riser = TryCast(shape.Tag, Riser)
             Dim objectType As ObjectTypeKeys = GlobalModule.GetObjectType(shape.Tag)
 
             If objectType = ObjectTypeKeys.立ち管 Then
