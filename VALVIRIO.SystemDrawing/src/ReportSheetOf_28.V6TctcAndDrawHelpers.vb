@@ -61,23 +61,23 @@ Partial Public Class ReportSheetOf_28
         drawPipeInfo(g, pipe, p.TCTC6_GasInfoBrToBrPs(3).X, p.TCTC6_GasInfoBrToBrPs(3).Y)
 
         ' LIQUID Br to Br FIXED
-        pipe = _values.TCCPipes.TCTC6_Br_to_Br_gas(0)
+        pipe = _values.TCCPipes.TCTC6_Br_to_Br_liq(0)
         g.DrawLines(getTccLiqPen(pipe.Length), New Point() {New Point(p.TCTC6_BrPs(0).X, p.TCTC6_BrPs(0).Y - _ds.BrOffsetY + p.TCTC6_LiqOffsetY), _
                                                        New Point(p.TCTC6_BrPs(1).X, p.TCTC6_BrPs(1).Y + p.TCTC6_LiqOffsetY)})
         drawFarHzPipeInfo(g, pipe, p.TCTC6_LiqInfoBrToBrPs(0).X, p.TCTC6_LiqInfoBrToBrPs(0).Y)
-        pipe = _values.TCCPipes.TCTC6_Br_to_Br_gas(1)
+        pipe = _values.TCCPipes.TCTC6_Br_to_Br_liq(1)
         g.DrawLines(getTccLiqPen(pipe.Length), New Point() {New Point(p.TCTC6_BrPs(1).X, p.TCTC6_BrPs(1).Y - _ds.BrOffsetY + p.TCTC6_LiqOffsetY), _
                                                        New Point(p.TCTC6_BrPs(2).X, p.TCTC6_BrPs(2).Y + p.TCTC6_LiqOffsetY)})
         drawFarHzPipeInfo(g, pipe, p.TCTC6_LiqInfoBrToBrPs(1).X, p.TCTC6_LiqInfoBrToBrPs(1).Y)
 
         ' LIQUID Br to Br DOWN pipes
-        pipe = _values.TCCPipes.TCTC6_Br_to_Br_gas(2)
+        pipe = _values.TCCPipes.TCTC6_Br_to_Br_liq(2)
         g.DrawLines(getTccLiqPen(pipe.Length), New Point() {New Point(p.TCTC6_BrPs(0).X, p.TCTC6_BrPs(0).Y + _ds.BrOffsetY + p.TCTC6_LiqOffsetY), _
                                                        New Point(p.TCTC6_BrPs(0).X + p.TCTC6_LiqBrToBrElboXs(0), p.TCTC6_BrPs(0).Y + _ds.BrOffsetY + p.TCTC6_LiqOffsetY), _
                                                        New Point(p.TCTC6_BrPs(0).X + p.TCTC6_LiqBrToBrElboXs(0), p.TCTC6_BrPs(3).Y + p.TCTC6_LiqOffsetY), _
                                                        New Point(p.TCTC6_BrPs(3).X, p.TCTC6_BrPs(3).Y + p.TCTC6_LiqOffsetY)})
         drawFarPipeInfo(g, pipe, p.TCTC6_LiqInfoBrToBrPs(2).X, p.TCTC6_LiqInfoBrToBrPs(2).Y)
-        pipe = _values.TCCPipes.TCTC6_Br_to_Br_gas(3)
+        pipe = _values.TCCPipes.TCTC6_Br_to_Br_liq(3)
         g.DrawLines(getTccLiqPen(pipe.Length), New Point() {New Point(p.TCTC6_BrPs(1).X, p.TCTC6_BrPs(1).Y + _ds.BrOffsetY + p.TCTC6_LiqOffsetY), _
                                                        New Point(p.TCTC6_BrPs(1).X + p.TCTC6_LiqBrToBrElboXs(1), p.TCTC6_BrPs(1).Y + _ds.BrOffsetY + p.TCTC6_LiqOffsetY), _
                                                        New Point(p.TCTC6_BrPs(1).X + p.TCTC6_LiqBrToBrElboXs(1), p.TCTC6_BrPs(4).Y + p.TCTC6_LiqOffsetY), _
