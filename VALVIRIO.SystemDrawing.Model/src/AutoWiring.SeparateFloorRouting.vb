@@ -258,8 +258,10 @@ Partial Public Class AutoWiring
             ' 100, 80 and 60 with minY 60 give a count of 2, which is even and not zero, so the
             ' route starts at the rightmost shape. A count of 0 or 1 starts at the leftmost one.
             If lineFloorCount Mod 2 = 0 Then
+                ' A count of 0 leaves endTargetList empty (every whole-number row is the one left out),
+                ' so the first shape comes from the whole floor, here and in the branches below.
                 If lineFloorCount = 0 Then
-                    autoWiringFirstRoot = (From item In endTargetList Order By item.Pin.X Ascending).First
+                    autoWiringFirstRoot = (From item In currentFloorList Order By item.Pin.X Ascending).First
                     isLastToEnd = False
                     Me.autoWiringRootGoToIn = True
                 Else
@@ -292,7 +294,7 @@ Partial Public Class AutoWiring
                 Dim endTargetList As IEnumerable(Of SdoShape) = drawTargetListForFloor
                 If isFirstStartLeft Then
                     If lineFloorCount = 0 Then
-                        autoWiringFirstRoot = endTargetList.OrderBy(Function(item) item.Pin.X).First
+                        autoWiringFirstRoot = currentFloorList.OrderBy(Function(item) item.Pin.X).First
                         isLastToEnd = False
                         Me.autoWiringRootGoToIn = True
                     Else
@@ -311,7 +313,7 @@ Partial Public Class AutoWiring
                 Dim endTargetList As IEnumerable(Of SdoShape) = currentFloorList.Where(Function(item) item.Pin.Y - Math.Truncate(item.Pin.Y) = 0 AndAlso item.Pin.Y <> maxY)
                 If isFirstStartLeft Then
                     If lineFloorCount = 0 Then
-                        autoWiringFirstRoot = (From item In endTargetList Order By item.Pin.X Ascending).First
+                        autoWiringFirstRoot = (From item In currentFloorList Order By item.Pin.X Ascending).First
                         isLastToEnd = False
                         Me.autoWiringRootGoToIn = True
                     Else
@@ -338,7 +340,7 @@ Partial Public Class AutoWiring
             If singleLine Then
                 If startFirst.Pin.X < outdoorUnitShape.Pin.X Then
                     '室外機より左にスタートがある場合、右端の室内機からつなげる
-                    autoWiringFirstRoot = (From item In drawTargetListForFloor Order By item.Pin.X Descending).First
+                    autoWiringFirstRoot = (From item In currentFloorList Order By item.Pin.X Descending).First
                     isLastToEnd = True
                     Me.autoWiringRootGoToIn = False
                     Me.autoWiringFirstRootRight = True
