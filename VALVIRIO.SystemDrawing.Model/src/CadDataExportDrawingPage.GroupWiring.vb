@@ -185,7 +185,8 @@ Partial Class CadDataExportDrawingPage
                                          (pin.X <= su.Pin.X AndAlso su.Pin.X <= nextIndoorShape.Pin.X))
                               End Function).Any(Function(su As SdoShape)
                                                     ' なんでBox??
-                                                    Dim bx As SdoRectangleShape = CType(su, SdoRectangleShape)
+                                                    Dim bx As SdoRectangleShape = TryCast(su, SdoRectangleShape)
+                                                    Return (su.Pin.X > pin.X AndAlso su.Pin.X < nextIndoorShape.Pin.X)
                                                 End Function) Then
             Return True
 

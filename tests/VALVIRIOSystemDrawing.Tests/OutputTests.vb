@@ -805,6 +805,52 @@ Public Class OutputTests
         Assert.Contains(model, ventilators.Select(Function(t) t.Text))
     End Sub
 
+    ''' <summary>
+    ''' Two indoor units of one group with an ungrouped one between them on their row: the control wiring
+    ''' schematic gives each its own group wire, and none runs past the unit between (the test for a unit
+    ''' between never held, and threw on a unit drawn from its CAD file).
+    ''' </summary>
+    <Fact>
+    Public Sub AutoCadControlWiringSchematicGroupWireStopsAtAnUngroupedUnitBetween()
+        _program.DropFromToolBox(1, 300, 350)
+        Dim units = System.IndoorUnits.Cast(Of IndoorUnit)().OrderBy(Function(iu) iu.Shape.Pin.X).ToList()
+        For Each pair In {Tuple.Create(units(0), "_ctlHeaderRadioButton"), Tuple.Create(units(2), "_ctlFollowerRadioButton")}
+            _program.RightClick(pair.Item1.Shape)
+            ProgramUnderTest.WhenShown(Of IndoorUnitProperty)(
+                Sub(dialog)
+                    ProgramUnderTest.Field(Of RadioButton)(dialog, pair.Item2).Checked = True
+                    Dim combo = ProgramUnderTest.Field(Of ComboBox)(dialog, "_groupComboBox")
+                    If pair.Item2 = "_ctlHeaderRadioButton" Then combo.Text = "G1" Else combo.SelectedItem = "G1"
+                    ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
+                End Sub)
+            _program.MenuItem("_propertyMenuItem")
+        Next
+        Assert.Equal({"G1", "G1"}, {units(0).GroupName, units(2).GroupName})
+        Dim folder = Path.Combine(_program.UserFolder, "cad-group")
+        Directory.CreateDirectory(folder)
+        Run("_cadOutButton", Function(f)
+                                 If TypeOf f Is AutoCADExport Then
+                                     Find(Of TextBox)(f, Function(t) t.Name = "_saveFolderTextBox").Text = folder
+                                     Find(Of ComboBox)(f, Function(c) c.Name = "_cadExportFileTypeComboBox").SelectedIndex = CInt(Belnedex.CadDrawing.CadPageData.FileFormats.Dxf)
+                                     Tick(f, "_pipingCheckBox")
+                                     Tick(f, "_schematicControlWireCheckBox")
+                                     Click(f, "_exportButton")
+                                     f.Close()
+                                     Return True
+                                 End If
+                                 If f.GetType().Name = "MessageBoxForm" AndAlso MessageText(f) = Resource("D0002M0001") Then
+                                     Click(f, "OK")
+                                     Return True
+                                 End If
+                                 Return False
+                             End Function)
+        Dim page = UnitDxfConverter.CreateDxfShapePage(Assert.Single(Directory.GetFiles(folder, "*_DrawingControlWire.dxf")), New SdoRoot())
+        Dim wires = page.Shapes.OfType(Of SdoPolylineShape)().Where(Function(s) s.Layer.Text = "AB_LINE").ToList()
+        Assert.NotEmpty(wires)
+        Dim middle = units(1).Shape.Pin.X
+        Assert.DoesNotContain(wires, Function(s) s.RectRegion.X1 < middle AndAlso s.RectRegion.X2 > middle)
+    End Sub
+
     ''' <summary>The mail profile the Outlook stand-in reads: one account, mails written into the outbox folder.</summary>
     Private Function MailProfile() As String
         Dim userData = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "Contoso Climate", "SelectionTool", "UserDatas")
