@@ -343,6 +343,12 @@ Public Class FixedVentilator
             End If
         Next
 
+        For Each pair In _remoteControllers.Keys.ToList
+            If FixedDatas.RemoteControllers.Contains(pair) Then
+                _remoteControllers.Item(pair) = FixedDatas.RemoteControllers.Item(pair)
+            End If
+        Next
+
     End Sub
 
     Public Sub ReLinkRelation_OLD()

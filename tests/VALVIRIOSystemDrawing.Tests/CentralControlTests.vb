@@ -356,6 +356,9 @@ Public Class CentralControlTests
         _program.Drop(300, 200, "_heatExchangerListView", Function(tag) True)
         _program.Drop(500, 200, "_heatExchangerListView", Function(tag) True)
         Dim ventilator = _program.Control(Of TubingSystem)("_activeSystem").Ventilators.Cast(Of Ventilator)().Last()
+        ' Its model's remote controllers are linked to the controller table (they stayed Nothing).
+        Assert.NotEmpty(ventilator.Master.RemoteControllers)
+        Assert.All(ventilator.Master.RemoteControllers, Sub(rc) Assert.Same(FixedDatas.RemoteControllers(rc.Key), rc.Value))
         ShowTab("Central Controls")
         Dim thumbnail = CentralControl.GetThumbnailImageGroup("HE" & ventilator.Key).Items.Single().tagetObject
         Assert.Same(ventilator.Shape.Image, thumbnail.Image)
