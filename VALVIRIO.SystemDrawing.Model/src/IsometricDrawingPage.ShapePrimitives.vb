@@ -158,6 +158,7 @@ Partial Public Class IsometricDrawingPage
                 ' Closing in M joins the last row to the first, so no duplicate 360-degree row is
                 ' appended.
                 polyMesh.MakeMClosed()
+                objId = polyMesh.Id
             End Using
         End Using
         Return objId
@@ -240,6 +241,7 @@ Partial Public Class IsometricDrawingPage
                     solid3d.TransformBy(unionMove)
                     solid3d.Color = Teigha.Colors.Color.FromColor(_pmvKitColor)
                     solid3d.LayerId = layerId
+                    objId = solid3d.Id
                 End Using
             End Using
         End Using
