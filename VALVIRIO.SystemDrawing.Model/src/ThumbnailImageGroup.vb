@@ -68,7 +68,7 @@ Imports System.Drawing
             ' First throws when the group has no items.
             Dim instance As ThumbnailImage = Items.First
             Dim min As Integer = MinX
-            Return New Rectangle(min, instance.Y, min + MaxX, instance.Height)
+            Return New Rectangle(min, instance.Y, MaxX - min, instance.Height)
         End Get
     End Property
 

@@ -281,6 +281,9 @@ Public Class CentralControlTests
         Assert.Contains("_makeTCCLinkMenuItem", _program.RightClick(ThumbnailOf(first), ThumbnailOf(second)))
         _program.MenuItem("_makeTCCLinkMenuItem")
         Assert.Same(CentralControl.GetThumbnailImageGroup(first.Key.ToString), CentralControl.GetThumbnailImageGroup(second.Key.ToString))
+        ' The shared group's rectangle spans from its first thumbnail to its last (its width was their sum).
+        Dim group = CentralControl.GetThumbnailImageGroup(first.Key.ToString)
+        Assert.Equal(group.MaxX - group.MinX, group.Rect.Width)
     End Sub
 
     ''' <summary>
