@@ -283,10 +283,10 @@ Public Class EseerScopDialog
             Dim eerdata As ESEER_SCOP_DATA = _tsList(C1DockingTab.SelectedTab.Text)
             If isEER Then
                 eerdata.eerSumErr = value
-                enable = Not (value Or eerdata.eerSumErr)
+                enable = Not (value Or eerdata.copSumErr)
             Else
                 eerdata.copSumErr = value
-                enable = Not (value Or eerdata.copSumErr)
+                enable = Not (value Or eerdata.eerSumErr)
             End If
             _tsList(C1DockingTab.SelectedTab.Text) = eerdata
         End If
