@@ -1313,7 +1313,12 @@ Public Class SofteningFactorList
             '補正V	暖房	TOTAL	計算値  室内機能力補正係数
             rg = _editListC1FlexGrid.GetCellRange(no, 23)
             _editListC1FlexGrid.MergedRanges.Add(rg)
-            rg.Data = Math.Min(1D, result.iu.CorrectedCooling / result.iu.CapabilityCooling).ToString("0.00000")
+            ' A unit with no heating capability (cooling-only) has no ratio and shows "-".
+            If result.iu.CapabilityHeating <> 0 Then
+                rg.Data = Math.Min(1D, result.iu.CorrectedHeating / result.iu.CapabilityHeating).ToString("0.00000")
+            Else
+                rg.Data = "-"
+            End If
             rg.Style = rowStyle
 
             '補正V	暖房	TOTAL	Actual Capacity
