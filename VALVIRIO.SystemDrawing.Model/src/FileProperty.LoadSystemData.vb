@@ -558,6 +558,7 @@ Partial Public Class FileProperty
                     Me._pipeSizeDownCheckBox.Checked = False
                     Me.PipeSizeDownVisibleControl()
                     '20170420 LCのプロパティにチェックボックスを追加 END
+                    Me._systemLoading = False
                     Return
             End Select
 

@@ -74,6 +74,30 @@ Public Class ImsSelectionTests
         Assert.Equal(4, ActiveSystem().SdoPage.Shapes.Cast(Of Belnedex.DrawingObjects.SdoShape)().Count(Function(s) TypeOf s.Tag Is IndoorUnit OrElse TypeOf s.Tag Is OutdoorUnit))
     End Sub
 
+    ''' <summary>System Properties of an IMS system end their loading (they ended with the system-loading flag set, which keeps the dialog's change handlers off).</summary>
+    <Fact>
+    Public Sub ImsSystemPropertiesFinishLoading()
+        ProgramUnderTest.WhenShown(Of FileProperty)(
+            Sub(dialog)
+                ProgramUnderTest.Field(Of ComboBox)(dialog, "_productComboBox").SelectedItem = GlobalModule.ProductEnum.MultiSplit
+                ChooseCombination(0, New List(Of String()))
+                ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
+            End Sub)
+        ProgramUnderTest.Raise(_program.Control(Of LinkLabel)("_startDragAndDropModeLinkLabel"), "OnLinkClicked",
+                               New LinkLabelLinkClickedEventArgs(_program.Control(Of LinkLabel)("_startDragAndDropModeLinkLabel").Links(0), MouseButtons.Left))
+        Dim loading As Boolean = True
+        ProgramUnderTest.WhenShown(Of FileProperty)(
+            Sub(dialog)
+                loading = ProgramUnderTest.Field(Of Boolean)(dialog, "_systemLoading")
+                ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
+            End Sub)
+        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_systemRibbonButton").PerformClick()
+
+        Assert.False(loading)
+        Assert.True(ActiveSystem().IsIMS)
+        Assert.Equal({"OU-M080", "IU-MC028", "IU-MC036"}, DrawnUnits())
+    End Sub
+
     <Fact>
     Public Sub CancellingImsSelectionKeepsTheProjectDialogOpenWithNoUnits()
         Dim reopened As FileProperty = Nothing
