@@ -406,15 +406,17 @@ Partial Public Class FileProperty
             ' Rounded away from zero to _decimalLength digits, so 19.45 with one digit gives 19.5
             ' rather than the banker's result of 19.4.
             Wb = Math.Round(_calcTemp.CalcWetBulb(internalDB, _intCoolRHNumeric.Value, CalcTemperature.RHKind.Cool, CalcTemperature.RHType.Internal), _decimalLength, MidpointRounding.AwayFromZero)
+            Wb = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, Wb)
             ' NumericUpDown.Value throws ArgumentOutOfRangeException outside Minimum..Maximum, so
-            ' Wb is clamped against the WB control's bounds before it is assigned.
+            ' Wb, now in display units, is clamped against the WB control's bounds before it is
+            ' assigned.
             If _intCoolWBNumeric.Maximum < Wb Then
                 Wb = _intCoolWBNumeric.Maximum
             ElseIf _intCoolWBNumeric.Minimum > Wb Then
                 Wb = _intCoolWBNumeric.Minimum
             End If
 
-            _intCoolWBNumeric.Value = CurrentDocument.UnitSetting.BaseUnitToUnit(PhysicalUnitType.Temperature, Wb)
+            _intCoolWBNumeric.Value = Wb
             _dataLoading = False
         End If
     End Sub
