@@ -319,13 +319,13 @@ Partial Public Class FileProperty
 
     Private Sub _importButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) _
         Handles _importButton.Click
+        If CurrentDocument Is Nothing Then Return
+
         Dim extension As String = ".xlsx"
         Dim defaultFolderName As String = System.IO.Path.GetDirectoryName(CurrentDocument.GetSaveAsDefaultFilePath())
         Dim hasError As Boolean = False
         Dim message As String = ""
         Dim errorList As New List(Of String)
-
-        If CurrentDocument Is Nothing Then Return
 
         Using dialog As New OpenFileDialog()
             With dialog
