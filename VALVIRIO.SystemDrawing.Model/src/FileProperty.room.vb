@@ -438,7 +438,7 @@ Partial Public Class FileProperty
             ' With a single floor structure, units on automatic elevation follow their room's
             ' floor elevation, or 0 when the room or floor is missing. This also runs when
             ' isOnlyActive is True.
-            If Me._activeSystem.FloorStructure = FloorStructureKey.Single Then
+            If Not Me._activeSystem Is Nothing AndAlso Me._activeSystem.FloorStructure = FloorStructureKey.Single Then
                 For Each channel As IndoorUnit In Me._activeSystem.IndoorUnits
                     If channel.IsAutomaticElevation Then
                         If channel.Room IsNot Nothing AndAlso channel.Room.Floor IsNot Nothing Then
