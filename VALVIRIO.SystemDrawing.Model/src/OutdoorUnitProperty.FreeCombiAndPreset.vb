@@ -406,11 +406,11 @@ Partial Public Class OutdoorUnitProperty
             Exit Sub
         End If
 
-        If _activeSystem.IsSM_u_2seres AndAlso (Not RootConstants.IsSMode) Then
+        If _activeSystem Is Nothing Then
             Exit Sub
         End If
 
-        If _activeSystem Is Nothing Then
+        If _activeSystem.IsSM_u_2seres AndAlso (Not RootConstants.IsSMode) Then
             Exit Sub
         End If
 
