@@ -92,7 +92,7 @@ Partial Public Class TubingSystem
 					If _dxIfType <> DxIFType.TCC Then Return returnValue
 				End If
 				For Each iu As IndoorUnit In _indoorUnits
-					If iu.MasterDivision.TypeEnum = IndoorunitTypes.DXMaster Then
+					If iu.MasterDivision IsNot Nothing AndAlso iu.MasterDivision.TypeEnum = IndoorunitTypes.DXMaster Then
 						returnValue = True
 						Exit For
 					End If
