@@ -381,10 +381,10 @@ Partial Public Class TubingSystem
                                         End If
 
                                     Else
-                                        ' A label comment whose shape is no longer on the page
-                                        ' is dropped so that a new label is created below.
-                                        If parentIndoorUnit.PMVRoomNameText?.Shape IsNot Nothing Then
-                                            If Me._sdoPage.Shapes.Contains(parentIndoorUnit.PMVRoomNameText.Shape) = False Then
+                                        ' A label comment whose shape is missing or no longer on
+                                        ' the page is dropped so that a new label is created below.
+                                        If parentIndoorUnit.PMVRoomNameText IsNot Nothing Then
+                                            If parentIndoorUnit.PMVRoomNameText.Shape Is Nothing OrElse Me._sdoPage.Shapes.Contains(parentIndoorUnit.PMVRoomNameText.Shape) = False Then
                                                 _comments.Remove(parentIndoorUnit.PMVRoomNameText)
                                                 parentIndoorUnit.PMVRoomNameText = Nothing
                                             End If
