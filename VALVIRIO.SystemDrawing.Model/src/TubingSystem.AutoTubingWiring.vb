@@ -121,16 +121,16 @@ Partial Public Class TubingSystem
                     autoWiringTarget.GroupName = strGpNAme
                     autoWiringTarget.RemoteControllers.Clear()
 
-                    Dim poU As IndoorUnit = TryCast(autoWiringTarget, IndoorUnit)
+                    Dim poU As IndoorUnit = TryCast(autoWiringTarget.Shape.Tag, IndoorUnit)
                     If poU IsNot Nothing Then
                         poU.ScheduleTimer = Nothing
                         poU.WirelessSender = Nothing
                     End If
-                    Dim poV As Ventilator = TryCast(autoWiringTarget, Ventilator)
+                    Dim poV As Ventilator = TryCast(autoWiringTarget.Shape.Tag, Ventilator)
                     If poV IsNot Nothing Then
                         poV.ScheduleTimer = Nothing
                     End If
-                    Dim poE As ERVKit = TryCast(autoWiringTarget, ERVKit)
+                    Dim poE As ERVKit = TryCast(autoWiringTarget.Shape.Tag, ERVKit)
                     If poE IsNot Nothing Then
                         poE.ScheduleTimer = Nothing
                     End If

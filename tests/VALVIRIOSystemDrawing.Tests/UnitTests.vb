@@ -399,7 +399,7 @@ Public Class UnitTests
         Assert.All(System.IndoorUnits.Cast(Of IndoorUnit)(), Sub(u) Assert.IsType(Of Tube)(Assert.Single(u.InItems)))
     End Sub
 
-    ''' <summary>Group control set on two units selected in the wiring view (a copy of the header, pasted, stays out of the group); Release Group Control on the header alone releases the follower too.</summary>
+    ''' <summary>Group control set on two units selected in the wiring view (the follower loses the schedule timer and wireless sender it held; a copy of the header, pasted, stays out of the group); Release Group Control on the header alone releases the follower too.</summary>
     <Fact>
     Public Sub GroupControlIsSetOnIndoorUnitsSelectedInTheWiringViewAndReleasedThroughItsHeader()
         Drop(Of FixedOutdoorUnit)(200, 100)
@@ -420,12 +420,20 @@ Public Class UnitTests
         Dim menu = _program.Control(Of ContextMenuStrip)("_editContextMenuStrip")
         Assert.True(_program.Control(Of ToolStripMenuItem)("_setGroupControlMenuItem").Available)
         menu.Close()
-        _program.MenuItem("_setGroupControlMenuItem")
         Dim units = System.IndoorUnits.Cast(Of IndoorUnit)().ToList()
+        Dim timer = FixedDatas.CentralControllers(1)
+        Dim wireless = FixedDatas.RemoteControllers(2)
+        For Each u In units
+            u.ScheduleTimer = timer
+            u.WirelessSender = wireless
+        Next
+        _program.MenuItem("_setGroupControlMenuItem")
         Assert.Single(units, Function(u) u.GroupControl = GroupControlStats.Header)
         Assert.Single(units, Function(u) u.GroupControl = GroupControlStats.Follwer)
         Assert.Single(units.Select(Function(u) u.GroupName).Distinct())
         Dim header = units.Single(Function(u) u.GroupControl = GroupControlStats.Header)
+        Dim follower = units.Single(Function(u) u.GroupControl = GroupControlStats.Follwer)
+        Assert.Equal(Of Object)({timer, wireless, Nothing, Nothing}, {header.ScheduleTimer, header.WirelessSender, follower.ScheduleTimer, follower.WirelessSender})
         Dim view = Sub(name As String) _program.Control(Of C1.Win.C1Ribbon.RibbonToggleButton)(name).PerformClick()
         view("_pipeViewRibbonToggleButton")
         _program.ClickPage(_program.Middle(header.Shape))
