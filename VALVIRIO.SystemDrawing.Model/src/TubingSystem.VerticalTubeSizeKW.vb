@@ -588,10 +588,11 @@ Partial Public Class TubingSystem
         ' ReverseUP row.
         If changeSizeFlag AndAlso Not reverseUpCoolCapacity = Nothing Then
             Dim lvm As Boolean = _pmvKits.Any
-            ' Rows are picked by whether their prevUP matches the presence of any PMV kit.
+            ' Rows of the selected table with the ReverseUP row's capacity are picked by
+            ' whether their prevUP matches the presence of any PMV kit.
             Dim pmv As IEnumerable(Of FixedPipingBase) =
                     MainTubePipeingDictionary.Values.Where(
-                        Function(h) h.PMV = lvm)
+                        Function(h) h.PipingTableKey = selectTable AndAlso h.CoolCapacity = reverseUpCoolCapacity AndAlso h.PMV = lvm)
             If pmv.Any Then
                 Dim ltube As New List(Of Tube)
                 Dim tubelth As Decimal = _connection.GetMainTubeLength(_mainTube, True, Nothing, ltube)
