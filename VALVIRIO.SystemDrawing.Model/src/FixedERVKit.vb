@@ -272,6 +272,12 @@ Public Class FixedERVKit
             If String.IsNullOrEmpty(_imageName) Then _imageName = _division.ImageName
             If String.IsNullOrEmpty(_cadNameFloor) Then _cadNameFloor = _division.CadNameFloor
         End If
+
+        For Each pair In _remoteControllers.Keys.ToList
+            If FixedDatas.RemoteControllers.Contains(pair) Then
+                _remoteControllers.Item(pair) = FixedDatas.RemoteControllers.Item(pair)
+            End If
+        Next
     End Sub
 
     Public Sub ReLinkRelation_OLD()
