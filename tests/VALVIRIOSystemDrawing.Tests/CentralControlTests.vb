@@ -281,6 +281,9 @@ Public Class CentralControlTests
         Assert.Contains("_makeTCCLinkMenuItem", _program.RightClick(ThumbnailOf(first), ThumbnailOf(second)))
         _program.MenuItem("_makeTCCLinkMenuItem")
         Assert.Same(CentralControl.GetThumbnailImageGroup(first.Key.ToString), CentralControl.GetThumbnailImageGroup(second.Key.ToString))
+        ' The shared group's rectangle spans from its first thumbnail to its last (its width was their sum).
+        Dim group = CentralControl.GetThumbnailImageGroup(first.Key.ToString)
+        Assert.Equal(group.MaxX - group.MinX, group.Rect.Width)
     End Sub
 
     ''' <summary>
@@ -356,6 +359,9 @@ Public Class CentralControlTests
         _program.Drop(300, 200, "_heatExchangerListView", Function(tag) True)
         _program.Drop(500, 200, "_heatExchangerListView", Function(tag) True)
         Dim ventilator = _program.Control(Of TubingSystem)("_activeSystem").Ventilators.Cast(Of Ventilator)().Last()
+        ' Its model's remote controllers are linked to the controller table (they stayed Nothing).
+        Assert.NotEmpty(ventilator.Master.RemoteControllers)
+        Assert.All(ventilator.Master.RemoteControllers, Sub(rc) Assert.Same(FixedDatas.RemoteControllers(rc.Key), rc.Value))
         ShowTab("Central Controls")
         Dim thumbnail = CentralControl.GetThumbnailImageGroup("HE" & ventilator.Key).Items.Single().tagetObject
         Assert.Same(ventilator.Shape.Image, thumbnail.Image)
