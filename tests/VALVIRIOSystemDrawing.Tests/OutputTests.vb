@@ -125,6 +125,25 @@ Public Class OutputTests
         Return SheetCells(path).Select(Function(sheet) sheet.Select(Function(c) c.Value).ToList()).ToList()
     End Function
 
+    ''' <summary>AutoCAD Export to DXF files in folder, with what pick ticks, answering its question OK.</summary>
+    Private Sub ExportDxf(folder As String, pick As Action(Of Form))
+        Run("_cadOutButton", Function(f)
+                                 If TypeOf f Is AutoCADExport Then
+                                     Find(Of TextBox)(f, Function(t) t.Name = "_saveFolderTextBox").Text = folder
+                                     Find(Of ComboBox)(f, Function(c) c.Name = "_cadExportFileTypeComboBox").SelectedIndex = CInt(Belnedex.CadDrawing.CadPageData.FileFormats.Dxf)
+                                     pick(f)
+                                     Click(f, "_exportButton")
+                                     f.Close()
+                                     Return True
+                                 End If
+                                 If f.GetType().Name = "MessageBoxForm" AndAlso MessageText(f) = Resource("D0002M0001") Then
+                                     Click(f, "OK")
+                                     Return True
+                                 End If
+                                 Return False
+                             End Function)
+    End Sub
+
     Private Function UnitModels() As IEnumerable(Of String)
         Return System.OutdoorUnits.Cast(Of OutdoorUnit)().Select(Function(u) CStr(u.Master.ModelName)).Concat(System.IndoorUnits.Cast(Of IndoorUnit)().Select(Function(u) CStr(u.Master.ModelName))).ToList()
     End Function
@@ -759,26 +778,14 @@ Public Class OutputTests
         Assert.NotEmpty(branches)
         Dim folder = Path.Combine(_program.UserFolder, "cad")
         Directory.CreateDirectory(folder)
-        Run("_cadOutButton", Function(f)
-                                 If TypeOf f Is AutoCADExport Then
-                                     Find(Of TextBox)(f, Function(t) t.Name = "_saveFolderTextBox").Text = folder
-                                     Find(Of ComboBox)(f, Function(c) c.Name = "_cadExportFileTypeComboBox").SelectedIndex = CInt(Belnedex.CadDrawing.CadPageData.FileFormats.Dxf)
-                                     ' The refrigerant piping schematic too, with the Dx kit details shown.
-                                     Tick(f, "_schematicCheckBox")
-                                     Tick(f, "_showDxDretailCheck")
-                                     ' The wiring diagram too: its indoor units, the DX kit among them, share one power line.
-                                     Tick(f, "_wiringCheckBox")
-                                     Find(Of RadioButton)(f, Function(r) r.Name = "_entireProjectRadioButton").Checked = True
-                                     Click(f, "_exportButton")
-                                     f.Close()
-                                     Return True
-                                 End If
-                                 If f.GetType().Name = "MessageBoxForm" AndAlso MessageText(f) = Resource("D0002M0001") Then
-                                     Click(f, "OK")
-                                     Return True
-                                 End If
-                                 Return False
-                             End Function)
+        ' The refrigerant piping schematic too, with the Dx kit details shown, and the wiring diagram:
+        ' its indoor units, the DX kit among them, share one power line.
+        ExportDxf(folder, Sub(f)
+                              Tick(f, "_schematicCheckBox")
+                              Tick(f, "_showDxDretailCheck")
+                              Tick(f, "_wiringCheckBox")
+                              Find(Of RadioButton)(f, Function(r) r.Name = "_entireProjectRadioButton").Checked = True
+                          End Sub)
 
         Assert.Contains(Resource("D0002M0004"), _messages)
         Dim schematic = UnitDxfConverter.CreateDxfShapePage(Assert.Single(Directory.GetFiles(folder, "*_Drawing.dxf"), Function(f) Not f.Contains("_Ventilators_")), New SdoRoot())
@@ -828,22 +835,10 @@ Public Class OutputTests
         Assert.Equal({"G1", "G1"}, {units(0).GroupName, units(2).GroupName})
         Dim folder = Path.Combine(_program.UserFolder, "cad-group")
         Directory.CreateDirectory(folder)
-        Run("_cadOutButton", Function(f)
-                                 If TypeOf f Is AutoCADExport Then
-                                     Find(Of TextBox)(f, Function(t) t.Name = "_saveFolderTextBox").Text = folder
-                                     Find(Of ComboBox)(f, Function(c) c.Name = "_cadExportFileTypeComboBox").SelectedIndex = CInt(Belnedex.CadDrawing.CadPageData.FileFormats.Dxf)
-                                     Tick(f, "_pipingCheckBox")
-                                     Tick(f, "_schematicControlWireCheckBox")
-                                     Click(f, "_exportButton")
-                                     f.Close()
-                                     Return True
-                                 End If
-                                 If f.GetType().Name = "MessageBoxForm" AndAlso MessageText(f) = Resource("D0002M0001") Then
-                                     Click(f, "OK")
-                                     Return True
-                                 End If
-                                 Return False
-                             End Function)
+        ExportDxf(folder, Sub(f)
+                              Tick(f, "_pipingCheckBox")
+                              Tick(f, "_schematicControlWireCheckBox")
+                          End Sub)
         Dim page = UnitDxfConverter.CreateDxfShapePage(Assert.Single(Directory.GetFiles(folder, "*_DrawingControlWire.dxf")), New SdoRoot())
         Dim wires = page.Shapes.OfType(Of SdoPolylineShape)().Where(Function(s) s.Layer.Text = "AB_LINE").ToList()
         Assert.NotEmpty(wires)
