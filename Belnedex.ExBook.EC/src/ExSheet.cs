@@ -424,8 +424,9 @@ namespace Belnedex.ExBook.EC
                 // it down, so the copy reads the rows that moved below the insertion.
                 if (sourceRowIndex >= destRowIndex)
                 {
-                    // 貼り付け元範囲：挿入行数分下へずれた元の行（sourceRowCount行コピー）
-                    xlBook.Pos(0, sourceRowIndex + sourceRowCount, this._pageCols - 1, sourceRowIndex + sourceRowCount + sourceRowCount - 1).Copy();
+                    // 貼り付け元範囲：挿入行数分下へずれた元の行（sourceRowCount行コピー）。行高さもその行から取る
+                    sourceRowIndex += sourceRowCount;
+                    xlBook.Pos(0, sourceRowIndex, this._pageCols - 1, sourceRowIndex + sourceRowCount - 1).Copy();
 
                     // 挿入要求行から
                     xlBook.Pos(0, destRowIndex, this._pageCols - 1, destRowIndex + sourceRowCount - 1).Paste();
@@ -449,8 +450,8 @@ namespace Belnedex.ExBook.EC
             // 行高さをコピー
             for (int r = 0; r < sourceRowCount; r++)
             {
-                // コピー元の行高取得（挿入でずれた元の行から）
-                double RowHight = XlBook.Pos(0, sourceRowIndex + r + (isInsert && sourceRowIndex >= destRowIndex ? sourceRowCount : 0)).RowHeight;
+                // コピー元の行高取得
+                double RowHight = XlBook.Pos(0, sourceRowIndex + r).RowHeight;
 
                 // コピー先の行へ適用
                 XlBook.Pos(0, destRowIndex + r).RowHeight = RowHight;
