@@ -184,8 +184,6 @@ Partial Class CadDataExportDrawingPage
                                   Return (pin.Y >= su.Pin.Y AndAlso
                                          (pin.X <= su.Pin.X AndAlso su.Pin.X <= nextIndoorShape.Pin.X))
                               End Function).Any(Function(su As SdoShape)
-                                                    ' なんでBox??
-                                                    Dim bx As SdoRectangleShape = TryCast(su, SdoRectangleShape)
                                                     Return (su.Pin.X > pin.X AndAlso su.Pin.X < nextIndoorShape.Pin.X)
                                                 End Function) Then
             Return True

@@ -515,7 +515,7 @@ Partial Public Class IndoorUnitProperty
             End If
         Else
             ' A DX kit's bundled remote is kept when the group supplies no header remote.
-            If GetSelectModel() Is Nothing OrElse GetSelectModel().IncludeRemoteController Is Nothing Then
+            If GetSelectModel()?.IncludeRemoteController Is Nothing Then
                 _rmHeaderC1Combo.Text = Item_None
             End If
 
