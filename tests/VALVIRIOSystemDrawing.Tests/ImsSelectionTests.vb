@@ -1,6 +1,6 @@
 ''' <summary>
 ''' IMS selection: a new drag and drop project of product IMS, its combination chosen in IMS_Selection
-''' and drawn on the system page; the tool box's IMS link opens the dialog again.
+''' and drawn on the system page; the tool box's IMS link opens the dialog again; System Properties keep it.
 ''' </summary>
 <Collection("program")>
 Public Class ImsSelectionTests
@@ -72,19 +72,9 @@ Public Class ImsSelectionTests
         Assert.Equal({"IU-MD028"}, offered(1))
         Assert.Equal({"OU-M080", "IU-MC028", "IU-MD028", "IU-MC036"}, DrawnUnits())
         Assert.Equal(4, ActiveSystem().SdoPage.Shapes.Cast(Of Belnedex.DrawingObjects.SdoShape)().Count(Function(s) TypeOf s.Tag Is IndoorUnit OrElse TypeOf s.Tag Is OutdoorUnit))
-    End Sub
 
-    ''' <summary>System Properties of an IMS system end their loading (they ended with the system-loading flag set, which keeps the dialog's change handlers off).</summary>
-    <Fact>
-    Public Sub ImsSystemPropertiesFinishLoading()
-        ProgramUnderTest.WhenShown(Of FileProperty)(
-            Sub(dialog)
-                ProgramUnderTest.Field(Of ComboBox)(dialog, "_productComboBox").SelectedItem = GlobalModule.ProductEnum.MultiSplit
-                ChooseCombination(0, New List(Of String()))
-                ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
-            End Sub)
-        ProgramUnderTest.Raise(_program.Control(Of LinkLabel)("_startDragAndDropModeLinkLabel"), "OnLinkClicked",
-                               New LinkLabelLinkClickedEventArgs(_program.Control(Of LinkLabel)("_startDragAndDropModeLinkLabel").Links(0), MouseButtons.Left))
+        ' System Properties of the IMS system end their loading (they ended with the system-loading
+        ' flag set, which keeps the dialog's change handlers off), and OK keeps the system as it is.
         Dim loading As Boolean = True
         ProgramUnderTest.WhenShown(Of FileProperty)(
             Sub(dialog)
@@ -92,10 +82,9 @@ Public Class ImsSelectionTests
                 ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
             End Sub)
         _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_systemRibbonButton").PerformClick()
-
         Assert.False(loading)
         Assert.True(ActiveSystem().IsIMS)
-        Assert.Equal({"OU-M080", "IU-MC028", "IU-MC036"}, DrawnUnits())
+        Assert.Equal({"OU-M080", "IU-MC028", "IU-MD028", "IU-MC036"}, DrawnUnits())
     End Sub
 
     <Fact>
