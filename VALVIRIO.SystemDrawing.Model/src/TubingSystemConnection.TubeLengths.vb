@@ -171,19 +171,18 @@ Partial Public Class TubingSystemConnection
 
                     For Each item In riser.OutItems
                         length += GetBottomConnectedTubeLength(item, equivalent, endObj, checkedList)
-
-                        ' The riser's own tube is added once per output item, not once per riser.
-                        ' With two outputs and a 3.5 tube, 7.0 is added. In equivalent mode it is
-                        ' EquivalentLengthRatio times Length, so a ratio of 1.2 on 5.0 gives 6.0.
-                        If riser.Tube IsNot Nothing Then
-                            If (equivalent) Then
-                                length += _tubingSystem.EquivalentLengthRatio * riser.Tube.Length
-                            Else
-                                length += riser.Tube.Length
-                            End If
-                        End If
-
                     Next
+
+                    ' The riser's own tube is added once per riser, whatever its output count.
+                    ' In equivalent mode it is EquivalentLengthRatio times Length, so a ratio of
+                    ' 1.2 on 5.0 gives 6.0.
+                    If riser.Tube IsNot Nothing Then
+                        If (equivalent) Then
+                            length += _tubingSystem.EquivalentLengthRatio * riser.Tube.Length
+                        Else
+                            length += riser.Tube.Length
+                        End If
+                    End If
                 End If
         End Select
 

@@ -120,6 +120,24 @@ Public Class PipingTests
     End Sub
 
     ''' <summary>
+    ''' A system drawn on three floors, piped on each: 2F's riser feeds 2F's pipe and 3F's riser, and the pipe length
+    ''' below the outdoor unit counts its vertical pipe once (it was counted once per output).
+    ''' </summary>
+    <Fact>
+    Public Sub PipeLengthBelowTheOutdoorUnitCountsARiserOnce()
+        _program.SeparateDrawingsForTwoFloors("3F")
+        _program.PipeTwoFloors()
+        _program.ShowFloor("3F")
+        _program.DropFromToolBox(1, 450, 350)
+        ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
+        Click("_autoTubeRibbonButton")
+        Dim risers = System.Risers.Cast(Of Riser)().ToList()
+        Assert.Contains(risers, Function(r) r.OutItems.Count = 2 AndAlso r.Tube IsNot Nothing)
+        Dim total = System.Tubes.Cast(Of Tube)().Sum(Function(t) t.Length) + risers.Where(Function(r) r.Tube IsNot Nothing).Sum(Function(r) r.Tube.Length)
+        Assert.Equal(total, System.Connection.GetBottomConnectedTubeLength(System.OutdoorUnits.First))
+    End Sub
+
+    ''' <summary>
     ''' A system drawn per floor, piped on 1F and 2F, a pipe of 2F at 0 m: a double click on the error list's zero
     ''' length row while 1F is shown shows 2F with that pipe selected (the floor stayed at 1F).
     ''' </summary>

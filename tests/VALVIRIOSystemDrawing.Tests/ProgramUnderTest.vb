@@ -300,16 +300,17 @@ Public Class ProgramUnderTest
         Return _mainWindow.ActiveDocument
     End Function
 
-    ''' <summary>System properties as a user draws the active system per floor: separate drawings, floors 1F (0 m) and 2F (3.5 m), OK.</summary>
-    Public Sub SeparateDrawingsForTwoFloors()
+    ''' <summary>System properties as a user draws the active system per floor: separate drawings, floors 1F (0 m), 2F (3.5 m) and any <paramref name="more"/> 3.5 m apart, OK.</summary>
+    Public Sub SeparateDrawingsForTwoFloors(ParamArray more As String())
         WhenShown(Of FileProperty)(Sub(dialog)
                                        Field(Of RadioButton)(dialog, "_separateDrawing").Checked = True
                                        Field(Of TabControl)(dialog, "_propertyTab").SelectedTab = Field(Of TabPage)(dialog, "_floorTabPage")
                                        Dim grid = Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(dialog, "_floorsGrid")
-                                       For Each floor In {"1F", "2F"}
+                                       Dim floors = {"1F", "2F"}.Concat(more).ToList()
+                                       For Each floor In floors
                                            Field(Of Button)(dialog, "_newFloorButton").PerformClick()
                                            grid(grid.Rows.Count - 1, 1) = floor
-                                           grid(grid.Rows.Count - 1, 2) = If(floor = "1F", 0D, 3.5D)
+                                           grid(grid.Rows.Count - 1, 2) = 3.5D * floors.IndexOf(floor)
                                        Next
                                        Field(Of Button)(dialog, "_okButton").PerformClick()
                                    End Sub)
