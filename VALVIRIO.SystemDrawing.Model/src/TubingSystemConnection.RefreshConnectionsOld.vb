@@ -220,6 +220,14 @@ Partial Public Class TubingSystemConnection
                 If _tubingSystem.Branches.Count > 0 Then
                     For Each vertex As SdoPoint In tubes.Keys
                         Dim joinBranch As Branch = Nothing
+                        ' The joining branch is the one with a function point on this far end.
+                        For Each branch As Branch In _tubingSystem.Branches
+                            If joinBranch Is Nothing AndAlso branch.Shape IsNot Nothing Then
+                                For Each fp As SdoFunctionPoint In branch.Shape.FunctionPoints
+                                    If fp.Location.Identical(vertex) Then joinBranch = branch
+                                Next fp
+                            End If
+                        Next branch
 
                         If joinBranch IsNot Nothing Then
                             joinBranch.InItems.Add(tubes(vertex))
