@@ -80,7 +80,7 @@ Partial Public Class AutoPowerSupply
 
         Dim indoor As IndoorUnit = If(indoorShape IsNot Nothing, TryCast(indoorShape.Tag, IndoorUnit), Nothing)
 
-        Dim fp2 As FixedIndoorUnitProperty2
+        Dim fp2 As FixedIndoorUnitProperty2 = If(indoor IsNot Nothing, FixedDatas.IndoorUnitProperties2.FirstOrDefault(Function(item) item.IndoorUnitKey = indoor.Master(False).Key), Nothing)
 
         If fp2 IsNot Nothing AndAlso fp2.PowerSupply IsNot Nothing AndAlso fp2.PowerSupply <> "" Then
             voltageText = fp2.PowerSupply
