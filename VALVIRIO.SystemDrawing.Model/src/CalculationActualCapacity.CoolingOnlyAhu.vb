@@ -106,12 +106,12 @@ Partial Public Class CalculationActualCapacity
                     Exit Sub
                 End If
 
-                ' The equivalent length is the main tube plus the outdoor connection plus the
-                ' indoor unit's own tube. For example, 20 + 3 + 5 gives 28.
+                ' The equivalent length is the main tube plus the longest outdoor unit connection
+                ' plus the indoor unit's own tube. For example, 20 + 3 + 5 gives 28.
                 Dim T_pipeLength As Decimal = _ts.Connection.GetMainTubeLength(_ts.MainTube, True, Nothing, Nothing)
                 Dim T_pipeLengthOuter As Decimal = 0
                 For Each topOu As OutdoorUnit In Me.TubingSystem.OutdoorUnits
-                    T_pipeLengthOuter = Math.Max(T_pipeLengthOuter, _ts.GetOutdoorUnitConnectLength(ou, True))
+                    T_pipeLengthOuter = Math.Max(T_pipeLengthOuter, _ts.GetOutdoorUnitConnectLength(topOu, True))
                 Next
                 T_pipeLength += T_pipeLengthOuter
                 T_pipeLength += _ts.Connection.GetTopConnectedTubeLength(iu, _ts.MainTube, True, Nothing)

@@ -132,4 +132,27 @@ Public Class DxKitTests
         Assert.Equal(2D, CDec(quantity("DXV-056")))
         Assert.DoesNotContain(grid, Function(r) r.Contains("DX-K112"))
     End Sub
+
+    ''' <summary>
+    ''' A DX kit on a set of two outdoor units, piped, the second unit's connecting pipe the longer: the kit's actual
+    ''' capacity takes its pipe length from that farther unit (the typical unit's pipe was taken for every unit).
+    ''' </summary>
+    <Fact>
+    Public Sub DxKitCapacityPipeLengthRunsFromTheFartherOutdoorUnit()
+        Dim kit = PlaceDxKit()
+        _program.RightClick(System.OutdoorUnits.Cast(Of OutdoorUnit)().Single().Shape)
+        ProgramUnderTest.WhenShown(Function(f) f.Modal, Sub(dialog)
+                                                           Dim types = ProgramUnderTest.Field(Of ComboBox)(dialog, "_typeCombobox")
+                                                           Dim setModel = FixedDatas.OutdoorUnits.Cast(Of FixedOutdoorUnit)().First(Function(f) f.SetFlag)
+                                                           types.SelectedItem = types.Items.Cast(Of Object)().First(Function(i) i.ToString() = setModel.ModelName)
+                                                           ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
+                                                       End Sub)
+        _program.MenuItem("_propertyMenuItem")
+        ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
+        Ribbon("_autoTubeRibbonButton")
+        System.OuConnectTubes.ItemAt(1).Length = 10D
+        Dim farthest = System.OutdoorUnits.Cast(Of OutdoorUnit)().Max(Function(ou) System.GetOutdoorUnitConnectLength(ou, True))
+        Assert.True(farthest > System.GetOutdoorUnitConnectLength(System.OutdoorUnits.Typical, True))
+        Assert.True(System.Calculation().Result_Cool(kit.Key.ToString()).H_室外_室内_配管相当長 >= farthest)
+    End Sub
 End Class
