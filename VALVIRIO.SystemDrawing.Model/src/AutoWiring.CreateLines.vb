@@ -428,10 +428,11 @@ Partial Public Class AutoWiring
             line.Add(New Point(startPoint))
 
             Dim isTestRight As Boolean = True
-            ' Decides whether the first run goes right or left. The filtered list that is
-            ' chosen must not be empty, or Min/Max throws.
+            ' Decides whether the first run goes right or left. It goes left whenever no unit
+            ' lies right of rootList(0), and with no unit left of rootList(1) the run turns up
+            ' at rootList(1) itself.
             If topRowList.Count > 1 Then
-                If topRowList.Max(Function(item) item.Pin.X) = rootList(1).Pin.X Then
+                If topRowList.Max(Function(item) item.Pin.X) = rootList(1).Pin.X OrElse rootList.Max(Function(item) item.Pin.X) <= rootList(0).Pin.X Then
                     isTestRight = False
                 End If
             Else
@@ -446,7 +447,7 @@ Partial Public Class AutoWiring
                 isRight = True
             Else
                 Dim tmpList As IEnumerable(Of SdoShape) = rootList.Where(Function(item) item.Pin.X < rootList(1).Pin.X)
-                startPoint.X = tmpList.Max(Function(item) item.Pin.X) + 180
+                startPoint.X = If(tmpList.Any, tmpList.Max(Function(item) item.Pin.X) + 180, u1Point.X + 30)
                 isRight = False
             End If
 

@@ -80,6 +80,19 @@ Public Class UnitTests
         Assert.True(_program.Page.CanUndo)
     End Sub
 
+    ''' <summary>
+    ''' An indoor unit dropped level with the outdoor unit on its left, no unit on the outdoor unit's right: it joins the
+    ''' system with its control wiring (the wiring drawn on the drop looked for a unit on the right, then one left of the
+    ''' indoor unit, and failed).
+    ''' </summary>
+    <Fact>
+    Public Sub IndoorUnitDroppedLevelWithTheOutdoorUnitOnItsLeftIsWired()
+        Drop(Of FixedOutdoorUnit)(600, 300)
+        Drop(Of FixedIndoorUnit)(300, 300)
+        Assert.Equal(System.OutdoorUnits.Cast(Of OutdoorUnit)().Single().Shape.Pin.Y, IndoorUnit().Shape.Pin.Y)
+        Assert.NotEmpty(System.ControlWires)
+    End Sub
+
     <Fact>
     Public Sub SelectedUnitMovesRotatesAndIsDeletedFromItsContextMenu()
         Drop(Of FixedIndoorUnit)(200, 300)
