@@ -180,13 +180,13 @@ Partial Public Class TubingSystemErrorCheck
                 '強制制御併用でIauto具備の場合、顕熱考慮で25%以上でエラー
                 '強制制御併用でIauto非具備の場合の場合、顕熱考慮で5.6%以上でエラー
                 For Each _iu As IndoorUnit In _tubingSystem.IndoorUnits
-                    ' allCap sums every indoor unit's capacity code, including the interlocked
-                    ' ones, so autoCap/allCap is a share of the whole system.
-                    allCap += _iu.Master(False).CapacityCode
+                    ' allCap sums the capacity code of every indoor unit with a model, including
+                    ' the interlocked ones, so autoCap/allCap is a share of the whole system.
+                    If _iu.Master(False) IsNot Nothing Then allCap += _iu.Master(False).CapacityCode
 
                     ' A single unit whose division key is in exKeys clears allAutoOpenFlg, and
                     ' that skips the share check entirely.
-                    If exKeys.Contains(_iu.MasterDivision.Key) Then
+                    If _iu.MasterDivision IsNot Nothing AndAlso exKeys.Contains(_iu.MasterDivision.Key) Then
                         allAutoOpenFlg = False
                     End If
 
