@@ -424,9 +424,9 @@ Partial Public Class TubingSystemErrorCheck
             If pmvRoom Is Nothing Then Continue For
             pmvRoom.RefreshR32Info(_tubingSystem, False, Nothing)
 
-            ' ldExists is true when any indoor unit has a PmvKit whose owner's PMVRoom is this
-            ' room.
-            Dim ldExists As Boolean = _tubingSystem.IndoorUnits.Where(Function(iu As IndoorUnit) iu.PmvKit IsNot Nothing AndAlso iu.PmvKit.OwnerIndoorUnit.PMVRoom Is pmvRoom).Any()
+            ' ldExists is true when any indoor unit with a leak detector has a PmvKit whose
+            ' owner's PMVRoom is this room.
+            Dim ldExists As Boolean = _tubingSystem.IndoorUnits.Where(Function(iu As IndoorUnit) iu.PmvKit IsNot Nothing AndAlso iu.HasLeakDetector AndAlso iu.PmvKit.OwnerIndoorUnit.PMVRoom Is pmvRoom).Any()
 
             Select Case pmvRoom.R32Information.GraphArea
                 Case R32GraphAreas.AreaB
