@@ -58,9 +58,10 @@ Partial Public Class TubingSystemErrorCheck
       Dim controllers As List(Of CentralControllerImage) = centralControllerImages.GetControllers(thumbnailImageGroup.Key)
       'サムネイルから集約ライン設定で得られた全てのコントローラー
       Dim lineControllers As New List(Of CentralControllerImage)
-      ' This is rewritten for every controller with a line setting. Only the group found for the
-      ' last such controller is kept, and it ends as Nothing if that last lookup fails.
+      ' The group found for each controller with a line setting is kept once in
+      ' groupLineThumbnails, and each of them is checked below.
       Dim groupLineThumbnail As ThumbnailImageGroup = Nothing
+      Dim groupLineThumbnails As New List(Of ThumbnailImageGroup)
       'サムネイルの旧年設備が存在するか確認する
       If controllers.Any = True Then
         'サムネイル一覧に該当するコントローラーに旧年設備の場合、from iga structureUI change
@@ -76,6 +77,7 @@ Partial Public Class TubingSystemErrorCheck
             If groupLineThumbnail IsNot Nothing Then
               '使用されているサムネイルグループのリストへの追加
               usedThumbnailImageGroups.Add(groupLineThumbnail)
+              If Not groupLineThumbnails.Contains(groupLineThumbnail) Then groupLineThumbnails.Add(groupLineThumbnail)
             End If
             lineControllers.AddRange(centralControllerImages.GetControllers(centralControl.GroupKeyLineSetting.Value))
             '集約先のコントローラーが旧式か確認
@@ -129,7 +131,7 @@ Partial Public Class TubingSystemErrorCheck
         End If
       Next
 
-      If groupLineThumbnail IsNot Nothing Then
+      For Each groupLineThumbnail In groupLineThumbnails
         For Each groupThumbnail As ThumbnailImage In groupLineThumbnail.Items
           '取得したサムネイルが紐付いている系統を確認する
           Dim thumbnailTargetSystemNumber As Integer = 0
@@ -165,7 +167,7 @@ Partial Public Class TubingSystemErrorCheck
             End If
           End If
         Next
-      End If
+      Next
 
       If thumbnailImageGroup.TubingSystemKeys IsNot Nothing Then
         '系統が紐付いているか確認する
@@ -349,9 +351,9 @@ Partial Public Class TubingSystemErrorCheck
         End If
       End If
 
-      ' The line-target group is measured with the same rules, but with the owner group's isErr
+      ' Each line-target group is measured with the same rules, but with the owner group's isErr
       ' and with LineSystemNumber.
-      If groupLineThumbnail IsNot Nothing AndAlso groupLineThumbnail.TubingSystemKeys IsNot Nothing Then
+      For Each groupLineThumbnail In groupLineThumbnails.Where(Function(row) row.TubingSystemKeys IsNot Nothing)
         '系統が紐付いているか確認する
         'GetIDUCountの回数を減らし且つサイコンパラメータ設定対応
 
@@ -464,7 +466,7 @@ Partial Public Class TubingSystemErrorCheck
             End If
           Next
         End If
-      End If
+      Next
     Next
 
 

@@ -228,6 +228,32 @@ Public Class CentralControlTests
         Assert.Contains("_addressSettingMenuItem", _program.RightClick(manager.ImageShape))
     End Sub
 
+    ''' <summary>
+    ''' Two controllers of the first system's group set to the lines of the second's and the third's groups to its
+    ''' right: both of those groups are checked, the second's 65 indoor units over the 64 of its link (only the
+    ''' group of the last controller was checked, and the other went unchecked).
+    ''' </summary>
+    <Fact>
+    Public Sub EachGroupThatALineIsSetToIsChecked()
+        Dim first = _program.Control(Of TubingSystem)("_activeSystem")
+        Dim second = NewSystem()
+        For i = 0 To 63
+            _program.DropFromToolBox(1, 40 + (i Mod 16) * 70, 450 + (i \ 16) * 70)
+        Next
+        Assert.Equal(65, second.IndoorUnits.Count)
+        Dim third = NewSystem()
+        ShowTab("Central Controls")
+        Dim manager = _program.DropController(2, ThumbnailOf(first))
+        Dim controllers = {manager, _program.DropController(2, manager.ImageShape)}
+        Assert.Equal(manager.GroupKey, controllers(1).GroupKey)
+        ' As dragging each controller onto a group on its right does.
+        controllers(0).GroupKeyLineSetting = CentralControl.GetThumbnailImageGroup(second.Key.ToString).Key
+        controllers(1).GroupKeyLineSetting = CentralControl.GetThumbnailImageGroup(third.Key.ToString).Key
+        CentralControl.ErrorCheckCentralControls()
+        Dim overLink = MultiLanguageUtility.ResourceUtility.GetInstance.GetString("D0063M0248")
+        Assert.Contains(Doc.TubingSystems.ItemOfText("Central Controls").ErrorLists, Function(e) e.ErrorMessage.StartsWith(overLink) AndAlso e.RelatedObjects.Contains(ThumbnailOf(second)))
+    End Sub
+
     ''' <summary>The relay interface's context menu names it and sets its address.</summary>
     <Fact>
     Public Sub RelayInterfaceAddressIsSetFromItsContextMenu()
