@@ -308,8 +308,6 @@ Partial Public Class TubingSystemErrorCheck
                                                 _OutdoorMaster, _tubingSystem.LimitOverrides, _unitSet,
                                                 lo_fa_rh, hi_fa_rh, _tubingSystem.IsHighAmbient)
 
-            lo_fa_rh = _unitSet.BaseUnitToUnit(PhysicalUnitType.Temperature, lo_fa_rh)
-            hi_fa_rh = _unitSet.BaseUnitToUnit(PhysicalUnitType.Temperature, hi_fa_rh)
             postions.Add(TemperaTypes.IntakeAirRHCooling, New Decimal() {lo_fa_rh, hi_fa_rh})
         Else
 
@@ -360,8 +358,6 @@ Partial Public Class TubingSystemErrorCheck
                                                         _OutdoorMaster, _tubingSystem.LimitOverrides, _unitSet,
                                                         lo_fa_ahb_rh, hi_fa_ahb_rh, _tubingSystem.IsHighAmbient)
 
-                    lo_fa_ahb_rh = _unitSet.BaseUnitToUnit(PhysicalUnitType.Temperature, lo_fa_ahb_rh)
-                    hi_fa_ahb_rh = _unitSet.BaseUnitToUnit(PhysicalUnitType.Temperature, hi_fa_ahb_rh)
                     postions.Add(TemperaTypes.IntakeAirRHCooling, New Decimal() {lo_fa_ahb_rh, hi_fa_ahb_rh})
 
                 End If
@@ -547,7 +543,7 @@ Partial Public Class TubingSystemErrorCheck
 
                 '上記からの、給気冷房RH温度のオーバーチェック
                 _type = TemperaTypes.IntakeAirRHCooling
-                _outOndition = _unitSet.BaseUnitToUnit(PhysicalUnitType.Temperature, _temp.RH.Cooling)
+                _outOndition = _temp.RH.Cooling
 
                 If _outOndition < postions(_type)(0) OrElse _outOndition > postions(_type)(1) Then
                     If lo_items.ContainsKey(_type) = False Then

@@ -221,6 +221,42 @@ Public Class PipingTests
         Assert.Contains(System.ErrorLists, Function(e) e.ErrorMessage = MultiLanguageUtility.ResourceUtility.GetInstance.GetString("D0063M0150"))
     End Sub
 
+    ''' <summary>
+    ''' A U-type fresh air unit among the indoor units of a U-series system, in a project in °F: its cooling RH (47 %)
+    ''' within the intake air RH limits (20-95 %) puts no RH error in the error list (the limits were turned into
+    ''' degrees, 68-203, and the RH in % was compared with them). In an all fresh air system, a unit at 10 % is below
+    ''' them and the error shows them in % (it showed 68.0% and 203.0%, the unit's RH turned into degrees too).
+    ''' </summary>
+    <Fact>
+    Public Sub FreshAirUnitsHumidityIsCheckedInPercentInFahrenheit()
+        Const flags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
+        PlaceUnitsAndPipe()
+        _program.Window.ActiveDocument.UnitSetting.UnitSettingDict(PhysicalUnitType.Temperature) = PhysicalUnit.FahrenHeit
+        Dim iu = System.IndoorUnits.Cast(Of IndoorUnit)().First()
+        Dim category = GetType(FixedSystemDivision).GetField("_systemCategoryKey", flags)
+        Dim subCategory = GetType(FixedSystemDivision).GetField("_systemSubCategoryKey", flags)
+        Dim type = GetType(FixedIndoorUnitDivision).GetField("_typeEnum", flags)
+        Dim given = {category.GetValue(System.SystemDivision), subCategory.GetValue(System.SystemDivision), type.GetValue(iu.MasterDivision)}
+        Dim shown As New List(Of String)
+        Try
+            category.SetValue(System.SystemDivision, SystemTypeKeys.SMMS_u_SystemCategory)
+            type.SetValue(iu.MasterDivision, 1)
+            System.ErrorCheck()
+            Assert.Equal(47D, iu.Temperature.RH.Cooling)
+            Assert.DoesNotContain(System.ErrorLists, Function(e) e.SubMessage IsNot Nothing AndAlso e.SubMessage.Contains("%"))
+            subCategory.SetValue(System.SystemDivision, SystemSubCategoryKeys.AllFreshAir)
+            iu.Temperature.RH.Cooling = 10D
+            System.ErrorCheck()
+            shown.AddRange(System.ErrorLists.Cast(Of ErrorListItem)().Select(Function(e) e.SubMessage).Where(Function(m) m IsNot Nothing AndAlso m.Contains("%")))
+        Finally
+            category.SetValue(System.SystemDivision, given(0))
+            subCategory.SetValue(System.SystemDivision, given(1))
+            type.SetValue(iu.MasterDivision, given(2))
+        End Try
+        Assert.Contains("20.0%", Assert.Single(shown))
+        Assert.Contains("95.0%", shown(0))
+    End Sub
+
     <Fact>
     Public Sub ClearPipingRemovesEveryTubeAndBranch()
         PlaceUnitsAndPipe()
