@@ -717,7 +717,7 @@ Partial Public Class TubingSystemErrorCheck
         Dim flg As Boolean = False
         flg = tb.BasePipes.Gaz = fixdata.GasPipesize AndAlso tb.BasePipes.Liquid = fixdata.Liquidsize
         If tb.Type = GlobalModule.TubeTypes._3Way Then
-            flg = tb.BasePipes.Discharge = fixdata.DischargeSize
+            flg = flg AndAlso tb.BasePipes.Discharge = fixdata.DischargeSize
         End If
 
         Return flg
