@@ -227,8 +227,8 @@ Partial Public Class TubingSystemErrorCheck
 
         'For Ventilator
         Dim ventilatorSystem As TubingSystem = document.TubingSystems.ItemOfText("Ventilators")
-        If ventilatorSystem IsNot Nothing Then
-            Dim ventilatorKeys As List(Of Integer) = CentralControl.GetVentilatorKeyListBelongCentralController(cci.GroupKey)
+        If ventilatorSystem IsNot Nothing AndAlso (Not line2 OrElse cci.GroupKeyLineSetting.HasValue) Then
+            Dim ventilatorKeys As List(Of Integer) = CentralControl.GetVentilatorKeyListBelongCentralController(If(line2, cci.GroupKeyLineSetting.Value, cci.GroupKey))
             For Each ventilatorKey As Integer In ventilatorKeys
                 If ventilatorSystem.Ventilators.Contains(ventilatorKey) Then
                     Dim ventilator As Ventilator = ventilatorSystem.Ventilators(ventilatorKey)
@@ -275,9 +275,10 @@ Partial Public Class TubingSystemErrorCheck
         Next
         'For Ventilator
         Dim ventilatorSystem As TubingSystem = document.TubingSystems.ItemOfText("Ventilators")
-        If ventilatorSystem IsNot Nothing Then
-            ' Ventilators are looked up by cci.GroupKey whatever line2 is, as in the indoor count.
-            Dim ventilatorKeys As List(Of Integer) = CentralControl.GetVentilatorKeyListBelongCentralController(cci.GroupKey)
+        If ventilatorSystem IsNot Nothing AndAlso (Not line2 OrElse cci.GroupKeyLineSetting.HasValue) Then
+            ' Ventilators are looked up by the line 2 group key when line2 is True, as in the
+            ' outdoor and indoor counts.
+            Dim ventilatorKeys As List(Of Integer) = CentralControl.GetVentilatorKeyListBelongCentralController(If(line2, cci.GroupKeyLineSetting.Value, cci.GroupKey))
             For Each ventilatorKey As Integer In ventilatorKeys
                 If ventilatorSystem.Ventilators.Contains(ventilatorKey) Then
                     Dim ventilator As Ventilator = ventilatorSystem.Ventilators(ventilatorKey)
