@@ -603,6 +603,8 @@ Partial Public Class TubingSystemErrorCheck
                         _type = CType(10000 + flexairiduct.Count, TemperaTypes)
                         _outOndition = _unitSet.BaseUnitToUnit(PhysicalUnitType.Temperature, _temp.DB.Cooling)
                         If FixedDatas.GetGetMaxParamsFlexAirODB_IDB(_FrexAirType, _OutdoorMaster, _indoor.Master.Key, _tubingSystem.OuterDesignCondition.DB.Cooling, _lowOver, _highOver) = True Then
+                            _lowOver = _unitSet.BaseUnitToUnit(PhysicalUnitType.Temperature, _lowOver)
+                            _highOver = _unitSet.BaseUnitToUnit(PhysicalUnitType.Temperature, _highOver)
                             If _outOndition < _lowOver OrElse _outOndition > _highOver Then
                                 If lo_items.ContainsKey(_type) = False Then
                                     lo_items.Add(_type, _indoor)
@@ -637,7 +639,9 @@ Partial Public Class TubingSystemErrorCheck
                         _outOndition = _unitSet.BaseUnitToUnit(PhysicalUnitType.Temperature, _temp.WB.Cooling)
                         If FixedDatas.GetGetMaxParamsFlexAirODB_IWB(_FrexAirType, _OutdoorMaster,
                                     _indoor.Master.Key, _tubingSystem.OuterDesignCondition.DB.Cooling, _lowOver, _highOver) = True _
-                           AndAlso (_outOndition < _lowOver OrElse _outOndition > _highOver) Then
+                           AndAlso (_temp.WB.Cooling < _lowOver OrElse _temp.WB.Cooling > _highOver) Then
+                            _lowOver = _unitSet.BaseUnitToUnit(PhysicalUnitType.Temperature, _lowOver)
+                            _highOver = _unitSet.BaseUnitToUnit(PhysicalUnitType.Temperature, _highOver)
                             If lo_items.ContainsKey(_type) = False Then
                                 lo_items.Add(_type, _indoor)
                                 chkitem = New SystemCheckList.CheckItem
@@ -662,16 +666,16 @@ Partial Public Class TubingSystemErrorCheck
                 Else
 
                     ' Infinity U-type flex-air units use fixed ranges instead of a table lookup:
-                    ' 18 to 39 for DB and 15 to 29 for WB. Their type keys are encoded in the
-                    ' 30000 and 40000 bands.
+                    ' 18 to 39 for DB and 15 to 29 for WB, in base units. Their type keys are encoded
+                    ' in the 30000 and 40000 bands.
                     If _tubingSystem.IsSMMS_Infinity_Standard AndAlso _indoor.IsFlexAirUType() Then
 
                         If flexairiduct.ContainsKey(_indoor.Key) = False Then
                             _type = CType(30000 + flexairiduct.Count, TemperaTypes)
                             _outOndition = _unitSet.BaseUnitToUnit(PhysicalUnitType.Temperature, _temp.DB.Cooling)
 
-                            _lowOver = 18
-                            _highOver = 39
+                            _lowOver = _unitSet.BaseUnitToUnit(PhysicalUnitType.Temperature, 18D)
+                            _highOver = _unitSet.BaseUnitToUnit(PhysicalUnitType.Temperature, 39D)
 
                             If _outOndition < _lowOver OrElse _outOndition > _highOver Then
                                 If lo_items.ContainsKey(_type) = False Then
@@ -701,8 +705,8 @@ Partial Public Class TubingSystemErrorCheck
                             _type = CType(40000 + flexairiwb.Count, TemperaTypes)
                             _outOndition = _unitSet.BaseUnitToUnit(PhysicalUnitType.Temperature, _temp.WB.Cooling)
 
-                            _lowOver = 15
-                            _highOver = 29
+                            _lowOver = _unitSet.BaseUnitToUnit(PhysicalUnitType.Temperature, 15D)
+                            _highOver = _unitSet.BaseUnitToUnit(PhysicalUnitType.Temperature, 29D)
 
                             If _outOndition < _lowOver OrElse _outOndition > _highOver Then
                                 If lo_items.ContainsKey(_type) = False Then
