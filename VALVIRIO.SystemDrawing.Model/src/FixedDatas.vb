@@ -601,8 +601,8 @@ Partial Public Module FixedDatas
         System.Globalization.CultureInfo.CurrentCulture = enUS
         Dim mtx As System.Threading.Mutex = Nothing
         Dim entered As Boolean = False
-        ' Exceptions from loading are not rethrown. Fields assigned before the failure keep
-        ' their new values and the caller gets no signal.
+        ' Exceptions from loading are rethrown after the culture and the mutex are restored.
+        ' Fields assigned before the failure keep their new values.
         Try
             ' The name formats to "MasterData(jpn)". With no Global\ prefix the mutex is per
             ' logon session, shared by every process using the same name.
@@ -643,6 +643,7 @@ Partial Public Module FixedDatas
             FixedDefaultValue.Load(DefaultValues, datas)
 
         Catch ex As Exception
+            Throw
         Finally
             System.Globalization.CultureInfo.CurrentCulture = backup
             ' ReleaseMutex throws if this thread does not own the mutex, hence the entered

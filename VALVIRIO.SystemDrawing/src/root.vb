@@ -249,7 +249,14 @@ Public Class Root
         Model.FixedDatas.DeleteOldMasterData(Model.FixedDatas.GetDontDeleteFilesPath(masterDataRootPath), masterDataRootPath)
 
         ''マスタデータ
-        Model.FixedDatas.LoadFrst(Application.StartupPath)
+        Try
+            Model.FixedDatas.LoadFrst(Application.StartupPath)
+        Catch ex As System.Exception
+            closeSplash()
+            MsgBox("アプリケーションの起動に失敗しました" & vbCrLf & ex.Message)
+            CloseProcess()
+            Exit Sub
+        End Try
 
         ''システム構成/アプリケーション構成は初版であり、マスタデータに依存
         _appConfig = New Model.AppConfig(_AppDeclare)

@@ -12,6 +12,14 @@ Public Class StartTests
         Assert.True(_program.Window.Visible)
         Assert.True(FixedDatas.LoadEnd)
         Assert.True(_program.Control(Of LinkLabel)("_startQuotationModeLinkLabel").Visible)
+        ' Without its master data folder the first load fails, and says so (it seemed to succeed).
+        Dim master = Root.AppDeclare.MasterRegionDataRootPath
+        Directory.Move(master, master & "-away")
+        Try
+            Assert.Throws(Of DirectoryNotFoundException)(Sub() FixedDatas.LoadFrst(Application.StartupPath))
+        Finally
+            Directory.Move(master & "-away", master)
+        End Try
     End Sub
 
     ''' <summary>
