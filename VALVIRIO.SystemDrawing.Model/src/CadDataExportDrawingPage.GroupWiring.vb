@@ -418,7 +418,6 @@ Partial Class CadDataExportDrawingPage
         If Not String.IsNullOrEmpty(systemName) Then
             groupText = $"{systemName}:{groupText}"
         End If
-        groupText = $"*{groupName}"
         Dim groupTextShap As SdoTextShape = Nothing
         If Me(ts) Then
             ' The group name sits above the A,B text, 4 up under Me(ts) and 2 up otherwise.

@@ -844,6 +844,8 @@ Public Class OutputTests
         Assert.NotEmpty(wires)
         Dim middle = units(1).Shape.Pin.X
         Assert.DoesNotContain(wires, Function(s) s.RectRegion.X1 < middle AndAlso s.RectRegion.X2 > middle)
+        ' The group wire's label gives the group's number and name, as on screen (it read *G1).
+        Assert.Contains(_program.Window.ActiveDocument.IndoorUnitGroups("G1") & ":G1", page.Shapes.OfType(Of SdoTextShape)().Select(Function(t) t.Text))
     End Sub
 
     ''' <summary>The mail profile the Outlook stand-in reads: one account, mails written into the outbox folder.</summary>
