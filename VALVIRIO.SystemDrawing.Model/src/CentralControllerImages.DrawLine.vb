@@ -132,7 +132,7 @@ Partial Public Class CentralControllerImages
                         If otherCentral IsNot Nothing Then
                             For Each childKey In otherCentral.ChildKeys
                                 Dim childImage As CentralControllerImage = Me(childKey)
-                                If otherCentral.ImageShape.Pin.Y < childImage.ImageShape.Pin.Y AndAlso childImage.IsInterfaceDrawHorizon Then
+                                If otherCentral.ImageShape.Pin.Y < childImage.ImageShape.Pin.Y AndAlso Not childImage.IsInterfaceDrawHorizon Then
                                     '垂直接線
                                     childImage.GroupKey = firstImage.GroupKey
                                 End If
