@@ -83,12 +83,12 @@ Public Class EseerScopDialog
         Next
 
         For Each ts As TubingSystem In _root.ActiveDocument.TubingSystems
-            i += 1
             Select Case ts.Text
                 ' These systems have no ESEER/SCOP factors and get no tab. The same names are
                 ' skipped in DataLoad.
                 Case "Central Controls", "Ventilators", "ERV", "3D View"
                 Case Else
+                    i += 1
                     Dim tabPage As C1.Win.C1Command.C1DockingTabPage
                     ' The page at the selected index reuses the designer's page, which holds all
                     ' the controls. The other pages are empty placeholders.
