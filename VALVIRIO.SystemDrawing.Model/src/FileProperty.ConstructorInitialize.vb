@@ -568,8 +568,10 @@ Partial Public Class FileProperty
             Dim t As DxIFType = CType(e.ListItem, DxIFType)
             If t = DxIFType.TCTC Then
                 str = "TCB-IFDMR01UP-UL(U Series)"
+            ElseIf t = DxIFType.TCEU Then
+                str = "TCB-IFLM16UP-UL"
             Else
-                ' Every type other than TCTC, including TCEU, gets this caption.
+                ' Every other type, TCC among them, gets this caption.
                 str = "TCB-IFDA1GU / TCB-IFDD1GU"
             End If
             e.Value = str
