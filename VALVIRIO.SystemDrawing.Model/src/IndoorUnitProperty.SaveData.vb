@@ -30,10 +30,10 @@ Partial Public Class IndoorUnitProperty
                 If selection.Any Then
                     dIuId = selection.FirstOrDefault().Master(False).Key
                 End If
-                ' Comments are cleared only when there is a selection, an active system and LC
-                ' detail data; dOuId and dIuId stay -1 when there is no outdoor unit or no
-                ' selected model.
-                If _activeSystem.GetLCDetailData(lcDetailData, dOuId, dIuId) Then
+                ' Comments are cleared only when there is a selection, an active system with a
+                ' page and LC detail data; dOuId and dIuId stay -1 when there is no outdoor unit
+                ' or no selected model.
+                If _activeSystem.GetLCDetailData(lcDetailData, dOuId, dIuId) AndAlso _activeSystem.SdoPage IsNot Nothing Then
                     '既に適用されているコメントは開放する
                     Dim typicalOutdoor = _activeSystem.OutdoorUnits.Typical
                     Dim comments As New List(Of Comment)
@@ -45,11 +45,6 @@ Partial Public Class IndoorUnitProperty
                                                 Return Not item.IsEnableCommnet(typicalOutdoor)
                                             End Function))
                     Dim sdoPageA As SdoPage = _activeSystem.SdoPage
-                    ' Exit Sub here ends the whole save, so no selected unit is written when the
-                    ' system has no page.
-                    If sdoPageA Is Nothing Then
-                        Exit Sub
-                    End If
                     For Each targetComment As Comment In comments
                         If targetComment.Shape IsNot Nothing Then
                             ' LeadLine is cleared only when its shape was actually removed from
