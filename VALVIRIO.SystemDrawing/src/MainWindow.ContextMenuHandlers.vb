@@ -628,6 +628,7 @@ Partial Public Class MainWindow
                     If upperFloorRiser.Type = RISER_TYPE_ENUM.Middle Then
                         upperFloorRiser.Type = RISER_TYPE_ENUM.Rise
                         upperFloorRiser.LowerFloorRiserKey = 0
+                        riser.UpperFloorRiserKey = 0
 
                         ' The type change does not go through RemoveRiser, so it is recorded in
                         ' the undo buffer as a shape modification.

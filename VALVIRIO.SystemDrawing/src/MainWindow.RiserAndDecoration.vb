@@ -48,15 +48,16 @@ Partial Public Class MainWindow
                 '関連する配管がある場合
                 If targetRiser.LowerFloorRiserKey > 0 Then
 
-                    ' If the riser named by LowerFloorRiserKey is a through riser, it only drops
-                    ' to a lower riser and keeps its own LowerFloorRiserKey. Any other type is
-                    ' unlinked and removed.
+                    ' If the riser named by LowerFloorRiserKey is a through riser, it is unlinked
+                    ' but only drops to a lower riser and keeps its own LowerFloorRiserKey. Any
+                    ' other type is unlinked and removed.
                     Dim uppRiser As Riser = _activeSystem.Risers.Item(targetRiser.LowerFloorRiserKey) '関連する階の配管を取得
 
                     If uppRiser.Type = RISER_TYPE_ENUM.Middle Then
 
                         uppRiser.Type = RISER_TYPE_ENUM.Descent
                         uppRiser.UpperFloorRiserKey = 0
+                        targetRiser.LowerFloorRiserKey = 0
                         buffer.AddShape(SdoUndoActionTypes.Edit, uppRiser.Shape.Key, False, False)
 
                     Else

@@ -150,6 +150,39 @@ Public Class ContextMenuTests
         Assert.Equal(before.Count + 2, System.Risers.Count)
     End Sub
 
+    ''' <summary>
+    ''' On four floors with columns of through risers, a through riser whose neighbour below (then above) is a through riser too: Delete Down riser
+    ''' (Delete Up riser) makes it the column's end, and deleting it keeps that neighbour (it kept its link to the
+    ''' neighbour, and the delete removed the neighbour too). The outdoor unit is gone by then, so nothing rebuilds
+    ''' the links from the pins.
+    ''' </summary>
+    <Fact>
+    Public Sub ThroughRiserCutFromAThroughNeighbourKeepsItWhenDeleted()
+        _program.SeparateDrawingsForTwoFloors(4)
+        Drop(Of FixedOutdoorUnit)(200, 100)
+        For Each floor In {"2F", "3F"}
+            _program.ShowFloor(floor)
+            For Each x In {400, 600}
+                _program.Drop(x, 300, "_accessoryListView", Function(tag) AccessoriesEnum.Riser_Through.Equals(tag))
+            Next
+        Next
+        _program.ShowFloor("1F")
+        _program.RightClick(System.OutdoorUnits.Cast(Of OutdoorUnit)().Single().Shape)
+        _program.MenuItem("_deleteMenuItem")
+        For Each cut In {(Floor:="3F", Item:="_deleteDownRiserToolStripMenuItem"), (Floor:="2F", Item:="_deleteUpRiserToolStripMenuItem")}
+            _program.ShowFloor(cut.Floor)
+            Dim riser = System.Risers.Cast(Of Riser)().First(Function(r) r.Floor.FloorName = cut.Floor AndAlso r.Type = RISER_TYPE_ENUM.Middle)
+            Dim neighbour = System.Risers(If(cut.Floor = "3F", riser.LowerFloorRiserKey, riser.UpperFloorRiserKey))
+            Assert.Equal(RISER_TYPE_ENUM.Middle, neighbour.Type)
+            Assert.Contains(cut.Item, _program.RightClick(riser.Shape))
+            _program.MenuItem(cut.Item)
+            _program.RightClick(riser.Shape)
+            _program.MenuItem("_deleteMenuItem")
+            Assert.DoesNotContain(riser, System.Risers.Cast(Of Riser)())
+            Assert.Contains(neighbour, System.Risers.Cast(Of Riser)())
+        Next
+    End Sub
+
     <Fact>
     Public Sub LeakDetectorInterfaceStartsInAnnouncementModeAndIsDeletedFromItsContextMenu()
         Drop(Of FixedOutdoorUnit)(200, 100)

@@ -125,7 +125,7 @@ Public Class PipingTests
     ''' </summary>
     <Fact>
     Public Sub PipeLengthBelowTheOutdoorUnitCountsARiserOnce()
-        _program.SeparateDrawingsForTwoFloors("3F")
+        _program.SeparateDrawingsForTwoFloors(3)
         _program.PipeTwoFloors()
         _program.ShowFloor("3F")
         _program.DropFromToolBox(1, 450, 350)

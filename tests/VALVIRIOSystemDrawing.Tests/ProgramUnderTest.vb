@@ -300,17 +300,16 @@ Public Class ProgramUnderTest
         Return _mainWindow.ActiveDocument
     End Function
 
-    ''' <summary>System properties as a user draws the active system per floor: separate drawings, floors 1F (0 m), 2F (3.5 m) and any <paramref name="more"/> 3.5 m apart, OK.</summary>
-    Public Sub SeparateDrawingsForTwoFloors(ParamArray more As String())
+    ''' <summary>System properties as a user draws the active system per floor: separate drawings, floors 1F (0 m) and 2F (3.5 m) (and on up to <paramref name="floors"/>F, 3.5 m apart), OK.</summary>
+    Public Sub SeparateDrawingsForTwoFloors(Optional floors As Integer = 2)
         WhenShown(Of FileProperty)(Sub(dialog)
                                        Field(Of RadioButton)(dialog, "_separateDrawing").Checked = True
                                        Field(Of TabControl)(dialog, "_propertyTab").SelectedTab = Field(Of TabPage)(dialog, "_floorTabPage")
                                        Dim grid = Field(Of C1.Win.C1FlexGrid.C1FlexGrid)(dialog, "_floorsGrid")
-                                       Dim floors = {"1F", "2F"}.Concat(more).ToList()
-                                       For Each floor In floors
+                                       For floor = 1 To floors
                                            Field(Of Button)(dialog, "_newFloorButton").PerformClick()
-                                           grid(grid.Rows.Count - 1, 1) = floor
-                                           grid(grid.Rows.Count - 1, 2) = 3.5D * floors.IndexOf(floor)
+                                           grid(grid.Rows.Count - 1, 1) = floor & "F"
+                                           grid(grid.Rows.Count - 1, 2) = (floor - 1) * 3.5D
                                        Next
                                        Field(Of Button)(dialog, "_okButton").PerformClick()
                                    End Sub)
