@@ -640,8 +640,7 @@ Partial Public Class SPGDSSdoWrapper
                 Dim ventList As New List(Of Ventilator)
                 Dim dlg As VentilatorProperty = Nothing
 
-                ' The ventilator dialog is created only when editShape is Nothing; otherwise
-                ' dlg stays Nothing.
+                ' With editShape given, the dialog is made for the shape's ventilator.
                 If editShape Is Nothing Then
                     If item Is Nothing Then
                         For index As Integer = 0 To _sdoActivePage.Selection.Count - 1
@@ -659,6 +658,10 @@ Partial Public Class SPGDSSdoWrapper
 
                     Document.NowShowProperty = True
 
+                    dlg = New VentilatorProperty(_root, ventList, False)
+                Else
+                    ventList.Add(CType(editShape.Tag, Ventilator))
+                    Document.NowShowProperty = True
                     dlg = New VentilatorProperty(_root, ventList, False)
                 End If
 

@@ -532,7 +532,8 @@ Public Class UnitTests
 
     ''' <summary>
     ''' The Rooms button of the property dialog of a ventilator without a room can be pressed twice (the second press
-    ''' looked up the room of an empty selection, which the first leaves, and failed).
+    ''' looked up the room of an empty selection, which the first leaves, and failed). Asked for by the ventilator's
+    ''' shape, the dialog opens on that ventilator (no dialog was made for a shape, and the call failed).
     ''' </summary>
     <Fact>
     Public Sub VentilatorPropertyDialogsRoomsButtonWorksTwiceWithoutARoom()
@@ -562,6 +563,14 @@ Public Class UnitTests
         _program.MenuItem("_propertyMenuItem")
         Assert.Null(failure)
         Assert.Equal(2, roomDialogs)
+
+        Dim shown As Ventilator = Nothing
+        OnDialog(Sub(d)
+                     shown = ProgramUnderTest.Field(Of Ventilator)(d, "_tarGetUnit")
+                     ProgramUnderTest.Field(Of Button)(d, "_cancelButton").PerformClick()
+                 End Sub)
+        _program.Control(Of SPGDSSdoWrapper)("_sdoWrapper").ShowProperty(vent.Shape)
+        Assert.Same(vent, shown)
     End Sub
 
     ''' <summary>A unit dragged with the mouse keeps its labels beside it, also when the ribbon's Undo and Redo move it back and forth.</summary>
