@@ -51,6 +51,10 @@ Public Class CentralControlTests
         Return _program.Control(Of TubingSystem)("_activeSystem")
     End Function
 
+    Private Sub Mouse(onMethod As String, button As MouseButtons, pt As Point)
+        ProgramUnderTest.Raise(_program.Page.WindowClient, onMethod, New MouseEventArgs(button, 1, pt.X, pt.Y, 0))
+    End Sub
+
     Private Sub ShowTab(text As String)
         Dim tab = _program.Control(Of C1.Win.C1Command.C1DockingTab)("_systemC1DockingTab")
         tab.SelectedTab = tab.TabPages.Cast(Of C1.Win.C1Command.C1DockingTabPage)().First(Function(p) CType(p.Tag, TubingSystem).Text = text)
@@ -246,9 +250,20 @@ Public Class CentralControlTests
         Dim manager = _program.DropController(2, ThumbnailOf(first))
         Dim controllers = {manager, _program.DropController(2, manager.ImageShape)}
         Assert.Equal(manager.GroupKey, controllers(1).GroupKey)
-        ' As dragging each controller onto a group on its right does.
-        controllers(0).GroupKeyLineSetting = CentralControl.GetThumbnailImageGroup(second.Key.ToString).Key
-        controllers(1).GroupKeyLineSetting = CentralControl.GetThumbnailImageGroup(third.Key.ToString).Key
+        ' The second, on top, dragged with the mouse onto the third's group on its right. The first lies under it at
+        ' the same pin, out of the mouse's reach, so its move onto the second's group goes to LineSetting as the
+        ' move handler passes it.
+        Dim start = _program.Middle(controllers(1).ImageShape)
+        Dim target = _program.Middle(ThumbnailOf(third))
+        _program.ClickPage(start)
+        Mouse("OnMouseDown", MouseButtons.Left, start)
+        Mouse("OnMouseMove", MouseButtons.Left, target)
+        Mouse("OnMouseUp", MouseButtons.Left, target)
+        Dim groups = CentralControl.GetThumbnailGroups()
+        Dim afterPin = ThumbnailOf(second).Pin
+        Central.ControllerImages.LineSetting(controllers(0).ImageShape.Pin, afterPin, controllers(0).ImageShape, groups.GetGroup(afterPin), groups.Max(Function(g) g.MaxX))
+        Assert.Equal(Of Integer?)(CentralControl.GetThumbnailImageGroup(second.Key.ToString).Key, controllers(0).GroupKeyLineSetting)
+        Assert.Equal(Of Integer?)(CentralControl.GetThumbnailImageGroup(third.Key.ToString).Key, controllers(1).GroupKeyLineSetting)
         CentralControl.ErrorCheckCentralControls()
         Dim overLink = MultiLanguageUtility.ResourceUtility.GetInstance.GetString("D0063M0248")
         Assert.Contains(Doc.TubingSystems.ItemOfText("Central Controls").ErrorLists, Function(e) e.ErrorMessage.StartsWith(overLink) AndAlso e.RelatedObjects.Contains(ThumbnailOf(second)))
