@@ -308,8 +308,6 @@ Partial Public Class TubingSystemErrorCheck
                                                 _OutdoorMaster, _tubingSystem.LimitOverrides, _unitSet,
                                                 lo_fa_rh, hi_fa_rh, _tubingSystem.IsHighAmbient)
 
-            lo_fa_rh = _unitSet.BaseUnitToUnit(PhysicalUnitType.Temperature, lo_fa_rh)
-            hi_fa_rh = _unitSet.BaseUnitToUnit(PhysicalUnitType.Temperature, hi_fa_rh)
             postions.Add(TemperaTypes.IntakeAirRHCooling, New Decimal() {lo_fa_rh, hi_fa_rh})
         Else
 
@@ -360,8 +358,6 @@ Partial Public Class TubingSystemErrorCheck
                                                         _OutdoorMaster, _tubingSystem.LimitOverrides, _unitSet,
                                                         lo_fa_ahb_rh, hi_fa_ahb_rh, _tubingSystem.IsHighAmbient)
 
-                    lo_fa_ahb_rh = _unitSet.BaseUnitToUnit(PhysicalUnitType.Temperature, lo_fa_ahb_rh)
-                    hi_fa_ahb_rh = _unitSet.BaseUnitToUnit(PhysicalUnitType.Temperature, hi_fa_ahb_rh)
                     postions.Add(TemperaTypes.IntakeAirRHCooling, New Decimal() {lo_fa_ahb_rh, hi_fa_ahb_rh})
 
                 End If
@@ -547,7 +543,7 @@ Partial Public Class TubingSystemErrorCheck
 
                 '上記からの、給気冷房RH温度のオーバーチェック
                 _type = TemperaTypes.IntakeAirRHCooling
-                _outOndition = _unitSet.BaseUnitToUnit(PhysicalUnitType.Temperature, _temp.RH.Cooling)
+                _outOndition = _temp.RH.Cooling
 
                 If _outOndition < postions(_type)(0) OrElse _outOndition > postions(_type)(1) Then
                     If lo_items.ContainsKey(_type) = False Then
@@ -607,6 +603,8 @@ Partial Public Class TubingSystemErrorCheck
                         _type = CType(10000 + flexairiduct.Count, TemperaTypes)
                         _outOndition = _unitSet.BaseUnitToUnit(PhysicalUnitType.Temperature, _temp.DB.Cooling)
                         If FixedDatas.GetGetMaxParamsFlexAirODB_IDB(_FrexAirType, _OutdoorMaster, _indoor.Master.Key, _tubingSystem.OuterDesignCondition.DB.Cooling, _lowOver, _highOver) = True Then
+                            _lowOver = _unitSet.BaseUnitToUnit(PhysicalUnitType.Temperature, _lowOver)
+                            _highOver = _unitSet.BaseUnitToUnit(PhysicalUnitType.Temperature, _highOver)
                             If _outOndition < _lowOver OrElse _outOndition > _highOver Then
                                 If lo_items.ContainsKey(_type) = False Then
                                     lo_items.Add(_type, _indoor)
@@ -641,7 +639,9 @@ Partial Public Class TubingSystemErrorCheck
                         _outOndition = _unitSet.BaseUnitToUnit(PhysicalUnitType.Temperature, _temp.WB.Cooling)
                         If FixedDatas.GetGetMaxParamsFlexAirODB_IWB(_FrexAirType, _OutdoorMaster,
                                     _indoor.Master.Key, _tubingSystem.OuterDesignCondition.DB.Cooling, _lowOver, _highOver) = True _
-                           AndAlso (_outOndition < _lowOver OrElse _outOndition > _highOver) Then
+                           AndAlso (_temp.WB.Cooling < _lowOver OrElse _temp.WB.Cooling > _highOver) Then
+                            _lowOver = _unitSet.BaseUnitToUnit(PhysicalUnitType.Temperature, _lowOver)
+                            _highOver = _unitSet.BaseUnitToUnit(PhysicalUnitType.Temperature, _highOver)
                             If lo_items.ContainsKey(_type) = False Then
                                 lo_items.Add(_type, _indoor)
                                 chkitem = New SystemCheckList.CheckItem
@@ -666,16 +666,16 @@ Partial Public Class TubingSystemErrorCheck
                 Else
 
                     ' Infinity U-type flex-air units use fixed ranges instead of a table lookup:
-                    ' 18 to 39 for DB and 15 to 29 for WB. Their type keys are encoded in the
-                    ' 30000 and 40000 bands.
+                    ' 18 to 39 for DB and 15 to 29 for WB, in base units. Their type keys are encoded
+                    ' in the 30000 and 40000 bands.
                     If _tubingSystem.IsSMMS_Infinity_Standard AndAlso _indoor.IsFlexAirUType() Then
 
                         If flexairiduct.ContainsKey(_indoor.Key) = False Then
                             _type = CType(30000 + flexairiduct.Count, TemperaTypes)
                             _outOndition = _unitSet.BaseUnitToUnit(PhysicalUnitType.Temperature, _temp.DB.Cooling)
 
-                            _lowOver = 18
-                            _highOver = 39
+                            _lowOver = _unitSet.BaseUnitToUnit(PhysicalUnitType.Temperature, 18D)
+                            _highOver = _unitSet.BaseUnitToUnit(PhysicalUnitType.Temperature, 39D)
 
                             If _outOndition < _lowOver OrElse _outOndition > _highOver Then
                                 If lo_items.ContainsKey(_type) = False Then
@@ -705,8 +705,8 @@ Partial Public Class TubingSystemErrorCheck
                             _type = CType(40000 + flexairiwb.Count, TemperaTypes)
                             _outOndition = _unitSet.BaseUnitToUnit(PhysicalUnitType.Temperature, _temp.WB.Cooling)
 
-                            _lowOver = 15
-                            _highOver = 29
+                            _lowOver = _unitSet.BaseUnitToUnit(PhysicalUnitType.Temperature, 15D)
+                            _highOver = _unitSet.BaseUnitToUnit(PhysicalUnitType.Temperature, 29D)
 
                             If _outOndition < _lowOver OrElse _outOndition > _highOver Then
                                 If lo_items.ContainsKey(_type) = False Then

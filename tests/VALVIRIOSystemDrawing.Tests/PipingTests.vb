@@ -120,6 +120,24 @@ Public Class PipingTests
     End Sub
 
     ''' <summary>
+    ''' A system drawn on three floors, piped on each: 2F's riser feeds 2F's pipe and 3F's riser, and the pipe length
+    ''' below the outdoor unit counts its vertical pipe once (it was counted once per output).
+    ''' </summary>
+    <Fact>
+    Public Sub PipeLengthBelowTheOutdoorUnitCountsARiserOnce()
+        _program.SeparateDrawingsForTwoFloors(3)
+        _program.PipeTwoFloors()
+        _program.ShowFloor("3F")
+        _program.DropFromToolBox(1, 450, 350)
+        ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
+        Click("_autoTubeRibbonButton")
+        Dim risers = System.Risers.Cast(Of Riser)().ToList()
+        Assert.Contains(risers, Function(r) r.OutItems.Count = 2 AndAlso r.Tube IsNot Nothing)
+        Dim total = System.Tubes.Cast(Of Tube)().Sum(Function(t) t.Length) + risers.Where(Function(r) r.Tube IsNot Nothing).Sum(Function(r) r.Tube.Length)
+        Assert.Equal(total, System.Connection.GetBottomConnectedTubeLength(System.OutdoorUnits.First))
+    End Sub
+
+    ''' <summary>
     ''' A system drawn per floor, piped on 1F and 2F, a pipe of 2F at 0 m: a double click on the error list's zero
     ''' length row while 1F is shown shows 2F with that pipe selected (the floor stayed at 1F).
     ''' </summary>
@@ -201,6 +219,42 @@ Public Class PipingTests
         System.IndoorUnits.Cast(Of IndoorUnit)().Last().Elevation = -11D
         System.ErrorCheck()
         Assert.Contains(System.ErrorLists, Function(e) e.ErrorMessage = MultiLanguageUtility.ResourceUtility.GetInstance.GetString("D0063M0150"))
+    End Sub
+
+    ''' <summary>
+    ''' A U-type fresh air unit among the indoor units of a U-series system, in a project in °F: its cooling RH (47 %)
+    ''' within the intake air RH limits (20-95 %) puts no RH error in the error list (the limits were turned into
+    ''' degrees, 68-203, and the RH in % was compared with them). In an all fresh air system, a unit at 10 % is below
+    ''' them and the error shows them in % (it showed 68.0% and 203.0%, the unit's RH turned into degrees too).
+    ''' </summary>
+    <Fact>
+    Public Sub FreshAirUnitsHumidityIsCheckedInPercentInFahrenheit()
+        Const flags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
+        PlaceUnitsAndPipe()
+        _program.Window.ActiveDocument.UnitSetting.UnitSettingDict(PhysicalUnitType.Temperature) = PhysicalUnit.FahrenHeit
+        Dim iu = System.IndoorUnits.Cast(Of IndoorUnit)().First()
+        Dim category = GetType(FixedSystemDivision).GetField("_systemCategoryKey", flags)
+        Dim subCategory = GetType(FixedSystemDivision).GetField("_systemSubCategoryKey", flags)
+        Dim type = GetType(FixedIndoorUnitDivision).GetField("_typeEnum", flags)
+        Dim given = {category.GetValue(System.SystemDivision), subCategory.GetValue(System.SystemDivision), type.GetValue(iu.MasterDivision)}
+        Dim shown As New List(Of String)
+        Try
+            category.SetValue(System.SystemDivision, SystemTypeKeys.SMMS_u_SystemCategory)
+            type.SetValue(iu.MasterDivision, 1)
+            System.ErrorCheck()
+            Assert.Equal(47D, iu.Temperature.RH.Cooling)
+            Assert.DoesNotContain(System.ErrorLists, Function(e) e.SubMessage IsNot Nothing AndAlso e.SubMessage.Contains("%"))
+            subCategory.SetValue(System.SystemDivision, SystemSubCategoryKeys.AllFreshAir)
+            iu.Temperature.RH.Cooling = 10D
+            System.ErrorCheck()
+            shown.AddRange(System.ErrorLists.Cast(Of ErrorListItem)().Select(Function(e) e.SubMessage).Where(Function(m) m IsNot Nothing AndAlso m.Contains("%")))
+        Finally
+            category.SetValue(System.SystemDivision, given(0))
+            subCategory.SetValue(System.SystemDivision, given(1))
+            type.SetValue(iu.MasterDivision, given(2))
+        End Try
+        Assert.Contains("20.0%", Assert.Single(shown))
+        Assert.Contains("95.0%", shown(0))
     End Sub
 
     <Fact>

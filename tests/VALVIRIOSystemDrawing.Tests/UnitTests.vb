@@ -80,6 +80,19 @@ Public Class UnitTests
         Assert.True(_program.Page.CanUndo)
     End Sub
 
+    ''' <summary>
+    ''' An indoor unit dropped level with the outdoor unit on its left, no unit on the outdoor unit's right: it joins the
+    ''' system with its control wiring (the wiring drawn on the drop looked for a unit on the right, then one left of the
+    ''' indoor unit, and failed).
+    ''' </summary>
+    <Fact>
+    Public Sub IndoorUnitDroppedLevelWithTheOutdoorUnitOnItsLeftIsWired()
+        Drop(Of FixedOutdoorUnit)(600, 300)
+        Drop(Of FixedIndoorUnit)(300, 300)
+        Assert.Equal(System.OutdoorUnits.Cast(Of OutdoorUnit)().Single().Shape.Pin.Y, IndoorUnit().Shape.Pin.Y)
+        Assert.NotEmpty(System.ControlWires)
+    End Sub
+
     <Fact>
     Public Sub SelectedUnitMovesRotatesAndIsDeletedFromItsContextMenu()
         Drop(Of FixedIndoorUnit)(200, 300)
@@ -519,7 +532,8 @@ Public Class UnitTests
 
     ''' <summary>
     ''' The Rooms button of the property dialog of a ventilator without a room can be pressed twice (the second press
-    ''' looked up the room of an empty selection, which the first leaves, and failed).
+    ''' looked up the room of an empty selection, which the first leaves, and failed). Asked for by the ventilator's
+    ''' shape, the dialog opens on that ventilator (no dialog was made for a shape, and the call failed).
     ''' </summary>
     <Fact>
     Public Sub VentilatorPropertyDialogsRoomsButtonWorksTwiceWithoutARoom()
@@ -549,6 +563,14 @@ Public Class UnitTests
         _program.MenuItem("_propertyMenuItem")
         Assert.Null(failure)
         Assert.Equal(2, roomDialogs)
+
+        Dim shown As Ventilator = Nothing
+        OnDialog(Sub(d)
+                     shown = ProgramUnderTest.Field(Of Ventilator)(d, "_tarGetUnit")
+                     ProgramUnderTest.Field(Of Button)(d, "_cancelButton").PerformClick()
+                 End Sub)
+        _program.Control(Of SPGDSSdoWrapper)("_sdoWrapper").ShowProperty(vent.Shape)
+        Assert.Same(vent, shown)
     End Sub
 
     ''' <summary>A unit dragged with the mouse keeps its labels beside it, also when the ribbon's Undo and Redo move it back and forth.</summary>
