@@ -655,15 +655,13 @@ Partial Public Class SPGDSSdoWrapper
                     Else
                         ventList.Add(CType(item, Ventilator))
                     End If
-
-                    Document.NowShowProperty = True
-
-                    dlg = New VentilatorProperty(_root, ventList, False)
                 Else
                     ventList.Add(CType(editShape.Tag, Ventilator))
-                    Document.NowShowProperty = True
-                    dlg = New VentilatorProperty(_root, ventList, False)
                 End If
+
+                Document.NowShowProperty = True
+
+                dlg = New VentilatorProperty(_root, ventList, False)
 
                 dlg.StartPosition = FormStartPosition.CenterParent
 
