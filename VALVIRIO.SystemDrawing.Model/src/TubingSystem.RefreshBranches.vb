@@ -529,7 +529,7 @@ Partial Public Class TubingSystem
             If isOuter = False Then
                 ' This uses the tube the cap was attached to on the previous refresh, not the
                 ' tube found above.
-                If Me.IndoorUnits.Where(Function(n) n.Master(False).IsConnectable(CType(parentCap.OwnerTube, Tube))).Any = True Then
+                If Me.IndoorUnits.Where(Function(n) n.Master(False) IsNot Nothing AndAlso n.Master(False).IsConnectable(CType(parentCap.OwnerTube, Tube))).Any = True Then
                     isOuter = True
                 End If
             End If
