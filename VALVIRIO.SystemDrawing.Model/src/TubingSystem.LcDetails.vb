@@ -151,6 +151,9 @@ Partial Public Class TubingSystem
                Return ret
            End If
            ' A key of -1 means use the typical outdoor master or the first indoor unit's master.
+           If oduKey = -1 AndAlso Me._outdoorUnits.Typical.Master Is Nothing Then
+               Return ret
+           End If
            oduKey = If(oduKey <> -1, oduKey, Me._outdoorUnits.Typical.Master.Key)
            iduKey = If(iduKey <> -1, iduKey, Me._indoorUnits.First.Master.Key)
 
