@@ -379,7 +379,7 @@ Partial Public Class TubingSystem
 
                                     tempSize.Gaz = items.GasPipesize
                                     tempSize.Liquid = items.Liquidsize
-                                    If IsUtypeSystem AndAlso MainTubePipeingDictionary Is FixedDatas.Piping_BranchToBranch AndAlso items.CapacityHP = 9999 Then
+                                    If IsUtypeSystem AndAlso MainTubePipeingDictionary Is FixedDatas.Piping_BranchToBranch_kW AndAlso items.CoolCapacity = 9999 Then
                                         IsGreaterMustCapaFor3WayUnit = True
                                     End If
                                     tb.IsSelectedByKW = True
