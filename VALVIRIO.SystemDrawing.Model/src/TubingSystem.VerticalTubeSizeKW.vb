@@ -653,29 +653,29 @@ Partial Public Class TubingSystem
                     End If
                 End If
             End If
-            ' The renewal path always ends here, so the base-pipe capping below runs only
+            ' The renewal path always ends here, so the capping below runs only
             ' outside renewal.
             Exit Sub
         End If
 
-        ' Outside renewal the capping works on tb.BasePipes, not on tempSize.
+        ' Outside renewal the sizes are capped without the SameMainPipe flags.
         If MainTubePipeingDictionary Is FixedDatas.Piping_BranchToBranch_kW AndAlso _mainTube IsNot Nothing Then
 
-            If tb.BasePipes.Gaz > _mainTube.BasePipes.Gaz Then
-                tb.BasePipes.Gaz = _mainTube.BasePipes.Gaz
+            If tempSize.Gaz > _mainTube.BasePipes.Gaz Then
+                tempSize.Gaz = _mainTube.BasePipes.Gaz
             End If
-            If tb.BasePipes.Liquid > _mainTube.BasePipes.Liquid Then
-                tb.BasePipes.Liquid = _mainTube.BasePipes.Liquid
+            If tempSize.Liquid > _mainTube.BasePipes.Liquid Then
+                tempSize.Liquid = _mainTube.BasePipes.Liquid
             End If
-            If tb.Type = GlobalModule.TubeTypes._3Way AndAlso tb.BasePipes.Discharge > _mainTube.BasePipes.Discharge Then
-                tb.BasePipes.Discharge = _mainTube.BasePipes.Discharge
+            If tb.Type = GlobalModule.TubeTypes._3Way AndAlso tempSize.Discharge > _mainTube.BasePipes.Discharge Then
+                tempSize.Discharge = _mainTube.BasePipes.Discharge
             End If
             ' This runs after the liquid cap, so with the flag set the liquid always ends
             ' equal to the main tube's liquid. Example: 9.52 under a main of 12.70 becomes
             ' 12.70.
             If IsGreaterMustCapaFor3WayUnit Then
-                If _mainTube.BasePipes.Liquid > tb.BasePipes.Liquid Then
-                    tb.BasePipes.Liquid = _mainTube.BasePipes.Liquid
+                If _mainTube.BasePipes.Liquid > tempSize.Liquid Then
+                    tempSize.Liquid = _mainTube.BasePipes.Liquid
                 End If
             End If
         End If

@@ -138,6 +138,30 @@ Public Class PipingTests
     End Sub
 
     ''' <summary>
+    ''' A system drawn per floor and sized by cooling kW, four DX kits on 2F (44.8 kW below the riser): the pipe up
+    ''' the riser is cut to the main pipe's sizes, as the floors' pipes are (it kept its kW row's 31.8 / 15.9).
+    ''' </summary>
+    <Fact>
+    Public Sub RiserPipeSizedByKWIsCutToTheMainPipe()
+        _program.SeparateDrawingsForTwoFloors()
+        System.PipingFactor = PipingFactors.CoolKW
+        _program.ShowFloor("1F")
+        _program.DropFromToolBox(0, 300, 100)
+        _program.DropFromToolBox(1, 150, 350)
+        _program.ShowFloor("2F")
+        For Each x In {100, 300, 500, 700}
+            _program.DropFromToolBox(3, x, 350)
+        Next
+        For Each floor In {"1F", "2F"}
+            _program.ShowFloor(floor)
+            ProgramUnderTest.WhenShown(Of PipingPatternSelectDialog)(Sub(dialog) dialog.DialogResult = DialogResult.OK)
+            Click("_autoTubeRibbonButton")
+        Next
+        Dim main = System.MainTube.BasePipes, riser = System.Risers.Cast(Of Riser)().Single(Function(r) r.Tube IsNot Nothing).Tube.BasePipes
+        Assert.Equal({main.Gaz, main.Liquid}, {riser.Gaz, riser.Liquid})
+    End Sub
+
+    ''' <summary>
     ''' A system drawn per floor, piped on 1F and 2F, a pipe of 2F at 0 m: a double click on the error list's zero
     ''' length row while 1F is shown shows 2F with that pipe selected (the floor stayed at 1F).
     ''' </summary>
