@@ -43,7 +43,7 @@ Partial Public Class TubingSystemConnection
                             cap += Convert.ToDouble(ou1.Master.CapacityCode)
 
                         Case CapacityKinds.BykW
-                            cap += Convert.ToDouble(ou1.Master.CoolCapacity)
+                            cap += Convert.ToDouble(ou1.GetCapacity(clhtKey))
 
                     End Select
                 End If
