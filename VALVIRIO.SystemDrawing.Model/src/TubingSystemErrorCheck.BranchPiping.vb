@@ -330,7 +330,7 @@ Partial Public Class TubingSystemErrorCheck
                         Dim lenUnitText As String = String.Concat(" ", Me._unitSet.GetUnitText(GlobalModule.PhysicalUnitType.Length, True))
                         Dim lengthStr As String = String.Concat(Me._unitSet.BaseUnitToUnitText(GlobalModule.PhysicalUnitType.Length, kvp.Value, False, False), lenUnitText)
                         Dim limitLengthStr As String = String.Concat(Me._unitSet.BaseUnitToUnitText(GlobalModule.PhysicalUnitType.Length, If(Me._tubingSystem.Document.Properties.FirstRegion = GlobalModule.FirstRegionKeys.NorthAmerica, 164D, 50D), False, False), lenUnitText)
-                        _advStr = Me._langUty.GetString("D0063M0055")
+                        _advStr = Me._langUty.GetString("D0063M0061")
                         _advStr = Me.ReplaceErrorText(_advStr, lengthStr, limitLengthStr, "")
                         .SubMessage = _advStr
                     End With
