@@ -573,7 +573,7 @@ Partial Public Class TubingSystemErrorCheck
                 'If New Type OU is Exist, Use MaxIndoorunits.
                 Dim allIsNew As Boolean = True
                 For Each iu As IndoorUnit In ou.TubingSystem.IndoorUnits
-                    If iu.Master.AgeNumber <> 0 Then
+                    If iu.Master IsNot Nothing AndAlso iu.Master.AgeNumber <> 0 Then
                         allIsNew = False
                     End If
                     For Each rc As FixedRemoteController In iu.RemoteControllers
