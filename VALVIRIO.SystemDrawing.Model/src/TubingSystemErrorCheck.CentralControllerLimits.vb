@@ -617,7 +617,7 @@ Partial Public Class TubingSystemErrorCheck
         Dim limit As FixedControllerLimit = FixedDatas.ControllerLimits.GetItem(1, 0)
         For Each iu As IndoorUnit In iuList
             'IU is Old
-            If iu.Master.AgeNumber <> 0 Then
+            If iu.Master IsNot Nothing AndAlso iu.Master.AgeNumber <> 0 Then
                 Return If(IsNothing(limit), 8, limit.GroupByAB)
             End If
             'Old IDU > 0
