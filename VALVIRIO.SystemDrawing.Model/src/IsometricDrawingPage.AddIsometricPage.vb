@@ -118,8 +118,8 @@ Partial Public Class IsometricDrawingPage
 
                 Dim blkName As String = _btrNameOuPrefix & reOutdoorUnit.Master.Key
                 Dim reOutdoorUnitBlkHeight As Decimal = 0
-                ' When the block definition is missing, the unit and its comments are not drawn.
-                ' The leak detector check below still runs.
+                ' When the block definition is missing, the unit, its comments and its leak
+                ' detector are not drawn.
                 If pBlocks.Has(blkName) Then
                     Dim blkOutdoorUnitId As ObjectId = pBlocks.Item(blkName)
 
@@ -194,7 +194,7 @@ Partial Public Class IsometricDrawingPage
                 End If
 
                 '-----Draw Leak detector for OU-----
-                If reOutdoorUnit.HasLeakDetector Then
+                If reOutdoorUnit.HasLeakDetector AndAlso pBlocks.Has(blkName) Then
 
                     ' The detector is placed one full block height below the unit's centre, which
                     ' is half a block below the floor. For example, centre Z 320 and height 40
@@ -289,7 +289,7 @@ Partial Public Class IsometricDrawingPage
                     End If
 
                     '-----Draw Leak detector for OU-----
-                    If reOutdoorUnit.HasLeakDetector Then
+                    If reOutdoorUnit.HasLeakDetector AndAlso pBlocks.Has(blkName) Then
 
                         Dim reLeakDetectorPos As Point3d = New Point3d(reTextPosition.X, reTextPosition.Y, reTextPosition.Z - CDbl(reOutdoorUnitBlkHeight))
 
@@ -335,8 +335,8 @@ Partial Public Class IsometricDrawingPage
             ' The block name is built from the Key returned by reIndoorUnit(False).
             Dim blkName As String = _btrNameIuPrefix & reIndoorUnit.Master(False).Key
             If Not pBlocks.Has(blkName) Then
-                ' The label lies past the Using block, so a missing definition skips the unit but
-                ' still reaches the leak detector code.
+                ' The label lies past the Using block; a missing definition skips the unit and,
+                ' at the label, its leak detector too.
                 GoTo Draw_IndoorUnit_End
             End If
 
@@ -401,7 +401,7 @@ Partial Public Class IsometricDrawingPage
 
 Draw_IndoorUnit_End:
             '---Draw Leak detector for IU-----
-            If reIndoorUnit.HasLeakDetector Then
+            If reIndoorUnit.HasLeakDetector AndAlso pBlocks.Has(blkName) Then
                 ' Both offsets are in drawing units and are used as shown in the position below.
                 Dim reMinHeight As Decimal = 10
                 Dim reMinDistanceXFromTextToLeaker As Decimal = 20
