@@ -119,7 +119,7 @@ Imports System.Drawing
                     For Each headerGroupName As String In ts.IndoorUnits.Where(Function(unit) unit.TubingSystem.Key = ts.Key AndAlso unit.GroupControl = VALVIRIO.SystemDrawing.Model.GlobalModule.GroupControlStats.Header).GroupBy(Function(unit) unit.GroupName).Select(Function(grp) grp.Key)
                         Dim headerOutdoorUnits = unitGroups.GetIndoorUnitList(headerGroupName, 0) _
                         .Where(Function(unit) unit.GroupControl = VALVIRIO.SystemDrawing.Model.GlobalModule.GroupControlStats.Header AndAlso unit.Master(False) IsNot Nothing AndAlso Not unit.Master(False).IsTotalHeadExchangeUnit) _
-                        .GroupBy(Function(unit) unit.TubingSystem.OutdoorUnits.FirstOrDefault).Where(Function(grp) grp IsNot Nothing).Select(Function(grp) grp.Key)
+                        .GroupBy(Function(unit) unit.TubingSystem.OutdoorUnits.FirstOrDefault).Where(Function(grp) grp.Key IsNot Nothing).Select(Function(grp) grp.Key)
 
                         For Each outdoor In headerOutdoorUnits
                             If result.Contains(outdoor) Then Continue For
@@ -129,7 +129,7 @@ Imports System.Drawing
                     Next
                     'Normalユニット
                     For Each outdoor In ts.IndoorUnits.Where(Function(unit) unit.GroupControl = GlobalModule.GroupControlStats.Normal AndAlso unit.Master(False) IsNot Nothing AndAlso Not unit.Master(False).IsTotalHeadExchangeUnit) _
-                        .GroupBy(Function(unit) unit.TubingSystem.OutdoorUnits.FirstOrDefault).Where(Function(grp) grp IsNot Nothing).Select(Function(grp) grp.Key)
+                        .GroupBy(Function(unit) unit.TubingSystem.OutdoorUnits.FirstOrDefault).Where(Function(grp) grp.Key IsNot Nothing).Select(Function(grp) grp.Key)
                         If result.Contains(outdoor) Then Continue For
                         result.Add(outdoor)
                     Next
