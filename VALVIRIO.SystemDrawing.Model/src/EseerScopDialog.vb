@@ -386,8 +386,9 @@ Public Class EseerScopDialog
         End If
     End Sub
 
-    Private Sub me_Closing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.Closing
-        'この処理はClosingに入れます
+    Private Sub me_Closing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        ' FormClosing, not Closing: Mono raises Closing with a plain CancelEventArgs, which this
+        ' handler's FormClosingEventArgs cannot take.
         subApplySystem(False)
 
         Dim isErr As Boolean = False

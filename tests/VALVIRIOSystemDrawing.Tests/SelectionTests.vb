@@ -307,6 +307,25 @@ Public Class SelectionTests
         Assert.Equal({SEERModes.Average, SEERModes.Warm, SEERModes.Cold}, listed)
     End Sub
 
+    ''' <summary>
+    ''' ESEER / SCOP dialog, as the ribbon button opens it outside the SEER region (the build's is always one):
+    ''' factors typed for the system are stored on OK.
+    ''' </summary>
+    <Fact>
+    Public Sub EseerScopStoresTheFactorsTypedOnOk()
+        Dim ts = _program.NewDragAndDropProject().ActiveSystem
+        Using dialog As New EseerScopDialog(ProgramUnderTest.Field(Of Root)(_program.Window, "_root"))
+            ProgramUnderTest.WhenShown(Of EseerScopDialog)(Sub(d)
+                                                               For Each box In {"_eer100", "_eer75", "_eer50", "_eer25", "_cop100", "_cop75", "_cop50", "_cop25"}
+                                                                   ProgramUnderTest.Field(Of TextBox)(d, box & "TextBox").Text = "0.25"
+                                                               Next
+                                                               ProgramUnderTest.Field(Of Button)(d, "_okButton").PerformClick()
+                                                           End Sub)
+            If dialog.ShowDialog(_program.Window) = DialogResult.OK Then dialog.ReflectionInputData()
+        End Using
+        Assert.Equal({0.25D, 0.25D}, {ts.EER_A, ts.COP_D})
+    End Sub
+
     <Fact>
     Public Sub ActualCapacityListsTheSystemsIndoorUnits()
         NewQuotationProject(3)
