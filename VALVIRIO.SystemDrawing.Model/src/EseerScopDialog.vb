@@ -459,6 +459,10 @@ Public Class EseerScopDialog
                 '内容を変えない
                 eerList.Add(data.tsName, data)
             Else
+                ' The shown values pass or fail the sum checks as they do for the shown system, so
+                ' each system that takes them takes that system's error flags too.
+                data.eerSumErr = _tsList(_beforeTabName).eerSumErr
+                data.copSumErr = _tsList(_beforeTabName).copSumErr
                 data.eerA = Decimal.Parse(_eer100TextBox.Text)
                 data.eerB = Decimal.Parse(_eer75TextBox.Text)
                 data.eerC = Decimal.Parse(_eer50TextBox.Text)

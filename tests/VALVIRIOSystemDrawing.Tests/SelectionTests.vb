@@ -309,21 +309,33 @@ Public Class SelectionTests
 
     ''' <summary>
     ''' ESEER / SCOP dialog, as the ribbon button opens it outside the SEER region (the build's is always one):
-    ''' factors typed for the system are stored on OK.
+    ''' factors typed for the second system and applied to all are stored on OK, also for the first, whose sum failed.
     ''' </summary>
     <Fact>
-    Public Sub EseerScopStoresTheFactorsTypedOnOk()
-        Dim ts = _program.NewDragAndDropProject().ActiveSystem
+    Public Sub EseerScopStoresTheFactorsAppliedToAllSystemsOnOk()
+        _program.NewDragAndDropProject()
+        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(d) d.DialogResult = DialogResult.OK)
+        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_systemAddRibbonButton").PerformClick()
         Using dialog As New EseerScopDialog(ProgramUnderTest.Field(Of Root)(_program.Window, "_root"))
-            ProgramUnderTest.WhenShown(Of EseerScopDialog)(Sub(d)
-                                                               For Each box In {"_eer100", "_eer75", "_eer50", "_eer25", "_cop100", "_cop75", "_cop50", "_cop25"}
-                                                                   ProgramUnderTest.Field(Of TextBox)(d, box & "TextBox").Text = "0.25"
-                                                               Next
-                                                               ProgramUnderTest.Field(Of Button)(d, "_okButton").PerformClick()
-                                                           End Sub)
-            If dialog.ShowDialog(_program.Window) = DialogResult.OK Then dialog.ReflectionInputData()
+            ' The confirmation of Apply all Systems is answered OK, and so is a reset of failed sums.
+            Using ProgramUnderTest.Answering(Function(f)
+                                                 If f Is dialog Then
+                                                     ProgramUnderTest.Field(Of TextBox)(dialog, "_eer100TextBox").Text = "0.5"
+                                                     ProgramUnderTest.Field(Of C1.Win.C1Command.C1DockingTab)(dialog, "C1DockingTab").SelectedIndex = 1
+                                                     For Each box In {"_eer100", "_eer75", "_eer50", "_eer25", "_cop100", "_cop75", "_cop50", "_cop25"}
+                                                         ProgramUnderTest.Field(Of TextBox)(dialog, box & "TextBox").Text = "0.25"
+                                                     Next
+                                                     ProgramUnderTest.Field(Of Button)(dialog, "_applyAllSystemsButton").PerformClick()
+                                                     ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
+                                                 ElseIf ProgramUnderTest.IsMessageBox(f) OrElse TypeOf f Is EerCopErrorDialog Then
+                                                     f.DialogResult = DialogResult.OK
+                                                 End If
+                                                 Return True
+                                             End Function)
+                If dialog.ShowDialog(_program.Window) = DialogResult.OK Then dialog.ReflectionInputData()
+            End Using
         End Using
-        Assert.Equal({0.25D, 0.25D}, {ts.EER_A, ts.COP_D})
+        Assert.Equal({0.25D, 0.25D, 0.25D, 0.25D}, _program.Window.ActiveDocument.TubingSystems.Cast(Of TubingSystem)().Where(Function(t) t.IsEditable).SelectMany(Function(t) {t.EER_A, t.COP_D}))
     End Sub
 
     <Fact>
