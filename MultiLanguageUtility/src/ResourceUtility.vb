@@ -98,9 +98,8 @@ Public Class ResourceUtility
         Dim langName As String = String.Empty
         Dim myMutex As Mutex = Nothing
         Dim mutexAxisLimit As Boolean = False
-        ' Any exception is swallowed here, including a missing workbook, sheet or column.
-        ' Callers then see empty strings from GetString, and HasError reports only a failed
-        ' resx write.
+        ' Any exception is swallowed here, including a missing workbook, sheet or column;
+        ' HasError then reports it, as it does a failed resx write.
         Try
             ' Every process using this name shares the mutex. This keeps regeneration and
             ' reading of the single resx file to one caller at a time, since each load
@@ -198,6 +197,7 @@ Public Class ResourceUtility
             ' written.
             _loadedLanguage = language
         Catch ex As Exception
+            _hasError = True
         Finally
             ' ReleaseMutex is called only when this thread owns the mutex, and the handle is
             ' closed either way.

@@ -29,7 +29,7 @@ Public Class ResourceUtilityTests
     End Sub
 
     <Fact>
-    Public Sub MissingWorkbookKeepsPreviousTable()
+    Public Sub MissingWorkbookKeepsPreviousTableAndReportsTheError()
         Dim u As ResourceUtility = TestData.Utility()
         u.LoadLanguageResource(LanguageResources.English)
         Dim source As String = u.SourceDirectory
@@ -39,6 +39,7 @@ Public Class ResourceUtilityTests
         Finally
             u.SourceDirectory = source
         End Try
+        Assert.True(u.HasError)
         Assert.Equal(LanguageResources.English, u.GetLanguageResource())
         Assert.Equal("OK", u.GetString("D0019F0052"))
     End Sub
