@@ -1608,16 +1608,17 @@ Public Class DirectDXFforPage
         Dim angle = SdoMath.RepairDegrees(SdoMath.Degrees(Math.Atan2(sbY, sbX)))
 
         'イメージ名検索イメージ名
-        Dim imageDefNo = CInt("&H" & dxfItem.Values.GetData(340))
+        Dim imageDefNoText340 = dxfItem.Values.GetData(340)
         ' Group 340 is the hex handle of the image's IMAGEDEF. Only the run of consecutive
         ' IMAGEDEF items starting at the first one is searched, and the first non-IMAGEDEF
-        ' item ends it.
-        Dim subno = items.FindName("IMAGEDEF", 0)
+        ' item ends it. An IMAGE without group 340, as Append writes with handles off, names
+        ' no IMAGEDEF, so nothing is searched and its name stays empty.
+        Dim subno = If(imageDefNoText340 = "", items.Count, items.FindName("IMAGEDEF", 0))
         Dim imageName As String = ""
         For i = subno To items.Count - 1
             If items(i).Name <> "IMAGEDEF" Then Exit For
             Dim imageDefNoText = items(i).Values.GetData(5)
-            If CInt("&H" & imageDefNoText) = imageDefNo Then
+            If CInt("&H" & imageDefNoText) = CInt("&H" & imageDefNoText340) Then
                 imageName = items(i).Values.GetData(1)
                 Exit For
             End If

@@ -412,6 +412,29 @@ Public Class DrawingObjectsTests
         Assert.Equal(1, New DirectDXFforPage().Load(page, Nothing, "", -1, stream, False, 0.0, 0.0))
     End Sub
 
+    ' An IMAGE without group 340, as Append writes one when handles are off, names no picture:
+    ' it adds no shape, and the rest of the file loads.
+    <Fact>
+    Public Sub DxfImport_ImageWithoutAHandleLeavesTheRestLoaded()
+        Dim file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".dxf")
+        IO.File.WriteAllText(file, String.Join(vbCrLf, {
+            "0", "SECTION", "2", "TABLES", "0", "TABLE", "2", "LAYER",
+            "0", "LAYER", "2", "WALL", "70", "0", "62", "1", "6", "CONTINUOUS",
+            "0", "ENDTAB", "0", "ENDSEC",
+            "0", "SECTION", "2", "ENTITIES",
+            "0", "LINE", "8", "WALL", "10", "0", "20", "0", "11", "100", "21", "50",
+            "0", "IMAGE", "8", "WALL", "10", "0", "20", "0", "11", "1", "21", "0", "12", "0", "22", "1", "13", "4", "23", "2", "70", "15",
+            "0", "ENDSEC",
+            "0", "SECTION", "2", "OBJECTS",
+            "0", "IMAGEDEF", "90", "0", "1", "Plan.files\Image1.png", "10", "4", "20", "2",
+            "0", "ENDSEC", "0", "EOF", ""}))
+        Dim stream As New DirectDXFStream()
+        Assert.True(stream.LoadFile(file, Nothing))
+        Dim page As New SdoPage(New SdoRoot())
+        Assert.Equal(1, New DirectDXFforPage().Load(page, Nothing, "", -1, stream, False, 0.0, 0.0))
+        Assert.IsType(Of SdoLineShape)(page.Shapes.Cast(Of SdoShape).Single())
+    End Sub
+
     ' A 2007 or later drawing read from a stream is read again as UTF-8 from the same stream.
     <Fact>
     Public Sub DxfLoadFile_ReadsALaterVersionFromAStream()
