@@ -244,10 +244,11 @@ Partial Public Class SelectIndoorUnitDialog
         Dim sl_UnitDevisions_single As Generic.SortedList(Of Integer, FixedIndoorUnitDivision) = New Generic.SortedList(Of Integer, FixedIndoorUnitDivision)
         Dim sl_Capacitys_single As Generic.SortedList(Of Integer, Decimal) = New Generic.SortedList(Of Integer, Decimal)
         For Each iu As FixedIndoorUnit In dicIndoorUnitSingle.Values
-            ' Rows are keyed by Division.Order. If two different divisions share an Order, Add
-            ' throws.
+            ' Rows are keyed by Division.Order * 1000 plus the count of divisions so far, so two
+            ' different divisions that share an Order (0, for example) each get a row, in the
+            ' order their units come.
             If Not sl_UnitDevisions_single.ContainsValue(iu.Division) Then
-                sl_UnitDevisions_single.Add(iu.Division.Order, iu.Division)
+                sl_UnitDevisions_single.Add(iu.Division.Order * 1000 + sl_UnitDevisions_single.Count, iu.Division)
             End If
             ' Columns are keyed by rank. The first unit's CapacityCode supplies the column value
             ' for that rank.
@@ -260,7 +261,7 @@ Partial Public Class SelectIndoorUnitDialog
         Dim sl_Capacitys_DxKit As Generic.SortedList(Of Integer, Decimal) = New Generic.SortedList(Of Integer, Decimal)
         For Each iuDxKit As FixedIndoorUnit In dicIndoorUnitDxKit_.Values
             If Not sl_UnitDivisions_DxKit.ContainsValue(iuDxKit.Division) Then
-                sl_UnitDivisions_DxKit.Add(iuDxKit.Division.Order, iuDxKit.Division)
+                sl_UnitDivisions_DxKit.Add(iuDxKit.Division.Order * 1000 + sl_UnitDivisions_DxKit.Count, iuDxKit.Division)
             End If
             If Not sl_Capacitys_DxKit.ContainsKey(iuDxKit.CapacityRank) Then
                 sl_Capacitys_DxKit.Add(iuDxKit.CapacityRank, iuDxKit.CapacityCode)
@@ -273,7 +274,7 @@ Partial Public Class SelectIndoorUnitDialog
         Dim sl_Capacitys_DxKit_ As Generic.SortedList(Of Decimal, Decimal) = New Generic.SortedList(Of Decimal, Decimal)
         For Each iu As FixedIndoorUnit In dicIndoorUnitDxKit.Values
             If Not sl_UnitDevisions_DxKit_.ContainsValue(iu.Division) Then
-                sl_UnitDevisions_DxKit_.Add(iu.Division.Order, iu.Division)
+                sl_UnitDevisions_DxKit_.Add(iu.Division.Order * 1000 + sl_UnitDevisions_DxKit_.Count, iu.Division)
             End If
             If Not sl_Capacitys_DxKit_.ContainsKey(iu.CapacityCode) Then
                 sl_Capacitys_DxKit_.Add(iu.CapacityCode, iu.CapacityCode)

@@ -102,6 +102,30 @@ Public Class SelectionTests
         Assert.NotNull(ts.OutdoorUnits.Typical.Shape)
     End Sub
 
+    ''' <summary>
+    ''' Two indoor unit divisions of one order (0, as a division without an order reads) each get their rows in the select
+    ''' indoor unit dialog.
+    ''' </summary>
+    <Fact>
+    Public Sub SelectIndoorUnitDialogShowsDivisionsThatShareAnOrder()
+        Dim order = GetType(FixedIndoorUnitDivision).GetField("_order", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+        Dim divisions = {FixedDatas.IndoorUnitDivisions(1), FixedDatas.IndoorUnitDivisions(2)}
+        Dim given = divisions.Select(Function(d) d.Order).ToArray()
+        Dim shown As New List(Of FixedIndoorUnitDivision)
+        Try
+            Array.ForEach(divisions, Sub(d) order.SetValue(d, 0))
+            NewQuotationProject(3, Sub(dialog)
+                                       Dim grid = ProgramUnderTest.Field(Of C1FlexGrid)(dialog, "_indoorunitsC1FlexGrid")
+                                       shown.AddRange((From r In Enumerable.Range(0, grid.Rows.Count) From c In Enumerable.Range(0, grid.Cols.Count)
+                                                       Let u = TryCast(grid.GetCellRange(r, c).UserData, FixedIndoorUnit) Where u IsNot Nothing Select u.Division).Distinct())
+                                   End Sub)
+        Finally
+            order.SetValue(divisions(0), given(0))
+            order.SetValue(divisions(1), given(1))
+        End Try
+        Assert.Equal(divisions, shown)
+    End Sub
+
     <Fact>
     Public Sub DesignDialogLeavesOutTheSeparateDrawingSystemOfAQuotationAndPipingKeepsIt()
         NewQuotationProject(3)
