@@ -386,8 +386,9 @@ Public Class EseerScopDialog
         End If
     End Sub
 
-    Private Sub me_Closing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.Closing
-        'この処理はClosingに入れます
+    Private Sub me_Closing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        ' FormClosing, not Closing: Mono raises Closing with a plain CancelEventArgs, which this
+        ' handler's FormClosingEventArgs cannot take.
         subApplySystem(False)
 
         Dim isErr As Boolean = False
@@ -458,6 +459,10 @@ Public Class EseerScopDialog
                 '内容を変えない
                 eerList.Add(data.tsName, data)
             Else
+                ' The shown values pass or fail the sum checks as they do for the shown system, so
+                ' each system that takes them takes that system's error flags too.
+                data.eerSumErr = _tsList(_beforeTabName).eerSumErr
+                data.copSumErr = _tsList(_beforeTabName).copSumErr
                 data.eerA = Decimal.Parse(_eer100TextBox.Text)
                 data.eerB = Decimal.Parse(_eer75TextBox.Text)
                 data.eerC = Decimal.Parse(_eer50TextBox.Text)

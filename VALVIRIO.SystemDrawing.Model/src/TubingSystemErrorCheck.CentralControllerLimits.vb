@@ -573,7 +573,7 @@ Partial Public Class TubingSystemErrorCheck
                 'If New Type OU is Exist, Use MaxIndoorunits.
                 Dim allIsNew As Boolean = True
                 For Each iu As IndoorUnit In ou.TubingSystem.IndoorUnits
-                    If iu.Master.AgeNumber <> 0 Then
+                    If iu.Master IsNot Nothing AndAlso iu.Master.AgeNumber <> 0 Then
                         allIsNew = False
                     End If
                     For Each rc As FixedRemoteController In iu.RemoteControllers
@@ -617,7 +617,7 @@ Partial Public Class TubingSystemErrorCheck
         Dim limit As FixedControllerLimit = FixedDatas.ControllerLimits.GetItem(1, 0)
         For Each iu As IndoorUnit In iuList
             'IU is Old
-            If iu.Master.AgeNumber <> 0 Then
+            If iu.Master IsNot Nothing AndAlso iu.Master.AgeNumber <> 0 Then
                 Return If(IsNothing(limit), 8, limit.GroupByAB)
             End If
             'Old IDU > 0

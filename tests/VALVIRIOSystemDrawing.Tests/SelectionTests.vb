@@ -102,6 +102,30 @@ Public Class SelectionTests
         Assert.NotNull(ts.OutdoorUnits.Typical.Shape)
     End Sub
 
+    ''' <summary>
+    ''' Two indoor unit divisions of one order (0, as a division without an order reads) each get their rows in the select
+    ''' indoor unit dialog.
+    ''' </summary>
+    <Fact>
+    Public Sub SelectIndoorUnitDialogShowsDivisionsThatShareAnOrder()
+        Dim order = GetType(FixedIndoorUnitDivision).GetField("_order", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+        Dim divisions = {FixedDatas.IndoorUnitDivisions(1), FixedDatas.IndoorUnitDivisions(2)}
+        Dim given = divisions.Select(Function(d) d.Order).ToArray()
+        Dim shown As New List(Of FixedIndoorUnitDivision)
+        Try
+            Array.ForEach(divisions, Sub(d) order.SetValue(d, 0))
+            NewQuotationProject(3, Sub(dialog)
+                                       Dim grid = ProgramUnderTest.Field(Of C1FlexGrid)(dialog, "_indoorunitsC1FlexGrid")
+                                       shown.AddRange((From r In Enumerable.Range(0, grid.Rows.Count) From c In Enumerable.Range(0, grid.Cols.Count)
+                                                       Let u = TryCast(grid.GetCellRange(r, c).UserData, FixedIndoorUnit) Where u IsNot Nothing Select u.Division).Distinct())
+                                   End Sub)
+        Finally
+            order.SetValue(divisions(0), given(0))
+            order.SetValue(divisions(1), given(1))
+        End Try
+        Assert.Equal(divisions, shown)
+    End Sub
+
     <Fact>
     Public Sub DesignDialogLeavesOutTheSeparateDrawingSystemOfAQuotationAndPipingKeepsIt()
         NewQuotationProject(3)
@@ -305,6 +329,37 @@ Public Class SelectionTests
         Assert.Contains("5.10", climates(SEERModes.Warm))
         ' Each climate is listed once, whichever of its names a reader uses.
         Assert.Equal({SEERModes.Average, SEERModes.Warm, SEERModes.Cold}, listed)
+    End Sub
+
+    ''' <summary>
+    ''' ESEER / SCOP dialog, as the ribbon button opens it outside the SEER region (the build's is always one):
+    ''' factors typed for the second system and applied to all are stored on OK, also for the first, whose sum failed.
+    ''' </summary>
+    <Fact>
+    Public Sub EseerScopStoresTheFactorsAppliedToAllSystemsOnOk()
+        _program.NewDragAndDropProject()
+        ProgramUnderTest.WhenShown(Of FileProperty)(Sub(d) d.DialogResult = DialogResult.OK)
+        _program.Control(Of C1.Win.C1Ribbon.RibbonButton)("_systemAddRibbonButton").PerformClick()
+        Using dialog As New EseerScopDialog(ProgramUnderTest.Field(Of Root)(_program.Window, "_root"))
+            ' The confirmation of Apply all Systems is answered OK, and so is a reset of failed sums.
+            Using ProgramUnderTest.Answering(Function(f)
+                                                 If f Is dialog Then
+                                                     ProgramUnderTest.Field(Of TextBox)(dialog, "_eer100TextBox").Text = "0.5"
+                                                     ProgramUnderTest.Field(Of C1.Win.C1Command.C1DockingTab)(dialog, "C1DockingTab").SelectedIndex = 1
+                                                     For Each box In {"_eer100", "_eer75", "_eer50", "_eer25", "_cop100", "_cop75", "_cop50", "_cop25"}
+                                                         ProgramUnderTest.Field(Of TextBox)(dialog, box & "TextBox").Text = "0.25"
+                                                     Next
+                                                     ProgramUnderTest.Field(Of Button)(dialog, "_applyAllSystemsButton").PerformClick()
+                                                     ProgramUnderTest.Field(Of Button)(dialog, "_okButton").PerformClick()
+                                                 ElseIf ProgramUnderTest.IsMessageBox(f) OrElse TypeOf f Is EerCopErrorDialog Then
+                                                     f.DialogResult = DialogResult.OK
+                                                 End If
+                                                 Return True
+                                             End Function)
+                If dialog.ShowDialog(_program.Window) = DialogResult.OK Then dialog.ReflectionInputData()
+            End Using
+        End Using
+        Assert.Equal({0.25D, 0.25D, 0.25D, 0.25D}, _program.Window.ActiveDocument.TubingSystems.Cast(Of TubingSystem)().Where(Function(t) t.IsEditable).SelectMany(Function(t) {t.EER_A, t.COP_D}))
     End Sub
 
     <Fact>
