@@ -744,8 +744,8 @@ Public Class SdoImageShape
                     ' "Image3.png". Numbers stay unique across both kinds but are not
                     ' consecutive within one kind.
                     filename = "Image" + (args.ObjectToStringDic.Count + 1).ToString() + ".png"
-                    ' The name is recorded before the file is written, so a failed write still
-                    ' leaves the name recorded and the element written.
+                    ' The name is recorded before the file is written. A failed write is
+                    ' rethrown, so the element is not written and the save stops.
                     args.ObjectToStringDic.Add(_image, filename)
 
                     Try
@@ -756,6 +756,7 @@ Public Class SdoImageShape
                         Dim bs() As Byte = SdoImageInfo.ToPngImageBytes(_image)
                         IO.File.WriteAllBytes(IO.Path.Combine(args.DataSubFolderPath, filename), bs)
                     Catch ex As Exception
+                        Throw
                     End Try
                 End If
 

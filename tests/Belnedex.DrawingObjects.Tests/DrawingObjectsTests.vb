@@ -357,6 +357,24 @@ Public Class DrawingObjectsTests
         End Using
     End Sub
 
+    ' An image shape's PNG side file that cannot be written (its path is taken by a folder) makes
+    ' the page write fail, so a save does not go on to write XML that names a missing file.
+    <Fact>
+    Public Sub ImageShape_UnwritableSideFileFailsTheWrite()
+        Dim page As New SdoPage(New SdoRoot())
+        page.Shapes.AddImage(New SdoPoint(0, 0), New SdoSize(40, 30), New Bitmap(4, 3))
+        Dim folder = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(Path.Combine(folder, "ShapeData.Files", "Image1.png"))
+        Assert.ThrowsAny(Of Exception)(
+            Sub()
+                Using w = XmlWriter.Create(New StringBuilder())
+                    w.WriteStartElement("Page")
+                    page.WriteXml(w, New SdoWriteXmlIOArgs(folder))
+                    w.WriteEndElement()
+                End Using
+            End Sub)
+    End Sub
+
     ' A closed LWPOLYLINE with a bulge is cut into lines and arcs; its closing side is one of them.
     ' A TEXT's box is as high as its font (20 units), so its right-top alignment point is its corner.
     <Fact>
