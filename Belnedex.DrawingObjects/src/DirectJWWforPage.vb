@@ -288,7 +288,8 @@ Public Class DirectJWWforPage
 		Next
 		'-------------------------------------------------------------
 
-		shape1.Angle = circleArcData.KatamukiKaku
+		' The points already carry the tilt (GetEllipsePoints turns them by KatamukiKaku), so no turn is added.
+		shape1.Angle = 0
 		shape1.PinType = SdoShapePinTypes.CenterMiddle
 		shape1.Closed = True
 		shape1.Refresh()
@@ -570,7 +571,8 @@ Public Class DirectJWWforPage
 			For j As Integer = 0 To points.Length - 1
 				shapeObj.Vertexes.Add(points(j).X, points(j).Y)
 			Next
-			shapeObj.Angle = circleArcData.KatamukiKaku
+			' The points already carry the tilt (GetEllipsePoints turns them by KatamukiKaku), so no turn is added.
+			shapeObj.Angle = 0
 		End If
 		shapeObj.LineColor = _drawingObject.PenStyle(circleArcData.PenColor).Color
 		shapeObj.LineStyle = GetDrawStyle(circleArcData.PenStyle)
