@@ -39,6 +39,21 @@ namespace ST.Common.Tests
             FileSecretHelper.EncryptFile(plain, secret + "2");
         }
 
+        [Fact]
+        public void GeneratedKeysAreAsciiTextThatReadsBackWhole()
+        {
+            int unknown = 0;
+            for (int i = 0; i < 16; i++)
+            {
+                string key = FileSecretHelper.GenerateKey();
+                Assert.Equal(8, key.Length);
+                Assert.Equal(key, Encoding.ASCII.GetString(Encoding.ASCII.GetBytes(key)));
+                unknown += key.Split('?').Length - 1;
+            }
+            // A random byte above 127 must not turn into '?' (that was about 64 of the 128 characters).
+            Assert.True(unknown < 16, unknown + " of 128 key characters are '?'");
+        }
+
         [Theory]
         [InlineData("downloaded master data", null)]
         [InlineData("tiny", "Downloaded data is too small.")]

@@ -31,7 +31,7 @@ namespace ST.Common.ToolsHelper
         {
             DESCryptoServiceProvider desCrypto =
                                     (DESCryptoServiceProvider)DESCryptoServiceProvider.Create();
-            return ASCIIEncoding.ASCII.GetString(desCrypto.Key);
+            return ASCIIEncoding.ASCII.GetString(desCrypto.Key.Select(b => (byte)(b & 0x7F)).ToArray());
         }
 
         public static void EncryptFile(string sInputFilename,
